@@ -1,0 +1,12 @@
+namespace Elegant.Ui
+{
+	/// <summary>
+	/// Selects the header image size, or no header image.
+	/// </summary>
+	public enum GroupedNavigationBarGroupHeaderImageMode
+	{
+		LargeImages,
+		SmallImages,
+		DontDisplayImages
+	}
+}

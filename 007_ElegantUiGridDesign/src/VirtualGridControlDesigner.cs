@@ -1,0 +1,12 @@
+using System.Windows.Forms;
+using System.ComponentModel.Design;
+
+namespace Elegant.Ui.Grid.Design
+{
+    /// <summary>
+    /// Provides an extension of ComponentDesigner functionality for VirtualGridControl.
+    /// </summary>
+    public class VirtualGridControlDesigner : GridControlDesigner
+    {
+    }
+}

@@ -1,0 +1,3 @@
+Partial Class FRM_ConcreteSections
+
+End Class

@@ -1,0 +1,52 @@
+Partial Class FRM_Footing
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewButtonColumn1 As DataGridViewButtonColumn
+    Friend WithEvents GroupBoxLD As GroupBox
+    Friend WithEvents BTN_addLoad As Elegant.Ui.Button
+    Friend WithEvents Label27 As Label
+    Friend WithEvents TAB_AreaLoads As TabPage
+    Friend WithEvents DGV_AreaLoads As DataGridView
+    Friend WithEvents COL_ALOAD_NAME As DataGridViewTextBoxColumn
+    Friend WithEvents COL_EDIT_ALOAD As DataGridViewButtonColumn
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Button1 As Elegant.Ui.Button
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents DGV_LinearLoads As DataGridView
+    Friend WithEvents COL_LINELOAD_NAME As DataGridViewTextBoxColumn
+    Friend WithEvents COL_EDIT_LINELOAD As DataGridViewButtonColumn
+    Friend WithEvents GroupBox5 As GroupBox
+    Friend WithEvents BTN_AddLinearLoad As Elegant.Ui.Button
+    Friend WithEvents Tab_slabsprings As TabPage
+    Friend WithEvents DGV_slabsprings As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn4 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewButtonColumn2 As DataGridViewButtonColumn
+    Friend WithEvents GroupBox6 As GroupBox
+    Friend WithEvents BTN_addspring As Elegant.Ui.Button
+    Friend WithEvents TabPageLateral As TabPage
+    Friend WithEvents CVP_LATERAL As correlationControl.CorrelationValuePicker
+    Friend WithEvents DGV_LAT As DataGridView
+    Friend WithEvents TOG_SHAPE_USER As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SHAPE_OCT As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SHAPE_HEX As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SHAPE_TRIG As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SHAPE_CIRC As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SHAPE_RECT As Elegant.Ui.ToggleButton
+    Friend WithEvents DataGridViewTextBoxColumn5 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
+    Friend WithEvents CBX_lateralResMethod As ComboBox
+    Friend WithEvents BTN_importPiles As Elegant.Ui.Button
+    Friend WithEvents BTN_importPointLoads As Elegant.Ui.Button
+    Private WithEvents BTN_importProperties As Elegant.Ui.Button
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents BTN_REGEN_REINF As Elegant.Ui.Button
+    Friend WithEvents GRB_BARS As GroupBox
+    Friend WithEvents Panel_Rebars_TopXX As Panel
+    Friend WithEvents Lbl_top_rebars As Label
+    Friend WithEvents Label63 As Label
+    Friend WithEvents CBX_Rtop_xx As ComboBox
+    Friend WithEvents TXT_RTOP_S_xx As TextBox
+    Friend WithEvents Label31 As Label
+    Friend WithEvents LAB_DX2 As Label
+End Class

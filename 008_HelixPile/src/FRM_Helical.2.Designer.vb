@@ -1,0 +1,60 @@
+Partial Class FRM_Helical
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents Panel2 As Panel
+    Friend WithEvents RBTN_New1 As Elegant.Ui.Button
+    Friend WithEvents RBTN_Delete1 As Elegant.Ui.Button
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents LAB_A1 As Label
+    Friend WithEvents TXT_Dhelix As TextBox
+    Friend WithEvents TXT_Aeffect As TextBox
+    Friend WithEvents Label15 As Label
+    Friend WithEvents LAB_L1 As Label
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label17 As Label
+    Friend WithEvents LAB_D1 As Label
+    Friend WithEvents Label11 As Label
+    Friend WithEvents Label20 As Label
+    Friend WithEvents LAB_E2 As Label
+    Friend WithEvents LAB_Fc2 As Label
+    Friend WithEvents TXT_Apipe As TextBox
+    Friend WithEvents CBX_fy As ComboBox
+    Friend WithEvents TXT_Efree As TextBox
+    Friend WithEvents LAB_A2 As Label
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents TXT_Name As TextBox
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents EfgGroupBox_ShearResistance As GroupBox
+    Friend WithEvents EfgGroupBox15 As GroupBox
+    Friend WithEvents CHK_UseWire As CheckBox
+    Friend WithEvents BTNCancel As Elegant.Ui.Button
+    Friend WithEvents BTNOk As Elegant.Ui.Button
+    Friend WithEvents TXT_Tp As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents LAB_D2 As Label
+    Friend WithEvents TXT_Dp As TextBox
+    Friend WithEvents D_rx As Label
+    Friend WithEvents TXT_rX As TextBox
+    Friend WithEvents LAB_D3 As Label
+    Friend WithEvents D_Ixx As Label
+    Friend WithEvents TXT_Ixx As TextBox
+    Friend WithEvents LAB_Sx1 As Label
+    Friend WithEvents LAB_I1 As Label
+    Friend WithEvents TXT_Sxx As TextBox
+    Friend WithEvents D_Sxx As Label
+    Friend WithEvents LAB_Sx3 As Label
+    Friend WithEvents TXT_Zxx As TextBox
+    Friend WithEvents D_Zxx As Label
+    Friend WithEvents D_j As Label
+    Friend WithEvents TXT_J As TextBox
+    Friend WithEvents LAB_I3 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents TXT_Telastic As TextBox
+
+End Class

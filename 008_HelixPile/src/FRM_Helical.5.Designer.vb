@@ -1,0 +1,57 @@
+Partial Class FRM_Helical
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TXT_PIPE_Zxx As TextBox
+    Friend WithEvents Label49 As Label
+    Friend WithEvents Label50 As Label
+    Friend WithEvents TXT_PIPE_rx As TextBox
+    Friend WithEvents LAB_DX22 As Label
+    Friend WithEvents Label52 As Label
+    Friend WithEvents TXT_PIPE_Ixx As TextBox
+    Friend WithEvents LAB_SX5 As Label
+    Friend WithEvents LAB_IX5 As Label
+    Friend WithEvents TXT_PIPE_Sxx As TextBox
+    Friend WithEvents Label55 As Label
+    Friend WithEvents TXT_PIPE_Tp As TextBox
+    Friend WithEvents Label33 As Label
+    Friend WithEvents LAB_DX21 As Label
+    Friend WithEvents TXT_PIPE_D As TextBox
+    Friend WithEvents Label43 As Label
+    Friend WithEvents LAB_DX20 As Label
+    Friend WithEvents Label45 As Label
+    Friend WithEvents TXT_PIPE_Ap As TextBox
+    Friend WithEvents LAB_A3 As Label
+    Friend WithEvents CHK_HasExternalPipe As CheckBox
+    Friend WithEvents Label40 As Label
+    Friend WithEvents TXT_PIPE_J As TextBox
+    Friend WithEvents LAB_IX6 As Label
+    Friend WithEvents LST_Tiebacks As ListBox
+    Friend WithEvents BTN_Ideal As Elegant.Ui.Button
+    Friend WithEvents CBX_Configs As ComboBox
+    Friend WithEvents Label44 As Label
+    Friend WithEvents BTN_SelectConfig As Elegant.Ui.Button
+    Friend WithEvents Button2 As Elegant.Ui.Button
+    Friend WithEvents BTN_SaveConfig As Elegant.Ui.Button
+    Friend WithEvents BTN_AddConfig As Elegant.Ui.Button
+    Friend WithEvents Label47 As Label
+    Friend WithEvents CBX_PlateShape As ComboBox
+    Friend WithEvents COL_Dh As DataGridViewTextBoxColumn
+    Friend WithEvents COL_B As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Bext As DataGridViewTextBoxColumn
+    Friend WithEvents COL_S As DataGridViewTextBoxColumn
+    Friend WithEvents COL_TH As DataGridViewTextBoxColumn
+    Friend WithEvents COL_AEFF As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Qs As DataGridViewTextBoxColumn
+    Friend WithEvents BTN_EditRC As Elegant.Ui.Button
+    Friend WithEvents CHK_UseRC As CheckBox
+    Friend WithEvents TabPage5 As TabPage
+    Friend WithEvents PAN_FINS As Panel
+    Friend WithEvents CBX_FINS As ComboBox
+    Friend WithEvents CHK_UseFins As CheckBox
+    Friend WithEvents TXT_FIN_START As TextBox
+    Friend WithEvents Label51 As Label
+    Friend WithEvents LAB_L11 As Label
+    Friend WithEvents Label48 As Label
+    Friend WithEvents BTN_FINS_EDIT As Elegant.Ui.Button
+    Friend WithEvents Panel6 As Panel
+End Class

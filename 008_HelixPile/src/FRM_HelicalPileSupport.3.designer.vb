@@ -1,0 +1,65 @@
+Partial Class FRM_HelicalPileSupport
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CVP_LATERAL As correlationControl.CorrelationValuePicker
+    Friend WithEvents DGV_LAT As System.Windows.Forms.DataGridView
+    Friend WithEvents TabControl2 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupBox12 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents NH_TXT_Angle As System.Windows.Forms.TextBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
+    Friend WithEvents LAB_L25 As System.Windows.Forms.Label
+    Friend WithEvents LAB_L24 As System.Windows.Forms.Label
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents NH_TXT_X As System.Windows.Forms.TextBox
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents NH_TXT_Z As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
+    Friend WithEvents LAB_L27 As System.Windows.Forms.Label
+    Friend WithEvents LAB_L26 As System.Windows.Forms.Label
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents NH_TXT_Lfix As System.Windows.Forms.TextBox
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents NH_TXT_Lfree As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox18 As System.Windows.Forms.GroupBox
+    Friend WithEvents ScaleToFit As System.Windows.Forms.CheckBox
+    Friend WithEvents Slider2 As System.Windows.Forms.TrackBar
+    Friend WithEvents PAN_PileTypeMethod As System.Windows.Forms.Panel
+    Friend WithEvents CBX_PileTypeMethod As System.Windows.Forms.ComboBox
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents CBX_DrivenConcType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents PAN_DrivenTypes As System.Windows.Forms.Panel
+    Friend WithEvents PAN_CAISSON As System.Windows.Forms.Panel
+    Friend WithEvents CHK_UseBell As System.Windows.Forms.CheckBox
+    Friend WithEvents BTN_EditBell As System.Windows.Forms.Button
+    Friend WithEvents CHK_UnbracedMainShaft As System.Windows.Forms.CheckBox
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents DataGridViewTextBoxColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents COL_Mom As System.Windows.Forms.DataGridViewTextBoxColumn
+
+    Friend WithEvents TabPage8 As TabPage
+    Friend WithEvents CVP_LAT_YY As correlationControl.CorrelationValuePicker
+    Friend WithEvents DGV_LAT_YY As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn5 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As DataGridViewTextBoxColumn
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents EfgGroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents LAB_L12 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents TXT_LuResult As System.Windows.Forms.Label
+    Friend WithEvents GRB_Tloss As System.Windows.Forms.GroupBox
+    Friend WithEvents PAN_LossZinc As Panel
+    Friend WithEvents Label14 As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents BTN_SCODES_GEN_EUR07 As Elegant.Ui.ToggleButton
+    Private WithEvents BTN_SCODES_GEN_DM08 As Elegant.Ui.Button
+    Private WithEvents BTN_SCODES_GEN_DIN As Elegant.Ui.Button
+    Private WithEvents BTN_SCODES_GEN_GR As Elegant.Ui.Button
+    Private WithEvents BTN_SCODES_GEN_XP94 As Elegant.Ui.Button
+    Private WithEvents RBTM_SCODE_None As Elegant.Ui.Button
+    Private WithEvents BTN_SelectSoilCode As Elegant.Ui.Button
+    Private WithEvents RibbonTabDesign As Elegant.Ui.RibbonTabPage
+    Private WithEvents RibbonGroup5 As Elegant.Ui.RibbonGroup
+    Private WithEvents TXT_FS_Shaft As Elegant.Ui.TextBox
+    Private WithEvents Separator70 As Elegant.Ui.Separator
+    Private WithEvents TXT_Tieback_FS_STR As Elegant.Ui.TextBox
+    Private WithEvents TXT_FS_Bearing As Elegant.Ui.TextBox
+    Private WithEvents RibbonGroup30 As Elegant.Ui.RibbonGroup
+    Private WithEvents RibbonDrop_DrainedMode As Elegant.Ui.DropDown
+    Private WithEvents RBTM_Drained_Drained As Elegant.Ui.Button
+    Private WithEvents RBTM_Drained_Undrained As Elegant.Ui.Button
+    Private WithEvents RBTM_Drained_SelectUndrained As Elegant.Ui.Button
+    Private WithEvents RibbonGroup54 As Elegant.Ui.RibbonGroup
+    Private WithEvents RibbonDrop_SteelCode_Allow As Elegant.Ui.DropDown
+    Private WithEvents BTN_STRC_EUR As Elegant.Ui.Button
+    Private WithEvents BTN_STRC_EUR_ALLOW As Elegant.Ui.Button
+    Private WithEvents BTN_STRC_US_ALLOW As Elegant.Ui.Button
+    Private WithEvents BTN_STRC_US_LRFD As Elegant.Ui.Button
+    Private WithEvents BTN_STRC_US_AASHTO As Elegant.Ui.Button
+    Private WithEvents Separator2 As Elegant.Ui.Separator
+    Private WithEvents Separator3 As Elegant.Ui.Separator
+    Private WithEvents BTN_STRC_ITA As Elegant.Ui.Button
+    Private WithEvents RibbonTabHelp As Elegant.Ui.RibbonTabPage
+    Private WithEvents RibbonGroup6 As Elegant.Ui.RibbonGroup
+    Private WithEvents BTN_WhatIsNew As Elegant.Ui.Button
+    Private WithEvents BTN_OpenHelpManual As Elegant.Ui.Button
+    Private WithEvents BTN_OpenDocs As Elegant.Ui.Button
+    Private WithEvents BTN_OpenTheoryMan As Elegant.Ui.Button
+    Private WithEvents RibbonGroup14 As Elegant.Ui.RibbonGroup
+    Private WithEvents Button2 As Elegant.Ui.Button
+    Private WithEvents Button3 As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_EC3_2007 As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_NTC_2008 As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_ASD9 As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_LRFD13th As Elegant.Ui.Button
+    Private WithEvents RBTM_ALLother_EC3_1993 As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_Italian_UNI As Elegant.Ui.Button
+    Private WithEvents RBTM_ALL_BS_Steel As Elegant.Ui.Button
+    Private WithEvents RBTM_ALLother_LRFD2nd As Elegant.Ui.Button
+    Private WithEvents RBTM_ALLother_AASHTO_ULT00 As Elegant.Ui.Button
+End Class

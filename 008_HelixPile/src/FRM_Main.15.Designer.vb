@@ -1,0 +1,53 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents Separator4 As Elegant.Ui.Separator
+    Private WithEvents RBTM_ALLother_AASHTO_ASD As Elegant.Ui.Button
+    Private WithEvents Separator5 As Elegant.Ui.Separator
+    Private WithEvents Separator7 As Elegant.Ui.Separator
+    Private WithEvents RibbonTabView As Elegant.Ui.RibbonTabPage
+    Private WithEvents RibbonGroup61 As Elegant.Ui.RibbonGroup
+    Private WithEvents btnGRID As Elegant.Ui.ToggleButton
+    Private WithEvents btnAxesOnOff As Elegant.Ui.ToggleButton
+    Private WithEvents btnSNAP As Elegant.Ui.ToggleButton
+    Private WithEvents btnSnapOption As Elegant.Ui.Button
+    Private WithEvents RibbonGroup62 As Elegant.Ui.RibbonGroup
+    Private WithEvents ToolBarButton45N As Elegant.Ui.Button
+    Private WithEvents ToolBarButton46N As Elegant.Ui.Button
+    Private WithEvents ToolBarButton47N As Elegant.Ui.ToggleButton
+    Private WithEvents ToolBarButton48N As Elegant.Ui.Button
+    Private WithEvents RibbonGroup63 As Elegant.Ui.RibbonGroup
+    Private WithEvents ToolBarButton45NN As Elegant.Ui.ToggleButton
+    Private WithEvents ToolBarButton46NN As Elegant.Ui.ToggleButton
+    Private WithEvents ToolBarButton47NN As Elegant.Ui.ToggleButton
+    Private WithEvents TLB_ShowAssumptions As Elegant.Ui.ToggleButton
+    Private WithEvents TLB_ShowKaKp As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_BoringSide As Elegant.Ui.ToggleButton
+    Private WithEvents DROP_CF_Table As Elegant.Ui.DropDown
+    Private WithEvents ButtonNew As Elegant.Ui.Button
+    Private WithEvents BTN_CloseProgram As Elegant.Ui.Button
+    Private WithEvents BTN_RecentFiles As Elegant.Ui.DropDown
+    Private WithEvents TOG_Zoom1to1 As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_ShowAllFactors As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonGroup1 As Elegant.Ui.RibbonGroup
+    Private WithEvents DropSave As Elegant.Ui.DropDown
+    Private WithEvents DropOpen As Elegant.Ui.DropDown
+    Private WithEvents RibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents BTN_AnalysisSettings As Elegant.Ui.Button
+    Private WithEvents BTN_Save As Elegant.Ui.Button
+    Private WithEvents BTN_Open As Elegant.Ui.Button
+    Private WithEvents DRP_Save As Elegant.Ui.DropDown
+    Private WithEvents BTN_SaveAs As Elegant.Ui.Button
+    Private WithEvents RibbonTab_Results As Elegant.Ui.RibbonTabPage
+    Private WithEvents RBTN_Results_Lateral As Elegant.Ui.RibbonGroup
+    Private WithEvents RBTN_Results_PileM As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_ShearPile As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Axial As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Displacement As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Settlement As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_SupportR As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonGroup3 As Elegant.Ui.RibbonGroup
+    Private WithEvents TOG_RAT_COMB As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_RAT_Moment As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_RAT_Shear As Elegant.Ui.ToggleButton
+End Class

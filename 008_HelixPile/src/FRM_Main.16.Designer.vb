@@ -1,0 +1,49 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents RBTN_Results_STR As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_ShowMcap As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_ShowVcap As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonGroup36 As Elegant.Ui.RibbonGroup
+    Private WithEvents RBTN_Results_Sht_Wall As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Svt_Wall As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Sve_Wall As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Wlineload As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_q As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_EQ As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_WaterNet As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_Uwall As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Results_iHYD As Elegant.Ui.ToggleButton
+    Private WithEvents RGB_HelicalResults As Elegant.Ui.RibbonGroup
+    Private WithEvents TOG_ShowCritical As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_ShowCylinder As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_ShowPlateMethod As Elegant.Ui.ToggleButton
+    Private WithEvents Separator8 As Elegant.Ui.Separator
+    Private WithEvents TOG_ShowTension As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonGroup4 As Elegant.Ui.RibbonGroup
+    Private WithEvents Transparent_HScrollBar1 As Elegant.Ui.VerticalScrollBar
+    Private WithEvents BTN_ShowTransparent As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonTabReport As Elegant.Ui.RibbonTabPage
+    Private WithEvents RibbonGroup44 As Elegant.Ui.RibbonGroup
+    Private WithEvents SPLT_Reports As Elegant.Ui.SplitButton
+    Private WithEvents RibbonGroup45 As Elegant.Ui.RibbonGroup
+    Private WithEvents RBTN_ShowWarnings As Elegant.Ui.Button
+    Private WithEvents RBTN_ShowSummaryALL As Elegant.Ui.Button
+    Private WithEvents RBTN_ShowSummary As Elegant.Ui.Button
+    Private WithEvents RibbonGroup46 As Elegant.Ui.RibbonGroup
+    Private WithEvents RBTN_Print_Screen As Elegant.Ui.Button
+    Private WithEvents CHK_Use_Custom_FS_TBSTR As Elegant.Ui.CheckBox
+    Private WithEvents RibbonGroup55 As Elegant.Ui.RibbonGroup
+    Private WithEvents CHK_Use_WallFS As Elegant.Ui.CheckBox
+    Private WithEvents RTXT_Wall_STR_FS As Elegant.Ui.TextBox
+    Private WithEvents RibbonGroup7 As Elegant.Ui.RibbonGroup
+    Private WithEvents CBX_SPTS As Elegant.Ui.ComboBox
+    Private WithEvents TOG_customLayers As Elegant.Ui.ToggleButton
+    Private WithEvents Separator1 As Elegant.Ui.Separator
+    Private WithEvents Separator9 As Elegant.Ui.Separator
+    Private WithEvents TOG_DrawCustomLayerLine As Elegant.Ui.ToggleButton
+    Private WithEvents BTN_ResetCustomLayers As Elegant.Ui.Button
+    Private WithEvents Separator10 As Elegant.Ui.Separator
+    Private WithEvents SPLT_SPT As Elegant.Ui.SplitButton
+    Private WithEvents BTN_SPT_Clone_DS As Elegant.Ui.Button
+End Class

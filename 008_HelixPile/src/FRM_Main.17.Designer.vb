@@ -1,0 +1,51 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents Button1 As Elegant.Ui.Button
+    Private WithEvents DRP_Stages As Elegant.Ui.DropDown
+    Private WithEvents BTN_Stage_Add As Elegant.Ui.Button
+    Private WithEvents BTN_Stage_Delete As Elegant.Ui.Button
+    Private WithEvents BTN_Stage_Insert As Elegant.Ui.Button
+    Private WithEvents BTN_Stage_Copy As Elegant.Ui.Button
+    Private WithEvents BTN_Stage_Paste As Elegant.Ui.Button
+    Private WithEvents Separator11 As Elegant.Ui.Separator
+    Private WithEvents Panel3 As Elegant.Ui.Panel
+    Private WithEvents LAB_L2 As Elegant.Ui.Label
+    Private WithEvents LAB_L1 As Elegant.Ui.Label
+    Private WithEvents CHK_OptimizeDepth As Elegant.Ui.CheckBox
+    Private WithEvents Label1 As Elegant.Ui.Label
+    Private WithEvents TXT_DepthStep As Elegant.Ui.NumericUpDown
+    Private WithEvents Label2 As Elegant.Ui.Label
+    Private WithEvents TXT_MaxDepth As Elegant.Ui.NumericUpDown
+    Private WithEvents RBTN_Results_Settlement2 As Elegant.Ui.ToggleButton
+    Private WithEvents Panel1 As Elegant.Ui.Panel
+    Private WithEvents Panel2 As Elegant.Ui.Panel
+    Private WithEvents Separator12 As Elegant.Ui.Separator
+    Private WithEvents BTN_PY_Table As Elegant.Ui.Button
+    Private WithEvents RibbonGroup10 As Elegant.Ui.RibbonGroup
+    Private WithEvents CBX_LoadTest As Elegant.Ui.ComboBox
+    Private WithEvents BTN_LoadTests As Elegant.Ui.Button
+    Private WithEvents RBTN_LoadTestData As Elegant.Ui.ToggleButton
+    Private WithEvents Separator13 As Elegant.Ui.Separator
+    Private WithEvents TOG_CAP_STR_ALL As Elegant.Ui.ToggleButton
+    Private WithEvents TOG_CAP_STR_ULT As Elegant.Ui.ToggleButton
+    Private WithEvents RBTN_Wizard As Elegant.Ui.Button
+    Private WithEvents RibbonGroupInstallationTorque As Elegant.Ui.RibbonGroup
+    Private WithEvents CBX_TorqueProfile As Elegant.Ui.ComboBox
+    Private WithEvents Separator14 As Elegant.Ui.Separator
+    Private WithEvents SPLT_TorqueProfiles As Elegant.Ui.SplitButton
+    Private WithEvents BTN_TORQUE_SET_TO_ALL As Elegant.Ui.Button
+    Private WithEvents Button4 As Elegant.Ui.Button
+    Private WithEvents CHK_TorqueCalculate As Elegant.Ui.CheckBox
+    Private WithEvents TOG_RES_Torque As Elegant.Ui.ToggleButton
+    Private WithEvents BTN_StressPoints As Elegant.Ui.Button
+    Private WithEvents TOG_RES_TorqueCAP As Elegant.Ui.ToggleButton
+    Private WithEvents BTN_TorqueTables As Elegant.Ui.Button
+    Private WithEvents RibbonGroup13 As Elegant.Ui.RibbonGroup
+    Private WithEvents RibbonGroup15 As Elegant.Ui.RibbonGroup
+    Private WithEvents CHK_IncludeShaftResistance As Elegant.Ui.CheckBox
+    Private WithEvents CBX_BearingCapacityEQ As Elegant.Ui.ComboBox
+    Private WithEvents Panel7 As Elegant.Ui.Panel
+    Private WithEvents Panel9 As Elegant.Ui.Panel
+    Private WithEvents Separator15 As Elegant.Ui.Separator
+End Class

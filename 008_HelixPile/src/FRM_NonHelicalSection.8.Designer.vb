@@ -1,0 +1,4 @@
+Partial Class FRM_NonhelicalSection
+    Inherits System.Windows.Forms.Form
+
+End Class

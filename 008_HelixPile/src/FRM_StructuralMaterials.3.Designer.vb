@@ -1,0 +1,4 @@
+Partial Class FRM_StructuralMaterials
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,65 @@
+Partial Class FRM_UserLoadComb
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents COL_PILER_gammaS As DataGridViewTextBoxColumn
+    Friend WithEvents COL_PILER_gammaT As DataGridViewTextBoxColumn
+    Friend WithEvents COL_PILER_gammaST As DataGridViewTextBoxColumn
+
+    Friend WithEvents BTN_ADD_NEW_PILER As Elegant.Ui.Button
+    Friend WithEvents ErrorProvider1 As ErrorProvider
+    Friend WithEvents Panel17 As Panel
+    Friend WithEvents GRB_AASHTO_PILES As GroupBox
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents Panel18 As Panel
+    Friend WithEvents LST_PILE_AASHTO As ListBox
+    Friend WithEvents BTN_PILE_AASHTO_DEL As Elegant.Ui.Button
+    Friend WithEvents BTN_PILE_AASHTO_ADD As Elegant.Ui.Button
+    Friend WithEvents GRB_AASHTO_PILER2 As GroupBox
+    Friend WithEvents DGV_AASHTO_PILES As DataGridView
+    Friend WithEvents BTN_AASHTO_PILES_ADD As Elegant.Ui.Button
+    Friend WithEvents Panel19 As Panel
+    Friend WithEvents CBX_PileTypeAASHTO As ComboBox
+    Friend WithEvents Label73 As Label
+    Friend WithEvents COL_AASHTO_SIDE_METHOD As DataGridViewTextBoxColumn
+    Friend WithEvents COL_AASHTO_SIDER As DataGridViewTextBoxColumn
+    Friend WithEvents COL_AASHTO_TIPR As DataGridViewTextBoxColumn
+    Friend WithEvents COL_AASHTO_UP_METHOD As DataGridViewTextBoxColumn
+    Friend WithEvents COL_AASHTO_UP_SINGLE As DataGridViewTextBoxColumn
+    Friend WithEvents BTN_AASHTO_SETPILE_DEF As Elegant.Ui.Button
+    Friend WithEvents CHK_HasAccidentalEC7 As CheckBox
+    Friend WithEvents PAN_ACCIDENTALEC7 As Panel
+    Friend WithEvents TXT_FSACCIDENTAL_EC7_Favor As TextBox
+    Friend WithEvents TXT_FSACCIDENTAL_EC7 As TextBox
+    Friend WithEvents PAN_FLOOD_FACTORS As Panel
+    Friend WithEvents CHK_FloodFactors As CheckBox
+    Friend WithEvents TXT_Flood_Coastal_MIN As TextBox
+    Friend WithEvents Label74 As Label
+    Friend WithEvents TXT_Flood_Coastal_MAX As TextBox
+    Friend WithEvents Label77 As Label
+    Friend WithEvents Label76 As Label
+    Friend WithEvents TXT_Flood_NonCoastal_MIN As TextBox
+    Friend WithEvents Label75 As Label
+    Friend WithEvents TXT_Flood_NonCoastal_MAX As TextBox
+    Friend WithEvents TabPage9 As TabPage
+    Friend WithEvents Panel20 As Panel
+    Friend WithEvents CHK_HasAS1170 As CheckBox
+    Friend WithEvents GRB_AS1170 As GroupBox
+    Friend WithEvents Label78 As Label
+    Friend WithEvents TXT_LL_FDD_Min As TextBox
+    Friend WithEvents Label79 As Label
+    Friend WithEvents TXT_LL_FDD_Max As TextBox
+    Friend WithEvents TXT_LL_FDSO_Min As TextBox
+    Friend WithEvents Label80 As Label
+    Friend WithEvents TXT_LL_FDSO_Max As TextBox
+    Friend WithEvents TXT_LL_RDFL_Min As TextBox
+    Friend WithEvents Label81 As Label
+    Friend WithEvents TXT_LL_RDFL_Max As TextBox
+    Friend WithEvents TXT_LL_RDO_Min As TextBox
+    Friend WithEvents Label82 As Label
+    Friend WithEvents TXT_LL_RDO_Max As TextBox
+    Friend WithEvents TXT_LL_FC_Min As TextBox
+    Friend WithEvents Label84 As Label
+    Friend WithEvents TXT_LL_FC_Max As TextBox
+    Friend WithEvents TXT_LL_FCD_Min As TextBox
+    Friend WithEvents Label83 As Label
+End Class

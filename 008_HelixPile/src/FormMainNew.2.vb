@@ -1,0 +1,9 @@
+Partial Public Class FormMainNew
+    Inherits System.Windows.Forms.UserControl
+
+#Region " Windows Form Designer generated code "
+
+#End Region
+
+
+End Class

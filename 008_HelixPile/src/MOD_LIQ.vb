@@ -1,0 +1,7 @@
+Partial Module MOD_LIQ
+#Region "CPT"
+
+
+
+#End Region
+End Module

@@ -1,0 +1,543 @@
+Imports Clipper2Lib
+Partial Module MOD_Supports
+
+
+    Partial Public Class Support
+        ''' <summary>
+        ''' One of the TYPE_ constants below. GetSupportBehaviorString labels values 0 to 6 only.
+        ''' </summary>
+        Public Type As Integer
+        Public Const TYPE_TIEBACK As Integer = 0
+        Public Const Type_STRUT As Integer = 1
+        Public Const TYPE_RAKER As Integer = 2
+        Public Const TYPE_SLAB As Integer = 3
+        Public Const TYPE_FIXED As Integer = 4
+        Public Const TYPE_SPRING As Integer = 5
+        Public Const TYPE_WALESUPPORT As Integer = 6
+        Public Const TYPE_PILE As Integer = 7
+        Public Const TYPE_GEOTEXTILE_STEELGRID As Integer = 8
+        Public Const TYPE_GEOTEXTILE_GEOGRID As Integer = 9
+        Public Const TYPE_GEOTEXTILE_GEOTEXTILE As Integer = 10
+
+
+        Public Tag As String
+        Public Index As Integer
+        Public WallIndex As Integer
+        Public WallIndexEnd As Integer 'End wall index
+        Public WaleBeamIndex As Integer
+        Public WaleBeamIndexEnd As Integer 'End wale beam index
+        Public Z As Double
+        Public X As Double
+        ''' <summary>
+        ''' The stage arrays below are indexed by stage number. The upper bound of IsActive is taken
+        ''' as the last stage when supports are copied.
+        ''' </summary>
+        Public IsActive() As Boolean
+        Public Fx() As Double 'Reaction force per spacing
+        Public FxBasic() As Double ' Reaction force per spacing basic condition
+        Public FxST() As Double
+        Public FxEND() As Double
+        Public IsPrestressed() As Boolean
+        Public Prestress() As Double 'Prestress force
+        Public IsFixedatWall() As Boolean
+        Public IsFixedatEnd() As Boolean
+        Public AutoLength() As Boolean 'override the input and make sure the fixed anchor body is in competent material
+        Public ResultsExist() As Boolean
+        Public Flat() As Double 'Load per spacing
+        Public M() As Double  'Moment
+        Public MxALL() As Double
+        Public MxULT() As Double
+        Public MyALL() As Double
+        Public MyULT() As Double
+        Public Angle As Double
+        Public EI As Double
+        Public EA As Double
+        Public S As Double
+        Public Lfree As Double
+        Public Lfix As Double
+        Public Rfix As Double
+        Public LuH As Double
+        Public LuV As Double
+        Public UseCustomUnbraced As Boolean
+        Public Kx As Double
+
+        Public wL() As Double
+        Public ThermalE() As Double
+        Public Temperature() As Double
+        Public BetaTemp As Double  'Only in API RP
+
+        Public StressCheck() As Double
+        Public StressCheckGEO() As Double    'stress ratio in allowable stress design (SD case and SLS)
+        Public StressCheckSTR() As Double    'stress ratio in limit state design (FOS CASE)
+        Public StressCheckMax As Double
+        Public StressCheckMaxSTR As Double
+        Public StressCheckMaxGEO As Double
+        Public Pall() As Double
+        Public Pult() As Double
+        Public PallSTR() As Double
+        Public PallGEO() As Double
+        Public PultSTR() As Double   'Factored resistance LSD
+        Public PultGEO() As Double   'Factored resistance SLS
+        Public Pthermal() As Double
+
+        Public Rmax As Double
+        Public Rmin As Double
+
+        Public RmaxGlobal As Double
+        Public RminGlobal As Double
+        Public RmaxDYNAMIC() As Double
+        Public RminDYNAMIC() As Double
+        Public StressCheckMaxGlobal As Double
+        Public StressCheckMaxSTRGlobal As Double
+        Public StressCheckMaxGEOGlobal As Double
+        Public iSTmaxCHK As Integer
+        Public iSTmaxSTR As Integer
+        Public iSTmaxGEO As Integer
+
+        Public AllowTension As Boolean
+        Public kROT As Double
+        Public FSP_MAX As Double
+        Public FSP_MIN As Double
+        Public AnglePlane As Double
+        Public ename As Double
+        Public kT As Double 'horizontal bond stiffness
+        Public UseElastoPlastic As Boolean
+        Public UseMaterialStiff As Boolean
+        Public MatIndex As Integer
+        Public MatType As Integer
+        Public ELPL_stiff As Double
+        Public IsPile As Boolean
+        Public IsPermanent As Boolean 'used to recognize input dialogs
+
+        Public FS_ULT() As Double 'bearing capacity safety factor
+        Public FS_GEO() As Double
+        Public ML() As Double
+        Public MR() As Double
+        Public MCFactored() As Double
+        Public MLfactored() As Double
+        Public MRfactored() As Double
+        Public MxULTtop() As Double
+        Public VL() As Double
+        Public VR() As Double
+        Public VLfactored() As Double
+        Public VRfactored() As Double
+        Public VultL() As Double
+        Public VultR() As Double
+
+        Public MomentEffective As Double
+        Public DetectPath As DetectionPath
+
+
+        ''' <summary>
+        ''' Is support generated by helical anchoring connection
+        ''' </summary>
+        Public IsHelicalAnchor As Boolean
+        Public IsSlave As Boolean
+
+        Public TreatSlabAsPlug() As Boolean
+        Public uBottom() As Double  'displacement at the end
+        Public CapGEOcalc() As String 'Description of loads in condition
+
+        Public CapSTRcalc() As String 'Description of loads in condition
+        ''' <summary>
+        ''' The position of strut relative to the wale beams that it connects to, see constants (YARD 1, FIELD 0, BRACKET 2)
+        ''' </summary>
+        Public Position As Integer
+        Public Rnormal() As Double  'Only in API RP stage by stage maximum tieback load exclude vhat is only transferred to yard level after excavation
+        Public HeelBlockConnectionIndex As Integer
+        Public IsConnectedToHeelBlock As Boolean
+        Public IncludeSecondaryPY As Boolean
+
+
+        Public MyXML() As MyXML_Result
+        Public StrutSectionType As Integer
+        Public PaccidentY() As Double  'Depth of accident in Y direction
+        Public PaccidentH() As Double  'Length of accident in Z direction
+        Public AdjustStiffness As Boolean  'Adjust stiffness of the support based on 3D effects.
+        Public StiffAdjustPercent As Double  'Adjust percentage Stiffness of supports due to 3D effect (Percent)
+        Public ShareReactionload As Boolean  'The reaction load for a temporary bracket (for FOS analysis) should be considered as distributed according to the connection TO the wall (for SLS analysis is calculated that load is directly taken from soil BBC solution.)
+        Public SharedSupportIndex As Integer  'Index of the support that this support needs to share the reaction load with if needed (ShareReactionload is TRUE)
+        Public BaseSlabResults As BaseSlabResults
+        Public BaseSpringMethod As Integer
+        Public BaseSubgradeReaction As Double = 0.0#
+        Public FEMres() As supportElement_FEMresults
+
+        Public MyPile As New FootingPile
+        Public MyPileRes As New HelicalPileResults
+
+        Public ReleaseSlabVerticalEnds As Boolean
+        Public ReleaseEndReaction As Boolean
+
+        Public SoilReinfStageParam As New List(Of SoilReinforcementStageParameters)
+        Public SoilReinfResults As New List(Of SoilReinforcementStageResult)
+
+        Public MyWidth As Double
+        Public IsContinuous As Boolean
+        Public MinEccentricity As Double = 0.0R
+        Public MinEccentricityY As Double = 0.0R
+
+        Public MSE_Eccentricity() As Double
+        Public MSE_DirectFSsliding() As Double
+        ''' <summary>
+        ''' One of the MSE_Connect_ constants below.
+        ''' </summary>
+        Public MSE_ConnectionStrengthType As Integer = 0
+        Public Const MSE_Connect_StrengthFull As Integer = 0
+        Public Const MSE_Connect_StrengthPercent As Integer = 1
+        Public Const MSE_Connect_StrengthUser As Integer = 2
+        Public MSE_ConnectionPercent As Double = 100.0#
+        Public MSE_ConnectionStrengthUser As Double = 0.0#
+
+
+        ''' <summary>
+        ''' Copies stage MyN1 onto stage MyN2 within this support. FxBasic, FxEND, Flat,
+        ''' StressCheckGEO, StressCheckSTR, Pthermal and the dynamic reactions are not copied and
+        ''' keep MyN2's values.
+        ''' </summary>
+        Public Sub CopyStage(ByVal MyN1 As Integer, ByVal MyN2 As Integer)
+            ' An index outside an array's bounds, or an array that is Nothing, skips only that one
+            ' assignment, and the rest still run.
+            On Error Resume Next
+            Dim ii, jj As Integer
+            ii = MyN1
+            jj = MyN2
+            Me.AutoLength(jj) = Me.AutoLength(ii)
+            Me.Fx(jj) = Me.Fx(ii)
+            Me.IsActive(jj) = Me.IsActive(ii)
+            Me.IsFixedatEnd(jj) = Me.IsFixedatEnd(ii)
+            Me.IsFixedatWall(jj) = Me.IsFixedatWall(ii)
+            Me.IsPrestressed(jj) = Me.IsPrestressed(ii)
+            Me.Pall(jj) = Me.Pall(ii)
+            Me.PallGEO(jj) = Me.PallGEO(ii)
+            Me.PallSTR(jj) = Me.PallSTR(ii)
+            Me.Prestress(jj) = Me.Prestress(ii)
+            Me.Pult(jj) = Me.Pult(ii)
+            Me.PultGEO(jj) = Me.PultGEO(ii)
+            Me.PultSTR(jj) = Me.PultSTR(ii)
+            Me.ResultsExist(jj) = Me.ResultsExist(ii)
+            Me.StressCheck(jj) = Me.StressCheck(ii)
+            Me.wL(jj) = Me.wL(ii)
+            Me.ThermalE(jj) = Me.ThermalE(ii)
+            Me.Temperature(jj) = Me.Temperature(ii)
+            Me.PaccidentH(jj) = Me.PaccidentH(ii)
+            Me.PaccidentY(jj) = Me.PaccidentY(ii)
+            Me.TreatSlabAsPlug(jj) = Me.TreatSlabAsPlug(ii)
+            Me.ML(jj) = Me.ML(ii)
+            Me.MR(jj) = Me.MR(ii)
+            Me.MCFactored(jj) = Me.MCFactored(ii)
+            Me.MLfactored(jj) = Me.MLfactored(ii)
+            Me.MRfactored(jj) = Me.MRfactored(ii)
+            Me.MxULTtop(jj) = Me.MxULTtop(ii)
+            Me.VL(jj) = Me.VL(ii)
+            Me.VR(jj) = Me.VR(ii)
+            Me.VLfactored(jj) = Me.VLfactored(ii)
+            Me.VRfactored(jj) = Me.VRfactored(ii)
+            Me.VultL(jj) = Me.VultL(ii)
+            Me.VultR(jj) = Me.VultR(ii)
+            Me.uBottom(jj) = Me.uBottom(ii)
+        End Sub
+    End Class
+
+
+    ''' <summary>
+    ''' Copies properties from SP1 to SP2, and also the stage-by-stage arrays when CopyStageStatus
+    ''' is True. SP1 is modified too: its stage arrays are resized to the stage count of its
+    ''' IsActive.
+    ''' </summary>
+    Public Sub CopySupport(ByRef SP1 As Support, ByRef SP2 As Support, ByRef CheckMinN As Boolean, ByVal CopyStageStatus As Boolean, ByVal CopyTag As Boolean)
+
+        If CopyTag = True Then
+            SP2.Tag = SP1.Tag
+        End If
+
+        SP2.Angle = SP1.Angle
+        SP2.AnglePlane = SP1.AnglePlane
+        ' Arrays are reference types, so after this SP1 and SP2 share one AutoLength array. A
+        ' change made through either support shows in both.
+        SP2.AutoLength = SP1.AutoLength
+        SP2.AllowTension = SP1.AllowTension
+
+        SP2.StrutSectionType = SP1.StrutSectionType
+        SP2.ReleaseSlabVerticalEnds = SP1.ReleaseSlabVerticalEnds
+        SP2.ReleaseEndReaction = SP1.ReleaseEndReaction
+
+        SP2.EA = SP1.EA
+        SP2.EI = SP1.EI
+        SP2.ename = SP1.ename
+        SP2.BaseSpringMethod = SP1.BaseSpringMethod
+        SP2.BaseSubgradeReaction = SP1.BaseSubgradeReaction
+
+        SP2.FSP_MAX = SP1.FSP_MAX
+        SP2.FSP_MIN = SP1.FSP_MIN
+        ' SP2 also takes SP1's Index, Type and wall and wale links, so it does not keep its own
+        ' identity.
+        SP2.Index = SP1.Index
+        SP2.IsPile = SP1.IsPile
+        SP2.IsPermanent = SP1.IsPermanent
+        SP2.IsSlave = SP1.IsSlave
+
+
+        SP2.IsHelicalAnchor = SP1.IsHelicalAnchor
+        SP2.kROT = SP1.kROT
+        SP2.kT = SP1.kT
+
+        SP2.Kx = SP1.Kx
+        SP2.Lfix = SP1.Lfix
+        SP2.Lfree = SP1.Lfree
+        SP2.LuH = SP1.LuH
+        SP2.LuV = SP1.LuV
+
+        SP2.Rmax = SP1.Rmax
+        SP2.Rmin = SP1.Rmin
+        SP2.S = SP1.S
+        SP2.Type = SP1.Type
+        SP2.UseCustomUnbraced = SP1.UseCustomUnbraced
+        SP2.UseElastoPlastic = SP1.UseElastoPlastic
+        SP2.WallIndex = SP1.WallIndex
+        SP2.WallIndexEnd = SP1.WallIndexEnd
+        SP2.X = SP1.X
+        SP2.Z = SP1.Z
+        SP2.Rfix = SP1.Rfix
+        SP2.MomentEffective = SP1.MomentEffective
+        SP2.IsHelicalAnchor = SP1.IsHelicalAnchor
+        SP2.WaleBeamIndex = SP1.WaleBeamIndex
+        SP2.WaleBeamIndexEnd = SP1.WaleBeamIndexEnd
+        SP2.MatIndex = SP1.MatIndex
+        SP2.UseMaterialStiff = SP1.UseMaterialStiff
+        SP2.MatType = SP1.MatType
+        SP2.ELPL_stiff = SP1.ELPL_stiff
+        SP2.Position = SP1.Position
+        SP2.IsConnectedToHeelBlock = SP1.IsConnectedToHeelBlock
+        SP2.HeelBlockConnectionIndex = SP1.HeelBlockConnectionIndex
+        SP2.BetaTemp = SP1.BetaTemp
+        SP2.AdjustStiffness = SP1.AdjustStiffness
+        SP2.SharedSupportIndex = SP1.SharedSupportIndex
+        SP2.ShareReactionload = SP1.ShareReactionload
+        SP2.StiffAdjustPercent = SP1.StiffAdjustPercent
+        SP2.MinEccentricity = SP1.MinEccentricity
+        SP2.MinEccentricityY = SP1.MinEccentricityY
+        SP2.IncludeSecondaryPY = SP1.IncludeSecondaryPY
+        SP2.MyWidth = SP1.MyWidth
+        SP2.IsContinuous = SP1.IsContinuous
+
+        Try
+            Dim n, NNew As Integer
+            ' The upper bound of SP1.IsActive sets the stage count. If SP1.IsActive is Nothing,
+            ' the exception skips all array work, and only the MSE fields and MyPile below are
+            ' copied.
+            n = SP1.IsActive.GetUpperBound(0)
+            NNew = n
+
+            If CheckMinN Then
+                Try
+                    ' If SP2.IsActive is Nothing, this fails and NNew stays n.
+                    NNew = Math.Max(SP2.IsActive.GetUpperBound(0), n)
+                Catch ex As Exception
+
+                End Try
+            End If
+
+
+            ' ReDim without Preserve clears these arrays to zero or False, so SP2 loses its
+            ' earlier stage results even when CopyStageStatus is False.
+            ReDim SP2.Flat(NNew)
+            ReDim SP2.Fx(NNew)
+            ReDim SP2.RmaxDYNAMIC(NNew)
+            ReDim SP2.RminDYNAMIC(NNew)
+            ReDim SP2.FxBasic(NNew)
+            ReDim SP2.FxEND(NNew)
+            ' IsActive, Prestress and wL keep SP2's own values. With CheckMinN, any stages above n
+            ' stay as SP2 had them. Example: SP1 has stages 0..4 (n = 4) and SP2 has stages 0..6,
+            ' so NNew = 6. Fx becomes seven zeros before the copy, while IsActive(5) and
+            ' IsActive(6) keep SP2's flags.
+            ReDim Preserve SP2.IsActive(NNew)
+
+            ReDim SP2.IsFixedatEnd(NNew)
+            ReDim SP2.IsFixedatWall(NNew)
+
+            ReDim SP2.IsPrestressed(NNew)
+            ReDim SP2.Pall(NNew)
+            ReDim SP2.Pthermal(NNew)
+            ReDim SP2.PallGEO(NNew)
+            ReDim SP2.PallSTR(NNew)
+            ReDim Preserve SP2.Prestress(NNew)
+            ReDim SP2.Pult(NNew)
+            ReDim SP2.PultGEO(NNew)
+            ReDim SP2.PultSTR(NNew)
+            ReDim SP2.ResultsExist(NNew)
+            ReDim SP2.StressCheck(NNew)
+            ' These arrays are sized to n, not NNew. In the example above, StressCheckGEO ends
+            ' with five entries while IsActive has seven.
+            ReDim Preserve SP2.StressCheckGEO(n)
+            ReDim Preserve SP2.StressCheckSTR(n)
+            ReDim Preserve SP2.ThermalE(n)
+            ReDim Preserve SP2.Temperature(n)
+            ReDim Preserve SP2.PaccidentH(n)
+            ReDim Preserve SP2.PaccidentY(n)
+            ReDim Preserve SP2.TreatSlabAsPlug(n)
+            ReDim Preserve SP2.uBottom(n)
+            ReDim Preserve SP2.wL(NNew)
+
+
+            ' SP1 itself is resized to n so every read in the loop below stays in range. Shorter
+            ' arrays gain default entries, and longer ones lose their tail stages.
+            ReDim Preserve SP1.Flat(n)
+            ReDim Preserve SP1.Fx(n)
+            ReDim Preserve SP1.FxEND(n)
+            ReDim Preserve SP1.FxBasic(n)
+            ReDim Preserve SP1.RmaxDYNAMIC(n)
+            ReDim Preserve SP1.RminDYNAMIC(n)
+            ReDim Preserve SP1.IsActive(n)
+
+            ReDim Preserve SP1.IsFixedatEnd(n)
+            ReDim Preserve SP1.IsFixedatWall(n)
+
+            ReDim Preserve SP1.IsPrestressed(n)
+            ReDim Preserve SP1.Pall(n)
+            ReDim Preserve SP1.Pthermal(n)
+            ReDim Preserve SP1.PallGEO(n)
+            ReDim Preserve SP1.PallSTR(n)
+            ReDim Preserve SP1.Prestress(n)
+            ReDim Preserve SP1.Pult(n)
+            ReDim Preserve SP1.PultGEO(n)
+            ReDim Preserve SP1.PultSTR(n)
+            ReDim Preserve SP1.ResultsExist(n)
+            ReDim Preserve SP1.StressCheck(n)
+            ReDim Preserve SP1.StressCheckGEO(n)
+            ReDim Preserve SP1.StressCheckSTR(n)
+            ReDim Preserve SP1.wL(n)
+            If CopyStageStatus Then
+                Dim i As Integer
+                ' ThermalE, Temperature, PaccidentH, PaccidentY and TreatSlabAsPlug of SP1 are not
+                ' resized above. If one of them holds fewer than n + 1 entries, the exception ends
+                ' the loop and the outer Catch leaves the copy partly done.
+                For i = 0 To n
+                    SP2.Flat(i) = SP1.Flat(i)
+                    SP2.Fx(i) = SP1.Fx(i)
+                    SP2.FxBasic(i) = SP1.FxBasic(i)
+                    SP2.FxEND(i) = SP1.FxEND(i)
+                    SP2.IsActive(i) = SP1.IsActive(i)
+                    SP2.IsFixedatEnd(i) = SP1.IsFixedatEnd(i)
+                    SP2.IsFixedatWall(i) = SP1.IsFixedatWall(i)
+                    SP2.IsPrestressed(i) = SP1.IsPrestressed(i)
+                    SP2.Pall(i) = SP1.Pall(i)
+                    SP2.Pthermal(i) = SP1.Pthermal(i)
+                    SP2.PallGEO(i) = SP1.PallGEO(i)
+                    SP2.PallSTR(i) = SP1.PallSTR(i)
+                    SP2.Prestress(i) = SP1.Prestress(i)
+                    SP2.Pult(i) = SP1.Pult(i)
+                    SP2.PultGEO(i) = SP1.PultGEO(i)
+                    SP2.PultSTR(i) = SP1.PultSTR(i)
+                    SP2.ResultsExist(i) = SP1.ResultsExist(i)
+                    SP2.StressCheck(i) = SP1.StressCheck(i)
+                    SP2.StressCheckGEO(i) = SP1.StressCheckGEO(i)
+                    SP2.StressCheckSTR(i) = SP1.StressCheckSTR(i)
+                    SP2.wL(i) = SP1.wL(i)
+                    SP2.ThermalE(i) = SP1.ThermalE(i)
+                    SP2.Temperature(i) = SP1.Temperature(i)
+                    SP2.PaccidentH(i) = SP1.PaccidentH(i)
+                    SP2.PaccidentY(i) = SP1.PaccidentY(i)
+                    SP2.TreatSlabAsPlug(i) = SP1.TreatSlabAsPlug(i)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+        ' These are set outside the Try, so they are copied even when the stage arrays fail.
+        SP2.MSE_ConnectionStrengthType = SP1.MSE_ConnectionStrengthType
+        SP2.MSE_ConnectionPercent = SP1.MSE_ConnectionPercent
+        SP2.MSE_ConnectionStrengthUser = SP1.MSE_ConnectionStrengthUser
+
+        ' Runs whether or not the stage arrays were copied.
+        SP1.MyPile.Copy(SP2.MyPile)
+    End Sub
+    ''' <summary>
+    ''' Returns a text label for the support's structural model. MyIndex indexes Tiebacks for
+    ''' tiebacks and Struts for struts and rakers. Types without a case, such as pile and the
+    ''' geotextiles, return "N/A".
+    ''' </summary>
+    Public Function GetSupportBehaviorString(ByRef Type As Integer,
+                                             ByRef MyIndex As Integer,
+                                             ByRef Windex As Integer,
+                                             ByRef WindexEnd As Integer,
+                                             ByRef SpringIsElastoplasticB As Boolean,
+                                             ByRef Tiebacks() As Tieback,
+                                             ByRef Struts As List(Of Strut)) As String
+
+        Dim RVAL As String
+
+        RVAL = "N/A"
+
+
+
+
+        ' An out-of-range MyIndex or a list that is Nothing is caught, and the result stays at
+        ' whatever was set before, normally "N/A".
+        Try
+            Select Case Type
+
+
+                Case MOD_Supports.Support.TYPE_TIEBACK
+
+                    If Tiebacks(MyIndex).UseWire = False Then
+                        RVAL = "Linear elastic-perfectly plastic"
+                    Else
+                        RVAL = "Linear elastic"
+                    End If
+
+
+                Case MOD_Supports.Support.Type_STRUT
+                    If Struts(MyIndex).ModelAsElastic = False Then
+                        RVAL = "Linear elastic-perfectly plastic"
+                    Else
+                        RVAL = "Linear elastic"
+                    End If
+
+                ' Rakers are looked up in the same Struts list as struts.
+                Case MOD_Supports.Support.TYPE_RAKER
+                    If Struts(MyIndex).ModelAsElastic = False Then
+                        RVAL = "Linear elastic-perfectly plastic"
+                    Else
+                        RVAL = "Linear elastic"
+                    End If
+
+                Case MOD_Supports.Support.TYPE_SLAB
+                    ' For a slab, a negative end wall index gives elastic-perfectly plastic, and
+                    ' two different walls give linear elastic. Any other combination, including
+                    ' both ends on the same wall or a negative start with a valid end, stays
+                    ' "N/A".
+                    If WindexEnd < 0 Then
+                        RVAL = "Linear elastic-perfectly plastic"
+                    End If
+                    If WindexEnd >= 0 And Windex >= 0 Then
+
+                        If Windex <> WindexEnd Then
+                            RVAL = "Linear elastic"
+                        End If
+
+                    End If
+                Case MOD_Supports.Support.TYPE_FIXED
+                    RVAL = "Fixed reaction (Rigid)"
+                Case MOD_Supports.Support.TYPE_SPRING
+
+
+                    If SpringIsElastoplasticB = False Then
+
+                        RVAL = "Linear elastic spring"
+                    Else
+                        RVAL = "Elastoplastic spring"
+
+                    End If
+
+                Case MOD_Supports.Support.TYPE_WALESUPPORT
+                    RVAL = "Waler as linear elastic spring"
+
+            End Select
+        Catch ex As Exception
+
+        End Try
+
+        Return RVAL
+    End Function
+
+End Module

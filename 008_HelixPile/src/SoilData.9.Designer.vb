@@ -1,0 +1,4 @@
+Partial Class SoilData
+    Inherits System.Windows.Forms.Form
+
+End Class
