@@ -5,7 +5,7 @@ Imports netDxf.Blocks
 Imports System.Numerics
 Imports DeepEx.conicSection
 
-Class pointLornetia
+Public Class pointLornetia
     Public x, y, z, L, rx, ry, rz As Double
 
     Sub New(ByVal x, ByVal y, ByVal z, Optional ByVal L = 0)

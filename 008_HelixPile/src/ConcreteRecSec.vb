@@ -6,7 +6,7 @@ Imports System.Xml
 Partial Friend Class ConcreteRecSec
     Inherits ParentSection
     Public SectionType As Integer = 1 '0 Section, 1 Composite Section
-    Public W!, H!, hcH!, hcW!, hcClear!, ClearanceType As Integer
+    Public W!, H!, hcH!, hcW!, hcClear!, ClearanceType%
     Public NlongTop!, NlongBottom!, NlongLeft!, NlongRight!, DlongTop!, DlongBottom!, DlongRight!, DlongLeft!
     Public Atrans!, Strans!
     Private NameTrans$
@@ -156,7 +156,7 @@ Partial Friend Class ConcreteRecSec
     Public Overrides Function getAbearingSoil(Optional Isplugged As Boolean = False)
         Return 0
     End Function
-    Public Overrides Function getElasticSection(id, scaleA, scaleX, scaleE, scaleI, Optional istapered As Object = False, Optional ByRef previoussectionid As Object = 0, Optional ByRef percentage As Object = 1) As Object
+    Public Overrides Function getElasticSection(id As Object, scaleA As Object, scaleX As Object, scaleE As Object, scaleI As Object, Optional istapered As Object = False, Optional ByRef previoussectionid As Object = 0, Optional ByRef percentage As Object = 1) As Object
         ' for use with non linear spring elements
         Dim st As New ElasticSection
         ' The first inertia is taken from getI and the second from getIz. Both widths are scaled

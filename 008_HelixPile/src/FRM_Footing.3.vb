@@ -16,7 +16,6 @@ Partial Friend Class FRM_Footing
     Inherits System.Windows.Forms.Form
 
 
-    Dim tempFT As New MOD_Footings.Footing(False)
 
     Sub New(ByVal iMode As Integer, ByRef footingref As MOD_Footings.Footing, ByVal nU As Integer, ByVal MyN As Integer,
             ByVal InputIsBuilding As Boolean, ByVal nBldg As Integer, ByVal ni As Integer, ByVal nj As Integer, ByVal nSectionCur1 As Integer)

@@ -8,9 +8,6 @@ Imports HelixPile.MOD_3D_Project
 Partial Public Class FRM_StructuralMaterials
    Inherits System.Windows.Forms.Form
 
-   Dim GridsAreUpdatingB As Boolean = False
-   Dim MGFRP As New List(Of MOD_GFRP_Material.GFRP_Material)
-   Dim MGFRPindex As New List(Of Integer)
 
 
    ''' <summary>

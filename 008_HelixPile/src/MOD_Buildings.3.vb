@@ -17,7 +17,6 @@ Imports HelixPile.MOD_StratigraphyDEEP
 Imports HelixPile.MOD_UniformAreaSurcharge
 Imports HelixPile.MOD_Walls
 Imports MTH3D
-Imports OpenTK
 
 Partial Module MOD_Buildings
 

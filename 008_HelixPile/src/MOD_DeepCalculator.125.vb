@@ -212,11 +212,4 @@ Partial Module MOD_DeepCalculator
 
     End Class
 
-    Private Structure ActiveZone
-        Public StartNode As Integer
-        Public EndNode As Integer
-        Public SoilIndex As Integer
-        Public NoiseLevel As Double
-    End Structure
-
 End Module

@@ -303,7 +303,7 @@ err_:
         End Sub
 
         'plot max min values and local maxima in VAL (Point i will have Value I while point j will have VALJ. usually point i and j have the same value except for diaphragm... just use valI)
-        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As System.Drawing.Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphSetting,
+        Public Overloads Shared Sub PlotValuesLocalMaximaMin(ByRef g As System.Drawing.Graphics, ByRef W As MOD_HelicalPileResults.StressPoint, ByVal MyG As GraphSetting,
                                                    ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double,
                                              ByRef MyFillBrush As SolidBrush, ByVal MyPen As Pen, ByRef Offset As Double,
                                              ByRef VALI() As Double, ByRef VALJ() As Double,

@@ -9,10 +9,7 @@ Partial Module MOD_HydraulicStruts
         ''' The diameters are multiplied by ConvDX when drawn. LHydraulicUnit and HYD_Lout are used
         ''' unscaled along the axis.
         ''' </summary>
-        Public Dhydraulic As Double,
-                DhydInner As Double,
-                LHydraulicUnit As Double,
-                HYD_Lout As Double
+        Public Dhydraulic As Double
         ''' <summary>
         ''' Draws one tapered transition: the outer outline, a dashed inner outline, the stiffeners
         ''' and a flange at each end, all turned by AngleRAD about X1, Z1.

@@ -376,7 +376,6 @@ Partial Module MOD_ImportDingo
     End Class
 
     Partial Public Class DingoFile
-        Public Property ProjectInfo As DingoProjectInfo
     End Class
 
 End Module

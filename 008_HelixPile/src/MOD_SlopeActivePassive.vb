@@ -351,7 +351,7 @@ NextJ:
         Private MyForcePSOStats As ForcePSO_Statistics
         Private GlobalBestSurface As ModBorings.SurfaceLine
         Private GlobalBestForce As Double
-        Private ForcePSO_Random As New Random
+        Private ForcePSO_Random As New System.Random
 
 #End Region
 

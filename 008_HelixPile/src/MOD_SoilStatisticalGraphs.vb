@@ -1,5 +1,4 @@
 Imports System.Drawing.Drawing2D
-Imports OpenTK
 Imports ZedGraph
 
 Module MOD_SoilStatisticalGraphs

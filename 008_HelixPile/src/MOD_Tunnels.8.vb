@@ -9,8 +9,6 @@ Partial Module MOD_Tunnels
     Partial Public Class TunnelInstanceStageProperties
 
 
-        Public SoilLossPercent As Double
-
 
         'make a deep copy
         Public Overloads Function Clone() As TunnelInstanceStageProperties

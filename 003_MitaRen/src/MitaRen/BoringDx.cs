@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace MitaRen
 {
-    public class BoringDx: RenveVoEntity 
+    public partial class BoringDx: DeepExEntity 
     {
         public double Diameter = 0;
         public List<BoringLayerItemDx> Layers = new List<BoringLayerItemDx>();

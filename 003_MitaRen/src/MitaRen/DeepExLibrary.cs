@@ -384,6 +384,7 @@ namespace MitaRen
     [XmlInclude(typeof(RebarTypeDx))]
     [XmlInclude(typeof(SheetTypeDx))]
     [XmlInclude(typeof(RebarCollectionDx))]
+    [XmlInclude(typeof(HydraulicComponentDx))]
     public class FlexibleComponentDx : DeepExEntity
     {
         public Vertex EndDelta = new Vertex();
@@ -605,7 +606,7 @@ namespace MitaRen
         /// Empties the caller's list. When no dictionary exists yet, building one over the
         /// now-empty list gives an empty dictionary.
         /// </summary>
-        public void Reset<T>(Object listRef)
+        public void Reset<T>(List<T> listRef)
         {
             ((List<T>)listRef).Clear();
             if (this.useDictionary)
@@ -621,7 +622,7 @@ namespace MitaRen
             }
         }
 
-        public void ResetCache<T>(Object listRef)
+        public void ResetCache<T>(List<T> listRef)
         {
             List<T> list = ((List<T>)listRef);
             if (this.useDictionary)
@@ -651,7 +652,7 @@ namespace MitaRen
             return ret;
         }
 
-        public bool AddItem<T>(Object listRef, IUniqueKey newItem)
+        public bool AddItem<T>(List<T> listRef, IUniqueKey newItem)
         {
             List<T> list = ((List<T>)listRef);
             //Should check for duplicate tags first
@@ -734,7 +735,7 @@ namespace MitaRen
         }
 
         //Retrieves an individual object from the generic List by tag
-        public IUniqueKey GetItemByTag<T>(Object listRef, String tag)
+        public IUniqueKey GetItemByTag<T>(List<T> listRef, String tag)
         {
             // In dictionary mode the list argument is not consulted at all. A dictionary that was
             // never built answers null for every tag.
@@ -780,7 +781,7 @@ namespace MitaRen
         /// Always a linear scan, even when a dictionary is in use. Returns -1 when the tag is
         /// absent.
         /// </summary>
-        public static int GetTagIndex<T>(Object listRef, string tag)
+        public static int GetTagIndex<T>(List<T> listRef, string tag)
         {
             int ret = -1;
             List<T> list = ((List<T>)listRef);
@@ -795,7 +796,7 @@ namespace MitaRen
             return ret; //not found
         }
 
-        public bool RemoveItemByTag<T>(Object listRef, String tag)
+        public bool RemoveItemByTag<T>(List<T> listRef, String tag)
         {
             List<T> list = ((List<T>)listRef);
             if (list != null)
@@ -899,7 +900,7 @@ namespace MitaRen
     //**********************************************
     //The Component Collection System is the main base for the flexible components, with functions for accessing specific sub-types of component classes from the base class
     //No main library is accessible to the Component Collection, all components must have dependencies injected into them
-    public class ComponentCollectionDx
+    public partial class ComponentCollectionDx
     {
         public static DeepExRefTypeDatabase dbRef;
         public string Tag;
@@ -1142,7 +1143,7 @@ namespace MitaRen
 
     }
 
-    public class HydraulicSectionDx : IUniqueKey
+    public partial class HydraulicSectionDx : IUniqueKey
     {
         public string Name = "";
         public string Tag = "";

@@ -1,5 +1,5 @@
 using System.Collections.Generic;
-using DeepExProject;
+using static MitaRen.DeepExProject;
 
 
 namespace MitaRen
@@ -10,7 +10,7 @@ namespace MitaRen
     /// Remove methods keep both in step. Code that edits a list directly must call
     /// RegenerateDictionaries afterwards.
     /// </summary>
-    public class DeepExRefTypeDatabase
+    public partial class DeepExRefTypeDatabase
     {
         #region data members
 

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using DeepExProject;
+using static MitaRen.DeepExProject;
 using ValriLix;
 
 namespace MitaRen
@@ -10,7 +10,7 @@ namespace MitaRen
     /// Site geometry and construction stages. Stages refer to supports, wales, footings and
     /// buildings by Tag only.
     /// </summary>
-    public class SiteModelDx
+    public partial class SiteModelDx
     {
         #region public statics
         /// <summary>

@@ -6,7 +6,7 @@ using ValriLix.CadStructures;
 
 namespace MitaRen
 {
-    public class SupportDx: RenveVoEntity
+    public partial class SupportDx: DeepExEntity
     {
         public string BeamSectionTag = " ";
         public int Type = 0;

@@ -4,7 +4,7 @@ using System.Linq;
 
 namespace MitaRen
 {
-    public class Utilities
+    public partial class Utilities
     {
         public class Tags{
 
@@ -19,7 +19,7 @@ namespace MitaRen
             }
         }
 
-        public class XML{
+        public partial class XML{
             /// <summary>
             /// FileMode.Create overwrites an existing file. Any failure returns false instead of
             /// throwing, and a partly written file may remain.

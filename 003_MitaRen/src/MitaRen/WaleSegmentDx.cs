@@ -8,7 +8,7 @@ namespace MitaRen
     /// <summary>
     /// Wale segment placed by Transform; Dimension holds length in x, width in y and height in z.
     /// </summary>
-    public class WaleSegmentDx : RenveVoEntity
+    public partial class WaleSegmentDx : DeepExEntity
     {
         public string WaleSectionTag = "";
         public int Type = 0;

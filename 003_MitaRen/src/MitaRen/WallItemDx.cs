@@ -7,7 +7,7 @@ namespace MitaRen
     /// Wall item placed on a perimeter; negative values in Dimension mean the section's nominal
     /// size is used instead.
     /// </summary>
-    public class WallItemDx : RenveVoEntity
+    public class WallItemDx : DeepExEntity
     {
         
         public int LocalIndex = -1;        

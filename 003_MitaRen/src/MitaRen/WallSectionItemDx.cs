@@ -5,7 +5,7 @@ namespace MitaRen
     /// <summary>
     /// Item within a section, linked to its template by TemplateTag.
     /// </summary>
-    public class WallSectionItemDx : RenveVoEntity
+    public class WallSectionItemDx : DeepExEntity
     {
         
         public string TemplateTag = "";

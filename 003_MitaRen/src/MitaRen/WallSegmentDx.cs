@@ -777,12 +777,12 @@ namespace MitaRen
         }
         public WallItemDx GetItemByTag(string tag)
         {
-            return itemListManager.GetItemByTag<WallItemDx>(ItemList, tag);
+            return (WallItemDx)itemListManager.GetItemByTag<WallItemDx>(ItemList, tag);
             
         }
         public WallItemDx GetItemByIndex(int index)
         {
-            return itemListManager.GetItemByIndex<WallItemDx>(ItemList, index);
+            return (WallItemDx)itemListManager.GetItemByIndex<WallItemDx>(ItemList, index);
             
         }
 
@@ -837,7 +837,7 @@ namespace MitaRen
 
         public BracingLineDx GetBraceLineByTag(string tag)
         {
-            return braceLineListManager.GetItemByTag<BracingLineDx>(BraceLineList, tag);
+            return (BracingLineDx)braceLineListManager.GetItemByTag<BracingLineDx>(BraceLineList, tag);
             
         }
     }

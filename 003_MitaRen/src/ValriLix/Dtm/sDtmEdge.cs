@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Serialization;
-using FileIO;
+using ValriLix.FileIO;
 using ValriLix.Entities;
 using ValriLix.sMath;
 
@@ -103,7 +103,7 @@ namespace ValriLix.Dtm
     /// Ground model. The vertex and triangle lists are mirrored in id-keyed dictionaries through
     /// the list managers, so add items through the managers to keep both in step.
     /// </summary>
-    public class sDtm
+    public partial class sDtm
     {
         public List<sDtmVertexL> vertexList = new List<sDtmVertexL>();
 
