@@ -1821,10 +1821,10 @@ Public Enum UndrainedAnalysisType
     c_Undrained = 3
     c_Su_DSS = 4
     c_Su_UU = 5
-    DrainedOnly = 6
-    UndrainedOnly = 7
-    UndrainedByLayer = 8
-    DrainedUndrained = 9
+    DrainedOnly = 0
+    UndrainedOnly = 1
+    UndrainedByLayer = 2
+    DrainedUndrained = 3
 End Enum
 Public Enum UndrainedModel
     UseFR0andCU = 0

@@ -994,11 +994,11 @@ Module MOD_DeepLinkProjectGenerator
             Dim triangulatorConnector = New dxSectionTriangulator.CalnotoCadExtras.TriangulatorConnector()
 
             ' I do this to avoid casting libraries, hence enable dynamic compatibility
-            Dim trigen2 As dxSectionTriangulator.CalnotoCadExtras.deepSectionGenerator = sectionTriangulatorDeep.ConvertTrigenClasses(trigen)
+            Dim trigen2 As HelixPile.CalnotoCad.deepSectionGenerator = sectionTriangulatorDeep.ConvertTrigenClasses(trigen)
             ' ConvertTrigenClasses turns the local generator into the triangulator's own type, so
             ' no cast between the two libraries is needed.
             Try
-                Dim dtm2 As dxSectionTriangulator.CalnotoCadExtras.sDtmLite = triangulatorConnector.TriangulateUnattended(trigen2)
+                Dim dtm2 As HelixPile.CalnotoCad.sDtmLite = triangulatorConnector.TriangulateUnattended(trigen2)
                 If dtm2 IsNot Nothing Then
                     Dim dtm1 As ValriLix.Dtm.sDtmLite = ConvertDtmToDeepExLinkDtm(dtm2)
                     resDTM = dtm1
@@ -1015,8 +1015,8 @@ Module MOD_DeepLinkProjectGenerator
         ''' are named sDtmLite, so the default root element written for one is read by the other.
         ''' Members present on only one side keep their defaults.
         ''' </summary>
-        Public Shared Function ConvertDtmToDeepExLinkDtm(ByRef dtmtri As dxSectionTriangulator.CalnotoCadExtras.sDtmLite) As ValriLix.Dtm.sDtmLite
-            Dim xs1 As New Xml.Serialization.XmlSerializer(GetType(dxSectionTriangulator.CalnotoCadExtras.sDtmLite))
+        Public Shared Function ConvertDtmToDeepExLinkDtm(ByRef dtmtri As HelixPile.CalnotoCad.sDtmLite) As ValriLix.Dtm.sDtmLite
+            Dim xs1 As New Xml.Serialization.XmlSerializer(GetType(HelixPile.CalnotoCad.sDtmLite))
             Dim thisStream As New System.IO.MemoryStream()
             Dim thisSw As New System.IO.StreamWriter(thisStream)
             xs1.Serialize(thisSw, dtmtri)

@@ -189,7 +189,7 @@ Module sectionTriangulatorDeep
     ''' Copies between two classes by serialising one and reading the XML as the other. Only public
     ''' members whose element names match are carried; others are dropped silently.
     ''' </summary>
-    Public Function ConvertTrigenClasses(ByRef trigen As CalnotoCad.deepSectionGenerator) As dxSectionTriangulator.CalnotoCadExtras.deepSectionGenerator
+    Public Function ConvertTrigenClasses(ByRef trigen As CalnotoCad.deepSectionGenerator) As CalnotoCad.deepSectionGenerator
 
         Dim serializer = New System.Xml.Serialization.XmlSerializer(GetType(CalnotoCad.deepSectionGenerator))
 
@@ -199,18 +199,18 @@ Module sectionTriangulatorDeep
         ' Rewinds so deserialisation reads the XML from the start.
         stream.Position = 0
 
-        Dim serializer1 = New System.Xml.Serialization.XmlSerializer(GetType(dxSectionTriangulator.CalnotoCadExtras.deepSectionGenerator))
+        Dim serializer1 = New System.Xml.Serialization.XmlSerializer(GetType(CalnotoCad.deepSectionGenerator))
         Dim reader = New System.IO.StreamReader(stream)
-        Return CType(serializer1.Deserialize(reader), dxSectionTriangulator.CalnotoCadExtras.deepSectionGenerator)
+        Return CType(serializer1.Deserialize(reader), CalnotoCad.deepSectionGenerator)
 
     End Function
 
     ''' <summary>
     ''' Reverse conversion, with the same rule that element names must match.
     ''' </summary>
-    Public Function ConvertDtmLiteClasses(ByRef dtmtri As dxSectionTriangulator.CalnotoCadExtras.sDtmLite) As CalnotoCad.sDtmLite
+    Public Function ConvertDtmLiteClasses(ByRef dtmtri As CalnotoCad.sDtmLite) As CalnotoCad.sDtmLite
 
-        Dim serializer = New System.Xml.Serialization.XmlSerializer(GetType(dxSectionTriangulator.CalnotoCadExtras.sDtmLite))
+        Dim serializer = New System.Xml.Serialization.XmlSerializer(GetType(CalnotoCad.sDtmLite))
         Dim stream = New System.IO.MemoryStream()
         Dim writer = New System.IO.StreamWriter(stream)
         serializer.Serialize(writer, dtmtri)
