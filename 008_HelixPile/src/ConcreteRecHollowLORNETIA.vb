@@ -6,7 +6,7 @@ Imports System.IO
 ''' are ty thick, and the cover is hcx and hcy. Compression strain is negative.
 ''' </summary>
 Public Class ConcreteRecHollowLORNETIA
-    Implements InelasticSectionLORNETIA
+    Inherits InelasticSectionLORNETIA
     Public type As String = "RectangularHollow"
     Public Name As String
     Dim sectionGraphics As New graphics2dLORNETIA
@@ -251,7 +251,7 @@ Public Class ConcreteRecHollowLORNETIA
     ''' sectionId by 1. This is the only place that sets the monitored fibre positions, so it must
     ''' run before any strain import, chart or damage call.
     ''' </summary>
-    Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer, Optional ByRef meshS As Integer = 4, Optional ByRef meshB As Integer = 10) Implements InelasticSectionLORNETIA.GenerateSection
+    Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer, Optional ByRef meshS As Integer = 4, Optional ByRef meshB As Integer = 10)
         clearSection()
         ConcreteFibers.clear()
         ' These bar lines must match the InputstraightLayer calls below. rebarlist is where the
@@ -310,7 +310,7 @@ Public Class ConcreteRecHollowLORNETIA
         sectionId += 1
         materialId += 3
     End Sub
-    Public Function getMass() As Object Implements InelasticSectionLORNETIA.getMass
+    Public Function getMass() As Object
         Return 2 * (Bx * ty + (By - 2 * ty) * tx) * confinedConcrete.rho
     End Function
     ''' <summary>
@@ -319,7 +319,7 @@ Public Class ConcreteRecHollowLORNETIA
     ''' readers below. Call this first, then exportPerformanceRecorders, then
     ''' exportPerformanceFileClose.
     ''' </summary>
-    Public Sub exportPerformanceFileOpen(analysisID, intPoint, pierid, eleId) Implements InelasticSectionLORNETIA.exportPerformanceFileOpen
+    Public Sub exportPerformanceFileOpen(analysisID, intPoint, pierid, eleId)
         Dim sectionFile = "AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
         PrintLine(1, "set fileAn" & analysisID & "Pier" & pierid & "EleId" & eleId & "  [ open " & sectionFile & " w+]")
     End Sub
@@ -328,7 +328,7 @@ Public Class ConcreteRecHollowLORNETIA
     ''' Each line the resulting puts writes holds three strains in the order of monitored fibres 0,
     ''' 1 and 2, which is the order getPlane expects.
     ''' </summary>
-    Public Sub exportPerformanceRecorders(analysisID, intPoint, pierid, eleId) Implements InelasticSectionLORNETIA.exportPerformanceRecorders
+    Public Sub exportPerformanceRecorders(analysisID, intPoint, pierid, eleId)
         Dim strfiber As String = strainmonitoredFibers(0).x & " " & strainmonitoredFibers(0).y
         Dim outresults As String = """ [eleResponse " & eleId & " section  " & intPoint & " fiber " & strfiber & " strain] "
         strfiber = strainmonitoredFibers(1).x & " " & strainmonitoredFibers(1).y
@@ -337,7 +337,7 @@ Public Class ConcreteRecHollowLORNETIA
         outresults = outresults & " [eleResponse " & eleId & " section  " & intPoint & " fiber " & strfiber & " strain] " & """"
         PrintLine(1, "puts $fileAn" & analysisID & "Pier" & pierid & "EleId" & eleId & " " & outresults)
     End Sub
-    Public Sub exportPerformanceFileClose(analysisID, intPoint, pierid, eleId) Implements InelasticSectionLORNETIA.exportPerformanceFileClose
+    Public Sub exportPerformanceFileClose(analysisID, intPoint, pierid, eleId)
         PrintLine(1, "close $fileAn" & analysisID & "Pier" & pierid & "EleId" & eleId)
     End Sub
     ''' <summary>
@@ -346,7 +346,7 @@ Public Class ConcreteRecHollowLORNETIA
     ''' file needs at least one line, because on an empty file ReadLine returns Nothing before Split
     ''' runs.
     ''' </summary>
-    Public Sub ImportPerformanceRecorders(url, analysisID, pierid, eleId, timestep, ByRef strainDistribution) Implements InelasticSectionLORNETIA.ImportPerformanceRecorders
+    Public Sub ImportPerformanceRecorders(url, analysisID, pierid, eleId, timestep, ByRef strainDistribution)
         Dim sectionFile As String = url + "/AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
         Dim readerx As New StreamReader(sectionFile)
         Dim values As String()

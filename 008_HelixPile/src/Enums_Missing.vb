@@ -147,10 +147,10 @@ Public Enum CodeSelection
     EC2 = 1
 End Enum
 Public Enum CodeType
-    ACI = 0
-    EC2 = 1
-    AS3600_2018 = 2
-    EC8 = 3
+    ACI = 1
+    EC2 = 0
+    AS3600_2018 = 3
+    EC8 = 0
 End Enum
 Public Enum CommandEndReasonAction
     ChangeAt = 0
@@ -170,22 +170,23 @@ Public Enum ConcAppSections
     XBeamIsect = 0
 End Enum
 Public Enum ConcCode
-    CANZA23 = 0
-    AREMA_ASD_2021 = 1
+    CANZA23 = 29
+    AREMA_ASD_2021 = 30
 End Enum
 Public Enum Concrete_Codes_General_Type
-    AS_3600_2009 = 0
+    AS_3600_2009 = 2
 End Enum
 Public Enum Concrete_Element_Type
     BEAM = 0
     COLUMN = 1
 End Enum
 Public Enum ConcreteCode_Indexes
-    RO_CR22 = 0
-    RO_CR6 = 1
-    EC_2 = 2
-    FR_NF_EN_1992_1_1 = 3
-    SINGAPUR = 4
+    ' The Romanian codes have no slot among the Code_* constants (0-31) of MOD_RCsolver_Calculations.
+    RO_CR22 = 32
+    RO_CR6 = 33
+    EC_2 = 1
+    FR_NF_EN_1992_1_1 = 4
+    SINGAPUR = 31
 End Enum
 Public Enum ConcreteCodesSections
     circularSingleReinforcedSection_code = 0
@@ -849,10 +850,10 @@ Public Enum iENUM_FS_ROT_SOIL_PASSIVE_ABOVE_SUP_OPTION
     Ignore = 1
 End Enum
 Public Enum IndexCodeACI
-    ACI318_19 = 0
-    AREMA_2015 = 1
-    AREMA_Nov2021_2022 = 2
-    CSA_23_19 = 3
+    ACI318_19 = 25
+    AREMA_2015 = 27
+    AREMA_Nov2021_2022 = 30
+    CSA_23_19 = 29
 End Enum
 Public Enum iSupportElements
     tieback = 0

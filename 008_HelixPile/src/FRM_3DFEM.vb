@@ -138,7 +138,7 @@ Public Class FRM_3DFEM
         If IsNothing(Project3D.systematic3d) = True Then
 
             Project3D.FEM3D_modelproperties.AdjustBoundariesFromWorldPerimeter(Project3D)
-            Project3D.systematic3d = New MOD_systematic3DFEMmodel.systematicFEMmodel3D(Project3D, False, False)
+            Project3D.systematic3d = New systematicFEMmodel3D(Project3D, False, False)
         Else
             updateGraphics(TBC_Stages.SelectedIndex)
         End If

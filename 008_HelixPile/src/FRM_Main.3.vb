@@ -216,6 +216,7 @@ Partial Public Class FRM_Main
 
 
         Set_SteelDesign_Codes(SteelCodes)
+        Set_ConcreteDesign_Codes(ConcreteCodes)
 
         DS(0).Supports.Clear()
         DS(0).SoilNails.Clear()

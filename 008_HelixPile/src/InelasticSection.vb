@@ -12,6 +12,11 @@ Public Class InelasticSection
     Dim Fibers As New ArrayList
     Friend GJ As Single = 0
 
+    ''' <summary>Empties the layers, patches and fibres before a section is generated again; GJ is kept.</summary>
+    Public Sub clearSection()
+        StrLayers.Clear() : CirLayers.Clear() : SqPatchs.Clear() : CirPatchs.Clear() : Fibers.Clear()
+    End Sub
+
     ''' <summary>
     ''' Writes to file number 1, which must already be open. The printed -GJ is the argument, which
     ''' hides the GJ field of the same name.

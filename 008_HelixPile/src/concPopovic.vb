@@ -1,9 +1,9 @@
 Public Class concPopovic
     Inherits material
     Dim fc As Single
-    Dim ec As Single
+    Friend ec As Single
     Dim E As Single
-    Dim ecu As Single
+    Friend ecu As Single
     Public Sub New()
 
     End Sub

@@ -1,7 +1,7 @@
 Public Class steel01
     Inherits material
-    Dim Es As Single
-    Dim Fy As Single
+    Friend Es As Single
+    Friend Fy As Single
     Dim b As Single
     Public Sub New()
 

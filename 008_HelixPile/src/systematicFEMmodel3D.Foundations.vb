@@ -194,14 +194,14 @@ Partial Class systematicFEMmodel3D
         ListOfPileElements = New List(Of FEbeamEuler3D)
         Dim eleCount As Integer = -1
         For Each E As MOD_Helical.Lsection In p.Li
-            Dim s As MOD_Sections.ParentSection = CType(MOD_3D_Project.Project3D.NonHelicalSections(E.NonHelicalIndex), MOD_Sections.ParentSection)
+            Dim s As ParentSection = CType(MOD_3D_Project.Project3D.NonHelicalSections(E.NonHelicalIndex), ParentSection)
 
             Dim ConvI4 As Double = System.Math.Pow(MOD_3D_Project.Project3D.GeneralInfo.ConvDX, 4)
             Dim ConvI2 As Double = System.Math.Pow(MOD_3D_Project.Project3D.GeneralInfo.ConvDX, 2)
             Dim ConvL As Double = MOD_3D_Project.Project3D.GeneralInfo.ConvDX
             Dim ConvE As Double
             If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = UnitSystem.metric Then ConvE = 1 / System.Math.Pow(MOD_3D_Project.Project3D.GeneralInfo.ConvDX, 2) Else ConvE = MOD_3D_Project.Project3D.GeneralInfo.ConvE
-            Dim eX As MOD_Sections.ElasticSection = CType(s.getElasticSection(0, ConvI2, ConvL, ConvE, ConvI4, False, 0, 0), MOD_Sections.ElasticSection)
+            Dim eX As ElasticSection = CType(s.getElasticSection(0, ConvI2, ConvL, ConvE, ConvI4, False, 0, 0), ElasticSection)
             Dim E1 As Double = eX.getE
             ' E/2.3 equals E/(2(1+v)) with v = 0.15.
             Dim G As Double = E1 / 2.3

@@ -1,0 +1,3 @@
+''' <summary>Shear demand handed to a slab or facing shear check.</summary>
+Public Class ShearInput
+End Class
