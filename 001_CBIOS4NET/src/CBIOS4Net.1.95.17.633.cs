@@ -73,7 +73,7 @@ namespace CBIOS4NET
     /// <summary>
     /// Read-only description of a server: its name, scan port and number of keys.
     /// </summary>
-    public class ServerInfo
+    public partial class ServerInfo
     {
         private string _name;
         private ushort _ScanPort;

@@ -39,6 +39,9 @@ namespace CBIOS4NET
 
 
 
+		/// <summary>The message of the error code, from the CBIOSErrors resources.</summary>
+		public override string Message => CBIOS4NET.Locale.ErrorMessages.Get(rm, _errorCode);
+
 		/// <summary>
 		/// Gets the error code.
 		/// </summary>

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
 using CBIOS4NET.RFP;
-using CBIOS4NET.Protection;
 
 namespace CBIOS4NET 
 {
@@ -155,6 +154,8 @@ namespace CBIOS4NET
     CBIOS4NETERR_APP_NOT_OPENED = 0x70000003,
     CBIOS4NETERR_TO_LONG_DO_NAME = 0x70000004,
     CBIOS4NETERR_DO_NOT_SUPPORTED = 0x70000005,
+    // Invalid argument given to this .NET layer: the driver's wrong-parameter code.
+    CBIOS_INVALID_PARAMETER = CBIOSERR_WRONG_PARAM,
 
   }
 
@@ -515,6 +516,8 @@ namespace CBIOS4NET
     DOSignature = 23,    
     DONetLicenceEx = 24, 
     DOBinding = 26,
+    // Named by the activation builder, served by no data-object class: the unused numbers.
+    DOCounter = 7, DORemainder = 10, DOCryptedData = 25,
     CDOExpirationDateTime = 102,
     CDONumberOfDays = 103,
     CDOTimeAllowed = 104,

@@ -68,6 +68,13 @@ namespace CBIOS4NET
             {
                 return _name;
             }
+            set
+            {
+                // A connected object also gives its name to its reference in the box.
+                _name = value;
+                if (_tc != null && value != null)
+                    DOCall.SetName(this, value);
+            }
         }
 
         /// <summary>

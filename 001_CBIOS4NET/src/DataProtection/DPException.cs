@@ -38,6 +38,9 @@ namespace DataProtection
 			this._errorCode=dpErrorCode;
 		}
 
+		/// <summary>The message of the error code, from the DPErrors resources.</summary>
+		public override string Message => CBIOS4NET.Locale.ErrorMessages.Get(rm, (uint)_errorCode);
+
 		/// <summary>
 		/// Gets the error code.
 		/// </summary>

@@ -2,13 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 
-using CBIOS;
-using CBIOS.Utils;
 using CBIOS4NET;
-using CBIOS4NET.RF;
-using CBIOS4NET.Tools.Log;
 
-using Internal;
 
 namespace DataProtection {
   public class DPEncryptionKey {
@@ -21,7 +16,7 @@ namespace DataProtection {
     /// keyType 
     public virtual DPEncryptionKeyType KeyType {
       get {
-        return DPEncryptionKeyType.KEY_TYPE_RIJNDAEL;
+        return DPEncryptionKeyType.RIJNDAEL_256_OFB;
       }
     }
     /// keyValue 
@@ -119,7 +114,7 @@ namespace DataProtection {
   }
 
   /// Describes encrypting filter.
-  public class DPFilter : IDisposable {
+  public partial class DPFilter : IDisposable {
     protected DPEncryptionKey _key;
     protected String _encryptedFile;
     protected Boolean _createSignature;

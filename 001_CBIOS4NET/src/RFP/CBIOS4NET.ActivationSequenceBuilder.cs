@@ -102,14 +102,14 @@ namespace CBIOS4NET.RFP {
 							o = new DataObjectNetLicence(step.Handle, step.RamNumber, step.Offset);
 							break;
 						}
-						case DataObjectType.DO_DWORD: {
+						case DataObjectType.DODWORD: {
 							o = new DataObjectDWORD(step.Handle, step.RamNumber, step.Offset);
 							break;
 						}
 						case DataObjectType.DORemainder: {
 							break;
 						}
-						case DataObjectType.DOAppNameHash: {
+						case DataObjectType.DOAppHash: {
 							o = new DataObjectAppNameHash(step.Handle, step.RamNumber, step.Offset);
 							break;
 						}
@@ -128,7 +128,7 @@ namespace CBIOS4NET.RFP {
 							o = new DataObjectRsa(step.Handle, step.Offset);
 							break;
 						}
-						case DataObjectType.DORsaDistributor: {
+						case DataObjectType.DORsaDistibutor: {
 							o = new DataObjectRsaDistributor(step.Handle);
 							break;
 						}

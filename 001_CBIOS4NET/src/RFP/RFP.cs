@@ -2,13 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 
-using CBIOS;
-using CBIOS.Utils;
 
 namespace CBIOS4NET.RFP {
 
   /// STEP_AES
-  public class StepAes : ActivationRecordStep {
+  public partial class StepAes : ActivationRecordStep {
     /// <summary>
     /// Holds the AES key for this step; the setter stores whatever is passed, including null.
     /// </summary>
@@ -91,7 +89,7 @@ namespace CBIOS4NET.RFP {
   }
 
   /// STEP_RSA_EXT
-  public class StepRsaEx : ActivationRecordStep {
+  public partial class StepRsaEx : ActivationRecordStep {
     CBU2RSAKey _key;
     RsaExDescriptor _desc;
     /// key  
@@ -123,7 +121,7 @@ namespace CBIOS4NET.RFP {
   }
 
   /// STEP_AES_EXT
-  public class StepAesEx : ActivationRecordStep {
+  public partial class StepAesEx : ActivationRecordStep {
     CBU2AESKey _key;
     AesExDescriptor _desc;
     /// key  
@@ -158,7 +156,7 @@ namespace CBIOS4NET.RFP {
 
 
   /// STEP_SIGNATURE
-  public class StepSignature : ActivationRecordStep {
+  public partial class StepSignature : ActivationRecordStep {
     CBU2RSAKey _keyA;
     CBU2RSAKey _keyB;
     SignatureData _signatureData;

@@ -6,7 +6,7 @@ namespace CBIOS4NET.RFP
         /// <summary>
         ///     A step that will be processed in scope of network licences (enforced + version licences). Modifies state of enforced network licence.
         /// </summary>
-        public class StepNetLicenceEx : ActivationRecordStep
+        public partial class StepNetLicenceEx : ActivationRecordStep
         {
             private DONetLicenceExData _licences;
 

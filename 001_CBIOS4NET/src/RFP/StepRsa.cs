@@ -5,7 +5,7 @@ namespace CBIOS4NET.RFP
     /// <summary>
     /// A step carrying an RSA key, whose action can only be SET or CLEAR.
     /// </summary>
-    public class StepRsa : ActivationRecordStep
+    public partial class StepRsa : ActivationRecordStep
     {
         private CBU2RSAKey _key;
 
