@@ -266,8 +266,10 @@ Partial Module ModMain
     ''' Scans positions Nstart to Nfin inclusive for the first character equal to the first
     ''' character of MyChar. For example, "ab,cd" with 0, 4 and "," gives "ab", or "ab," when the
     ''' delimiter is kept. It returns "" when there is no match or an index falls outside MyS.
+    ''' Without MyChar the text runs to the end of the line, and the delimiter is left out unless
+    ''' ExcludeLastChar is False.
     ''' </summary>
-    Public Function GetTextToChar(ByVal MyS As String, ByVal Nstart As Integer, ByVal Nfin As Integer, ByVal MyChar As String, ByVal ExcludeLastChar As Boolean) As String
+    Public Function GetTextToChar(ByVal MyS As String, ByVal Nstart As Integer, ByVal Nfin As Integer, Optional ByVal MyChar As String = vbCrLf, Optional ByVal ExcludeLastChar As Boolean = True) As String
         Dim MyChar1 As Integer
         Dim MyChar2 As Integer
         Dim MyEND As Integer
