@@ -3267,7 +3267,7 @@ L0:
                                 Dim iSeg1 As Integer
                                 Dim iPile As Integer = -1
                                 If Me.AttachToWallItem = True Then
-                                    Dim SP As LineDX = P3.GetSegmentDxByTag(SEG.Tag)
+                                    Dim SP As MitaRen.WallSegmentDx = P3.GetSegmentDxByTag(SEG.Tag)
                                     If SP Is Nothing = True Then GoTo L0
                                     Dim W As WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
                                     If W Is Nothing = True Then GoTo L0
@@ -3299,7 +3299,7 @@ L0:
                                 If SEG.FEM_MODEL_APPROACH = 1 Then
                                     Dim iPile As Integer = -1
                                     If Me.AttachToWallItem = True Then
-                                        Dim SP As LineDX = P3.GetSegmentDxByTag(SEG.Tag)
+                                        Dim SP As MitaRen.WallSegmentDx = P3.GetSegmentDxByTag(SEG.Tag)
                                         If SP Is Nothing = True Then Return L3.Tag
                                         Dim W As WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
                                         If W Is Nothing = True Then Return L3.Tag

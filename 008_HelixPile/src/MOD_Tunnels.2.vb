@@ -295,7 +295,7 @@ Partial Module MOD_Tunnels
                     TunnelResults.StressCheck(i, MyN) = BCheck.StressCheck
                 Next
             Case MOD_TunnelSegment.Type_of_Lining.SPRAYEDconc
-                Dim myCorrugated As corrugatedClassLining = P3.Linings(TunnelResults.sectionId).GetCorrugatedSheet
+                Dim myCorrugated As MOD_CorrugatedSheeting.CorrugatedSheeting = P3.Linings(TunnelResults.sectionId).GetCorrugatedSheet
 
                 Dim MyPerimeter As Double
 

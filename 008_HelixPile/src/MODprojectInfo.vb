@@ -652,7 +652,7 @@ Module MODprojectInfo
 
         If Not DIR.EndsWith("\") Then DIR = DIR & "\"
         DIR = DIR & "TXTdata\Default.def"
-        Dim UserDIR As String = MOD_ScratchWriter.GetRenveVoDocumentsFolder & "\"
+        Dim UserDIR As String = MOD_ScratchWriter.GetDeepEXDocumentsFolder & "\"
         UserDIR = UserDIR & ModMain.TemporaryFilesDirectory & "Default\Default.def"
 
         ' A copy in the user's documents folder takes precedence over the one in the program

@@ -1,0 +1,84 @@
+Partial Public Class FRM_Main
+
+    ''' <summary>
+    ''' Runs the analysis of every design section in turn (DesignSection.CalculateDesignSection with
+    ''' the project soils), then refreshes the views. With Silent (batch exports) errors are only
+    ''' written to the console; otherwise the first failing section is reported in a message box.
+    ''' </summary>
+    Public Sub PerformAllCalcs(ByVal Silent As Boolean)
+        Dim old As Cursor = Me.Cursor
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            For i As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
+                Try
+                    Project3D.DesignSections(i).CalculateDesignSection(Project3D.Soils, i, Project3D)
+                Catch ex As Exception
+                    Console.WriteLine("Design section " & i & ": " & ex.Message)
+                    If Not Silent Then
+                        MessageBox.Show("Analysis of " & Project3D.DesignSections(i).Name & " failed: " & ex.Message, ModMain.MyProgName & ": Analysis", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    End If
+                End Try
+            Next
+        Finally
+            Me.Cursor = old
+        End Try
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Opens a section view tab (FormMainNew) for design section nDES, or for the current section
+    ''' when nDES is negative, selects it and makes it the current section.
+    ''' </summary>
+    Public Sub newDesignSectionView(Optional ByVal nDES As Integer = -1)
+        If nDES < 0 Then nDES = nDesignSection
+        If Project3D.DesignSections Is Nothing OrElse nDES > Project3D.DesignSections.GetUpperBound(0) Then Exit Sub
+        nDesignSection = nDES
+        Dim F As New FormMainNew(nDES)
+        F.TopLevel = False
+        F.FormBorderStyle = FormBorderStyle.None
+        F.Dock = DockStyle.Fill
+        Dim tabPage As New TabPage(Project3D.DesignSections(nDES).Name)
+        tabPage.Controls.Add(F)
+        TabControlDesignSection.TabPages.Add(tabPage)
+        TabControlDesignSection.SelectTab(tabPage)
+        Project3D.DesignSections(nDES).TabContainer = tabPage
+        tabFormHash(tabPage) = F
+        F.Show()
+        Try
+            UpdateNewGUIdesignSection(Project3D.DesignSections(nDES), Project3D.DesignSections(nDES).Stages(Project3D.DesignSections(nDES).StageCur))
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the settings of section DS (its parent section for the shared ones) and of stage ST
+    ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings.
+    ''' MyTabsAreUpdatingNow keeps the controls' handlers from writing the values back.
+    ''' </summary>
+    Friend Sub UpdateNewGUIdesignSection(ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage)
+        If DS Is Nothing OrElse ST Is Nothing Then Exit Sub
+        Dim wasUpdating As Boolean = MyTabsAreUpdatingNow
+        MyTabsAreUpdatingNow = True
+        Try
+            Dim P As MOD_DesignSection.DesignSection = DS
+            Try
+                P = Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection))
+            Catch ex As Exception
+            End Try
+            TOG_ANALYSIS_SINGLE_PILE.Pressed = (P.DaldaDexanalysisMode = 0)
+            TOG_ANALYSIS_PILE_CAP.Pressed = (P.DaldaDexanalysisMode = 1)
+            TOG_ANALYSIS_STRUCTURE.Pressed = (P.DaldaDexanalysisMode = 2)
+            CHK_UsePileAnalysisProfiles.Checked = P.UseDefaultPileAnalysisProfiles
+            CHK_TorqueCalculate.Checked = P.PerformTorqueAnalysis
+            CHK_UseSeismic.Checked = ST.EQ_Use
+            PanelEQ.Enabled = ST.EQ_Use
+            RTXT_EQ_Ax.Value = ST.EQ_ax
+            RTXT_EQ_Ay.Value = ST.EQ_ay
+            RTXT_EQ_Az.Value = ST.EQ_az
+        Catch ex As Exception
+        Finally
+            MyTabsAreUpdatingNow = wasUpdating
+        End Try
+    End Sub
+End Class

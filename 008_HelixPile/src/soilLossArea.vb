@@ -1,0 +1,6 @@
+''' <summary>
+''' Area of ground lost around a tunnel section at one stage. genericTunnelSection keeps a list per
+''' stage without reading any member yet.
+''' </summary>
+Public Class soilLossArea
+End Class
