@@ -802,6 +802,8 @@ Public Module GlobalVariables
     Public Const ENUM_BEAM_ELEMENT As Integer = 0
     Public Const ENUM_COLUMN_ELEMENT As Integer = 1
     Public Const ENUM_SLAB_ELEMENT As Integer = 2
+    Public Const ENUM_SECTION_MIDDLE As Integer = 1
+    Public Const ENUM_SECTION_RIGHT As Integer = 2
 End Module
 Public Enum graph
     LateralSoilPressure = 0
@@ -969,6 +971,7 @@ Public Module MOD_Pile
     Public Const PILESHAPETYPE_H_PILE As Integer = 0
     Public Const PILESHAPETYPE_Pipe_Pile As Integer = 1
     Public Const PILESHAPETYPE_HSS As Integer = 2
+    Public Const PILESHAPETYPE_HEXAGON As Integer = 3
 End Module
 Public Enum MOD_SoilStatPlanMap
     SoilStatPlanView = 0
@@ -1009,7 +1012,7 @@ Public Enum MODstructureTypeClass
     Inverted_T_Walls = 1
 End Enum
 Public Enum mPiles
-    Section_Type_Round = 0
+    Section_Type_Round = 1 ' a steel pipe (SteelBeam_Type_Pipe)
 End Enum
 Public Enum mySectionType
     Symmetrical_Doubly_Flexural = 0

@@ -374,7 +374,7 @@ Public Class FRM_AI_CHAT
     ' Returns: List of Soil objects matching the section layers.
     Private Function getSoils(ByRef p3 As MOD_3D_Project.Project3D_Deep) As List(Of MODsoils.Soil)
 
-        Dim DS = p3.DesignSections.Item(ModMain.nDesignSection)
+        Dim DS = p3.DesignSections(ModMain.nDesignSection)
         Dim Bo = p3.Borings(DS.BoringIndex)
         Dim soils As New List(Of MODsoils.Soil)
         ' One entry per boring layer, in layer order. A soil shared by two layers appears twice.
@@ -391,7 +391,7 @@ Public Class FRM_AI_CHAT
     ' Param: soils (ByRef) - List of updated Soil objects to apply.
     Private Sub SetSoils(ByRef p3 As MOD_3D_Project.Project3D_Deep, ByRef soils As List(Of MODsoils.Soil))
 
-        Dim DS = p3.DesignSections.Item(ModMain.nDesignSection)
+        Dim DS = p3.DesignSections(ModMain.nDesignSection)
         Dim Bo = p3.Borings(DS.BoringIndex)
         ' Needs soils to hold at least one entry per layer, in getSoils order. When layers share a
         ' soil index, the last write wins.

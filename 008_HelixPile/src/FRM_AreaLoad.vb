@@ -126,7 +126,7 @@ Public Class FRM_AreaLoad
         D.Rows.Clear()
         ' Rows follow the stage count of the current design section. A failed adjustment is
         ' ignored, and the grid shows the existing entries.
-        Dim MyN As Int32 = Project3D.DesignSections.Item(nDesignSection).GetNumberOfStages
+        Dim MyN As Int32 = Project3D.DesignSections(nDesignSection).GetNumberOfStages
         If L.Load.Count > 0 Then
             Try
                 L.AdjustForNumberOfStages(MyN)
@@ -143,7 +143,7 @@ Public Class FRM_AreaLoad
 
                 D.Item(1, i).Value = L.Load.Item(i).q
                 If i <= MyN Then
-                    D.Rows.Item(i).HeaderCell.Value = Project3D.DesignSections.Item(nDesignSection).Stages(i).Name
+                    D.Rows.Item(i).HeaderCell.Value = Project3D.DesignSections(nDesignSection).Stages(i).Name
                 End If
             Next i
         End If

@@ -111,11 +111,11 @@ Partial Public Class FRM_Main
         nDS = nDesignSection
         Show_XY = ToolBarButton46NN.Pressed
         If Show_XY Then
-            Project3D.DesignSections(nDS).SurfaceSettings.Item(0).ShowYvalues = True
-            Project3D.DesignSections(nDS).SurfaceSettings.Item(0).ShowXvalues = True
+            Project3D.DesignSections(nDS).SurfaceSettings(0).ShowYvalues = True
+            Project3D.DesignSections(nDS).SurfaceSettings(0).ShowXvalues = True
         Else
-            Project3D.DesignSections(nDS).SurfaceSettings.Item(0).ShowYvalues = False
-            Project3D.DesignSections(nDS).SurfaceSettings.Item(0).ShowXvalues = False
+            Project3D.DesignSections(nDS).SurfaceSettings(0).ShowYvalues = False
+            Project3D.DesignSections(nDS).SurfaceSettings(0).ShowXvalues = False
         End If
 
         Call refreshViews()
@@ -420,9 +420,9 @@ DefaultOpened:
         checkButton = RBTN_Results_Sht_Wall.Pressed
         ires = 0
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -441,9 +441,9 @@ DefaultOpened:
         checkButton = RBTN_Results_PileM.Pressed
         ires = 8
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -463,9 +463,9 @@ DefaultOpened:
         ires = 42
 
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -486,9 +486,9 @@ DefaultOpened:
         checkButton = sender.Pressed
         ires = 9
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -506,9 +506,9 @@ DefaultOpened:
         checkButton = sender.Pressed
         ires = 10
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -526,9 +526,9 @@ DefaultOpened:
         checkButton = sender.Pressed
         ires = 49
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -546,9 +546,9 @@ DefaultOpened:
         checkButton = sender.Pressed
         ires = 50
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -566,9 +566,9 @@ DefaultOpened:
         checkButton = RBTN_Results_WavePressures.Pressed
         ires = 51
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -586,9 +586,9 @@ DefaultOpened:
         checkButton = RBTN_Results_FlowPressures.Pressed
         ires = 52
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()
@@ -670,9 +670,9 @@ DefaultOpened:
         ires = 25
 
         If checkButton = True Then
-            drawMyResults.Item(ires) = True
+            drawMyResults(ires) = True
         ElseIf checkButton = False Then
-            drawMyResults.Item(ires) = False
+            drawMyResults(ires) = False
         End If
         Try
             Call refreshViews()

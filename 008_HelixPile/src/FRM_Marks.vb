@@ -120,7 +120,7 @@ Public Class FRM_Marks
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles BTN_Check_License_Status.Click
         Dim tmeMessage As String = ""
 
-        CheckSoilSpecial(tmeMessage)
+        CheckDesignCodeSpecial(tmeMessage)
 
         ' Shows GeneralLicStatus after CheckSoilSpecial has run; tmeMessage is not displayed.
         TXT_Status.Text = GeneralLicStatus

@@ -263,7 +263,7 @@ Partial Public Class FormMainNew
                                         If PIL(0) < 0 Then
                                             Dim frm_sline As New FRM_EditSurfaceLine(Project3D.DesignSections(Par).LayerLines(LIL(0)), Project3D.DesignSections(Par), Par, nstage)
                                         Else
-                                            MOD_3D_Project.My3dProject.DesignSections(Par).LayerLines(LIL(0)).EditPoint(PIL(0), Par, My3dProject.DesignSections(Par))
+                                            MOD_3D_Project.Project3D.DesignSections(Par).LayerLines(LIL(0)).EditPoint(PIL(0), Par, Project3D.DesignSections(Par))
                                             Me.ParentForm.Invalidate()
                                         End If
                                         GoTo ENDOBJ
@@ -292,7 +292,7 @@ Partial Public Class FormMainNew
                                         If PIL(0) < 0 Then
                                             Dim frm_sline As New FRM_EditSurfaceLine(Project3D.DesignSections(Par).Stages(nstage).CustomSlopeSurface(LIL(0)), Project3D.DesignSections(Par), Par, nstage)
                                         Else
-                                            MOD_3D_Project.My3dProject.DesignSections(Par).Stages(nstage).CustomSlopeSurface(LIL(0)).EditPoint(PIL(0), Par, My3dProject.DesignSections(Par))
+                                            MOD_3D_Project.Project3D.DesignSections(Par).Stages(nstage).CustomSlopeSurface(LIL(0)).EditPoint(PIL(0), Par, Project3D.DesignSections(Par))
                                             Me.ParentForm.Invalidate()
                                         End If
                                     End If
@@ -314,7 +314,7 @@ Partial Public Class FormMainNew
                                         If PIL(0) < 0 Then
                                             Dim frm_sline As New FRM_EditSurfaceLine(Project3D.DesignSections(Par).PorePressureLines(LIL(0)), Project3D.DesignSections(Par), Par, nstage)
                                         Else
-                                            MOD_3D_Project.My3dProject.DesignSections(Par).PorePressureLines(LIL(0)).EditPoint(PIL(0), Par, My3dProject.DesignSections(Par))
+                                            MOD_3D_Project.Project3D.DesignSections(Par).PorePressureLines(LIL(0)).EditPoint(PIL(0), Par, Project3D.DesignSections(Par))
                                             Me.ParentForm.Invalidate()
                                         End If
                                     End If

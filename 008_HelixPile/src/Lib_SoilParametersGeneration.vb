@@ -173,7 +173,7 @@ Namespace Global
         Private Shared Function CurrentSoils(P3 As HelixPile.MOD_3D_Project.Project3D_Deep) As List(Of Soil_GPT_Out)
             Dim res As New List(Of Soil_GPT_Out)
             Try
-                Dim B = P3.Borings(P3.DesignSections.Item(HelixPile.ModMain.nDesignSection).BoringIndex)
+                Dim B = P3.Borings(P3.DesignSections(HelixPile.ModMain.nDesignSection).BoringIndex)
                 For j = 0 To B.MyLayers.Count - 1
                     Dim s = P3.Soils(B.MyLayers(j).LayerIndx)
                     Dim inv = Function(v As Double) v.ToString("0.###", CultureInfo.InvariantCulture)

@@ -138,9 +138,9 @@ Module MOD_ArchingLEM
             OptionUseStressesAtLowestSupport = CBool(GetTextToCharNew(e, n, DIV))
             OptionSetAutomaticMode = CBool(GetTextToCharNew(e, n, DIV))
             ' Read up to the line break, matching the vbCrLf written after Dfactor in ToString.
-            Dfactor = CDbl(GetTextToCharNew(e, n, CChr(13)))
+            Dfactor = CDbl(GetTextToCharNew(e, n, Chr(13)))
             If MyVER >= 18.16 Then
-                OptionUseEABforOneSupport = CBool(GetTextToCharNew(e, n, CChr(13)))
+                OptionUseEABforOneSupport = CBool(GetTextToCharNew(e, n, Chr(13)))
             Else
                 OptionUseEABforOneSupport = True
             End If

@@ -311,11 +311,11 @@ Partial Module MOD_ConcreteDetailSection
                         Call Me.SetPRSReinforcement_Circular(S, S.PRS.PrestressBar_D / 2, 0, 0)
                     Case 1
                         Dim B As Double = S.PRS.PrestressBar_D / 2
-                        Call Me.SetReinforcement_PrestressSquare(S, B, B, S.PRS.PrestressSet_NbarsX, Math.Max(S.PRS.PrestressSet_NbarsX - 2, 0), PrestressedReinforcements(S.PRS.PrestressBarIndex))
+                        Call Me.SetReinforcement_PrestressSquare(S, B, B, S.PRS.PrestressSet_NbarsX, Math.Max(S.PRS.PrestressSet_NbarsX - 2, 0), Project3D.PrestressedReinforcements(S.PRS.PrestressBarIndex))
                     Case 2
                         Dim BX As Double = S.PRS.PrestressBar_D / 2
                         Dim BY As Double = S.PRS.PrestressBar_B / 2
-                        Call Me.SetReinforcement_PrestressSquare(S, BX, BY, S.PRS.PrestressSet_NbarsX, S.PRS.PrestressSet_NbarsY, PrestressedReinforcements(S.PRS.PrestressBarIndex))
+                        Call Me.SetReinforcement_PrestressSquare(S, BX, BY, S.PRS.PrestressSet_NbarsX, S.PRS.PrestressSet_NbarsY, Project3D.PrestressedReinforcements(S.PRS.PrestressBarIndex))
                     Case 3
                         Call Me.SetBarsFromPrestressedUserLines(S, OptConsiderSectionPlacements, SEC_POS, Project3D)
                 End Select

@@ -61,7 +61,7 @@ Partial Module MOD_ConcreteSections
         Dim ist As Integer
         For ist = 0 To s.SteelBMS.Count - 1
           If s.SteelBMS(ist).IsInternal = False Then
-            If s.SteelBMS(ist).BM.Type = Section_Type_Round Then
+            If s.SteelBMS(ist).BM.Type = mPiles.Section_Type_Round Then
               RescaleSteelPipe(s.SteelBMS(ist).BM, RatSCL)
             End If
           End If

@@ -33,7 +33,7 @@ Partial Module MOD_DeepCalculator
         ' unchanged.
         If (DR_Side = -1) Then
             For i = 0 To MyW.Nd
-                Bwall = MyW.BL.Item(i)
+                Bwall = MyW.BL(i)
                 KaCoul_With_DFR = 1
                 If SetBtoVertical = True Then Bwall = Math.PI / 2
                 ' Bwall is in radians with Pi/2 meaning vertical, so Sin(Bwall) = 1 leaves a
@@ -41,10 +41,10 @@ Partial Module MOD_DeepCalculator
                 If GetToHorizontal = True Then KaCoul_With_DFR = Math.Sin(Bwall)
                 ' Springs that are inactive at this stage, or have no friction angle, keep their
                 ' values untouched.
-                If (MyW.SpLI.Item(i).IsActive(MyN) = True) AndAlso (MyW.SpLI.Item(i).Fr.Item(MyN) > 0) Then
-                    FR = MyW.SpLI.Item(i).Fr.Item(MyN)
-                    R = MyW.SpLI.Item(i).R.Item(MyN)
-                    Salfa = MyW.SpLI.Item(i).Sa.Item(MyN)
+                If (MyW.SpLI(i).IsActive(MyN) = True) AndAlso (MyW.SpLI(i).Fr(MyN) > 0) Then
+                    FR = MyW.SpLI(i).Fr(MyN)
+                    R = MyW.SpLI(i).R(MyN)
+                    Salfa = MyW.SpLI(i).Sa(MyN)
 
                     If MyST.UseWallFRA = True Then
                         DFR = Return_ActiveWallFrictionDeltaRAD(Winst, FR)
@@ -80,25 +80,25 @@ Partial Module MOD_DeepCalculator
                     ' This is the cohesion correction. If Salfa holds a Rankine pressure s*KaRank
                     ' - 2c*Sqrt(KaRank), then Salfa*Ka/KaRank + DELTAc equals s*Ka - 2c*Sqrt(Ka).
                     ' It swaps the scaled cohesion term for the one matching the new Ka.
-                    DELTAc = (2 * MyW.SpLI.Item(i).c.Item(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
+                    DELTAc = (2 * MyW.SpLI(i).c(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
                     ' Negative results (net tension from cohesion) are clamped to zero. Sa is
                     ' overwritten in place, so calling this twice for the same stage rescales an
                     ' already rescaled value.
-                    MyW.SpLI.Item(i).Sa.Item(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
+                    MyW.SpLI(i).Sa(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
                     ' With no old pressure to scale from, R uses the plain Ka/KaRank ratio.
                     ' Otherwise R follows the same ratio as Sa, including the zero clamp and the
                     ' cohesion shift.
                     If Salfa = 0 Then
-                        MyW.SpLI.Item(i).R.Item(MyN) = R * Ka / KaRank
+                        MyW.SpLI(i).R(MyN) = R * Ka / KaRank
                     Else
-                        MyW.SpLI.Item(i).R.Item(MyN) = R * MyW.SpLI.Item(i).Sa.Item(MyN) / Salfa
+                        MyW.SpLI(i).R(MyN) = R * MyW.SpLI(i).Sa(MyN) / Salfa
                     End If
                     ' The report is written only when the soil index changes. The echoed FR, DFR
                     ' and Bwall belong to the first active spring of each soil run. LastSoil
                     ' starts at -1, so the first active spring is always logged.
-                    If LastSoil <> MyW.SpLI.Item(i).SoilIndex.Item(MyN) Then
+                    If LastSoil <> MyW.SpLI(i).SoilIndex(MyN) Then
                         tempECHO = tempECHO & vbCrLf
-                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpLI.Item(i).SoilIndex.Item(MyN)).Name & vbCrLf
+                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpLI(i).SoilIndex(MyN)).Name & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall Friction: DFR = " & Math.Round(DFR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Rankine Method: Ka= (1 - Sin(FR)) / (1 + Sin(FR)) = " & Math.Round(KaRank, 3) & vbCrLf
@@ -107,13 +107,13 @@ Partial Module MOD_DeepCalculator
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall inclintion Angle B = " & Math.Round((180 * Bwall) / (Math.PI), 3) & " deg" & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(Ka, 3) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(DELTAc, 3) & vbCrLf
-                        LastSoil = MyW.SpLI.Item(i).SoilIndex.Item(MyN)
+                        LastSoil = MyW.SpLI(i).SoilIndex(MyN)
                     End If
                 End If
-                If (MyW.SpLJ.Item(i).IsActive(MyN) = True) AndAlso (MyW.SpLJ.Item(i).Fr.Item(MyN) > 0) Then
-                    FR = MyW.SpLJ.Item(i).Fr.Item(MyN)
-                    R = MyW.SpLJ.Item(i).R.Item(MyN)
-                    Salfa = MyW.SpLJ.Item(i).Sa.Item(MyN)
+                If (MyW.SpLJ(i).IsActive(MyN) = True) AndAlso (MyW.SpLJ(i).Fr(MyN) > 0) Then
+                    FR = MyW.SpLJ(i).Fr(MyN)
+                    R = MyW.SpLJ(i).R(MyN)
+                    Salfa = MyW.SpLJ(i).Sa(MyN)
 
                     If MyST.UseWallFRA = True Then
                         DFR = Return_ActiveWallFrictionDeltaRAD(Winst, FR)
@@ -134,17 +134,17 @@ Partial Module MOD_DeepCalculator
                         KaCoulWall = 0
                     End If
                     Ka = KaCoulWall * KaCoul_With_DFR
-                    DELTAc = (2 * MyW.SpLJ.Item(i).c.Item(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
-                    MyW.SpLJ.Item(i).Sa.Item(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
+                    DELTAc = (2 * MyW.SpLJ(i).c(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
+                    MyW.SpLJ(i).Sa(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
                     If Salfa = 0 Then
-                        MyW.SpLJ.Item(i).R.Item(MyN) = R * Ka / KaRank
+                        MyW.SpLJ(i).R(MyN) = R * Ka / KaRank
                     Else
-                        MyW.SpLJ.Item(i).R.Item(MyN) = R * MyW.SpLJ.Item(i).Sa.Item(MyN) / Salfa
+                        MyW.SpLJ(i).R(MyN) = R * MyW.SpLJ(i).Sa(MyN) / Salfa
                     End If
 
-                    If LastSoil <> MyW.SpLJ.Item(i).SoilIndex.Item(MyN) Then
+                    If LastSoil <> MyW.SpLJ(i).SoilIndex(MyN) Then
                         tempECHO = tempECHO & vbCrLf
-                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpLJ.Item(i).SoilIndex.Item(MyN)).Name & vbCrLf
+                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpLJ(i).SoilIndex(MyN)).Name & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall Friction: DFR = " & Math.Round(DFR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Rankine Method: Ka= (1 - Sin(FR)) / (1 + Sin(FR)) = " & Math.Round(KaRank, 3) & vbCrLf
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall inclintion Angle B = " & Math.Round((180 * Bwall) / (Math.PI), 3) & " deg" & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(Ka, 3) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(DELTAc, 3) & vbCrLf
-                        LastSoil = MyW.SpLJ.Item(i).SoilIndex.Item(MyN)
+                        LastSoil = MyW.SpLJ(i).SoilIndex(MyN)
                     End If
                 End If
             Next
@@ -162,14 +162,14 @@ Partial Module MOD_DeepCalculator
         ' The right side repeats the left-side steps using BR and the SpRI/SpRJ springs.
         If (DR_Side = 1) Then
             For i = 0 To MyW.Nd
-                Bwall = MyW.BR.Item(i)
+                Bwall = MyW.BR(i)
                 KaCoul_With_DFR = 1
                 If SetBtoVertical = True Then Bwall = Math.PI / 2
                 If GetToHorizontal = True Then KaCoul_With_DFR = Math.Sin(Bwall)
-                If (MyW.SpRI.Item(i).IsActive(MyN) = True) AndAlso (MyW.SpRI.Item(i).Fr.Item(MyN) > 0) Then
-                    FR = MyW.SpRI.Item(i).Fr.Item(MyN)
-                    R = MyW.SpRI.Item(i).R.Item(MyN)
-                    Salfa = MyW.SpRI.Item(i).Sa.Item(MyN)
+                If (MyW.SpRI(i).IsActive(MyN) = True) AndAlso (MyW.SpRI(i).Fr(MyN) > 0) Then
+                    FR = MyW.SpRI(i).Fr(MyN)
+                    R = MyW.SpRI(i).R(MyN)
+                    Salfa = MyW.SpRI(i).Sa(MyN)
                     If MyST.UseWallFRA = True Then
                         DFR = Return_ActiveWallFrictionDeltaRAD(Winst, FR)
                         KaCoul_With_DFR = Math.Sin(Bwall - DFR)
@@ -189,16 +189,16 @@ Partial Module MOD_DeepCalculator
                         KaCoulWall = 0
                     End If
                     Ka = KaCoulWall * KaCoul_With_DFR
-                    DELTAc = (2 * MyW.SpRI.Item(i).c.Item(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
-                    MyW.SpRI.Item(i).Sa.Item(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
+                    DELTAc = (2 * MyW.SpRI(i).c(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
+                    MyW.SpRI(i).Sa(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
                     If Salfa = 0 Then
-                        MyW.SpRI.Item(i).R.Item(MyN) = R * Ka / KaRank
+                        MyW.SpRI(i).R(MyN) = R * Ka / KaRank
                     Else
-                        MyW.SpRI.Item(i).R.Item(MyN) = R * MyW.SpRI.Item(i).Sa.Item(MyN) / Salfa
+                        MyW.SpRI(i).R(MyN) = R * MyW.SpRI(i).Sa(MyN) / Salfa
                     End If
-                    If LastSoil <> MyW.SpRI.Item(i).SoilIndex.Item(MyN) Then
+                    If LastSoil <> MyW.SpRI(i).SoilIndex(MyN) Then
                         tempECHO = tempECHO & vbCrLf
-                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpRI.Item(i).SoilIndex.Item(MyN)).Name & vbCrLf
+                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpRI(i).SoilIndex(MyN)).Name & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall Friction: DFR = " & Math.Round(DFR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Rankine Method: Ka= (1 - Sin(FR)) / (1 + Sin(FR)) = " & Math.Round(KaRank, 3) & vbCrLf
@@ -207,14 +207,14 @@ Partial Module MOD_DeepCalculator
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall inclintion Angle B = " & Math.Round((180 * Bwall) / (Math.PI), 3) & " deg" & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(Ka, 3) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(DELTAc, 3) & vbCrLf
-                        LastSoil = MyW.SpRI.Item(i).SoilIndex.Item(MyN)
+                        LastSoil = MyW.SpRI(i).SoilIndex(MyN)
                     End If
                 End If
-                If (MyW.SpRJ.Item(i).IsActive(MyN) = True) AndAlso (MyW.SpRJ.Item(i).Fr.Item(MyN) > 0) Then
-                    FR = MyW.SpRJ.Item(i).Fr.Item(MyN)
-                    R = MyW.SpRJ.Item(i).R.Item(MyN)
+                If (MyW.SpRJ(i).IsActive(MyN) = True) AndAlso (MyW.SpRJ(i).Fr(MyN) > 0) Then
+                    FR = MyW.SpRJ(i).Fr(MyN)
+                    R = MyW.SpRJ(i).R(MyN)
 
-                    Salfa = MyW.SpRJ.Item(i).Sa.Item(MyN)
+                    Salfa = MyW.SpRJ(i).Sa(MyN)
                     If MyST.UseWallFRA = True Then
                         DFR = Return_ActiveWallFrictionDeltaRAD(Winst, FR)
                         KaCoul_With_DFR = Math.Sin(Bwall - DFR)
@@ -237,16 +237,16 @@ Partial Module MOD_DeepCalculator
                         KaCoulWall = 0
                     End If
                     Ka = KaCoulWall * KaCoul_With_DFR
-                    DELTAc = (2 * MyW.SpRJ.Item(i).c.Item(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
-                    MyW.SpRJ.Item(i).Sa.Item(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
+                    DELTAc = (2 * MyW.SpRJ(i).c(MyN)) * ((Ka / (Math.Sqrt(KaRank))) - Math.Sqrt(Ka))
+                    MyW.SpRJ(i).Sa(MyN) = Math.Max(Salfa * Ka / KaRank + DELTAc, 0)
                     If Salfa = 0 Then
-                        MyW.SpRJ.Item(i).R.Item(MyN) = R * Ka / KaRank
+                        MyW.SpRJ(i).R(MyN) = R * Ka / KaRank
                     Else
-                        MyW.SpRJ.Item(i).R.Item(MyN) = R * MyW.SpRJ.Item(i).Sa.Item(MyN) / Salfa
+                        MyW.SpRJ(i).R(MyN) = R * MyW.SpRJ(i).Sa(MyN) / Salfa
                     End If
-                    If LastSoil <> MyW.SpRJ.Item(i).SoilIndex.Item(MyN) Then
+                    If LastSoil <> MyW.SpRJ(i).SoilIndex(MyN) Then
                         tempECHO = tempECHO & vbCrLf
-                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpRJ.Item(i).SoilIndex.Item(MyN)).Name & vbCrLf
+                        tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils.Item(MyW.SpRJ(i).SoilIndex(MyN)).Name & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall Friction: DFR = " & Math.Round(DFR * 180 / Math.PI, 2) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Rankine Method: Ka= (1 - Sin(FR)) / (1 + Sin(FR)) = " & Math.Round(KaRank, 3) & vbCrLf
@@ -255,7 +255,7 @@ Partial Module MOD_DeepCalculator
                         tempECHO = tempECHO & MySpaceS & vbTab & " Wall inclination Angle B = " & Math.Round((180 * Bwall) / (Math.PI), 3) & " deg" & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(Ka, 3) & vbCrLf
                         tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(DELTAc, 3) & vbCrLf
-                        LastSoil = MyW.SpRJ.Item(i).SoilIndex.Item(MyN)
+                        LastSoil = MyW.SpRJ(i).SoilIndex(MyN)
                     End If
                 End If
             Next
@@ -324,60 +324,60 @@ Partial Module MOD_DeepCalculator
 
             ' Nodes from 0 through iSUR get no driving pressure. The next loop then overwrites
             ' iSUR itself.
-            For i = 0 To MyW.RES.iSUR.Item(MyN)
-                MyW.SpLI.Item(i).R.Item(MyN) = 0
-                MyW.SpLJ.Item(i).R.Item(MyN) = 0
+            For i = 0 To MyW.RES.iSUR(MyN)
+                MyW.SpLI(i).R(MyN) = 0
+                MyW.SpLJ(i).R(MyN) = 0
             Next
 
-            For i = MyW.RES.iSUR.Item(MyN) To MyW.Nd
-                If MyW.RES.EL.Item(i) > Elev Then
-                    MyW.SpLI.Item(i).R.Item(MyN) = R1
-                    MyW.SpLJ.Item(i).R.Item(MyN) = R1
+            For i = MyW.RES.iSUR(MyN) To MyW.Nd
+                If MyW.RES.EL(i) > Elev Then
+                    MyW.SpLI(i).R(MyN) = R1
+                    MyW.SpLJ(i).R(MyN) = R1
                 End If
-                If MyW.RES.EL.Item(i) = Elev Then
-                    MyW.SpLI.Item(i).R.Item(MyN) = R1
-                    MyW.SpLJ.Item(i).R.Item(MyN) = R2
+                If MyW.RES.EL(i) = Elev Then
+                    MyW.SpLI(i).R(MyN) = R1
+                    MyW.SpLJ(i).R(MyN) = R2
                 End If
-                If MyW.RES.EL.Item(i) < Elev Then
-                    MyW.SpLI.Item(i).R.Item(MyN) = R2
-                    MyW.SpLJ.Item(i).R.Item(MyN) = R2
+                If MyW.RES.EL(i) < Elev Then
+                    MyW.SpLI(i).R(MyN) = R2
+                    MyW.SpLJ(i).R(MyN) = R2
                 End If
             Next
 
-            i = MyW.RES.iSUR.Item(MyN)
-            MyW.SpLI.Item(i).R.Item(MyN) = 0
+            i = MyW.RES.iSUR(MyN)
+            MyW.SpLI(i).R(MyN) = 0
             i = MyW.Nd
-            MyW.SpLJ.Item(i).R.Item(MyN) = 0
+            MyW.SpLJ(i).R(MyN) = 0
 
 
         Else
 
             Elev = ELew
 
-            For i = 0 To MyW.RES.iSUR.Item(MyN)
-                MyW.SpRI.Item(i).R.Item(MyN) = 0
-                MyW.SpRJ.Item(i).R.Item(MyN) = 0
+            For i = 0 To MyW.RES.iSUR(MyN)
+                MyW.SpRI(i).R(MyN) = 0
+                MyW.SpRJ(i).R(MyN) = 0
             Next
 
-            For i = MyW.RES.iSUR.Item(MyN) To MyW.Nd
-                If MyW.RES.EL.Item(i) > Elev Then
-                    MyW.SpRI.Item(i).R.Item(MyN) = R1
-                    MyW.SpRJ.Item(i).R.Item(MyN) = R1
+            For i = MyW.RES.iSUR(MyN) To MyW.Nd
+                If MyW.RES.EL(i) > Elev Then
+                    MyW.SpRI(i).R(MyN) = R1
+                    MyW.SpRJ(i).R(MyN) = R1
                 End If
-                If MyW.RES.EL.Item(i) = Elev Then
-                    MyW.SpRI.Item(i).R.Item(MyN) = R1
-                    MyW.SpRJ.Item(i).R.Item(MyN) = R2
+                If MyW.RES.EL(i) = Elev Then
+                    MyW.SpRI(i).R(MyN) = R1
+                    MyW.SpRJ(i).R(MyN) = R2
                 End If
-                If MyW.RES.EL.Item(i) < Elev Then
-                    MyW.SpRI.Item(i).R.Item(MyN) = R2
-                    MyW.SpRJ.Item(i).R.Item(MyN) = R2
+                If MyW.RES.EL(i) < Elev Then
+                    MyW.SpRI(i).R(MyN) = R2
+                    MyW.SpRJ(i).R(MyN) = R2
                 End If
             Next
 
-            i = MyW.RES.iSUR.Item(MyN)
-            MyW.SpRI.Item(i).R.Item(MyN) = 0
+            i = MyW.RES.iSUR(MyN)
+            MyW.SpRI(i).R(MyN) = 0
             i = MyW.Nd
-            MyW.SpRJ.Item(i).R.Item(MyN) = 0
+            MyW.SpRJ(i).R(MyN) = 0
         End If
 
     End Sub

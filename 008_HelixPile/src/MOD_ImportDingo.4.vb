@@ -335,7 +335,7 @@ Partial Module MOD_ImportDingo
                 nLayers.OCR = 1
                 nSoil.MyLayers.Add(nLayers)
             End If
-            SimplifyLongSoilNames(P3.Soils)
+            MODsoils.Soil.SimplifyLongSoilNames(P3.Soils)
 
         End Sub
 

@@ -396,7 +396,7 @@ Partial Module MOD_ImportDingo
             End Try
         End Function
 
-        Private Function ExtractProjectInfo(projTable As DingoDataTable) As DingoProjectInfo
+        Protected Function ExtractProjectInfo(projTable As DingoDataTable) As DingoProjectInfo
             Dim info As New DingoProjectInfo
             If projTable Is Nothing OrElse projTable.Rows.Count = 0 Then Return info
 
@@ -522,7 +522,7 @@ Partial Module MOD_ImportDingo
         '=========================================================================
         'PARSING METHODS:
         '=========================================================================
-        Private Function ExtractLocations(locaTable As DingoDataTable) As List(Of DingoLocation)
+        Protected Function ExtractLocations(locaTable As DingoDataTable) As List(Of DingoLocation)
             Dim locations As New List(Of DingoLocation)
             If locaTable Is Nothing OrElse locaTable.Rows.Count = 0 Then Return locations
 
@@ -546,7 +546,7 @@ Partial Module MOD_ImportDingo
             Return locations
         End Function
 
-        Private Function ExtractGeology(geolTable As DingoDataTable) As List(Of GeologyLayer)
+        Protected Function ExtractGeology(geolTable As DingoDataTable) As List(Of GeologyLayer)
             Dim geologyLayers As New List(Of GeologyLayer)
             If geolTable Is Nothing OrElse geolTable.Rows.Count = 0 Then Return geologyLayers
 
@@ -569,7 +569,7 @@ Partial Module MOD_ImportDingo
             Return geologyLayers
         End Function
 
-        Private Function ExtractPiezometricHead(ByRef pTable As DingoDataTable) As List(Of DingoPiezometricHead)
+        Protected Function ExtractPiezometricHead(ByRef pTable As DingoDataTable) As List(Of DingoPiezometricHead)
             Dim PiezometricHead As New List(Of DingoPiezometricHead)
             If pTable Is Nothing OrElse pTable.Rows.Count = 0 Then Return PiezometricHead
 
@@ -602,7 +602,7 @@ Partial Module MOD_ImportDingo
             Return PiezometricHead
         End Function
 
-        Private Function ExtractParameters(paraTable As DingoDataTable) As List(Of DingoParameter)
+        Protected Function ExtractParameters(paraTable As DingoDataTable) As List(Of DingoParameter)
             Dim parameters As New List(Of DingoParameter)
             If paraTable Is Nothing OrElse paraTable.Rows.Count = 0 Then Return parameters
 

@@ -12,7 +12,7 @@ Partial Module MOD_ImportDingo
         ' DINGO-Axv4 AGS 4.1 Extraction Methods
         ' =====================================================================
 
-        Private Function ExtractSPTData(isptTable As DingoDataTable) As List(Of DingoSPTResult)
+        Protected Function ExtractSPTData(isptTable As DingoDataTable) As List(Of DingoSPTResult)
             ' Builds one result per ISPT row. Returns an empty list, never Nothing, when the table
             ' is absent or has no rows. The other extract methods follow the same rule.
             Dim sptResults As New List(Of DingoSPTResult)
@@ -53,7 +53,7 @@ Partial Module MOD_ImportDingo
             Return sptResults
         End Function
 
-        Private Function ExtractAtterbergLimits(llplTable As DingoDataTable) As List(Of AtterbergLimit)
+        Protected Function ExtractAtterbergLimits(llplTable As DingoDataTable) As List(Of AtterbergLimit)
             Dim atterbergLimits As New List(Of AtterbergLimit)
 
             If llplTable Is Nothing OrElse llplTable.Rows.Count = 0 Then
@@ -81,7 +81,7 @@ Partial Module MOD_ImportDingo
             Return atterbergLimits
         End Function
 
-        Private Function ExtractTriaxialTests(trigTable As DingoDataTable) As List(Of DingoTriaxialTest)
+        Protected Function ExtractTriaxialTests(trigTable As DingoDataTable) As List(Of DingoTriaxialTest)
             Dim triaxialTests As New List(Of DingoTriaxialTest)
 
             If trigTable Is Nothing OrElse trigTable.Rows.Count = 0 Then
@@ -115,7 +115,7 @@ Partial Module MOD_ImportDingo
         ''' <summary>
         ''' Extract pile data from PILE_ table
         ''' </summary>
-        Private Function ExtractPiles(pileTable As DingoDataTable) As List(Of DingoPile)
+        Protected Function ExtractPiles(pileTable As DingoDataTable) As List(Of DingoPile)
             Dim piles As New List(Of DingoPile)
 
             If pileTable Is Nothing OrElse pileTable.Rows.Count = 0 Then
@@ -160,7 +160,7 @@ Partial Module MOD_ImportDingo
         ''' <summary>
         ''' Extract bored pile installation details from BORE_ table
         ''' </summary>
-        Private Function ExtractBoredDetails(boreTable As DingoDataTable) As List(Of DingoBoredPileDetail)
+        Protected Function ExtractBoredDetails(boreTable As DingoDataTable) As List(Of DingoBoredPileDetail)
             Dim boredDetails As New List(Of DingoBoredPileDetail)
 
             If boreTable Is Nothing OrElse boreTable.Rows.Count = 0 Then
@@ -192,7 +192,7 @@ Partial Module MOD_ImportDingo
         ''' <summary>
         ''' Extract driven pile installation details from DRIV_ table
         ''' </summary>
-        Private Function ExtractDrivenDetails(drivTable As DingoDataTable) As List(Of DingoDrivenPileDetail)
+        Protected Function ExtractDrivenDetails(drivTable As DingoDataTable) As List(Of DingoDrivenPileDetail)
             Dim drivenDetails As New List(Of DingoDrivenPileDetail)
 
             If drivTable Is Nothing OrElse drivTable.Rows.Count = 0 Then

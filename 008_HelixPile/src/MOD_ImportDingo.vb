@@ -7,7 +7,7 @@ Partial Module MOD_ImportDingo
 	''' Throws when the dictionary is Nothing. A missing key returns defaultValue, which is Nothing
 	''' unless the caller passes one.
 	''' </summary>
-	Public Function GetValueOrDefault(Of TKey, TValue)(dict As Dictionary(Of TKey, TValue), key As TKey, Optional defaultValue As TValue = Nothing) As TValue
+	<System.Runtime.CompilerServices.Extension> Public Function GetValueOrDefault(Of TKey, TValue)(dict As Dictionary(Of TKey, TValue), key As TKey, Optional defaultValue As TValue = Nothing) As TValue
 		If dict Is Nothing Then
 			Throw New ArgumentNullException(NameOf(dict))
 		End If

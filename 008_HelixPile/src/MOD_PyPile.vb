@@ -337,7 +337,7 @@ Partial Module MOD_PyPile
                 mySC.D = MOD_3D_Project.Project3D.StoneColumnSections(mySC.SectionId).D * MOD_3D_Project.Project3D.GeneralInfo.ConvLD
                 ' The p-y response is taken from the first stress point at index i, alongside Li.
                 ' RES must therefore hold at least one stress point with entries up to Li.Count.
-                Dim RESPY As MOD_HelicalPileResults.PYresponse = RES.StressPoints.Item(0).PYpileSTR(i)
+                Dim RESPY As MOD_HelicalPileResults.PYresponse = RES.StressPoints(0).PYpileSTR(i)
                 Dim PYFAKE As New MOD_HelicalPileResults.PYresponse
                 PYFAKE.P = {10, 11}
                 PYFAKE.Y = {1, 100}

@@ -109,7 +109,7 @@ Partial Module MOD_SlopeStabl
                         iz2 = iz1 + dI
                         colNum = ndI * (1 + i)
                         cColor = interpolatedColor(CInt(255 - colNum) / 255)
-                        Draw_GridShade(g, iz1, iz2, xp, yp, Val, Xo, Yo, MyG, cColor)
+                        Draw_GridShadeFS(g, iz1, iz2, xp, yp, Val, Xo, Yo, MyG, cColor)
                     Next
                 End If
             Next

@@ -180,7 +180,7 @@ but:
         Else
             Dim AA = P3.Struts.Item(Me.SP_Index).name
             If P3.Struts.Item(Me.SP_Index).IsDoubleMember Then AA = "2x(" & AA & ")"
-            Return AA & "/Fy= " & CStr(Math.Round(P3.Steel.Item(P3.Struts.Item(Me.SP_Index).SteelMatIndex).Ft(0), 3)) & P3.GeneralInfo.UnitFy
+            Return AA & "/Fy= " & CStr(Math.Round(P3.Steel(P3.Struts.Item(Me.SP_Index).SteelMatIndex).Ft(0), 3)) & P3.GeneralInfo.UnitFy
         End If
 
 but:

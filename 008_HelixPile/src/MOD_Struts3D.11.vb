@@ -188,7 +188,7 @@ Partial Module MOD_Struts3D
                     ' while E stays the same.
                     If P3.Struts(SP_Index).IsDoubleMember = True Then MyEarea *= 2
 
-                    MyE = P3.Steel.Item(P3.Struts(SP_Index).SteelMatIndex).E
+                    MyE = P3.Steel(P3.Struts(SP_Index).SteelMatIndex).E
                 Case SectionTypes.HydraulicSection
                     MyEarea = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.A
                     MyE = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E

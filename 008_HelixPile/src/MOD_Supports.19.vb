@@ -477,7 +477,7 @@ Partial Module MOD_Supports
         Public Function ThermalStrutLoad(ByRef MyN As Integer, ByRef MySP As Support, ByRef STR As Strut, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result, ByRef P3 As Project3D_Deep) As Double
             Dim AST As Double
             ' E is taken from the first steel material of the project.
-            Dim ESteel As Double = P3.Steel.Item(0).E
+            Dim ESteel As Double = P3.Steel(0).E
 
             ' The base coefficient is per degree Fahrenheit. For unit systems above 1 it is
             ' multiplied by 1.8 to get the per degree Celsius value, 11.7e-6.

@@ -120,7 +120,7 @@ Partial Module MODgraphs
     ''' <summary>
     ''' Sets the drawing scales of the graph for the given drawing room
     ''' </summary>
-    Public Sub SetDrawingScales(ByRef MyG As GraphSetting, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef XspL As Integer, ByRef Ysp As Integer)
+    Public Sub SetDrawingScales(ByRef MyG As GraphSetting, ByRef MyWidth As Integer, ByRef MyHeight As Integer, Optional ByRef XspL As Integer = 0, Optional ByRef Ysp As Integer = 0)
         Dim LogoX0 As Double
         ' LogoX0 is the log10 value placed at the axis origin. When Xmin is below 10 it stays 0,
         ' so the log axis starts at 10^0 = 1. DrawDataSeries uses the same rule, and the two must

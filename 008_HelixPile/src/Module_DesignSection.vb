@@ -685,7 +685,7 @@ Partial Public Class DesignSection
         ''' <summary>
         ''' A Nothing array raises an exception that is caught, so the surface is left unchanged.
         ''' </summary>
-        Public Sub MoveSurfaceEL(ByRef S() As Dpoint, ByRef DZ As Double)
+        Public Shared Sub MoveSurfaceEL(ByRef S() As Dpoint, ByRef DZ As Double)
             Dim i As Integer
             Try
                 For i = 0 To S.GetUpperBound(0)

@@ -12,12 +12,12 @@ Partial Module MOD_DeepCalculator
                                                      ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result,
                                                      ByRef SideS As String, ByRef MySVE As Double, ByRef MySide As Integer, ByRef MyWinst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil), ByRef MyI As MODprojectInfo.ProjectInformation)
 
-        Dim FR As Double = SP.Fr.Item(MyN) 'friction beetween soil and spring
+        Dim FR As Double = SP.Fr(MyN) 'friction beetween soil and spring
         Dim DFR As Double
         ' R and Sp0 keep the values from before the scaling below, which overwrites SP.R and
         ' SP.Sp. The XML record at the end still needs the original R.
-        Dim R As Double = SP.R.Item(MyN)
-        Dim Sp0 As Double = SP.Sp.Item(MyN)
+        Dim R As Double = SP.R(MyN)
+        Dim Sp0 As Double = SP.Sp(MyN)
 
 
         Dim KP, Kph, Bmur As Double
@@ -33,13 +33,13 @@ Partial Module MOD_DeepCalculator
         DFR = Return_WallFriction(FR, MyWinst, beta, KP, MyST.UseWallFRP, ComposedFR)
         ' The report and XML are written only when the soil index differs from the last one
         ' logged, or at the last node. This keeps one block per soil layer change.
-        If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+        If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
             tempECHO = tempECHO & vbCrLf
-            tempECHO = tempECHO & MySpaceS & "Soil type on " & SideS & " side for passive Soil: " & Soils.Item(SP.SoilIndex.Item(MyN)).Name & vbCrLf
+            tempECHO = tempECHO & MySpaceS & "Soil type on " & SideS & " side for passive Soil: " & Soils.Item(SP.SoilIndex(MyN)).Name & vbCrLf
             tempECHO = tempECHO & MySpaceS & vbTab & "Wall Friction: FR = " & CStr(Math.Round(FR * 180 / Math.PI, 2)) & vbCrLf
             tempECHO = tempECHO & MySpaceS & vbTab & "Wall Friction: DFR = " & CStr(Math.Round(DFR * 180 / Math.PI, 2)) & vbCrLf
             If OptRecordXML Then
-                MyXML.Add_SimpleEqual("Passive pressure calculations at El. ", "", CStr(Math.Round(MyW.RES.EL(i), 3)), MyI.UnitL & " soil type: " & Soils.Item(SP.SoilIndex.Item(MyN)).Name)
+                MyXML.Add_SimpleEqual("Passive pressure calculations at El. ", "", CStr(Math.Round(MyW.RES.EL(i), 3)), MyI.UnitL & " soil type: " & Soils.Item(SP.SoilIndex(MyN)).Name)
             End If
         End If
 
@@ -56,7 +56,7 @@ Partial Module MOD_DeepCalculator
                 ' Dim and the adjustment run only for inclined walls. Cases 4 to 6 and Else pass
                 ' beta straight into the Kp function instead.
                 If MyWinst.WallIsInclined Then Dim KK As New MOD_DM7_Calcs.DM72_Calculations : Kph = KK.Adjust_Kp_InclinedWall(Kph, FR, beta, True)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & vbTab & "Lancellota Method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Rankine resisting Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Lancellota resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -74,7 +74,7 @@ Partial Module MOD_DeepCalculator
                 Kph = Kp_ButteeTable(0, DFR, FR, True, True)
 
                 If MyWinst.WallIsInclined Then Dim KK As New MOD_DM7_Calcs.DM72_Calculations : Kph = KK.Adjust_Kp_InclinedWall(Kph, FR, beta, True)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & vbTab & "Buttee Table Method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Rankine resisting Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Caquot-Kerisel table interpolate resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -89,7 +89,7 @@ Partial Module MOD_DeepCalculator
                 Kph = Kp_CaquotKerisel(FR, DFR, 0, True, True)
 
                 If MyWinst.WallIsInclined Then Dim KK As New MOD_DM7_Calcs.DM72_Calculations : Kph = KK.Adjust_Kp_InclinedWall(Kph, FR, beta, True)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & vbTab & "Caquot Kerisel Method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Rankine resisting  Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Caquot-Kerisel equation resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -107,7 +107,7 @@ Partial Module MOD_DeepCalculator
                 'compute the correct DKP according to Xiao formulation
                 Kph = EC7_Kp(FR, 0, beta, DFR, True, True)
 
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & vbTab & "EC7 Analytical Method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Rankine resisting  Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "EC7 equation resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -125,7 +125,7 @@ Partial Module MOD_DeepCalculator
                 KP = EC7_Kp_Orr(FR, 0, Math.PI / 2, 0, True, True)
                 'compute the correct DKP according to Xiao formulation
                 Kph = EC7_Kp_Orr(FR, 0, beta, DFR, True, True)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & vbTab & "EC7 Analytical Method, modified by Orr, 2017" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "Rankine resisting  Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & vbTab & "EC7.Orr equation resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -143,7 +143,7 @@ Partial Module MOD_DeepCalculator
                 ' = 3.0.
                 KP = (1 + Math.Sin(FR)) / (1 - Math.Sin(FR))
                 Kph = Coulomb_Kp_DAS(FR, 0, beta, DFR, True, True, 0, 0)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & "Coulomb resisting passive method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & "Rankine resisting Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & "Coulomb resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -155,7 +155,7 @@ Partial Module MOD_DeepCalculator
             Case Else 'coulomb
                 KP = (1 + Math.Sin(FR)) / (1 - Math.Sin(FR))
                 Kph = Coulomb_Kp(FR, 0, beta, DFR, True, True, 0, 0)
-                If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+                If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
                     tempECHO = tempECHO & MySpaceS & "Coulomb resisting passive method" & vbCrLf
                     tempECHO = tempECHO & MySpaceS & "Rankine resisting Kp= " & CStr(Math.Round(KP, 3)) & vbCrLf
                     tempECHO = tempECHO & MySpaceS & "Coulomb resisting Kp= " & CStr(Math.Round(Kph, 3)) & vbCrLf
@@ -176,30 +176,30 @@ Partial Module MOD_DeepCalculator
 
         ' Passive stress is K*sigma_v + 2c*sqrt(K*(1+a)). For example, Kph = 4, KP = 3, MySVE =
         ' 100, c = 10 and a = 0 give 440 / 334.64, so Kpstar is about 1.315.
-        NumKp = (Kph * MySVE + 2 * SP.c.Item(MyN) * Math.Sqrt(Kph * (1 + WallAdhesion)))
-        DenKp = (KP * MySVE + 2 * SP.c.Item(MyN) * Math.Sqrt(KP * (1 + WallAdhesion)))
+        NumKp = (Kph * MySVE + 2 * SP.c(MyN) * Math.Sqrt(Kph * (1 + WallAdhesion)))
+        DenKp = (KP * MySVE + 2 * SP.c(MyN) * Math.Sqrt(KP * (1 + WallAdhesion)))
         ' When the denominator is not positive, for example with zero vertical stress and zero
         ' cohesion, the plain Kph/KP ratio is used instead.
         If DenKp > 0 Then
             Kpstar = NumKp / DenKp
             'Kpstar has to be computed with no beta angle
 
-            SP.R.Item(MyN) = R * Kpstar
-            SP.Sp.Item(MyN) = Sp0 * Kpstar
+            SP.R(MyN) = R * Kpstar
+            SP.Sp(MyN) = Sp0 * Kpstar
         Else
-            SP.R.Item(MyN) = R * Kph / KP
-            SP.Sp.Item(MyN) = Sp0 * Kph / KP
+            SP.R(MyN) = R * Kph / KP
+            SP.Sp(MyN) = Sp0 * Kph / KP
 
         End If
 
-        If SP.SoilIndex.Item(MyN) <> iL Or i = MyW.Nd Then
+        If SP.SoilIndex(MyN) <> iL Or i = MyW.Nd Then
             ' Updating iL only after logging makes later nodes in the same soil skip the report.
-            iL = SP.SoilIndex.Item(MyN)
+            iL = SP.SoilIndex(MyN)
             If OptRecordXML Then
                 MyXML.Add_SimpleText("Prorate passive pressures to account for wall friction (simplified approach):")
                 ' This shows the scaled SP.R alongside the unscaled R that was kept at the start.
                 MyXML.Add_FractionTwoByOneExtended(GREEK_Sigma, "h.passive.El(" & CStr(Math.Round(MyW.RES.EL(i), 3)) & ")", GREEK_Sigma, "h.wedge", "", GREEK_Sigma, "p.h.with." & GREEK_DELTA,
-                                                  "", GREEK_Sigma, "p.h." & GREEK_DELTA & "=0", "", CStr(Math.Round(SP.R.Item(MyN), 3)), MyI.UnitS, Math.Round(R, 3), 1, 1, Math.Round(NumKp, 3), 1, Math.Round(DenKp, 3))
+                                                  "", GREEK_Sigma, "p.h." & GREEK_DELTA & "=0", "", CStr(Math.Round(SP.R(MyN), 3)), MyI.UnitS, Math.Round(R, 3), 1, 1, Math.Round(NumKp, 3), 1, Math.Round(DenKp, 3))
                 'Σp.h.passive.El(0.00)=Σh.wedge*p.h.with.DELTA/p.h.DELTA=0 = 0.00*2.00/2.00=0.00[kN/m]
             End If
         End If

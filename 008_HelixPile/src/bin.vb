@@ -8,6 +8,7 @@ Public Class bin
     Public diameter As Double
     Public height As Double
     Public rw, rmin, roof, lmcone As Double
+    Public z2 As Double ' top elevation of the bin
 
 
     ''' <summary>

@@ -1,6 +1,7 @@
 Imports HelixPile
 Imports GMap.NET.WindowsForms.Markers
-Imports SolleNia.MOD_SubwayAlignment.SubwayAlignment
+Imports HelixPile.MOD_SubwayAlignment.SubwayAlignment
+Imports HelixPile.MOD_SubwayAlignment.SubwayOptionNodes
 Imports Clipper2Lib
 Imports MathNet.Numerics
 
