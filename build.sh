@@ -31,7 +31,7 @@ for t in $TESTS; do
   dll="$(dirname "$t")/bin/Release/net48/$name.dll"
   [ -f "$dll" ] || continue
   xml=$(mktemp)
-  xvfb-run -a mono "$RUNNER" "$dll" -noshadow -xml "$xml" | grep -vE '^\s*$'
+  timeout 600 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -xml "$xml" | grep -vE '^\s*$'
   read p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().findall('assembly');print(sum(int(x.get('passed',0)) for x in a),sum(int(x.get('failed',0))+int(x.get('errors',0)) for x in a))" "$xml" 2>/dev/null || echo "0 1")
   passed=$((passed+p)); failed=$((failed+f)); rm -f "$xml"
 done
