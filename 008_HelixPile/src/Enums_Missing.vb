@@ -973,9 +973,9 @@ Public Module MOD_Pile
     Public Const PILESHAPETYPE_HSS As Integer = 2
     Public Const PILESHAPETYPE_HEXAGON As Integer = 3
 End Module
-Public Enum MOD_SoilStatPlanMap
-    SoilStatPlanView = 0
-End Enum
+Public Module MOD_SoilStatPlanMap
+    Public SoilStatPlanView As New SoilStatPlanMap
+End Module
 Public Module MOD_StrutType
     Public Const Deep1 As Integer = 1
     Public Const Raker2 As Integer = 2

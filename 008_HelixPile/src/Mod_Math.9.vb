@@ -670,7 +670,7 @@ Partial Module Mod_Math
         Return nn
 
     End Function
-    Function OffSetNodeObj(ByRef N1 As NODE, ByRef OFFset As Double, ByRef AlphaXY As Double, ByRef Az As Double) As NODE
+    <System.Runtime.CompilerServices.Extension> Function OffSetNodeObj(ByRef N1 As NODE, ByRef OFFset As Double, ByRef AlphaXY As Double, ByRef Az As Double) As NODE
         'AZ reference from XY plane, counterc possitive
         Dim ha As Double = OFFset * Math.Cos(Az * Math.PI / 180)
         Dim n2 As New NODE(False)
