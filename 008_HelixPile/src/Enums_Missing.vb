@@ -973,7 +973,7 @@ Public Module MOD_Pile
     Public Const PILESHAPETYPE_HSS As Integer = 2
     Public Const PILESHAPETYPE_HEXAGON As Integer = 3
 End Module
-Public Module MOD_SoilStatPlanMap
+Module MOD_SoilStatPlanMap
     Public SoilStatPlanView As New SoilStatPlanMap
 End Module
 Public Module MOD_StrutType

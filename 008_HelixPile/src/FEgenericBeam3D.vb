@@ -770,7 +770,7 @@ Public Class FEgenericBeam3D
             Dim offsetZj As Double = offsetZs + (offsetZf - offsetZs) * distancej / L
             graphicObjects3D_post.Add(GraphicsSection.createGraphics(beamElements(t).nodei.x + offsetXi + def * deformscale * beamElements(t).nodei.ux, beamElements(t).nodei.y + offsetYi + def * deformscale * beamElements(t).nodei.uy, beamElements(t).nodei.z + offsetZi + def * deformscale * beamElements(t).nodei.uz, beamElements(t).nodej.x + offsetXj + def * deformscale * beamElements(t).nodej.ux, beamElements(t).nodej.y + offsetYj + def * deformscale * beamElements(t).nodej.uy, beamElements(t).nodej.z + offsetZj + def * deformscale * beamElements(t).nodej.uz))
             'the MNQ graphicobject 
-            beamElements(t).MNQplotMultiPoints(graphicObjects3D_postMNQ, beamResults, vali, valj, New Double() {offsetXi, offsetYi, offsetZi}, New Double() {offsetXj, offsetYj, offsetZj}, FEM3D_modelproperties.getLmnq() / beamResults.getMaxAbsValue(resultIndex), resultIndex, n1, n2, n3, beamResults.getColor(vali, resultIndex), beamResults.getColor(valj, resultIndex), MNQ_Text, MNQ_TextA, font)
+            beamElements(t).MNQplotMultiPoints(graphicObjects3D_postMNQ, beamResults, vali, valj, New Double() {offsetXi, offsetYi, offsetZi}, New Double() {offsetXj, offsetYj, offsetZj}, Project3D.FEM3D_modelproperties.getLmnq() / beamResults.getMaxAbsValue(resultIndex), resultIndex, n1, n2, n3, beamResults.getColor(vali, resultIndex), beamResults.getColor(valj, resultIndex), MNQ_Text, MNQ_TextA, font)
 
         Next
     End Sub

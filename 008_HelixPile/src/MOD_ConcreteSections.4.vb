@@ -236,12 +236,12 @@ Partial Module MOD_ConcreteSections
         Public fiberReinfPercent As Double = 0.1
         Public Fe3 As Double = 0.0
 
-        Public Sub New(ByRef Element_Type As Integer)
+        Public Sub New(Optional ByRef ChildClass_Type As Integer = 0)
 
             Name = "Concrete Section"
 
             ' Only 0 gives the beam defaults; any other value gives a column.
-            If Element_Type = 0 Then
+            If ChildClass_Type = 0 Then
                 'BEAM (default)
                 Type = 0
                 IsBeam = True

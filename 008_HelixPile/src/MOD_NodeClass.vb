@@ -12,7 +12,7 @@ Module MOD_NodeClass
         Public Shared CounterNextTag As Integer = -1
         Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
 
-        Public Sub New(SetTag As Boolean)
+        Public Sub New(Optional SetTag As Boolean = False)
             If SetTag Then TAG = SetNextTag()
         End Sub
 
@@ -35,7 +35,7 @@ Module MOD_NodeClass
         ''' The tag is copied only when OptCopyTag is True. Otherwise it stays Nothing and no new
         ''' tag is drawn.
         ''' </summary>
-        Public Function Clone(OptCopyTag As Boolean) As NODE
+        Public Function Clone(Optional OptCopyTag As Boolean = True) As NODE
             Dim NEW_NODE As New NODE(False)
             With NEW_NODE
                 .Name = Name

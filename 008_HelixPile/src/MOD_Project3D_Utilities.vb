@@ -1038,7 +1038,7 @@ SetPreviousResult:
             ''' row is read.
             ''' </summary>
             Public Shared Function ImportPerimeterFromFile(ByRef fname As String, ByRef P3 As Project3D_Deep, Optional ResetNodes As Boolean = False) As Perimeter3D
-                ImportPerimeterFromFile = New Perimeter3D With {.Name = "New Perimeter"}
+                ImportPerimeterFromFile = New Perimeter3D(True) With {.Name = "New Perimeter"}
                 Dim LUN As Integer = 139
                 ' Closes file number 139 first, in case an earlier import stopped with it open,
                 ' for example when CDbl threw on a bad number.

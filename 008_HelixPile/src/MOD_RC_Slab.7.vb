@@ -102,7 +102,7 @@ Partial Module MOD_RC_Slab
         End Function
 
         Public Function ToNode() As MOD_NodeClass.NODE
-            Return New MOD_NodeClass.NODE(Sap2Kstd:=False) With {.X = X, .Y = Y, .Z = Z, .Name = Me.Name}
+            Return New MOD_NodeClass.NODE(False) With {.X = X, .Y = Y, .Z = Z, .Name = Me.Name}
         End Function
 #End Region
 

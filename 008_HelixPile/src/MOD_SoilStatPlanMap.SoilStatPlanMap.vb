@@ -6,7 +6,7 @@ Imports System.Drawing.Drawing2D
 ''' mean of the set's estimates of ItemType between ELBOT and ELTOP); the points are triangulated
 ''' into a DTM whose z is the value, drawn on the project plan as shaded triangles and contours.
 ''' </summary>
-Public Class SoilStatPlanMap
+Friend Class SoilStatPlanMap
     Public IsVisible As Boolean = False
     Public SetIndex As Integer = 0
     ''' <summary>SoilStatPoint.Item_* code mapped; -1 takes the first result group of the set.</summary>

@@ -232,7 +232,7 @@ Partial Module MOD_SubwayAlignment
                 ' The chosen road is always banned from later picks. It is added to Bannedroads
                 ' only when ManageExceptionsForAligment rejects it.
                 bannedIndividualRoads.Add(roadini)
-                If ManageExceptionsForAligment(roads(roadini), subwayaligment, 100) = False Then
+                If Global.SolleNia.MOD_SubwayAlignment.SubwayOptionNodes.ManageExceptionsForAligment(roads(roadini), subwayaligment, 100) = False Then
                     Bannedroads.Add(roadini)
                 End If
 

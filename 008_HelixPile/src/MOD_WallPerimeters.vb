@@ -271,8 +271,8 @@ Partial Module MOD_WallPerimeters
                         ConnectedSegments = False
                     End If
                 End If
-                Dim MyV1 As New NODE(bvar:=False)
-                Dim MyV2 As New NODE(bvar:=False)
+                Dim MyV1 As New NODE(False)
+                Dim MyV2 As New NODE(False)
                 'DETERMINE IF MIDPOINT IS WITHIN BOUNDARIES
                 If XC1 >= MyG.Xmin And XC1 <= MyG.Xmax Then
                     If YC1 >= MyG.Ymin And YC1 <= MyG.Ymax Then

@@ -181,7 +181,7 @@ Module MOD_XmlResults
             S = S & "<x v='= " & MyVAL & " " & ENDnote & "'/></c></row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_TwoParameterMinComma(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterMinComma(ByRef PARAM As String, Optional ByRef Subscr As String = "", Optional ByRef PARAM1 As String = "", Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             ' Displays PARAM = Min(PARAM1, PARAM2)= MyVAL. The three subscripts are always
             ' written, even when empty.
             MyRow.Add("<row>" &
@@ -189,7 +189,7 @@ Module MOD_XmlResults
                                     "</row>")
         End Sub
 
-        Public Sub Add_TwoParameterAdd(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterAdd(ByRef PARAM As String, Optional ByRef Subscr As String = "", Optional ByRef PARAM1 As String = "", Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             MyRow.Add("<row>" &
                                          "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='+ " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                      "</row>")
@@ -311,17 +311,17 @@ Module MOD_XmlResults
         ''' Writes the s element even when Subscr is empty, unlike the builders that test each
         ''' subscript first.
         ''' </summary>
-        Public Sub Add_SimpleEqual(ByRef PARAM As String, ByRef Subscr As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_SimpleEqual(ByRef PARAM As String, Optional ByRef Subscr As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             MyRow.Add("<row>" &
                                      "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                  "</row>")
         End Sub
-        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, Optional ByRef Subscr As String = "", Optional ByRef PARAM1 As String = "", Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             MyRow.Add("<row>" &
                                      "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='* " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                  "</row>")
         End Sub
-        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String, ByRef VAL1 As String, ByRef VAL2 As String)
+        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "", Optional ByRef VAL1 As String = "", Optional ByRef VAL2 As String = "")
             MyRow.Add("<row>" &
                                      "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='* " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & VAL1 & " " & VAL2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                  "</row>")
@@ -427,7 +427,7 @@ Module MOD_XmlResults
             S = S & "<x v='= " & MyVAL & " " & ENDnote & "'/></c></row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_ThreeParameterMerge(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef exp1 As String, ByRef sign2 As String, ByRef PARENTHESES2 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef exp2 As String, ByRef sign3 As String, ByRef PARAM3 As String, ByRef Subscr3 As String, ByRef exp3 As String, ByRef PARENTHESES3 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_ThreeParameterMerge(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, Optional ByRef Subscr1 As String = "", Optional ByRef exp1 As String = "", Optional ByRef sign2 As String = "", Optional ByRef PARENTHESES2 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef exp2 As String = "", Optional ByRef sign3 As String = "", Optional ByRef PARAM3 As String = "", Optional ByRef Subscr3 As String = "", Optional ByRef exp3 As String = "", Optional ByRef PARENTHESES3 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             Dim S As String =
                                     "<row>" &
                                     "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/>"
@@ -582,7 +582,7 @@ Module MOD_XmlResults
         ''' <summary>
         ''' EXP2 raises the bracket around PARAM2, not PARAM1.
         ''' </summary>
-        Public Sub Add_TwoParameterLastParenthesesPower(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef EXP2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterLastParenthesesPower(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef EXP2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             Dim S As String = "<row>" &
                                     "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/>"
             S = S & "<x v='= " & PARAM1 & "'/>"
@@ -625,7 +625,7 @@ Module MOD_XmlResults
             S = S & "<x v='= " & MyVAL & " " & ENDnote & "'/></c></row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_TwoParameterSubtract(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterSubtract(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             MyRow.Add("<row>" &
                                     "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='- " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                 "</row>")
@@ -649,7 +649,7 @@ Module MOD_XmlResults
             S = S & "<x v='= " & MyVAL & " " & ENDnote & "'/></c></row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_TwoParameterFraction(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_TwoParameterFraction(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             MyRow.Add("<row>" &
                                     "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='='/></c>" &
                                     "<f v='0'>" &
@@ -678,7 +678,7 @@ Module MOD_XmlResults
                   "</row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_TwoParameterFractionExtended(ByRef PARAM As String, ByRef Subscr As String, ByRef NUM1 As String, ByRef SubNum1 As String, ByRef exp1 As String, ByRef DENUM2 As String, ByRef SubDENUM2 As String, ByRef exp2 As String, ByRef MyVAL As String, ByRef ENDnote As String, ByRef NUM1val As Double, ByRef EXP1val As Double, ByRef EXP2val As Double, ByRef DENval As Double)
+        Public Sub Add_TwoParameterFractionExtended(ByRef PARAM As String, ByRef Subscr As String, ByRef NUM1 As String, ByRef SubNum1 As String, Optional ByRef exp1 As String = "", Optional ByRef DENUM2 As String = "", Optional ByRef SubDENUM2 As String = "", Optional ByRef exp2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "", Optional ByRef NUM1val As Double = 0, Optional ByRef EXP1val As Double = 0, Optional ByRef EXP2val As Double = 0, Optional ByRef DENval As Double = 0)
             Dim S As String = "<row>" &
                         "<c><x v='" & PARAM & "'/>"
             If Subscr <> "" Then S = S & "<s v='" & Subscr & "'/>"
@@ -925,7 +925,7 @@ Module MOD_XmlResults
             S = S & "<c><x v='= " & MyVAL & " " & ENDnote & "'/></c>" & "</row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_FractionTwoByOne(ByRef PARAM As String, ByRef Subscr As String, ByRef NUM1 As String, ByRef SubNum1 As String, ByRef exp1 As String, ByRef NUM2 As String, ByRef SubNUM2 As String, ByRef exp2 As String, ByRef DENUM3 As String, ByRef SubDENUM3 As String, ByRef exp3 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_FractionTwoByOne(ByRef PARAM As String, ByRef Subscr As String, ByRef NUM1 As String, ByRef SubNum1 As String, Optional ByRef exp1 As String = "", Optional ByRef NUM2 As String = "", Optional ByRef SubNUM2 As String = "", Optional ByRef exp2 As String = "", Optional ByRef DENUM3 As String = "", Optional ByRef SubDENUM3 As String = "", Optional ByRef exp3 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             Dim S As String = "<row>" &
                                         "<c><x v='" & PARAM & "'/>"
             If Subscr <> "" Then S = S & "<s v='" & Subscr & "'/>"
@@ -1346,7 +1346,7 @@ Module MOD_XmlResults
             S = S & "<c><x v='= " & MyVAL & " " & ENDnote & "'/></c>" & "</row>"
             MyRow.Add(S)
         End Sub
-        Public Sub Add_OneParameterMergeTwoParameterFraction(ByRef PARAM As String, ByRef Subscr As String, ByRef VAL1 As String, ByRef VAL1sub As String, ByRef SIGN As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String)
+        Public Sub Add_OneParameterMergeTwoParameterFraction(ByRef PARAM As String, ByRef Subscr As String, ByRef VAL1 As String, ByRef VAL1sub As String, Optional ByRef SIGN As String = "", Optional ByRef PARAM1 As String = "", Optional ByRef Subscr1 As String = "", Optional ByRef PARAM2 As String = "", Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "")
             Dim S As String = "<row>" &
                                     "<c><x v='" & PARAM & "'/>"
             If Subscr <> "" Then S = S & "<s v='" & Subscr & "'/>"

@@ -616,7 +616,7 @@ Partial Module Mod_Math
     ''' 0, StartI is unchanged and the result is False. The same happens when Y is too short and the
     ''' lookup throws.
     ''' </summary>
-    Public Function Find_VALatX(ByRef X() As Double, ByRef Y() As Double, ByRef Xi1 As Double, ByRef VAL As Double, ByRef StartI As Integer) As Boolean
+    Public Function Find_VALatX(ByRef X() As Double, ByRef Y() As Double, ByRef Xi1 As Double, ByRef VAL As Double, Optional ByRef StartI As Integer = 0) As Boolean
         'find value from vector X,Y at a defined x point, (Xi1).
         'Note : the process starts at index StartI and gives the final index in StartI 
         Dim I As Integer

@@ -39,7 +39,7 @@ Partial Module Reports
                 gx.Clear(Color.White)
                 Dim ds As DesignSection = MOD_3D_Project.DesignSections(dsIndex)
 
-                DesignSection.UpdateExcavationStages(ds, gx, 570, 780, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex), MOD_3D_Project.DesignSections(dsIndex).MyInfo, MOD_3D_Project.DesignSections(dsIndex).GlobalXY, stIndex,
+                MOD_DesignSection.UpdateExcavationStages(ds, gx, 570, 780, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex), MOD_3D_Project.DesignSections(dsIndex).MyInfo, MOD_3D_Project.DesignSections(dsIndex).GlobalXY, stIndex,
                                       XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
 
                 If useInfoRectInSketches Then
@@ -189,7 +189,7 @@ Partial Module Reports
 
                         ShowInfoOnSideInReports = True
 
-                        DesignSection.UpdateExcavationStages(ds, gr, MyWidthScreenInchesXL, MyHeightScreenInchesXL, ds.Stages(lastStage), ds.MyInfo, ds.GlobalXY, lastStage,
+                        MOD_DesignSection.UpdateExcavationStages(ds, gr, MyWidthScreenInchesXL, MyHeightScreenInchesXL, ds.Stages(lastStage), ds.MyInfo, ds.GlobalXY, lastStage,
                                            XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
 
                     Catch ex As Exception
@@ -216,7 +216,7 @@ Partial Module Reports
                                 ' This call differs from the first sketch only in the True passed
                                 ' after dsIndex. It reuses the bitmap that was just cleared and
                                 ' draws at the same critical stage.
-                                DesignSection.UpdateExcavationStages(ds, gr, MyWidthScreenInchesXL, MyHeightScreenInchesXL, ds.Stages(lastStage), ds.MyInfo, ds.GlobalXY, lastStage,
+                                MOD_DesignSection.UpdateExcavationStages(ds, gr, MyWidthScreenInchesXL, MyHeightScreenInchesXL, ds.Stages(lastStage), ds.MyInfo, ds.GlobalXY, lastStage,
                                                    XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults,
                                                    dsIndex, True, False, 0, 0)
 

@@ -54,19 +54,19 @@ Class wallDiagram
     Friend Const DIAGRAM_AXIAL = 28
     Friend Const DIAGRAM_WATER_GRADIENT = 29
     Friend Const DIAGRAM_APPARENT_ENVELOPE = 39
-    Public Sub New(ByRef elevation() As Double, ByRef arr1() As MOD_SoilSpringDeepEX.SoilSpring, ByRef arr2() As MOD_SoilSpringDeepEX.SoilSpring, ByVal StageIndex As Integer, ByVal reverseValues As Boolean)
+    Public Sub New(ByRef elevation() As Double, ByRef arr1() As MOD_SoilSpringDeepEX.SoilSpring, ByRef arr2() As MOD_SoilSpringDeepEX.SoilSpring, ByVal StageIndex As Integer, Optional ByVal reverseValues As Boolean = True)
         Me.stepScale = 1
         Me.valuesList = consolidateArrays(elevation, arr1, arr2, StageIndex, reverseValues)
         If Me.valuesList IsNot Nothing Then
             recalcAll()
         End If
     End Sub
-    Public Sub New(ByRef elevation() As Double, ByRef arr1(,) As Double, ByRef arr2(,) As Double, ByVal StageIndex As Integer, ByVal reverseValues As Boolean)
+    Public Sub New(ByRef elevation() As Double, ByRef arr1(,) As Double, ByRef arr2(,) As Double, ByVal StageIndex As Integer, Optional ByVal reverseValues As Boolean = True)
         Me.stepScale = 1
         Me.valuesList = consolidateArrays(elevation, arr1, arr2, StageIndex, reverseValues)
         recalcAll()
     End Sub
-    Public Sub New(ByRef elevation() As Double, ByRef arr1() As Double, ByRef arr2() As Double, ByVal StageIndex As Integer, ByVal reverseValues As Boolean)
+    Public Sub New(ByRef elevation() As Double, ByRef arr1() As Double, ByRef arr2() As Double, ByVal StageIndex As Integer, Optional ByVal reverseValues As Boolean = True)
         Me.stepScale = 1
         Me.valuesList = consolidateArrays(elevation, arr1, arr2, StageIndex, reverseValues)
         recalcAll()
@@ -312,7 +312,7 @@ Class wallDiagram
     ''' horizontally so that minScale lands at insPnt.x. Elevations map 1:1 vertically, with
     ''' topElevation at insPnt.y.
     ''' </summary>
-    Friend Function renderDiagram(ByRef insPnt As sVertexType, ByVal availableWidth As Double, ByVal stageI As Integer, ByVal txtHt As Double, ByVal layerName As String, ByVal flagRenderAxis As Boolean, ByVal axisLabel As String, ByVal flagRenderArrows As Boolean, ByVal flagIsFilled As Boolean, ByVal flagRenderNegative As Boolean, ByVal flagRenderMinMax As Boolean) As List(Of sSimpleBlock)
+    Friend Function renderDiagram(ByRef insPnt As sVertexType, ByVal availableWidth As Double, ByVal stageI As Integer, ByVal txtHt As Double, ByVal layerName As String, ByVal flagRenderAxis As Boolean, ByVal axisLabel As String, ByVal flagRenderArrows As Boolean, Optional ByVal flagIsFilled As Boolean = True, Optional ByVal flagRenderNegative As Boolean = False, Optional ByVal flagRenderMinMax As Boolean = False) As List(Of sSimpleBlock)
         Dim pcblock As New List(Of sSimpleBlock)
         Dim pcad As New sSimpleBlock(layerName, "ByLayer")
         Dim scale As Double = getScale(availableWidth)
