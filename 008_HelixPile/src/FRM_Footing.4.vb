@@ -266,7 +266,7 @@ Partial Friend Class FRM_Footing
         ' instance.
         COL_Embed.HeaderText = COL_Embed.HeaderText & "(" & MOD_3D_Project.GeneralInfo.UnitD & ")"
     End Sub
-    Private Sub UpdateMyForm(ByVal F As MOD_3D_Project.MOD_Footings.Footing, ByVal MyN As Integer)
+    Private Sub UpdateMyForm(ByVal F As MOD_Footings.Footing, ByVal MyN As Integer)
         ' These clamps write back to the footing itself. They keep the stored material indexes
         ' within the project's material arrays, so the SelectedIndex assignments further down stay
         ' in range.

@@ -208,7 +208,7 @@ Module MOD_GRPD_Design_Codes
             Select Case C.Type
                 Case ConcreteSection.ConcreteSectionType.CIRCULAR
                     A = C.H * dv
-                    MyXML.Add_TwoParameterMultiply("Area for shear A", "vc", "d", "v", "Diam", , Math.Round(A, MyI.RoundA), MyI.UnitA, Math.Round(dv, 3), Math.Round(C.H, 3))
+                    MyXML.Add_TwoParameterMultiply("Area for shear A", "vc", "d", "v", "Diam", "", Math.Round(A, MyI.RoundA), MyI.UnitA, Math.Round(dv, 3), Math.Round(C.H, 3))
                 Case ConcreteSection.ConcreteSectionType.CIRCULAR_tube
                     ' The inner diameter of the tube is taken as H - Dinside.
                     A = Math.PI * (C.H ^ 2 - (C.H - C.Dinside) ^ 2) / 4

@@ -321,7 +321,7 @@ Module MOD_XmlResults
                                      "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='* " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                  "</row>")
         End Sub
-        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, Optional ByRef Subscr2 As String = "", Optional ByRef MyVAL As String = "", Optional ByRef ENDnote As String = "", Optional ByRef VAL1 As String = "", Optional ByRef VAL2 As String = "")
+        Public Sub Add_TwoParameterMultiply(ByRef PARAM As String, ByRef Subscr As String, ByRef PARAM1 As String, ByRef Subscr1 As String, ByRef PARAM2 As String, ByRef Subscr2 As String, ByRef MyVAL As String, ByRef ENDnote As String, ByRef VAL1 As String, ByRef VAL2 As String)
             MyRow.Add("<row>" &
                                      "<c><x v='" & PARAM & "'/><s v='" & Subscr & "'/><x v='= " & PARAM1 & "'/><s v='" & Subscr1 & "'/><x v='* " & PARAM2 & "'/><s v='" & Subscr2 & "'/><x v='= " & VAL1 & " " & VAL2 & "'/><x v='= " & MyVAL & " " & ENDnote & "'/></c>" &
                                  "</row>")

@@ -520,7 +520,7 @@ Partial Module Mod_Math
         Return Math.Sqrt((N2.X - N1.X) ^ 2 + (N2.Y - N1.Y) ^ 2 + (N2.Z - N1.Z) ^ 2)
     End Function
     '
-    Public Function Node_Distance(ByRef N1 As Vertex, ByRef N2 As Vertex) As Double
+    Public Function Node_Distance(ByRef N1 As MitaRen.Vertex, ByRef N2 As MitaRen.Vertex) As Double
         Return Math.Sqrt((N2.x - N1.x) ^ 2 + (N2.y - N1.y) ^ 2 + (N2.z - N1.z) ^ 2)
     End Function
     Public Function Node_Distance(ByRef N1 As Node3D, ByRef N2 As Node3D) As Double

@@ -19,3 +19,9 @@ namespace ValriLix
         public sVector3(double x, double y, double z) : base(x, y) { this.z = z; }
     }
 }
+
+namespace ValriLix
+{
+    /// <summary>Base of the classes that hand a triangulation its points (008's NodeProvider).</summary>
+    public abstract class VertexProvider { }
+}
