@@ -338,8 +338,8 @@ Module MOD_Localization
     Public Function SetCurrentLanguage(langNumber As Integer) As Boolean
 
         ' ParentDirectory must end with a path separator, because names are appended directly. For
-        ' example, "D:\Pile\" and file "ita.xml" give "D:\Pile\language\ita.xml".
-        Dim languageFile As String = ParentDirectory & "language\"
+        ' example, "D:\Pile\" and file "ita.xml" give "D:\Pile\Language\ita.xml".
+        Dim languageFile As String = ParentDirectory & "Language\"
         'Check if language file is there
         languageFile &= CurrentLanguage.file
 
