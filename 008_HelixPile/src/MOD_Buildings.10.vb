@@ -278,7 +278,7 @@ Partial Module MOD_Buildings
             If DrawWithinLimits Then
                 If Zt > MyG.Ymax Or Zb < MyG.Ymin Then Exit Sub
             End If
-            Dim myPen As Pen = New Pen(Drawing.Color.Black)
+            Dim myPen As Pen = New Pen(Color.Black)
             myPen.Width = 1
             Dim drawFontElement As System.Drawing.Font
             drawFontElement = New System.Drawing.Font("Arial", 8, FontStyle.Regular)
@@ -324,7 +324,7 @@ Partial Module MOD_Buildings
             If DrawWithinLimits Then
                 If Zt > MyG.Ymax Or Zb < MyG.Ymin Then Exit Sub
             End If
-            Dim myPen As Pen = New Pen(Drawing.Color.Black)
+            Dim myPen As Pen = New Pen(Color.Black)
             myPen.Width = 1
             Dim drawFontElement As System.Drawing.Font
             drawFontElement = New System.Drawing.Font("Arial", 8, FontStyle.Regular)
