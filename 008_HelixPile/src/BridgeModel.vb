@@ -61,7 +61,7 @@ Class BridgeModel
             pierComponents(i).pierDeckConnectionR = New ContineousPierToDeckConnection(0.1, 1, 1, 4, 0, 0)
             pierComponents(i).pierDeckConnection = New ContineousPierToDeckConnection(0.1, 1, 1, 4, 0, 0)
             pierComponents(i).hascapbeam = True
-            pierComponents(i).capbeam = New CapBeam(New NodeLORNETIA(0, 0, -4), New NodeLORNETIA(0, 0, 4))
+            pierComponents(i).capbeam = New CapBeam(New NodeLORNETIA(0, 0, 0, -4), New NodeLORNETIA(0, 0, 0, 4))
             pierComponents(i).capbeam.modifySection(2)
 
             pierComponents(i).Bents.Clear()
@@ -78,7 +78,7 @@ Class BridgeModel
                 Dim A3 As New MOD_PileClass.Pile
                 ' Li(0) is set directly, so the copied pile support must already hold at least one
                 ' length segment.
-                DS.PileSupports(0).Copy(A3)
+                DS.PileSupports(0).Copy(A3, True, True)
                 A3.MyPile.Index = 0
                 A3.MyPile.GeneralType = 0
                 A3.MyPile.Li(0).Li = 0
@@ -98,7 +98,7 @@ Class BridgeModel
             Next
 
             Dim A2 As New MOD_PileClass.Pile
-            DS.PileSupports(0).Copy(A2)
+            DS.PileSupports(0).Copy(A2, True, True)
             A2.MyPile.Index = 0
             A2.MyPile.GeneralType = 0
             A2.MyPile.Li(0).Li = 0
@@ -164,7 +164,7 @@ Class BridgeModel
 
                 'Add foundations
                 Dim A2 As New MOD_PileClass.Pile
-                DS.PileSupports(0).Copy(A2)
+                DS.PileSupports(0).Copy(A2, True, True)
                 A2.MyPile.Index = 0
                 A2.MyPile.GeneralType = 0
                 ' A segment is appended, but Li(0) below is the first entry. That is the new

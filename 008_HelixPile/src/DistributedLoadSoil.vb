@@ -165,7 +165,7 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
                                                 End If
                                                 ' Both ends are stored so checkreoccurance can match
                                                 ' the edge in either direction.
-                                                edgelist.Add(New MeshSegment(New MeshNode(0, x11, z11), New MeshNode(0, x12, z12)))
+                                                edgelist.Add(New MeshSegment(New MeshNode(0, x11, z11, 0), New MeshNode(0, x12, z12, 0)))
                                                 ' Leaves the edge loop, so a triangle takes at most
                                                 ' one loaded edge per load.
                                                 Exit For
@@ -228,7 +228,7 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
                                                 outputFile.WriteLine("Traction " & i + 1 & " 0 0 0 0 " & m & " " & n & " 0 0 0 0 " & -y0 & " " & -x0)
                                             End If
 
-                                            edgelist.Add(New MeshSegment(New MeshNode(0, x1, z1), New MeshNode(0, x2, z2)))
+                                            edgelist.Add(New MeshSegment(New MeshNode(0, x1, z1, 0), New MeshNode(0, x2, z2, 0)))
                                             Exit For
                                         End If
                                     End If

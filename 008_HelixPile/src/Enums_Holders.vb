@@ -295,7 +295,9 @@ Public Module MOD_Analysis
         Plane = 0
     End Enum
 End Module
-Public Module MOD_ENUMS
+' A class, not a module: the code always names these as MOD_ENUMS.*, and as module members
+' WallTypeClasses would clash with the MOD_WallTypeClass.WallTypeClasses array.
+Public NotInheritable Class MOD_ENUMS
     Public Enum ResultsToDraw
         WL_CONN_RESULTS = 0
     End Enum
@@ -307,9 +309,9 @@ Public Module MOD_ENUMS
         REtreat = 0
     End Enum
     Public Enum WallTypeClasses
-        TimberWall = 0
+        TimberWall = WallTypeClass.Type_SheetTimber
     End Enum
-End Module
+End Class
 Public Module MOD_General_Tab
     Public Enum eUnitSystem
         SI_UNITS = 2

@@ -242,7 +242,7 @@ Public Class FEhelix3D
 
             If withinSurface(mesh3D.nodes(i).x, mesh3D.nodes(i).y, mesh3D.nodes(i).z) Then
 
-                Me.helixnodes.Add(New FEnode3D(NodeId + 1, mesh3D.nodes(i).x, mesh3D.nodes(i).y, mesh3D.nodes(i).z))
+                Me.helixnodes.Add(New FEnode3D(NodeId + 1, mesh3D.nodes(i).x, mesh3D.nodes(i).y, mesh3D.nodes(i).z, 6))
                 Me.helixnodes.Last.Ndof = 6
                 SlabMeshBinary(i) = NodeId
                 NodeId = NodeId + 1

@@ -156,7 +156,7 @@ Public Class FRM_3DFEM
     End Sub
     'main functions
     Public Sub render3Dgraphics() 'render background functions and render GUI
-        Dim nsec = nDesignSection()
+        Dim nsec = nDesignSection
         glcontrol1.MakeCurrent()
         GL.ClearColor(Color.White)
 
@@ -385,7 +385,7 @@ Public Class FRM_3DFEM
         If renderPost = True Then
             Project3D.systematic3d.getColorBarVars(TBC_Stages.SelectedIndex, pname, cmin, cmax, Rnbelts, tstg)
             If tstg = True Then
-                colorbar = New colorbarGraphics3d(Arial14, pname, cmin, cmax, CSng(0.05 * glcontrol1.Width), CSng(0.05 * glcontrol1.Width))
+                colorbar = New colorbarGraphics3d(Arial14, pname, cmin, cmax, CSng(0.05 * glcontrol1.Width), CSng(0.05 * glcontrol1.Width), 80, 180)
                 colorbar.reversebarvalues = Rnbelts
                 Me.colorbar.renderColorbar()
             End If

@@ -15,7 +15,7 @@ Partial Friend Class FRM_Footing
 
         ' This call is required by the designer.
         InitializeComponent()
-        InitFormLocale()
+        InitFormLocale(Me)
         AddControlFormToXml(Me, xDoc, node)
         ' Add any initialization after the InitializeComponent() call.
 
@@ -23,7 +23,7 @@ Partial Friend Class FRM_Footing
 
     Public Sub New(iMode As Integer, nF As Integer, nU As Integer, MyN As Integer, InputIsBuilding As Boolean, nBldg As Integer, ni As Integer, nj As Integer, nSectionCur1 As Integer)
         InitializeComponent()
-        InitFormLocale()
+        InitFormLocale(Me)
         nSectionCur = nSectionCur1
         CHK_rigidPerimeter.Visible = True
         nStages = DesignSections(nSectionCur).Nstages

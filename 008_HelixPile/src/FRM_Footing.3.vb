@@ -22,7 +22,7 @@ Partial Friend Class FRM_Footing
 
         InitializeComponent()
 
-        InitFormLocale()
+        InitFormLocale(Me)
 
         nSectionCur = nSectionCur1
         nStages = DesignSections(nSectionCur).Nstages

@@ -14,7 +14,7 @@ Partial Public Class FRM_HelicalPileSupport
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
-        InitFormLocale()
+        InitFormLocale(Me)
         AddControlFormToXml(Me, xDoc, node)
     End Sub
 
@@ -28,7 +28,7 @@ Partial Public Class FRM_HelicalPileSupport
         DGV_L.HeaderText = DGV_L.HeaderText + " (" + GeneralInfo.UnitL + ")"
         enableChanges = True
         ' Add any initialization after the InitializeComponent() call.
-        InitFormLocale()
+        InitFormLocale(Me)
         MyStage1 = MyStage
         nSectionCur = nSectionCur1
         ' From here on nSectionCur is the parent design section. The later edits and the bottom
@@ -181,7 +181,7 @@ Partial Public Class FRM_HelicalPileSupport
         DGV_L.HeaderText = DGV_L.HeaderText + " (" + GeneralInfo.UnitL + ")"
         enableChanges = True
         ' Add any initialization after the InitializeComponent() call.
-        InitFormLocale()
+        InitFormLocale(Me)
         MyStage1 = MyStage
         nSectionCur = nSectionCur1
         nSectionCur = GetMyDSparent(DesignSections, nSectionCur)

@@ -322,7 +322,7 @@ Partial Public Class FRM_HelicalWizard
         Dim ID As Integer = 0
         Dim FRM As New FRM_DCP(Lay, ID)
         If FRM.GetValues Then
-            Update_DCP_ListElegant(Me.CBX_DCP, Project3D.DCP_Records)
+            FRM_Main.Update_DCPListElegant(Me.CBX_DCP, Project3D.DCP_Records)
         End If
     End Sub
 

@@ -101,7 +101,7 @@ Partial Public Class FRM_Main
             Me.SPLT_LAT_ANALYSIS_TYPE.DefaultSmallImage = Me.TOG_LAT_DYNAMIC.DefaultSmallImage
             ' Dynamic post-processing is enabled, and its properties loaded, only once the current
             ' section has results.
-            If Project3D.DesignSections(nDesignSection).IsCalculated() = True Then
+            If Project3D.DesignSections(nDesignSection).IsCalculated = True Then
                 Me.Ribbon_Dynamic_PostProcess.Enabled = True
                 updateDynamicPropertieS()
             End If

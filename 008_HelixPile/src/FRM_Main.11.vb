@@ -179,7 +179,7 @@ Partial Public Class FRM_Main
         ' SelectedIndex is -1 when nothing is selected, so the first profile is edited in that
         ' case.
         iProfile = Math.Max(iProfile, 0)
-        Dim myFrm As New FRM_HelicalAnalysisSettings(PileAnalysisProfiles(iProfile).H)
+        Dim myFrm As New FRM_HelicalAnalysisSettings(PileAnalysisProfiles(iProfile).H, -1, 0)
         If myFrm.GetValues Then
             ' A profile can be used by any section, so every design section is reset after an
             ' accepted edit.

@@ -203,7 +203,7 @@ L0:
             Next
         End If
     End Sub
-    Private Sub Update_DCPListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of DCP_Record))
+    Friend Shared Sub Update_DCPListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of DCP_Record))
         Dim BI As Integer
         Dim MyText As String
 
@@ -424,7 +424,7 @@ L0:
         Try
             Dim sc As Integer
             sc = Project3D.DesignSections(nDesignSection).StageCur
-            Dim DM = New FRM_LEVEL(sc, 2, , nDSparent)
+            Dim DM = New FRM_LEVEL(sc, 2, 0, nDSparent)
             Try
                 DM.Dispose()
             Catch ex As Exception

@@ -320,7 +320,7 @@ Partial Public Class FormMainNew
                 ' the click.
                 If UpdateDS And UserDoubleClick Then
                     Try
-                        Call New FRM_MultipleSelect(Borings, BoringSheets, Elastic_Springs, Surcharges, PileSupports, E_Pressure, Xcur, Zcur, nSectionCur)
+                        With New FRM_MultipleSelect(Borings, BoringSheets, Elastic_Springs, Surcharges, PileSupports, E_Pressure, Xcur, Zcur, nSectionCur) : End With
                         UpdateGenTreeNow = True
                         UpdateTreeItem = 0
                         UpdateTreeAll = True
@@ -357,7 +357,7 @@ Partial Public Class FormMainNew
                                        1, 0, nSectionCur)
                                 End Try
                                 nLINE = project3D.DesignSections(j).LineLoads.Count - 1
-                                Call New FRM_EditLineLoad(nLINE, nStageDraw, j)
+                                With New FRM_EditLineLoad(nLINE, nStageDraw, j) : End With
                                 ExamineAllLinks(j, project3D.DesignSections)
                                 UpdateGenTreeNow = True
                                 UpdateTreeItem = 0
@@ -396,7 +396,7 @@ Partial Public Class FormMainNew
                             ClickIs = 0
                             ExamineAllLinks(j, project3D.DesignSections)
                             nSURFACE = project3D.DesignSections(j).Surcharges.Count - 1
-                            Call New FRM_EditSurfaceLoad(nSURFACE, nStageDraw, j)
+                            With New FRM_EditSurfaceLoad(nSURFACE, nStageDraw, j) : End With
                             UpdateGenTreeNow = True
                             UpdateTreeItem = 0
                             UpdateTr = True
@@ -460,8 +460,8 @@ Partial Public Class FormMainNew
                                 If iREV >= 0 And iPor >= 0 Then
                                     MessageString = "This point, Line Load " & CStr(iREV) & ", Surface Load " & CStr(iPor) & " coincide" & vbCrLf
                                     MessageString = MessageString & "Select which object to ERASE"
-                                    Call New FRM_EDIT_3(nStageDraw, MessageString, iREV, iPor,
-                                                                     k, True, nSectionCur)
+                                    With New FRM_EDIT_3(nStageDraw, MessageString, iREV, iPor,
+                                                                     k, True, nSectionCur) : End With
                                     Select Case k
                                         Case 1
                                             GoTo EliminaC
@@ -549,7 +549,7 @@ Partial Public Class FormMainNew
                         ' read only from the first pile support.
                         iPile = DetectLoadGroupPixel(project3D.DesignSections(myPileWall).PileSupports, MouseCur.X, MouseCur.Y, BCS_triggered)
                         If iPile >= 0 Then
-                            Call New FRM_LoadGroup(project3D.DesignSections(myPileWall).PileSupports(iPile).MyLoads, nStageDraw)
+                            With New FRM_LoadGroup(project3D.DesignSections(myPileWall).PileSupports(iPile).MyLoads, nStageDraw) : End With
                             UpdateTr = True
                             ButtonIsLeft = False : ButtonIsRight = False
                             GoTo CCC1
@@ -579,7 +579,7 @@ Partial Public Class FormMainNew
                                     ' goes to COORD6, which still refits the loads.
                                     If k = vbYes Then
                                         Try
-                                            Call New FRM_EditLineLoad(iREV, nStageDraw, nSectionCur)
+                                            With New FRM_EditLineLoad(iREV, nStageDraw, nSectionCur) : End With
                                             ButtonIsLeft = False : ButtonIsRight = False
                                             GoTo COORD6
                                         Catch ex As Exception
@@ -592,7 +592,7 @@ Partial Public Class FormMainNew
                                     k = MsgBox(MessageString, vbYesNoCancel, "DEEP: Two objects at same coordinates.")
                                     If k = vbYes Then
                                         Try
-                                            Call New FRM_EditSurfaceLoad(iPor, nStageDraw, nSectionCur)
+                                            With New FRM_EditSurfaceLoad(iPor, nStageDraw, nSectionCur) : End With
                                             UpdateTr = True
                                             UpdateTreeItem = 0
                                             ButtonIsLeft = False : ButtonIsRight = False
@@ -608,8 +608,8 @@ Partial Public Class FormMainNew
                                 If iREV >= 0 And iPor >= 0 Then
                                     MessageString = "This point, Line Load " & CStr(iREV) & ", Surface Load " & CStr(iPor) & " coincide" & vbCrLf
                                     MessageString = MessageString & "Select which object to edit"
-                                    Call New FRM_EDIT_3(nStageDraw, MessageString,
-                                                               iREV, iPor, k, False, nSectionCur)
+                                    With New FRM_EDIT_3(nStageDraw, MessageString,
+                                                               iREV, iPor, k, False, nSectionCur) : End With
                                 End If
                             End If
                         End If

@@ -58,7 +58,7 @@ Public Class GeotextileStoneCol
         If isNonPrismatic = True Then
             ' Linear interpolation: percentage 0 gives the previous diameter times ConvLD, and 1
             ' gives D. With D=12, previous 8, ConvLD=1 and percentage 0.5, this is 10.
-            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD()) _
+            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD) _
                 + Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD
 
             Return Math.PI * prc2 ^ 4 / 64
@@ -72,7 +72,7 @@ Public Class GeotextileStoneCol
         ' Aeq is still 0, so the section built in the constructor carries A=0 and Ixx=0.
         Aeq = Math.PI * D ^ 2 / 4
         If isNonPrismatic = True Then
-            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD()) _
+            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD) _
                 + Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD
 
             Return Math.PI * prc2 ^ 2 / 4
@@ -87,7 +87,7 @@ Public Class GeotextileStoneCol
                                      Optional ByVal isNonPrismatic As Boolean = False)
         Aeq = Math.PI * D ^ 2 / 4
         If isNonPrismatic = True Then
-            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD()) _
+            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD) _
                 + Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD
 
             Return Math.PI * prc2 ^ 2 / 4
@@ -138,8 +138,8 @@ Public Class GeotextileStoneCol
     Public Function getMass()
         ' Weight per unit length = area × unit weight gt of the zone's first-stage soil. Dividing
         ' by g turns it into mass per unit length.
-        Dim Weight As Double = Math.PI * ((D * Project3D.GeneralInfo().ConvLD) ^ 2 / 4) * Project3D.Soils(Project3D.StoneColumnSections(SectionId).MyZone.StageProperties(0).SoilIndex).gt()
-        Return Weight / DesignSections(0).Water().g()
+        Dim Weight As Double = Math.PI * ((D * Project3D.GeneralInfo.ConvLD) ^ 2 / 4) * Project3D.Soils(Project3D.StoneColumnSections(SectionId).MyZone.StageProperties(0).SoilIndex).gt
+        Return Weight / DesignSections(0).Water().g
     End Function
 
     Public Overrides Function getExternalMaterial()
@@ -151,7 +151,7 @@ Public Class GeotextileStoneCol
                                    Optional ByVal isNonPrismatic As Boolean = False)
         If isNonPrismatic Then
             Return CSng(percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.
-              GeneralInfo.ConvLD()) +
+              GeneralInfo.ConvLD) +
               Project3D.StoneColumnSections(previousSectionId).D * Project3D.
              GeneralInfo.ConvLD)
         Else
@@ -165,7 +165,7 @@ Public Class GeotextileStoneCol
                                    Optional ByVal ISNONPRISMATIC As Boolean = False)
         If ISNONPRISMATIC Then
             Return CSng(percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.
-              GeneralInfo.ConvLD()) +
+              GeneralInfo.ConvLD) +
               Project3D.StoneColumnSections(previousSectionId).D * Project3D.
              GeneralInfo.ConvLD)
         Else
@@ -178,7 +178,7 @@ Public Class GeotextileStoneCol
                                    Optional ByVal ISNONPRISMATIC As Boolean = False)
         If ISNONPRISMATIC Then
             Return CSng(percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.
-              GeneralInfo.ConvLD()) +
+              GeneralInfo.ConvLD) +
               Project3D.StoneColumnSections(previousSectionId).D * Project3D.
              GeneralInfo.ConvLD)
         Else
@@ -191,7 +191,7 @@ Public Class GeotextileStoneCol
                                            Optional ByVal isNonPrismatic As Boolean = False)
         Dim Per1 As Single = Math.PI * D
         If isNonPrismatic Then
-            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD()) _
+            Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD) _
                 + Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD
 
             Return Math.PI * prc2
@@ -234,7 +234,7 @@ Public Class GeotextileStoneCol
         If isNonPrismatic Then
             ' The previous diameter is converted by ConvLD and then ConvDX, while the current D is
             ' converted by ConvDX only.
-            SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, True, Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD() * GeneralInfo.ConvDX)
+            SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, True, Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD * GeneralInfo.ConvDX)
         Else
             SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, False, 0)
         End If
@@ -293,7 +293,7 @@ Public Class GeotextileStoneCol
 
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As MOD_ConcreteSections.ConcreteSection)
         Name = concretesection.Name
-        D = concretesection.H()
+        D = concretesection.H
         SectionId = concretesection.TimberMatIndex
     End Sub
 
@@ -361,7 +361,7 @@ Public Class GeotextileStoneCol
 
     Function SectionVertices(xc, yc, zc, thetax, thetay, thetaz)
         Dim RV(numVertex - 1) As Single
-        Dim diameter = D * Project3D.GeneralInfo().ConvDX
+        Dim diameter = D * Project3D.GeneralInfo.ConvDX
         ' Angles run from 2π/32 to 2π, so the 32nd point lands where angle 0 would be. Vertex 32
         ' (floats 96–98) is the centre used by the triangle fan.
         For i = 1 To 32 'each empty space has x,y,z 
@@ -445,7 +445,7 @@ Public Class GeotextileStoneCol
         Dim RV(numVertex - 1) As Single
         ' Adds offset/2 to the diameter, so the radius grows by offset/4. Diameter 12 with offset
         ' 0.4 gives 12.2, so the outline sits just outside the filled disc.
-        Dim diameter = D * Project3D.GeneralInfo().ConvDX + offset / 2
+        Dim diameter = D * Project3D.GeneralInfo.ConvDX + offset / 2
         For i = 1 To 32 'each empty space has x,y,z 
             RV(3 * (i - 1)) = xc + diameter / 2 * Math.Cos(i / 32 * 2 * Math.PI)
             RV(3 * (i - 1) + 1) = yc + diameter / 2 * Math.Sin(i / 32 * 2 * Math.PI)

@@ -5,7 +5,7 @@ Partial Module GraphicsSubroutines
     ''' x, then y. The order matters because rotations do not commute. Example: (1,0,0) about the
     ''' origin with thetaz = pi/2 becomes (0,1,0).
     ''' </summary>
-    Public Sub rotatePoint(ByRef x, ByRef y, ByRef z, ByVal xc, ByVal yc, ByVal zc, ByVal thetax, ByVal thetay, ByVal thetaz)
+    Public Sub rotatePoint(ByRef x, ByRef y, ByRef z, ByVal xc, ByVal yc, ByVal zc, Optional ByVal thetax = 0, Optional ByVal thetay = 0, Optional ByVal thetaz = 0)
         x -= xc
         y -= yc
         z -= zc

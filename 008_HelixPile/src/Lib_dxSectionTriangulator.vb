@@ -73,7 +73,7 @@ Namespace Global.dxSectionTriangulator.CalnotoCadExtras
                 For Each t In bad
                     tris.Remove(t)
                 Next
-                For Each e In edges
+                For Each e As Integer() In edges
                     tris.Add(Ccw(xs, ys, e(0), e(1), i))
                 Next
             Next

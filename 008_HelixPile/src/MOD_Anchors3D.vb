@@ -1158,7 +1158,7 @@ Module MOD_Anchors3D
                     If Me.AttachToWallItemTag <> "" Then
                         Dim WIDX As Integer
                         Dim SEGIDX As Integer
-                        Dim W As WallItemDx = P3.FindWallItemDXByTag(Me.AttachToWallItemTag, WP, WIDX, SEGIDX)
+                        Dim W As MitaRen.WallItemDx = P3.FindWallItemDXByTag(Me.AttachToWallItemTag, WP, WIDX, SEGIDX)
                         If W Is Nothing = False Then
                             Dim Xoff As Double = P3.WallItemOffset(W)
                             Dim X1 As Double = W.Transform.Position.X + Xoff
@@ -3142,7 +3142,7 @@ L0:
                             If L(i).AttachToWallItem = True Then
                                 IOER = Project3D_Utilities.BracingLineUtilities.GetWallPerimeterAndSegByTag(L(i).AttachToWallItemTag, IWP, P3.WallPerimeters, ISEG)
                                 If IOER >= 0 And IWP >= 0 Then
-                                    Dim WI As WallItemDx = P3.GetWallItemByTag(L(i).AttachToWallItemTag, IOER, IWP)
+                                    Dim WI As MitaRen.WallItemDx = P3.GetWallItemByTag(L(i).AttachToWallItemTag, IOER, IWP)
                                     If WI Is Nothing = True Then
 
                                         L(i).AttachToWallItem = False
@@ -3269,7 +3269,7 @@ L0:
                                 If Me.AttachToWallItem = True Then
                                     Dim SP As MitaRen.WallSegmentDx = P3.GetSegmentDxByTag(SEG.Tag)
                                     If SP Is Nothing = True Then GoTo L0
-                                    Dim W As WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
+                                    Dim W As MitaRen.WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
                                     If W Is Nothing = True Then GoTo L0
                                     Return "WP_" & iWP & "_SEG_" & iSeg & "_PILE_" & iPile
                                 Else
@@ -3301,7 +3301,7 @@ L0:
                                     If Me.AttachToWallItem = True Then
                                         Dim SP As MitaRen.WallSegmentDx = P3.GetSegmentDxByTag(SEG.Tag)
                                         If SP Is Nothing = True Then Return L3.Tag
-                                        Dim W As WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
+                                        Dim W As MitaRen.WallItemDx = P3.GetWallItemDXByTag(Me.AttachToWallItemTag, SEG, P3, iPile)
                                         If W Is Nothing = True Then Return L3.Tag
                                         Return "WP_" & iWP & "_SEG_" & iSeg & "_PILE_" & iPile
                                     End If

@@ -820,7 +820,7 @@ WRONG:
                 Dim ic As Integer
                 Dim Ptag As String
                 Dim JI As Integer
-                Dim vec As TRIPLEt
+                Dim vec As MitaRen.Vertex
                 Dim ItemCost As StageCost
                 For ic = 0 To ItemL.Count - 1
                     Ptag = ItemL.Item(ic).GetSectionTag

@@ -1713,7 +1713,7 @@ fff:
                 Dim even As New List(Of NODE)
 
 
-                Dim triangles As New List(Of MeshTriangle)
+                Dim triangles As New List(Of MOD_ExtrudedStructure.MeshTriangle)
 
                 Dim latlongcorrconverted As New List(Of NODE)
                 Dim latlongcorr As New List(Of NODE)
@@ -1737,7 +1737,7 @@ fff:
 
                 Dim i4 As Integer = 0
                 For Each nodepoint As ValriLix.Dtm.sDtmTriangleL In road1.triangleList
-                    Dim TriangleNew As New MeshTriangle
+                    Dim TriangleNew As New MOD_ExtrudedStructure.MeshTriangle
                     TriangleNew.N1 = nodepoint.v0
                     TriangleNew.N2 = nodepoint.v1
                     TriangleNew.N3 = nodepoint.v2

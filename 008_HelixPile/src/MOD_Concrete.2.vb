@@ -41,7 +41,7 @@ Partial Module MOD_Concrete
         ' above 1 triggers the conversion.
         SL_1.Copy(ConvVar)
         If MyU > 1 Then
-            ConvVar.ModifyUnits(tempunitX, OptionJustLoadUnit:=False) 'go to inches.
+            ConvVar.ModifyUnits(tempunitX, False) 'go to inches.
         End If
         Try
             With ConvVar
@@ -180,7 +180,7 @@ Partial Module MOD_Concrete
             S.Copy(MomCon) 'copy out original reinforcing layers
             Esteel = Esteel * Utemp.E
             M = M * Utemp.M
-            S.ModifyUnits(Utemp, OptionJustLoadUnit:=False) 'go to inches.
+            S.ModifyUnits(Utemp, False) 'go to inches.
         End If
 
         'use a rectangular section
@@ -439,7 +439,7 @@ Partial Module MOD_Concrete
         'if not the base unit then we conver.
         If MyU >= 2 Then
             'maybe a problem here.
-            ConvVar.ModifyUnits(tempunitX, OptionJustLoadUnit:=False)
+            ConvVar.ModifyUnits(tempunitX, False)
             Mx *= tempunitX.M
             Mux *= tempunitX.M
             Px *= tempunitX.F
@@ -624,7 +624,7 @@ Partial Module MOD_Concrete
         S.Copy(ConvVar)
         'Change the units and build a temp section
         'make sure that M and P are in base units (Kips - Feet)
-        ConvVar.ModifyUnits(tempunitX, OptionJustLoadUnit:=False)
+        ConvVar.ModifyUnits(tempunitX, False)
         'maybe a problem here.
 
         PnA = Math.Round(PnA, 3)
@@ -857,7 +857,7 @@ Partial Module MOD_Concrete
         Av1 = SL.Rv.Ast * 2
         If MyU >= 2 Then
             tempunitX = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(MyU - 1), ModMain.UnitConvert(0))
-            SLtemp.ModifyUnits(tempunitX, OptionJustLoadUnit:=False)
+            SLtemp.ModifyUnits(tempunitX, False)
             Vu *= tempunitX.F
             Nu *= tempunitX.F
             Mu *= tempunitX.M

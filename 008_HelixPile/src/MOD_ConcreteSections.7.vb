@@ -270,7 +270,7 @@ L0:
         ''' as Fc, and W uses force per length. N_stirrup_legs, Theta, Alpha, Position and reinf_pos
         ''' are counts, angles or flags and are left unchanged.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversion, Optional ByRef DoRound As Boolean = False)
             '
             Dim j As Integer
             '

@@ -32,7 +32,7 @@ Partial Module MOD_DeepCalculator
             Dim BaseBoring As MOD_BoringClass.Boring
 
 
-            BaseBoring = New MOD_BoringClass.Boring(withstrata:=False, withPoints:=False)
+            BaseBoring = New MOD_BoringClass.Boring(False, False)
             Dim myBoring As MOD_BoringClass.Boring = MyB1
             Call myBoring.CopyTo(BaseBoring, False, False)
 
@@ -54,7 +54,7 @@ Partial Module MOD_DeepCalculator
             j = 1
             'Trial Left Wall
 
-            TempBoring = New MOD_BoringClass.Boring(withstrata:=False, withPoints:=False)
+            TempBoring = New MOD_BoringClass.Boring(False, False)
             Dim i2 As Integer
 
 

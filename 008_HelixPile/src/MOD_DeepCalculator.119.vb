@@ -299,7 +299,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MyST As Stage, ByRef LF As Double, ByRef DS As DesignSection, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep)
             ' Skipped when the load factor is zero, the surcharge is inactive at this stage, or it
             ' sits on the wall.
-            If LF = 0 OrElse S1.IsActive(MyN) = False OrElse S1.IsOnWall() Then Exit Sub
+            If LF = 0 OrElse S1.IsActive(MyN) = False OrElse S1.IsOnWall Then Exit Sub
             Dim MyS As New Surcharge
             ' The geometry changes below are written to MyS, not S1.
             S1.Copy(MyS)

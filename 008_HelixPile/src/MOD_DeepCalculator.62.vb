@@ -83,8 +83,8 @@ Partial Module MOD_DeepCalculator
                              EchoString, MySpaceS, False, MyXML, Winst, P3)
 
         If Not MYST.HasFailed Then
-            Fwater_DR = tempUserCode.S(SoilCase1).F_WaterDR()
-            Fwater_RES = tempUserCode.S(SoilCase1).F_WaterRES()
+            Fwater_DR = tempUserCode.S(SoilCase1).F_WaterDR
+            Fwater_RES = tempUserCode.S(SoilCase1).F_WaterRES
             ' The passive elevation is the lower of the left surface's last point and the right
             ' surface's first point. A user value can only lower it further.
             i2 = MYST.SurfaceL.GetUpperBound(0)

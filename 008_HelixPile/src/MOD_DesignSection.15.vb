@@ -50,9 +50,9 @@ Partial Module MOD_DesignSection
         Dim stradd As String
         Dim TopPosA As Integer = Zo - 40
         Dim t As Integer = 7
-        Dim PS, PL As Point
-        PS = New Point
-        PL = New Point
+        Dim PS, PL As System.Drawing.Point
+        PS = New System.Drawing.Point
+        PL = New System.Drawing.Point
         Dim strX As String
         Dim ResultCount As Integer
         Dim ResultSpacing As Integer

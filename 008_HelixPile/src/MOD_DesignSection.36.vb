@@ -376,7 +376,7 @@ standar1:
                         'reverse a surcharge where end less than start (not possible to define without code
                         SwapValues(Surcharges(si).X2, Surcharges(si).X1)
                         Dim vertical1X, vertical2X As Double
-                        For pi = 0 To Surcharges(si).Q.Count - 1
+                        For pi As Integer = 0 To Surcharges(si).Q.Count - 1
                             vertical1X = Surcharges(si).Qx(1, pi)
                             vertical2X = Surcharges(si).Qx(0, pi)
                             SwapValues(vertical1X, vertical2X)

@@ -154,6 +154,11 @@ Module MOD_Geogrids
         ''' column 0 holding the headers and units. An empty list gives the header column only.
         ''' </summary>
         Public Shared Function GenerateTable(ByRef MyI As ProjectInformation, ByRef L As List(Of SteelStrip)) As String(,)
+            Return GenerateTable_Table(MyI, L)
+        End Function
+        ' GenerateTable(i, j) = v in the body indexes the table held in the local GenerateTable.
+        Private Shared Function GenerateTable_Table(ByRef MyI As ProjectInformation, ByRef L As List(Of SteelStrip)) As String(,)
+            Dim GenerateTable As String(,)
             Dim n As Integer = L.Count
             GenerateTable = New String(5, n) {}
             Dim i As Integer = 0
@@ -184,6 +189,7 @@ Module MOD_Geogrids
                 GenerateTable(3, i) = Math.Round(X.b, MyI.RoundDX)
                 GenerateTable(4, i) = Math.Round(X.Ec, MyI.RoundDX)
             Next
+            Return GenerateTable
         End Function
 
         ''' <summary>
@@ -460,6 +466,11 @@ Module MOD_Geogrids
         ''' column defaults to Yes and becomes No when Is_Unixial is False.
         ''' </summary>
         Public Shared Function GenerateTable(ByRef MyI As ProjectInformation, ByRef L As List(Of GeoGrid)) As String(,)
+            Return GenerateTable_Table(MyI, L)
+        End Function
+        ' GenerateTable(i, j) = v in the body indexes the table held in the local GenerateTable.
+        Private Shared Function GenerateTable_Table(ByRef MyI As ProjectInformation, ByRef L As List(Of GeoGrid)) As String(,)
+            Dim GenerateTable As String(,)
             Dim n As Integer = L.Count
             GenerateTable = New String(3, n) {}
             Dim i As Integer = 0
@@ -477,6 +488,7 @@ Module MOD_Geogrids
                 GenerateTable(2, i) = Math.Round(X.ULS, MyI.RoundF + 1)
                 GenerateTable(3, i) = Math.Round(X.J, MyI.RoundF + 1)
             Next
+            Return GenerateTable
         End Function
         ''' <summary>
         ''' Record order must match FromString. J is not part of the text record.
@@ -738,6 +750,11 @@ Module MOD_Geogrids
         ''' rounded to 2 decimals, regardless of the project settings.
         ''' </summary>
         Public Shared Function GenerateTable(ByRef MyI As ProjectInformation, ByRef L As List(Of Geotextile)) As String(,)
+            Return GenerateTable_Table(MyI, L)
+        End Function
+        ' GenerateTable(i, j) = v in the body indexes the table held in the local GenerateTable.
+        Private Shared Function GenerateTable_Table(ByRef MyI As ProjectInformation, ByRef L As List(Of Geotextile)) As String(,)
+            Dim GenerateTable As String(,)
             Dim n As Integer = L.Count
             GenerateTable = New String(5, n) {}
             Dim i As Integer = 0
@@ -758,6 +775,7 @@ Module MOD_Geogrids
                 GenerateTable(5, i) = Math.Round(X.J, MyI.RoundF + 1)
 
             Next
+            Return GenerateTable
         End Function
 
         ''' <summary>

@@ -76,7 +76,7 @@ Module MOD_HDPE_MATERIALS
             Next
 
             cL.ET = New List(Of ElasticityVsTime)
-            For Each e In Me.ET
+            For Each e As ElasticityVsTime In Me.ET
                 cL.ET.Add(e.Clone)
             Next
 

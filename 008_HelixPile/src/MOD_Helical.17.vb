@@ -279,21 +279,21 @@ Partial Module MOD_Helical
         ''' set, and it uses the loss stored for MyN.
         ''' </summary>
         Public Function Kaxial_Shaft(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef L As Double, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyI As ProjectInformation, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double, ByRef MyRES As MOD_HelicalPileResults.HelicalPileResults) As Double
-            Dim Ap As Double = H.A()
+            Dim Ap As Double = H.A
             Dim Dp As Double
             Dim tp As Double
-            Kaxial_Shaft = H.A()
+            Kaxial_Shaft = H.A
             ' A zero or negative length returns 0 instead of dividing by it.
             If L > 0 Then
                 ' The external pipe adds stiffness only along the part of the shaft within
                 ' Lexternal from the start.
                 If H.HasExternalPipe = True AndAlso Lpos <= Lexternal Then
-                    Kaxial_Shaft = H.ExternalPipe.A() + H.A()
+                    Kaxial_Shaft = H.ExternalPipe.A + H.A
                     ' The grout between the external pipe and the shaft is converted to an
                     ' equivalent steel area by scaling with Ec/E, so the sum stays in units of
                     ' shaft steel and the final multiply by H.E gives EA. For example, with Ec/E =
                     ' 0.15, 100 units of grout area count as 15 of steel.
-                    Dim A_Grout As Double = Math.PI / 4 * (H.ExternalPipe.Dp - H.ExternalPipe.Tp) ^ 2 - H.A()
+                    Dim A_Grout As Double = Math.PI / 4 * (H.ExternalPipe.Dp - H.ExternalPipe.Tp) ^ 2 - H.A
                     A_Grout *= H.Ec / H.E
                     Kaxial_Shaft += A_Grout
                     If OptIncludeAeff = True Then
@@ -305,7 +305,7 @@ Partial Module MOD_Helical
                     If H.HasExternalRC = True AndAlso Lpos <= Lexternal Then
                         Dim RC As Double
                         Dim LongBarsTot As Double
-                        Dim A_Grout As Double = H.RC.A - H.A()
+                        Dim A_Grout As Double = H.RC.A - H.A
                         ' Above LrcONLY (Lpos smaller than it) the shaft steel is dropped and the
                         ' whole RC area counts as concrete. The check only applies when LrcONLY is
                         ' positive.
@@ -344,7 +344,7 @@ Partial Module MOD_Helical
                             Else
                                 Dim Ap2 As Double = PipeA(Dp, tp, 6)
                                 Dim Av As Double = PipeA(H.Dp, H.Tp, 6)
-                                Kaxial_Shaft = H.A() * Ap2 / Av
+                                Kaxial_Shaft = H.A * Ap2 / Av
                             End If
 
                         End If

@@ -262,7 +262,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim M As Double = 1
                 Dim MT As Double = 1
                 M = HA.mTipBaseResistance
-                MT = HA.mTipBaseResistance()
+                MT = HA.mTipBaseResistance
                 ' When M is 1 nothing is applied, including the tension factor.
                 If M <> 1 Then
                     HRES.MyTipPlate.MyXML(MyN).Add_SimpleText("User adjustment factors for tip response:")

@@ -18,7 +18,7 @@ Partial Module MOD_ProjectManagement
 
             ' Incremented before each write, so the written IDs run 0, 1, 2 in list order.
             Dim i As Integer = -1
-            For Each e In exp
+            For Each e As GeneralExpense In exp
                 i += 1
                 e.WriteToXML(w, "GeneralExpense", i)
             Next
@@ -30,7 +30,7 @@ Partial Module MOD_ProjectManagement
             w.WriteAttributeString("ID", ID)
 
             Dim i As Integer = -1
-            For Each e In Me.EXP
+            For Each e As Expense In Me.EXP
                 e.WriteToXML(w, i)
             Next
             w.WriteEndElement()

@@ -359,7 +359,7 @@ Partial Module MOD_PyPile
             For n = 1 To PileNodes.Count
                 PileNodes(n - 1).recordPointLoad3D()
             Next
-            For e = 1 To PileElements.Count
+            For e As Integer = 1 To PileElements.Count
                 PileElements(e - 1).recordtrapezoidalLoad3D()
             Next
         End Sub

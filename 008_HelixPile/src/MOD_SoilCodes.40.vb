@@ -40,8 +40,8 @@ Partial Module MOD_SoilCodes
 
     Public Class AASHTO_LoadFactor
 
-        Public ValMax As Double
-        Public ValMin As Double
+        Public Property ValMax As Double
+        Public Property ValMin As Double
 
         ''' <summary>
         ''' Both fields are Doubles, so the copy shares nothing with the source.

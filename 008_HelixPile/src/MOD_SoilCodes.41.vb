@@ -47,7 +47,7 @@ Partial Module MOD_SoilCodes
             ' Every set gets exactly four combinations, indices 0 to 3, which the assignments
             ' below rely on. Existing combinations are discarded, but the set objects in the
             ' caller's list are reused.
-            For Each Pi In P
+            For Each Pi As PileResistanceFactors In P
                 Pi.PileRcombs.Clear()
                 i = 0
                 Do

@@ -54,7 +54,7 @@ Partial Module MOD_Stages
 
         ' Each list gets an extra slot at the new stage count before the shift below copies into
         ' it.
-        MOD_Supports.AddStageForSupports(DS.Supports, DS.Nstages)
+        AddStageForSupports(DS.Supports, DS.Nstages)
         If DS.HeelBlocks.Count > 0 Then
             Try
                 For i = 0 To DS.HeelBlocks.Count - 1
@@ -66,8 +66,8 @@ Partial Module MOD_Stages
         End If
 
 
-        MOD_LineLoads.AddStageForLineLoads(DS.LineLoads, DS.Nstages)
-        MOD_StripSurcharges.AddStageForSurcharges(DS.Surcharges, DS.Nstages)
+        DS.AddStageForLineLoads(DS.LineLoads, DS.Nstages)
+        DS.AddStageForSurcharges(DS.Surcharges, DS.Nstages)
         MOD_PrescribedConditions.PrescribedLoad.AddStage_PrescribedLoads(DS.PrescribedLoads)
         ' The shift is needed only when inserting before the last stage. When MyN equals the old
         ' count, the slots added above already sit at the end and nothing has to move.

@@ -44,7 +44,7 @@ Partial Module MOD_SteelBeamCalculator
 
 
             ' There is one entry per term of the ratio: axial, strong-axis and weak-axis.
-            Dim Index(2)() As String
+            Dim Index(2) As String
             Dim Symbol(), Subscript(), Superscript(), Prefix() As String
             Dim NumSymbol(), NumSubscript(), NumSuperscript(), NumPrefix() As String
 
@@ -145,7 +145,7 @@ L0:
             FCAPdes = System.Math.Max(FCAPdes, 0)
 
 
-            Dim Index(2)() As String
+            Dim Index(2) As String
             Dim Symbol(), Subscript(), Superscript(), Prefix() As String
             Dim NumSymbol(), NumSubscript(), NumSuperscript(), NumPrefix() As String
 
@@ -234,7 +234,7 @@ L0:
             FCAPdes = System.Math.Max(FCAPdes, 0)
 
 
-            Dim Index(2)() As String
+            Dim Index(2) As String
             Dim Symbol(), Subscript(), Superscript(), Prefix() As String
             Dim NumSymbol(), NumSubscript(), NumSuperscript(), NumPrefix() As String
 

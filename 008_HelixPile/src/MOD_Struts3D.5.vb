@@ -174,7 +174,7 @@ Partial Module MOD_Struts3D
                         ' the strut being placed on itself. If the tag is not found, NN2 keeps
                         ' node N2.
                         If EndConnectionItemTag <> Tag Then
-                            Dim StrARGETNEW As Strut3DD = MOD_Struts3D.ReturnFromTag(P3.Struts3D, EndConnectionItemTag)
+                            Dim StrARGETNEW As Strut3DD = Strut3DD.ReturnFromTag(P3.Struts3D, EndConnectionItemTag)
                             If Not IsNothing(StrARGETNEW) Then
                                 Dim NN1NEW As New NODE(False)
                                 Dim NN2NEW As New NODE(False)
@@ -246,7 +246,7 @@ Partial Module MOD_Struts3D
                 'IF GENERALTYPE =3 (NESTED) THEN STRUT FROM CONNECTION TO CONNECTION
 
                 If Me.StartConnectionItemTag <> Me.Tag Then
-                    Dim ss As Strut3DD = MOD_Struts3D.ReturnFromTag(P3.Struts3D, Me.StartConnectionItemTag)
+                    Dim ss As Strut3DD = Strut3DD.ReturnFromTag(P3.Struts3D, Me.StartConnectionItemTag)
 
                     If Not IsNothing(ss) Then
 
@@ -276,7 +276,7 @@ Partial Module MOD_Struts3D
                 End If
 
                 If Me.EndConnectionItemTag <> Me.Tag Then
-                    Dim ss As Strut3DD = MOD_Struts3D.ReturnFromTag(P3.Struts3D, Me.EndConnectionItemTag)
+                    Dim ss As Strut3DD = Strut3DD.ReturnFromTag(P3.Struts3D, Me.EndConnectionItemTag)
 
                     If Not IsNothing(ss) Then
                         Dim NN1NEW As New NODE(False)
@@ -474,14 +474,14 @@ Partial Module MOD_Struts3D
                 End If
 
             Else
-                Dim ssStart As Strut3DD = MOD_Struts3D.ReturnFromTag(STR3, Me.StartConnectionItemTag)
+                Dim ssStart As Strut3DD = Strut3DD.ReturnFromTag(STR3, Me.StartConnectionItemTag)
                 If ssStart IsNot Nothing Then
                     If ssStart.IsWithinElevation(WLS, Zlowest, DZ, STR3) Then
                         Return True
                     End If
                 End If
 
-                Dim ssEnd As Strut3DD = MOD_Struts3D.ReturnFromTag(STR3, Me.EndConnectionItemTag)
+                Dim ssEnd As Strut3DD = Strut3DD.ReturnFromTag(STR3, Me.EndConnectionItemTag)
                 If ssEnd IsNot Nothing Then
                     If ssEnd.IsWithinElevation(WLS, Zlowest, DZ, STR3) Then
                         Return True

@@ -59,7 +59,7 @@ Module MOD_SupportElementCalculator
             'Calculate the coefficients	 
             'Update the overall Factor Of Safety
             Try
-                PSC.AnalyzeRenveVo(P3, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, F.MyRes, BXX, Mymload, TRLOADgroup, True, False, Nothing)
+                PSC.AnalyzeDeepEX(P3, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, F.MyRes, BXX, Mymload, TRLOADgroup, True, False, Nothing)
             Catch ex As Exception
 
             End Try
@@ -191,7 +191,7 @@ Module MOD_SupportElementCalculator
             End If
             Try
                 'Calculate the coefficients, Update the overall Factor Of Safety, Pass results to the Output Matrix
-                PSC.AnalyzeOneStageRenveVo(P3, MyN, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_SIDE)
+                PSC.AnalyzeOneStageDeepEX(P3, MyN, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_SIDE)
             Catch ex As Exception
 
             End Try
@@ -259,7 +259,7 @@ Module MOD_SupportElementCalculator
                 ' returns only the stage arrays filled above.
                 F.MyPile.MyPile.MyPile.Li(0).NonHelicalIndex = F.Index
                 'Calculate the coefficients, Update the overall Factor Of Safety, Pass results to the Output Matrix
-                PSC.AnalyzeOneStageRenveVo(P3, MyN, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_Side)
+                PSC.AnalyzeOneStageDeepEX(P3, MyN, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_Side)
             Catch ex As Exception
 
             End Try
@@ -324,7 +324,7 @@ Module MOD_SupportElementCalculator
                     Try
                         Dim DR_Side As Integer = DS.Staging(WA).S(i).DR_Side
                         'Calculate the coefficients, Update the overall Factor Of Safety, Pass results to the Output Matrix
-                        PSC.AnalyzeOneStageRenveVo(P3, i, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_Side)
+                        PSC.AnalyzeOneStageDeepEX(P3, i, MySoils, DS, F.MyPile.MyPile.MyPile, ANPROF.H, RESULTS, BXX, Mymload, TRLOADgroup, True, False, Nothing, DR_Side)
                     Catch ex As Exception
 
                     End Try

@@ -407,6 +407,11 @@ Module MOD_SupportElementGroup
         ''' piles give Npile = 2 and rows 0 to 3. Returns Nothing when no group has a pile.
         ''' </summary>
         Public Shared Function CreateTableForSummaryAllStagesPiles(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation) As String(,)
+            Return CreateTableForSummaryAllStagesPiles_Table(L, MyI)
+        End Function
+        ' CreateTableForSummaryAllStagesPiles(i, j) = v in the body indexes the table held in the local CreateTableForSummaryAllStagesPiles.
+        Private Shared Function CreateTableForSummaryAllStagesPiles_Table(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation) As String(,)
+            Dim CreateTableForSummaryAllStagesPiles As String(,)
             If L Is Nothing Then Return Nothing
             If L.Count = 0 Then Return Nothing
             Dim Npile As Integer = -1
@@ -445,6 +450,7 @@ Module MOD_SupportElementGroup
                 End If
             Next
 
+            Return CreateTableForSummaryAllStagesPiles
         End Function
         ''' <summary>
         ''' Cell order must follow the header set in CreateTableForSummaryAllStagesPiles.
@@ -511,6 +517,11 @@ Module MOD_SupportElementGroup
         ''' at stage MyN.
         ''' </summary>
         Public Shared Function CreateTableForSummaryAllPilesForStage(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation, ByRef MyN As Integer) As String(,)
+            Return CreateTableForSummaryAllPilesForStage_Table(L, MyI, MyN)
+        End Function
+        ' CreateTableForSummaryAllPilesForStage(i, j) = v in the body indexes the table held in the local CreateTableForSummaryAllPilesForStage.
+        Private Shared Function CreateTableForSummaryAllPilesForStage_Table(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation, ByRef MyN As Integer) As String(,)
+            Dim CreateTableForSummaryAllPilesForStage As String(,)
             If L Is Nothing Then Return Nothing
             If L.Count = 0 Then Return Nothing
             Dim Npile As Integer = -1
@@ -546,6 +557,7 @@ Module MOD_SupportElementGroup
                     O.PopulatePileSummaryTableRow(CreateTableForSummaryAllPilesForStage, I, MyI, MyN)
                 End If
             Next
+            Return CreateTableForSummaryAllPilesForStage
         End Function
 
         ''' <summary>
@@ -776,6 +788,11 @@ Module MOD_SupportElementGroup
         ''' 4, so 15 columns and rows 0 to 5 including the header.
         ''' </summary>
         Public Shared Function CreateTableForSummaryAllPilesAllStages(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation) As String(,)
+            Return CreateTableForSummaryAllPilesAllStages_Table(L, MyI)
+        End Function
+        ' CreateTableForSummaryAllPilesAllStages(i, j) = v in the body indexes the table held in the local CreateTableForSummaryAllPilesAllStages.
+        Private Shared Function CreateTableForSummaryAllPilesAllStages_Table(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation) As String(,)
+            Dim CreateTableForSummaryAllPilesAllStages As String(,)
             If L Is Nothing Then Return Nothing
             If L.Count = 0 Then Return Nothing
             Dim Npile As Integer = -1
@@ -817,12 +834,18 @@ Module MOD_SupportElementGroup
 
                 End If
             Next
+            Return CreateTableForSummaryAllPilesAllStages
         End Function
         ''' <summary>
         ''' One row per pile at stage MyN. Column 3 holds Pall, and columns 4 and 5 hold the
         ''' compression and tension capacities.
         ''' </summary>
         Public Shared Function CreateTableForSummaryAllSPilesForStage(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation, ByRef MyN As Integer) As String(,)
+            Return CreateTableForSummaryAllSPilesForStage_Table(L, MyI, MyN)
+        End Function
+        ' CreateTableForSummaryAllSPilesForStage(i, j) = v in the body indexes the table held in the local CreateTableForSummaryAllSPilesForStage.
+        Private Shared Function CreateTableForSummaryAllSPilesForStage_Table(ByRef L As List(Of SupportElementGroup), ByRef MyI As ProjectInformation, ByRef MyN As Integer) As String(,)
+            Dim CreateTableForSummaryAllSPilesForStage As String(,)
             If L Is Nothing Then Return Nothing
             If L.Count = 0 Then Return Nothing
             Dim Npile As Integer = -1
@@ -861,6 +884,7 @@ Module MOD_SupportElementGroup
                     Next
                 End If
             Next
+            Return CreateTableForSummaryAllSPilesForStage
         End Function
 
 

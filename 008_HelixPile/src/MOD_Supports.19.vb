@@ -510,7 +510,7 @@ Partial Module MOD_Supports
             fTd = Esteel * (C * Temperature * BetaFactor)
             MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "temp", "E", "st", GREEK_Epsilon, "t", CStr(Math.Round(fTd, MyI.RoundF + 1)), MyI.UnitE)
             ' ConvFY turns stress times area into the force unit shown by UnitF.
-            FF = fTd * Ast * MyI.ConvFY()
+            FF = fTd * Ast * MyI.ConvFY
             MyXML.Add_TwoParameterMultiply("Thermal axial force F", "temp", GREEK_Sigma, "temp", "A", "st", CStr(Math.Round(FF, MyI.RoundF)), MyI.UnitF)
             ThermalStrutLoadEq = FF
 

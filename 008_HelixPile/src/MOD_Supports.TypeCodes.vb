@@ -1,10 +1,8 @@
 ' Support type and strut section codes at module level, as CalnotoCad/encapSupport.vb reads them
-' (the same numbers as Support.TYPE_* and the StrutSectionType_* constants).
+' (the same numbers as Support.TYPE_* and the StrutSectionType_* constants). Tieback, Strut and Slab are
+' read there as MOD_Supports.SupportType.*: as module members they would clash with the classes of those names.
 Partial Module MOD_Supports
-    Public Const Tieback As Integer = Support.TYPE_TIEBACK
-    Public Const Strut As Integer = Support.Type_STRUT
     Public Const Raker As Integer = Support.TYPE_RAKER
-    Public Const Slab As Integer = Support.TYPE_SLAB
     Public Const Fixed As Integer = Support.TYPE_FIXED
     Public Const Spring As Integer = Support.TYPE_SPRING
     Public Const WaleSupport As Integer = Support.TYPE_WALESUPPORT

@@ -113,7 +113,7 @@ Module MOD_TunnelInstallTemplate
             ' Written ahead of the templates. The reader accepts it in any order because it only
             ' matches on element name.
             x.WriteElementString("NextTagCounter", NextTagCounter)
-            For Each E In SP
+            For Each E As TunnelInstallTemplate In SP
                 counter += 1
                 E.WriteToXML(x, counter)
             Next
@@ -164,7 +164,7 @@ Module MOD_TunnelInstallTemplate
 
         Sub ModifyUnits(ByRef u As UnitConversion, ByVal DoRound As Boolean)
             If Not Me.T Is Nothing Then Me.T.ModifyUnits(u, DoRound)
-            For Each E In Me.Bolts
+            For Each E As SupportElement In Me.Bolts
                 E.ModifyUnits(u, DoRound, False, False)
             Next
 

@@ -265,7 +265,7 @@ Partial Module MOD_Tunnels
                         ' Spacing is the section width over the bar count, rounded to one more
                         ' decimal than RoundDX; e.g. Bf = 1 and N = 6 with RoundDX = 2 gives
                         ' 0.167.
-                        c.RStop(0).Space = Math.Round(c.Bf / c.RStop(0).N(), DS.ProjectInfo.RoundDX + 1)
+                        c.RStop(0).Space = Math.Round(c.Bf / c.RStop(0).N, DS.ProjectInfo.RoundDX + 1)
 
                         ' The first wire mesh takes the top bars; the second is replaced only when
                         ' exactly two meshes exist.
@@ -273,7 +273,7 @@ Partial Module MOD_Tunnels
 
                         If nuovo.WireMesh.Count = 2 Then
                             c.RSbot(0).UseSpacing = True
-                            c.RSbot(0).Space = Math.Round(c.Bf / c.RSbot(0).N(), DS.ProjectInfo.RoundDX + 1)
+                            c.RSbot(0).Space = Math.Round(c.Bf / c.RSbot(0).N, DS.ProjectInfo.RoundDX + 1)
                             nuovo.WireMesh.Item(1) = c.RSbot(0)
                         End If
 

@@ -165,7 +165,7 @@ Partial Module MOD_WallPerimeters
             Dim NODEDX As New List(Of NODE)
             ' The start vertices, in SEGS order, form the polygon outline, so the segments must
             ' run head to tail around the perimeter.
-            For Each E In SEGS
+            For Each E As WallSegment In SEGS
                 NODEDX.Add(E.GetStartVertexDX(P3.NODES, P3.NODES_VAR))
             Next
             Dim XC, YC As Double
@@ -175,7 +175,7 @@ Partial Module MOD_WallPerimeters
         End Function
         Public Function FindMinX(ByRef P3 As Project3D_Deep) As Double
             Dim NODEDX As New List(Of NODE)
-            For Each E In SEGS
+            For Each E As WallSegment In SEGS
                 NODEDX.Add(E.GetStartVertexDX(P3.NODES, P3.NODES_VAR))
             Next
             Dim MinX, MaxX, MinY, MaxY, mP, bP As Double

@@ -110,6 +110,11 @@ Module MOD_WallSegmentStressCheckResults
         End Sub
 
         Public Function GenerateSummaryTable(ByRef P3 As Project3D_Deep) As String(,)
+            Return GenerateSummaryTable_Table(P3)
+        End Function
+        ' GenerateSummaryTable(i, j) = v in the body indexes the table held in the local GenerateSummaryTable.
+        Private Function GenerateSummaryTable_Table(ByRef P3 As Project3D_Deep) As String(,)
+            Dim GenerateSummaryTable As String(,)
             Dim MyI As ProjectInformation = P3.GeneralInfo
             ' The first index is the column (0..7) and the second is the row. Rows 0 and 1 are
             ' headers, then one row per segment; 3 segments give ni = 2 and rows 0..4.
@@ -150,9 +155,15 @@ Module MOD_WallSegmentStressCheckResults
                 GenerateSummaryTable(7, k) = Math.Round(x.GetSTRmax, 3)
             Next
 
+            Return GenerateSummaryTable
         End Function
 
         Public Function GenerateSummaryTableAllPiles(ByRef P3 As Project3D_Deep, ByRef MyN As Integer) As String(,)
+            Return GenerateSummaryTableAllPiles_Table(P3, MyN)
+        End Function
+        ' GenerateSummaryTableAllPiles(i, j) = v in the body indexes the table held in the local GenerateSummaryTableAllPiles.
+        Private Function GenerateSummaryTableAllPiles_Table(ByRef P3 As Project3D_Deep, ByRef MyN As Integer) As String(,)
+            Dim GenerateSummaryTableAllPiles As String(,)
             Dim MyI As ProjectInformation = P3.GeneralInfo
             Dim ni As Integer = Me.RES.Count - 1
             Dim nj As Integer = 7
@@ -213,6 +224,7 @@ Module MOD_WallSegmentStressCheckResults
 
             End If
 
+            Return GenerateSummaryTableAllPiles
         End Function
 
 

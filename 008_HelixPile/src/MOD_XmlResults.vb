@@ -75,7 +75,7 @@ Module MOD_XmlResults
             w.WriteAttributeString("ID", ID)
             If L IsNot Nothing Then
                 Dim I As Integer = -1
-                For Each e In L
+                For Each e As MyXML_Result In L
                     I += 1
                     e.SaveToXML(w, I, "MyXML_Result")
                 Next
@@ -90,7 +90,7 @@ Module MOD_XmlResults
             w.WriteAttributeString("ID", ID)
             If L IsNot Nothing Then
                 Dim I As Integer = -1
-                For Each e In L
+                For Each e As MyXML_Result In L
                     I += 1
                     e.SaveToXML(w, I, "MyXML_Result")
                 Next

@@ -93,4 +93,40 @@ Partial Module MODgraphs
         Dim p As PointF = GraphPoint(MyG, Xo, Yo, x, y)
         DrawRotatedText(g, S, AngleDeg, CSng(p.X + dX), CSng(p.Y + dY), F, Brushes.Black)
     End Sub
+
+    ''' <summary>The series' mark at graph point (Px, Py).</summary>
+    Public Sub DrawMarkAtXYGR(ByRef g As Graphics, ByVal MyWidth As Integer, ByVal MyHeight As Integer, ByVal Xo As Double, ByVal Yo As Double,
+                              ByRef MyD As DataSeriesSettings, ByRef MyG As GraphSetting, ByVal Px As Double, ByVal Py As Double, Optional ByVal MyFont As Font = Nothing)
+        Dim p As PointF = GraphPoint(MyG, Xo, Yo, Px, Py)
+        If Single.IsNaN(p.X) OrElse Single.IsNaN(p.Y) OrElse Single.IsInfinity(p.X) OrElse Single.IsInfinity(p.Y) Then Return
+        DrawMarkGR(g, MyWidth, MyHeight, p.X, p.Y, MyD)
+    End Sub
+
+    ''' <summary>
+    ''' A double-headed arrow spanning graph X values x1 to x2 (mapped as DrawRectBoxOnGraphScale
+    ''' maps them) in a band of height H from pixel y, with S centred above it.
+    ''' </summary>
+    Public Sub DrawXaxisArrowsOnGraphScale(ByRef g As Graphics, ByVal S As String, ByVal MyFont As Font, ByVal MyB As Brush, ByVal MyPen As Pen, ByRef MyG As GraphSetting,
+                                           ByVal Xo As Integer, ByVal y As Integer, ByVal x1 As Double, ByVal x2 As Double, ByVal H As Integer)
+        Dim G1 As GraphSetting = MyG
+        Dim f As Func(Of Double, Single) =
+            Function(v As Double) As Single
+                Dim d As Double
+                If G1.LogScaleX Then
+                    d = If(G1.ReverseX, Math.Log10(G1.Xmax) - Math.Log10(v), Math.Log10(v) - Math.Log10(G1.Xmin))
+                Else
+                    d = If(G1.ReverseX, G1.Xmax - v, v - G1.Xmin)
+                End If
+                Return CSng(Xo + d * G1.ScaleX)
+            End Function
+        Dim a As Single = Math.Min(f(x1), f(x2)), b As Single = Math.Max(f(x1), f(x2))
+        Dim yl As Single = y + H * 0.75F, hd As Single = Math.Min(6, (b - a) / 3)
+        g.DrawLine(MyPen, a, yl, b, yl)
+        g.DrawLine(MyPen, a, yl, a + hd, yl - hd / 2) : g.DrawLine(MyPen, a, yl, a + hd, yl + hd / 2)
+        g.DrawLine(MyPen, b, yl, b - hd, yl - hd / 2) : g.DrawLine(MyPen, b, yl, b - hd, yl + hd / 2)
+        g.DrawLine(MyPen, a, y + H * 0.5F, a, y + H) : g.DrawLine(MyPen, b, y + H * 0.5F, b, y + H)
+        Using sf As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Far}
+            g.DrawString(S, MyFont, MyB, New RectangleF(a - 50, y - H, b - a + 100, H * 1.5F), sf)
+        End Using
+    End Sub
 End Module

@@ -461,7 +461,7 @@ Partial Module MODsoils
             ReDim Preserve Iused(i1 + m1 + 1)
             m2 = m1
             For i = 0 To m2
-                Iused(i1 + i + 1) = DS.LayerLines(i).Index()
+                Iused(i1 + i + 1) = DS.LayerLines(i).Index
             Next
         End If
     End Sub

@@ -282,13 +282,13 @@ Partial Module MODwater
                 bry1 = Pw(i, j).Y 'Current node being checked
                 bry2 = Pw(i, j + 1).Y 'Reset values to be "one node up"
                 If Pw(i, j).X <= DS.Staging(0).MyWall.X Then
-                    ySurface = Y_water(MyN, MyST.Water, Pw(i, j).X, DS.Staging(0).MyWall.X)
+                    ySurface = MODwater.Y_water(MyN, MyST.Water, Pw(i, j).X, DS.Staging(0).MyWall.X)
                     ySurface_L = Y_Surface(MyN, Pw(i, j).X, MyST, DS.Staging(0).MyWall, P3, False)
                 ElseIf Pw(i, j).X > DS.Staging(0).MyWall.X And Pw(i, j).X <= DS.Staging(1).MyWall.X Then
-                    ySurface = Y_water(MyN, MyST.Water, Pw(i, j).X, DS.Staging(0).MyWall.X)
+                    ySurface = MODwater.Y_water(MyN, MyST.Water, Pw(i, j).X, DS.Staging(0).MyWall.X)
                     ySurface_L = Y_Surface(MyN, Pw(i, j).X, MyST, DS.Staging(0).MyWall, P3, False)
                 ElseIf Pw(i, j).X > DS.Staging(1).MyWall.X Then
-                    ySurface = Y_water(MyN, MySTR.Water, Pw(i, j).X, DS.Staging(1).MyWall.X)
+                    ySurface = MODwater.Y_water(MyN, MySTR.Water, Pw(i, j).X, DS.Staging(1).MyWall.X)
                     ySurface_L = Y_Surface(MyN, Pw(i, j).X, MySTR, DS.Staging(1).MyWall, P3, False)
                 End If
                 ySurface_R = ySurface

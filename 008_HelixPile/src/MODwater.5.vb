@@ -375,7 +375,7 @@ Partial Module MODwater
     ''' <param name="Xwall">Current wall X coordinate</param>
     ''' <returns>Water elevation corresponding to the given soil profile node number on the given X side of the Wall</returns>
     ''' <remarks></remarks>
-    Public Function Water_EL(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByVal X As Double, ByVal Xwall As Double, ByRef STtransient As Stage) As Double
+    Public Function Water_EL(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByVal X As Double, Optional ByVal Xwall As Double = Double.MaxValue, Optional ByRef STtransient As Stage = Nothing) As Double
         Dim zw As Double            ' water elevation
         ' A point exactly at the wall position counts as the left side.
         If X <= Xwall Then
@@ -420,7 +420,7 @@ Partial Module MODwater
     End Function
 
 
-    Public Function Water_EL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As DesignSection, ByRef ReturnGWTindex As Integer, ByRef STtransient As Stage) As Double  ' at x is point lies to left or right
+    Public Function Water_EL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As DesignSection, Optional ByRef ReturnGWTindex As Integer = 0, Optional ByRef STtransient As Stage = Nothing) As Double  ' at x is point lies to left or right
 
         Dim i As Integer
         Dim ProfileIndex As Integer

@@ -688,7 +688,7 @@ Partial Module ModBorings
                 ' Points on or beyond the section's left or right limit can have only their
                 ' elevation edited.
                 If PT(nP).X <= XMin Or PT(nP).X >= XMax Then EnableX = False
-                Call New FRM_Coordinates(PT(nP).X, PT(nP).Y, EnableX, True, XMin, XMax, ZMin, ZMax, nDES)
+                With New FRM_Coordinates(PT(nP).X, PT(nP).Y, EnableX, True, XMin, XMax, ZMin, ZMax, nDES) : End With
             End If
         End Sub
         ''' <summary>
@@ -699,7 +699,7 @@ Partial Module ModBorings
                 Dim N As Integer = PT.GetUpperBound(0)
                 If nP > N Then Exit Sub
                 'now PTS are all defined    
-                Call New FRM_Coordinates(PT(nP).X, PT(nP).Y, EnableX, True, Xmin, Xmax, Zmin, Zmax, nDES)
+                With New FRM_Coordinates(PT(nP).X, PT(nP).Y, EnableX, True, Xmin, Xmax, Zmin, Zmax, nDES) : End With
             End If
         End Sub
     End Class

@@ -17,7 +17,7 @@ Partial Public Class SoilData
         Dim Allowed() As Integer = If(IsClay, {3, 4, 6}, If(IsSilt, {2}, If(IsRock, {5}, {0, 1})))
         If Array.IndexOf(Allowed, CInt(S.PYmodel)) < 0 Then S.PYmodel = If(IsClay, 6, If(IsSilt, 2, If(IsRock, 5, 1)))
         Dim M As Integer = S.PYmodel
-        For Each R As Elegant.Ui.RadioButton In {RB_PYpile_Model_Sand_API, RB_PYpile_Model_Sand_Reese, RB_PYpile_Model_SILT, RB_PYpile_Model_ClayNW,
+        For Each R As System.Windows.Forms.RadioButton In {RB_PYpile_Model_Sand_API, RB_PYpile_Model_Sand_Reese, RB_PYpile_Model_SILT, RB_PYpile_Model_ClayNW,
                                                   RB_PYpile_Model_ClayW, RB_PYpile_Model_RockWeak, RB_PYpile_Model_ClaySoft}
             R.Checked = (CStr(R.Tag) = CStr(M))
         Next

@@ -14,7 +14,7 @@ Partial Public Class SoilData
         ' Chiamata richiesta da Progettazione Windows Form.
         InitializeComponent()
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
-        InitFormLocale()
+        InitFormLocale(Me)
 
         'Add control and form text to Localization XML
         Dim xEl As XmlElement
@@ -121,7 +121,7 @@ Partial Public Class SoilData
         ' Chiamata richiesta da Progettazione Windows Form.
         InitializeComponent()
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
-        InitFormLocale()
+        InitFormLocale(Me)
 
         nSectionCur = nSectionCur1
 

@@ -399,7 +399,7 @@ Public Class TunnelSegmentResults
         w.WriteAttributeString("ID", ID)
 
         Dim i As Integer = -1
-        For Each e In L
+        For Each e As TunnelSegmentResults In L
             i = i + 1
             e.WriteToXML(w, i)
         Next

@@ -197,7 +197,7 @@ Friend Class reinforcedConcreteLining
         cp.Styp = Me.Styp
         cp.conventional2layer = Me.conventional2layer
         cp.WireMesh.Clear()
-        For io = 0 To Me.WireMesh.Count - 1
+        For io As Integer = 0 To Me.WireMesh.Count - 1
             cp.WireMesh.Add(WireMesh.Item(io))
         Next
         cp.steelrebarId = Me.steelrebarId
@@ -253,7 +253,7 @@ Friend Class reinforcedConcreteLining
         ' Upper bound Count - 1 gives an empty array when the mesh is empty. Clones are written,
         ' so serialising leaves WireMesh untouched.
         Dim ReinforcementsetsArray(WireMesh.Count - 1) As ReinforcementSet
-        For io = 0 To WireMesh.Count - 1
+        For io As Integer = 0 To WireMesh.Count - 1
             ReinforcementsetsArray(io) = WireMesh.Item(io).clone
         Next
         WriteReinforcementSetsToXML(v, "reinMesh", "array", ReinforcementsetsArray)

@@ -89,10 +89,10 @@ Public Class slabSection
         ' panel
         Dim pan(3) As pointLornetia
         ' The drawing is centred on tf / 2, while calcProperties places the top face at 0.
-        pan(0) = New pointLornetia(-W / 2, tf / 2)
-        pan(1) = New pointLornetia(W / 2, tf / 2)
-        pan(2) = New pointLornetia(W / 2, -tf / 2)
-        pan(3) = New pointLornetia(-W / 2, -tf / 2)
+        pan(0) = New pointLornetia(-W / 2, tf / 2, 0)
+        pan(1) = New pointLornetia(W / 2, tf / 2, 0)
+        pan(2) = New pointLornetia(W / 2, -tf / 2, 0)
+        pan(3) = New pointLornetia(-W / 2, -tf / 2, 0)
         sectionGraphics.drawFillPolygon(secline, Brushes.LightGray, pan, scale)
         sectionGraphics.RenderInPicture(graphics)
     End Sub

@@ -45,13 +45,13 @@ Friend Class encapSupport
     Friend Function getTypeName() As String
         ' Maps Type to a label, and any unknown type gives "Other".
         Select Case thisSupport.Type
-            Case MOD_Supports.Tieback
+            Case MOD_Supports.SupportType.Tieback
                 Return "Tieback"
-            Case MOD_Supports.Strut
+            Case MOD_Supports.SupportType.Strut
                 Return "Strut"
             Case MOD_Supports.Raker
                 Return "Raker"
-            Case MOD_Supports.Slab
+            Case MOD_Supports.SupportType.Slab
                 Return "Slab"
             Case MOD_Supports.Fixed
                 Return "Fixed"
@@ -71,12 +71,12 @@ Friend Class encapSupport
     ''' </summary>
     Friend Function getName(ByVal parentDS As encapDesignSection) As String
         Select Case thisSupport.Type
-            Case MOD_Supports.Tieback
+            Case MOD_Supports.SupportType.Tieback
                 Dim thisTieback As MOD_Tiebacks.Tieback
                 thisTieback = parentDS.arrayRefs.rTiebacks(thisSupport.Index)
                 Return thisTieback.Name
 
-            Case MOD_Supports.Strut, MOD_Supports.Raker
+            Case MOD_Supports.SupportType.Strut, MOD_Supports.Raker
                 Select Case thisSupport.StrutSectionType
                     Case MOD_Supports.StrutHydraulic
                         Dim thisStrut As MOD_HydraulicStruts.HydraulicStrut
@@ -92,7 +92,7 @@ Friend Class encapSupport
                         Return thisStrut.Name
                 End Select
 
-            Case MOD_Supports.Slab
+            Case MOD_Supports.SupportType.Slab
                 Dim thisSlab As MOD_ConcreteSections.ConcreteSection
                 thisSlab = parentDS.arrayRefs.rSlabs(thisSupport.Index)
                 Return thisSlab.Name
@@ -110,13 +110,13 @@ Friend Class encapSupport
     Friend Function getSupportHeight(ByRef parentDS As encapDesignSection) As Double
         Select Case thisSupport.Type
             'tiebacks
-            Case MOD_Supports.Tieback
+            Case MOD_Supports.SupportType.Tieback
                 Dim thisTieback As MOD_Tiebacks.Tieback
                 thisTieback = parentDS.arrayRefs.rTiebacks(thisSupport.Index)
                 Dim dX As Double = parentDS.convDXtoBig(thisTieback.Dfix)
                 Return dX
             'struts dirette
-            Case MOD_Supports.Strut, MOD_Supports.Raker, MOD_Supports.WaleSupport
+            Case MOD_Supports.SupportType.Strut, MOD_Supports.Raker, MOD_Supports.WaleSupport
                 Select Case thisSupport.StrutSectionType
                     Case MOD_Supports.StrutHydraulic
                         Dim thisStrut As MOD_HydraulicStruts.HydraulicStrut
@@ -134,7 +134,7 @@ Friend Class encapSupport
                         Dim dX As Double = parentDS.convDXtoBig(thisStrut.D)
                         Return dX
                 End Select
-            Case MOD_Supports.Slab
+            Case MOD_Supports.SupportType.Slab
                 Dim thisSlab As MOD_ConcreteSections.ConcreteSection
                 thisSlab = parentDS.arrayRefs.rSlabs(thisSupport.Index)
                 Dim dX As Double = parentDS.convDXtoBig(thisSlab.H)
@@ -180,7 +180,7 @@ Friend Class encapSupport
         End If
 
         Select Case thisSupport.Type
-            Case MOD_Supports.Strut
+            Case MOD_Supports.SupportType.Strut
                 rotation += 180
                 ' When a single wall is drawn, strut and slab arrows are placed at the cut-off
                 ' line instead of at the support point.
@@ -189,7 +189,7 @@ Friend Class encapSupport
                 End If
             Case MOD_Supports.Raker
                 rotation += 180
-            Case MOD_Supports.Slab
+            Case MOD_Supports.SupportType.Slab
                 rotation += 180
                 If nWalls <> 2 Then
                     p1.x = cutOffX
@@ -202,7 +202,7 @@ Friend Class encapSupport
 
             Case MOD_Supports.WaleSupport
                 rotation += 180
-            Case MOD_Supports.Tieback
+            Case MOD_Supports.SupportType.Tieback
         End Select
 
         If thisSupport.WallIndex = 1 Then
@@ -246,7 +246,7 @@ Friend Class encapSupport
             Select Case thisSupport.Type
                 ' Struts and slabs put both arrows on the same point. Other types place the end
                 ' arrow Lfree further along the rotated direction.
-                Case MOD_Supports.Strut, MOD_Supports.Slab
+                Case MOD_Supports.SupportType.Strut, MOD_Supports.SupportType.Slab
                     p2 = p1.clone
                 Case Else
                     p2 = p1.themA_deg(rotation, thisSupport.Lfree)
@@ -312,7 +312,7 @@ Friend Class encapSupport
 
 
         Select Case thisSupport.Type
-            Case MOD_Supports.Tieback
+            Case MOD_Supports.SupportType.Tieback
                 Dim flagCutOff As Boolean = False
                 Dim flagCutFree As Boolean = False
                 Dim flagCutFix As Boolean = False
@@ -523,7 +523,7 @@ Friend Class encapSupport
                     blck.addLine(scnt)
                 End If
 
-            Case MOD_Supports.Strut
+            Case MOD_Supports.SupportType.Strut
                 Dim LfreeDraw As Double = thisSupport.Lfree
                 Dim dTranslate As Double
                 If thisSupport.WaleBeamIndex >= 0 Then
@@ -602,7 +602,7 @@ Friend Class encapSupport
                 End If
 
 
-            Case MOD_Supports.Slab
+            Case MOD_Supports.SupportType.Slab
                 Dim ptP0 As New sVertexType(locX, locZ, 0)
                 Dim thisSlab As MOD_ConcreteSections.ConcreteSection = parentDS.arrayRefs.rSlabs(thisSupport.Index)
                 Dim hplate As Double = parentDS.convDXtoBig(thisSlab.H)

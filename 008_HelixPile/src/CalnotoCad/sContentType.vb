@@ -580,7 +580,7 @@ Namespace CalnotoCad
             color = col
         End Sub
 
-        Friend Sub addRow(stringArray As String())
+        Friend Sub addRow(ParamArray stringArray As String())
             tableContents.Add(stringArray)
         End Sub
         Friend Function getHeight() As Double
@@ -607,7 +607,7 @@ Namespace CalnotoCad
                         line.draw(surf, caller, scale)
                     Next
                 End If
-                For Each text In texts
+                For Each text As sTextType In texts
                     text.draw(surf, caller, scale)
                 Next
 
@@ -697,7 +697,7 @@ Namespace CalnotoCad
             For Each line In lines
                 block.addLine(line)
             Next
-            For Each text In texts
+            For Each text As sTextType In texts
                 block.addLabel(text)
             Next
             Return block
