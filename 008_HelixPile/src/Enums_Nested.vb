@@ -716,7 +716,7 @@ Partial Module MODsoils
             HoekBrownMOD = 0
         End Enum
         Public Enum enumSoilType
-            ROCK = 0
+            ROCK = 5 ' Soil.SoilType number of rock (PointIsInRock tests SoilType = 5)
         End Enum
     End Class
     Public Enum eSoilType

@@ -366,7 +366,7 @@ Partial Module MOD_COST
             If (nLayers = 1) Then
                 iLayer = 1
                 'Check layer 1
-                If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = Soil.SoilType.Rock Then
+                If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = SoilType.Rock Then
                     MyTopElev = B.MyLayers(iLayer).EL
                     MyBotElev = MyI.Bottom
                     ' This layer contains the anchor head. The overlap runs from the head down to
@@ -391,7 +391,7 @@ Partial Module MOD_COST
                 For iLayer = 1 To nLayers - 1
 
                     'Check layers 2 to Nbored - 1
-                    If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = Soil.SoilType.Rock Then
+                    If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = SoilType.Rock Then
                         ' Layers are 1-based. A layer's bottom is the next layer's EL, and the
                         ' last layer ends at MyI.Bottom.
                         MyTopElev = B.MyLayers(iLayer).EL
@@ -410,7 +410,7 @@ Partial Module MOD_COST
                 '*   Last Layer
                 iLayer = nLayers
                 'Check the last layer
-                If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = Soil.SoilType.Rock Then
+                If P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = SoilType.Rock Then
                     MyTopElev = B.MyLayers(iLayer).EL
                     MyBotElev = MyI.Bottom
                     If (MyTopElev >= ZTopY) And (MyBotElev < ZTopY) Then
@@ -430,7 +430,7 @@ Partial Module MOD_COST
                 If (nLayers = 1) Then
                     MyTopElev = B.MyLayers(1).EL
                     MyBotElev = MyI.Bottom
-                    If (ZTopY <= MyTopElev) And (P3.Soils(B.MyLayers(1).LayerIndx).SoilType = Soil.SoilType.Rock) Then
+                    If (ZTopY <= MyTopElev) And (P3.Soils(B.MyLayers(1).LayerIndx).SoilType = SoilType.Rock) Then
                         Calculate_TiebackRock_L = Lfree + Lfix
                     Else
                         Calculate_TiebackRock_L = 0.0#
@@ -441,7 +441,7 @@ Partial Module MOD_COST
                         'Check layers 2 to Nbored - 1
                         MyTopElev = B.MyLayers(iLayer).EL
                         MyBotElev = B.MyLayers(iLayer + 1).EL
-                        If (ZTopY <= MyTopElev) And (ZTopY > MyBotElev) And (P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = Soil.SoilType.Rock) Then
+                        If (ZTopY <= MyTopElev) And (ZTopY > MyBotElev) And (P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = SoilType.Rock) Then
                             Calculate_TiebackRock_L = Lfree + Lfix
                             Exit Function
                         End If
@@ -452,7 +452,7 @@ Partial Module MOD_COST
 
                     MyTopElev = B.MyLayers(iLayer).EL
 
-                    If (ZTopY <= MyTopElev) And (P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = Soil.SoilType.Rock) Then
+                    If (ZTopY <= MyTopElev) And (P3.Soils(B.MyLayers(iLayer).LayerIndx).SoilType = SoilType.Rock) Then
                         Calculate_TiebackRock_L = Lfree + Lfix
 
                     End If

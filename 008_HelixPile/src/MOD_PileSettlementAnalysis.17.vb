@@ -347,7 +347,7 @@ Partial Module MOD_PileSettlementAnalysis
                 For i As Integer = IFIXint + 1 To SP.X.GetUpperBound(0)
                     Dim sht As Double = StressPointDistanceFromStart(i, SP)
                     '<--new method
-                    Dim mypipe As NonHelicalSection = Nothing
+                    Dim mypipe As ParentSection = Nothing
                     Dim TEMPDIST As Double = 0
                     Dim TEMPLOC As Integer
                     Dim R As Single = 0

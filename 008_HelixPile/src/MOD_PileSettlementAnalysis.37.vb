@@ -403,7 +403,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If mySection.HasExternalCasing Then
                         plugged = 2
                     End If
-                    If mySection.Type = MOD_ConcreteSections.ConcreteSection.section.Steel AndAlso Not mySection.SteelSecHasConc Then
+                    If mySection.Type = WALL_Sec.STEELSection AndAlso Not mySection.SteelSecHasConc Then
                         plugged = 2
                     End If
                     ' The larger of the shaft and fin diameters is used. For example, shaft

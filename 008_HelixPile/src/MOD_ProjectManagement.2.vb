@@ -140,7 +140,7 @@ Partial Module MOD_ProjectManagement
         Dim s As String
         Dim i, j As Integer
         Dim k As Integer
-        Dim PS As ProjectSection
+        Dim PS As Object ' (type ProjectSection not in the code; PS is unused)
         GE = New GeneralExpense
         j = e.IndexOf(vbNewLine, n)
         s = e.Substring(n, j - n)

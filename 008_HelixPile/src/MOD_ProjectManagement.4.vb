@@ -61,7 +61,7 @@ Partial Module MOD_ProjectManagement
                 N_F = N_F + 1
                 TESTO = TESTO & READER & vbCrLf
             Loop
-            ENT = Smart_DecimalStringReplace(TESTO, ".")
+            Smart_DecimalStringReplace(TESTO, ".")
 
             A = (TESTO.Length <> 0)
         Catch ex As Exception
@@ -241,7 +241,7 @@ Partial Module MOD_ProjectManagement
                 N_F = N_F + 1
                 TESTO = TESTO & READER & vbCrLf
             Loop
-            ENT = Smart_DecimalStringReplace(TESTO, ".")
+            Smart_DecimalStringReplace(TESTO, ".")
             A = (TESTO.Length <> 0)
         Catch ex As Exception
         End Try

@@ -52,7 +52,7 @@ Partial Module MOD_PyPile
             'creo il pile elements
             Dim pileElements1 As New List(Of FEgenericBeam3D)
             Dim secListPile As New List(Of FEfibersection)
-            Dim graphicpile As New List(Of DataVisualization.Graphics3DbeamSection)
+            Dim graphicpile As New List(Of Graphics3DbeamSection)
             Dim myEleBeams As List(Of FEbeamEuler3D)
             Dim Li As List(Of Lsection)
             'pile elements

@@ -117,7 +117,7 @@ Partial Public Class PyPile
             ' N = 4, I = 1 gives f = 2.667, so node 3 gets 0.667 and node 2 gets 0.333.
             Dim indsFicticious As Double = I / (N - 1) * stress.X.GetUpperBound(0) ' ficticious fraction index
             Dim indsUP As Integer = Ceiling(I / (N - 1) * stress.X.GetUpperBound(0))
-            Dim indsLOW As Integer = Floor(I / (N - 1) * stress.X.GetUpperBound(0))
+            Dim indsLOW As Integer = Math.Floor(I / (N - 1) * stress.X.GetUpperBound(0))
             Dim UPcoeff As Double = (indsUP - indsFicticious)
             Dim LOWcoeff As Double = (indsFicticious - indsLOW)
             ' When f is a whole number, both weights are 0. Setting UPcoeff to 1 takes the exact
@@ -169,7 +169,7 @@ Partial Public Class PyPile
         For I = 0 To N - 1
             Dim indsFicticious As Double = I / (N - 1) * stressFEM.X.GetUpperBound(0) ' ficticious fraction index
             Dim indsUP As Integer = Ceiling(I / (N - 1) * stressFEM.X.GetUpperBound(0))
-            Dim indsLOW As Integer = Floor(I / (N - 1) * stressFEM.X.GetUpperBound(0))
+            Dim indsLOW As Integer = Math.Floor(I / (N - 1) * stressFEM.X.GetUpperBound(0))
             Dim UPcoeff As Double = (indsUP - indsFicticious)
             Dim LOWcoeff As Double = (indsFicticious - indsLOW)
             ' A whole-number fraction would give zero weights; this takes the exact FEM node
@@ -222,7 +222,7 @@ Partial Public Class PyPile
 
             Dim indsFicticious As Double = I / (N - 1) * stress.X.GetUpperBound(0) ' ficticious fraction index
             Dim indsUP As Integer = Ceiling(I / (N - 1) * stress.X.GetUpperBound(0))
-            Dim indsLOW As Integer = Floor(I / (N - 1) * stress.X.GetUpperBound(0))
+            Dim indsLOW As Integer = Math.Floor(I / (N - 1) * stress.X.GetUpperBound(0))
             Dim UPcoeff As Double = (indsUP - indsFicticious)
             Dim LOWcoeff As Double = (indsFicticious - indsLOW)
             If indsUP = indsLOW Then UPcoeff = 1

@@ -24,7 +24,7 @@ Partial Module ModBorings
         'General Boring Functions
         '**************************************************************************************
         '**************************************************************************************
-        Public Sub GenerateEquivalentBoringAtX(ByRef MyN As Integer, ByRef X As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Btemp As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Function GenerateEquivalentBoringAtX(ByRef MyN As Integer, ByRef X As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Btemp As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep) As MOD_BoringClass.Boring
             '**************************************************************************************
             'this sub is meant to generate a temporary boring from the intersection of all soil
             'stratigraphies across the design section. This is useful to plot all stratigraphies as in 
@@ -69,7 +69,8 @@ Partial Module ModBorings
                 Btemp.MyLayers(nL).Ko = Ko_nOCR(MySoils(LIndex(nZ)), Btemp.MyLayers(nL).OCR)
             Next nL
 
-        End Sub
+            Return Btemp
+        End Function
         Public Sub GenerateEquivalentBoringAtX_SpecificEL(ByRef MyN As Integer, ByRef X As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Btemp As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef ySurface As Double)
             '**************************************************************************************
             'this sub is meant to generate a temporary boring from the intersection of all soil

@@ -681,7 +681,7 @@ Class Pier
     Public Sub drawDeformed(ByVal ho As Double, ByVal camera As Object, ByRef scale As Double, ByVal xm As Double, ByVal ym As Double, ByVal zm As Double)
 
         For ik = 0 To Me.Bents.Count - 1
-            Me.Bents(ik).drawDeformed(ho, camera, scale)
+            Me.Bents(ik).drawDeformed(ho, scale, camera)
         Next
 
         If Not MonolithicConnectionL Then

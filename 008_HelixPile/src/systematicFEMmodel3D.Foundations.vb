@@ -193,7 +193,7 @@ Partial Class systematicFEMmodel3D
     Function ListOfPileElements(ByRef p As MOD_Helical.Helical_Pile) As List(Of FEbeamEuler3D)
         ListOfPileElements = New List(Of FEbeamEuler3D)
         Dim eleCount As Integer = -1
-        For Each E As MOD_Helical.Lsection In p.Li
+        For Each E As Lsection In p.Li
             Dim s As ParentSection = CType(MOD_3D_Project.Project3D.NonHelicalSections(E.NonHelicalIndex), ParentSection)
 
             Dim ConvI4 As Double = System.Math.Pow(MOD_3D_Project.Project3D.GeneralInfo.ConvDX, 4)

@@ -1,0 +1,181 @@
+' Tests of 008_HelixPile through its own code: one test per job (project file, new project and its
+' analysis, SPT estimate, CFA pile friction, p-y curve, plate settlement, pile-cap punching with its
+' calculation report), then the rules and error paths these rest on.
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.Serialization
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports HelixPile.MOD_DesignSection
+Imports HelixPile.MOD_PileSettlementAnalysis
+Imports HelixPile.MOD_Pile_CFA
+Imports HelixPile.MOD_RCsolver_Calculations
+Imports HelixPile.MOD_XmlResults
+Imports HelixPile.MODprojectInfo
+Imports Xunit
+
+Public Class HelixPileTests
+
+    ' The start's steps before a project exists (FRM_Main.New): the program folder, the unit tables,
+    ' then the default project of File > New ("No" = hard coded project), without its view tab.
+    Private Shared Sub NewProject()
+        ModMain.ParentDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "\"
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
+        GC.SuppressFinalize(frm) ' never built, so never disposed
+        Dim args As Object() = {Project3D.DesignSections, True, False, Project3D}
+        GetType(FRM_Main).GetMethod("CreateNewProject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, args)
+        Project3D.DesignSections = CType(args(0), DesignSection())
+    End Sub
+
+    <Fact>
+    Public Sub ProjectSavedToHelxOpensWithItsData()
+        ' File > Save (SaveXMLFileProject) then File > Open (GetFromXML, as OpenAFile does).
+        NewProject()
+        Project3D.DesignSections(0).Name = "Pier 7"
+        Project3D.Soils(4).FR = 33.5
+        Project3D.Borings(1).Name = "B-12"
+        Dim file As String = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N") & ".HELX")
+        Try
+            SaveXMLFileProject(file)
+            Project3D.DesignSections(0).Name = "changed"
+            Project3D.Soils(4).FR = 20
+            Project3D.Borings(1).Name = "changed"
+            GetFromXML(file)
+            Assert.Equal("Pier 7", Project3D.DesignSections(0).Name)
+            Assert.Equal(33.5, Project3D.Soils(4).FR)
+            Assert.Equal("B-12", Project3D.Borings(1).Name)
+            Assert.Equal(1, Project3D.DesignSections(0).PileSupports.Count)
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NewProjectAnalysisGivesHelicalPileCapacities()
+        ' Calculate (FRM_Main.PerformAllCalcs): the default helical pile in the default fill
+        ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
+        NewProject()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = True ' the lateral module's licensed state, set here
+        Dim ds = Project3D.DesignSections(0)
+        ds.CalculateDesignSection(Project3D.Soils, 0, Project3D)
+        Assert.True(ds.IsCalculated)
+        Dim res = ds.PileSupports(0).MyRes
+        Assert.True(res.PultGEO(0) > 0)
+        Assert.True(res.PultGEOtension(0) > 0)
+        Assert.True(res.PultGEO(0) >= res.PallGEO(0))
+    End Sub
+
+    <Fact>
+    Public Sub SptBlowCountIsNormalisedByLiaoWhitman()
+        ' Estimate (N1)60 (ESTform_N60): N (ER/60) (pa/sve)^0.58, metric pa = 98 kPa.
+        ' N = 20, ER = 60, sve = 49: 20 * 1 * 2^0.58 = 20 * 1.49485 = 29.897.
+        Dim pa As Double = 0
+        Assert.Equal(29.897, MODsoils.Soil_EST_N60_LiaoWhitman(20, 49, 60, 2, pa), 3)
+        Assert.Equal(98.0, pa)
+    End Sub
+
+    <Fact>
+    Public Sub N60StressAdjustmentCapsCnAndRefusesBadStress()
+        ' Cn = sqrt(100/sve) capped at 2: sve1 = 10 gives 3.16 -> 2, sve2 = 100 gives 1, so 10 -> 20.
+        Assert.Equal(20.0, MODsoils.AdjustN60ByStress(10, 10, 100), 9)
+        ' From 200 to 50: Cn 0.7071 / 1.4142, so 10 -> 5.
+        Assert.Equal(5.0, MODsoils.AdjustN60ByStress(10, 200, 50), 9)
+        Assert.Throws(Of ArgumentException)(Function() MODsoils.AdjustN60ByStress(10, 0, 100))
+        Assert.Throws(Of ArgumentException)(Function() MODsoils.AdjustN60ByStress(-1, 100, 100))
+    End Sub
+
+    <Fact>
+    Public Sub CfaPileShaftFrictionInSandFollowsGec8()
+        ' CFA pile side resistance in sand (FHWA GEC 8), US units (ksf): fines 5%, 50% well graded:
+        ' intercept 1.0 * 0.5 = 0.5, fs = 0.1 * 20 + 0.5 = 2.5 (below the cap 3.4 + 0.5 = 3.9).
+        Dim m As New FHWA_CFA_Methods
+        Dim us As New ProjectInformation : us.UnitSystem = 1
+        Assert.Equal(2.5, m.FHWA_DDpiles_fs_N60_SandsSilts(20, us, 5, 2, 50), 9)
+    End Sub
+
+    <Fact>
+    Public Sub CfaFrictionRulesForSiltsHighNAndGrading()
+        Dim m As New FHWA_CFA_Methods
+        Dim us As New ProjectInformation : us.UnitSystem = 1
+        ' Silt (fines 20%): no intercept; N60 80 is capped at 50: 0.1 * 50 = 5 -> limit 4.4.
+        Assert.Equal(4.4, m.FHWA_DDpiles_fs_N60_SandsSilts(80, us, 20, 2, 0), 9)
+        ' Silt, N60 30: 0.1 * 30 + 0 = 3.0.
+        Assert.Equal(3.0, m.FHWA_DDpiles_fs_N60_SandsSilts(30, us, 20, 2, 0), 9)
+        ' Clean sand, grading over 100% is clamped to 1: cap 4.4, 0.1 * 45 + 1.0 = 5.5 -> 4.4;
+        ' grading 0%: intercept 0 and cap 3.4, 0.1 * 45 = 4.5 -> 3.4.
+        Assert.Equal(4.4, m.FHWA_DDpiles_fs_N60_SandsSilts(45, us, 5, 2, 150), 9)
+        Assert.Equal(3.4, m.FHWA_DDpiles_fs_N60_SandsSilts(45, us, 5, 2, 0), 9)
+    End Sub
+
+    <Fact>
+    Public Sub SoftClayPyCurveUltimateResistanceFollowsMatlock()
+        ' Lateral p-y (PyPile's ClayMatlock layer): pu = min(9 cu D, cu D (3 + g'z/cu + s/cu + J z/D)).
+        ' cu 20, g 18, J 0.5, D 0.5, layer from 0: at 2 below the top 10 * (3 + 1.8 + 0 + 2) = 68 < 90.
+        Dim clay As New ClayMatlock
+        clay.inputClayMatlock(-100, 0, -20, 20, 0, 18, 0.5, 0.01, False)
+        Assert.Equal(68.0, CDbl(clay.Pu(-2, 0.5, 0)), 3)
+        ' y50 = 2.5 e50 D = 2.5 * 0.01 * 0.5.
+        Assert.Equal(0.0125, CDbl(clay.y50(-2, 0.5)), 6)
+    End Sub
+
+    <Fact>
+    Public Sub MatlockDeepFlowLimitAndStrainDefault()
+        Dim clay As New ClayMatlock
+        ' e50 0 falls back to 0.02: y50 = 2.5 * 0.02 * 0.5 = 0.025.
+        clay.inputClayMatlock(-100, 0, -20, 20, 0, 18, 0.5, 0, False)
+        Assert.Equal(0.025, CDbl(clay.y50(-10, 0.5)), 6)
+        ' At 10 below: 10 * (3 + 9 + 10) = 220 > 9 * 20 * 0.5 = 90, so the flow-around limit governs.
+        Assert.Equal(90.0, CDbl(clay.Pu(-10, 0.5, 0)), 3)
+        ' Sloping ground theta 10: alpha = 0.00005*100 + 0.114 + 0.9887 = 1.1077 -> 99.693.
+        Assert.Equal(99.693, CDbl(clay.Pu(-10, 0.5, 10)), 2)
+    End Sub
+
+    <Fact>
+    Public Sub PlateSettlementFollowsElasticCircularFooting()
+        ' Plate load-settlement (SetPYresponse_Plate): s = (pi/4) (q/E) D (1 - v^2) 0.85.
+        ' q 200, E 5000, D 0.5, v 0.5: 0.785398 * 0.04 * 0.5 * 0.75 * 0.85 = 0.0100138.
+        Dim calc As New PileAnalysisCalculator
+        Assert.Equal(0.0100138, CDbl(calc.CircularFooting_Settlement(200, 5000, 0.5, 0.5)), 6)
+        ' No stiffness: no settlement instead of a division by zero.
+        Assert.Equal(0.0, CDbl(calc.CircularFooting_Settlement(200, 0, 0.5, 0.5)))
+    End Sub
+
+    <Fact>
+    Public Sub PileCapPunchingStressIsReportedWithItsSteps()
+        ' Pile cap punching (SlabStripGenerator.CalculatePunchingCapacitiesAndChecks), ACI 318-19:
+        ' phi vc = 0.75 * 4 sqrt(fc psi); fc 4 ksi = 4000 psi -> 3 * 63.2456 = 189.737 psi = 0.189737 ksi.
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US") ' as the start sets it
+        Dim us As New ProjectInformation : us.UnitSystem = 1
+        Dim report As New MyXML_Result
+        Assert.Equal(0.189737, New RCsolver().ACI_318_2019_PunchingShearStressVc(4, report, us), 6)
+        ' The calculation report (its rows feed the printed report) shows the converted strength.
+        Dim lines As New List(Of String)
+        report.AddToListOfString(lines)
+        Assert.Equal(3, lines.Count)
+        Assert.Contains("= 4000  psi", lines(0))
+        Assert.Contains("189.74", lines(1))
+    End Sub
+
+    <Fact>
+    Public Sub ReportTableLinesJoinCellsAndEscapeQuotes()
+        ' A results table S(column, row) becomes one line per row, cells joined by four spaces,
+        ' with an apostrophe turned into a backtick (it would end the v='' attribute).
+        Dim report As New MyXML_Result
+        Dim t(1, 1) As String
+        t(0, 0) = "Plate" : t(1, 0) = "Q (kips)"
+        t(0, 1) = "10'' plate" : t(1, 1) = "42.5"
+        report.Add_Table(t, "Plate capacities")
+        Dim lines As New List(Of String)
+        report.AddToListOfString(lines)
+        Assert.Equal(3, lines.Count)
+        Assert.Contains("Plate capacities", lines(0))
+        Assert.Contains("Plate    Q (kips)", lines(1))
+        Assert.Contains("10`` plate    42.5", lines(2))
+        ' A missing table adds nothing, not even its title.
+        report.Add_Table(Nothing, "Empty")
+        lines.Clear() : report.AddToListOfString(lines)
+        Assert.Equal(3, lines.Count)
+    End Sub
+End Class
