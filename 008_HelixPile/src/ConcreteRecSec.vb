@@ -688,25 +688,25 @@ Partial Friend Class ConcreteRecSec
         Return {vertexId + 0, vertexId + 1, vertexId + 2, vertexId + 3}
     End Function
     Public Function SectionColors(ByVal color)
-        Dim sectioncolors((4 * 3) - 1) As Single 'with the RGB values for the vertices of the rectangle
+        Dim sectColors((4 * 3) - 1) As Single 'with the RGB values for the vertices of the rectangle
         'DEFINED FROM BOTTOM LEFT ANTICLOCKWISE first bottom left etc...
         If color = 0 Then
             For i = 1 To 4
                 ' Grey shading varies by corner. For corners 1 to 4 the values are about 0.825,
                 ' 0.893, 0.825 and 0.663.
-                sectioncolors((3 * i) - 3) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
-                sectioncolors((3 * i) - 2) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
-                sectioncolors((3 * i) - 1) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
+                sectColors((3 * i) - 3) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
+                sectColors((3 * i) - 2) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
+                sectColors((3 * i) - 1) = 0.6627450980392157 + Math.Sin(i * PI / 4) * 0.23
             Next
         Else
             For i = 1 To 4
                 ' Red-only colouring. Corner 1 gives about 0.651.
-                sectioncolors((3 * i) - 3) = 0.7 - Math.Cos(i * 2 * PI / 33) * 0.05
-                sectioncolors((3 * i) - 2) = 0
-                sectioncolors((3 * i) - 1) = 0
+                sectColors((3 * i) - 3) = 0.7 - Math.Cos(i * 2 * PI / 33) * 0.05
+                sectColors((3 * i) - 2) = 0
+                sectColors((3 * i) - 1) = 0
             Next
         End If
-        Return sectioncolors
+        Return sectColors
     End Function
 
     Public Function SideIndices(ByVal vertexId)

@@ -195,7 +195,7 @@ Partial Module MOD_Helical
 End Module
 Partial Module MOD_HelicalPileAnalysisSettings
     Public Enum TorqueFactorProfileType
-        NO_PROFILE = 0
+        NO_PROFILE = -1 ' no torque profile: TorqueFactorProfile >= 0 selects one
     End Enum
 End Module
 Partial Module MOD_ImportCPT

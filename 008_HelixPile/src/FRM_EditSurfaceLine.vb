@@ -279,7 +279,7 @@ Public Class FRM_EditSurfaceLine
             e.Cancel = True
             Exit Sub
         Else
-            Call e.Row.Index()
+            Dim rowIndex As Integer = e.Row.Index
         End If
 
 

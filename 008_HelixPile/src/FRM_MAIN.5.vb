@@ -256,7 +256,7 @@ Partial Public Class FRM_Main
                 Dim strcount As Integer = -1
                 ' Tabs are matched by caption against the section name. With duplicate names the
                 ' first matching tab wins, and a new view is opened only when none match.
-                For Each atp As TabPage In TabControlDesignSection.TabPages
+                For Each atp As System.Windows.Forms.TabPage In TabControlDesignSection.TabPages
                     strcount += 1
                     If atp.Text = SectionCheckForExist Then
                         atp.Focus()

@@ -2,7 +2,7 @@
 ''' Calculation review of a support: the rows of its critical XML result are written as an HTML
 ''' page (path\calcFile) and shown in a browser window.
 ''' </summary>
-Public Class FRM_XMLcalcReview
+Friend Class FRM_XMLcalcReview
     Inherits Form
 
     Public Sub New(ByVal nDesignSection As Integer, ByVal R As MOD_XmlResults.MyXML_Result, ByVal path As String, ByVal calcFile As String)

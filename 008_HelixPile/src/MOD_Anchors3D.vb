@@ -2434,8 +2434,8 @@ L0:
             Dim my_Gamma_B_tempR As Double = 1.0
             Dim my_Gamma_ST_tempR As Double = 1.0
 
-            Dim FS_Live = Project3D.Concrete(DS.ConcCodeIndex).FS_Live
-            Dim FS_Dead = Project3D.Concrete(DS.ConcCodeIndex).FS_Dead
+            Dim FS_Live = MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex).FS_Live
+            Dim FS_Dead = MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex).FS_Dead
 
             Dim Q_SKIN As Double = 1.0
             ' The skin factor stays 1.0 unless the stage uses a soil code or multiple codes.
@@ -2454,8 +2454,8 @@ L0:
             ' whichever values were already set.
             Try
                 If DS.Staging(0).S(iST).SoilCode_Use = True Then
-                    my_Gamma_B_tempR = Project3D.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).PileR(2).GammaB(Project3D.SoilCodes(DS.Staging(0).S(MyN).SoilCode_Index).S(DS.Staging(0).S(iST).SoilCode_Case).RcombPiles)
-                    my_Gamma_ST_tempR = Project3D.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).PileR(2).GammaST(Project3D.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).S(DS.Staging(0).S(iST).SoilCode_Case).RcombPiles)
+                    my_Gamma_B_tempR = MOD_SoilCodes.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).PileR(2).GammaB(MOD_SoilCodes.SoilCodes(DS.Staging(0).S(MyN).SoilCode_Index).S(DS.Staging(0).S(iST).SoilCode_Case).RcombPiles)
+                    my_Gamma_ST_tempR = MOD_SoilCodes.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).PileR(2).GammaST(MOD_SoilCodes.SoilCodes(DS.Staging(0).S(iST).SoilCode_Index).S(DS.Staging(0).S(iST).SoilCode_Case).RcombPiles)
                 End If
 
                 ' Multiple codes take precedence over a single soil code, since they are applied

@@ -1551,19 +1551,19 @@ Module MOD_CrossSectionPlan
                                             listOfdrawfenceobject.Add(New DrawFenceObject(mypoint3, listoffencediagrams(jk).ItemName, listoffencediagrams(jk).MyBrush, listoffencediagrams(jk).MyPen, listoffencediagrams(jk).SoilDBId, listoffencediagrams(jk)))
                                             listoffencediagrams(jk).isconectedtotheleft = True
                                         Else
-                                            Dim p3 As Double = -999
+                                            Dim pp3 As Double = -999
                                             ' Orders the tips by descending elevation, from top to
                                             ' bottom.
                                             For h = 0 To toaddup.Count - 1
                                                 For jh = h + 1 To toaddup.Count - 1
-                                                    If toaddup.Item(h).Y < toaddup.Item(jh).Y And toaddup.Item(jh).X <> p3 Then
+                                                    If toaddup.Item(h).Y < toaddup.Item(jh).Y And toaddup.Item(jh).X <> pp3 Then
                                                         Dim pbuffer As PointF
                                                         pbuffer = toaddup.Item(h)
                                                         toaddup.Item(h) = toaddup.Item(jh)
                                                         toaddup.Item(jh) = pbuffer
                                                     End If
                                                     If jh = toaddup.Count - 1 Then
-                                                        p3 = toaddup.Item(h).X
+                                                        pp3 = toaddup.Item(h).X
                                                     End If
 
                                                 Next
@@ -1790,7 +1790,7 @@ Module MOD_CrossSectionPlan
                                     pointtoconectadd(3).X = pointtoconectadd(3).X + ((FenceDiagramtoplength * ((listoffencediagrams(lchar3.Item(lchar3.Count - 1 - 1)).PointTopLeft.X) - pointtoconectadd(3).X)) / 100)
                                     Dim ytestp1 As Double = listoffencediagrams.Item(lchar2.Item(lchar2.Count - 2) + 1).PoinTopRight.Y
                                     Dim ytestp2 As Double = listoffencediagrams.Item(lchar2.Item(lchar2.Count - 1) - 1).PoinBottomRight.Y
-                                    Dim p3 As Double = m2 * pointtoconectadd(3).X + b2
+                                    Dim pp3 As Double = m2 * pointtoconectadd(3).X + b2
                                     Dim p2 As Double = m1 * pointtoconectadd(3).X + b1
                                     Dim p4 As Double = m2 * pointtoconectadd(2).X + b2
                                     Dim p1 As Double = m1 * pointtoconectadd(2).X + b1
@@ -1804,7 +1804,7 @@ Module MOD_CrossSectionPlan
                                         ' down to p4). Example: ytestp1 60, ytestp2 40, a band
                                         ' from 58 to 38 and a corner at 50 give 58 - (20/20)·(60 -
                                         ' 50) = 48.
-                                        pointtoconectadd(3).Y = m1 * pointtoconectadd(3).X + b1 - ((((p2) - (p3)) / (ytestp1 - ytestp2)) * (ytestp1 - pointtoconectadd(3).Y))
+                                        pointtoconectadd(3).Y = m1 * pointtoconectadd(3).X + b1 - ((((p2) - (pp3)) / (ytestp1 - ytestp2)) * (ytestp1 - pointtoconectadd(3).Y))
                                     End If
                                     If Not jk = lchar2.Item(lchar2.Count - 1) - 1 Then
                                         pointtoconectadd(2).Y = m1 * pointtoconectadd(2).X + b1 - ((((p1) - (p4)) / (ytestp1 - ytestp2)) * (ytestp1 - pointtoconectadd(2).Y))
@@ -1859,20 +1859,20 @@ Module MOD_CrossSectionPlan
                                         listOfdrawfenceobject.Add(New DrawFenceObject(mypoint3, listoffencediagrams(jk).ItemName, listoffencediagrams(jk).MyBrush, listoffencediagrams(jk).MyPen, listoffencediagrams(jk).SoilDBId, listoffencediagrams(jk)))
                                         listoffencediagrams(jk).isconectedtotheleft = True
                                     Else
-                                        Dim p3 As Double = 0
+                                        Dim pp3 As Double = 0
                                         Dim listofPointF As New List(Of PointF)
                                         ' Orders the tips from top to bottom before searching for
                                         ' the segments the box corners fall on.
                                         For h = 0 To listp.Count - 1
                                             For jh = h + 1 To listp.Count - 1
-                                                If listp.Item(h).Y < listp.Item(jh).Y And listp.Item(jh).X <> p3 Then
+                                                If listp.Item(h).Y < listp.Item(jh).Y And listp.Item(jh).X <> pp3 Then
                                                     Dim pbuffer3 As PointF
                                                     pbuffer3 = listp.Item(h)
                                                     listp.Item(h) = listp.Item(jh)
                                                     listp.Item(jh) = pbuffer3
                                                 End If
                                                 If jh = listp.Count - 1 Then
-                                                    p3 = listp.Item(h).X
+                                                    pp3 = listp.Item(h).X
                                                 End If
                                             Next
                                         Next

@@ -187,7 +187,7 @@ Partial Module MOD_DesignSection
             Dim myBeam As New MOD_SteelBeams.SteelBeam
             ' The beam check starts with Cb, CmX, CmY, Kx and Ky at 1.0 and without self weight.
             Dim BmCheck As New MOD_SteelBeams.Beam_Check With {.AnA = 0.0, .AnB = 0.0, .Cb = 1.0, .CmX = 1.0, .CmY = 1.0, .Kx = 1.0, .Ky = 1.0,
-                                        .UseAngleA = False, .AnB = 0.0, .IncludeWeight = False}
+                                        .UseAngleA = False, .IncludeWeight = False}
             Dim MatID As Integer
             Dim ERR As New MOD_SteelWorld.SteelWorld
 

@@ -155,13 +155,13 @@ PLOTMstring:
             End If
         End Sub
         Public Sub MoveBuildingForTopoAtGround(ByRef nDTM As sDtm)
-            Dim VtoSearch As New sDtmVertexL
+            Dim VtoSearch As New ValriLix.Dtm.sDtmVertexL
             Dim TFmin As Double
             Dim BFIND As Boolean
             If Me.Walls.Count = 0 Then
                 VtoSearch.x = AveLocation.X
                 VtoSearch.y = AveLocation.Y
-                Dim TF As List(Of sDtmTriangleL) = nDTM.FindTriangleContainingPointInRange(VtoSearch, True, nDTM.VertexSearchRange)
+                Dim TF As List(Of ValriLix.Dtm.sDtmTriangleL) = nDTM.FindTriangleContainingPointInRange(VtoSearch, True, nDTM.VertexSearchRange)
                 If TF IsNot Nothing Then
                     If TF.Count > 0 Then
                         Dim FT As Double = nDTM.InterpolatePointElevationInTriangle(VtoSearch.x, VtoSearch.y, TF(0).id)
@@ -177,7 +177,7 @@ PLOTMstring:
             Else
                 VtoSearch.x = AveLocation.X
                 VtoSearch.y = AveLocation.Y
-                Dim TF As List(Of sDtmTriangleL) = nDTM.FindTriangleContainingPointInRange(VtoSearch, True, nDTM.VertexSearchRange)
+                Dim TF As List(Of ValriLix.Dtm.sDtmTriangleL) = nDTM.FindTriangleContainingPointInRange(VtoSearch, True, nDTM.VertexSearchRange)
                 If TF IsNot Nothing Then
                     If TF.Count > 0 Then
                         TFmin = nDTM.InterpolatePointElevationInTriangle(VtoSearch.x, VtoSearch.y, TF(0).id)
@@ -187,7 +187,7 @@ PLOTMstring:
                 ' With walls, the base goes to the lowest ground elevation among the centre point
                 ' and every wall foot.
                 For Each W As ExtrudedWall In Me.Walls
-                    Dim VW As New sDtmVertexL
+                    Dim VW As New ValriLix.Dtm.sDtmVertexL
                     VW.x = W.Foot.x
                     VW.y = W.Foot.y
                     TF = nDTM.FindTriangleContainingPointInRange(VW, True, nDTM.VertexSearchRange)

@@ -68,7 +68,7 @@ Partial Module MOD_Helical
 					y2 = Y1 - ry - LQ * Math.Sin(Rad2)
 					x3 = X1 + rx - LQ * Math.Cos(Rad2)
 					y3 = Y1 + ry - LQ * Math.Sin(Rad2)
-					g.DrawLine(MyPen, x2, y2, x3, y3)
+					g.DrawLine(MyPen, CSng(x2), CSng(y2), CSng(x3), CSng(y3))
 					If OptShowInTension = False Then
 						Ns = "q= " & CStr(Math.Round(MyQ, 2)) & GeneralInfo.UnitS & ", Nq= " & CStr(Math.Round(nQ(MyN), 2)) & ", F= " & CStr(Math.Round(CAPGEO(MyN), GeneralInfo.RoundF)) & GeneralInfo.UnitF
 						If OptPlaceTextAtBottom Then
@@ -118,7 +118,7 @@ Partial Module MOD_Helical
 					y2 = Y1 - ry - LQ * Math.Sin(RAD)
 					x3 = X1 + rx - LQ * Math.Cos(RAD)
 					y3 = Y1 + ry - LQ * Math.Sin(RAD)
-					g.DrawLine(MyPen, x2, y2, x3, y3)
+					g.DrawLine(MyPen, CSng(x2), CSng(y2), CSng(x3), CSng(y3))
 					Ns = "F= " & CStr(Math.Round(MyQ, GeneralInfo.RoundF)) & GeneralInfo.UnitF
 					g.DrawString(Ns, MyFont, Brushes.Red, x3, y3)
 					'arrow

@@ -60,18 +60,18 @@ Partial Module MOD_ImportDingo
             Finally
                 ' Clean up COM objects
                 If worksheet IsNot Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
                 End If
 
                 If workbook IsNot Nothing Then
                     ' Closed without saving, so no prompt appears and nothing is written back.
                     workbook.Close(False)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
                 End If
 
                 If excelApp IsNot Nothing Then
                     excelApp.Quit()
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(excelApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
                 End If
 
                 ' Forcing collection and pending finalizers releases remaining COM wrappers so the

@@ -41,7 +41,7 @@ Partial Module MOD_ImportDingo
                 ' compared with the full disc area of pD, both rounded to 3 places. A match means
                 ' the area describes a solid section, so a default wall of 1.0, or 1.9 when pD
                 ' exceeds 20, is used instead of deriving one.
-                If Math.Round(p.ShaftArea * 10000, 3) = Math.Round(pD ^ 2 * Math.PI / 4, 3) Then
+                If Math.Round(CDbl(p.ShaftArea * 10000), 3) = Math.Round(pD ^ 2 * Math.PI / 4, 3) Then
                     pWT = 1.0
                     If pD > 20 Then pWT = 1.9
                 Else

@@ -1448,7 +1448,7 @@ Partial Module MOD_ImportDingo
                 If Not String.IsNullOrEmpty(locationId) Then
                     ' Matches the first parameter, in list order, whose ID contains locationId
                     ' anywhere in it, not only an exact ID.
-                    Dim locationParam = d.Parameters.FirstOrDefault(Function(p) p.ID.Contains(locationId))
+                    Dim locationParam = d.Parameters.FirstOrDefault(Function(p) p.GeologyCode.Contains(locationId))
 
                     If locationParam IsNot Nothing Then
                         ' Use location-specific parameter
@@ -1459,8 +1459,8 @@ Partial Module MOD_ImportDingo
                 ' Then try a general parameter for mainCode
                 If Not String.IsNullOrEmpty(mainCode) Then
                     ' Find a generic parameter by code
-                    Dim genericParam = d.Parameters.FirstOrDefault(Function(p) (p.ID.StartsWith(mainCode) OrElse p.ID = mainCode) AndAlso
-                                                                  (p.Condition Is Nothing OrElse p.Condition.Contains("General")))
+                    Dim genericParam = d.Parameters.FirstOrDefault(Function(p) (p.GeologyCode.StartsWith(mainCode) OrElse p.GeologyCode = mainCode) AndAlso
+                                                                  (p.Remarks Is Nothing OrElse p.Remarks.Contains("General")))
 
                     ' The generic parameter is applied after the location one, so where both set
                     ' the same property the generic value is the one that stays.

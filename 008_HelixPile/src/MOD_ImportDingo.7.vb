@@ -450,7 +450,7 @@ Partial Friend Module MOD_ImportDingo
 
                 ' Determine reference elevation from DingoLocation if available
                 Dim refElevation As Double = 0.0
-                Dim loc = d.Locations.Find(Function(l) l.LocationId = LogId)
+                Dim loc = d.Locations.Find(Function(l) l.Id = LogId)
                 ' A GroundLevel that is present but does not parse gives 0; it does not fall back
                 ' to ProjectInfo.Reference.
                 If loc IsNot Nothing AndAlso Not String.IsNullOrEmpty(loc.GroundLevel) Then

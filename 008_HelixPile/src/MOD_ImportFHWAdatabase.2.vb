@@ -27,7 +27,7 @@ Partial Module MOD_ImportFHWAdatabase
             Try
                 ' Only the first exploration record with a matching name supplies coordinates and
                 ' elevation.
-                Dim matchingBoring = projectData.Borings.FirstOrDefault(Function(b) b.ExplorationName = exploration_group.Key)
+                Dim matchingBoring = projectData.Borings.FirstOrDefault(Function(b) b.BoringName = exploration_group.Key)
                 Dim newBoring = New Boring(False, False)
                 newBoring.Name = exploration_group.Key
                 ' Only layer 0 is kept; it ends up holding the ground-surface elevation. Soil

@@ -295,8 +295,8 @@ Partial Module MOD_ProjectManagement
         Select Case nGEN
             Case 0
 
-                WPR = C.C_WALL.FactorPR
-                W0 = C.C_WALL.FactorM
+                WPR = C.C_WALL.f
+                W0 = C.C_WALL.m
                 Use_SF = C.C_WALL.Use_SizeFactors
                 DNA1 = C.C_WALL.DoNotAllowLessThan1
                 Select Case MyW.WallType
@@ -380,8 +380,8 @@ Partial Module MOD_ProjectManagement
             Case 1 'EXC STANDARD
                 ' For nSUB above 1, Use_SF stays False and EFF_S is just EFF_A.
                 If nSUB <= 1 Then
-                    WPR = C.C_EXC.FactorPR
-                    W0 = C.C_EXC.FactorM
+                    WPR = C.C_EXC.f
+                    W0 = C.C_EXC.m
                     ORC = Hexc
                     Phi = C.C_EXC.ST_D
                     Use_SF = CBool(C.C_EXC.Use_Sizefactors)

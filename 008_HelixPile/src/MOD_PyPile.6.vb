@@ -184,7 +184,7 @@ Partial Module MOD_PyPile
                 restrictedNodes(i - 1).recordNode3D()
             Next
             For i = 1 To restrictedNodes.Count
-                restrictedNodes(i - 1).recordfixity3D()
+                restrictedNodes(i - 1).recordfixity3D(1, 1, 1, 1, 1, 1)
             Next
 
             ' A free head restrains only the sixth DOF. A fixed head also restrains the fourth and
@@ -202,20 +202,20 @@ Partial Module MOD_PyPile
                 ' PY element i pairs with pile node i, so PYElements must not outnumber PileNodes.
                 ' Nodes above Depth0 get a spring without soil material ids.
                 If PileNodes(i - 1).z <= Depth0 Then ' to avoid creating infinite PY springs for nodes that can not be in compression for the Pz springs to be anchored to
-                    PYElements(i - 1).recordZeroElement3D(matId:=matid + 2 * (i - 1) + 1, matIdy:=matid + 2 * (i - 1) + 2, theta:=theta, planangle:=planAngle)
+                    PYElements(i - 1).recordZeroElement3D(matid + 2 * (i - 1) + 1, matid + 2 * (i - 1) + 2, theta, planAngle)
                 Else
 
-                    PYElements(i - 1).recordZeroSpring3D(theta:=theta, planangle:=planAngle)
+                    PYElements(i - 1).recordZeroSpring3D(theta, planAngle)
                 End If
 
             Next
 
             For i = 2 To PileNodes.Count
-                If PZElements(i - 1).enable = True Then PZElements(i - 1).recordZeroElement(PZElements(i - 1).matId, mode:=3, theta:=theta, planangle:=planAngle)
+                If PZElements(i - 1).enable = True Then PZElements(i - 1).recordZeroElement(PZElements(i - 1).matId, 3, theta, planAngle)
             Next
 
             For i = 1 To PZPlateElements.Count
-                If PZPlateElements(i - 1).enable = True Then PZPlateElements(i - 1).recordZeroElement(PZPlateElements(i - 1).matId, mode:=3, theta:=theta, planangle:=planAngle)
+                If PZPlateElements(i - 1).enable = True Then PZPlateElements(i - 1).recordZeroElement(PZPlateElements(i - 1).matId, 3, theta, planAngle)
             Next
 
             If lateralinfo.IncludePdeltaEffects Then
@@ -313,7 +313,7 @@ Partial Module MOD_PyPile
                 Dim numpile1 As Single = PYElements.Count + 1
                 Dim numpile2 As Single = PYElements.Count + PileElements.Count + 1
                 ' NumSteps equals the number of DX entries written to disphist.out.
-                recordPushoverANalysis3D(dof:=1, Vdirection:=pushoverdir + 1, numpoint1:=numpile1, numpoint2:=numpile2, NumSteps:=lateralinfo.DX.GetUpperBound(0) + 1, VDir:=pushoverdir, CustomTolernce:=lateralinfo.UseCustomTolerance, CustomTolerncePercent:=lateralinfo.CustomTolerancePercent)
+                recordPushoverANalysis3D(1, pushoverdir + 1, numpile1, numpile2, lateralinfo.DX.GetUpperBound(0) + 1, pushoverdir, lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent)
 
 
 

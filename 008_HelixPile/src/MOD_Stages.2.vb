@@ -164,7 +164,7 @@ Partial Module MOD_Stages
             ' with 5 and 8 stages give 8.
             Try
                 For ST = 0 To P3.DesignSections.GetUpperBound(0)
-                    nST_deep = Max(nST_deep, P3.DesignSections(ST).GetNumberOfStages)
+                    nST_deep = Math.Max(nST_deep, P3.DesignSections(ST).GetNumberOfStages)
                 Next
 
             Catch ex As Exception

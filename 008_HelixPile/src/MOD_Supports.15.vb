@@ -32,7 +32,7 @@ Partial Module MOD_Supports
             Dim Xmax As Double = Math.Max(RL.Xi(0), RL.Xi(LLup))
             Dim Xmin As Double = Math.Min(RL.Xi(0), RL.Xi(LLup))
             If L.X < Xmin Or L.X > Xmax Then Exit Sub
-            For index = 0 To LLup - 1
+            For index As Integer = 0 To LLup - 1
                 ' Ends count as inside, and the test works whichever way Xi runs.
                 If Math.Min(RL.Xi(index), RL.Xi(index + 1)) > L.X Or Math.Max(RL.Xi(index + 1), RL.Xi(index)) < L.X Then Continue For
                 Dim Zz As Double = Mod_Math.Find_VALinBetweenX(L.X, RL.Xi(index), RL.Zi(index), RL.Xi(index + 1), RL.Zi(index + 1))

@@ -214,7 +214,7 @@ Partial Module MOD_Tiebacks
             Dim BetaR As Double = MyTB.Angle * Math.PI / 180.0#
             Dim conv As Double = 12.0#
             conv = DS.ProjectInfo.ConvLD
-            Dim convs As Double = DS.ProjectInfo.ConvS
+            Dim convs As Double = 1.0# / DS.ProjectInfo.ConvC
             Dim itmax As Integer
             Dim toll1, dz0, deltaLfix, deltaQ, zini, toll2, Qi, ValC, ValA As Double
             Dim iter, iterF As Integer

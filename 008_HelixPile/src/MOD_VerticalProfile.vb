@@ -123,6 +123,7 @@ Module MOD_VerticalProfile
         Public TYPE_GENERAL As Integer = 0
         Public Const TYPE_GENERAL_LINE As Integer = 0
         Public Const TYPE_CURVE_SINGLE As Integer = 1
+        Public Const GENERAL_PROFILE_LINE As Integer = TYPE_GENERAL_LINE, GENERAL_PROFILE_CURVE As Integer = TYPE_CURVE_SINGLE
         Public Radius As Double = 0
         Public Function Clone() As VerticalAlignmentLine
             Dim mReturn As New VerticalAlignmentLine

@@ -107,7 +107,7 @@ Partial Module MOD_Wales3D
             WS2.LoadingPatterns.Clear()
             If LoadingPatterns IsNot Nothing Then
                 Dim ii1 As Integer = LoadingPatterns.Count - 1
-                For Each n1 In LoadingPatterns
+                For Each n1 As WaleLoadingPattern In LoadingPatterns
                     ' Each pattern is rebuilt field by field, so the copy's patterns are separate
                     ' objects from the source's.
                     Dim n2 As New WaleLoadingPattern

@@ -617,7 +617,7 @@ EX1:
                     ' ValueRec is text and is converted to a number here, so a non-numeric value
                     ' throws.
                     W.ValueRec *= ChangeUnits
-                    W.ValueRec = Math.Round(W.ValueRec, DX_Rnd)
+                    W.ValueRec = Math.Round(CDbl(W.ValueRec), DX_Rnd)
 
                 End If
             End If

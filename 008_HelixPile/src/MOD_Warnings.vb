@@ -34,7 +34,7 @@ Partial Module MOD_Warnings
         Else
             DS.MyWarnings.Clear()
         End If
-        If DS.ProjectInfo = Nothing Then
+        If IsNothing(DS.ProjectInfo) Then
         End If
 
         'Test the pre-warnings

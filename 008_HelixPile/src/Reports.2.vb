@@ -85,7 +85,7 @@ Partial Module Reports
                     Case 62
                         reportLocal = references()
                     Case 63
-                        reportLocal = codes()
+                        reportLocal = SubReport.codes()
                     Case 64
                         reportLocal = generalAssumptions()
                     Case 65
@@ -184,7 +184,7 @@ Partial Module Reports
                             reportLocal = soilLayersForHelicals()
 
                         Case 7
-                            reportLocal = soilTypes(dsIndex)
+                            reportLocal = SubReport.soilTypes(dsIndex)
 
                         Case 25
                             reportLocal = stageSketches(dsIndex)

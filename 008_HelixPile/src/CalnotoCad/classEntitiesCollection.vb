@@ -528,7 +528,7 @@ Public Class classEntitiesCollection
                     ' World y points up and screen y points down, hence the negated y. IsVisible
                     ' skips points outside the clip region. The name sits 12 / textscale above the
                     ' point and the code the same distance below.
-                    If surf.IsVisible(n.position.x, -n.position.y) Then
+                    If surf.IsVisible(CSng(n.position.x), CSng(-n.position.y)) Then
                         If n.is_Station Then
                             surf.DrawString(n.name, f, Brushes.Red, n.position.x, -n.position.y - 12 / textscale)
                             surf.DrawString(n.position.z.ToString, f, Brushes.Red, n.position.x, -n.position.y)

@@ -17,7 +17,7 @@ Friend Class netDXF_IO
     '=========================REAGING========================================
     Public Sub New()
     End Sub
-    Public Function readLayer(ByVal inlayer As Layer) As sLayerClass
+    Public Function readLayer(ByVal inlayer As netDxf.Tables.Layer) As sLayerClass
         ' Val of a non-numeric color string such as "ByLayer" is 0. Abs keeps the stored color
         ' non-negative.
         Dim newLayer As New sLayerClass With {
@@ -467,7 +467,7 @@ Friend Class netDXF_IO
             If Val(ent.color) >= 1 And Val(ent.color) <= 255 Then
                 newDxfEnt.Color = New AciColor(CShort(Val(ent.color)))
             End If
-            newDxfEnt.Layer = New Layer(ent.layer)
+            newDxfEnt.Layer = New netDxf.Tables.Layer(ent.layer)
             Dim newlw As Lineweight
             ' -3, -1 and 0 give a default Lineweight. Any other value is capped at 200 (2 mm,
             ' since 1 = 0.01 mm). Other negative values such as -2 are passed through as they are.
@@ -547,7 +547,7 @@ Friend Class netDXF_IO
         For Each l As sLayerClass In pr.entities.layers
             ' Defpoints is never written from the model's layers.
             If l.name <> "Defpoints" Then
-                Dim newL As New Layer(l.name)
+                Dim newL As New netDxf.Tables.Layer(l.name)
                 newL.Color = New AciColor(CShort(l.acadColor))
                 ' A negative lineWeight leaves the layer weight at its default. Otherwise it is
                 ' capped at 200.
@@ -729,19 +729,19 @@ Friend Class netDXF_IO
                 .Position = New Vector3(bsHt / 2, bsHt * 0.2, 0),
                 .Height = bsHt,
                 .Prompt = "Onoma shmeiou",
-                .Layer = New Layer("ONOM_SHM")
+                .Layer = New netDxf.Tables.Layer("ONOM_SHM")
             }
             Dim attHeight As New netDxf.Entities.AttributeDefinition("ht") With {
                 .Position = New Vector3(bsHt / 2, ht_base * bsHt, 0),
                 .Height = bsHt * 0.7,
                 .Prompt = "Ypsometro shmeiou",
-                .Layer = New Layer("HT")
+                .Layer = New netDxf.Tables.Layer("HT")
             }
             Dim attPcode As New netDxf.Entities.AttributeDefinition("pcode") With {
                 .Position = New Vector3(bsHt / 2, pc_base * bsHt, 0),
                 .Height = bsHt * 0.7,
                 .Prompt = "Pcode",
-                .Layer = New Layer("P_CODE")
+                .Layer = New netDxf.Tables.Layer("P_CODE")
             }
             Dim attTextName As New netDxf.Entities.Attribute(attName)
             Dim attTextHt As New netDxf.Entities.Attribute(attHeight)
@@ -755,7 +755,7 @@ Friend Class netDXF_IO
             shmeia_block.AttributeDefinitions("name").Value = "_name"
             dxfOut.Blocks.Add(shmeia_block)
 
-            Dim staseis_layer As New Layer("STASEIS")
+            Dim staseis_layer As New netDxf.Tables.Layer("STASEIS")
             Dim attNam As New netDxf.Entities.AttributeDefinition("name") With {
                 .Position = New Vector3(bsHt / 2, bsHt * 0.2, 0),
                 .Height = bsHt,
@@ -829,7 +829,7 @@ Friend Class netDXF_IO
                         stasis_block.AttributeDefinitions("pcode").Value = Nothing
                     End If
                     Dim ptRef As New netDxf.Entities.Insert(stasis_block, New Vector3(pt.position.x, pt.position.y, ptZCorr)) With {
-                        .Layer = New Layer("STASEIS")
+                        .Layer = New netDxf.Tables.Layer("STASEIS")
                     }
                     dxfOut.AddEntity(ptRef)
                 Else 'not station: use shmeia
@@ -845,7 +845,7 @@ Friend Class netDXF_IO
                         shmeia_block.AttributeDefinitions("pcode").Value = Nothing
                     End If
                     Dim ptRef As New netDxf.Entities.Insert(shmeia_block, New Vector3(pt.position.x, pt.position.y, ptZCorr)) With {
-                        .Layer = New Layer("SHMEIA")
+                        .Layer = New netDxf.Tables.Layer("SHMEIA")
                     }
                     dxfOut.AddEntity(ptRef)
                 End If

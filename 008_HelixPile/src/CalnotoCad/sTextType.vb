@@ -50,7 +50,7 @@ Namespace CalnotoCad
 
             ' Y is negated because screen y grows downward. Only the insertion point is tested, so
             ' text whose anchor is off the surface is not drawn even if part of it would show.
-            If surf.IsVisible(insertP.x, -insertP.y) Then
+            If surf.IsVisible(CSng(insertP.x), CSng(-insertP.y)) Then
                 ' The transform is restored after drawing, so the translate and rotate do not
                 ' carry over to later entities.
                 Dim oldtransform As System.Drawing.Drawing2D.Matrix = surf.Transform
