@@ -1537,7 +1537,7 @@ Public Enum SoilTypeEN
     weak_rock = 5
 End Enum
 Public Enum SoilTypes
-    Rock = 0
+    Rock = 5 ' Soil.SoilType number of rock
     MCLAY = 1
     Clay = 2
     COH = 3

@@ -713,7 +713,7 @@ Partial Module MODsoils
             Ignore = 0
         End Enum
         Public Enum enumRockStrengthModel
-            HoekBrownMOD = 0
+            HoekBrownMOD = 1 ' models above 0 are the rock strength models (RockStrengthModel > 0)
         End Enum
         Public Enum enumSoilType
             ROCK = 5 ' Soil.SoilType number of rock (PointIsInRock tests SoilType = 5)

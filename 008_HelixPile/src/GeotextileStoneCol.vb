@@ -329,7 +329,7 @@ Public Class GeotextileStoneCol
             Return "Section Dimensions"
         ElseIf (Type = 3) Then
             ' Any Type outside 0–3 returns Nothing.
-            Return "D=" & D & GeneralInfo().UnitD()
+            Return "D=" & D & GeneralInfo().UnitD
         End If
     End Function
 

@@ -432,7 +432,7 @@ Module MOD_CPTprofiler
                 End If
                 'naming is critical, different each two adjacent layers ,for each boring
                 SL(k + 1).Name += "-" & (k + 1)
-                SL(k + 1).Color = MODgraphs.GetSystemColor(k + 1)
+                SL(k + 1).Color = ModMain.GetSystemColor(k + 1)
                 ' Elevations are rounded to 0.1.
                 MyLayer.EL = System.Math.Round(ELref - SLP(i).StartDepth, 1)
                 MyLayer.LayerIndx = k + 1

@@ -237,7 +237,7 @@ Partial Module MOD_DeepCommandCenter
                 If Not P3.DesignSections(MyDSP).Staging(0).S Is Nothing Then
                     If P3.DesignSections(MyDSP).GetNumberOfStages() >= 0 Then
 
-                        P3.DesignSections(MyDSP).Staging(0).S(0).Copy(MyS0, True, True)
+                        P3.DesignSections(MyDSP).Staging(0).S(0).Copy(MyS0, True, True, True, True)
 
 
                     Else
@@ -386,7 +386,7 @@ Partial Module MOD_DeepCommandCenter
             ' Stages are built in a separate section and copied into DS only at the end, after
             ' coordinates are rounded to 5 decimals.
             DS_STAGES.RoundCoordinates(5, P3)
-            DS_STAGES.Copy_DesignSection(DS, True, True, True, True, True, True, False, True)
+            DS_STAGES.Copy_DesignSection(DS, True, True, True, True, True, True, False, True, True, True, False, False, True, P3)
 
         End Sub
         Public Sub HandleWizardForBreakWaters2D(ByRef nDES As Integer, ByRef P3 As Project3D_Deep)

@@ -542,7 +542,7 @@ Partial Module MOD_DesignSection
     ''' <remarks>Model alterations (e.g. moving)should be performed to the ORIGINAL model in the PROJECT structure</remarks>
     Public Function Clone(ByRef P3 As MOD_3D_Project.Project3D_Deep) As DesignSection
 		Dim DS As New DesignSection
-		Call MOD_DesignSection.Copy_DesignSection(DS, True, True, True, True, True, True, True, True, True, True, False, True, True, P3)
+		Call Me.Copy_DesignSection(DS, True, True, True, True, True, True, True, True, True, True, False, True, True, P3)
 
         Return DS
     End Function

@@ -126,8 +126,8 @@ Partial Module MOD_ImportDingo
 
             ' 90 means a vertical pile.
             o.MyPile.Angle = 90
-            oSb.Fy = Steel.Fb
-            oSb.E = Steel.E
+            oSb.Fy = Steel(0).Fb
+            oSb.E = Steel(0).E
             Dim oShaftSections As New List(Of Object)
 
             Select Case iTaper
@@ -260,7 +260,7 @@ Partial Module MOD_ImportDingo
                                     ' so the pipe formula yields a solid 50 mm bar.
                                     CalculateSteelbeamPipe(oSB1, 5, 2.5)
                                     oSB1.Fy = 550
-                                    oSB1.E = Steel.E
+                                    oSB1.E = Steel(0).E
                                     oSB1.Name = "Gewi thread bar 50mm"
                                     oSB1.Type = 5
                                     Dim oPosSB1 As New PositionedSteelBeam
@@ -445,7 +445,7 @@ Partial Module MOD_ImportDingo
 
                         ' The area and bar areas are computed only once type, geometry and bars
                         ' are final.
-                        sConcrete.A = sConcrete.ReturnGrossConcreteArea()
+                        sConcrete.A = sConcrete.ReturnGrossConcreteArea(0)
                         sConcrete.SetReinforcementLayerAreas()
                     End If
 
@@ -465,7 +465,7 @@ Partial Module MOD_ImportDingo
                                     sConcrete.Copy(sConcreteTip)
                                     sConcreteTip.Name = "Pile tip " & Mod_Math.GREEK_PHI & Math.Round(tipD * 10, 1) & "mm"
                                     sConcreteTip.H = tipD
-                                    sConcreteTip.A = sConcreteTip.ReturnGrossConcreteArea()
+                                    sConcreteTip.A = sConcreteTip.ReturnGrossConcreteArea(0)
                                     sConcreteTip.SetReinforcementLayerAreas()
                                     oShaftSections.Add(addConcreteSectiontoNonhelical(sConcreteTip))
                                 End If
@@ -486,8 +486,8 @@ Partial Module MOD_ImportDingo
                     For i As Integer = 1 To iNoSections
                         Dim addSection As New ConcreteSection
                         Dim oSteelBeam As New SteelBeam
-                        oSteelBeam.Fy = Steel.Fb
-                        oSteelBeam.E = Steel.E
+                        oSteelBeam.Fy = Steel(0).Fb
+                        oSteelBeam.E = Steel(0).E
                         ' The diameter grows 2.5 cm per section (24, 26.5, 29 cm …); p.Dimension
                         ' is not used here.
                         dd = 24 / 1 + (i - 1) * 2.5

@@ -71,7 +71,7 @@ Partial Module MOD_ImportFHWAdatabase
                         ' FindMatchForCircularConcreteWithDiameterRatio.
                         concreteShaftBulbListA.H = Math.Round(concreteShaftBulbListA.H, ProjectImportDecimalPlaces)
                         ' A is recomputed so that the area follows the scaled H.
-                        concreteShaftBulbListA.A = concreteShaftBulbListA.ReturnGrossConcreteArea()
+                        concreteShaftBulbListA.A = concreteShaftBulbListA.ReturnGrossConcreteArea(0)
 
                         SectionList.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(concreteShaftBulbListA))
                     End If

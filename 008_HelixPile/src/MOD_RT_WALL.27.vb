@@ -334,11 +334,11 @@ Partial Module MOD_RT_WALL
                         ' The name comes from R.REB(i), not from the field just read, and
                         ' overwrites it. Replace swaps every D or F for the Greek phi, so "D12"
                         ' becomes a phi followed by 12.
-                        If R.REB(i).Name().StartsWith("D") Then
-                            R.RebarSets(i).R.Name = R.REB(i).Name().Replace("D", GREEK_PHI)
+                        If R.REB(i).Name.StartsWith("D") Then
+                            R.RebarSets(i).R.Name = R.REB(i).Name.Replace("D", GREEK_PHI)
                         End If
-                        If R.REB(i).Name().StartsWith("F") Then
-                            R.RebarSets(i).R.Name = R.REB(i).Name().Replace("F", GREEK_PHI)
+                        If R.REB(i).Name.StartsWith("F") Then
+                            R.RebarSets(i).R.Name = R.REB(i).Name.Replace("F", GREEK_PHI)
                         End If
 
                     Next
@@ -487,23 +487,23 @@ Partial Module MOD_RT_WALL
 
             If R.RebarSets IsNot Nothing Then
                 For i = 0 To R.RebarSets.Count - 1
-                    If R.REB(i).Name().StartsWith("D") Then
-                        R.RebarSets(i).R.Name = R.REB(i).Name().Replace("D", GREEK_PHI)
+                    If R.REB(i).Name.StartsWith("D") Then
+                        R.RebarSets(i).R.Name = R.REB(i).Name.Replace("D", GREEK_PHI)
 
                     End If
                 Next
                 ' Only the D prefix is converted inside this block. The F prefix on the shrinkage
                 ' name is handled outside it, so that conversion also runs when RebarSets is
                 ' Nothing.
-                If R.REB_Shrink.Name().StartsWith("D") Then
-                    R.REB_Shrink.Name = R.REB_Shrink.Name().Replace("D", GREEK_PHI)
+                If R.REB_Shrink.Name.StartsWith("D") Then
+                    R.REB_Shrink.Name = R.REB_Shrink.Name.Replace("D", GREEK_PHI)
 
                 End If
 
             End If
 
-            If R.REB_Shrink.Name().StartsWith("F") Then
-                R.REB_Shrink.Name = R.REB_Shrink.Name().Replace("F", GREEK_PHI)
+            If R.REB_Shrink.Name.StartsWith("F") Then
+                R.REB_Shrink.Name = R.REB_Shrink.Name.Replace("F", GREEK_PHI)
             End If
 
             If MyVER >= 20.09 Then

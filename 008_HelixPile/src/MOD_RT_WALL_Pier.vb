@@ -63,7 +63,7 @@ Partial Module MOD_RT_WALL
         End If
 
         'in formula 1, pass MyXWall as X location
-        TEST1 = SVE(P3.Slabs, MyN, MyXWall, Z, WaterY, WaterU, ST, MyWB, MyW, False, MyU, MySoils, DS, R,, tempUsercode,, P3)
+        TEST1 = SVE(P3.Slabs, MyN, MyXWall, Z, WaterY, WaterU, ST, MyWB, MyW, False, MyU, MySoils, DS, R, UseCustomLineMode, tempUsercode, False, P3)
         'test the depth of footing
         Hull = Y_Surface(MyN, MyXWall, ST, MyW, R, P3) - Z 'this subtraction is needed so I can use next painted code portion the same for every stage
         ' Rounding to 10 decimals stops float noise from the subtraction making a base that sits
@@ -94,12 +94,12 @@ Partial Module MOD_RT_WALL
             ' The 0.001 offset makes the first sample fall in the soil below the base rather than
             ' on its boundary.
             dZ = Z - 0.001
-            Dim MySOILl As MODsoils.Soil = SoilAt_XYZ(MyN, X, dZ, ST, MyWB, MyW, MySoils, tempUsercode, , DS, , , , P3.Slabs, P3)
+            Dim MySOILl As MODsoils.Soil = SoilAt_XYZ(MyN, X, dZ, ST, MyWB, MyW, MySoils, tempUsercode, False, DS, UseCustomLineMode, False, False, P3.Slabs, P3)
             Phi = Phi + RAD(MySOILl.FR)
             c = c + MySOILl.c
             For NoLayers = 1 To NoSLices
                 dZ = Z - B * NoLayers / NoSLices
-                Dim MySOIL As MODsoils.Soil = SoilAt_XYZ(MyN, X, dZ, ST, MyWB, MyW, MySoils, tempUsercode, , DS, , , , P3.Slabs, P3)
+                Dim MySOIL As MODsoils.Soil = SoilAt_XYZ(MyN, X, dZ, ST, MyWB, MyW, MySoils, tempUsercode, False, DS, UseCustomLineMode, False, False, P3.Slabs, P3)
                 Phi = Phi + RAD(MySOIL.FR)
                 c = c + MySOIL.c
             Next NoLayers

@@ -660,7 +660,7 @@ Partial Module MOD_SlopeActivePassive
                 ' water-table steps must therefore finish first; an elevation added afterwards
                 ' would get no search.
                 Call ResetSearchSurfaces(EL, ELtop, DR_SIDE, myX, DS.ProjectInfo)
-                If Is3D = True Then SVEmaxLIM3D = MOD_SlopeActivePassive.MaxLimitingSVE3D(MyW, ST, MyN)
+                If Is3D = True Then SVEmaxLIM3D = MaxLimitingSVE3D(MyW, ST, MyN)
                 Call AnalyzeCriticalSurfaces(MyN, DS, myActiveWallB, MySoils, TXT_Up, MyFRM, OptAllowTensionCrack, OptRefreshForm, OptUseEQK, MyScratch, OptRecordScratch, P3, Windex)
                 If OptSetWallPressures = True Then
                     '   set up soil pressures

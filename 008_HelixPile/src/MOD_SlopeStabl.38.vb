@@ -504,7 +504,7 @@ Save:
                 '----------------------------------------
                 'get the pore pressure
                 HWy = Water_UatXYZ(MyN, GWT, MyW, ST, ST, xs, ZV(i1), 0.0, MyU, DS.ProjectInfo, DS, Wres, P3) 'water pressure head above the water table
-                SVEyx(i1) = SVE(P3.Slabs, MyN, xs, ZV(i1), HW, HWy, ST, MyB, MyW, True, MyU, MySoils, DS, Nothing, DS.UseCustomLineMode, tempUserCode, True, P3)
+                SVEyx(i1) = SVE(P3.Slabs, MyN, xs, ZV(i1), HW, HWy, ST, MyB, MyW, True, MyU, MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, True, P3)
                 ' UWy holds the earth pressure coefficient per level: 0 takes Ko of the boring
                 ' layer, 1 the active (1−sinφ)/(1+sinφ) and 2 the passive inverse. Example: φ=30°
                 ' gives 1/3 and 3.

@@ -611,7 +611,7 @@ Partial Module MOD_SlopeStabl
                             ' Create a temporary surface for testing
                             BackupMinSurface.Copy(BackupMinSurface, tempSurface)
 
-                            Mod_SlopeStabl.ForceExplorationOfBoundaries(tempSurface, SL, iterVFSA, maxIterVFSA)
+                            SlidingSurface.ForceExplorationOfBoundaries(tempSurface, SL, iterVFSA, maxIterVFSA)
 
                             If SlopeSurfaceMeetsAngleLimitCriteria(tempSurface, Xground, Zground, SL) Then
                                 ' Verify if this new surface is better

@@ -137,7 +137,7 @@ Partial Module MOD_SlopeStabl
 
                             ' Get soil at this specific location
                             Dim currentSoil As soil = Nothing
-                            currentSoil = SoilAt_XYZ_DS(MyN, x_coord, elevation, DS, MyB, MySoils, tempUserCode, True, DS.UseCustomLineMode, , , , P3)
+                            currentSoil = SoilAt_XYZ_DS(MyN, x_coord, elevation, DS, MyB, MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3.Slabs, P3)
                             If Not currentSoil Is Nothing Then
                                 ' Convert C to current units for comparison
                                 currentSoil.c *= DS.ProjectInfo.ConvC

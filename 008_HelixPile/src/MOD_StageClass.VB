@@ -1469,8 +1469,8 @@ LAB01:
             If OptCopyWater = True Then CopyStage_WaterData(Me.Water, ST2.Water)
         End Sub
         Public Sub Copy_Methods(ByRef ST2 As Stage, ByRef CopySoilCodeOptionsB As Boolean,
-                                ByRef CopyCustomPressuresB As Boolean,
-                                ByRef CopyCustomSlopeSurfaces As Boolean,
+                                Optional ByRef CopyCustomPressuresB As Boolean = True,
+                                Optional ByRef CopyCustomSlopeSurfaces As Boolean = True,
                                 Optional ByRef OptDoNotCopyAnalysisMethods As Boolean = False,
                                 Optional ByRef CopyWallFriction As Boolean = False)
             If ST2.HelicalSettings Is Nothing Then
@@ -1665,7 +1665,7 @@ LAB01:
         'Changes in surface profile.
         '*******************************************************************
 
-        Public Sub CopyStage_Surfaces(ByRef ST2 As Stage, ByRef CopyMethodsB As Boolean, ByVal OptDoNotCopyAnalysisType As Boolean)
+        Public Sub CopyStage_Surfaces(ByRef ST2 As Stage, ByRef CopyMethodsB As Boolean, Optional ByVal OptDoNotCopyAnalysisType As Boolean = False)
             CopyStage_Surface(ST2)
             If CopyMethodsB = True Then Copy_Methods(ST2, False, True, False)
         End Sub

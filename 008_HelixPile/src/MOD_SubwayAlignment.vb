@@ -119,7 +119,7 @@ Partial Module MOD_SubwayAlignment
                     a = 1.0
             End Select
             ' MOD ON 50722 TO ADD SOMOTHING RADIUS
-            SubwayOptionNodes.CreateSubwayAlignmentsNearAligment2(Me, p3, AligmentMinDistance * a, AligmentMaxdistance * a, minimumdistances * a, SmoothingRadius * a, minimumTriangleDistanse * a, maximumtriagledistance * a, False, -1.0, 0, 30.0)
+            Global.SolleNia.SubwayOptionNodes.CreateSubwayAlignmentsNearAligment2(Me, p3, AligmentMinDistance * a, AligmentMaxdistance * a, minimumdistances * a, SmoothingRadius * a, minimumTriangleDistanse * a, maximumtriagledistance * a, False, -1.0, 0, 30.0)
 
         End Sub
 #Region "static functions"

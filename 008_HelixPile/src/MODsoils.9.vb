@@ -390,7 +390,7 @@ Partial Module MODsoils
         Return (N60) * (((Patm / VEFF) ^ 0.5) ^ Cn_exp)
     End Function
 
-    Public Function SoilModel_ReturnE(ByRef s As Soil, ByRef sv As Double, ByVal OptConsiderSide As Boolean) As Double
+    Public Function SoilModel_ReturnE(ByRef s As Soil, ByRef sv As Double, Optional ByVal OptConsiderSide As Boolean = False) As Double
         Dim E3 As Double
         ' Soil type 5 always uses s.E directly, whatever its Model is.
         If s.SoilType = 5 Then

@@ -381,13 +381,13 @@ Partial Module MODwater
         Dim MyX As Integer = x1 + (x2 - x1) / 4
         DrawWaterMark(g, MyX, (y1 + y2) / 2, ShowTransparentB, TranLevel)
         If ModMain.Show_WaterElevations Then
-            MyW = Math.Round(MyWT.Z, 1) & " " & MyI.UnitL()
+            MyW = Math.Round(MyWT.Z, 1) & " " & MyI.UnitL
             g.DrawString(MyW, MyFontC, MyBrushTextB, MyX + 20, y1 - 10)
         End If
         MyX = x1 + (x2 - x1) * 3 / 4
         DrawWaterMark(g, MyX, (y1 + y2) / 2, ShowTransparentB, TranLevel)
         If ModMain.Show_WaterElevations Then
-            MyW = Math.Round(MyWT.Z, 1) & " " & MyI.UnitL()
+            MyW = Math.Round(MyWT.Z, 1) & " " & MyI.UnitL
             g.DrawString(MyW, MyFontC, MyBrushTextB, MyX + 20, y1 - 10)
         End If
 

@@ -452,7 +452,7 @@ Partial Module Reports
             End If
         End Sub
 
-        Public Function addSpace(ByVal pixels As Integer) As Integer
+        Public Function addSpace(Optional ByVal pixels As Integer = 10) As Integer
             position = position + pixels
             Return position
         End Function
@@ -552,13 +552,13 @@ Partial Module Reports
             Return lbl
         End Function
 
-        Public Function addTable(ByVal left As Integer, ByRef columnWidths() As Integer, ByRef data(,) As String, ByVal borders As BorderSide, ByVal font As Font, ByVal headerRows As Integer, ByVal keepTogether As Boolean) As DevExpress.XtraReports.UI.XRTable
+        Public Function addTable(ByVal left As Integer, ByRef columnWidths() As Integer, ByRef data(,) As String, ByVal borders As BorderSide, ByVal font As Font, ByVal headerRows As Integer, Optional ByVal keepTogether As Boolean = True) As DevExpress.XtraReports.UI.XRTable
             ' Default colours are black text on alternating white and light cyan rows, with light
             ' cyan header rows and no title.
             Return addTable(left, Nothing, columnWidths, data, borders, font, Color.Black, Color.White, Color.LightCyan, headerRows, Color.LightCyan, keepTogether)
         End Function
 
-        Public Function addTable(ByVal left As Integer, ByRef title As String, ByRef columnWidths() As Integer, ByRef data(,) As String, ByVal borders As BorderSide, ByVal font As Font, ByVal headerRows As Integer, ByVal keepTogether As Boolean) As DevExpress.XtraReports.UI.XRTable
+        Public Function addTable(ByVal left As Integer, ByRef title As String, ByRef columnWidths() As Integer, ByRef data(,) As String, ByVal borders As BorderSide, ByVal font As Font, ByVal headerRows As Integer, Optional ByVal keepTogether As Boolean = True) As DevExpress.XtraReports.UI.XRTable
             Return addTable(left, title, columnWidths, data, borders, font, Color.Black, Color.White, Color.LightCyan, headerRows, Color.LightCyan, keepTogether)
         End Function
 

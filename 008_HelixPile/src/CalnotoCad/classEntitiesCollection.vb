@@ -897,7 +897,7 @@ Public Class classEntitiesCollection
             While txtLine.EndOfStream = False
 
                 s = txtLine.ReadLine
-                If Strings.Left(s, 1) <> "#" Then
+                If Microsoft.VisualBasic.Strings.Left(s, 1) <> "#" Then
                     Dim m = s.Split(",")
                     ' Comma is tried first. Tab is used only when the comma split yields a single
                     ' field, so a tab-separated line that contains a comma is split on commas.

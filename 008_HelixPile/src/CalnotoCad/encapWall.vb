@@ -2673,7 +2673,7 @@ Namespace CalnotoCad
                     ' Interlock names with no table of their own fall back by suffix. Names ending
                     ' in END get the same data as DH_END, and anything else the same data as
                     ' DH_START, so an unknown interlock still draws a shape instead of failing.
-                    If Strings.Right(type, 3) = "END" Then
+                    If Microsoft.VisualBasic.Strings.Right(type, 3) = "END" Then
                         tmpAr = {1.0, 0.0, 0.226, -0.414, 2.0, 0.472, 0.699, 0.0, 3.0, 0.741, 0.699, -0.173, 4.0, 0.99, 0.61,
                               -0.225, 5.0, 1.28, 0.0, 0.0, 6.0, 1.28, -0.202, -0.687, 7.0, 1.133, -0.258, 0.0, 8.0, 0.644,
                               0.286, 0.213, 9.0, 0.556, 0.325, 0.0, 10.0, 0.492, 0.325, 0.414, 11.0, 0.374, 0.207, 0.0, 12.0,
@@ -2692,7 +2692,7 @@ Namespace CalnotoCad
             Dim expand As Boolean = True
             ' DHU templates are never stretched. Every other template has its tail shifted to fit
             ' the span between firstPnt and lastPnt.
-            If (Strings.Left(type, 3) = "DHU") Then expand = False
+            If (Microsoft.VisualBasic.Strings.Left(type, 3) = "DHU") Then expand = False
 
             ' tmpAr.Length / 4 is a Double division stored in an Integer. It is exact only while
             ' the table length is a multiple of four.

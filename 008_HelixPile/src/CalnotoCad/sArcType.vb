@@ -43,7 +43,7 @@ Namespace CalnotoCad
         Friend Overloads Sub definebyCenterAndPoints(ByVal centerPt As sVertexType, ByVal arcRadius As Double, ByVal p1 As sVertexType, ByVal p2 As sVertexType, ByVal keeporder As Boolean)
 
             Dim rootA, rootB, theta As Double
-            Dim Av, Bv As sVertexType
+            Dim Av, Bv As sPolar
 
             Av = centerPt.ThemBproper(p1)
             Bv = centerPt.ThemBproper(p2)
