@@ -366,9 +366,9 @@ Partial Module MOD_ConcreteSections
 
             ' Alfa is the direction of the load point (M, P). The allowable pair is where a ray
             ' from the origin at that angle meets the envelope.
-            Alfa = FindAnglefromX(M, P)
+            Alfa = FindAnglefromX(M, P, 0, 0)
 
-            MixB = Path_Vector_Intesect(xA, yA, Mdum, Vdum, Alfa)
+            MixB = Path_Vector_Intesect(xA, yA, Mdum, Vdum, Alfa, 0, 0)
             If MixB = True Then
                 MallowP = Mdum
                 PallowP = Vdum
@@ -389,7 +389,7 @@ Partial Module MOD_ConcreteSections
             ' origin.
             Alfa = Alfa + Math.PI
             Try
-                MixB = Path_Vector_Intesect(xA, yA, Mdum, Vdum, Alfa)
+                MixB = Path_Vector_Intesect(xA, yA, Mdum, Vdum, Alfa, 0, 0)
                 If MixB = True Then
                     MallowN = Mdum
                     PallowN = Vdum

@@ -154,7 +154,7 @@ Partial Module MOD_PileSettlementAnalysis
             'returns ultimate concrete capacity
             If LoadType >= 0 Then
                 Acore = CSEC.H ^ 2
-                If CSEC.Type = Type.Circular Then
+                If CSEC.Type = ConcreteSection.Section_Type_Circular Then
                     Acore = Math.PI / 4 * CSEC.H ^ 2
                 End If
 

@@ -195,7 +195,7 @@ Partial Module MODsoils
             FRcv = 32
             FRpeak = 32
             ' Jaky's at-rest relation; for 32 degrees this gives 1 - 0.530, or about 0.47.
-            KoNC = 1 - Math.Sin(FR.RAD)
+            KoNC = 1 - Math.Sin(Mod_Math.RAD(FR))
         End If
 
 

@@ -2845,8 +2845,8 @@ Namespace CalnotoCad
             Dim newSlineRight As New slineType(insMidPnt.x + width / 2.0, insMidPnt.y, insMidPnt.x + newTextSpace / 2.0, insMidPnt.y, layerName)
             tmpBlk.addEntity(newSlineLeft)
             tmpBlk.addEntity(newSlineRight)
-            tmpBlk.addEntity(newSlineLeft.getArrowHead(txtHt, 30.0))
-            tmpBlk.addEntity(newSlineRight.getArrowHead(txtHt, 30.0))
+            tmpBlk.addEntity(newSlineLeft.getArrowHead(txtHt, 30.0, True))
+            tmpBlk.addEntity(newSlineRight.getArrowHead(txtHt, 30.0, True))
             If flagExtLines Then
                 Dim newSlineLeft2 As New slineType(insMidPnt.x - width / 2.0, insMidPnt.y - txtHt / 2.0, insMidPnt.x - width / 2.0, insMidPnt.y + txtHt / 2.0, layerName)
                 Dim newSlineRight2 As New slineType(insMidPnt.x + width / 2.0, insMidPnt.y - txtHt / 2.0, insMidPnt.x + width / 2.0, insMidPnt.y + txtHt / 2.0, layerName)

@@ -588,13 +588,13 @@ Public Class sPolylineType
                 End If
 
             End If
-            Dim calcVert As sVertexType = locSeg.calcIntersectionWithLineContained(xLine)
+            Dim calcVert As sVertexType = locSeg.calcIntersectionWithLineContained(xLine, False, slineType.INCLUDE_BOTH)
             If calcVert IsNot Nothing Then
                 Dim aggiungi As Boolean = False
                 If retList.Count > 0 Then
                     ' When the line passes through a shared vertex, both adjacent segments report
                     ' it. A hit coincident with the previously added one is skipped.
-                    If calcVert.checkCoincidence(retList(retList.Count - 1)) = True Then
+                    If calcVert.checkCoincidence(retList(retList.Count - 1), False) = True Then
                         aggiungi = True
                     End If
                 End If
