@@ -477,12 +477,12 @@ Friend Class ConcreteOctaSec
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
         Dim checks(0) As Concrete_Check
-        DetailedSection.Calculate_CombinedSTRChecks(Myl, checks, Fstr1)
+        DetailedSection.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
         Dim checks(0) As Concrete_Check
-        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, checks, Fstr1)
+        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function
 

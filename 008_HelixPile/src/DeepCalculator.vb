@@ -123,7 +123,7 @@ Partial Public Class DeepCalculatorSimple
         Try
             Dim VERIFY1 As Double = MyW.x()
             Dim VERIFY2 As Double = MyW.y()
-            Dim VERIFY3 As Double = ST.SurfaceL(0)
+            Dim VERIFY3 As Double = ST.SurfaceL(0).Y
             Dim VERIFY4 As Double = ST.GetRightXLimit
         Catch ex As Exception
 

@@ -24,7 +24,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     ''' <summary>Edits the single section C (e.g. a helical pile's concrete casing) in place on OK;
     ''' ShowListB keeps the section list with its New/Delete buttons visible.</summary>
-    Public Sub New(ByVal ElType As Integer, ByRef C As ConcreteSection, ByVal ShowListB As Boolean)
+    Friend Sub New(ByVal ElType As Integer, ByRef C As ConcreteSection, ByVal ShowListB As Boolean)
         InitEditor(ElType)
         GroupBox1.Visible = ShowListB
         MyC1 = {New ConcreteSection(El_Type)}

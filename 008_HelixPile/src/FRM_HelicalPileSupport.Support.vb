@@ -1,4 +1,4 @@
-' The pile routines of FRM_HelicalPileSupport: the anchor list, filling the form from a pile
+' The pile routines of FRM_HelicalPileSupport: filling the form from a pile
 ' (UpdateSupportForm, UpdateResults, UpdateDataGridsFromPileType) and reading it back (GetSupport).
 Imports HelixPile.MOD_Helical
 Imports HelixPile.MOD_HelicalPileResults
@@ -6,14 +6,6 @@ Partial Public Class FRM_HelicalPileSupport
 
     ' HsectionType position -> GeneralType (0 helix = 1, 1 non-helical = 0, 2 stone column = 2).
     Private Shared ReadOnly TypeOfPosition() As Integer = {1, 0, 2}
-
-    Private Sub UpdateHelicalAnchorList()
-        CBX_Index.Items.Clear()
-        If HelicalAnchors Is Nothing Then Exit Sub
-        For Each H As Helical_Anchor In HelicalAnchors
-            CBX_Index.Items.Add(H.Name)
-        Next
-    End Sub
 
     ' Selects item i of C, clamped to the list; an empty list stays unselected.
     Private Shared Sub SelectClamped(C As ComboBox, i As Integer)

@@ -50,12 +50,12 @@ Partial Public Class FRM_HelicalWizard
         If MyPile1.IsHelical() Then
             ' Helical piles draw from Htemp at the pile's own index. Non-helical piles draw from
             ' TempNonHelicalSections instead.
-            MyPile1.Draw(g, Htemp(MyPile1.MyPile.Index), 0, 0, 0, DrawingSettings, MyInfo,,,,, MyFontMedium)
+            MyPile1.Draw(g, Htemp(MyPile1.MyPile.Index), 0, 0, 0, DrawingSettings, MyInfo, False, 255, False, 0, MyFontMedium)
 
-            MyPile1.MyPile.DrawDimensions(g, Htemp(MyPile1.MyPile.Index), 0, 0, 0, DrawingSettings, MyInfo,,,,, MyFontMedium)
+            MyPile1.MyPile.DrawDimensions(g, Htemp(MyPile1.MyPile.Index), 0, 0, 0, DrawingSettings, MyInfo, False, 255, False, 0, MyFontMedium)
         Else
-            MyPile1.MyPile.drawNH(g, TempNonHelicalSections, 0, 0, 0, DrawingSettings, MyInfo,,,,, MyFontMedium)
-            MyPile1.MyPile.drawdimensionsNH(g, TempNonHelicalSections, 0, 0, 0, DrawingSettings, MyInfo,,,,, MyFontMedium)
+            MyPile1.MyPile.drawNH(g, TempNonHelicalSections, 0, 0, 0, DrawingSettings, MyInfo, False, 255, False, 0, MyFontMedium)
+            MyPile1.MyPile.drawdimensionsNH(g, TempNonHelicalSections, 0, 0, 0, DrawingSettings, MyInfo, False, 255, False, 0, MyFontMedium)
         End If
 
         PBX.Image = MyBMP
@@ -353,8 +353,8 @@ Partial Public Class FRM_HelicalWizard
         TXT_NRtop.Text = 1
 
 
-        UpdateBeamListFromDataBase(CBX_STEEL_H_SEC, DesignSections(nDesignSection).SizeStandard, ReadMetricSteelMemberDatabase, , , ReadCanadianSteelMemberDatabase)
-        UploadARebarCBX(CBX_Rtop, Rebars())
+        UpdateBeamListFromDataBase(CBX_STEEL_H_SEC, DesignSections(nDesignSection).SizeStandard, ReadMetricSteelMemberDatabase, False, True, ReadCanadianSteelMemberDatabase)
+        UploadARebarCBX(CBX_Rtop, Rebars(), 0, 0)
 
 
     End Sub
@@ -498,7 +498,7 @@ Partial Public Class FRM_HelicalWizard
             I.DES = I.DES
             I.E = BM.E
         End If
-        segment.WizardInput(0, 0, I)
+        segment.WizardInput(0, 0, I, CHK_FILL_PIPE.Checked)
         segment.HasConcrete = CHK_FILL_PIPE.Checked
         If segment.HasConcrete Then
             ' The concrete fill uses the inner diameter. Example: D 12.75 and tP 0.375 give 12.0.

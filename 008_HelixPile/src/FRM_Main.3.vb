@@ -380,7 +380,7 @@ Partial Public Class FRM_Main
         ' This needs the pile and the stages in place; both load sets are computed for every
         ' stage.
         DS(0).PileSupports(0).MyLoads.CalculateAllLoadsAllStages(DS(0))
-        DS(0).PileSupports(0).myLoadsTrap.CalculateAllLoadsAllStages(DS(0))
+        DS(0).PileSupports(0).myLoadsTrap.CalculateAllLoadsAllStages(DS(0), 0)
         DS(0).IncludeInReport = True
 
         SPT_Analysis_Settings = New SPT_Bearing_Analysis(GeneralInfo)

@@ -461,7 +461,7 @@ Partial Public Class FormMainNew
             TempSupport.MyPile.Angle = angle
             TempSupport.MyPile.Lfix = Lfix
             TempSupport.MyPile.Lfree = Lfree
-            DrawSupport(g, TempSupport, MyG, DS.MyInfo, Xo, Yo, SCLLOAD, MyN, , , , , MyFontMedium, DS)
+            DrawSupport(g, TempSupport, MyG, DS.MyInfo, Xo, Yo, SCLLOAD, MyN, False, 255, False, 0, MyFontMedium, DS)
         End If
     End Sub
 #End Region

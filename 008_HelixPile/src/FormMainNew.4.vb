@@ -211,12 +211,12 @@ Partial Public Class FormMainNew
         End If
 
         'set the load scale for graphical illustration of loads on the drawing
-        SCLLOAD = DetermineLoadDrawingScale(i, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GlobalXY, , True)
+        SCLLOAD = DetermineLoadDrawingScale(i, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GlobalXY, False, True)
         'set the plate load scale (used for plate/conc footing loads)
         SCLPLATEresults = DeterminePlateLoadDrawingScale(i, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GlobalXY)
 
         'set the line load scale for graphical illustration of line loads on the drawing
-        SCLlineLoad = DetermineLoadDrawingScale(i, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GlobalXY, True)
+        SCLlineLoad = DetermineLoadDrawingScale(i, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GlobalXY, True, False)
         ' Line loads are drawn 25% larger than surface loads.
         SCLlineLoad *= 1.25 'increase line load scale
         Dim GRAPHpile As GraphSetting
@@ -369,7 +369,7 @@ Partial Public Class FormMainNew
         Catch : End Try
 
         Try
-            DrawDeepEX2D.DrawWaves(g, Project3D.DesignSections(nSectionParent).Stages(i).Water, Project3D.DesignSections(nSectionParent).Stages(i), Xo, Zo, GRAPHpile, UseXYlimitsPile, , , , fntText, Project3D.DesignSections(nSectionCur), limYmin, limYmax)
+            DrawDeepEX2D.DrawWaves(g, Project3D.DesignSections(nSectionParent).Stages(i).Water, Project3D.DesignSections(nSectionParent).Stages(i), Xo, Zo, GRAPHpile, UseXYlimitsPile, False, 0, 0, fntText, Project3D.DesignSections(nSectionCur), limYmin, limYmax)
         Catch : End Try
 
 
@@ -476,7 +476,7 @@ Partial Public Class FormMainNew
                     If Project3D.DesignSections(UseResultsDS).PileSupports(0).MyRes.TorqueIsCalculated Then
                         ' The torque graph starts one row width to the right of BottomRight.X.
                         Dim LeftMarginTorque As Integer = BottomRight.X + RowWidth
-                        Project3D.DesignSections(UseResultsDS).PileSupports(0).MyRes.DrawTorqueGraph(i, g, Project3D.DesignSections(nSectionParent).MyInfo, GRAPHpile.ScaleY, Project3D.Borings(Project3D.DesignSections(nSectionParent).BoringIndex).Z, Xo, Zo, fntText, fntBoring, RowWidth, GRAPHpile, Project3D.DesignSections(nSectionParent), DrawMyResults(40), , LeftMarginTorque, Project3D.DesignSections(nSectionParent).PileSupports(0))
+                        Project3D.DesignSections(UseResultsDS).PileSupports(0).MyRes.DrawTorqueGraph(i, g, Project3D.DesignSections(nSectionParent).MyInfo, GRAPHpile.ScaleY, Project3D.Borings(Project3D.DesignSections(nSectionParent).BoringIndex).Z, Xo, Zo, fntText, fntBoring, RowWidth, GRAPHpile, Project3D.DesignSections(nSectionParent), DrawMyResults(40), 0, LeftMarginTorque, Project3D.DesignSections(nSectionParent).PileSupports(0))
                     End If
                 End If
             Catch : End Try

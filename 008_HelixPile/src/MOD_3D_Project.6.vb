@@ -94,11 +94,11 @@ Partial Module MOD_3D_Project
                 ' the model perimeter before each segment is applied through UpdateSegment.
                 Dim SegsTobedeletedTags As List(Of String) =
                         ListManager.GetListOfTags(Of WallSegmentDx)(listOfAllSmgs)
-                Call WP.RemoveSegmentsByList(SegsTobedeletedTags)
+                Call WP.RemoveSegmentsByList(SegsTobedeletedTags, False)
 
                 For Each sgm As WallSegmentDx In listOfAllSmgs
 
-                    Call WP.UpdateSegment(sgm)
+                    Call WP.UpdateSegment(sgm, True)
                 Next
             Next WPP
         End Function

@@ -310,7 +310,7 @@ Partial Module MOD_BasalFS
             Dim MyBrush As Drawing.Brush = New Drawing.SolidBrush(Drawing.Color.Black)
             Dim MyPen As New Drawing.Pen(Drawing.Color.Black)
             TitleText = "Predicted Displacements vs System Stiffness (Clough 1989)"
-            Call DrawStringRectangle(g, TitleText, MyXo, 0, 25, mywidth - MyXo - 40, 0, 0, False, MyFontTitle, MyBrush, MyPen)
+            Call DrawStringRectangle(g, TitleText, MyXo, 0, 25, mywidth - MyXo - 40, 0, 0, False, MyFontTitle, MyBrush, MyPen, False, Nothing)
 
             If DrawMyAxes Then
                 ' Each reference curve has its own Try, so one failing curve does not stop the

@@ -405,7 +405,7 @@ Partial Module MOD_ConcreteDetailSection
         ''' ecres 0.002, etmax 0.005 and et 0.0035 give 0.75 + 0.25 * 0.0015 / 0.003 = 0.875.
         ''' Any type other than 0, 1 or 2 returns 0.
         ''' </summary>
-        Public Function LRFD_ReturnPHIprestress(ByVal type, ByVal et, ByVal ecres, ByVal etmax) As Double
+        Public Function LRFD_ReturnPHIprestress(ByVal type, ByVal et, ByVal ecres, Optional ByVal etmax = 0.005) As Double
             If type = 0 Then
                 If et <= ecres Then
                     LRFD_ReturnPHIprestress = 0.75

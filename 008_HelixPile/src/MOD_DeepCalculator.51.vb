@@ -50,7 +50,7 @@ Partial Module MOD_DeepCalculator
 
         If MyL.IsActive(MyN) Then
             'surcharge load could be not active,  i.e. during excavation / back filling.
-            If DS.ListOfWallsAtX(MyL.X).Contains(Windex) Then
+            If DS.ListOfWallsAtX(MyL.X, MyN).Contains(Windex) Then
                 LoadF = ""
                 LoadFactor = LoadFactor_LineLoad(MyN, MyL, iSur, DS, MyST, TempUserCode, SoilCase1, LoadF, DR_Side, UseStandardFactorB, StandardFactor, LS001)
                 EchoString &= LoadF

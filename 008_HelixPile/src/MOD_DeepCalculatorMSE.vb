@@ -94,7 +94,7 @@ Partial Module MOD_DeepCalculator
 
                 Dim FTG As New MOD_Footings.Footing(Nothing)
 
-                Dim c_ACotPHI_local As Double = Calc_RT_Line_cACotPHI(MyN, R, ST, False, MyW)
+                Dim c_ACotPHI_local As Double = Calc_RT_Line_cACotPHI(MyN, R, ST, False, MyW, 1.0, 1.0)
                 qU = FTG.BearingCapacityEquation_qU(MyScratch, Beff_bear, Bsize, True, False, SVE_Embed, BetaDeg, SVE_Incr, sumC, sumFRdeg, SVE_QUICK_Bottom, baseTiltRad, c_ACotPHI_local, FX, Nres, ST.Bearing_Capacity_Equation)
             End If
 

@@ -150,7 +150,7 @@ Partial Module MOD_DeepCommandCenter
 
                         ' A driving side of 1 excavates the left and -1 the right. With 0, the
                         ' right is excavated only when no side code was given.
-                        Select Case DrivingSideBasic(DS(DSindex), , MyN)
+                        Select Case DrivingSideBasic(DS(DSindex), 0, MyN)
                             Case 1
                                 ''excavate the left
                                 Call ExcavateLeft(DS(DSindex), VAL, MyN, P3)
@@ -169,7 +169,7 @@ Partial Module MOD_DeepCommandCenter
                         End Select
                         ' The driving side is evaluated again after the excavation, and negated. A
                         ' result of 1 gives -1, the left-side water setting.
-                        Call SetWaterLevelsIfNotDredge(DS(DSindex), MyN, -DrivingSideBasic(DS(DSindex), , MyN))
+                        Call SetWaterLevelsIfNotDredge(DS(DSindex), MyN, -DrivingSideBasic(DS(DSindex), 0, MyN))
 
                     Else
                         ''excavate both sides equally
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCommandCenter
 
                     If DS(DSindex).UseRightWall = False Then
 
-                        Select Case DrivingSideBasic(DS(DSindex), , MyN)
+                        Select Case DrivingSideBasic(DS(DSindex), 0, MyN)
                             Case 1
                                 ''excavate the left
                                 Call ExcavateLeft(DS(DSindex), VAL, MyN, P3)
@@ -496,7 +496,7 @@ Partial Module MOD_DeepCommandCenter
         ''' </summary>
         Public Sub AddStageDS(ByRef DS As DesignSection, ByRef P3 As Project3D_Deep)
 
-            Call ResetCalculatedDesignSection(DS)
+            Call ResetCalculatedDesignSection(DS, False)
             DS.Nstages = DS.GetNumberOfStages()
 
             Call DS.AddStage(P3, "")

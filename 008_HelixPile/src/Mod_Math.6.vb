@@ -493,7 +493,7 @@ L3:
     End Function
 
 
-    Public Function Find_Path_surfaceY_at_x(ByRef X() As Double, ByVal Y() As Double, ByRef Xint As Double, ByRef Yint As Double, ByRef Iint As Integer) As Boolean
+    Public Function Find_Path_surfaceY_at_x(ByRef X() As Double, ByVal Y() As Double, ByRef Xint As Double, ByRef Yint As Double, Optional ByRef Iint As Integer = 0) As Boolean
 
         ' Trova la superficie orizzontale del terreno
         Find_Path_surfaceY_at_x = False
