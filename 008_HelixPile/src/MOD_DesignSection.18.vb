@@ -236,7 +236,7 @@ Partial Module MOD_DesignSection
 
                 DS.PileSupports(iPile).MyLoads.Draw(g, MyN, Xo, Zo, MyG, MyI, FactorSizeMaxPlateloads, False, MyLevel2, FontSmall, DS.PileSupports(0).MyPile, IsTension, False, OptShowY)
                 'This function will draw all the individual loads on that line.
-                DS.PileSupports(iPile).myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, FactorSizeMaxPlateloads, False, MyLevel2, FontSmall, DS.PileSupports(0).MyPile, IsTension)
+                DS.PileSupports(iPile).myLoadsTrap.Draw(g, MyN, Xo, Zo, MyG, MyI, FactorSizeMaxPlateloads, False, MyLevel2, FontSmall, DS.PileSupports(0).MyPile, IsTension, False)
 
             End If
         Catch ex As Exception

@@ -29,7 +29,7 @@ Partial Module MOD_DesignSection
             Dx = Math.Round(SpaceFactor * D2, 3)
             Dy = Math.Round(SpaceFactor * D2, 3)
             Dim PileLength As Double = PileSupports(0).MyPile.GetLength
-            GenRectPileCapIfNotExists.GenerateRectPileCap(Dx, Dy, nX, ny, PileLength)
+            GenRectPileCapIfNotExists.GenerateRectPileCap(Dx, Dy, nX, ny, PileLength, ProtoPile)
             mX = 3
             If ProjectInfo.UnitSystem > 1 Then mX = 1
             bmx = Math.Min(mX, Math.Round(D1 * 2, 1))
