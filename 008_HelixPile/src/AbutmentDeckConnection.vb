@@ -37,7 +37,7 @@ Public Class AbutmentDeckConnection
     ''' = 3 and sx = 2 give spanx = 4 and x = -2, 0, 2. The list index is (i - 1) * ny + (j - 1).
     ''' Both gap flags keep their default True here.
     ''' </summary>
-    Public Sub New(sx As Double, sy As Double, nx As Integer, ny As Integer, bearId As Integer, rzo As Double, gaptransverse As Double, gapFront As Double)
+    Public Sub New(sx As Double, sy As Double, nx As Integer, ny As Integer, bearId As Integer, rzo As Double, Optional gaptransverse As Double = 0, Optional gapFront As Double = 0)
         predefined = True
         Me.nx = nx
         Me.ny = ny

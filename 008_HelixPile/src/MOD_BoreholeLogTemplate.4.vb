@@ -553,7 +553,7 @@ Partial Module MOD_BoreholeLogTemplate
                     Case "Y" : Y = xchild.InnerText
                     Case "Width" : Width = xchild.InnerText
                     Case "Height" : Height = xchild.InnerText
-                    Case "Font" : FontFromXML(MyFont, xchild.ChildNodes)
+                    Case "MyFont" : FontFromXML(MyFont, xchild.ChildNodes)
                 End Select
             Next
         End Sub

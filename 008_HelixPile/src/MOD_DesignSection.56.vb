@@ -610,7 +610,7 @@ Partial Module MOD_DesignSection
         ''' corners meet the ground of stage MyN.
         ''' </summary>
         Public Sub FindEmbankmentBasePoints(ByRef MyN As Integer, ByRef PTS As List(Of Dpoint), ByRef P3 As Project3D_Deep, ByRef T As EmbankmentTemplate, ByRef ELREF As Double, ByRef Xref As Double)
-            Dim CXS, CYS() As Double
+            Dim CXS(), CYS() As Double
 
             SlidingSurface.SetGroundSurfaceArray(MyN, Me, CXS, CYS, True)
 

@@ -385,7 +385,7 @@ Module MOD_DownDrag
             'Iteratie through depth
             PA.PerformLateralAnalysisOneStage(MyN, 0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.S(0).F_RES, Nothing, -1, False, Nothing, P3, True, 0)
 
-            Dim RESF As MOD_HelicalPileResults.PYresponse = HRES.StressPoints(MyN).PYpileRES(nz - 1)
+            Dim RESF As MOD_HelicalPileResults.PYpileResult = HRES.StressPoints(MyN).PYpileRES(nz - 1)
             For ITE As Integer = 0 To ITEMax
 
                 Dim TEMP_DDRAG_LOADS As New MOD_DesignSection.TrapLoadGroup

@@ -97,7 +97,7 @@ Partial Module MOD_ExtrudedStructure
             ' THETA is in degrees, measured from the X axis and turned 90 degrees, so Bx lies
             ' across the wall.
             Foot.THETA = 180 * FindAnglefromX(NN1, NN2) / Math.PI - 90
-            Dim NCON As Integer = Project3D.Concrete(0)
+            Dim NCON As MOD_Materials.StructuralMaterial = Project3D.Concrete(0)
 
             Dim bx0, By0, Wc As Double
             bx0 = Foot.Bx

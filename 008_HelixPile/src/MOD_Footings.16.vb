@@ -279,7 +279,7 @@ Partial Module MOD_Footings
 
         Public Shared Function CloneList(ByRef L As List(Of Footing)) As List(Of Footing)
             Dim R As New List(Of Footing)
-            For Each Val In L
+            For Each Val As Footing In L
                 ' A new Footing is made for each entry and filled by Copy, so the returned list
                 ' holds different Footing instances from L.
                 Dim T As New Footing(False)

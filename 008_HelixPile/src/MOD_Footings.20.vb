@@ -388,7 +388,7 @@ Partial Module MOD_Footings
                 FP.localY = Math.Round(FP.localY, iR)
             Next
 
-            For Each L In Me.MyLoads
+            For Each L As MOD_LoadGroup.LoadGroup In Me.MyLoads
                 L.X = Math.Round(L.X, iR)
                 L.Y = Math.Round(L.Y, iR)
             Next

@@ -150,7 +150,7 @@ Partial Module MOD_Footings
             End If
         End Sub
         Public Sub DrawPlanShearReaction(ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInformation, Optional ByVal FootingTHETA As Double = 0)
-            Dim Fxy() As Double = MyPile.MyRes.StressPoints(MyN).PYpileRES3D(0)
+            Dim Fxy As MOD_HelicalPileResults.PYpileResult = MyPile.MyRes.StressPoints(MyN).PYpileRES3D(0)
 
         End Sub
 

@@ -470,7 +470,7 @@ Module MOD_GRPD_Design_Codes
                     If c.IsSpiral Then
                         smaxB = 6 ' SpacingSpiral Should be 6 inches or less, AASHTO-LRFD 5.7.2.6, 5.10.6
                         ' Not meant to be the standard for Tubes, but is currently considedered "spiral" by program
-                        sp = c.RStop(0).R  'force to be less than 1/4 of the core diameter  AASHTO-LRFD 5.7.2.6
+                        sp = c.RStop(0).R.D  'force to be less than 1/4 of the core diameter  AASHTO-LRFD 5.7.2.6
                     End If
 
             End Select

@@ -371,7 +371,7 @@ Module MOD_GravityWallOptimizer
 
             ' Extract individual block results from the design section
             result.PassBlockResultsFromDS(DSclone, iW)
-            Dim numStages As Integer = DSclone.Staging(iW).Wres
+            Dim numStages As Integer = DSclone.GetNumberOfStages()
 
             ' Calculate minimum safety factors across all blocks and stages
             numStages = DSclone.GetNumberOfStages()

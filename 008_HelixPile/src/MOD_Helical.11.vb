@@ -148,7 +148,7 @@ Partial Module MOD_Helical
                     ' The hatch colour is the soil assigned to this column's zone at the current
                     ' stage.
                     Dim MyColumn As MOD_StoneColumn.StoneColumn = Project3D.StoneColumnSections(Li(iSect - 1).NonHelicalIndex)
-                    Dim MySoil As MODsoils.Soil = Project3D.Soils(MyColumn.MyZone.GetSoilIndexAtStage())
+                    Dim MySoil As MODsoils.Soil = Project3D.Soils(MyColumn.MyZone.GetSoilIndexAtStage(MyStage, 1.0))
                     Dim hBrush = New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.DottedDiamond, MySoil.Color)
                     g.FillPath(hBrush, gpath)
                     g.DrawPath(Pens.DarkGray, gpath)

@@ -286,7 +286,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA.PileSTRcode >= 0 Then
                     MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
                     With PileSTRCodes(HA.PileSTRcode)
-                        STRFS = .ReturnDesignAlpha(1, DS.ProjectInfo, HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2,, "f", "y", MyXL)
+                        STRFS = .ReturnDesignAlpha(1, DS.ProjectInfo, HP(SP.Index).Fy, SP, HP(SP.Index).Dp, 2, False, "f", "y", MyXL)
                     End With
                 Else
                     STRFS = HA.MyTB.AllSTR

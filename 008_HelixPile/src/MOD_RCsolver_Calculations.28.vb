@@ -113,9 +113,9 @@ Partial Module MOD_RCsolver_Calculations
             ' ACI rule.
             Select Case CC.Index
                 Case 27
-                    Avmin = AREMA_AvMin(CE.Fc, MyXML, Av, CC, CE.Sv, CE.Fy, AboveE, Tw, MyI)
+                    Avmin = AREMA_AvMin(CE.Fc, MyXML, Av, CC, CE.Sv, CE.Fy, AboveE, Tw, MyI, 0)
                 Case 30
-                    Avmin = AREMA_AvMin_2021(CE.Fc, MyXML, Av, CC, CE.Sv, CE.Fy, AboveE, Tw, MyI)
+                    Avmin = AREMA_AvMin_2021(CE.Fc, MyXML, Av, CC, CE.Sv, CE.Fy, AboveE, Tw, MyI, 0)
                 Case Else
                     Avmin = ACI_AvMin(CE.Fc, MyXML, Av, CC, CE.Sv, CE.Fy, AboveE, Tw, MyI)
             End Select
@@ -363,7 +363,7 @@ Partial Module MOD_RCsolver_Calculations
             Dim k_factor, Ert, Ec, Est, p_r, beta_d, n_f, p_f As Double
             With C
                 Est = .ReturnTotalLongBarArea
-                p_r = .ReturnMaxBar
+                p_r = .ReturnMaxBar.D
                 Ert = M.E
                 Ec = C.E
                 ' Ec must be nonzero. A zero section area likewise makes p_f infinite or NaN.

@@ -1737,9 +1737,9 @@ Module MOD_SettlementSegment
             w.WriteElementString("WWidth", WWidth)
             WriteNode3ToXML(w, Node1, "Node1", "1")
             WriteNode3ToXML(w, Node2, "Node2", "1")
-            If Not (DV Is Nothing) Then WriteDoubleArrayToXM(w, "DV", DV)
-            If Not (DH Is Nothing) Then WriteDoubleArrayToXM(w, "DH", DH)
-            If Not (SettlXEL Is Nothing) Then WriteDpointArrayToXML(w, SettlXEL, "SettlXEL")
+            If Not (DV Is Nothing) Then WriteDoubleArrayToXM(w, "DV", DV, "DV")
+            If Not (DH Is Nothing) Then WriteDoubleArrayToXM(w, "DH", DH, "DH")
+            If Not (SettlXEL Is Nothing) Then WriteDpointArrayToXML(w, SettlXEL, "SettlXEL", "SettlXEL")
 
             w.WriteEndElement()
         End Sub

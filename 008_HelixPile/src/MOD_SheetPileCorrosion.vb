@@ -240,7 +240,7 @@ Module MOD_SheetPileCorrosion
             ' Report lines are optional here, unlike in SheetPile_Tnew, which always writes to
             ' MyXML.
             If MyXML IsNot Nothing Then
-                MyXML.Add_FractionSimple("Adjust section properties for corrosion by m", , , "t", "final", "", "", "t", "f.initial", , , Math.Round(tNew / tF, 3))
+                MyXML.Add_FractionSimple("Adjust section properties for corrosion by m", "", "", "t", "final", "", "", "t", "f.initial", "", "", Math.Round(tNew / tF, 3), "")
                 MyXML.Add_TwoParameterSubtract("t", "web.final", "t", "w", "t", "loss", Math.Round(BM.tw, MyI.RoundDX + 1), MyI.UnitD)
                 MyXML.Add_TwoParameterMultiply("A", "final", "A", "st", "m", , Math.Round(BM.A, MyI.RoundSX), MyI.UnitA)
                 MyXML.Add_TwoParameterMultiply("I", "xx.final", "I", "xx", "m", , Math.Round(BM.Ixx, MyI.RoundSX), MyI.UnitI)

@@ -193,7 +193,7 @@ Partial Module MOD_SlopeStabl
             Try
                 ' Nails map by position to the Nail arrays of S, which must hold at least this
                 ' many entries.
-                Dim A2 As Integer = DS.SoilNails().Count - 1
+                Dim A2 As Integer = DS.SoilNails.Count - 1
                 Dim N As Integer
                 ' With UseFE set, nail tension Fx is left untouched. Intersection, shear and Tc
                 ' values are always copied.

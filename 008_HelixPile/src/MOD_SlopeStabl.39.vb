@@ -160,7 +160,7 @@ L1:
             Dim Beam_I As Double
             Dim Beam_E As Double
             Dim wRatio As Double
-            Dim t_ff = PAR_GEN_WALL_TH(DS.GetWallSection(iW, P3), wdim, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, MyStr, vbTab, False, 0, DS.Staging(iW).MyWall, P3)
+            Dim t_ff = PAR_GEN_WALL_TH(DS.GetWallSection(iW, P3), wdim, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, MyStr, vbTab, False, 0, DS.Staging(iW).MyWall, P3, DS.IgnoreWallHoopAction)
             Beam_I = (t_ff ^ 3) / 12
             Beam_E = DS.Staging(iW).MyWall.S()
 

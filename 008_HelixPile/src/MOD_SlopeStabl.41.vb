@@ -281,7 +281,7 @@ Partial Module MOD_SlopeStabl
             For i = 0 To IMax
                 Dim s As CalnotoCad.slineType = sP.getSegmentFromIndex(i)
                 If (s.isPointInImpliedRectangle(P2)) Then
-                    Dim dLocal As Double = s.getDistanceFractionFromPoint(P2)
+                    Dim dLocal As Double = s.getDistanceFractionFromPoint(P2, False)
                     If ((dLocal >= 0.0) <> 0) > 1 Then GoTo nextSeg
                     DsumCurr = DsumCurr + s.length * dLocal
                     nSeg = i
@@ -381,7 +381,7 @@ foundSeg:
                 Xint = Nothing
                 P2.X = Xground(i)
                 P2.Y = Yground(i)
-                If (S.PathLineIntersections(PT1, P2, Xint)) Then
+                If (S.PathLineIntersections(PT1, P2, Xint, False)) Then
                     If (Xint(0).X > S.PT(0).X And Xint(0).X < S.PT(Nedge).X) Then GoTo ExitFunction
                 End If
                 PT1 = P2
@@ -507,7 +507,7 @@ ExitFunction:
                 Xint = Nothing
                 P2.X = Xground(i)
                 P2.Y = Yground(i)
-                If (S.PathLineIntersections(PT1, P2, Xint)) Then
+                If (S.PathLineIntersections(PT1, P2, Xint, False)) Then
                     ' Both sides are rounded to 5 decimals, so a crossing that lands on the
                     ' surface's own end points, where it meets the ground, is not counted as an
                     ' intersection.

@@ -456,11 +456,11 @@ Partial Module MOD_SlopeStabl
                 y_up(nP) = SupRi
 
                 'Further internal checks
-                TensionCrack_AdjustSurface(Xsa, Ysa, DS, tempUserCode, MyB, MyN, MySoils, SL, DR_Side, DS.UseCustomLineMode, , P3) 'Here the code adjust the tension crack dimension
+                TensionCrack_AdjustSurface(Xsa, Ysa, DS, tempUserCode, MyB, MyN, MySoils, SL, DR_Side, DS.UseCustomLineMode, False, P3) 'Here the code adjust the tension crack dimension
 
                 ' S is built after the tension crack step, so any change that step makes to Xsa or
                 ' Ysa ends up in S.
-                S.GenerateFromXYvalues(Xsa, Ysa)
+                S.GenerateFromXYvalues(Xsa, Ysa, False, 0, 0)
 
                 Return True
             Catch ex As Exception

@@ -160,7 +160,7 @@ Partial Module MOD_Struts3D
             S2.WL2_Index = Me.WL2_Index
             S2.OFFset2 = Me.OFFset2
             S2.UserActive = Me.UserActive
-            Array_Copy(Me.IsActive, S2.IsActive)
+            Array_Copy(Me.IsActive, S2.IsActive, -1)
             S2.GenMultiple = Me.GenMultiple
             S2.S = Me.S
             S2.GENERALTYPE = Me.GENERALTYPE

@@ -240,7 +240,7 @@ Module MOD_SuProfile
             ' The maximum starts at 0, so an empty list, or one where every value is 0 or less,
             ' returns 0.
             Dim tmax As Double
-            For Each val In PT
+            For Each val As SuProfilePoint In PT
                 tmax = Math.Max(val.Su, tmax)
             Next
             Return tmax

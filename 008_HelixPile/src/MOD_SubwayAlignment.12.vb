@@ -182,7 +182,7 @@ Partial Module MOD_SubwayAlignment
 
                             Dim AnglesofEnterExit As New List(Of Double)
 
-                            For irr = 0 To p3.SubwayOptimizer.StationOptions(inStationOptions).ST.Count - 1
+                            For irr As Integer = 0 To p3.SubwayOptimizer.StationOptions(inStationOptions).ST.Count - 1
 
 
                                 Dim EntryExitAngle As Double = FindAnglefromX(p3.SubwayOptimizer.StationOptions(inStationOptions).PT_OUT(irr), p3.SubwayOptimizer.StationOptions(inStationOptions).PT_IN(irr))

@@ -348,7 +348,7 @@ Partial Module MOD_SubwayAlignment
         End Sub
 
         Public Function calculatecosts(ByRef p3 As Project3D_Deep, ByRef midlist As List(Of List(Of Integer)), ByRef subwayaligment As SubwayAlignment)
-            Dim newsubway As SubwayOptionNodes = p3.SubwayOptimizer.Clone
+            Dim newsubway As MOD_SubwayAlignmentOptimization.SubwayPositionOptimization = p3.SubwayOptimizer.Clone
 
             For Each branch As List(Of Integer) In midlist
 

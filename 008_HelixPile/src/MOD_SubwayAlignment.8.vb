@@ -131,7 +131,7 @@ Partial Module MOD_SubwayAlignment
         ''' </summary>
         Public Function CLone() As SubwayVerticalViewItem
             Dim Tрешение As New SubwayVerticalViewItem
-            Tрешение.MyLine = MyLine.Clone
+            Tрешение.MyLine = MyLine.Clone("")
             Tрешение.Name = Name
             Tрешение.Xpos.AddRange(Xpos)
             Tрешение.TOPZ.AddRange(TOPZ)

@@ -174,7 +174,7 @@ Partial Module MOD_Tunnels
         Dim tempFlag As Boolean
         ' The factors above are the defaults passed by reference and filled in for this stage and
         ' code.
-        Call SetDesignFactorsForSupport(DS, MyN, tempUserCode, strength, Sf_active, sf_passive, UseDessignValue, serSFstress, serSFstrength, SerSF_passive, SerkA, SerkMo, SerKs, serSF_Sliding, ser_SF_Bearing, tempFlag)
+        Call SetDesignFactorsForSupport(DS, MyN, tempUserCode, strength, Sf_active, sf_passive, UseDessignValue, serSFstress, serSFstrength, SerSF_passive, SerkA, SerkMo, SerKs, serSF_Sliding, ser_SF_Bearing)
         For j = 0 To MySP.Count - 1
             'so go for every segment
             strength = 1.0

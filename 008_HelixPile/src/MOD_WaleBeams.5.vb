@@ -84,7 +84,7 @@ Partial Module MOD_WaleBeams
             Dim SingleCheck As Concrete_Check
             ' The span and support results used below are read back from SecChecks after this
             ' call.
-            SUP.GenerateFiles_OneSlabGeneral(WS.SL, False, False, Loads, SingleCheck, SecChecks, Option1, Option2, 1, Value1, Value2, MC, MREB, MyC, MyI, tempDir, JobName, , DS.ConcCodeIndex, Report)
+            SUP.GenerateFiles_OneSlabGeneral(WS.SL, False, False, Loads, SingleCheck, SecChecks, Option1, Option2, 1, Value1, Value2, MC, MREB, MyC, MyI, tempDir, JobName, -1, DS.ConcCodeIndex, Report)
             For i = 0 To nSec
                 'SPAN
                 If IsActive(i) = True Then

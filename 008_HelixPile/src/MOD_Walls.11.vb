@@ -320,7 +320,7 @@ Partial Module MOD_Walls
             pCrit_b = p_b
             pL_crit = pL
         End If
-        Dim prefsteels As List(Of Double) = ModOpt.ReturnPrefferedWallSizeArray(, True, MyI)
+        Dim prefsteels As List(Of Double) = ModOpt.ReturnPrefferedWallSizeArray(MyW.WallType, True, MyI)
         ' An empty list on the optimizer means the full size catalog is searched. Otherwise only
         ' the listed beams are tried.
         If ModOpt.SteelBeamsForSoldierPileWalls.Count = 0 Then

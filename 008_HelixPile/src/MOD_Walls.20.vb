@@ -47,7 +47,7 @@ Partial Module MOD_Walls
             ' so they survive the redimension.
             Array_Copy(MyW.RES.MultL, MultLOLD, NoOfZPoints)
             Array_Copy(MyW.RES.MultR, MultROLD, NoOfZPoints)
-            RedimensionWallParameters(MyW, NumberOfStages, DS, False, , Windex, Winst, P3)
+            RedimensionWallParameters(MyW, NumberOfStages, DS, False, -1, Windex, Winst, P3)
             ReDim Preserve MyW.RES.EL(NoOfZPoints)
             ReDim MyW.RES.M(NoOfZPoints, NumberOfStages)
 
@@ -83,7 +83,7 @@ Partial Module MOD_Walls
         NoOfNodes = MyW.Nd
         Array_Copy(MyW.RES.MultL, MultLOLD, NoOfNodes)
         Array_Copy(MyW.RES.MultR, MultROLD, NoOfNodes)
-        RedimensionWallParameters(MyW, NumberOfStages, DS, False, , Windex, Winst, P3)
+        RedimensionWallParameters(MyW, NumberOfStages, DS, False, -1, Windex, Winst, P3)
         ReDim Preserve MyW.RES.EL(NoOfNodes)
         Dim SubLength As Double
 

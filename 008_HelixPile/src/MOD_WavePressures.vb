@@ -414,7 +414,7 @@ Partial Module MOD_WavePressures
 
             ' The number comes from Return_Hinc, not from the Hdesign field, so the label shows
             ' that result whatever Hdesign holds.
-            Dim myHdesignValue As Double = Return_Hinc()
+            Dim myHdesignValue As Double = Return_Hinc(Nothing, MOD_3D_Project.GeneralInfo())
             Dim myText As String
             ' An Hdesign_Option outside 0 to 4 leaves myText as Nothing. String concatenation
             ' treats it as empty, so only the number is returned. The value is rounded to three

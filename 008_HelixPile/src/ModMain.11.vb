@@ -93,7 +93,7 @@ Public Module MOD_Anchor3Dintersectors
 
             ' Count the number of intersectedAnchors
             Dim NoOfIntersectedAnchors As Integer = 0
-            For Each anc In P3.Anchors3D()
+            For Each anc In P3.Anchors3D
                 If anc.IntersectedAnchorTAGS.Count > 0 Then
                     NoOfIntersectedAnchors = NoOfIntersectedAnchors + 1
                 End If
@@ -108,7 +108,7 @@ Public Module MOD_Anchor3Dintersectors
 
             Dim NoOfIntersectedAnchors As Integer
             NoOfIntersectedAnchors = 0
-            For Each anc In P3.Anchors3D()
+            For Each anc In P3.Anchors3D
                 If anc.IntersectedAnchorTAGS.Count > 0 Then
                     NoOfIntersectedAnchors = NoOfIntersectedAnchors + 1
                 End If
@@ -120,7 +120,7 @@ Public Module MOD_Anchor3Dintersectors
             tTb(0, 0) = "Anchor Name"
             tTb(1, 0) = "Intersected anchors"
             Dim it As Integer = 0
-            For Each anc In P3.Anchors3D()
+            For Each anc In P3.Anchors3D
                 If anc.IntersectedAnchorTAGS.Count > 0 Then
                     it = it + 1
                     tTb(0, it) = anc.Name

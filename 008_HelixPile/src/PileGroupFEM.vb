@@ -549,7 +549,7 @@ Class PileGroupFEM
         Return p
     End Function
 
-    Public Sub create3DsoilFEM(zvector As List(Of Double), meshpointsSoil As List(Of MeshNodeGMSH), meshquadssoil As List(Of MeshQuad))
+    Public Sub create3DsoilFEM(zvector As List(Of Double), meshpointsSoil As List(Of MeshNode), meshquadssoil As List(Of MeshQuad))
         For k = 0 To zvector.Count - 1
             For i = 0 To meshpointsSoil.Count - 1
                 ' Node ids are the 2D id plus k times the 2D point count, so each z level holds
@@ -1223,7 +1223,7 @@ Class PileGroupFEM
     Public Sub AddSlabPostProcessing(ByVal F As Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
         F.CapMeshResults(iST).SlabNodes.Clear()
         For i = 0 To slab.slabnodes.Count - 1
-            F.CapMeshResults(iST).SlabNodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
+            F.CapMeshResults(iST).SlabNodes.Add(New MeshNode(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
         Next
         For i = 0 To Perimeter.Count - 1
             F.CapMeshResults(iST).perimeterNodes.Add(Perimeter(i).clone)

@@ -103,10 +103,10 @@ Partial Module MOD_RCsolver_Calculations
         Dim d As Double
         If Not OptLookAtBot Then
             d = Sec.H - Sec.RStop(0).C
-            Dim Z As Double: Z = Sec.RStop(0).R
+            Dim Z As Double: Z = Sec.RStop(0).R.D
         Else
             d = Sec.H - Sec.RSbot(0).C
-            Dim Z As Double: Z = Sec.RSbot(0).R
+            Dim Z As Double: Z = Sec.RSbot(0).R.D
         End If
 
 

@@ -148,7 +148,7 @@ Partial Module Reports
                         ' DrawMyResults is passed in with the changes made above.
                         UpdateExcavationStages(section, _
                                                g, 560, 775, _
-                                               section.Stages(iStage), section.MyInfo, section.GlobalXY, iStage, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, DrawMyResults, dsIndex)
+                                               section.Stages(iStage), section.MyInfo, section.GlobalXY, iStage, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, DrawMyResults, dsIndex, False)
 
                         ' Restoring happens only on the normal path. If drawing throws, control
                         ' goes to the Catch with these flags still set for the sketch.
@@ -344,7 +344,7 @@ Partial Module Reports
 
                         UpdateExcavationStages(section, _
                                                g, 560, 775, _
-                                               section.Stages(iStage), section.MyInfo, section.GlobalXY, iStage, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, DrawMyResults, dsIndex)
+                                               section.Stages(iStage), section.MyInfo, section.GlobalXY, iStage, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, DrawMyResults, dsIndex, False)
 
                         Show_XY = oldShow_XY
                         Show_MinMax = oldShow_MinMax

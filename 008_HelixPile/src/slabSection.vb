@@ -93,7 +93,7 @@ Public Class slabSection
         pan(1) = New pointLornetia(W / 2, tf / 2, 0)
         pan(2) = New pointLornetia(W / 2, -tf / 2, 0)
         pan(3) = New pointLornetia(-W / 2, -tf / 2, 0)
-        sectionGraphics.drawFillPolygon(secline, Brushes.LightGray, pan, scale)
+        sectionGraphics.drawFillPolygon(secline, Brushes.LightGray, pan, scale, 0, 0)
         sectionGraphics.RenderInPicture(graphics)
     End Sub
 

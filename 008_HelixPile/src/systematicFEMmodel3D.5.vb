@@ -345,7 +345,7 @@ Partial Friend Class systematicFEMmodel3D
 
         If wallInners IsNot Nothing Then
             If wallInners.Count = 0 Then Exit Sub
-            Dim wallpile As FEgenericBeam3D = ReturnGenerericListMatchingWallTag(Me.Wallpiles, SEG.Tag)
+            Dim wallpile As List(Of FEgenericBeam3D) = ReturnGenerericListMatchingWallTag(Me.Wallpiles, SEG.Tag)
 
             Dim startnode As MOD_RC_Slab.Node3D = SEG.GetStartVertexNode3D(MOD_3D_Project.Project3D.NODES, MOD_3D_Project.Project3D.NODES_VAR)
             Dim endnode As MOD_RC_Slab.Node3D = SEG.GetEndVertexNode3D(MOD_3D_Project.Project3D.NODES, MOD_3D_Project.Project3D.NODES_VAR)
@@ -406,7 +406,7 @@ Partial Friend Class systematicFEMmodel3D
     ''' </summary>
     Public Sub AddLaggingWallItemsConnectionDirect(ByRef SEG As MOD_WallPerimeters.WallSegment, ByRef WP As MOD_WallPerimeters.WallPerimeter, ByRef iSEG As Integer, ByRef LagPANELS As List(Of MOD_PairItemSelection.PairItemSelection), OptConnectStart As Boolean, ByRef iSEG2 As Integer, ByRef iwp As Integer)
 
-        Dim wallpile As FEgenericBeam3D = ReturnGenerericListMatchingWallTag(Me.Wallpiles, SEG.Tag)
+        Dim wallpile As List(Of FEgenericBeam3D) = ReturnGenerericListMatchingWallTag(Me.Wallpiles, SEG.Tag)
 
         Dim startnode As MOD_RC_Slab.Node3D = SEG.GetStartVertexNode3D(MOD_3D_Project.Project3D.NODES, MOD_3D_Project.Project3D.NODES_VAR)
         Dim endnode As MOD_RC_Slab.Node3D = SEG.GetEndVertexNode3D(MOD_3D_Project.Project3D.NODES, MOD_3D_Project.Project3D.NODES_VAR)

@@ -10,7 +10,7 @@ Partial Friend Class systematicFEMmodel3D
             Dim r As Double = 0.25
             anc.GetTiebackEAFEM3D(EpA, Ea)
             anc.GetTiebackEAgroutFEM3D(LBond, LFree, f_cu)
-            Dim L As List(Of MOD_NodeClass.NODE) = anc.GetStartEndNodes(project.DesignSections, project.NODES, , project.WaleSegments, project.WallPerimeters, True, project)
+            Dim L As List(Of MOD_NodeClass.NODE) = anc.GetStartEndNodes(project.DesignSections, project.NODES, 0, project.WaleSegments, project.WallPerimeters, True, project)
             ' An empty end tag means the element has one free end. It becomes a grouted tieback
             ' from three nodes; otherwise it becomes a two-node anchor between two tagged items.
             If anc.getEndTagFEM(True) = "" Then

@@ -39,14 +39,14 @@ Partial Friend Class systematicFEMmodel3D
             PartialList.Add(New FEgenericBeam3D(newName, 1, N1.X, N1.Y, N1.Z, N2.X, N2.Y, N2.Z, IsActiveB, ModifiedBeamGraphic, True))
             ' E is read from the first element for every segment, while G, A, Iy, Iz and J
             ' come from element ii.
-            PartialList(PartialList.Count - 1).ModifyProperties(var.Item(0).E, var.Item(ii).G, var.Item(ii).A, var.Item(ii).Iy, var.Item(ii).Iz, var.Item(ii).J)
+            PartialList(PartialList.Count - 1).ModifyProperties(var.Item(0).E, var.Item(ii).G, var.Item(ii).A, var.Item(ii).Iy, var.Item(ii).Iz, var.Item(ii).J, 0, 0)
         Next
 
 
         ' Consecutive segments are joined by a spring of 9000000. n segments give n - 1
         ' springs, and the last segment has none onward.
         For jjj As Integer = 0 To PartialList.Count - 2
-            PartialList.Item(jjj).addBeamToBeamConnectionSprings(PartialList(jjj + 1).tag, 9000000.0)
+            PartialList.Item(jjj).addBeamToBeamConnectionSprings(PartialList(jjj + 1).tag, 9000000.0, 9000000.0, 9000000.0, 9000000.0, 9000000.0, 9000000.0)
         Next
         Return New FEpile3D(FTTAG, IsActiveB, PartialList)
 

@@ -469,7 +469,7 @@ Public Class classEntitiesCollection
         drawTables(surf, state)
         drawSimpleBlocks(surf, state)
         If Not state.flag_onPan Then
-            drawText(surf)
+            drawText(surf, state.textscale)
         End If
         drawEntities(surf, state)
         If f_drawReactors Then
@@ -639,13 +639,13 @@ Public Class classEntitiesCollection
         Next
     End Sub
 
-    Public Sub drawText(ByRef surf As System.Drawing.Graphics)
+    Public Sub drawText(ByRef surf As System.Drawing.Graphics, Optional textscale As Double = 1)
         ' The hint stays set on the shared Graphics, so entities and reactors drawn afterwards
         ' inherit it.
         surf.TextRenderingHint = TextRenderingHint.ClearTypeGridFit
         For Each el In labels
             If shouldDraw(el) Then
-                el.draw(surf, Me)
+                el.draw(surf, Me, textscale)
             End If
         Next
     End Sub

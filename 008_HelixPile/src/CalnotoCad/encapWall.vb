@@ -2449,7 +2449,7 @@ Namespace CalnotoCad
 
                 Case "A"
                     ' Shape "A" gets only a placeholder label; no outline is drawn.
-                    blck.addLabel(New sTextType("Type A n/a", insertPnt.x, insertPnt.y, 0.5))
+                    blck.addLabel(New sTextType("Type A n/a", insertPnt.x, insertPnt.y, 0.5, 0.0F))
 
             End Select
 
