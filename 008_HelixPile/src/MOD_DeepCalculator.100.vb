@@ -180,7 +180,7 @@ Partial Module MOD_DeepCalculator
 
                             If UsingSuProfile Then
                                 If DoNewKS Then
-                                    MOD_DeepCalculator.ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
+                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
                                 End If
                             End If
 
@@ -334,7 +334,7 @@ Partial Module MOD_DeepCalculator
                         If UsingSuProfile Then
                             If DoNewKS_J Then
                                 ' The J end is adjusted with its own layer and node elevation.
-                                MOD_DeepCalculator.ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
                             End If
                         End If
 
@@ -446,7 +446,7 @@ Partial Module MOD_DeepCalculator
 
                         If UsingSuProfile Then
                             If DoNewKS_I Then
-                                MOD_DeepCalculator.ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(i), MySoils(MyB.MyLayers(CurrentZone).LayerIndx), MyB.MyLayers(CurrentZone).LayerIndx, MyN, MyB, DS, MyW.RES.EL(i), SUPROFS, F_Su)
                             End If
                         End If
 

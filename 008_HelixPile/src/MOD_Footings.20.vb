@@ -388,9 +388,9 @@ Partial Module MOD_Footings
                 FP.localY = Math.Round(FP.localY, iR)
             Next
 
-            For Each L As MOD_LoadGroup.LoadGroup In Me.MyLoads
-                L.X = Math.Round(L.X, iR)
-                L.Y = Math.Round(L.Y, iR)
+            For Each LG As MOD_LoadGroup.LoadGroup In Me.MyLoads
+                LG.X = Math.Round(LG.X, iR)
+                LG.Y = Math.Round(LG.Y, iR)
             Next
 
 

@@ -376,7 +376,7 @@ Partial Module MOD_SlopeStabl
             Dim beta As Double = Me.AnglePlate * Math.PI / 180
             Dim PB, Alfa, betaC As Double
             ''CBcos method
-            If MySoil.SoilType = SoilCodes.SoilClassLetter.M Then
+            If MySoil.SoilType = SoilClassLetter.M Then
                 PB = MyArea * 9.0 * MySoil.c * DS.ProjectInfo.ConvC
             Else
                 ' betaC folds the nail angle into 0 to 90 degrees, so 15 and 165 both give 15
