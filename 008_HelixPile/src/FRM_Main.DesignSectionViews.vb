@@ -35,8 +35,6 @@ Partial Public Class FRM_Main
         If Project3D.DesignSections Is Nothing OrElse nDES > Project3D.DesignSections.GetUpperBound(0) Then Exit Sub
         nDesignSection = nDES
         Dim F As New FormMainNew(nDES)
-        F.TopLevel = False
-        F.FormBorderStyle = FormBorderStyle.None
         F.Dock = DockStyle.Fill
         Dim tabPage As New TabPage(Project3D.DesignSections(nDES).Name)
         tabPage.Controls.Add(F)

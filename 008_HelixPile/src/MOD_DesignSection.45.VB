@@ -29,7 +29,7 @@ Partial Module MOD_DesignSection
             Dx = Math.Round(SpaceFactor * D2, 3)
             Dy = Math.Round(SpaceFactor * D2, 3)
             Dim PileLength As Double = PileSupports(0).MyPile.GetLength
-            GenRectPileCapIfNotExists.GenerateRectPileCap(Dx, Dy, nX, ny, PileLength, ProtoPile)
+            GenRectPileCapIfNotExists.GenerateRectPileCap(nX, ny, Dx, Dy, PileLength, ProtoPile)
             mX = 3
             If ProjectInfo.UnitSystem > 1 Then mX = 1
             bmx = Math.Min(mX, Math.Round(D1 * 2, 1))
@@ -82,7 +82,7 @@ Partial Module MOD_DesignSection
             End If
 
             PL = PileSupports(0).MyPile.GetLength()
-            GenRectPileCapFixedDimensions.GenerateRectPileCap(Dx, Dy, nX, ny, PL, ProtoPile)
+            GenRectPileCapFixedDimensions.GenerateRectPileCap(nX, ny, Dx, Dy, PL, ProtoPile)
             If nX = 1 Or ny = 1 Then
                 For Each item In GenRectPileCapFixedDimensions.Piles
                     item.PileIsFixed = True

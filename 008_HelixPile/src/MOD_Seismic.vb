@@ -203,7 +203,7 @@ MM100: 'SINGLE POINT MONONOBE
                     CALC_EQ_R_MononobeEC8(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, tSurfaceAlpha, tempECHO, MySpaceS, OptRecordXML, MyXML, P3.Soils)
                 Case 1
                     'Kraemer
-                    CALC_EQ_R_MononobeKraemer(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, tSurfaceAlpha, tempECHO, MySpaceS, OptRecordXML, MyXML, If(DS.Staging.FirstOrDefault(Function(s) s.Wres Is MyW), DS.Staging(0)).MyWall, P3.Soils)
+                    CALC_EQ_R_MononobeKraemer(MyN, DR_SIDE, MyW, ST, GWT, MyI, ST.EQ_kFlag, tSurfaceAlpha, tempECHO, MySpaceS, OptRecordXML, MyXML, DS.Staging(0).MyWall, P3.Soils)
             End Select
             GoTo MM150
 MM130: 'ISO - User defined pressures

@@ -12,7 +12,7 @@ Partial Module MOD_SoilCodes
             .ResetCases(4)
 
             .HasGeneralCodeMode = True
-            .GeneralCodeMode = GeneralCodeModes.AASHTO_GFRP_2017_20
+            .GeneralCodeMode = AASHTO_GFRP_2017_20
             .Name = "AASHTO GFRP-2 (2017)"
             ' Sized before SetDefaultServiceUSA fills .PileR; keep this call ahead of that fill.
             .RedimPileResistanceCases(2, 2)

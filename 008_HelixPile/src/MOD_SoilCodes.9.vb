@@ -6,7 +6,7 @@ Partial Module MOD_SoilCodes
     ' case means raising this value too.
     S1.ResetCases(7)
     S1.HasGeneralCodeMode = True
-    S1.GeneralCodeMode = GeneralCodeModes.Caltrans2019_abutments
+    S1.GeneralCodeMode = Caltrans2019_abutments
 
     S1.Name = "CALTRANS LRFD 8-2019 (ABUTMENTS))"
     ' An empty OverWriteName keeps the default name set above.

@@ -8,7 +8,7 @@ Partial Module MOD_SoilCodes
     ''' </summary>
     Public SoilCodes() As General_SoilCode
     ''' <summary>
-    ''' Case numbers run from 0 through 71 with no gaps or repeats. Add a new case at the next free
+    ''' Case numbers run from 0 through 73 with no gaps or repeats. Add a new case at the next free
     ''' number, because renumbering one changes the meaning of any value already holding the old
     ''' number.
     ''' </summary>
@@ -96,6 +96,8 @@ Partial Module MOD_SoilCodes
     Public Const AREMA_GROUP_IX_ASD As Integer = 70
 
     Public Const CALTRANS_2019_CONSTRUCTION_I As Integer = 71
+    Public Const AASHTO_GFRP_2017_20 As Integer = 72
+    Public Const Caltrans2019_abutments As Integer = 73
 
 
     ''' <summary>
