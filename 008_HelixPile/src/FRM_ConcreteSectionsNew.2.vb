@@ -25,7 +25,7 @@ Partial Public Class FRM_ConcreteSectionsNew
     ''' Validated fires only when Validating was not cancelled, so the detailed section is rebuilt
     ''' only from accepted values.
     ''' </summary>
-    Private Sub TXT_Theta_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TXT_Theta_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_Theta.Validated
 
         ErrorProvider1.SetError(sender, "")
         With LST_ConcreteSections
@@ -34,7 +34,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub TXT_Theta_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub TXT_Theta_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Theta.Validating
         Try
             ValidateNumber(sender)
 
@@ -379,7 +379,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub CBX_Rv_Validated(sender As Object, e As EventArgs)
+    Private Sub CBX_Rv_Validated(sender As Object, e As EventArgs) Handles CBX_Rv.Validated
         ErrorProvider1.SetError(sender, "")
         Dim StrRv As String = sender.text
         Dim SEL As Integer = LST_ConcreteSections.SelectedIndex
@@ -395,7 +395,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         Me.Invalidate()
     End Sub
 
-    Private Sub CBX_Rv_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub CBX_Rv_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles CBX_Rv.Validating
         Try
             Dim StrRTop As String = sender.Text
             Dim STmp As String

@@ -125,7 +125,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         End If
         ResetDetailedSection(n)
     End Sub
-    Private Sub CBX_Rv_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub CBX_Rv_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_Rv.SelectedIndexChanged
         Dim n As Integer = LST_ConcreteSections.SelectedIndex
         Dim i As Integer = CBX_Rv.SelectedIndex
         Dim REBname As String = CBX_Rv.SelectedItem
@@ -295,7 +295,7 @@ L0:
         End Select
         TXT_Detect.Text = S1
     End Sub
-    Private Sub PIC_Draw1_MouseClick(sender As Object, e As MouseEventArgs)
+    Private Sub PIC_Draw1_MouseClick(sender As Object, e As MouseEventArgs) Handles PIC_Draw1.MouseClick
         On Error Resume Next
         Dim x As Double, Y As Double
         Dim tempLayer As ReinforcementLayer
@@ -364,7 +364,7 @@ L0:
                 End If
         End Select
     End Sub
-    Private Sub PIC_Draw1_MouseDoubleClick(sender As Object, e As MouseEventArgs)
+    Private Sub PIC_Draw1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles PIC_Draw1.MouseDoubleClick
         On Error Resume Next
         Handle_DoubleClick(DetailSec(LST_ConcreteSections.SelectedIndex))
     End Sub
@@ -424,7 +424,7 @@ L4:
     ''' <summary>
     ''' Only changes what is shown and enabled. The section flag is written in the Clicked handler.
     ''' </summary>
-    Private Sub CHK_UseCustomReinforcement_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CHK_UseCustomReinforcement_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_UseCustomReinforcement.CheckedChanged
         GRB_User.Visible = CHK_UseCustomReinforcement.Checked
         If CHK_UseCustomReinforcement.Checked Then
             Panel_Rebars_Bot.Enabled = False

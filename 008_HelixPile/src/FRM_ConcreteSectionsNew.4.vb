@@ -7,7 +7,7 @@ Partial Public Class FRM_ConcreteSectionsNew
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub TOG_Add_Line_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TOG_Add_Line_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TOG_Add_Line.PressedChanged
         ' The command is cleared first, so releasing a toggle leaves no drawing command active.
         ' Pressing one tool releases the other two and drops any partly placed bars.
         COMM_Current = 0
@@ -19,7 +19,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         End If
     End Sub
 
-    Private Sub TOG_Add_Single_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TOG_Add_Single_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TOG_Add_Single.PressedChanged
         COMM_Current = 0
         If TOG_Add_Single.Pressed = True Then
             COMM_Current = COMM_Draw_RebarSingle
@@ -29,7 +29,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         End If
     End Sub
 
-    Private Sub TOG_Add_Circular_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TOG_Add_Circular_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TOG_Add_Circular.PressedChanged
         COMM_Current = 0
         If TOG_Add_Circular.Pressed = True Then
             COMM_Current = COMM_Draw_RebarCircle
@@ -87,7 +87,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         PIC_Draw1.Invalidate()
     End Sub
 
-    Private Sub CBX_ShowReinforcement_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CBX_ShowReinforcement_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CBX_ShowReinforcement.SelectedIndexChanged
         On Error GoTo kr
         CUR_SEC_VIEW = CBX_ShowReinforcement.SelectedIndex
         ' Every section is rebuilt, not just the selected one, so the chosen view already applies
@@ -158,7 +158,7 @@ kr:
         CBX_N_of_stirrup_legs.Visible = vis
         Label1.Visible = vis
     End Sub
-    Private Sub CBX_N_of_stirrup_legs_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CBX_N_of_stirrup_legs_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CBX_N_of_stirrup_legs.SelectedIndexChanged
 
     End Sub
     Private Sub DGR_SteelBeams_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGR_SteelBeams.CellContentClick
@@ -267,7 +267,7 @@ kr:
         ErrorProvider1.SetError(sender, "")
         ResetDetailedSection(LST_ConcreteSections.SelectedIndex)
     End Sub
-    Private Sub BTN_ImportDuctilePipe1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BTN_ImportDuctilePipe1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_ImportDuctilePipe1.Click
 
 
         Dim BM As SteelBeam = MyC1(LST_ConcreteSections.SelectedIndex).SteelBMS(0).BM
@@ -497,7 +497,7 @@ kr:
 
     End Sub
 
-    Private Sub Panel3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub Panel3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel3.Paint
 
     End Sub
     Private Sub BTN_GEN_ENV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_GEN_ENV.Click

@@ -246,7 +246,7 @@ Partial Public Class FRM_HelicalWizard
     End Sub
 
 
-    Private Sub CBX_RiskBased_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub CBX_RiskBased_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_RiskBased.SelectedIndexChanged
         ' Index 0 shows the geotechnical factor of safety panel, and any other index hides it.
         If CBX_RiskBased.SelectedIndex > 0 Then
             PAN_GEO_FS.Visible = False
@@ -262,7 +262,7 @@ Partial Public Class FRM_HelicalWizard
             CBX_RiskBased.SelectedIndex = 1
         End If
     End Sub
-    Private Sub CHK_LimitTensionSVE_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CHK_LimitTensionSVE_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_LimitTensionSVE.CheckedChanged
         Panel_LimQtensSVE.Visible = CHK_LimitTensionSVE.Checked
     End Sub
 
@@ -286,7 +286,7 @@ Partial Public Class FRM_HelicalWizard
 
     End Sub
 
-    Private Sub CBX_TXCONE_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub CBX_TXCONE_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_TXCONE.SelectedIndexChanged
         Select Case Me.CBX_TXCONE.SelectedIndex
             Case 1, 2
                 TXT_FS_BEARING.Text = 2
@@ -295,12 +295,12 @@ Partial Public Class FRM_HelicalWizard
 
 
     End Sub
-    Private Sub BTN_Ideal_Click(sender As Object, e As EventArgs)
+    Private Sub BTN_Ideal_Click(sender As Object, e As EventArgs) Handles BTN_Ideal.Click
         OpenStandardManufacturer("Ideal")
         PileSectionEdited = True
     End Sub
 
-    Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs)
+    Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs) Handles BTN_ImportDuctilePipe1.Click
         'Import Ductile Iron Piles CAST-IN-DUCTILE-IRON-PILE
         Dim FRM As New FRM_DuctileIronPiles(BM)
         ' The displayed casing values are read from the form-level BM after the dialog reports
@@ -317,7 +317,7 @@ Partial Public Class FRM_HelicalWizard
     End Sub
 
 
-    Private Sub BTN_EDIT_DCP_Click(sender As Object, e As EventArgs)
+    Private Sub BTN_EDIT_DCP_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_DCP.Click
         Dim Lay As Integer = 0
         Dim ID As Integer = 0
         Dim FRM As New FRM_DCP(Lay, ID)
@@ -337,7 +337,7 @@ Partial Public Class FRM_HelicalWizard
         End Select
     End Sub
 
-    Private Sub BTN_MAP_Click(sender As Object, e As EventArgs)
+    Private Sub BTN_MAP_Click(sender As Object, e As EventArgs) Handles BTN_MAP.Click
         Dim points = SoilParametersGeneration.GetAllLatLong()
         Dim Frm As New FRM_MapLocateNew(False, points)
         ' This is only ever set to True here, and is never reset.

@@ -389,7 +389,7 @@ Public Class FRM_SteelBeam
         End Try
     End Sub
 
-    Private Sub TXT_D_Validated(sender As Object, e As EventArgs)
+    Private Sub TXT_D_Validated(sender As Object, e As EventArgs) Handles TXT_D.Validated
         ErrorProvider1.SetError(sender, "")
         Dim Val As String = sender.text
         MyBM.D = sender.Text
@@ -402,7 +402,7 @@ Public Class FRM_SteelBeam
         End If
     End Sub
 
-    Private Sub TXT_D_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub TXT_D_Validating(sender As Object, e As CancelEventArgs) Handles TXT_D.Validating
         Try
             Call ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -411,13 +411,13 @@ Public Class FRM_SteelBeam
         End Try
     End Sub
 
-    Private Sub TXT_Fy_Validated(sender As Object, e As EventArgs)
+    Private Sub TXT_Fy_Validated(sender As Object, e As EventArgs) Handles TXT_Fy.Validated
         ErrorProvider1.SetError(sender, "")
         Dim Val As String = sender.text
         MyBM.Fy = sender.Text
     End Sub
 
-    Private Sub TXT_Fy_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub TXT_Fy_Validating(sender As Object, e As CancelEventArgs) Handles TXT_Fy.Validating
         Try
             Call ValidatePositiveNumber(sender)
         Catch ex As Exception

@@ -161,7 +161,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub CBX_Dstrand_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CBX_Dstrand_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_Dstrand.SelectedIndexChanged
         Dim iTB As Integer = LST_Tiebacks.SelectedIndex
         Dim ID As Integer = CBX_Dstrand.SelectedIndex
         If iTB < 0 OrElse ID < 0 Then Exit Sub
@@ -197,7 +197,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub CHK_UserGeoCap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CHK_UserGeoCap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHK_UserGeoCap.CheckedChanged
         Dim iTB As Integer = LST_Tiebacks.SelectedIndex
         If CHK_UserGeoCap.Checked Then
             MyTB1(iTB).UserGeoCap = True
@@ -211,7 +211,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub CHK_FRdens_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CHK_FRdens_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHK_FRdens.CheckedChanged
         Dim iT As Integer = LST_Tiebacks.SelectedIndex
         If CHK_FRdens.Checked Then
             MyTB1(iT).UseDFR_mult = True
@@ -223,21 +223,21 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub CHK_Cdens_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CHK_Cdens_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHK_Cdens.CheckedChanged
         Dim iTB As Integer = LST_Tiebacks.SelectedIndex
         Dim f As Boolean = CHK_Cdens.Checked
         TXT_Cdens.Visible = CHK_Cdens.Checked
 
     End Sub
 
-    Private Sub CHK_UseAdhesion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CHK_UseAdhesion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHK_UseAdhesion.CheckedChanged
         Dim iTB As Integer = LST_Tiebacks.SelectedIndex
         Dim f As Boolean = CHK_UseAdhesion.Checked
         PAN_Adhesion2.Visible = CHK_UseAdhesion.Checked
 
     End Sub
 
-    Private Sub CHK_Pressure_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CHK_Pressure_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHK_Pressure.CheckedChanged
         Dim iTB As Integer = LST_Tiebacks.SelectedIndex
         If CHK_Pressure.Checked Then
             MyTB1(iTB).IsPressured = True

@@ -4,7 +4,7 @@ Imports System.ComponentModel
 Partial Public Class SoilData
     Inherits System.Windows.Forms.Form
 
-    Private Sub TXT_Cr_Validating(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub TXT_Cr_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles TXT_Cr.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -20,7 +20,7 @@ Partial Public Class SoilData
     ''' from firing. Only positive numbers reach the layer. Clearing the error first removes the
     ''' icon left by an earlier rejected entry.
     ''' </summary>
-    Private Sub TXT_Cv_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TXT_Cv_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Cv.Validated
         ErrorProvider1.SetError(sender, "")
 
         Dim S As String = sender.text ' THIS SHOULD AVOID THE NON NULL ENTRY
@@ -34,7 +34,7 @@ Partial Public Class SoilData
         MySoils(i).Cv = sender.Text
     End Sub
 
-    Private Sub TXT_Cv_Validating(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub TXT_Cv_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles TXT_Cv.Validating
         Try
             ValidatePositiveNumber(sender)
 
@@ -44,7 +44,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_Ch_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TXT_Ch_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Ch.Validated
         ErrorProvider1.SetError(sender, "")
         Dim S As String = sender.text ' THIS SHOULD AVOID THE NON NULL ENTRY
 
@@ -55,7 +55,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub TXT_Ch_Validating(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub TXT_Ch_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles TXT_Ch.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception

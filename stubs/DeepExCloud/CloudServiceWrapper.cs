@@ -16,6 +16,9 @@ namespace DeepExCloud
         /// <summary>Asks the licence server for a licence. Always refused: there is no server.</summary>
         public string Connect(string userName, string password, string activationCode, string productCode)
             => aes.EncryptToString("REFUSED||The licence server could not be reached; no licence was granted.");
+
+        /// <summary>Tells the licence server a seat is released. There is no server and no seat was granted, so nothing is done.</summary>
+        public void Disconnect(string userName, string password, string activationCode) { }
     }
 
     /// <summary>AES-256-CBC text encryption; output is Base64 of IV + cipher text.</summary>
