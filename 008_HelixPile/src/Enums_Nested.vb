@@ -145,15 +145,16 @@ Partial Module MOD_Footings
         singleLoad = 0
         multipleLoads = 1
     End Enum
+    ' Values are those of Footing.Shape_* (Rect 0, CIRC 1, TRIANGLE 2, HEX 3, OCT 4, USER 5), which Footing.Shape holds.
     Public Enum FootingShape
-        Circular = 0
-        Hexagonal = 1
-        Octagonal = 2
-        Rectangular = 3
-        Triangular = 4
+        Circular = 1
+        Hexagonal = 3
+        Octagonal = 4
+        Rectangular = 0
+        Triangular = 2
         User = 5
-        Rectangle = 6
-        Triangle = 7
+        Rectangle = 0
+        Triangle = 2
     End Enum
     Public Enum FoundationLoadMode
         PIER_LOADS = 0

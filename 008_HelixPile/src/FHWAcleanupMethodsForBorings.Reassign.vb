@@ -11,7 +11,7 @@ Partial Public Class FHWAcleanupMethodsForBorings
     ''' get back their boring, CPT/SPT links and SPT settings, and are recalculated with them.
     ''' FEM (ModelType 1) and non-pile (DaldaDexanalysisMode > 0) sections are skipped.
     ''' </summary>
-    Public Shared Sub ReassignBoringsOnFittness(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal AutoApply As Boolean)
+    Friend Shared Sub ReassignBoringsOnFittness(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal AutoApply As Boolean)
         If P3 Is Nothing OrElse P3.DesignSections Is Nothing OrElse P3.Borings Is Nothing OrElse P3.Borings.Count < 3 OrElse P3.LoadTestRecords Is Nothing Then Exit Sub
         Dim Results As New List(Of BoringAssignmentResult)
         Dim Saved As New Dictionary(Of Integer, Object())

@@ -400,7 +400,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             Dim StrRTop As String = sender.Text
             Dim STmp As String
             For i As Integer = 0 To CBX_Rv.Items.Count - 1
-                STmp = CBX_Rtop.Items.Item(i)
+                STmp = CBX_Rv.Items.Item(i)
                 If StrComp(StrRTop, STmp, CompareMethod.Text) = 0 Then Exit Sub
             Next
             StrRTop = "Rebar Designation is not available." & vbCrLf

@@ -435,7 +435,7 @@ L4:
         End If
         PAN_UserRebars.Visible = CHK_UseCustomReinforcement.Checked
     End Sub
-    Private Sub CHK_UseCustomReinforcement_Clicked(sender As Object, e As EventArgs)
+    Private Sub CHK_UseCustomReinforcement_Clicked(sender As Object, e As EventArgs) Handles CHK_UseCustomReinforcement.Click
         On Error Resume Next
         Dim n = LST_ConcreteSections.SelectedIndex
         MyC1(n).UseUserRebars = CHK_UseCustomReinforcement.Checked

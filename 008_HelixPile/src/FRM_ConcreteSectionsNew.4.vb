@@ -104,7 +104,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 kr:
     End Sub
 
-    Private Sub CBX_N_of_stirrup_legs_SelectedChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CBX_N_of_stirrup_legs_SelectedChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles CBX_N_of_stirrup_legs.SelectionChangeCommitted
         On Error Resume Next
         Dim I As Integer = LST_ConcreteSections.SelectedIndex
         ' Text is converted implicitly; non-numeric text throws, On Error Resume Next skips the

@@ -39,6 +39,8 @@ Partial Public Class FRM_ConcreteSectionsNew
         LocalInfo = Project3D.GeneralInfo
         Try : MOD_Materials.UpdateMaterialList(CBX_ConcMat, Project3D.Concrete) : Catch ex As Exception : End Try
         Try : MOD_Materials.UpdateMaterialList(CBX_RebarMat, Project3D.RebarSteel) : Catch ex As Exception : End Try
+        ' The bar lists the reinforcement boxes validate against, as FRM_ReinforcementLayerEdit fills them.
+        Try : UploadARebarCBX(CBX_Rtop, Rebars(), DesignSections(0).SizeStandard, 0) : UploadARebarCBX(CBX_Rv, Rebars(), DesignSections(0).SizeStandard, 0) : Catch ex As Exception : End Try
         AddHandler LST_ConcreteSections.SelectedIndexChanged, AddressOf LST_ConcreteSections_SelectedIndexChanged
     End Sub
 

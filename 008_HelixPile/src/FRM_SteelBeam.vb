@@ -244,14 +244,14 @@ Public Class FRM_SteelBeam
     End Sub
 
 
-    Private Sub RB_IsBeam_Clicked(sender As Object, e As EventArgs)
+    Private Sub RB_IsBeam_Clicked(sender As Object, e As EventArgs) Handles RB_IsBeam.Click
         RB_IsBeam.Checked = True
         If RB_IsBeam.Checked = True Then
             EnableBeam(True, False, False)
             LabelTw.Text = "tw"
         End If
     End Sub
-    Private Sub RB_IsPipe_Clicked(sender As Object, e As EventArgs)
+    Private Sub RB_IsPipe_Clicked(sender As Object, e As EventArgs) Handles RB_IsPipe.Click
         RB_IsPipe.Checked = True
         If RB_IsPipe.Checked = True Then
             EnableBeam(False, True, False)

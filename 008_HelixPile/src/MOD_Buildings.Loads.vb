@@ -97,8 +97,12 @@ Partial Module MOD_Buildings
                 If Floors IsNot Nothing Then
                     For Each F As Floor In Floors
                         If F Is Nothing OrElse Not BldgActive(F.IsActive, MyN) OrElse F.X Is Nothing Then Continue For
-                        Dim WDL, WLL As Double
-                        Dim W As Double = CALC_BuildingFloorWeight(MyN, F, WDL, WLL, True) + Region_Area(F.X, F.Y, True) * F.T * gC
+                        Dim WDL, WLL, W As Double
+                        Try
+                            W = CALC_BuildingFloorWeight(MyN, F, WDL, WLL, True) + Region_Area(F.X, F.Y, True) * F.T * gC
+                        Catch ex As Exception
+                            Continue For
+                        End Try
                         Try
                             Dim s As Integer = Math.Min(MyN, F.WDL.GetUpperBound(0))
                             F.WDL(s) = WDL : F.WLL(s) = WLL
