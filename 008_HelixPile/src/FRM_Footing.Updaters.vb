@@ -55,7 +55,7 @@ Partial Friend Class FRM_Footing
         CBX.Items.Clear()
         UploadARebarCBX(CBX, Rebars(), DesignSections(nSectionCur).SizeStandard, 0)
         If R Is Nothing Then Exit Sub
-        If R.R IsNot Nothing AndAlso R.R.Name IsNot Nothing Then CBX.SelectedIndex = CBX.Items.IndexOf(R.R.Name)
+        If R.R.Name IsNot Nothing Then CBX.SelectedIndex = CBX.Items.IndexOf(R.R.Name)
         TXT_S.Text = R.Space
         TXT_C.Text = R.C
     End Sub

@@ -35,6 +35,7 @@ Partial Public Class FormMainNew
         Dim TopRight, BottomRight As New System.Drawing.Point
         Static RowNo As Integer = -1 'has a row been printed yet?
         Dim RowWidth As Integer = 80
+        Dim AxialPYwidth As Integer = 0 ' least height of the settlement p-y chart; DrawSettlementPY_Graph grows it to the scaled pile length
         Dim UseRows As Boolean = False
         Dim RowAlignRight, RowAlignBottom As Boolean
         Dim WidthAssumptionsAlign As Integer = 180

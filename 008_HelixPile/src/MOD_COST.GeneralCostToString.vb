@@ -9,11 +9,7 @@ Partial Module MOD_COST
                                              ByRef DIVS As String, ByVal MyVER As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
         Const NF As Integer = 222
         Dim F(NF - 1) As String
-        Dim T() As String = Nothing
-        Try
-            If IO.File.Exists(FileLocation2) Then T = IO.File.ReadAllText(FileLocation2).Replace(vbCrLf, DIVS).Split({DIVS}, StringSplitOptions.None)
-        Catch ex As Exception
-        End Try
+        Dim T() As String = CostTemplateFields(FileLocation2, DIVS)
         For k = 0 To NF - 1
             F(k) = If(T IsNot Nothing AndAlso T.Length > NF, T(k), "0")
         Next
@@ -32,7 +28,8 @@ Partial Module MOD_COST
         CostField(F, 176, C.C_EXC.S_L) : CostField(F, 177, C.C_EXC.ST_D) : CostField(F, 182, C.C_EXC.R_L) : CostField(F, 183, C.C_EXC.ST_D) : CostField(F, 188, C.C_EXC.H_E)
         CostField(F, 189, C.C_EXC.ST_D) : CostField(F, 193, C.C_WTR.Wells_MAT) : CostField(F, 194, C.C_WTR.Wells_INST) : CostField(F, 195, C.C_WTR.Wells_ST_D)
         CostField(F, 200, C.C_WTR.Pumps_INST) : CostField(F, 205, C.C_WALL.SP_Lagging_M) : CostField(F, 206, C.C_WALL.SP_Lagging_I)
-        CostField(F, 211, C.C_WALL.SW_Tremie_MAT) : CostField(F, 212, C.C_WALL.SW_Tremie_INST) : CostField(F, 218, C.C_TB.Header)        On Error GoTo 0
+        CostField(F, 211, C.C_WALL.SW_Tremie_MAT) : CostField(F, 212, C.C_WALL.SW_Tremie_INST) : CostField(F, 218, C.C_TB.Header)
+        On Error GoTo 0
         Dim sb As New System.Text.StringBuilder
         For k = 0 To NF - 1
             sb.Append(F(k)).Append(If(k Mod 6 = 5, vbCrLf, DIVS))
@@ -41,6 +38,14 @@ Partial Module MOD_COST
         sb.Append(C.C_EXC.F_Struts).Append(DIVS).Append(C.C_EXC.F_TopDown).Append(vbCrLf)
         MyText = sb.ToString
     End Sub
+
+    Private Function CostTemplateFields(ByVal FileLocation2 As String, ByVal DIVS As String) As String()
+        Try
+            If IO.File.Exists(FileLocation2) Then Return IO.File.ReadAllText(FileLocation2).Replace(vbCrLf, DIVS).Split({DIVS}, StringSplitOptions.None)
+        Catch ex As Exception
+        End Try
+        Return Nothing
+    End Function
 
     Private Sub CostField(ByRef F() As String, ByVal k As Integer, ByVal v As Object)
         F(k) = CStr(v)

@@ -404,8 +404,8 @@ Module MOD_Pile_Settlement_Acceptance
                 ' diameter to this section's diameter at percentageL, and that ratio is passed
                 ' into Kaxial_NH.
                 If HP.Li(HRES.StressPoints(MyN).Lid(i)).IsTampered Then
-                    PctDR = HP_3D_NH_List.getD(HRES.StressPoints(MyN).percentageL(i), HP.Li(HRES.StressPoints(MyN).Lid(i)).PreviousSection, 1) /
-              HP_3D_NH_List.getD(HRES.StressPoints(MyN).percentageL(i), HRES.StressPoints(MyN).NHsectionID(i), 0)
+                    PctDR = P3.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD(HRES.StressPoints(MyN).percentageL(i), HP.Li(HRES.StressPoints(MyN).Lid(i)).PreviousSection, 1) /
+              P3.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD(HRES.StressPoints(MyN).percentageL(i), HRES.StressPoints(MyN).NHsectionID(i), 0)
                     kh(i) = HP.Kaxial_NH(P3.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), P3, Lsegment, MyI, LoadType, True, PctDR)
                 Else
                     kh(i) = HP.Kaxial_NH(P3.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), P3, Lsegment, MyI, LoadType, False, 1) 'springs in series

@@ -29,6 +29,7 @@ Public Module MOD_Soil_Equations
             E.EstimateE_FromSPT = EstimateE_FromSPT
             E.EstimateKoOCR_FromSPT = EstimateKoOCR_FromSPT
             E.CPT_AnalysisMode = CPT_AnalysisMode
+            E.RANGE_PERCENT = RANGE_PERCENT
         End Sub
     End Class
 End Module

@@ -1,0 +1,31 @@
+Partial Module MOD_Helical
+    Partial Public Class Helical_Pile
+        ''' <summary>
+        ''' Shape code of the shaft (MOD_Pile.PILESHAPETYPE_*): H pile, pipe or HSS; -1 for any other
+        ''' section (concrete, timber, solid square, stone column). Non-helical piles take it from the
+        ''' steel profile of their first (top) section.
+        ''' </summary>
+        Public Function PileShape() As Integer
+            Try
+                If IsHelical() Then
+                    Select Case MOD_3D_Project.HelicalAnchors(Index).SectionType
+                        Case Helical_Anchor.SectionType_PIPE : Return MOD_Pile.PILESHAPETYPE_Pipe_Pile
+                        Case Helical_Anchor.SectionType_HollowSquare : Return MOD_Pile.PILESHAPETYPE_HSS
+                    End Select
+                ElseIf Li.Count > 0 Then
+                    Dim s As Object = MOD_3D_Project.NonHelicalSections(Li(0).NonHelicalIndex)
+                    If TypeOf s Is SteelVarSec Then
+                        ' SteelBeam.Type: 0 I/H, 1 circular pipe, 2 square hollow.
+                        Select Case CType(s, SteelVarSec).steelbeam.Type
+                            Case 0 : Return MOD_Pile.PILESHAPETYPE_H_PILE
+                            Case 1 : Return MOD_Pile.PILESHAPETYPE_Pipe_Pile
+                            Case 2 : Return MOD_Pile.PILESHAPETYPE_HSS
+                        End Select
+                    End If
+                End If
+            Catch ex As Exception
+            End Try
+            Return -1
+        End Function
+    End Class
+End Module
