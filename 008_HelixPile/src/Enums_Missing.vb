@@ -1388,7 +1388,7 @@ Public Enum Shape_type
     Rectangular = 0
     Rectangular_Hollow = 1
     Octagonal = 2
-    Circular = 3
+    Circular = 4 ' ConcreteSection.Type 4 = circular
 End Enum
 Public Enum ShapeEnum
     Rectangular = 0
