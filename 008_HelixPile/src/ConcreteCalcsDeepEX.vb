@@ -1,5 +1,5 @@
 ' Shear reinforcement spacing checks of concrete walls (called on the class from Update_WallCapacity_V).
-Public Class ConcreteCalcsDeepEX
+Friend Class ConcreteCalcsDeepEX
     ''' <summary>
     ''' Maximum spacing of the wall's shear bars by the concrete code (ConcreteCode.ExamineSlabShearSpacing) into
     ''' Wres.Shear_MaxSpaceV / Shear_MeetsSpacing; SpacingTooClose when the bars are closer than Shear_MinSpaceV.

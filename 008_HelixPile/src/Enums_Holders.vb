@@ -18,7 +18,7 @@ Public Module BaseConcreteWall
 End Module
 Public Module BeamColumnCalc
     Public Enum ConcreteBeamSectionType
-        TSection = 0
+        TSection = 1 ' ConcSection_Type_T_beam
     End Enum
 End Module
 Public Module ConcretePrestress

@@ -214,7 +214,7 @@ Public Enum ConcreteSectionType
     PILE = 15
     Sheet = 16
     anchorSlab = 17
-    CircularSect = 18
+    CircularSect = 4 ' ConcreteSection.Type of a circular section (ConcSection_Type_Circular)
 End Enum
 Public Enum ConcreteSectionTypology
     Rectangular = 0

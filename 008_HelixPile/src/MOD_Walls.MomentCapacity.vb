@@ -194,10 +194,10 @@ Partial Module MOD_Walls
     ''' </summary>
     Private Sub SteelWall_Mcap(ByVal MyN As Integer, ByRef MyW As WallBeamResults, ByRef MyP() As Double, ByRef DS As DesignSection, ByRef ST As Stage, ByVal BM As SteelBeam,
                                ByVal DoubleC As Boolean, ByVal MatI As Integer, ByRef SC As MOD_SoilCodes.SoilCodeCase, ByRef UNB As WallUnbracedLengthTemporary, ByVal FS As Double,
-                               ByVal IsSheet As Boolean, Optional ByVal Sheet As SheetPile = Nothing, Optional ByVal WallX As Double = 0)
+                               ByVal IsSheet As Boolean, Optional ByVal Sheet As SheetPile = Nothing, Optional ByVal WallX As Double = Double.NaN)
         Dim MyI As MODprojectInfo.ProjectInformation = DS.ProjectInfo, C As Steel_Code = SteelCodes(DS.SteelCodeIndex)
         Dim Calc As New SteelBeamCalculator, F As Double = If(C.IsService, 1.0, FS)
-        Dim Corr As Boolean = Sheet IsNot Nothing AndAlso ST.SheetPileCorrosionSettings IsNot Nothing AndAlso ST.SheetPileCorrosionSettings.ExamineCorrosion
+        Dim Corr As Boolean = Not Double.IsNaN(WallX) AndAlso ST.SheetPileCorrosionSettings IsNot Nothing AndAlso ST.SheetPileCorrosionSettings.ExamineCorrosion
         For i As Integer = 0 To MyW.Nd
             If MyW.DoNotUseBaseWall(i, MyN) Then Continue For
             Dim X As MyXML_Result = MyW.MyXML(i, MyN), S As SteelBeam = BM, tl As Double
