@@ -52,18 +52,18 @@ Public Class EST_DxPermissibleEC8_EQ
 
     ''' <summary>Table 7.1 displacement (mm) a wall needs for factor r.</summary>
     Private Function Dr_mm(ByVal r As Double, ByVal Abase As Double) As Double
-        Dim aS As Double = Abase * S * St * I
-        If r >= 2 Then Return 300 * aS
-        If r >= 1.5 Then Return 200 * aS
+        Dim accS As Double = Abase * S * St * I
+        If r >= 2 Then Return 300 * accS
+        If r >= 1.5 Then Return 200 * accS
         Return 0
     End Function
 
     Protected Overrides Function Calc(ByVal v() As Double) As Double
-        Dim aS As Double = v(1) * S * St * I
-        If aS <= 0 Then Return 1
+        Dim accS As Double = v(1) * S * St * I
+        If accS <= 0 Then Return 1
         Dim dr As Double = v(0) * ToMM()
-        If dr >= 300 * aS - 0.000001 Then Return 2
-        If dr >= 200 * aS - 0.000001 Then Return 1.5
+        If dr >= 300 * accS - 0.000001 Then Return 2
+        If dr >= 200 * accS - 0.000001 Then Return 1.5
         Return 1
     End Function
 End Class

@@ -81,17 +81,23 @@ Public Module constructs
                 Star5 = 2
                 HorizontalLine = 3
             End Enum
+            ' Values follow MOD_BoreholeLog.DrawGraphColumn: type 2 plots sample readings (subtypes 3 NSPT,
+            ' 7 TCR, 9 RQD), type 4 with subtype 18 overlays the Atterberg (PL/MC/LL) tests.
             Public Enum BLTgraphSubTypeIndexProperty
-                PLMCLL = 0
+                PLMCLL = 18
                 PercentFines = 1
             End Enum
             Public Enum BLTgraphSubTypeRockCore
-                RQD = 0
-                TCR = 1
+                RQD = 9
+                TCR = 7
+            End Enum
+            Public Enum BLTgraphSubTypeSampleData
+                NSPT = 3
             End Enum
             Public Enum BLTgraphType
-                IndexProperty = 0
-                RockCore = 1
+                SampleData = 2
+                IndexProperty = 4
+                RockCore = SampleData
             End Enum
             Public Enum ColumnType
                 ParentContainer = 0
