@@ -308,7 +308,7 @@ Partial Public Class FormMainNew
                 ' A negative index means no stage line is under the cursor. Otherwise that
                 ' line is split at Xcur.
                 If nLines >= 0 Then
-                    Split_StageLine(nStageDraw, Xcur, project3D.DesignSections(j).Stages(nStageDraw), nLines, LineSplit)
+                    project3D.DesignSections(j).Split_StageLine(nStageDraw, Xcur, project3D.DesignSections(j).Stages(nStageDraw), project3D.DesignSections(j).MyWall(0), project3D)
                     UpdateGenTreeNow = True
                     UpdateTreeItem = 0
                     UpdateTr = True

@@ -61,14 +61,14 @@ Partial Module MOD_BasalFS
     End Function
 
     ''' <summary>Linear interpolation of V over the monotonic abscissas X(0..n); ends are held.</summary>
-    Private Function Find_VALinBetweenXarray(ByVal x As Double, ByRef X() As Double, ByRef V() As Double, ByVal n As Integer) As Double
+    Private Function Find_VALinBetweenXarray(ByVal z As Double, ByRef Xs() As Double, ByRef V() As Double, ByVal n As Integer) As Double
         For i = 0 To n - 1
-            If (x - X(i)) * (x - X(i + 1)) <= 0 Then
-                If X(i + 1) = X(i) Then Return V(i)
-                Return V(i) + (V(i + 1) - V(i)) * (x - X(i)) / (X(i + 1) - X(i))
+            If (z - Xs(i)) * (z - Xs(i + 1)) <= 0 Then
+                If Xs(i + 1) = Xs(i) Then Return V(i)
+                Return V(i) + (V(i + 1) - V(i)) * (z - Xs(i)) / (Xs(i + 1) - Xs(i))
             End If
         Next
-        If Math.Abs(x - X(0)) < Math.Abs(x - X(n)) Then Return V(0) Else Return V(n)
+        If Math.Abs(z - Xs(0)) < Math.Abs(z - Xs(n)) Then Return V(0) Else Return V(n)
     End Function
 
     ''' <summary>Settlement/deflection volume ratio: cantilever, supports in place, or a support of this wall removed.</summary>

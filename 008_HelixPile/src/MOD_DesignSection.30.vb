@@ -230,7 +230,7 @@ Partial Module MOD_DesignSection
                 Update_TXTbox(TXT_Up, Calc_Message)
                 If Not MyScratch Is Nothing Then Call MyScratch.WriteMSG(MySpaceS & "* 7.1.A Calculate settlements for left wall for all stages.")
                 Dim ErrMessg As String = ""
-                Call CALC_SETTLEMENTS_ALLstages(DS.Staging(i).S, DS.Supports, DS.Staging(i).Wres, Bsim, 0, DS.ProjectInfo.UnitSystem, tempSoils, tempUserCode, DS, DS.UseCustomLineMode, ErrMessg,
+                Call CALC_SETTLEMENTS_ALLstages(DS.Staging(i).S, DS.Supports, DS.Staging(i).Wres, Bsim, i, DS.ProjectInfo.UnitSystem, tempSoils, tempUserCode, DS, DS.UseCustomLineMode, ErrMessg,
                                                     MySpaceS & vbTab, DS.EquationInclude.IncludeCloughEquations, DS.Staging(i).MyWall, dsindex, P3)
                 If Not MyScratch Is Nothing Then Call MyScratch.WriteMSG(ErrMessg)
                 ErrMessg = ""

@@ -45,7 +45,7 @@ Partial Public Class DesignSection
         Next
 
     End Sub
-    Private Sub Split_StageLine(ByRef myN As Integer, ByRef X As Double, ByRef ST As Stage, ByRef MyW As WallInstance, ByRef P3 As Project3D_Deep)
+    Friend Sub Split_StageLine(ByRef myN As Integer, ByRef X As Double, ByRef ST As Stage, ByRef MyW As WallInstance, ByRef P3 As Project3D_Deep)
 
         ' Points outside the full left-to-right ground extent are ignored.
         If X < ST.SurfaceL(0).X OrElse X > ST.SurfaceR(ST.SurfaceR.GetUpperBound(0)).X Then Exit Sub

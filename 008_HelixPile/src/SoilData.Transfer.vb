@@ -50,15 +50,16 @@ Partial Public Class SoilData
         CHK_JointsOpen.Checked = S.Rock_JointsOpen : CHK_RockUse_c_Friction.Checked = S.RockDoNotUseQu
         RB_Clay_EU.Checked = (S.SimpleClayType = 0) : RB_Clay_Kwu.Checked = (S.SimpleClayType = 1)
         Dim SetIdx = Sub(C As Object, i As Integer) C.SelectedIndex = If(i >= 0 AndAlso i < C.Items.Count, i, -1)
-        SetIdx(LST_Model, S.Model) : SetIdx(CBX_CHARACTER, S.SandCharacter) : SetIdx(CBX_KnownSoil, S.KnownSoilType)
+        SetIdx(LST_Model, S.Model) : SetIdx(CBX_CHARACTER, S.SandCharacter)
         SetIdx(CBX_RockType, S.RockType) : SetIdx(CBX_RockQuality, S.RockQuality) : SetIdx(CBX_ExactRockType, S.RockExactType)
         SetIdx(CBX_USCS, S.USCS_Code) : SetIdx(CBX_ASTM, S.ASTMcode) : SetIdx(CBX_FHWADLF2_Describe, S.SoilDescriptionFHWADFLT2)
         SetIdx(CBX_PlasticityDescribe, S.SoilPlasticityDescribe) : SetIdx(CBX_FHWA2_Code, S.SoilDescriptionFHWADFLT2_FULL)
         SetIdx(CBX_SecondaryDes, S.SoilDescriptionFHWADFLT2_Secondary)
         ' The soil-type handler lays out the panel; it runs by itself only when the index changes.
         RB_Rock_CheckedChanged(S.SoilType = 5)
-        If CBX_SoilType.SelectedIndex = S.SoilType OrElse S.SoilType < 0 OrElse S.SoilType >= CBX_SoilType.Items.Count Then
-            If CBX_SoilType.SelectedIndex >= 0 Then CBX_SoilType_SelectedIndexChanged(CBX_SoilType, EventArgs.Empty)
+        If S.SoilType < 0 OrElse S.SoilType >= CBX_SoilType.Items.Count Then Exit Sub
+        If CBX_SoilType.SelectedIndex = S.SoilType Then
+            CBX_SoilType_SelectedIndexChanged(CBX_SoilType, EventArgs.Empty)
         Else
             CBX_SoilType.SelectedIndex = S.SoilType
         End If
