@@ -265,7 +265,7 @@ Partial Public Class FRM_Main
 
         SetDefaultConcreteCodes()
 
-        SetDefault_HelicalAnchors(HelicalAnchors, MyUnits)
+        SetDefault_HelicalAnchors(Project3D.HelicalAnchors, MyUnits)
 
         'we need to set up a pile
         DS(0).PileSupports.Clear()

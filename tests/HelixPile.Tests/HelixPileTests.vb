@@ -23,9 +23,14 @@ Public Class HelixPileTests
         ModMain.SetNewUnitConversions(ModMain.UnitConvert)
         Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
         GC.SuppressFinalize(frm) ' never built, so never disposed
-        Dim args As Object() = {Project3D.DesignSections, True, False, Project3D}
-        GetType(FRM_Main).GetMethod("CreateNewProject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, args)
-        Project3D.DesignSections = CType(args(0), DesignSection())
+        ' FRM_Main.New: CreateNewProject, then CopyOpenDefaultFile opens Default.HELX (its data part,
+        ' GetFromXML, which sets the plate disturbance factors and profiles); File > New: CreateNewProject.
+        For pass = 1 To 2
+            Dim args As Object() = {Project3D.DesignSections, True, False, Project3D}
+            GetType(FRM_Main).GetMethod("CreateNewProject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, args)
+            Project3D.DesignSections = CType(args(0), DesignSection())
+            If pass = 1 Then GetFromXML(Path.Combine(ModMain.ParentDirectory, "TXTdata", "Default.HELX"))
+        Next
     End Sub
 
     <Fact>
@@ -56,6 +61,7 @@ Public Class HelixPileTests
         ' Calculate (FRM_Main.PerformAllCalcs): the default helical pile in the default fill
         ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
         NewProject()
+        ExamineTemporaryFileDirectory() ' the start's working folders (FRM_Main.New): the analysis log goes to ScratchFiles
         MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = True ' the lateral module's licensed state, set here
         Dim ds = Project3D.DesignSections(0)
         ds.CalculateDesignSection(Project3D.Soils, 0, Project3D)
