@@ -1060,8 +1060,8 @@ End Enum
 Public Enum Pile_Type
     Helikal = 0
     Helical = 1
-    Driven = 2
-    StoneColumn = 3
+    Driven = 0
+    StoneColumn = 2
 End Enum
 Public Enum PileBearingCapMeth
     RILCode = 0
