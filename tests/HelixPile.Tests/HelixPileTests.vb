@@ -64,7 +64,7 @@ Public Class HelixPileTests
         ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
         NewProject()
         ExamineTemporaryFileDirectory() ' the start's working folders (FRM_Main.New): the analysis log goes to ScratchFiles
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run of this pile still fails (see the closing note)
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run meshes with gmsh.exe and solves with OpenSees.exe, Windows programs not here
         Dim ds = Project3D.DesignSections(0)
         ds.CalculateDesignSection(Project3D.Soils, 0, Project3D)
         Assert.True(ds.IsCalculated)
