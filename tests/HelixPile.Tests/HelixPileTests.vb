@@ -4,6 +4,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.Serialization
+Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
 Imports HelixPile.MOD_DesignSection
@@ -14,11 +15,14 @@ Imports HelixPile.MOD_XmlResults
 Imports HelixPile.MODprojectInfo
 Imports Xunit
 
+' The tests share the program's project (Project3D and the other module state), so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class HelixPileTests
 
     ' The start's steps before a project exists (FRM_Main.New): the program folder, the unit tables,
     ' then the default project of File > New ("No" = hard coded project), without its view tab.
-    Private Shared Sub NewProject()
+    Friend Shared Sub NewProject()
         ModMain.ParentDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "\"
         ModMain.SetNewUnitConversions(ModMain.UnitConvert)
         Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
@@ -33,6 +37,54 @@ Public Class HelixPileTests
         Next
         ' FRM_Main.New then sets up the structural code tables.
         MOD_PileStrFactors.SetUpPILEstrCodes(MOD_PileStrFactors.PileSTRCodes) : MOD_TimberDesign.SetUpTimberDesignCodes()
+    End Sub
+
+    ' The main window as FRM_Main.New builds it up to its ShowDialog, behind the licence check (the
+    ' test sets the state a granted licence leaves itself): its controls, view tables and code
+    ' tables, with the new project open in a section view (OpenAFile's WrapUpOpenFile).
+    Friend Shared Function MainWindow() As FRM_Main
+        NewProject()
+        MOD_ecense.MyLicCheck = True
+        Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
+        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(frm, Nothing) ' the window without New's licence check and ShowDialog
+        GetType(FRM_Main).GetMethod("InitializeComponent", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        frm.tabFormHash = New Dictionary(Of TabPage, FormMainNew)
+        frm.tabFormHashPlan = New Dictionary(Of TabPage, FRM_DrawPlanNew)
+        frm.tabFormHash3D = New Dictionary(Of TabPage, FRM_3DVIEW)
+        frm.Tag = "HelixPile: "
+        frm.UpdateCBX_PileSTRmethod()
+        frm.WrapUpOpenFile("")
+        Return frm
+    End Function
+
+    ' Runs act while a timer hands each modal dialog that it opens (message boxes too) to answer,
+    ' once, from the message loop: answer stands for the user, filling the dialog and pressing a
+    ' button (Press).
+    Friend Shared Sub WithDialogs(act As Action, answer As Action(Of Form))
+        Dim answered As New HashSet(Of Form)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If f.Modal AndAlso f.Visible AndAlso answered.Add(f) Then f.BeginInvoke(answer, f) : Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            act()
+        Finally
+            t.Dispose()
+        End Try
+    End Sub
+
+    ' Presses the button of form f whose text (without its "&") or name is text.
+    Friend Shared Sub Press(f As Form, text As String)
+        Dim all As New List(Of Control) From {f}
+        For i = 0 To Integer.MaxValue
+            If i >= all.Count Then Exit For
+            all.AddRange(all(i).Controls.Cast(Of Control))
+        Next
+        Dim b = all.OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = text OrElse x.Name = text)
+        b.PerformClick()
     End Sub
 
     <Fact>
@@ -56,6 +108,14 @@ Public Class HelixPileTests
         Finally
             System.IO.File.Delete(file)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CalculateAllFromTheMainWindowGivesCapacities()
+        Dim frm = MainWindow()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        frm.PerformAllCalcs(True)
+        Assert.True(Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0) > 0)
     End Sub
 
     <Fact>
