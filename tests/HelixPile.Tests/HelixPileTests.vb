@@ -76,6 +76,12 @@ Public Class HelixPileTests
         End Try
     End Sub
 
+    ' Clicks control or menu item c as the user would (its OnClick, so the handlers joined to it
+    ' run), also in a window that is not shown, where PerformClick does nothing. A toggle flips.
+    Friend Shared Sub ClickOn(c As Object)
+        c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
+    End Sub
+
     ' Presses the button of form f whose text (without its "&") or name is text.
     Friend Shared Sub Press(f As Form, text As String)
         Dim all As New List(Of Control) From {f}
@@ -84,7 +90,7 @@ Public Class HelixPileTests
             all.AddRange(all(i).Controls.Cast(Of Control))
         Next
         Dim b = all.OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = text OrElse x.Name = text)
-        b.PerformClick()
+        ClickOn(b)
     End Sub
 
     <Fact>
