@@ -13,6 +13,9 @@ namespace CBIOS4NET {
 	internal class CriticalFinalizerHeap {
 		static CriticalFinalizerHeap() {
 			CriticalFinalizerHeap._objects =  new List<WeakReference>(8);
+			// As the runtime's atexit callback did: the objects still alive are disposed at exit,
+			// while their threads still run, before any finalizer.
+			AppDomain.CurrentDomain.ProcessExit += (sender, e) => DisposeAll();
 		}
 
 
