@@ -132,6 +132,18 @@ Partial Public Class FRM_Main
 
     End Sub
 
+    Private Sub SPLT_SOILS_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_SOILS.ButtonClick
+        ' The soil types editor, as the warnings open it; its OK writes the soils to the project.
+        Dim frm As New SoilData(nDesignSection, 1, False)
+        frm.ShowDialog()
+        If frm.UserHasClickedOK Then
+            ResetCalculatedDesignSection(Project3D.DesignSections)
+            UpdateGenTreeNow = True
+            refreshViews()
+        End If
+        frm.Dispose()
+    End Sub
+
     Private Sub BTN_SuProfileLists_Click(sender As Object, e As EventArgs) Handles BTN_SuProfileLists.Click
         Dim x = New FRM_SuProfile(Project3D.SuProfiles, -1).getVals
     End Sub

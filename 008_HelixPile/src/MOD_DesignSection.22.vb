@@ -132,7 +132,7 @@ Partial Module MOD_DesignSection
         For t As Integer = 1 To Soils.Count - 1
             Soils(t).TAG = Soil.GetNextTag()
         Next
-        P3.Soils.AddRange(Soils)
+        P3.Soils.AddRange(Soils.Skip(1)) ' the file's placeholder soil 0 stays out
 
         'add imported boring(s)
         For t As Integer = 1 To Borings.Count - 1

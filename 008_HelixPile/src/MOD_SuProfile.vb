@@ -105,6 +105,10 @@ Module MOD_SuProfile
                         Me.SoilIndex = e.InnerText
                     Case "PT"
                         SuProfilePoint.ReadXMLlist(e.ChildNodes, Me.PT)
+                    Case "TAG"
+                        Me.TAG = e.InnerText
+                    Case "CounterNextTag"
+                        CounterNextTag = Math.Max(CounterNextTag, CInt(e.InnerText))
                 End Select
             Next
 

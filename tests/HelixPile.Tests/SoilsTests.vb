@@ -1,0 +1,278 @@
+' Tests of the soil types editor (SoilData) as the ribbon opens it: its write-back to the project
+' and the calculation, its estimator forms and preset menus, the soils import from another project
+' and the Su profile lists; then the rules and error paths these rest on.
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports HelixPile.MOD_DesignSection
+Imports Xunit
+
+Public Class SoilsTests
+
+    ' Types text into box t and leaves it, as a user does: Validating, then Validated unless refused.
+    Private Shared Function TypeInto(t As TextBox, text As String) As Boolean
+        t.Text = text
+        Dim ce As New CancelEventArgs
+        GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {ce})
+        If Not ce.Cancel Then GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {EventArgs.Empty})
+        Return Not ce.Cancel
+    End Function
+
+    ' Sets every layer of the first design section's boring to soil s.
+    Private Shared Sub LayersTo(s As Integer)
+        For Each L In Project3D.Borings(Project3D.DesignSections(0).BoringIndex).MyLayers.Skip(1)
+            L.LayerIndx = s
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SoilTypesEditorAddsTwoSoilsThatTheCalculationUses()
+        ' Soil types (SPLT_SOILS): add two soils, type a friction angle, set a preset (saturated
+        ' unit weight 1.90 gw), estimate N60 with its form, OK; then the pile capacity follows them.
+        Dim frm = HelixPileTests.MainWindow()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        ExamineTemporaryFileDirectory()
+        Dim n0 = Project3D.Soils.Count
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.SPLT_SOILS),
+                                   Sub(f)
+                                       If TypeOf f Is ESTform_Base Then HelixPileTests.Press(f, "Accept") : Return
+                                       Dim sd = DirectCast(f, SoilData)
+                                       HelixPileTests.ClickOn(sd.BTN_New)
+                                       TypeInto(sd.TXTname, "Dense A") : TypeInto(sd.TXTfr, "40")
+                                       HelixPileTests.ClickOn(sd.SandStandardOttawaX20GwToolStripMenuItem)
+                                       HelixPileTests.ClickOn(sd.BTN_New)
+                                       TypeInto(sd.TXTname, "Loose B") : TypeInto(sd.TXTfr, "26")
+                                       TypeInto(sd.TXT_SPTave, "10") : TypeInto(sd.TXT_SVeff, "1") : TypeInto(sd.TXT_nHammer, "65")
+                                       HelixPileTests.ClickOn(sd.Tool_n60Calc)
+                                       HelixPileTests.Press(sd, "OK")
+                                   End Sub)
+        Assert.Equal(n0 + 2, Project3D.Soils.Count)
+        Dim A = Project3D.Soils(n0), B = Project3D.Soils(n0 + 1)
+        Assert.Equal("Dense A", A.Name) : Assert.Equal(40.0, A.FR)
+        Assert.Equal(1.9 * 9.81 / 0.157, A.gt, 2) ' US: 1.90 x 62.48 pcf
+        ' (N1)60 = 10 (65/60) (2.0459 ksf / 1 ksf)^0.58 = 16.41 (Liao and Whitman).
+        Assert.Equal(16.41, B.N60, 2)
+        Assert.False(String.IsNullOrEmpty(B.TAG))
+        LayersTo(n0)
+        frm.PerformAllCalcs(True)
+        Dim QA = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+        LayersTo(n0 + 1)
+        ResetCalculatedDesignSection(Project3D.DesignSections)
+        frm.PerformAllCalcs(True)
+        Dim QB = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+        Assert.True(QB > 0)
+        Assert.True(QA > 1.5 * QB, $"capacity in the 40 degree soil {QA}, in the 26 degree soil {QB}")
+    End Sub
+
+    <Fact>
+    Public Sub EstimatorFormsPutTheirEstimateInTheBox()
+        ' Peak friction angle from Bolton's chart form (its CorrelationValuePicker): FRpeak = FRcv +
+        ' (FRpeak - FRcv) accepted, with the DR it shows; Jamiolkowski's DR from qc through ESTform_DR_qC.
+        HelixPileTests.NewProject()
+        Dim sd As New SoilData(0, 1, False)
+        TypeInto(sd.TXT_FRcv, "30") : TypeInto(sd.TXT_ConeQtip, "200") : TypeInto(sd.TXT_SVeff, "2")
+        HelixPileTests.WithDialogs(Sub()
+                                       HelixPileTests.ClickOn(sd.MN_FRpeak_Bolton)
+                                       HelixPileTests.ClickOn(sd.MN_DR_EstNCqc)
+                                   End Sub,
+                                   Sub(f)
+                                       If TypeOf f Is ESTform_FpeakFromDR_Bolton Then
+                                           Dim b = DirectCast(f, ESTform_FpeakFromDR_Bolton)
+                                           b.TXT_DR.Text = "70" : b.TXT_DFR.Text = "7.5"
+                                           HelixPileTests.Press(f, "BTN_Accept")
+                                       Else
+                                           HelixPileTests.Press(f, "Accept")
+                                       End If
+                                   End Sub)
+        Assert.Equal("37.5", sd.TXT_FRpeak.Text)
+        ' US: pa = 98.07 kPa = 2.0474 ksf; 68 (log10(200 / sqrt(2.0474 x 2)) - 1) = 68 (1.99492 - 1) = 67.65 %.
+        Assert.Equal(67.65, CDbl(sd.TXT_DR.Text), 2)
+        HelixPileTests.ClickOn(sd.BTNOk)
+        Assert.Equal(37.5, Project3D.Soils(1).FRpeak)
+        Assert.Equal(67.65, Project3D.Soils(1).DR, 2)
+        sd.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub PresetsSetTheValueTheirTextGivesInProjectUnits()
+        ' US project: permeability in ft/day (0.1 cm/sec = 86.4 m/day = 283.46 ft/day), Kx = 3 Kz,
+        ' subgrade modulus in pci, Pref 1 atm = 101.325 kPa = 2.1153 ksf, exponent m, Poisson ratio.
+        HelixPileTests.NewProject()
+        Dim sd As New SoilData(0, 1, False)
+        For Each item In {sd.Gravel001CmsecToolStripMenuItem, sd.Kx3KzToolStripMenuItem, sd.SubmergedSandloose20PciToolStripMenuItem,
+                          sd.AtmToolStripMenuItem, sd.LooseSand05ToolStripMenuItem, sd.SandDenseV030ToolStripMenuItem}
+            HelixPileTests.ClickOn(item)
+        Next
+        HelixPileTests.ClickOn(sd.BTNOk)
+        Dim s = Project3D.Soils(1)
+        Assert.Equal(283.465, s.Kz, 3)
+        Assert.Equal(850.395, s.Kx, 3)
+        Assert.Equal(20.0, s.kReese)
+        Assert.Equal(2.1153, s.Pref, 4)
+        Assert.Equal(0.5, s.m)
+        Assert.Equal(0.3, s.v)
+        sd.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub MetricPresetsAndKaKpFollowTheSoil()
+        ' Metric project: 1.90 gw = 18.639 kN/m3, 20 pci = 5431 kN/m3; clays take their Poisson menu
+        ' and KaP/KpP from FRpeak, KaCV from FRcv (Rankine: FRpeak 30 gives Kp 3, FRcv 20 gives Ka 0.49).
+        HelixPileTests.NewProject()
+        Project3D.GeneralInfo.UnitSystem = 2
+        Dim sd As New SoilData(0, 1, False)
+        sd.CBX_SoilType.SelectedIndex = 1
+        TypeInto(sd.TXT_FRpeak, "30") : TypeInto(sd.TXT_FRcv, "20")
+        HelixPileTests.ClickOn(sd.SandStandardOttawaX20GwToolStripMenuItem)
+        HelixPileTests.ClickOn(sd.SubmergedSandloose20PciToolStripMenuItem)
+        HelixPileTests.ClickOn(sd.BTN_Est_KpP) : HelixPileTests.ClickOn(sd.MN_Kp_Est_Rankine)
+        HelixPileTests.ClickOn(sd.BTN_KaCV_Est) : HelixPileTests.ClickOn(sd.MN_EstKa_Rankine)
+        For Each m As ContextMenuStrip In {sd.CNTM_EstKp, sd.CNTM_EstKa} : m.Close() : Next
+        Assert.Equal(18.639, CDbl(sd.TXTgt.Text), 3)
+        Assert.Equal(5431.11, CDbl(sd.TXT_Kreese.Text), 1)
+        Assert.Equal("3", sd.TXT_KpP.Text)
+        Assert.Equal("0.49", sd.TXT_KaCV.Text)
+        sd.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub BadTextAndMissingInputsChangeNothing()
+        ' "abc" is refused by the box (it keeps its error); an estimate whose input is not given
+        ' (E = 2.5 Nspt with no blow count) says so and leaves the value; Cancel writes nothing.
+        HelixPileTests.NewProject()
+        Dim E0 = Project3D.Soils(1).E, FR0 = Project3D.Soils(1).FR
+        Dim sd As New SoilData(0, 1, False)
+        Assert.False(TypeInto(sd.TXTfr, "abc"))
+        Assert.Equal("Enter a numeric value", sd.ErrorProvider1.GetError(sd.TXTfr))
+        TypeInto(sd.TXT_SPTave, "0")
+        Dim told As String = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(sd.E25NsptMPaToolStripMenuItem),
+                                   Sub(f)
+                                       told = f.Text
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.Contains("Estimate", told)
+        Assert.Equal(E0, CDbl(sd.TXT_Eload.Text))
+        TypeInto(sd.TXTfr, "41")
+        HelixPileTests.ClickOn(sd.BTNCancel)
+        Assert.Equal(FR0, Project3D.Soils(1).FR)
+        Assert.False(sd.UserHasClickedOK)
+        sd.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub DeletedSoilsTakeTheirLayersWithThem()
+        ' Delete soil 2: layers of soil 3 follow it to number 2, those of soil 2 take soil 1. Clone
+        ' adds a copy at the end; Paste gives the selected soil the copied soil's properties, not its
+        ' name. Delete all leaves one new soil, and every layer on it.
+        HelixPileTests.NewProject()
+        Dim B = Project3D.Borings(Project3D.DesignSections(0).BoringIndex)
+        B.MyLayers.Add(New MOD_BoringClass.SoilLayer With {.EL = 90, .OCR = 1})
+        B.MyLayers(1).LayerIndx = 2 : B.MyLayers(2).LayerIndx = 3
+        Dim n0 = Project3D.Soils.Count, third = Project3D.Soils(3)
+        Dim sd As New SoilData(0, 2, False)
+        HelixPileTests.ClickOn(sd.BTN_Delete)
+        sd.SoilsList.SelectedIndex = 0
+        HelixPileTests.ClickOn(sd.BTN_CLONE)
+        sd.SoilsList.SelectedIndex = 1
+        HelixPileTests.ClickOn(sd.BTN_Copy)
+        sd.SoilsList.SelectedIndex = 0
+        HelixPileTests.ClickOn(sd.BTN_Paste)
+        Dim firstName = Project3D.Soils(1).Name
+        HelixPileTests.ClickOn(sd.BTNOk)
+        Assert.Equal(n0, Project3D.Soils.Count)
+        Assert.Same(third, Project3D.Soils(2))
+        Assert.Equal(1, B.MyLayers(1).LayerIndx)
+        Assert.Equal(2, B.MyLayers(2).LayerIndx)
+        Assert.Equal(firstName, Project3D.Soils(1).Name)
+        Assert.Equal(third.FR, Project3D.Soils(1).FR)
+        Assert.Equal(firstName & " (copy)", Project3D.Soils(n0 - 1).Name)
+        sd.Dispose()
+        Dim sd2 As New SoilData(0, 1, False)
+        HelixPileTests.ClickOn(sd2.BTN_DeleteALl)
+        HelixPileTests.ClickOn(sd2.BTNOk)
+        Assert.Equal(2, Project3D.Soils.Count)
+        Assert.True(B.MyLayers.Skip(1).All(Function(L) L.LayerIndx = 1))
+        sd2.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ImportedLayersKeepTheirSoils()
+        ' Import soils (BTN_ImportSoils), appending: the file's layer of IMPSOIL_A shows IMPSOIL_A,
+        ' not the soil before it (the file's placeholder soil 0 is not appended).
+        HelixPileTests.NewProject()
+        Project3D.Soils(1).Name = "IMPSOIL_A" : Project3D.Soils(2).Name = "IMPSOIL_B"
+        Dim src = Project3D.Borings(1)
+        src.MyLayers.Add(New MOD_BoringClass.SoilLayer With {.EL = 90, .LayerIndx = 2, .OCR = 1})
+        Dim file As String = Path.Combine(Path.GetTempPath(), "impsoils_" & Guid.NewGuid().ToString("N") & ".HELX")
+        SaveXMLFileProject(file)
+        Try
+            Dim frm = HelixPileTests.MainWindow()
+            Dim nS = Project3D.Soils.Count, nB = Project3D.Borings.Count
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_ImportSoils),
+                                       Sub(f)
+                                           Dim cbs = AllControls(f).OfType(Of ComboBox).ToList()
+                                           If cbs.Count = 0 Then HelixPileTests.Press(f, "No") : Return
+                                           cbs.Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                           HelixPileTests.Press(f, "Open")
+                                       End Sub)
+            Assert.Equal(nS + nS - 1, Project3D.Soils.Count)
+            Assert.Equal(nB + nB - 1, Project3D.Borings.Count)
+            Dim imported = Project3D.Borings(nB)
+            Assert.Equal("IMPSOIL_A", Project3D.Soils(imported.MyLayers(1).LayerIndx).Name)
+            Assert.Equal("IMPSOIL_B", Project3D.Soils(imported.MyLayers(2).LayerIndx).Name)
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SuProfileListsKeepTwoProfiles()
+        ' User defined Su Profile Lists (BTN_SuProfileLists): two new profiles, OK.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.SuProfiles.Clear()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_SuProfileLists),
+                                   Sub(f)
+                                       Dim p = DirectCast(f, FRM_SuProfile)
+                                       HelixPileTests.ClickOn(p.RBTN_New1) : HelixPileTests.ClickOn(p.RBTN_New1)
+                                       HelixPileTests.Press(f, "BTNOk")
+                                   End Sub)
+        Assert.Equal(2, Project3D.SuProfiles.Count)
+        Assert.Equal({"Su 1", "Su 2"}, Project3D.SuProfiles.Select(Function(s) s.Name))
+        Assert.NotEqual(Project3D.SuProfiles(0).TAG, Project3D.SuProfiles(1).TAG)
+    End Sub
+
+    <Fact>
+    Public Sub SuProfileOfASectionIsUsedAfterTheProjectIsReopened()
+        ' A section names its Su profile by tag; the saved project must read the tag back, or the
+        ' clay keeps its own strength. Profile 100 -> 80 ft: Su 500 -> 1500 psf, at 90 ft 1000 psf.
+        HelixPileTests.NewProject()
+        Dim su As New MOD_SuProfile.SuProfile(True) With {.Name = "Su A"}
+        su.PT.Add(New MOD_SuProfile.SuProfilePoint With {.EL = 100, .Su = 500, .OCR = 1})
+        su.PT.Add(New MOD_SuProfile.SuProfilePoint With {.EL = 80, .Su = 1500, .OCR = 2})
+        Project3D.SuProfiles = New List(Of MOD_SuProfile.SuProfile) From {su}
+        Project3D.DesignSections(0).SuProfileTags = New List(Of String) From {su.TAG}
+        Dim file As String = Path.Combine(Path.GetTempPath(), "suprof_" & Guid.NewGuid().ToString("N") & ".HELX")
+        Try
+            SaveXMLFileProject(file)
+            Project3D.SuProfiles = New List(Of MOD_SuProfile.SuProfile)
+            GetFromXML(file)
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+        Dim clay = Project3D.Soils(2).Clone(False, False)
+        clay.SoilType = 1
+        ModMain.AdjustForSoilSuProfiles(clay, 2, 0, Project3D.Borings(1), Project3D.DesignSections(0), 90.0, Project3D.SuProfiles)
+        Assert.Equal(1000.0, clay.c, 6)
+        Assert.Equal(1.5, clay.OCR, 6)
+        ' A profile made after the reopening gets a tag of its own.
+        Assert.NotEqual(su.TAG, New MOD_SuProfile.SuProfile(True).TAG)
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+End Class
