@@ -711,36 +711,14 @@ Partial Public Class SoilData
     ''' The boxes without a handler of their own store their text on the selected soil (a new name
     ''' also shows in the list).
     ''' </summary>
-    Private Sub TXT_Soil_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
-            TXTname.Validated, TXT_Describe.Validated, TXTgt.Validated, TXTgd.Validated, TXTfr.Validated, TXTc.Validated, TXT_Su.Validated, _
-            TXT_v.Validated, TXT_FRcv.Validated, TXT_FRpeak.Validated, TXT_Eload.Validated, TXT_m.Validated, TXT_AlphaV.Validated, _
-            TXT_AlphaH.Validated, TXT_Eu.Validated, TXT_Kwu.Validated, TXT_rEur.Validated, TXT_vur.Validated, TXT_BondNails.Validated, _
-            TXT_Bond.Validated, TXT_REC.Validated, TXT_KoNC.Validated, TXT_nOCR.Validated, TXT_KaP.Validated, TXT_KpP.Validated, TXT_KaCV.Validated, _
-            TXT_KpCV.Validated, TXT_MinSh.Validated, TXT_minKa.Validated, TXT_kx.Validated, TXT_Ky.Validated, TXT_Eoed.Validated, TXT_Cc.Validated, _
-            TXT_Cr.Validated, TXT_SPTave.Validated, TXT_Nmin.Validated, TXT_Nmax.Validated, TXT_N60.Validated, TXT_nHammer.Validated, _
-            TXT_DR.Validated, TXT_D50.Validated, TXT_SVeff.Validated, TXT_SVtot.Validated, TXT_OCR.Validated, TXT_PIindex.Validated, _
-            TXT_ConeQtip.Validated, TXT_ConeQshaft.Validated, TXT_ConeN.Validated, TXT_PL.Validated, TXT_D10.Validated, TXT_D30.Validated, _
-            TXT_D60.Validated, TXT_Cu.Validated, TXT_Ccc.Validated, TXT_eVoid.Validated, TXT_gSolids.Validated, TXT_LLimit.Validated, _
-            TXT_PLlimit.Validated, TXT_MC.Validated, TXT_PercentFines.Validated, TXT_WellGradedPercent.Validated, TXT_rF.Validated, _
-            TXT_erF.Validated, TXT_RockQt.Validated, TXT_RatioErock_Side.Validated, TXT_SuStart.Validated
+    Private Sub TXT_Soil_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTname.Validated, TXT_Describe.Validated, TXTgt.Validated, TXTgd.Validated, TXTfr.Validated, TXTc.Validated, TXT_Su.Validated, TXT_v.Validated, TXT_FRcv.Validated, TXT_FRpeak.Validated, TXT_Eload.Validated, TXT_m.Validated, TXT_AlphaV.Validated, TXT_AlphaH.Validated, TXT_Eu.Validated, TXT_Kwu.Validated, TXT_rEur.Validated, TXT_vur.Validated, TXT_BondNails.Validated, TXT_Bond.Validated, TXT_REC.Validated, TXT_KoNC.Validated, TXT_nOCR.Validated, TXT_KaP.Validated, TXT_KpP.Validated, TXT_KaCV.Validated, TXT_KpCV.Validated, TXT_MinSh.Validated, TXT_minKa.Validated, TXT_kx.Validated, TXT_Ky.Validated, TXT_Eoed.Validated, TXT_Cc.Validated, TXT_Cr.Validated, TXT_SPTave.Validated, TXT_Nmin.Validated, TXT_Nmax.Validated, TXT_N60.Validated, TXT_nHammer.Validated, TXT_DR.Validated, TXT_D50.Validated, TXT_SVeff.Validated, TXT_SVtot.Validated, TXT_OCR.Validated, TXT_PIindex.Validated, TXT_ConeQtip.Validated, TXT_ConeQshaft.Validated, TXT_ConeN.Validated, TXT_PL.Validated, TXT_D10.Validated, TXT_D30.Validated, TXT_D60.Validated, TXT_Cu.Validated, TXT_Ccc.Validated, TXT_eVoid.Validated, TXT_gSolids.Validated, TXT_LLimit.Validated, TXT_PLlimit.Validated, TXT_MC.Validated, TXT_PercentFines.Validated, TXT_WellGradedPercent.Validated, TXT_rF.Validated, TXT_erF.Validated, TXT_RockQt.Validated, TXT_RatioErock_Side.Validated, TXT_SuStart.Validated
         ErrorProvider1.SetError(sender, "")
         Dim i As Integer = SoilsList.SelectedIndex + 1
         SoilBoxSetters()(sender)(MySoils(i), sender.Text)
         If sender Is TXTname AndAlso i > 0 Then SoilsList.Items(i - 1) = MySoils(i).Name
     End Sub
 
-    Private Sub TXT_Soil_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles _
-            TXTgt.Validating, TXTgd.Validating, TXTfr.Validating, TXTc.Validating, TXT_Su.Validating, TXT_v.Validating, TXT_FRcv.Validating, _
-            TXT_FRpeak.Validating, TXT_Eload.Validating, TXT_m.Validating, TXT_AlphaV.Validating, TXT_AlphaH.Validating, TXT_Eu.Validating, _
-            TXT_Kwu.Validating, TXT_rEur.Validating, TXT_vur.Validating, TXT_BondNails.Validating, TXT_Bond.Validating, TXT_REC.Validating, _
-            TXT_KoNC.Validating, TXT_nOCR.Validating, TXT_KaP.Validating, TXT_KpP.Validating, TXT_KaCV.Validating, TXT_KpCV.Validating, _
-            TXT_MinSh.Validating, TXT_minKa.Validating, TXT_kx.Validating, TXT_Ky.Validating, TXT_Eoed.Validating, TXT_Cc.Validating, _
-            TXT_SPTave.Validating, TXT_Nmin.Validating, TXT_Nmax.Validating, TXT_N60.Validating, TXT_nHammer.Validating, TXT_DR.Validating, _
-            TXT_D50.Validating, TXT_SVeff.Validating, TXT_SVtot.Validating, TXT_OCR.Validating, TXT_PIindex.Validating, TXT_ConeQtip.Validating, _
-            TXT_ConeQshaft.Validating, TXT_ConeN.Validating, TXT_PL.Validating, TXT_D10.Validating, TXT_D30.Validating, TXT_D60.Validating, _
-            TXT_Cu.Validating, TXT_Ccc.Validating, TXT_eVoid.Validating, TXT_gSolids.Validating, TXT_LLimit.Validating, TXT_PLlimit.Validating, _
-            TXT_MC.Validating, TXT_PercentFines.Validating, TXT_WellGradedPercent.Validating, TXT_rF.Validating, TXT_erF.Validating, _
-            TXT_RockQt.Validating, TXT_RatioErock_Side.Validating, TXT_SuStart.Validating
+    Private Sub TXT_Soil_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles TXTgt.Validating, TXTgd.Validating, TXTfr.Validating, TXTc.Validating, TXT_Su.Validating, TXT_v.Validating, TXT_FRcv.Validating, TXT_FRpeak.Validating, TXT_Eload.Validating, TXT_m.Validating, TXT_AlphaV.Validating, TXT_AlphaH.Validating, TXT_Eu.Validating, TXT_Kwu.Validating, TXT_rEur.Validating, TXT_vur.Validating, TXT_BondNails.Validating, TXT_Bond.Validating, TXT_REC.Validating, TXT_KoNC.Validating, TXT_nOCR.Validating, TXT_KaP.Validating, TXT_KpP.Validating, TXT_KaCV.Validating, TXT_KpCV.Validating, TXT_MinSh.Validating, TXT_minKa.Validating, TXT_kx.Validating, TXT_Ky.Validating, TXT_Eoed.Validating, TXT_Cc.Validating, TXT_SPTave.Validating, TXT_Nmin.Validating, TXT_Nmax.Validating, TXT_N60.Validating, TXT_nHammer.Validating, TXT_DR.Validating, TXT_D50.Validating, TXT_SVeff.Validating, TXT_SVtot.Validating, TXT_OCR.Validating, TXT_PIindex.Validating, TXT_ConeQtip.Validating, TXT_ConeQshaft.Validating, TXT_ConeN.Validating, TXT_PL.Validating, TXT_D10.Validating, TXT_D30.Validating, TXT_D60.Validating, TXT_Cu.Validating, TXT_Ccc.Validating, TXT_eVoid.Validating, TXT_gSolids.Validating, TXT_LLimit.Validating, TXT_PLlimit.Validating, TXT_MC.Validating, TXT_PercentFines.Validating, TXT_WellGradedPercent.Validating, TXT_rF.Validating, TXT_erF.Validating, TXT_RockQt.Validating, TXT_RatioErock_Side.Validating, TXT_SuStart.Validating
         Try
             ValidateNumber(sender)
         Catch ex As Exception
@@ -753,11 +731,7 @@ Partial Public Class SoilData
     ''' The checks, options and p-y model buttons store their state on the selected soil, as
     ''' TransferSoiltoPanel shows it.
     ''' </summary>
-    Private Sub CHK_Soil_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CHKvary.Click, CHK_UseParatieResistance.Click, _
-            CHK_UseSuSVE.Click, CHK_JointsOpen.Click, CHK_RockUse_c_Friction.Click, RB_Clay_EU.Click, RB_Clay_Kwu.Click, CHK_IsDrained.Click, _
-            CHK_Undrained.Click, CBX_CHARACTER.SelectionChangeCommitted, RB_PYpile_Model_Sand_API.Click, RB_PYpile_Model_Sand_Reese.Click, _
-            RB_PYpile_Model_SILT.Click, RB_PYpile_Model_ClayNW.Click, RB_PYpile_Model_ClayW.Click, RB_PYpile_Model_RockWeak.Click, _
-            RB_PYpile_Model_ClaySoft.Click
+    Private Sub CHK_Soil_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CHKvary.Click, CHK_UseParatieResistance.Click, CHK_UseSuSVE.Click, CHK_JointsOpen.Click, CHK_RockUse_c_Friction.Click, RB_Clay_EU.Click, RB_Clay_Kwu.Click, CHK_IsDrained.Click, CHK_Undrained.Click, CBX_CHARACTER.SelectionChangeCommitted, RB_PYpile_Model_Sand_API.Click, RB_PYpile_Model_Sand_Reese.Click, RB_PYpile_Model_SILT.Click, RB_PYpile_Model_ClayNW.Click, RB_PYpile_Model_ClayW.Click, RB_PYpile_Model_RockWeak.Click, RB_PYpile_Model_ClaySoft.Click
         Dim S As MODsoils.Soil = MySoils(SoilsList.SelectedIndex + 1)
         If sender Is CHKvary Then S.UseInVariation = CHKvary.Checked
         If sender Is CHK_UseParatieResistance Then S.UseParatieResistance = CHK_UseParatieResistance.Checked

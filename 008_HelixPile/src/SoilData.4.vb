@@ -312,11 +312,7 @@ Partial Public Class SoilData
   ''' Each ">" button drops the estimate menu of the box beside it; clays have their own Poisson and
   ''' friction angle menus. The Ka, Kp and bond menus serve two boxes: the button says which.
   ''' </summary>
-  Private Sub BTN_Estimate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button3.Click, Button8.Click, BTN_Su_Estimate.Click, _
-      BTN_EST_C.Click, BTN_FRestimaten.Click, BTN_FRcv_EstimateN.Click, BTN_FRpeak_EstimateN.Click, Button1N.Click, Button2N.Click, _
-      BTN_DR_Estimate.Click, BTN_n60Calculate.Click, BTN_Est_KoNC.Click, BTN_EST_nOCR.Click, BTN_Est_KpP.Click, BTTN_Est_KpCV.Click, _
-      BTN_KaP_Est.Click, BTN_KaCV_Est.Click, BTN_EST_EU.Click, BTN_EST_exp.Click, BTN_EST_EloadMenu.Click, BTN_ATM.Click, BTN_EUR.Click, _
-      BTN_EST_AlphaV.Click, BTN_EST_AlphaHN.Click, Button9N.Click, Button9N2.Click, BTN_EstPlFromSPT.Click, BTN_EST_e50.Click, BTN_EST_Kreese.Click
+  Private Sub BTN_Estimate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button3.Click, Button8.Click, BTN_Su_Estimate.Click, BTN_EST_C.Click, BTN_FRestimaten.Click, BTN_FRcv_EstimateN.Click, BTN_FRpeak_EstimateN.Click, Button1N.Click, Button2N.Click, BTN_DR_Estimate.Click, BTN_n60Calculate.Click, BTN_Est_KoNC.Click, BTN_EST_nOCR.Click, BTN_Est_KpP.Click, BTTN_Est_KpCV.Click, BTN_KaP_Est.Click, BTN_KaCV_Est.Click, BTN_EST_EU.Click, BTN_EST_exp.Click, BTN_EST_EloadMenu.Click, BTN_ATM.Click, BTN_EUR.Click, BTN_EST_AlphaV.Click, BTN_EST_AlphaHN.Click, Button9N.Click, Button9N2.Click, BTN_EstPlFromSPT.Click, BTN_EST_e50.Click, BTN_EST_Kreese.Click
     Dim IsClay As Boolean = (MySoils(SoilsList.SelectedIndex + 1).SoilType = 1)
     If sender Is BTN_KaP_Est Or sender Is BTN_KaCV_Est Then kA_EstimateTag = If(sender Is BTN_KaCV_Est, 1, 0)
     If sender Is BTN_Est_KpP Or sender Is BTTN_Est_KpCV Then kP_EstimateTag = If(sender Is BTTN_Est_KpCV, 1, 0)
@@ -338,24 +334,7 @@ Partial Public Class SoilData
   ''' weights in multiples of water's, permeabilities in cm/sec, subgrade moduli in pci, Kx in
   ''' multiples of Kz).
   ''' </summary>
-  Private Sub MN_Preset_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LooseSand05ToolStripMenuItem.Click, _
-      MediumSand045ToolStripMenuItem.Click, DenseSand040ToolStripMenuItem.Click, LooseSandAndGravel045ToolStripMenuItem.Click, _
-      MediumDenseSandAndGravel040ToolStripMenuItem.Click, DenseSandAndGravel035ToolStripMenuItem.Click, NCClay10ToolStripMenuItem.Click, _
-      SandAndGravel0ToolStripMenuItem.Click, Clays1ToolStripMenuItem.Click, ToolStripMenuItem1.Click, ToolStripMenuItem2.Click, MN_FRcv1.Click, _
-      MN_FRcv2.Click, MN_FRcv3.Click, MN_FRcv4.Click, SandLooseV04ToolStripMenuItem.Click, SandMEDV035ToolStripMenuItem.Click, _
-      SandDenseV030ToolStripMenuItem.Click, SiltV0325ToolStripMenuItem.Click, ClaySoftV04ToolStripMenuItem.Click, ClayMediumV035ToolStripMenuItem.Click, _
-      ClayMediumV030ToolStripMenuItem.Click, ClayHardV025ToolStripMenuItem.Click, ClaystiffToolStripMenuItem.Click, ClaySaturatedV05ToolStripMenuItem.Click, _
-      Gravel001CmsecToolStripMenuItem.Click, SanToolStripMenuItem.Click, FineSand0001CmsecToolStripMenuItem.Click, SiltKz105CmsecToolStripMenuItem.Click, _
-      SiltyClayKz107CmsecToolStripMenuItem.Click, ClayKz108CmsecToolStripMenuItem.Click, KxKzToolStripMenuItem.Click, Kx3KzToolStripMenuItem.Click, _
-      SandStandardOttawaX20GwToolStripMenuItem.Click, SandCleanUniformX20GwToolStripMenuItem.Click, SiltUniformIX20GwToolStripMenuItem.Click, _
-      SiltySandWellGradedX21GwToolStripMenuItem.Click, SandCleanFineToCoarseToolStripMenuItem.Click, SandMicaceousX20GwToolStripMenuItem.Click, _
-      SiltySandAndGravelX22GwToolStripMenuItem.Click, SiltySandyClayX22GwToolStripMenuItem.Click, ClayX205GwToolStripMenuItem.Click, _
-      OrganicSiltX20GwToolStripMenuItem.Click, OrganicClay19GwToolStripMenuItem.Click, PeatX15GwToolStripMenuItem.Click, MNU_SetC_0.Click, _
-      SubmergedSandloose20PciToolStripMenuItem.Click, SubmergedSandmedium60PciToolStripMenuItem.Click, SubmergedSanddense125PciToolStripMenuItem.Click, _
-      SandAboveWaterloose25PciToolStripMenuItem.Click, SandAboveWatermedium90PciToolStripMenuItem.Click, SandAboveWaterdense225PciToolStripMenuItem.Click, _
-      SoftClays002ToolStripMenuItem.Click, MediumClaysToolStripMenuItem.Click, StiffClays50100KPa1ToolStripMenuItem.Click, _
-      StiffClays100200KPa21To42Ksf0005ToolStripMenuItem.Click, StiffClays300400KPa63To84Ksf0004ToolStripMenuItem.Click, _
-      NCEurSandsToolStripMenuItem.Click, Eur3XEloadToolStripMenuItem.Click
+  Private Sub MN_Preset_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LooseSand05ToolStripMenuItem.Click, MediumSand045ToolStripMenuItem.Click, DenseSand040ToolStripMenuItem.Click, LooseSandAndGravel045ToolStripMenuItem.Click, MediumDenseSandAndGravel040ToolStripMenuItem.Click, DenseSandAndGravel035ToolStripMenuItem.Click, NCClay10ToolStripMenuItem.Click, SandAndGravel0ToolStripMenuItem.Click, Clays1ToolStripMenuItem.Click, ToolStripMenuItem1.Click, ToolStripMenuItem2.Click, MN_FRcv1.Click, MN_FRcv2.Click, MN_FRcv3.Click, MN_FRcv4.Click, SandLooseV04ToolStripMenuItem.Click, SandMEDV035ToolStripMenuItem.Click, SandDenseV030ToolStripMenuItem.Click, SiltV0325ToolStripMenuItem.Click, ClaySoftV04ToolStripMenuItem.Click, ClayMediumV035ToolStripMenuItem.Click, ClayMediumV030ToolStripMenuItem.Click, ClayHardV025ToolStripMenuItem.Click, ClaystiffToolStripMenuItem.Click, ClaySaturatedV05ToolStripMenuItem.Click, Gravel001CmsecToolStripMenuItem.Click, SanToolStripMenuItem.Click, FineSand0001CmsecToolStripMenuItem.Click, SiltKz105CmsecToolStripMenuItem.Click, SiltyClayKz107CmsecToolStripMenuItem.Click, ClayKz108CmsecToolStripMenuItem.Click, KxKzToolStripMenuItem.Click, Kx3KzToolStripMenuItem.Click, SandStandardOttawaX20GwToolStripMenuItem.Click, SandCleanUniformX20GwToolStripMenuItem.Click, SiltUniformIX20GwToolStripMenuItem.Click, SiltySandWellGradedX21GwToolStripMenuItem.Click, SandCleanFineToCoarseToolStripMenuItem.Click, SandMicaceousX20GwToolStripMenuItem.Click, SiltySandAndGravelX22GwToolStripMenuItem.Click, SiltySandyClayX22GwToolStripMenuItem.Click, ClayX205GwToolStripMenuItem.Click, OrganicSiltX20GwToolStripMenuItem.Click, OrganicClay19GwToolStripMenuItem.Click, PeatX15GwToolStripMenuItem.Click, MNU_SetC_0.Click, SubmergedSandloose20PciToolStripMenuItem.Click, SubmergedSandmedium60PciToolStripMenuItem.Click, SubmergedSanddense125PciToolStripMenuItem.Click, SandAboveWaterloose25PciToolStripMenuItem.Click, SandAboveWatermedium90PciToolStripMenuItem.Click, SandAboveWaterdense225PciToolStripMenuItem.Click, SoftClays002ToolStripMenuItem.Click, MediumClaysToolStripMenuItem.Click, StiffClays50100KPa1ToolStripMenuItem.Click, StiffClays100200KPa21To42Ksf0005ToolStripMenuItem.Click, StiffClays300400KPa63To84Ksf0004ToolStripMenuItem.Click, NCEurSandsToolStripMenuItem.Click, Eur3XEloadToolStripMenuItem.Click
     Dim M As ContextMenuStrip = sender.Owner
     Dim Box As TextBox = New Dictionary(Of ContextMenuStrip, TextBox) From {
       {CNTM_EST_EXP, TXT_m}, {CNTM_EST_AlphaV, TXT_AlphaV}, {CNTM_EST_AlphaH, TXT_AlphaH}, {CNTM_FRcv_Estimate, TXT_FRcv}, {CNTM_Poisson, TXT_v},
@@ -373,12 +352,7 @@ Partial Public Class SoilData
   ''' The estimates from the soil's own values (NaN where an input is not given) and from the
   ''' estimator forms (ESTform_*), which show the soil's values as their inputs.
   ''' </summary>
-  Private Sub MN_Estimate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OCR_EurSQRT.Click, AtmToolStripMenuItem.Click, _
-      EST_KoJacky.Click, MN_FRpeak_EstClay.Click, FRFRcvToolStripMenuItem.Click, FRFRcvFRpeakFRcv15ToolStripMenuItem.Click, _
-      FRFRcvFRpeakFRcv13ToolStripMenuItem.Click, FR2528NsptlamdaXSigmav05ToolStripMenuItem.Click, MN_Su_Est_Cone15.Click, MN_DR_EstN60.Click, _
-      E25NsptMPaToolStripMenuItem.Click, PL_NSPT1.Click, PL_NSPT2.Click, PL_NSPT3.Click, FHWA2003PressuremeterToolStripMenuItem.Click, _
-      Q1FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Q2FASCICULE62FrancePressuremeterToolStripMenuItem.Click, _
-      Q3FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Q4FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Button1.Click, Button2.Click
+  Private Sub MN_Estimate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OCR_EurSQRT.Click, AtmToolStripMenuItem.Click, EST_KoJacky.Click, MN_FRpeak_EstClay.Click, FRFRcvToolStripMenuItem.Click, FRFRcvFRpeakFRcv15ToolStripMenuItem.Click, FRFRcvFRpeakFRcv13ToolStripMenuItem.Click, FR2528NsptlamdaXSigmav05ToolStripMenuItem.Click, MN_Su_Est_Cone15.Click, MN_DR_EstN60.Click, E25NsptMPaToolStripMenuItem.Click, PL_NSPT1.Click, PL_NSPT2.Click, PL_NSPT3.Click, FHWA2003PressuremeterToolStripMenuItem.Click, Q1FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Q2FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Q3FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Q4FASCICULE62FrancePressuremeterToolStripMenuItem.Click, Button1.Click, Button2.Click
     Dim S As MODsoils.Soil = MySoils(SoilsList.SelectedIndex + 1)
     Dim U As Integer = Project3D.GeneralInfo.UnitSystem
     Dim NaN As Double = Double.NaN
@@ -439,10 +413,7 @@ Partial Public Class SoilData
   ''' The estimator forms open on the soil's values; an accepted estimate goes into the box (and the
   ''' inputs the form returns into theirs). Su comes back in stress units (UnitS), the Su box is in UnitC.
   ''' </summary>
-  Private Sub MN_EstimatorForm_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MN_FRpeak_Bolton.Click, MN_FRpeak_Schmertmann.Click, _
-      CNTM_FrCV_Clay1.Click, MN_Su_Est_ConeVar.Click, MN_Su_Est_OCR_PI.Click, MN_DR_EstOCQc.Click, MN_DR_EstNCqc.Click, Tool_n60Calc.Click, _
-      EFromNsptToolStripMenuItem.Click, EFromQcToolStripMenuItem.Click, EFromDRToolStripMenuItem.Click, EuSuWithPIOCRToolStripMenuItem.Click, _
-      FromBustamante.Click, FromGraphsToolStripMenuItem.Click
+  Private Sub MN_EstimatorForm_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MN_FRpeak_Bolton.Click, MN_FRpeak_Schmertmann.Click, CNTM_FrCV_Clay1.Click, MN_Su_Est_ConeVar.Click, MN_Su_Est_OCR_PI.Click, MN_DR_EstOCQc.Click, MN_DR_EstNCqc.Click, Tool_n60Calc.Click, EFromNsptToolStripMenuItem.Click, EFromQcToolStripMenuItem.Click, EFromDRToolStripMenuItem.Click, EuSuWithPIOCRToolStripMenuItem.Click, FromBustamante.Click, FromGraphsToolStripMenuItem.Click
     Dim S As MODsoils.Soil = MySoils(SoilsList.SelectedIndex + 1)
     Dim StoC As Double = FromMetric(Function(u) u.c) / FromMetric(Function(u) u.S)
     Dim T As TextBox = Nothing
