@@ -35,7 +35,7 @@ Public Class SoilsTests
         Dim frm = HelixPileTests.MainWindow()
         MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
         ExamineTemporaryFileDirectory()
-        Dim n0 = Project3D.Soils.Count
+        Dim n0 = Project3D.Soils.Count, enabledAfter As Boolean
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.SPLT_SOILS),
                                    Sub(f)
                                        If TypeOf f Is ESTform_Base Then HelixPileTests.Press(f, "Accept") : Return
@@ -47,9 +47,11 @@ Public Class SoilsTests
                                        TypeInto(sd.TXTname, "Loose B") : TypeInto(sd.TXTfr, "26")
                                        TypeInto(sd.TXT_SPTave, "10") : TypeInto(sd.TXT_SVeff, "1") : TypeInto(sd.TXT_nHammer, "65")
                                        HelixPileTests.ClickOn(sd.Tool_n60Calc)
+                                       enabledAfter = sd.Enabled ' the estimator form ends by hiding
                                        HelixPileTests.Press(sd, "OK")
                                    End Sub)
         Assert.Equal(n0 + 2, Project3D.Soils.Count)
+        Assert.True(enabledAfter)
         Dim A = Project3D.Soils(n0), B = Project3D.Soils(n0 + 1)
         Assert.Equal("Dense A", A.Name) : Assert.Equal(40.0, A.FR)
         Assert.Equal(1.9 * 9.81 / 0.157, A.gt, 2) ' US: 1.90 x 62.48 pcf
