@@ -57,6 +57,7 @@ Partial Public Class FRM_Main
         Me.TXT_DesignTime.Text = H.TimeDesign
         Me.CBX_CORMETHOD.SelectedIndex = H.CorrosionApproach
         Me.CHK_ExamineCorrosion.Checked = H.ExamineDesignLife
+        Me.TOG_Timber_WetFactor.Pressed = H.TimberPilesUseCMI
 
         Me.CHK_PerformSettlement.Checked = H.PerformSettlementAnalysis
         Me.CHK_SETTLE_USEOPT.Checked = H.Settlement_UseForOptimization
@@ -517,6 +518,27 @@ Partial Public Class FRM_Main
         refreshViews()
         Me.Invalidate()
 
+    End Sub
+
+    ''' <summary>
+    ''' The steel design code of every design section (as Code options sets it), shown on the drop-down.
+    ''' </summary>
+    Private Sub RBTM_ALL_SteelCode_Click(sender As Object, e As EventArgs) Handles RBTM_ALL_ASD9.Click, RBTM_ALL_LRFD13th.Click, RBTM_ALLother_AASHTO_ULT00.Click, RBTM_ALLother_AASHTO_ASD.Click, RBTM_ALL_NTC_2008.Click, RBTM_ALL_EC3_2007.Click
+        Dim iCode As Integer
+        Select Case True
+            Case sender Is RBTM_ALL_ASD9 : iCode = STEELCODE_ASD
+            Case sender Is RBTM_ALL_LRFD13th : iCode = STEELCODE_LRFD13th
+            Case sender Is RBTM_ALLother_AASHTO_ULT00 : iCode = STEELCODE_AASHTO2000_STRENGTH
+            Case sender Is RBTM_ALLother_AASHTO_ASD : iCode = STEELCODE_AASHTO2000_SERVICE
+            Case sender Is RBTM_ALL_NTC_2008 : iCode = STEELCODE_EC3_ITALY_NTC
+            Case Else : iCode = STEELCODE_EC3_CEN
+        End Select
+        For Each DS In Project3D.DesignSections
+            DS.SteelCodeIndex = iCode
+        Next
+        RibbonDrop_SteelCode_Allow.Text = RibbonDrop_SteelCode_Allow.Tag & SteelCodes(iCode).Name
+        ResetALLDesignSections(Project3D.DesignSections)
+        refreshViews()
     End Sub
     Private Sub TOG_BoringSide_PressedChanged(sender As Object, e As EventArgs) Handles TOG_BoringSide.PressedChanged
         Try

@@ -76,6 +76,24 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The other size standards, as standards 4 and 5: 0 all sections, 1 US, 2 EUR, 3 universal beams,
+    ''' and the Canadian members, which are standard 1 read from the Canadian database.
+    ''' </summary>
+    Private Sub RBTM_STR_Standard_Click(sender As Object, e As EventArgs) Handles RBTM_STR_Standard_0.Click, RBTM_STR_Standard_1.Click, RBTM_STR_Standard_1_CAN.Click, RBTM_STR_Standard_2.Click, RBTM_STR_Standard_3.Click
+        Dim iStandard As Integer = CInt(sender.Name.Substring("RBTM_STR_Standard_".Length, 1))
+        ReadCanadianSteelMemberDatabase = sender Is RBTM_STR_Standard_1_CAN
+        ReadMetricSteelMemberDatabase = Not ReadCanadianSteelMemberDatabase
+        Try
+            For i As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
+                Project3D.DesignSections(i).SizeStandard = iStandard
+            Next i
+            RDROP_STR_Standard.Text = RDROP_STR_Standard.Tag & sender.Text
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub BTN_CPT_TipAdvanced_Click(sender As Object, e As EventArgs) Handles BTN_CPT_TipAdvanced.Click
         Try
             ' The tip settings belong to the parent section, but the stage index is read from the

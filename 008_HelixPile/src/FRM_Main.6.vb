@@ -499,6 +499,13 @@ Partial Public Class FRM_Main
         Me.Invalidate()
     End Sub
 
+    Private Sub CBX_PileSTRmethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_PileSTRmethod.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Or CBX_PileSTRmethod.SelectedIndex < 0 Then Exit Sub
+        ' Entry 0 is "Default settings" (code -1); entry i is PileSTRCodes(i - 1).
+        Dim n As Integer = CBX_PileSTRmethod.SelectedIndex - 1
+        SetDesignStageSettings(Sub(H) H.PileSTRcode = n)
+    End Sub
+
     Private Sub TXT_TB_FS_STR_Validated(sender As Object, e As EventArgs) Handles TXT_Tieback_FS_STR.Validated, TXT_Tieback_FS_STR.LostFocus
         Dim nd As Integer
         Dim ns As Integer

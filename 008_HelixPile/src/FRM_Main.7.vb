@@ -565,4 +565,131 @@ Partial Public Class FRM_Main
 
 #End Region
 
+#Region "Design tab: load combinations, corrosion, risk, timber"
+
+    ''' <summary>
+    ''' Sets an analysis setting of the current section's parent on the current stage, or on all its
+    ''' stages when the user agrees (ApplyToAllStages), then resets the linked sections and redraws.
+    ''' </summary>
+    Private Sub SetDesignStageSettings(ByVal SetIt As Action(Of Helical_Analysis_Settings))
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+        Dim nStageF As Integer = nStage
+        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+            nStage = 0
+            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        End If
+        For I As Integer = nStage To nStageF
+            SetIt(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
+        Next
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    Private Sub RBTM_SCODE_None_Click(sender As Object, e As EventArgs) Handles RBTM_SCODE_None.Click
+        ' No code on any stage of the current section: its own safety factors apply.
+        AnalisysCodeSelection(0, 0, 6, False, False, nDesignSection)
+        ResetCalculatedDesignSection(Project3D.DesignSections(nDesignSection), False)
+        refreshViews()
+    End Sub
+
+    Private Sub BTN_SelectSoilCode_Click(sender As Object, e As EventArgs) Handles BTN_SelectSoilCode.Click
+        ' The dialog applies the chosen code and case to the stages of the current section on OK.
+        Dim F As New FRM_Select_SoilCode(Project3D.DesignSections(nDesignSection).StageCur, nDesignSection)
+        If F.GetVals Then refreshViews()
+    End Sub
+
+    ''' <summary>
+    ''' Edits the user combination of the current section; on OK the section's stages use it
+    ''' (multiple-code mode with that user code).
+    ''' </summary>
+    Private Sub RBTN_SCODES_EDIT_ButtonClick(sender As Object, e As EventArgs) Handles RBTN_SCODES_EDIT.ButtonClick
+        Dim DS As DesignSection = Project3D.DesignSections(nDesignSection)
+        Dim iU As Integer = DS.Return_UserCodeIndex()
+        Dim F As New FRM_UserLoadComb(UserSoilCodes(iU))
+        If Not F.GetVals Then Exit Sub
+        AnalisysCodeSelection(0, 0, 6, False, True, DS)
+        DS.ResetMultCodeUseAllStagesAndWalls(iU)
+        ResetCalculatedDesignSection(DS, False)
+        refreshViews()
+    End Sub
+
+    ''' <summary>
+    ''' One design section linked to the current one for each case of the code in the item's Tag
+    ''' (MOD_SoilCodes.SoilCodes index).
+    ''' </summary>
+    Private Sub BTN_SCODES_GEN_Click(sender As Object, e As EventArgs) Handles BTN_SCODES_GEN_AASHTO_9th.Click, BTN_SCODES_GEN_AASHTO_8th.Click, BTN_SCODES_GEN_AASHTO2012.Click, BTN_SCODES_GEN_AASHTO2010.Click, BTN_CAN_2018.Click, BTN_CAN_2018_CRANES.Click, BTN_SCODES_GEN_EUR07.Click, BTN_SCODES_GEN_DM08.Click, BTN_SCODES_GEN_DIN.Click, BTN_SCODES_GEN_GR.Click, BTN_SCODES_GEN_XP94.Click, BTN_SCODES_GEN_ASCE722_ASD.Click, BTN_SCODES_GEN_ASCE722_LRFD.Click, BTN_SCODES_GEN_ASNZ1002.Click, BTN_ASNZS_1170_NoARR.Click, BTN_SCODES_CALTRANS_2019_FULL.Click, BTN_SCODES_CALTRANS_2019_ABUTMENTS.Click
+        Dim nDS As Integer = nDesignSection
+        Dim n As Integer = Project3D.DesignSections.GetUpperBound(0)
+        GenerateAllSoilCodeCases(Project3D.DesignSections, nDS, CInt(sender.Tag))
+        If Project3D.DesignSections.GetUpperBound(0) = n Then Exit Sub
+        Update_DesignSectionElegant(LST_Sections, Project3D.DesignSections)
+        Update_TreeALL(TREE_ALL, False, 0, True)
+        refreshViews()
+    End Sub
+
+    Private Sub CBX_RiskMethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_RiskMethod.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Or CBX_RiskMethod.SelectedIndex < 0 Then Exit Sub
+        Dim n As Integer = CBX_RiskMethod.SelectedIndex
+        SetDesignStageSettings(Sub(H) H.RiskSettings.RiskMethod = n)
+        ' Shows the safety factor boxes only without a risk method.
+        UpdateForRiskSettings(Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings.RiskSettings)
+    End Sub
+
+    Private Sub BTN_RiskSettings_Click(sender As Object, e As EventArgs) Handles BTN_RiskSettings.Click
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim F As New FRM_RiskSettings(Project3D.DesignSections(nParent), Project3D.DesignSections(nDesignSection).StageCur)
+        If Not F.GetVals Then Exit Sub
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    Private Sub CHK_ExamineCorrosion_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_ExamineCorrosion.CheckedChanged
+        PAN_DesignTime.Visible = CHK_ExamineCorrosion.Checked
+    End Sub
+
+    Private Sub CHK_ExamineCorrosion_Click(sender As Object, e As EventArgs) Handles CHK_ExamineCorrosion.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim b As Boolean = CHK_ExamineCorrosion.Checked
+        SetDesignStageSettings(Sub(H) H.ExamineDesignLife = b)
+    End Sub
+
+    Private Sub TXT_DesignTime_Validated(sender As Object, e As EventArgs) Handles TXT_DesignTime.LostFocus
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim H As Helical_Analysis_Settings = Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings
+        Try
+            Dim t As Double = CDbl(TXT_DesignTime.Text)
+            If t <> H.TimeDesign Then SetDesignStageSettings(Sub(X) X.TimeDesign = t)
+        Catch ex As Exception
+            ' Not a number: the stored design time is shown again.
+            TXT_DesignTime.Text = H.TimeDesign
+        End Try
+    End Sub
+
+    Private Sub TXT_DesignTime_KeyPressed(sender As Object, e As KeyEventArgs) Handles TXT_DesignTime.KeyDown
+        If e.KeyCode = Keys.Enter Then TXT_DesignTime_Validated(sender, Nothing)
+    End Sub
+
+    Private Sub CBX_CORMETHOD_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_CORMETHOD.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Or CBX_CORMETHOD.SelectedIndex < 0 Then Exit Sub
+        Dim n As Integer = CBX_CORMETHOD.SelectedIndex
+        ' The exposure class is used by approach 2 (AS 2159) only.
+        SPLT_EXPOSURE.Visible = (n = 2)
+        SetDesignStageSettings(Sub(H) H.CorrosionApproach = n)
+    End Sub
+
+    Private Sub TOG_EXPOSURE_Click(sender As Object, e As EventArgs) Handles TOG_EXPOSURE_NON.Click, TOG_EXPOSURE_MILD.Click, TOG_EXPOSURE_MODERATE.Click, TOG_EXPOSURE_SEVERE.Click
+        ' Each toggle's Tag holds its exposure class.
+        Dim n As Integer = CInt(sender.Tag)
+        UpdateEXPbutton(n)
+        SetDesignStageSettings(Sub(H) H.ExposureClassification = n)
+    End Sub
+
+    Private Sub TOG_Timber_WetFactor_Click(sender As Object, e As EventArgs) Handles TOG_Timber_WetFactor.Click
+        Dim b As Boolean = TOG_Timber_WetFactor.Pressed
+        SetDesignStageSettings(Sub(H) H.TimberPilesUseCMI = b)
+    End Sub
+
+#End Region
+
 End Class

@@ -24,6 +24,11 @@ Public Class FRM_StartSettings
         Me.Hide()
     End Sub
 
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+        ' GetVals stays False, so the caller keeps its settings.
+        Me.Hide()
+    End Sub
+
     Private Sub GetSettings(ByRef OptModifyUnits As Boolean)
         ' All toggles share radio group "SET", so at most one is pressed.
         If TOG_Default.Pressed Then CountryCase = -1

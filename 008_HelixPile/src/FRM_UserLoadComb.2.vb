@@ -147,6 +147,104 @@ Partial Public Class FRM_UserLoadComb
         UpdateAS1170_Parameters(s)
         CHK_HasAS1170.Checked = s.HasAS1170Factors
     End Sub
+
+    ''' <summary>
+    ''' Mirror of UpdateFRM: reads the controls back into s (text converted with the current culture;
+    ''' text that does not convert throws). The load-type grids are only shown.
+    ''' </summary>
+    Private Sub GetFRM(ByRef s As SoilCodeCase)
+        s.Name = TXT_NAME.Text
+        s.F_Fr = TXT_F_Fr.Text
+        s.F_C = TXT_F_C.Text
+        s.F_Su = TXT_F_Su.Text
+        s.F_LV = TXT_F_LV.Text
+        s.F_LP = TXT_F_LP.Text
+        s.F_LVfavor = TXT_F_LVfavor.Text
+        s.F_LPfavor = TXT_F_LPfavor.Text
+        s.F_EQ = TXT_F_EQ.Text
+        s.F_ANCH_T = TXT_FanchT.Text
+        s.F_ANCH_P = TXT_FanchP.Text
+        s.F_Wall = TXT_F_Wall.Text
+        s.F_gSTAB = TXT_F_gStab.Text
+        s.F_gDSTAB = TXT_F_gDstab.Text
+        s.F_RES = TXT_F_RES.Text
+        s.F_WaterDR = TXT_F_WaterDR.Text
+        s.F_WaterRES = TXT_F_WaterRES.Text
+        s.F_HYDgSTAB = TXT_F_HYDgSTAB.Text
+        s.F_HYDgDST = TXT_F_HYDgDSTAB.Text
+        s.F_DriveEarth = TXT_F_DriveEarth.Text
+        s.UseWallFS = CHK_UseWallFS.Checked
+        s.UseGlobalMultiplierInParatie = CHK_UseGlobalMultNL.Checked
+        s.FEM_GlobalMultiplierMode = CBX_FEMmode.SelectedIndex
+        s.FS_EffectActionsLEM = TXT_FS_EffectActionsLEM.Text
+        s.AllowFSgeoUSER = CHK_AllowFSgeoUSER.Checked
+        s.IsService = CHK_IsService.Checked
+        s.F_Qskin = TXT_F_Qskin.Text
+        s.F_QskinNails = TXT_F_QskinNails.Text
+        s.F_QskinNailsTests = TXT_F_QskinNailsTests.Text
+        s.F_FrNailM = TXT_FRNailM.Text
+        s.F_CnailM = TXT_F_CnailM.Text
+        s.F_SuNailM = TXT_FSuNailM.Text
+        s.F_PL = TXT_F_PL.Text
+        s.F_EksB = TXT_F_EksB.Text
+        s.UseCustomGravityWallFactors = CHK_UseCustomGravityWallFactors.Checked
+        s.F_Slope = TXT_FS_Slope.Text
+        s.F_Bearing = TXT_F_Bearing.Text
+        s.F_BearingMSE = TXT_F_BearingMSE.Text
+        s.F_Sliding = TXT_F_Sliding.Text
+        s.F_gWall_Bearing = TXT_F_gWall_Bearing.Text
+        s.F_gWall_Sliding = TXT_F_gWall_Sliding.Text
+        s.F_gBackFill_Bearing = TXT_F_gBackFill_Bearing.Text
+        s.F_gBackFill_Sliding = TXT_F_gBackFill_Sliding.Text
+        s.UseOnlyInSlope = CHK_UseOnlyInSlope.Checked
+        s.UseInSlope = CHK_UseInSlope.Checked
+        s.UseFS_STR_Nails = CHK_UseFS_STR_Nails.Checked
+        s.FS_STR_NAILS = TXT_FS_STR_NAILS.Text
+        s.UseCustomFS_DriveActive = CHK_UseCustomFS_DriveActive.Checked
+        s.FS_DriveActive = TXT_FS_DriveActiv.Text
+        s.UseCustomFS_DriveAtRest = CHK_FS_DriveAtRest.Checked
+        s.FS_DriveAtRest = TXT_FS_DriveAtRest.Text
+        s.HasFSslopeRequirements = CHK_HasFSslopeRequirements.Checked
+        s.FS_SlopeMinRequired_0General = TXT_FS_SlopeMinRequired_0General.Text
+        s.FS_SlopeMinRequired_1Excavate = TXT_FS_SlopeMinRequired_1Excavate.Text
+        s.FS_SlopeMinRequired_2Temporary = TXT_FS_SlopeMinRequired_2Temporary.Text
+        s.FS_SlopeMinRequired_3Permanent = TXT_FS_SlopeMinRequired_3Permanent.Text
+        s.FS_SlopeMinRequired_4ExtremeEQK = TXT_FS_SlopeMinRequired_4ExtremeEQK.Text
+        s.FS_SlopeMinRequired_5ExtremeWater = TXT_FS_SlopeMinRequired_5ExtremeWater.Text
+        s.UseSoilReinf_FS = CHK_UseSoilReinf_FS.Checked
+        s.FS_SteelStrip_Static = TXT_FS_SteelStrip_Static.Text
+        s.FS_SteelStrip_Eq = TXT_FS_SteelStrip_Eq.Text
+        s.FS_SteelGrid_Static = TXT_FS_SteelGrid_Static.Text
+        s.FS_SteelGrid_Eq = TXT_FS_SteelGrid_EQ.Text
+        s.FS_Geosynthetics_Static = TXT_FS_Geosynthetics_Static.Text
+        s.FS_Geosynthetics_Eq = TXT_FS_Geosynthetics_EQ.Text
+        s.FS_SoilReinforcementGeo = TXT_FS_SoilReinforcementGeo.Text
+        s.FS_SoilReinforcementGeo_EQ = TXT_FS_SoilReinforcementGeo_EQ.Text
+        s.DivideRatEnd = CHK_DivideRatEnd.Checked
+        s.UseFS_STR_SoinNailFacing = CHK_UseFS_STR_SoinNailFacing.Checked
+        s.FS_STR_SoilNailFacing = TXT_FS_STR_SoilNailFacing.Text
+        s.FS_STR_SoilNailFacingPermanent = TXT_FS_STR_SoilNailFacingPermanent.Text
+        s.DoNotUseNetWaterMethod = CHK_DoNotUseNetWaterMethod.Checked
+        s.UseSlopeFactorForTiebackShear = CHK_UseSlopeFactorForTiebackShear.Checked
+        s.IgnoreNormalTiebackAtWall = CHK_IgnoreNormalTiebackAtWall.Checked
+        s.SlopeFactorForTiebackShear = TXT_SlopeFactorForTiebackShear.Text
+        s.HasFSrecommendations = CHK_HasFSrecommendations.Checked
+        s.UseExtendedAASHTOdefinitions = CHK_UseExtendedAASHTOdefinitions.Checked
+        s.HasExtendedBS_6349_definitions = CHK_HasExtendedBS_6349_definitions.Checked
+        s.UseActiveFactorBelowExcavation = CHK_UseActiveFactorBelowExcavation.Checked
+        s.HasAdditionalPHIforNonRedundantPiles = CHK_HasAdditionalPHIforNonRedundantPiles.Checked
+        s.PHI_NON_REDUNDANT_PILES = TXT_PHI_NON_REDUNDANT_PILES.Text
+        s.HasAccidentalEC7 = CHK_HasAccidentalEC7.Checked
+        s.FS_AccidentalEC7.ValMax = TXT_FSACCIDENTAL_EC7.Text
+        s.FS_AccidentalEC7.ValMin = TXT_FSACCIDENTAL_EC7_Favor.Text
+        s.FS_FLOOD_COASTAL.ValMax = TXT_Flood_Coastal_MAX.Text
+        s.FS_FLOOD_COASTAL.ValMin = TXT_Flood_Coastal_MIN.Text
+        s.FS_FLOOD_NONCOASTAL.ValMax = TXT_Flood_NonCoastal_MAX.Text
+        s.FS_FLOOD_NONCOASTAL.ValMin = TXT_Flood_NonCoastal_MIN.Text
+        s.HasFloodFactor = CHK_FloodFactors.Checked
+        GetFSrequirements(s.FSrecommend)
+        GetAS1170_Parameters(s)
+    End Sub
     ''' <summary>
     ''' Visibility follows the box only when Checked actually changes. Setting it to the value it
     ''' already has raises no event, so the panel's starting visibility has to match the box's

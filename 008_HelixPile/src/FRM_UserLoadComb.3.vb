@@ -41,7 +41,7 @@ Partial Public Class FRM_UserLoadComb
     ''' Reads the edited boxes back into s in the same pairings used by UpdateAS1170_Parameters.
     ''' </summary>
     Private Sub GetAS1170_Parameters(ByRef s As MOD_SoilCodes.SoilCodeCase)
-        Me.CHK_HasAS1170.Checked = s.HasAS1170Factors
+        s.HasAS1170Factors = Me.CHK_HasAS1170.Checked
         GetLoadFactorTextBoxes(Me.TXT_LL_FDD_Max, Me.TXT_LL_FDD_Min, s.FS_AS1170_FLOORS_DISTRIBUTED)
         GetLoadFactorTextBoxes(Me.TXT_LL_FDSO_Max, Me.TXT_LL_FDSO_Min, s.FS_AS1170_FLOORS_DISTRIBUTED_STORAGE_OTHER)
         GetLoadFactorTextBoxes(Me.TXT_LL_RDFL_Max, Me.TXT_LL_RDFL_Min, s.FS_AS1170_ROOFS_DISTRIBUTED_USED_FLOOR_ACT)

@@ -45,6 +45,26 @@ Partial Public Class FRM_UserLoadComb
 
     'GET VALS TO REDUCE CODE
     Public GetVals As Boolean
+
+    ''' <summary>
+    ''' Shows case 0 of combination SC modally from the constructor; OK (GetVals) writes the edited
+    ''' values back into it before New returns.
+    ''' </summary>
+    Friend Sub New(ByRef SC As MOD_SoilCodes.General_SoilCode)
+        InitializeComponent()
+        UpdateFRM(SC.S(0))
+        Me.ShowDialog()
+        If GetVals Then GetFRM(SC.S(0))
+    End Sub
+
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        GetVals = True
+        Me.Hide()
+    End Sub
+
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+        Me.Hide()
+    End Sub
     ''' <summary>
     ''' Declared without New, so this list is Nothing until some code assigns it. Reading Count or
     ''' calling Add before then throws a NullReferenceException. Because it is Public, code outside

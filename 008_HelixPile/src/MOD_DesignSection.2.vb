@@ -177,8 +177,9 @@ Partial Module MOD_DesignSection
 
             End If
             For S = 0 To SoilCodes(CodeIndex).S.Count - 1
-                C = nDES + 1 + S
-                ADD_DesignSection(MOD_3D_Project.DesignSections, nDES, True)
+                ' The copy is appended at the end of the array, which the caller passes (Project3D.DesignSections).
+                ADD_DesignSection(DS, nDES, True)
+                C = DS.GetUpperBound(0)
                 ' nDES is put back after each call so every case is named after and linked to the
                 ' same source section.
                 nDES = nDESorig
