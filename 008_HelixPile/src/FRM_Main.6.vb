@@ -500,10 +500,9 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CBX_PileSTRmethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_PileSTRmethod.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Or CBX_PileSTRmethod.SelectedIndex < 0 Then Exit Sub
         ' Entry 0 is "Default settings" (code -1); entry i is PileSTRCodes(i - 1).
         Dim n As Integer = CBX_PileSTRmethod.SelectedIndex - 1
-        SetDesignStageSettings(Sub(H) H.PileSTRcode = n)
+        If n >= -1 Then SetDesignStageSettings(Sub(H) H.PileSTRcode = n, Function(H) H.PileSTRcode = n)
     End Sub
 
     Private Sub TXT_TB_FS_STR_Validated(sender As Object, e As EventArgs) Handles TXT_Tieback_FS_STR.Validated, TXT_Tieback_FS_STR.LostFocus

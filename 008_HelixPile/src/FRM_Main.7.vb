@@ -570,20 +570,27 @@ Partial Public Class FRM_Main
     ''' <summary>
     ''' Sets an analysis setting of the current section's parent on the current stage, or on all its
     ''' stages when the user agrees (ApplyToAllStages), then resets the linked sections and redraws.
+    ''' A value the current stage already has (Unchanged) changes nothing, nor does any control change
+    ''' while the tabs are filled or before a project is open.
     ''' </summary>
-    Private Sub SetDesignStageSettings(ByVal SetIt As Action(Of Helical_Analysis_Settings))
-        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF As Integer = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        For I As Integer = nStage To nStageF
-            SetIt(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
+    Private Sub SetDesignStageSettings(ByVal SetIt As Action(Of Helical_Analysis_Settings), Optional ByVal Unchanged As Func(Of Helical_Analysis_Settings, Boolean) = Nothing)
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Try
+            Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+            Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+            If Unchanged IsNot Nothing AndAlso Unchanged(Project3D.DesignSections(nParent).Stages(nStage).HelicalSettings) Then Exit Sub
+            Dim nStageF As Integer = nStage
+            If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+                nStage = 0
+                nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+            End If
+            For I As Integer = nStage To nStageF
+                SetIt(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
+            Next
+            ExamineAllLinks(nParent, Project3D.DesignSections)
+            refreshViews()
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub RBTM_SCODE_None_Click(sender As Object, e As EventArgs) Handles RBTM_SCODE_None.Click
@@ -629,11 +636,12 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CBX_RiskMethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_RiskMethod.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Or CBX_RiskMethod.SelectedIndex < 0 Then Exit Sub
         Dim n As Integer = CBX_RiskMethod.SelectedIndex
-        SetDesignStageSettings(Sub(H) H.RiskSettings.RiskMethod = n)
-        ' Shows the safety factor boxes only without a risk method.
-        UpdateForRiskSettings(Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings.RiskSettings)
+        If n < 0 Then Exit Sub
+        ' The safety factor boxes are used only without a risk method (as UpdateForRiskSettings shows).
+        TXT_FS_Bearing.Visible = (n = 0)
+        TXT_FS_Shaft.Visible = (n = 0)
+        SetDesignStageSettings(Sub(H) H.RiskSettings.RiskMethod = n, Function(H) H.RiskSettings.RiskMethod = n)
     End Sub
 
     Private Sub BTN_RiskSettings_Click(sender As Object, e As EventArgs) Handles BTN_RiskSettings.Click
@@ -649,20 +657,17 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CHK_ExamineCorrosion_Click(sender As Object, e As EventArgs) Handles CHK_ExamineCorrosion.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = CHK_ExamineCorrosion.Checked
         SetDesignStageSettings(Sub(H) H.ExamineDesignLife = b)
     End Sub
 
     Private Sub TXT_DesignTime_Validated(sender As Object, e As EventArgs) Handles TXT_DesignTime.LostFocus
-        If MyTabsAreUpdatingNow Then Exit Sub
-        Dim H As Helical_Analysis_Settings = Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings
         Try
             Dim t As Double = CDbl(TXT_DesignTime.Text)
-            If t <> H.TimeDesign Then SetDesignStageSettings(Sub(X) X.TimeDesign = t)
-        Catch ex As Exception
+            SetDesignStageSettings(Sub(H) H.TimeDesign = t, Function(H) H.TimeDesign = t)
+        Catch ex As InvalidCastException
             ' Not a number: the stored design time is shown again.
-            TXT_DesignTime.Text = H.TimeDesign
+            TXT_DesignTime.Text = Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings.TimeDesign
         End Try
     End Sub
 
@@ -671,11 +676,11 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CBX_CORMETHOD_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_CORMETHOD.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Or CBX_CORMETHOD.SelectedIndex < 0 Then Exit Sub
         Dim n As Integer = CBX_CORMETHOD.SelectedIndex
+        If n < 0 Then Exit Sub
         ' The exposure class is used by approach 2 (AS 2159) only.
         SPLT_EXPOSURE.Visible = (n = 2)
-        SetDesignStageSettings(Sub(H) H.CorrosionApproach = n)
+        SetDesignStageSettings(Sub(H) H.CorrosionApproach = n, Function(H) H.CorrosionApproach = n)
     End Sub
 
     Private Sub TOG_EXPOSURE_Click(sender As Object, e As EventArgs) Handles TOG_EXPOSURE_NON.Click, TOG_EXPOSURE_MILD.Click, TOG_EXPOSURE_MODERATE.Click, TOG_EXPOSURE_SEVERE.Click
