@@ -507,6 +507,190 @@ Partial Friend Class FRM_Footing
 
 #End Region
 
+#Region "Editor buttons"
+    ' The buttons change the footing copy tempFT; GetMyForm keeps its piles, loads, springs,
+    ' perimeter and slab strips when the editor is closed with OK.
+
+    Private Sub BTN_ADD_PILE_Click(sender As Object, e As System.EventArgs) Handles BTN_ADD_PILE.Click
+        ' A copy of the last pile (of the section's pile when the cap has none).
+        GetPileGrid(tempFT)
+        tempFT.AddPile(DesignSections(nSectionCur), Project3D)
+        tempFT.ResetPileXYZ(Project3D)
+        UpdatePileGrid(tempFT, DGV_PILES)
+    End Sub
+
+    Private Sub BTN_importPiles_Click(sender As Object, e As System.EventArgs) Handles BTN_importPiles.Click
+        Using OFD As New OpenFileDialog With {.Filter = "Tab delimited text (*.txt)|*.txt|All files (*.*)|*.*"}
+            If OFD.ShowDialog() <> DialogResult.OK Then Exit Sub
+            GetPileGrid(tempFT)
+            ImportPilesFromTabFile(OFD.FileName)
+        End Using
+        UpdatePileGrid(tempFT, DGV_PILES)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a pile for each line of the file: name, x, y (cap coordinates, as in the pile grid),
+    ''' tab separated. A line whose x or y is no number (a header) is skipped. Each pile is a copy
+    ''' of the last one, as Add pile makes it.
+    ''' </summary>
+    Private Sub ImportPilesFromTabFile(ByVal fName As String)
+        For Each ln As String In IO.File.ReadAllLines(fName)
+            Dim w() As String = ln.Split(ControlChars.Tab)
+            If w.Length < 3 OrElse Not IsNumeric(w(1)) OrElse Not IsNumeric(w(2)) Then Continue For
+            tempFT.AddPile(DesignSections(nSectionCur), Project3D)
+            With tempFT.Piles(tempFT.Piles.Count - 1)
+                .MyPile.MyPile.Name = w(0).Trim
+                .localX = CDbl(w(1))
+                .localY = CDbl(w(2))
+            End With
+        Next
+        tempFT.ResetPileXYZ(Project3D)
+    End Sub
+
+    Private Sub BTN_addLoad_Click(sender As Object, e As System.EventArgs) Handles BTN_addLoad.Click
+        tempFT.AddLoadGroup()
+        UpdateLoadGroupGrid(tempFT, DGV_LoadGroups)
+    End Sub
+
+    Private Sub BTN_importPointLoads_Click(sender As Object, e As System.EventArgs) Handles BTN_importPointLoads.Click
+        Using OFD As New OpenFileDialog With {.Filter = "Tab delimited text (*.txt)|*.txt|All files (*.*)|*.*"}
+            If OFD.ShowDialog() <> DialogResult.OK Then Exit Sub
+            ImportPointLoadsFromTabFile(OFD.FileName)
+        End Using
+        UpdateLoadGroupGrid(tempFT, DGV_LoadGroups)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a load group for each line of the file: name, x, y (as in the load group grid) and its
+    ''' vertical load P of every stage, tab separated. A line whose x, y or P is no number (a
+    ''' header) is skipped.
+    ''' </summary>
+    Private Sub ImportPointLoadsFromTabFile(ByVal fName As String)
+        For Each ln As String In IO.File.ReadAllLines(fName)
+            Dim w() As String = ln.Split(ControlChars.Tab)
+            If w.Length < 4 OrElse Not IsNumeric(w(1)) OrElse Not IsNumeric(w(2)) OrElse Not IsNumeric(w(3)) Then Continue For
+            tempFT.AddLoadGroup()
+            With tempFT.MyLoads(tempFT.MyLoads.Count - 1)
+                .Name = w(0).Trim
+                .X = CDbl(w(1))
+                .Y = CDbl(w(2))
+                .AddLoad(nStages)
+                .MyLoads(0).SetLoadsStages(0, CDbl(w(3)))
+            End With
+        Next
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As System.EventArgs) Handles Button1.Click
+        tempFT.MyAreaLoads.Add(New AreaLoad(nStages))
+        UpdateAreaLoadGroupGrid(tempFT, DGV_AreaLoads)
+    End Sub
+
+    Private Sub BTN_AddLinearLoad_Click(sender As Object, e As System.EventArgs) Handles BTN_AddLinearLoad.Click
+        tempFT.MyLinearLoads.Add(New LinearLoad(nStages))
+        UpdateLinearLoadGroupGrid(tempFT, DGV_LinearLoads)
+    End Sub
+
+    Private Sub BTN_addspring_Click(sender As Object, e As System.EventArgs) Handles BTN_addspring.Click
+        tempFT.AddSlabSpring()
+        UpdateSpringsGrid(tempFT, DGV_slabsprings)
+    End Sub
+
+    Private Sub BTN_MATCH_EMBED_Click(sender As Object, e As System.EventArgs) Handles BTN_MATCH_EMBED.Click
+        GetPileGrid(tempFT)
+        For Each FP In tempFT.Piles
+            FP.EmbedmentIntoCap = tempFT.Piles(0).EmbedmentIntoCap
+        Next
+        UpdatePileGrid(tempFT, DGV_PILES)
+    End Sub
+
+    Private Sub BTN_MATCH_PILE_LENGTHS_Click(sender As Object, e As System.EventArgs) Handles BTN_MATCH_PILE_LENGTHS.Click
+        ' The lengths of the first pile: its fixed and free lengths and its length segments.
+        GetPileGrid(tempFT)
+        Dim P0 = tempFT.Piles(0).MyPile.MyPile
+        For Each FP In tempFT.Piles
+            Dim P = FP.MyPile.MyPile
+            If P Is P0 Then Continue For
+            P.Lfix = P0.Lfix : P.Lfree = P0.Lfree
+            P.Li.Clear()
+            For Each LS In P0.Li
+                P.Li.Add(LS.clone())
+            Next
+        Next
+        tempFT.ResetPileDetailedSection(Project3D)
+        UpdatePileGrid(tempFT, DGV_PILES)
+    End Sub
+
+    Private Sub BTN_MatchUnbraced_Click(sender As Object, e As System.EventArgs) Handles BTN_MatchUnbraced.Click
+        GetPileGrid(tempFT)
+        Dim P0 = tempFT.Piles(0).MyPile.MyPile
+        For Each FP In tempFT.Piles
+            With FP.MyPile.MyPile
+                .UseCustomUnbraced = P0.UseCustomUnbraced
+                .LuV = P0.LuV
+                .kUnbraced = P0.kUnbraced
+                .UnbracedMainShaftDoNotUse = P0.UnbracedMainShaftDoNotUse
+            End With
+        Next
+        UpdatePileGrid(tempFT, DGV_PILES)
+    End Sub
+
+    Private Sub BTN_ROUND_COORD_Click(sender As Object, e As System.EventArgs) Handles BTN_ROUND_COORD.Click
+        GetPileGrid(tempFT)
+        tempFT.RoundCoordinates()
+        tempFT.ResetPileXYZ(Project3D)
+        UpdatePileGrid(tempFT, DGV_PILES)
+        UpdateLoadGroupGrid(tempFT, DGV_LoadGroups)
+    End Sub
+
+    Private Sub BTN_EDIT_USER_PTS_Click(sender As Object, e As System.EventArgs) Handles BTN_EDIT_USER_PTS.Click
+        ' The points of the user defined perimeter (shape User), in cap coordinates.
+        Dim FE As New FRM_EditSurfaceLine(tempFT.UserPerimeter)
+    End Sub
+
+    Private Sub TOG_SHAPE_Click(sender As Object, e As System.EventArgs) Handles TOG_SHAPE_RECT.Click, TOG_SHAPE_CIRC.Click, TOG_SHAPE_TRIG.Click, TOG_SHAPE_HEX.Click, TOG_SHAPE_OCT.Click, TOG_SHAPE_USER.Click
+        ' The Tag is the shape (FootingShape); GetMyForm reads it from the pressed toggle.
+        SPLT_SHAPE.Text = sender.Text
+        UpdateMyDims(CInt(sender.Tag))
+        UpdateShapeImg(CInt(sender.Tag))
+    End Sub
+
+    Private Sub BTN_RegenDefaultR_Click(sender As Object, e As System.EventArgs) Handles BTN_RegenDefaultR.Click
+        ' Step 1: the default preferred bars, spacings and covers of the unit system.
+        tempFT.PreferredReinforcements.SetDefaultPreferredReinforcements(DesignSections(nSectionCur).ProjectInfo)
+        UpdateSlabReinfGeneral()
+        UpdateSlabStripFormData(tempFT)
+    End Sub
+
+    Private Sub BTN_REGEN_REINF_Click(sender As Object, e As System.EventArgs) Handles BTN_REGEN_REINF.Click
+        ' Step 2: new slab strips over the cap and its piles.
+        GetPileGrid(tempFT)
+        GetPreferredBars()
+        If tempFT.Shape = FootingShape.Rectangular Then
+            tempFT.SlabStrips = SlabStripGenerator.GenerateSlabStripsRect(tempFT)
+        Else
+            tempFT.SlabStrips = SlabStripGenerator.GenerateSlabAnyShape(tempFT)
+        End If
+        tempFT.GenerateSlabStripGlobalCoordinates()
+        UpdateDVG_SlabStrips(DGV_R, tempFT)
+    End Sub
+
+    Private Sub BTN_RegenStripReinforcements_Click(sender As Object, e As System.EventArgs) Handles BTN_RegenStripReinforcements.Click
+        ' Step 4: every strip gets the preferred bars of Step 3.
+        GetPreferredBars()
+        GetSlabStripGrid()
+        SlabStripGenerator.PassStandardReinforcements(tempFT)
+        UpdateDVG_SlabStrips(DGV_R, tempFT)
+    End Sub
+
+    Private Sub BTN_REGEN_PLACED_R_Click(sender As Object, e As System.EventArgs) Handles BTN_REGEN_PLACED_R.Click
+        ' Step 6: the bars placed along every strip from its reinforcement.
+        GetSlabStripGrid()
+        tempFT.GenerateSlabStripGlobalCoordinates()
+        SlabStripGenerator.GenerateFootingCapBars(tempFT, DesignSections(nSectionCur).ProjectInfo)
+        UpdateDVG_SlabStrips(DGV_R, tempFT)
+    End Sub
+#End Region
+
     Private Sub CHK_Surface_CheckedChanged(sender As Object, e As System.EventArgs) Handles CHK_Surface.CheckedChanged
         If CHK_Surface.Checked Then
             TXT_Z.Enabled = False

@@ -78,8 +78,9 @@ Partial Friend Class FRM_Footing
 
     ''' <summary>
     ''' Writes the form back into F: the reverse of UpdateMyForm. Stage values go to the stages chosen with the
-    ''' RB_Prest* options (this stage MyN when none is chosen); the pile rows to F's piles; the slab strip rows and
-    ''' bar options (kept on the copy tempFT) to F's strips and preferred reinforcements.
+    ''' RB_Prest* options (this stage MyN when none is chosen); the piles, loads, springs and perimeter of the copy
+    ''' tempFT (which the editor's buttons change) to F, with the pile rows; the slab strip rows and bar options
+    ''' (kept on tempFT) to F's strips and preferred reinforcements.
     ''' </summary>
     Private Sub GetMyForm(ByRef F As MOD_Footings.Footing, ByVal MyN As Integer)
         F.Name = TXT_Name.Text
@@ -139,7 +140,26 @@ Partial Friend Class FRM_Footing
             F.TreatAsPointLoad(i) = CHK_Treat_As_PointLoad.Checked
         Next
 
-        'Piles, in grid order
+        'Piles, loads, springs and the perimeter as the editor's buttons left them on the copy,
+        'then the pile rows in grid order
+        F.Piles = tempFT.Piles : F.MyLoads = tempFT.MyLoads : F.MyAreaLoads = tempFT.MyAreaLoads
+        F.MyLinearLoads = tempFT.MyLinearLoads : F.RestrainSlabSprings = tempFT.RestrainSlabSprings
+        F.UserPerimeter = tempFT.UserPerimeter
+        GetPileGrid(F)
+        F.ResetPileXYZ(Project3D)
+
+        'Slab strips and preferred bars, from the copy
+        GetPreferredBars()
+        GetSlabStripGrid()
+        F.PreferredReinforcements = tempFT.PreferredReinforcements.Clone
+        F.SlabStrips.Clear()
+        For Each S In tempFT.SlabStrips
+            F.SlabStrips.Add(S.Clone)
+        Next
+        F.GenerateSlabStripGlobalCoordinates()
+    End Sub
+    ''' <summary>The pile grid's rows into the piles of F, in grid order.</summary>
+    Private Sub GetPileGrid(ByRef F As MOD_Footings.Footing)
         For i As Integer = 0 To Math.Min(DGV_PILES.Rows.Count, F.Piles.Count) - 1
             Dim C = DGV_PILES.Rows(i).Cells, FP = F.Piles(i)
             FP.MyPile.MyPile.Name = CStr(C(COL_NAME.Index).Value)
@@ -150,9 +170,10 @@ Partial Friend Class FRM_Footing
             FP.UseHeaderPlate = CBool(C(CHK_USE_PLATE.Index).Value)
             FP.PlateB = CDbl(C(COL_PLATE_B.Index).Value) : FP.PlateT = CDbl(C(COL_PLATE_T.Index).Value)
         Next
-        F.ResetPileXYZ(Project3D)
+    End Sub
 
-        'Slab strips and preferred bars, from the copy
+    ''' <summary>The bar options (Step 3) into the preferred reinforcements of the copy tempFT.</summary>
+    Private Sub GetPreferredBars()
         Dim PR = tempFT.PreferredReinforcements
         GetRebarLayer(PR.RTOPxx, CBX_Rtop_xx, TXT_RTOP_S_xx, TXT_Ctop_XX)
         GetRebarLayer(PR.RTOPyy, CBX_Rtop_yy, TXT_RTOP_S_yy, TXT_Ctop_yy)
@@ -161,6 +182,10 @@ Partial Friend Class FRM_Footing
         PR.UseSameOnAll = CHK_UseSameBars.Checked
         PR.PileCapStripMode = Math.Max(0, CBX_PileCapStripMode.SelectedIndex)
         PR.PileCapWidthUser = CDbl(TXT_PileStripSize.Text)
+    End Sub
+
+    ''' <summary>The slab strip rows (Step 5) into the strips of the copy tempFT, in grid order.</summary>
+    Private Sub GetSlabStripGrid()
         For i As Integer = 0 To Math.Min(DGV_R.Rows.Count, tempFT.SlabStrips.Count) - 1
             Dim C = DGV_R.Rows(i).Cells, S = tempFT.SlabStrips(i)
             S.N1.X = CDbl(C(COL_R_x1.Index).Value) : S.N1.Y = CDbl(C(COL_R_y1.Index).Value)
@@ -168,13 +193,8 @@ Partial Friend Class FRM_Footing
             S.Width = CDbl(C(COL_R_Width.Index).Value)
             S.IsPileStrip = (CStr(C(COR_R_PileStrip.Index).Value) = "1")
         Next
-        F.PreferredReinforcements = PR.Clone
-        F.SlabStrips.Clear()
-        For Each S In tempFT.SlabStrips
-            F.SlabStrips.Add(S.Clone)
-        Next
-        F.GenerateSlabStripGlobalCoordinates()
     End Sub
+
     Private Sub GetRebarLayer(ByRef R As ReinforcementSet, ByRef CBX As ComboBox, ByRef TXT_S As TextBox, ByRef TXT_C As TextBox)
         If CBX.SelectedIndex >= 0 Then R.R = RebarFrom(Rebars(), CBX.Text)
         R.Space = CDbl(TXT_S.Text)

@@ -177,6 +177,23 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
+    Private Sub TOG_AxialLoad_Click(sender As Object, e As EventArgs) Handles TOG_AxialLoad.Click
+        ' Slot 26: the design axial pile load drawn on the capacity graph.
+        DrawMyResults(26) = TOG_AxialLoad.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_ShearStrength_Click(sender As Object, e As EventArgs) Handles TOG_ShearStrength.Click
+        ' Slot 44: the side shear along the pile; slot 48 (below) the soil's Su or c beside it.
+        DrawMyResults(44) = TOG_ShearStrength.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_SuOrC_Click(sender As Object, e As EventArgs) Handles TOG_SuOrC.Click
+        DrawMyResults(48) = TOG_SuOrC.Pressed
+        refreshViews()
+    End Sub
+
     Private Sub TOG_RES_Torque_Click(sender As Object, e As EventArgs) Handles TOG_RES_Torque.Click
         DrawMyResults(39) = TOG_RES_Torque.Pressed
         refreshViews()

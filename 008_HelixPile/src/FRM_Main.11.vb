@@ -195,6 +195,17 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
+    Private Sub TOG_ShowGlobalAxes_Click(sender As Object, e As EventArgs) Handles TOG_ShowGlobalAxes.Click
+        DrawHelicalPileResults.ShowGlobalsAxes = TOG_ShowGlobalAxes.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_CF_TAB_Click(sender As Object, e As EventArgs) Handles TOG_CF_TAB_0.Click, TOG_CF_TAB_1.Click, TOG_CF_TAB_2.Click, TOG_CF_TAB_3.Click, TOG_CF_TAB_MINUS.Click
+        ' The Tag is where the soil property table is drawn: 0 to 3 the model's corners, -1 on the boring.
+        Project3D.DesignSections(GetMyDSparent(Project3D.DesignSections, nDesignSection)).CustomSoilLineTablePosition = CInt(sender.Tag)
+        refreshViews()
+    End Sub
+
     Private Sub BTN_DS_PLAN_Click(sender As Object, e As EventArgs) Handles BTN_DS_PLAN.Click, TLSTR_TopView.Click
         Dim bExist = False
         Try
@@ -327,6 +338,72 @@ Partial Public Class FRM_Main
             SoilFEMresults = -1
             depresssoil()
         End If
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_FE_ORIGINAL_MESH_Click(sender As Object, e As EventArgs) Handles TOG_FE_ORIGINAL_MESH.Click
+        DrawHelicalPileResults.ShowOriginalMesh = TOG_FE_ORIGINAL_MESH.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_DeformedMesh_Click(sender As Object, e As EventArgs) Handles TOG_DeformedMesh.Click
+        SlabDeformedMeshIsVisible = TOG_DeformedMesh.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_CAP_PILE_R_Click(sender As Object, e As EventArgs) Handles TOG_CAP_PILE_R_NotVisib.Click, TOG_CAP_PILE_R_Total.Click, TOG_CAP_PILE_R_XY.Click, TOG_CAP_PILE_R_X.Click, TOG_CAP_PILE_R_Y.Click, TOG_CAP_PILE_R_LocalXY.Click, TOG_CAP_PILE_R_Z.Click
+        ' The Tag is the pile reaction drawn on the plan (DrawHelicalPileResults.LateralReact_*).
+        DrawHelicalPileResults.LateralReactionOnPlan = CInt(sender.Tag)
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_ShowPileXDirection_Click(sender As Object, e As EventArgs) Handles TOG_ShowPileXDirection.Click
+        DrawHelicalPileResults.ShowPileDirection = TOG_ShowPileXDirection.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_DRAW_SHOW_LOADS_Click(sender As Object, e As EventArgs) Handles TOG_DRAW_SHOW_LOADS.Click
+        ShowLoadsOnDrawing = TOG_DRAW_SHOW_LOADS.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_PILERES_LOCAL_REACT_Click(sender As Object, e As EventArgs) Handles TOG_PILERES_LOCAL_REACT.Click
+        DrawHelicalPileResults.ShowLocalReactions = TOG_PILERES_LOCAL_REACT.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_ShowSlabStrips_Click(sender As Object, e As EventArgs) Handles TOG_ShowSlabStrips.Click
+        DrawHelicalPileResults.ShowSlabStrips = TOG_ShowSlabStrips.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_STRIP_RES_Click(sender As Object, e As EventArgs) Handles TOG_STRIPS_Mxx.Click, TOG_STRIP_RES_Vxx.Click, TOG_STRIP_RES_NONE.Click
+        ' The Tag is the strip result drawn on the shown strips: 1 moment, 2 shear, -1 none, which
+        ' releases the other two.
+        DrawHelicalPileResults.SlabStripResultVisible = CInt(sender.Tag)
+        If sender Is TOG_STRIP_RES_NONE Then TOG_STRIPS_Mxx.Pressed = False : TOG_STRIP_RES_Vxx.Pressed = False : TOG_STRIP_RES_NONE.Pressed = False
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_FOOT_VIEW_REBARS_Click(sender As Object, e As EventArgs) Handles TOG_FOOT_VIEW_TOP_REBARS.Click, TOG_FOOT_VIEW_BOT_REBARS.Click, TOG_ShowReinforcementNames.Click
+        Footing.ShowTopReinforcementBars = TOG_FOOT_VIEW_TOP_REBARS.Pressed
+        Footing.ShowBottomReinforcementBars = TOG_FOOT_VIEW_BOT_REBARS.Pressed
+        Footing.ShowReinforcementNames = TOG_ShowReinforcementNames.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub TOG_SHOW_PUNCHING_SURFACES_Click(sender As Object, e As EventArgs) Handles TOG_SHOW_PUNCHING_SURFACES.Click, TOG_PunchingShowTensionOnly.Click
+        Footing.ShowPunchingChecks = TOG_SHOW_PUNCHING_SURFACES.Pressed
+        Footing.ShowPunchingChecksTensionOnly = TOG_PunchingShowTensionOnly.Pressed
+        refreshViews()
+    End Sub
+
+    Private Sub BTN_CAP_OptimizeReinforcement_Click(sender As Object, e As EventArgs) Handles BTN_CAP_OptimizeReinforcement.Click
+        ' Each cap of the section is optimized as the plan view's command does it (it asks first).
+        Dim nDSparent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        For iFT As Integer = 0 To Project3D.DesignSections(nDSparent).Footings.Count - 1
+            FootingOptimizeReinforcement(Project3D.DesignSections, iFT, nDSparent, Project3D)
+        Next
         refreshViews()
     End Sub
 
@@ -581,6 +658,61 @@ Partial Public Class FRM_Main
         ExamineAllLinks(nDaldaDex, Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
+    End Sub
+
+    Private Sub BTN_LEM_EQ_Click(sender As Object, e As EventArgs) Handles BTN_LEM_EQ.Click
+        ' Opens the seismic options of the current stage (kept on the parent section when accepted);
+        ' the toggle is a launcher, so it is released again.
+        Dim frmEQ As New FRM_SeismicNew(Project3D.DesignSections(nDesignSection).StageCur, False, True, nDesignSection)
+        BTN_LEM_EQ.Pressed = False
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    Private Sub BTN_DynamicSettings_Click(sender As Object, e As EventArgs) Handles BTN_DynamicSettings.Click
+        ' The time step and number of steps of the current stage's dynamic analysis.
+        Dim nDS = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Using frmDyn As New FRM_DynamicAnalysisOptions(Project3D.DesignSections(nDS), Project3D.DesignSections(nDesignSection).StageCur)
+            frmDyn.ShowDialog()
+        End Using
+        ExamineAllLinks(nDS, Project3D.DesignSections)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    Private Sub BTN_TimeHistories_Click(sender As Object, e As EventArgs) Handles BTN_TimeHistories.Click
+        Using frmTH As New FRM_timeHistory
+            frmTH.ShowDialog()
+        End Using
+    End Sub
+
+    Private Sub TOG_LAT_DYNAMIC_Click(sender As Object, e As EventArgs) Handles TOG_LAT_DYNAMIC.Click
+        ' The lateral analysis type of the Tag (2, dynamic) for this stage or, if the user agrees, all.
+        Dim nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage = Project3D.DesignSections(nDesignSection).StageCur
+        Dim nStageF = nStage
+        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+            nStage = 0
+            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        End If
+        For I As Integer = nStage To nStageF
+            Project3D.DesignSections(nParent).Stages(I).HelicalSettings.LateralAssume.AnalysisType = CInt(TOG_LAT_DYNAMIC.Tag)
+        Next
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    Private Sub BTN_dynamicShowAnalysis_Click(sender As Object, e As EventArgs) Handles BTN_dynamicShowAnalysis.Click
+        ' Runs or pauses the play-back of the dynamic analysis time steps (VideoTimerdyn).
+        VideoTimerdyn.Enabled = Not VideoTimerdyn.Enabled
+    End Sub
+
+    Private Sub VideoTimerdyn_Tick(sender As Object, e As EventArgs) Handles VideoTimerdyn.Tick
+        ' Steps to the next time step of the list, back to the first after the last.
+        If CBX_dynamicTimestepView.Items.Count = 0 Then VideoTimerdyn.Enabled = False : Exit Sub
+        CBX_dynamicTimestepView.SelectedIndex = (CBX_dynamicTimestepView.SelectedIndex + 1) Mod CBX_dynamicTimestepView.Items.Count
+        refreshViews()
     End Sub
 
 End Class

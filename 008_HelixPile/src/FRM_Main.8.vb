@@ -596,6 +596,26 @@ DefaultOpened:
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The stresses and pressures on walls, in the slots the wall result drawings read them from
+    ''' (DrawWallResults.Results*); the gradient is the flow-net slot 16 (water pressure and gradient).
+    ''' </summary>
+    Private Sub RBTN_Results_WallStresses_Click(sender As Object, e As EventArgs) Handles RBTN_Results_Svt_Wall.Click, RBTN_Results_Sve_Wall.Click, RBTN_Results_Wlineload.Click, RBTN_Results_WaterNet.Click, RBTN_Results_Uwall.Click, RBTN_Results_q.Click, RBTN_Results_EQ.Click, RBTN_Results_iHYD.Click
+        Dim ires As Integer
+        Select Case True
+            Case sender Is RBTN_Results_Svt_Wall : ires = DrawWallResults.ResultsVerticalTotal
+            Case sender Is RBTN_Results_Sve_Wall : ires = DrawWallResults.ResultsVerticalEffective
+            Case sender Is RBTN_Results_Wlineload : ires = DrawWallResults.ResultsNetLineLoad
+            Case sender Is RBTN_Results_WaterNet : ires = DrawWallResults.ResultsNetWaterPressure
+            Case sender Is RBTN_Results_Uwall : ires = DrawWallResults.ResultsWaterPressure
+            Case sender Is RBTN_Results_q : ires = DrawWallResults.ResultsSurchargeStresses
+            Case sender Is RBTN_Results_EQ : ires = DrawWallResults.ResultsSeismicPressures
+            Case Else : ires = 16
+        End Select
+        drawMyResults(ires) = sender.Pressed
+        Call refreshViews()
+    End Sub
+
     Private Sub TOG_ShowCritical_PressedChanged(sender As Object, e As System.EventArgs) Handles TOG_ShowCritical.Click
         Show_ResultControling = TOG_ShowCritical.Pressed
         ' Critical, cylinder and plate-method results are mutually exclusive. Turning one on

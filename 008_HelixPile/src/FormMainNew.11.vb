@@ -9,6 +9,152 @@ Partial Public Class FormMainNew
 
 #Region "CONTEXT MENU HANDLING"
 
+    ''' <summary>
+    ''' The activation items of the pile, surcharge and line load menus, as Handle_ItemOptions'
+    ''' commands: this stage, from this stage on, this stage and before, all stages.
+    ''' </summary>
+    Private Function ActivationCommand(sender As Object) As SpecialCommand
+        Select Case True
+            Case sender Is ActivateSupport, sender Is SUR_Activate, sender Is LineL_Act : Return SpecialCommand.MakeThis
+            Case sender Is DeactivateSupport, sender Is SUR_Deactivate, sender Is LineL_Deact : Return SpecialCommand.DoNotMakeThis
+            Case sender Is ActivateFromStage, sender Is SUR_FromActivate, sender Is LineL_fromAct : Return SpecialCommand.ALL1toMyN
+            Case sender Is DeactivateFromStage, sender Is SUR_FromDeactivate, sender Is LineL_fromDeact : Return SpecialCommand.ALL0toMyN
+            Case sender Is ActivateBeforeStage, sender Is SUR_BeforeActivate, sender Is LineL_beforeAct : Return SpecialCommand.All1UpToEnd
+            Case sender Is DeactivateBeforeStage, sender Is SUR_BeforeDeactivate, sender Is LineL_beforeDeact : Return SpecialCommand.All0UpToEnd
+            Case sender Is ActivateAllStages, sender Is SUR_AllActivate, sender Is LineL_AllAct : Return SpecialCommand.All1
+            Case Else : Return SpecialCommand.All0
+        End Select
+    End Function
+
+    Private Sub SupportMenu_Activation_Click(sender As Object, e As EventArgs) Handles ActivateSupport.Click, DeactivateSupport.Click, ActivateFromStage.Click, DeactivateFromStage.Click, ActivateBeforeStage.Click, DeactivateBeforeStage.Click, ActivateAllStages.Click, DeactivateAllStages.Click
+        ' The pile the menu was opened on: its IsActive per stage.
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Handle_ItemOptions(Project3D.DesignSections(ParentDS).PileSupports(CurrentSupport).MyPile, ActivationCommand(sender), Project3D.DesignSections(nSectionCur).StageCur, Project3D.DesignSections(ParentDS).Stages.Count - 1, CurrentSupport)
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub LineLoadMenu_Activation_Click(sender As Object, e As EventArgs) Handles LineL_Act.Click, LineL_Deact.Click, LineL_fromAct.Click, LineL_fromDeact.Click, LineL_beforeAct.Click, LineL_beforeDeact.Click, LineL_AllAct.Click, LineL_AllDeact.Click
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Handle_ItemOptions(Project3D.DesignSections(ParentDS).LineLoads(CurrentLineLoad), ActivationCommand(sender), Project3D.DesignSections(nSectionCur).StageCur, Project3D.DesignSections(ParentDS).Stages.Count - 1, CurrentLineLoad)
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub SurchargeMenu_Activation_Click(sender As Object, e As EventArgs) Handles SUR_Activate.Click, SUR_Deactivate.Click, SUR_FromActivate.Click, SUR_FromDeactivate.Click, SUR_BeforeActivate.Click, SUR_BeforeDeactivate.Click, SUR_AllActivate.Click, SUR_AllDeactivate.Click
+        ' A surcharge keeps its active state in its stage list (SetActive), so the stages of the
+        ' command are set one by one, as Handle_ItemOptions does for an IsActive array.
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim S = Project3D.DesignSections(ParentDS).Surcharges(CurrentSurcharge)
+        Dim Nx As Integer = S.Q.Count - 1
+        Dim i1 As Integer = Math.Min(Project3D.DesignSections(nSectionCur).StageCur, Nx), i2 As Integer = i1
+        Dim cmd = ActivationCommand(sender)
+        Select Case cmd
+            Case SpecialCommand.ALL1toMyN, SpecialCommand.ALL0toMyN : i2 = Nx
+            Case SpecialCommand.All1UpToEnd, SpecialCommand.All0UpToEnd : i1 = 0
+            Case SpecialCommand.All1, SpecialCommand.All0 : i1 = 0 : i2 = Nx
+        End Select
+        Dim val As Boolean = (cmd = SpecialCommand.MakeThis Or cmd = SpecialCommand.ALL1toMyN Or cmd = SpecialCommand.All1UpToEnd Or cmd = SpecialCommand.All1)
+        For i As Integer = i1 To i2
+            S.SetActive(i, val)
+        Next
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub EditSupport_Click(sender As Object, e As EventArgs) Handles EditSupport.Click
+        ' The editors of the menus' items, as a double click on the item opens them.
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim frm As New FRM_HelicalPileSupport(CurrentSupport, Project3D.DesignSections(ParentDS).StageCur, ParentDS, False)
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub SUR_Edit_Click(sender As Object, e As EventArgs) Handles SUR_Edit.Click
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim FsurfLoad As New FRM_EditSurfaceLoad(CurrentSurcharge, Project3D.DesignSections(ParentDS).StageCur, ParentDS)
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub LineL_Edit_Click(sender As Object, e As EventArgs) Handles LineL_Edit.Click
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim FLoad As New FRM_EditLineLoad(CurrentLineLoad, Project3D.DesignSections(ParentDS).StageCur, ParentDS)
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub EditBoring_Click(sender As Object, e As EventArgs) Handles EditBoring.Click
+        Dim bLayer As New LayerData(Project3D.DesignSections(nSectionCur).BoringIndex, nSectionCur)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub AddStageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AddStageToolStripMenuItem.Click
+        ' A stage after the last one, in the section and its linked sections.
+        AddStageDS(Project3D.DesignSections, nSectionCur)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub InsertStageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InsertStageToolStripMenuItem.Click
+        ' A stage before the current one.
+        InsertStageDS(Project3D.DesignSections, nSectionCur, Project3D.DesignSections(nSectionCur).StageCur)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub DeleteStageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteStageToolStripMenuItem.Click
+        Dim ST As Integer = Project3D.DesignSections(nSectionCur).StageCur
+        If MsgBox("Do you want to delete the current stage number " & ST & ", " & Project3D.DesignSections(nSectionCur).Stages(ST).Name & "?", MsgBoxStyle.YesNo, MyProgName & ": Delete stage") <> MsgBoxResult.Yes Then Exit Sub
+        ' No drawing while the stage lists change.
+        UserIsDeletingStagesNow = True
+        Try
+            DeleteStageDS(Project3D.DesignSections, nSectionCur, ST, True)
+        Finally
+            UserIsDeletingStagesNow = False
+        End Try
+        Project3D.DesignSections(nSectionCur).StageCur = Math.Min(ST, Project3D.DesignSections(nSectionCur).Stages.Count - 1)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub EditNameToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EditNameToolStripMenuItem.Click
+        Dim ParentDS As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim ST = Project3D.DesignSections(ParentDS).Stages(Project3D.DesignSections(nSectionCur).StageCur)
+        Dim sName As String = InputBox("Stage name:", MyProgName & ": Edit Name", ST.Name)
+        If sName = "" Then Exit Sub
+        ST.Name = sName
+        MenuCommandDone(ParentDS)
+    End Sub
+
+    Private Sub SurfaceLevelMenu_Click(sender As Object, e As EventArgs) Handles MNU_ResetGlb_Level.Click, MNU_SetLeftEL.Click, MenuItem5.Click
+        ' FRM_LEVEL's sides: 2 the model's levels (as the ribbon's move model), -1 the left
+        ' surface, 0 both sides.
+        Dim nSide As Integer = If(sender Is MNU_ResetGlb_Level, 2, If(sender Is MNU_SetLeftEL, -1, 0))
+        Dim DM As New FRM_LEVEL(Project3D.DesignSections(nSectionCur).StageCur, nSide, 0, nSectionCur)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub SlopeBenchMenu_Click(sender As Object, e As EventArgs) Handles MNU_LeftSlope.Click, MNU_LeftBench.Click
+        ' FRM_Bench's types: 0 a slope, 2 a bench.
+        Dim FB As New FRM_Bench(True, If(sender Is MNU_LeftSlope, 0, 2), Project3D.DesignSections(nSectionCur).StageCur, 0, nSectionCur)
+        MenuCommandDone(GetMyDSparent(Project3D.DesignSections, nSectionCur))
+    End Sub
+
+    Private Sub MNU_CopyScreen_Click(sender As Object, e As EventArgs) Handles MNU_CopyScreen.Click
+        ' The section view drawn on a bitmap of the view's size, put on the clipboard.
+        Dim MyBitmap As New Bitmap(Me.Width, Me.Height)
+        Dim g As Graphics = Graphics.FromImage(MyBitmap)
+        Try
+            g.Clear(Color.White)
+            Me.DrawProject(g, Me.Width - Xo, Me.Height - Zo - ZB_Tlb, nSectionCur)
+            Clipboard.SetDataObject(MyBitmap, True)
+        Catch ex As Exception
+            MsgBox(ex.ToString)
+        End Try
+        g.Dispose()
+        MyBitmap.Dispose()
+    End Sub
+
+    ''' <summary>After a menu command: links are rechecked, the view redrawn and the main window updated.</summary>
+    Private Sub MenuCommandDone(ByVal ParentDS As Integer)
+        ExamineAllLinks(ParentDS, MOD_3D_Project.Project3D.DesignSections)
+        DrawRoutines123()
+        UpdateGenTreeNow = True
+        Me.ParentForm?.Invalidate()
+    End Sub
+
 #End Region
 
 #Region "NSECTIONS MANAGEMENT"
