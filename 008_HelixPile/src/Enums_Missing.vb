@@ -1081,8 +1081,9 @@ Public Enum PileGeneralTypes
     Driven = 2
     Continuous = 3
     Auger = 4
-    Helical = 5
-    NonHelical = 6
+    ' Helical_Pile.GeneralType's codes, which GetLength and the diameters select on (2 stone column).
+    Helical = 1
+    NonHelical = 0
 End Enum
 Public Enum PileGroupBehaviorMode
     FREE_HEAD_INDEPENDENT = 0

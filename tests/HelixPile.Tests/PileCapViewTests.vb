@@ -1,0 +1,246 @@
+' Tests of the main window's Pile Caps, Results, View, Seismic and Dynamic controls, the cap editor
+' (FRM_Footing) and the section view's context menus: one test per job (cap editing, a result
+' toggle, a section-view menu item, seismic options, dynamic settings), then the rules they rest on.
+Imports System.Drawing
+Imports System.IO
+Imports System.Windows.Forms
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports HelixPile.MOD_DesignSection
+Imports Xunit
+
+Public Class PileCapViewTests
+
+    ' A 2 x 2 pile cap of 20 x 20 on the section's pile, as the cap wizard builds it, in pile-cap mode.
+    Private Shared Function TwoByTwoCap(ds As DesignSection) As Footing
+        Dim cap = ds.PileCapWizard(0, 5, 20, 20, 0, 2, 2, 0, 3, 0, 0, True, 40, 0, 0, 0, False)
+        ds.Footings.Clear()
+        ds.Footings.Add(cap)
+        ds.DaldaDexanalysisMode = 1
+        Return cap
+    End Function
+
+    ' The section's plan as the Top View draws it (MOD_Draw2DPlan.DrawPlan), centred on the cap.
+    Private Shared Function PlanImage(ds As DesignSection, cap As Footing) As Bitmap
+        Dim bmp As New Bitmap(400, 400)
+        Using g = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            Dim scl As Double
+            MOD_Draw2DPlan.DrawPlan(g, New MODgraphs.GraphSetting, 0, Nothing, ds.Stages(0), ds.Stages(0).Water, Nothing, cap.x, cap.y, 12.0, scl,
+                                    ds.ProjectInfo, 40, 40, 320, 320, True, True, ds, False, False, 0, 0)
+        End Using
+        Return bmp
+    End Function
+
+    Private Shared Function DifferentPixels(a As Bitmap, b As Bitmap) As Integer
+        Dim n = 0
+        For x = 0 To a.Width - 1
+            For y = 0 To a.Height - 1
+                If a.GetPixel(x, y) <> b.GetPixel(x, y) Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    ' A control of the main window that its designer declares Private, by name.
+    Private Shared Function Ctl(frm As FRM_Main, name As String) As Object
+        Return GetType(FRM_Main).GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+    End Function
+
+    ' Opens the cap editor (Edit pile cap) and hands it to act, message boxes answered Yes.
+    Private Shared Sub InCapEditor(frm As FRM_Main, act As Action(Of FRM_Footing))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EDIT_PILE_CAP")),
+                                   Sub(f)
+                                       If TypeOf f Is FRM_Footing Then act(DirectCast(f, FRM_Footing)) Else HelixPileTests.Press(f, "Yes")
+                                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CapWizardAndEditorButtonsBuildTheCapWithItsReinforcement()
+        ' Pile Cap Wizard (2 x 2 piles), then in the cap editor: add pile, load group, spring and
+        ' linear load, and the reinforcement steps 1, 2, 4 and 6; OK keeps them on the cap.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_Pile_CapWiz")),
+            Sub(f)
+                If TypeOf f Is FRM_PileCapWiz Then
+                    DirectCast(f, FRM_PileCapWiz).TXT_nX.Text = "2" : DirectCast(f, FRM_PileCapWiz).TXT_nY.Text = "2"
+                    HelixPileTests.Press(f, "OK")
+                ElseIf TypeOf f Is FRM_Footing Then
+                    Dim e = DirectCast(f, FRM_Footing)
+                    For Each b As Control In {e.BTN_ADD_PILE, e.BTN_addLoad, e.BTN_addspring, e.BTN_AddLinearLoad, e.BTN_RegenDefaultR, e.BTN_REGEN_REINF, e.BTN_RegenStripReinforcements, e.BTN_REGEN_PLACED_R}
+                        HelixPileTests.ClickOn(b)
+                    Next
+                    Assert.Equal(5, e.DGV_PILES.Rows.Count)
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    HelixPileTests.Press(f, "Yes")
+                End If
+            End Sub)
+        Assert.Equal(1, ds.DaldaDexanalysisMode)
+        Dim cap = ds.Footings(0)
+        Assert.Equal(5, cap.Piles.Count)
+        Assert.Equal("P5", cap.Piles(4).MyPile.MyPile.Name)
+        Assert.Equal(1, cap.MyLoads.Count)
+        Assert.Equal(1, cap.RestrainSlabSprings.Count)
+        Assert.Equal(1, cap.MyLinearLoads.Count)
+        Assert.NotEmpty(cap.SlabStrips)
+        Assert.NotEmpty(cap.SlabStrips(0).Strips(0).RTOP)
+        Assert.NotEmpty(cap.SlabStrips(0).Strips(0).RPLACEDbot)
+    End Sub
+
+    <Fact>
+    Public Sub SlabStripToggleDrawsTheCapStripsOnThePlan()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim cap = TwoByTwoCap(ds)
+        cap.SlabStrips = SlabStripGenerator.GenerateSlabStripsRect(cap)
+        cap.GenerateSlabStripGlobalCoordinates()
+        Dim before = PlanImage(ds, cap)
+        HelixPileTests.ClickOn(frm.TOG_ShowSlabStrips)
+        Try
+            Assert.True(DrawHelicalPileResults.ShowSlabStrips)
+            Assert.True(DifferentPixels(before, PlanImage(ds, cap)) > 100)
+        Finally
+            HelixPileTests.ClickOn(frm.TOG_ShowSlabStrips)
+        End Try
+        Assert.False(DrawHelicalPileResults.ShowSlabStrips)
+    End Sub
+
+    <Fact>
+    Public Sub StageMenuOfTheSectionViewAddsAStageAndItsTab()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim view = frm.tabFormHash.Values.First()
+        Dim n = Project3D.DesignSections(0).Stages.Count
+        HelixPileTests.ClickOn(view.AddStageToolStripMenuItem)
+        Assert.Equal(n + 1, Project3D.DesignSections(0).Stages.Count)
+        Assert.Equal(n, Project3D.DesignSections(0).StageCur)
+        Assert.Equal(n + 1, view.TBC_Stages.TabPages.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SeismicOptionsButtonEditsTheStageSeismicSettings()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim st = Project3D.DesignSections(0).Stages(0)
+        st.EQ_Use = False
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_LEM_EQ),
+                                   Sub(f)
+                                       DirectCast(f, FRM_SeismicNew).CH_UseEQ.Checked = True
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.True(st.EQ_Use)
+        Assert.False(frm.BTN_LEM_EQ.Pressed)
+    End Sub
+
+    <Fact>
+    Public Sub DynamicSettingsButtonSetsTheStageTimeSteps()
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_DynamicSettings),
+                                   Sub(f)
+                                       Dim d = DirectCast(f, FRM_DynamicAnalysisOptions)
+                                       d.TXT_dt.Text = "0.02"
+                                       d.TXT_N.Text = "50"
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Dim LA = Project3D.DesignSections(0).Stages(0).HelicalSettings.LateralAssume
+        Assert.Equal(0.02, LA.DYN_dt)
+        Assert.Equal(50, LA.DYN_N)
+    End Sub
+
+    <Fact>
+    Public Sub CancelInTheCapEditorKeepsTheCapAsItWas()
+        ' The buttons work on the editor's copy of the cap: Cancel drops the added pile and load group.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim cap = TwoByTwoCap(Project3D.DesignSections(0))
+        InCapEditor(frm, Sub(e)
+                             HelixPileTests.ClickOn(e.BTN_ADD_PILE)
+                             HelixPileTests.ClickOn(e.BTN_addLoad)
+                             HelixPileTests.Press(e, "Cancel")
+                         End Sub)
+        Assert.Equal(4, Project3D.DesignSections(0).Footings(0).Piles.Count)
+        Assert.Empty(Project3D.DesignSections(0).Footings(0).MyLoads)
+    End Sub
+
+    <Fact>
+    Public Sub PilesImportFromATabFileSkipsTheHeader()
+        Dim frm = HelixPileTests.MainWindow()
+        TwoByTwoCap(Project3D.DesignSections(0))
+        Dim file As String = Path.Combine(Path.GetTempPath(), "piles_" & Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllLines(file, {"Name" & vbTab & "x" & vbTab & "y", "PA" & vbTab & "1.5" & vbTab & "-2.5"})
+        Try
+            InCapEditor(frm, Sub(e)
+                                 ' The import's file dialog: its file-name box, then Open.
+                                 HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(e.BTN_importPiles),
+                                     Sub(d)
+                                         Dim all As New List(Of Control) From {d}
+                                         For i = 0 To Integer.MaxValue
+                                             If i >= all.Count Then Exit For
+                                             all.AddRange(all(i).Controls.Cast(Of Control))
+                                         Next
+                                         all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                         HelixPileTests.Press(d, "Open")
+                                     End Sub)
+                                 HelixPileTests.Press(e, "OK")
+                             End Sub)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Dim cap = Project3D.DesignSections(0).Footings(0)
+        Assert.Equal(5, cap.Piles.Count)
+        Assert.Equal("PA", cap.Piles(4).MyPile.MyPile.Name)
+        Assert.Equal(1.5, cap.Piles(4).localX)
+        Assert.Equal(-2.5, cap.Piles(4).localY)
+        Assert.Equal(cap.x + 1.5, cap.Piles(4).MyPile.MyPile.X, 9)
+    End Sub
+
+    <Fact>
+    Public Sub MatchButtonsCopyTheFirstPilesLengthAndEmbedment()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim cap = TwoByTwoCap(Project3D.DesignSections(0))
+        Dim P0 = cap.Piles(0).MyPile.MyPile
+        P0.Lfix += 7 : P0.Li(0).dL += 7 : P0.Li(0).Lf += 7
+        cap.Piles(0).EmbedmentIntoCap = 0.5
+        Dim L0 = P0.GetLength()
+        Assert.NotEqual(L0, cap.Piles(3).MyPile.MyPile.GetLength())
+        InCapEditor(frm, Sub(e)
+                             HelixPileTests.ClickOn(e.BTN_MATCH_PILE_LENGTHS)
+                             HelixPileTests.ClickOn(e.BTN_MATCH_EMBED)
+                             HelixPileTests.Press(e, "OK")
+                         End Sub)
+        For Each FP In Project3D.DesignSections(0).Footings(0).Piles
+            Assert.Equal(L0, FP.MyPile.MyPile.GetLength(), 6)
+            Assert.Equal(0.5, FP.EmbedmentIntoCap)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub StripResultNoneReleasesMomentAndShear()
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(Ctl(frm, "TOG_STRIPS_Mxx"))
+        Assert.Equal(1, DrawHelicalPileResults.SlabStripResultVisible)
+        HelixPileTests.ClickOn(frm.TOG_STRIP_RES_NONE)
+        Assert.Equal(-1, DrawHelicalPileResults.SlabStripResultVisible)
+        Assert.False(Ctl(frm, "TOG_STRIPS_Mxx").Pressed)
+        Assert.False(frm.TOG_STRIP_RES_NONE.Pressed)
+    End Sub
+
+    <Fact>
+    Public Sub SurchargeMenuDeactivatesFromTheCurrentStageOn()
+        ' Three stages, the surcharge active in all; on stage 1, "from this Stage > Deactivate".
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        AddStageDS(Project3D.DesignSections, 0) : AddStageDS(Project3D.DesignSections, 0)
+        Dim view = frm.tabFormHash.Values.First()
+        ds.Surcharges.Clear()
+        ds.Surcharges.Add(New MOD_StripSurcharges.Surcharge)
+        Dim S = ds.Surcharges(0)
+        Do While S.Q.Count < ds.Stages.Count : S.Q.Add(New MOD_StripSurcharges.SurchargeStageParameters) : Loop
+        For i = 0 To 2 : S.SetActive(i, True) : Next
+        ds.StageCur = 1
+        HelixPileTests.ClickOn(view.SUR_FromDeactivate)
+        Assert.True(S.IsActive(0))
+        Assert.False(S.IsActive(1))
+        Assert.False(S.IsActive(2))
+    End Sub
+
+End Class
