@@ -390,6 +390,8 @@ L0:
                 ' Default rebars are rebuilt only after the conversion, so they follow the new
                 ' unit system.
                 SetUpAllDefaultRebars(Rebars(), Project3D.GeneralInfo, Project3D)
+                ' The conversion takes GeneralInfo from section 0; the edited info goes back on it.
+                CopyProjectInfoLocationData(Project3D.DesignSections(nDesignSection).MyInfo, Project3D.GeneralInfo)
             End If
         Catch ex As Exception
 
@@ -397,6 +399,20 @@ L0:
 
         Invalidate()
 
+    End Sub
+
+    ''' <summary>
+    ''' Converts the project to the unit system picked in the Units list, as a unit change in the
+    ''' project information dialog does (list index = UnitSystem - 1).
+    ''' </summary>
+    Private Sub listMeasurementUnits_SelectedIndexChanged(sender As Object, e As EventArgs) Handles listMeasurementUnits.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim UsMem As Integer = GeneralInfo.UnitSystem
+        If listMeasurementUnits.SelectedIndex + 1 = UsMem Then Exit Sub
+        ModifyUnitsNew(UsMem - 1, listMeasurementUnits.SelectedIndex, UnitConvert, True, Project3D.DesignSections, True)
+        SetUpAllDefaultRebars(Rebars(), Project3D.GeneralInfo, Project3D)
+        refreshViews()
+        Invalidate()
     End Sub
 
     Private Sub FRM_Main_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed

@@ -373,6 +373,7 @@ Partial Public Class FRM_Main
     End Sub
 
     Public Sub WrapUpOpenFile(ByRef fname As String)
+        TabControlDesignSection.Focus() ' Mono: not in a page that goes (see clearTabs)
         TabControlDesignSection.TabPages.Clear()
         Call Update_DesignSectionElegant(LST_Sections, Project3D.DesignSections)
         Call clearTabs() ' clear TAbs because we are loading a new file

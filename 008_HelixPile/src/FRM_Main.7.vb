@@ -377,7 +377,7 @@ Partial Public Class FRM_Main
             TXT_FS_Bearing.Text = MyBear
         Catch ex As Exception
             Try
-                TXT_FS_Bearing.Text = Project3D.DesignSections(MyID).Stages(ThisStage).FS_Bearing
+                TXT_FS_Bearing.Text = Project3D.DesignSections(MyID).Stages(ThisStage).HelicalSettings.FS_HelicalBearing
             Catch ex2 As Exception
                 TXT_FS_Bearing.Text = 1
             End Try

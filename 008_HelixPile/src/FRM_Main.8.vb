@@ -225,6 +225,48 @@ Partial Public Class FRM_Main
     End Sub
 
     ''' <summary>
+    ''' The pile dialog of a double-click on the pile in the section view, for the section's first
+    ''' pile; an accepted edit resets the section's results.
+    ''' </summary>
+    Private Sub BTN_EditPile_Click(sender As Object, e As EventArgs) Handles BTN_EditPile.Click
+        Dim changed As Boolean
+        Dim nDS As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim F As New FRM_HelicalPileSupport(0, Project3D.DesignSections(nDesignSection).StageCur, nDesignSection, changed)
+        F.Dispose()
+        If changed Then
+            ResetCalculatedDesignSection(Project3D.DesignSections(nDS), False)
+            UpdateGenTreeNow = True
+        End If
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The project's helical anchor sections; accepted edits reset every section's results.
+    ''' </summary>
+    Private Sub BTN_Helical_Click(sender As Object, e As EventArgs) Handles BTN_Helical.Click
+        Dim F As New FRM_Helical(0, nDesignSection)
+        If F.GetValues Then ResetALLDesignSections(DesignSections)
+        F.Dispose()
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The load editor of the section's first pile (as a double-click on its loads in the section
+    ''' view); accepted loads reset the section's results.
+    ''' </summary>
+    Private Sub BTN_EditLoads_Click(sender As Object, e As EventArgs) Handles BTN_EditLoads.Click
+        Dim nDS As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim F As New FRM_LoadGroup(Project3D.DesignSections(nDS).PileSupports(0).MyLoads, Project3D.DesignSections(nDesignSection).StageCur)
+        If F.GetVals Then ResetCalculatedDesignSection(Project3D.DesignSections(nDS), False)
+        F.Dispose()
+        UpdateGenTreeNow = True
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
     ''' Runs only after the user confirms a file in the dialog. The window title becomes the Tag
     ''' prefix followed by the full path.
     ''' </summary>
@@ -285,8 +327,12 @@ Partial Public Class FRM_Main
 
     Public Sub clearTabs()
         ' Every tab except the batch testing dialog is removed. The three tab-to-form tables are
-        ' cleared with them so they do not refer to closed tabs.
-        For Each tb As TabPage In TabControlDesignSection.TabPages
+        ' cleared with them so they do not refer to closed tabs. The loop runs over a copy of the
+        ' list (Mono's walks the live list and skips every other tab), with the focus on the tab
+        ' control, not in a page: else Mono selects the next control while the page goes and
+        ' reads the removed tab (after a message box or file dialog the focus is in the page).
+        TabControlDesignSection.Focus()
+        For Each tb As TabPage In TabControlDesignSection.TabPages.Cast(Of TabPage).ToList()
             If tb.Text <> "Batch testing dialog" Then
                 TabControlDesignSection.TabPages.Remove(tb)
             End If
@@ -367,7 +413,7 @@ DefaultOpened:
 
     End Sub
 
-    Private Sub btnDesignSectionInfo_Click(sender As Object, e As EventArgs) Handles btnDesignSectionInfo.Click
+    Private Sub btnDesignSectionInfo_Click(sender As Object, e As EventArgs) Handles btnDesignSectionInfo.Click, btnEditSection.Click, MNU_Sections_Edit.Click
         Dim n As Integer
         Dim tempTitle As String
 

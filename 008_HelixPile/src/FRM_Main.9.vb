@@ -32,7 +32,7 @@ Partial Public Class FRM_Main
             If nds_new > nds Then
                 Dim newTabform As New FormMainNew(nds_new)
                 Dim newTab As New TabPage(Project3D.DesignSections(nds_new).Name)
-                newTab.Controls.Add(newTab)
+                newTab.Controls.Add(newTabform)
                 newTabform.Dock = DockStyle.Fill
                 TabControlDesignSection.TabPages.Add(newTab)
                 TabControlDesignSection.SelectTab(newTab)
@@ -59,6 +59,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
         End Try
         refreshViews()
+    End Sub
+
+    Private Sub MNU_Section_Add_Click(sender As Object, e As EventArgs) Handles MNU_Section_Add.Click, btnDesignSectionAdd.Click
+        ' A new section copied from the last one (addNewDesignSection with no base section).
+        addNewDesignSection(-1)
+        AddNewViewForDS(Project3D.DesignSections.GetUpperBound(0))
+        updateSectionListImages()
     End Sub
 
     Private Sub MNU_Section_AddAsNew_Click(sender As Object, e As EventArgs) Handles MNU_Sections_AddAsNew.Click
@@ -132,6 +139,7 @@ Partial Public Class FRM_Main
                         Exit Sub
                     Else
                         Try
+                            TabControlDesignSection.Focus() ' Mono: not in a page that goes (see clearTabs)
                             For Each tb As TabPage In TabControlDesignSection.TabPages
                                 ' Tabs are matched to sections by caption, which is the section
                                 ' name.
@@ -212,7 +220,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub MNU_Section_DEL_Click(sender As Object, e As EventArgs) Handles MNU_Section_DEL.Click
+    Private Sub MNU_Section_DEL_Click(sender As Object, e As EventArgs) Handles MNU_Section_DEL.Click, btnDeleteSection.Click
         deleteDesignSection()
         updateSectionListImages()
     End Sub

@@ -26,6 +26,27 @@ Partial Public Class FRM_Main
         Invalidate()
     End Sub
 
+    Private Sub btnCalcAll_Click(sender As Object, e As EventArgs) Handles btnCalcAll.Click
+        PerformAllCalcs(False)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the analysis of the current design section only, reporting a failure as PerformAllCalcs does.
+    ''' </summary>
+    Private Sub btnCalcSelected_Click(sender As Object, e As EventArgs) Handles btnCalcSelected.Click
+        Dim old As Cursor = Me.Cursor
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            Project3D.DesignSections(nDesignSection).CalculateDesignSection(Project3D.Soils, nDesignSection, Project3D)
+        Catch ex As Exception
+            MessageBox.Show("Analysis of " & Project3D.DesignSections(nDesignSection).Name & " failed: " & ex.Message, ModMain.MyProgName & ": Analysis", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Finally
+            Me.Cursor = old
+        End Try
+        refreshViews()
+        Invalidate()
+    End Sub
+
     ''' <summary>
     ''' Opens a section view tab (FormMainNew) for design section nDES, or for the current section
     ''' when nDES is negative, selects it and makes it the current section.
@@ -51,7 +72,8 @@ Partial Public Class FRM_Main
 
     ''' <summary>
     ''' Shows the settings of section DS (its parent section for the shared ones) and of stage ST
-    ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings.
+    ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings,
+    ''' the unit system, the stage's safety factors, water and ground levels and its helical settings.
     ''' MyTabsAreUpdatingNow keeps the controls' handlers from writing the values back.
     ''' </summary>
     Friend Sub UpdateNewGUIdesignSection(ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage)
@@ -74,6 +96,16 @@ Partial Public Class FRM_Main
             RTXT_EQ_Ax.Value = ST.EQ_ax
             RTXT_EQ_Ay.Value = ST.EQ_ay
             RTXT_EQ_Az.Value = ST.EQ_az
+            listMeasurementUnits.SelectedIndex = GeneralInfo.UnitSystem - 1
+            TXT_FS_Bearing.Text = ST.HelicalSettings.FS_HelicalBearing
+            TXT_FS_Shaft.Text = ST.HelicalSettings.FS_HelicalShaft
+            CHK_Use_Custom_FS_TBSTR.Checked = ST.Use_UserTiebackSTRFS
+            TXT_Tieback_FS_STR.Text = ST.FS_TiebackSTR
+            CHK_Use_WallFS.Checked = ST.UseWallFS
+            RTXT_Wall_STR_FS.Text = ST.FS_STR_Wall
+            RTXT_Water_Left.Value = ST.Water.Z
+            RTXT_SurfaceEL_EL.Value = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
+            UpdateHelicalPileAnalysisSettings(ST.HelicalSettings)
         Catch ex As Exception
         Finally
             MyTabsAreUpdatingNow = wasUpdating

@@ -99,10 +99,12 @@ Module MODprojectInfo
 
     End Sub
     ''' <summary>
-    ''' Copies from i1 into MyI: only address, city, year, country, state and Description. The name,
-    ''' units and bounds of MyI are kept.
+    ''' Copies from i1 into MyI: only address, city, year, country, state, Description, company and
+    ''' engineer. The name, units and bounds of MyI are kept.
     ''' </summary>
     Public Sub CopyProjectInfoLocationData(ByRef i1 As ProjectInformation, ByRef MyI As ProjectInformation)
+        MyI.Company = i1.Company
+        MyI.Engineer = i1.Engineer
         MyI.MyAddress = i1.MyAddress
         MyI.MyCity = i1.MyCity
         MyI.MyYear = i1.MyYear

@@ -117,14 +117,6 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
-    Public Sub CalculateAllFromTheMainWindowGivesCapacities()
-        Dim frm = MainWindow()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        frm.PerformAllCalcs(True)
-        Assert.True(Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0) > 0)
-    End Sub
-
-    <Fact>
     Public Sub NewProjectAnalysisGivesPileCapacities()
         ' Calculate (FRM_Main.PerformAllCalcs): the default pile of File > New in the default fill
         ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
