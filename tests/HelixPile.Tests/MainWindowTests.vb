@@ -95,20 +95,20 @@ Public Class MainWindowTests
         ' Edit Name: limits with right below left are refused with a message, then the name is taken.
         Dim refused As String = Nothing
         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "btnEditSection")),
-                                   Sub(f)
-                                       If TypeOf f Is ProjectData_DS Then
-                                           Dim right = Box(f, "TXT_Right").Text
-                                           Box(f, "TXT_Name").Text = "Pier 2"
-                                           Box(f, "TXT_Right").Text = "-1000"
-                                           HelixPileTests.Press(f, "OK")
-                                           Assert.True(f.Visible)
-                                           Box(f, "TXT_Right").Text = right
-                                           HelixPileTests.Press(f, "OK")
-                                       Else
-                                           refused = f.Text
-                                           HelixPileTests.Press(f, "OK")
-                                       End If
-                                   End Sub)
+                Sub(f)
+                    If TypeOf f Is ProjectData_DS Then
+                        Dim right = Box(f, "TXT_Right").Text
+                        Box(f, "TXT_Name").Text = "Pier 2"
+                        Box(f, "TXT_Right").Text = "-1000"
+                        HelixPileTests.Press(f, "OK")
+                        Assert.True(f.Visible)
+                        Box(f, "TXT_Right").Text = right
+                        HelixPileTests.Press(f, "OK")
+                    Else
+                        refused = f.Text
+                        HelixPileTests.Press(f, "OK")
+                    End If
+                End Sub)
         Assert.NotNull(refused)
         Assert.Equal("Pier 2", Project3D.DesignSections(2).Name)
         Assert.Equal("Pier 2", tabs.SelectedTab.Text)
@@ -127,14 +127,14 @@ Public Class MainWindowTests
         Dim before = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
         Dim lfix = pile.Lfix
         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EditPile")),
-                                   Sub(f)
-                                       If TypeOf f Is FRM_HelicalPileSupport Then
-                                           TypeInto(Box(f, "NH_TXT_Lfix"), CStr(lfix + 10)) ' the default pile is a drilled one
-                                           HelixPileTests.Press(f, "BTNOk")
-                                       Else
-                                           HelixPileTests.Press(f, "No") ' keep the analysis methods
-                                       End If
-                                   End Sub)
+                Sub(f)
+                    If TypeOf f Is FRM_HelicalPileSupport Then
+                        TypeInto(Box(f, "NH_TXT_Lfix"), CStr(lfix + 10)) ' the default pile is a drilled one
+                        HelixPileTests.Press(f, "BTNOk")
+                    Else
+                        HelixPileTests.Press(f, "No") ' keep the analysis methods
+                    End If
+                End Sub)
         Assert.Equal(lfix + 10, Project3D.DesignSections(0).PileSupports(0).MyPile.Lfix)
         Assert.False(Project3D.DesignSections(0).IsCalculated) ' the old results are reset
         HelixPileTests.ClickOn(Ctl(frm, "btnCalcSelected"))
@@ -152,19 +152,19 @@ Public Class MainWindowTests
         Dim warned As String = Nothing
         ' A new section, then the pile's own section: "0" plates is refused (at least one), then 3.
         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_Helical")),
-                                   Sub(f)
-                                       If TypeOf f Is FRM_Helical Then
-                                           HelixPileTests.ClickOn(Box(f, "RBTN_New1"))
-                                           CType(Box(f, "LST_Tiebacks"), ListBox).SelectedIndex = iSec
-                                           TypeInto(Box(f, "TXT_Nhelix"), "0")
-                                           Assert.Equal("1", Box(f, "TXT_Nhelix").Text)
-                                           TypeInto(Box(f, "TXT_Nhelix"), "3")
-                                           HelixPileTests.Press(f, "OK")
-                                       Else
-                                           warned = f.Text
-                                           HelixPileTests.Press(f, "OK")
-                                       End If
-                                   End Sub)
+                Sub(f)
+                    If TypeOf f Is FRM_Helical Then
+                        HelixPileTests.ClickOn(Box(f, "RBTN_New1"))
+                        CType(Box(f, "LST_Tiebacks"), ListBox).SelectedIndex = iSec
+                        TypeInto(Box(f, "TXT_Nhelix"), "0")
+                        Assert.Equal("1", Box(f, "TXT_Nhelix").Text)
+                        TypeInto(Box(f, "TXT_Nhelix"), "3")
+                        HelixPileTests.Press(f, "OK")
+                    Else
+                        warned = f.Text
+                        HelixPileTests.Press(f, "OK")
+                    End If
+                End Sub)
         Assert.Equal("Warning unreasonable value", warned)
         Assert.Equal(n + 1, Project3D.HelicalAnchors.Length)
         Assert.Equal(3, Project3D.HelicalAnchors(iSec).Nhelix)
@@ -177,16 +177,16 @@ Public Class MainWindowTests
         Dim frm = CalcWindow()
         ' Two loads, each the same in all stages; a text that is no number is refused by the box.
         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EditLoads")),
-                                   Sub(f)
-                                       For Each fz In {"30", "20"}
-                                           HelixPileTests.ClickOn(Box(f, "RBTN_New1"))
-                                           Dim same As Object = Box(f, "CHK_ApplySameAllStages")
-                                           If Not same.Checked Then HelixPileTests.ClickOn(same)
-                                           TypeInto(Box(f, "TXT_Fz"), "abc")
-                                           TypeInto(Box(f, "TXT_Fz"), fz)
-                                       Next
-                                       HelixPileTests.Press(f, "OK")
-                                   End Sub)
+                Sub(f)
+                    For Each fz In {"30", "20"}
+                        HelixPileTests.ClickOn(Box(f, "RBTN_New1"))
+                        Dim same As Object = Box(f, "CHK_ApplySameAllStages")
+                        If Not same.Checked Then HelixPileTests.ClickOn(same)
+                        TypeInto(Box(f, "TXT_Fz"), "abc")
+                        TypeInto(Box(f, "TXT_Fz"), fz)
+                    Next
+                    HelixPileTests.Press(f, "OK")
+                End Sub)
         Dim loads = Project3D.DesignSections(0).PileSupports(0).MyLoads.MyLoads
         Assert.Equal(30.0, loads(loads.Count - 2).FZ(0))
         Assert.Equal(20.0, loads(loads.Count - 1).FZ(0))
@@ -208,21 +208,21 @@ Public Class MainWindowTests
     <Fact>
     Public Sub ProjectInfoCompanyAndEngineerReachTheProjectThroughAUnitChange()
         Dim frm = Window()
-        Dim company = Project3D.GeneralInfo.Company
+        Project3D.GeneralInfo.Company = "Old Company"
         Dim shown As String = Nothing
         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "btnProjectInfo")),
-                                   Sub(f)
-                                       If TypeOf f Is ProjectData Then
-                                           shown = Box(f, "TXT_Company").Text
-                                           Box(f, "TXT_Company").Text = "Acme Piling"
-                                           Box(f, "TXT_Engineer").Text = "J. Doe"
-                                           CType(Box(f, "CBX_Units"), Object).SelectedIndex = 1
-                                           HelixPileTests.Press(f, "OK")
-                                       Else
-                                           HelixPileTests.Press(f, "No") ' the water density question of the unit change
-                                       End If
-                                   End Sub)
-        Assert.Equal(company, shown)
+                Sub(f)
+                    If TypeOf f Is ProjectData Then
+                        shown = Box(f, "TXT_Company").Text
+                        Box(f, "TXT_Company").Text = "Acme Piling"
+                        Box(f, "TXT_Engineer").Text = "J. Doe"
+                        CType(Box(f, "CBX_Units"), Object).SelectedIndex = 1
+                        HelixPileTests.Press(f, "OK")
+                    Else
+                        HelixPileTests.Press(f, "No") ' the water density question of the unit change
+                    End If
+                End Sub)
+        Assert.Equal("Old Company", shown) ' the dialog opens with the project's company
         Assert.Equal(2, Project3D.GeneralInfo.UnitSystem)
         Assert.Equal("Acme Piling", Project3D.GeneralInfo.Company)
         Assert.Equal("J. Doe", Project3D.GeneralInfo.Engineer)
@@ -236,6 +236,7 @@ Public Class MainWindowTests
         Assert.Equal("2", Ctl(frm, "TXT_FS_Bearing").Text)
         Assert.Equal("1.7", Ctl(frm, "RTXT_Wall_STR_FS").Text)
         Assert.Equal(-15.0, CDbl(Ctl(frm, "RTXT_Water_Left").Value))
+        Assert.Equal("DCP: Ignore", Ctl(frm, "SPLT_DCP_Methods").Text) ' the last of the helical settings shown
         frm.Show()
         Dialogs(Sub() frm.Close(), Sub(f) HelixPileTests.Press(f, "No")) ' no save
         Assert.Equal(1.7, Project3D.DesignSections(0).Stages(0).FS_STR_Wall)
