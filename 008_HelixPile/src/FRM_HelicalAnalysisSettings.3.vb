@@ -266,6 +266,18 @@ Partial Public Class FRM_HelicalAnalysisSettings
         End Try
     End Sub
 
+    Private Sub TXT_Settlement_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_Rm.Validating, TXT_Shaft_EXP.Validating, TXT_Ymax.Validating, TXT_Settlement_Aeff.Validating, TXT_EXP_Rf.Validating
+        ' As TXT_FSgeo_Validating: a settlement parameter must be a positive number before OK can
+        ' store it.
+        Try
+            ValidatePositiveNumber(sender)
+            ErrorProvider1.SetError(sender, "")
+        Catch ex As Exception
+            e.Cancel = True
+            ErrorProvider1.SetError(sender, ex.Message)
+        End Try
+    End Sub
+
     Private Sub RB_Torque_Click(sender As Object, e As EventArgs) Handles RB_Method_Torque.Click
         Dim checked As Integer
         ' Boolean True becomes -1 in this Integer, which If still treats as true. Click fires

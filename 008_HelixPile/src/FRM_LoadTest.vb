@@ -102,7 +102,7 @@ Public Class FRM_LoadTest
                 Project3D.LoadTestRecordsLat = Nothing
                 MyLST = Nothing
             End If
-            ExamineDSforLST(DesignSections, MyLST)
+            ExamineDSforLST(DesignSections, MyLST, True)
         End If
     End Sub
 
@@ -484,16 +484,17 @@ Public Class FRM_LoadTest
         EnableBoxes(BorTemp)
 L0:
     End Sub
-    Private Sub ExamineDSforLST(ByRef DS() As MOD_DesignSection.DesignSection, ByRef S() As Integer)
+    Private Sub ExamineDSforLST(ByRef DS() As MOD_DesignSection.DesignSection, ByRef S() As Integer, Optional ByVal OptLateral As Boolean = False)
         For i As Integer = 0 To DS.GetUpperBound(0)
-            ExamineDSforLST(DS(i), S)
+            ExamineDSforLST(DS(i), S, OptLateral)
         Next
     End Sub
     
-    Private Sub ExamineDSforLST(ByRef DS As DesignSection, ByRef S() As Integer)
+    Private Sub ExamineDSforLST(ByRef DS As DesignSection, ByRef S() As Integer, Optional ByVal OptLateral As Boolean = False)
         Dim i As Integer
         For i = 0 To DS.Stages.Count - 1
-            ExamineDSforLST(DS.Stages(i), S)
+            ' The lateral editor's list maps the stages' lateral links, the axial one their axial links.
+            If OptLateral Then ExamineDSforLST(DS.Stages(i).LateralLoadIndex, S) Else ExamineDSforLST(DS.Stages(i).LoadTestIndex, S)
         Next
     End Sub
     ''' <summary>
@@ -501,20 +502,20 @@ L0:
     ''' before the dialog. With S = {0, 2} (record 1 deleted), a stage at 2 becomes 1 and a stage at
     ''' 1 becomes -1. Negative indices stay as they are; a Nothing S unlinks every stage.
     ''' </summary>
-    Private Sub ExamineDSforLST(ByRef ST As MOD_StageClass.Stage, ByRef S() As Integer)
-        If ST.LoadTestIndex >= 0 Then
+    Private Sub ExamineDSforLST(ByRef LoadTestIndex As Integer, ByRef S() As Integer)
+        If LoadTestIndex >= 0 Then
             Dim i As Integer
             If S Is Nothing Then
-                ST.LoadTestIndex = -1
+                LoadTestIndex = -1
                 Exit Sub
             End If
             For i = 0 To S.GetUpperBound(0)
-                If S(i) = ST.LoadTestIndex Then
-                    ST.LoadTestIndex = i
+                If S(i) = LoadTestIndex Then
+                    LoadTestIndex = i
                     Exit Sub
                 End If
             Next
-            ST.LoadTestIndex = -1
+            LoadTestIndex = -1
         End If
     End Sub
 

@@ -136,11 +136,15 @@ Partial Public Class FRM_Main
         Dim x = New FRM_SuProfile(Project3D.SuProfiles, -1).getVals
     End Sub
 
-    Private Sub BTN_Calibrate_Click(sender As Object, e As EventArgs) Handles BTN_Calibrate.Click
+    Private Sub BTN_Calibrate_Click(sender As Object, e As EventArgs) Handles BTN_Calibrate.Click, SPLT_Calibrate.ButtonClick
         Dim GAparameters As New MOD_FitSettlementAnalysis.GeneticParametersSettlementAnalysis
         Dim FITTER As New MOD_FitSettlementAnalysis.LoadTestFittingCalculator
-        ' A Nothing result means the fit did not complete. The fitted soils are only shown beside
-        ' Project3D.Soils for comparison; this handler does not write them into the project.
+        ' The fit starts from the stage's calculated load-settlement curve, which only a calculation
+        ' with settlement analysis on gives, so the sections are calculated first, as the JSON
+        ' export does.
+        PerformAllCalcs(True)
+        ' A Nothing result means the fit did not complete. The fitted soils are shown beside
+        ' Project3D.Soils, and the comparison writes the rows the user applies into them.
         Dim x = FITTER.PerformFitForStageWithInSituTestlogic(DesignSections(nDesignSection), DesignSections(nDesignSection).StageCur,
                         Project3D,
                         GAparameters)
@@ -149,10 +153,19 @@ Partial Public Class FRM_Main
             Dim ViewFitSoils = MsgBox("Would you like to review the fitted parameters?", MsgBoxStyle.YesNo, MyProgName & ": Review optimized soils back to model?")
             If ViewFitSoils = vbYes Then
                 Dim SoilReview = New FRM_SoilComparison(Project3D.Soils, x)
+                If SoilReview.GetVals Then ResetALLDesignSections(DesignSections)
+                refreshViews()
             End If
         Else
             MsgBox("Optimization could not me completed due to an error or missing parameters.", MsgBoxStyle.OkOnly, MyProgName & ": Parameter optimization not completed")
         End If
+    End Sub
+
+    Private Sub BTN_FitBestBoring_Click(sender As Object, e As EventArgs) Handles BTN_FitBestBoring.Click
+        ' As the imports' "Examine best boring fitness": each section with an axial load test is
+        ' calculated with every boring, and the borings that fit best are offered for reassignment.
+        FHWAcleanupMethodsForBorings.ReassignBoringsOnFittness(Project3D, False)
+        refreshViews()
     End Sub
 
     Private Sub BTN_TipResponseFactors_Click(sender As Object, e As EventArgs) Handles BTN_TipResponseFactors.Click

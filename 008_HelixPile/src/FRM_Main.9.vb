@@ -387,6 +387,143 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
+    Private Sub BTN_LatTests_Click(sender As Object, e As EventArgs) Handles BTN_LatTests.Click
+        If New FRM_LoadTest(nDesignSection, CBX_LateralLoadTest.SelectedIndex - 1, True).GetValues Then
+            ResetALLDesignSections(DesignSections)
+        End If
+
+        Update_LoadTestListElegant(CBX_LateralLoadTest, LoadTestRecordsLat)
+        refreshViews()
+    End Sub
+
+    Private Sub CBX_LateralLoadTest_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_LateralLoadTest.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+
+        Try
+            ' As for the axial test, the index is stored on the parent's current stage.
+            Dim myDS As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+            Dim myIndex As Integer = CBX_LateralLoadTest.SelectedIndex - 1
+            If Project3D.DesignSections(myDS).Stages(Project3D.DesignSections(myDS).StageCur).LateralLoadIndex = myIndex Then Exit Sub
+            Project3D.DesignSections(myDS).Stages(Project3D.DesignSections(myDS).StageCur).LateralLoadIndex = myIndex
+
+            refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The helical settings that a control of the Settlement or Lateral tab changes: those of the
+    ''' parent section's current stage, or of all its stages when the user applies the change to all.
+    ''' </summary>
+    Private Function SettingsOfStagesToChange(ByRef nParent As Integer) As List(Of Helical_Analysis_Settings)
+        nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+        Dim nStageF = nStage
+        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+            nStage = 0
+            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        End If
+        Dim L As New List(Of Helical_Analysis_Settings)
+        For I As Integer = nStage To nStageF
+            L.Add(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
+        Next
+        Return L
+    End Function
+
+    Private Sub CHK_PerformSettlement_Clicked(sender As Object, e As EventArgs) Handles CHK_PerformSettlement.Click, CHK_SETTLE_USEOPT.Click, CHK_DefineCapfromPY.Click, CHK_Settlement_IncludeCorrosion.Click
+        Dim nParent As Integer
+        For Each H In SettingsOfStagesToChange(nParent)
+            If sender Is CHK_PerformSettlement Then H.PerformSettlementAnalysis = CHK_PerformSettlement.Checked
+            If sender Is CHK_SETTLE_USEOPT Then H.Settlement_UseForOptimization = CHK_SETTLE_USEOPT.Checked
+            If sender Is CHK_DefineCapfromPY Then H.DefineCapFromSettlement = CHK_DefineCapfromPY.Checked
+            If sender Is CHK_Settlement_IncludeCorrosion Then H.Settlement_IncludeCorrosion = CHK_Settlement_IncludeCorrosion.Checked
+        Next
+        'Update
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    Private Sub CHK_PerformSettlement_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_PerformSettlement.CheckedChanged
+        ' The settlement options and parameters are open only while settlement analysis is on; this
+        ' also follows the box when it is filled from the stage.
+        PAN_SETTLEMENT.Visible = CHK_PerformSettlement.Checked
+        RGB_Settlement.Enabled = CHK_PerformSettlement.Checked
+    End Sub
+
+    Private Sub TOG_SETTLE_Clicked(sender As Object, e As EventArgs) Handles TOG_SETTLE_DEFAULT.Click, TOG_SETTLE_ONEIL.Click
+        ' The toggle's Tag is the settlement curve code: 0 default methods, 1 FHWA/O'Neil-Reese.
+        Dim nParent As Integer
+        For Each H In SettingsOfStagesToChange(nParent)
+            H.SettlementAnalysisCurves = CInt(sender.Tag)
+        Next
+        SPLT_SETTLEMENT_METHOD.DefaultLargeImage = sender.DefaultLargeImage
+        SPLT_SETTLEMENT_METHOD.DefaultSmallImage = sender.DefaultSmallImage
+        'Update
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    ''' <summary>
+    ''' Runs on LostFocus, and also when Enter is pressed in the box. Text that is not a number puts
+    ''' back the stored value.
+    ''' </summary>
+    Private Sub TXT_Settlement_Validated(sender As Object, e As System.EventArgs) Handles TXT_Rm.LostFocus, TXT_yMax.LostFocus, TXT_Settlement_Aeff.LostFocus
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim Hcur = Project3D.DesignSections(nParent).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings
+        Dim oldval As Double = If(sender Is TXT_Rm, Hcur.Settlement_Shaft_RM, If(sender Is TXT_yMax, Hcur.Settlement_Ymax, Hcur.Settlement_Aeffect))
+        Dim newval As Double
+        Try
+            newval = sender.Text
+        Catch
+            sender.Text = oldval
+            Exit Sub
+        End Try
+        If newval = oldval Then Exit Sub
+        For Each H In SettingsOfStagesToChange(nParent)
+            If sender Is TXT_Rm Then H.Settlement_Shaft_RM = newval
+            If sender Is TXT_yMax Then H.Settlement_Ymax = newval
+            If sender Is TXT_Settlement_Aeff Then H.Settlement_Aeffect = newval
+        Next
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+        Invalidate()
+    End Sub
+    Private Sub TXT_Settlement_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_Rm.KeyDown, TXT_yMax.KeyDown, TXT_Settlement_Aeff.KeyDown
+        If e.KeyCode = System.Windows.Forms.Keys.Enter Then TXT_Settlement_Validated(sender, Nothing)
+    End Sub
+
+    Private Sub BTN_PY_Criteria_Click(sender As Object, e As EventArgs) Handles BTN_PY_Criteria.Click
+        If New FRM_PileCriteria().GetVals Then
+            ResetALLDesignSections(DesignSections)
+            refreshViews()
+        End If
+    End Sub
+
+    Private Sub TOG_LAT_ANALYSIS_TYPE_Clicked(sender As Object, e As EventArgs) Handles TOG_LAT_DEFINED.Click, TOG_LAT_PUSHOVER.Click, TOG_LAT_DYNAMIC.Click
+        ' The toggle's Tag is the lateral analysis type: 0 static, 1 pushover, 2 dynamic.
+        Dim nParent As Integer
+        For Each H In SettingsOfStagesToChange(nParent)
+            H.LateralAssume.AnalysisType = CInt(sender.Tag)
+        Next
+        SPLT_LAT_ANALYSIS_TYPE.Text = sender.Text
+        SPLT_LAT_ANALYSIS_TYPE.DefaultLargeImage = sender.DefaultLargeImage
+        SPLT_LAT_ANALYSIS_TYPE.DefaultSmallImage = sender.DefaultSmallImage
+        'Update
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    Private Sub BTN_LATERAL_ASSUME_Click(sender As Object, e As EventArgs) Handles BTN_LATERAL_ASSUME.Click
+        ' The dialog writes the assumptions of the parent section's current stage (or of all its
+        ' stages and sections, as chosen in it) and resets their results itself.
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        If New FRM_LateralPileAnalysis(nParent, Project3D.DesignSections(nDesignSection).StageCur).GetValues Then
+            refreshViews()
+        End If
+    End Sub
+
     Private Sub TabControlDesignSection_MouseUp(sender As Object, e As MouseEventArgs) Handles TabControlDesignSection.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' A right click only opens the tab menu at the cursor, in screen coordinates. It does

@@ -587,7 +587,7 @@ Module MOD_DaldaDextoJSON
             Dim PileConfiguration As New Dictionary(Of String, Object)
 
             ' General Pile
-            PileConfiguration.Add("name", pile.Name.Replace(Chr(34), "'").Replace(Chr(13) & Chr(10), " ").Replace(Chr(13) & Chr(10), " ").Replace(Chr(13), " ").Replace(Chr(10), " "))
+            PileConfiguration.Add("name", If(pile.Name, "").Replace(Chr(34), "'").Replace(Chr(13) & Chr(10), " ").Replace(Chr(13) & Chr(10), " ").Replace(Chr(13), " ").Replace(Chr(10), " "))
             ' In the pile name above, line breaks become spaces, whereas the project and stage
             ' names drop them.
             PileConfiguration.Add("general_type", pile.GeneralType)
@@ -1215,6 +1215,9 @@ Module MOD_DaldaDextoJSON
                     sb.AppendLine($"    ""latitude"": {P3.MapRef.RefLatitude},")
                     sb.AppendLine($"    ""longitude"": {P3.MapRef.RefLongitude},")
                 End If
+                ' The metadata object closes here, without the comma its last line ends with, so the
+                ' fields below belong to the root object.
+                sb.Remove(sb.ToString.TrimEnd.Length - 1, 1).AppendLine("  },")
                 ' DateTime.Now gives local time. Z is not a format specifier and is copied into
                 ' the text as a literal letter.
                 sb.AppendLine($"  ""export_timestamp"": ""{DateTime.Now:yyyy-MM-ddTHH:mm:ssZ}"",")
@@ -1286,7 +1289,6 @@ Module MOD_DaldaDextoJSON
                     sb.Append("    }")  ' No final comma for design section insertion  
                 Next
                 sb.AppendLine("  ]")
-                sb.AppendLine(" }") 'close project metadata object
                 sb.AppendLine("}") 'close root object
 
                 ' Write the final string

@@ -231,7 +231,7 @@ Partial Module MOD_DesignSection
 
         Public TorqueFactorProfile As Integer
         Public PerformTorqueAnalysis As Boolean
-        Public CPTindex As Integer
+        Public CPTindex As Integer = -1
         Public Footings As New List(Of MOD_Footings.Footing)
         Public SoilZones As New List(Of MOD_SoilZone.SoilZone)
 

@@ -225,10 +225,10 @@ Module MOD_LoadTest
             Dim Strline As String
             i = -1
             SPR = New LoadTest
-            Dim Ndot As Integer = FName.LastIndexOf("\")
+            Dim Ndot As Integer = FName.LastIndexOfAny({"\"c, "/"c})
             With SPR
-                ' The test is named after the file, so "C:\tests\P1.txt" gives "P1.txt". With no
-                ' backslash, Ndot is -1 and the whole string is used.
+                ' The test is named after the file, so "C:\tests\P1.txt" (or "/tests/P1.txt") gives
+                ' "P1.txt". With no folder separator, Ndot is -1 and the whole string is used.
                 .Name = FName.Substring(Ndot + 1, FName.Length - Ndot - 1)
             End With
             Do While Not EOF(nFile)
