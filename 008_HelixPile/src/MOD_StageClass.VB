@@ -408,8 +408,8 @@ Module MOD_StageClass
         Public TipWedgeFS As ToeBaseStabilityCalc = New ToeBaseStabilityCalc
         Public ArchingSettingsNL As ArchingEquationsLEM = New ArchingEquationsLEM
         Public SheetPileCorrosionSettings As SheetPileCorrosion = New SheetPileCorrosion
-        Public LoadTestIndex As Integer
-        Public LateralLoadIndex As Integer
+        Public LoadTestIndex As Integer = -1
+        Public LateralLoadIndex As Integer = -1
         '
         ''%%%%%%%%%%%%%%
         'Following added to CSM9.2 (June 26, 2020 update) 

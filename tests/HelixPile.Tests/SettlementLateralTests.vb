@@ -1,0 +1,257 @@
+' Tests of the main window's Settlement and Lateral tabs through the program's own handlers: the
+' settlement options, axial and lateral load test records, the lateral analysis options, the load
+' test calibration (fit of the soils) and the JSON export, then the rules and error paths they rest on.
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports Xunit
+
+Public Class SettlementLateralTests
+
+    Private Const ALL As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+
+    ' A control of a window (WithEvents fields are properties in Visual Basic).
+    Private Shared Function Ctl(frm As Object, name As String) As Object
+        Return frm.GetType().GetProperty(name, ALL).GetValue(frm)
+    End Function
+
+    ' Raises an event of control c as the user's action would (e.g. LostFocus).
+    Private Shared Sub Raise(c As Object, eventName As String, Optional args As EventArgs = Nothing)
+        c.GetType().GetMethod("On" & eventName, ALL).Invoke(c, {If(args, EventArgs.Empty)})
+    End Sub
+
+    ' Presses the first of the buttons named that the dialog has (message boxes: Yes or OK).
+    Private Shared Sub PressAny(f As Form, ParamArray texts As String())
+        For Each t In texts
+            Try
+                HelixPileTests.Press(f, t) : Exit Sub
+            Catch ex As InvalidOperationException
+            End Try
+        Next
+    End Sub
+
+    Private Shared Function Settings() As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
+        Return Project3D.DesignSections(0).Stages(0).HelicalSettings
+    End Function
+
+    ' A load test of the default pile: its calculated load-settlement curve with the loads scaled.
+    Private Shared Function TestFromCurve(name As String, py As MOD_HelicalPileResults.PYresponse, scale As Double) As MOD_LoadTest.LoadTest
+        Dim t As New MOD_LoadTest.LoadTest With {.Name = name}
+        t.PY.P = py.P.Select(Function(v) v * scale).ToArray()
+        t.PY.y = py.y.ToArray()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub SettlementOptionsOfTheTabSetTheStage()
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(Ctl(frm, "CHK_PerformSettlement"))
+        Assert.True(Settings().PerformSettlementAnalysis)
+        Assert.True(CType(Ctl(frm, "RGB_Settlement"), Control).Enabled) ' its parameters open with it
+        HelixPileTests.ClickOn(Ctl(frm, "TOG_SETTLE_ONEIL"))
+        Assert.Equal(1, Settings().SettlementAnalysisCurves)
+        Dim box = Ctl(frm, "TXT_yMax")
+        box.Text = "0.75"
+        Raise(box, "LostFocus")
+        Assert.Equal(0.75, Settings().Settlement_Ymax)
+        HelixPileTests.ClickOn(Ctl(frm, "CHK_DefineCapfromPY"))
+        Assert.True(Settings().DefineCapFromSettlement)
+    End Sub
+
+    <Fact>
+    Public Sub SettlementBoxPutsBackTheStoredValueForAWord()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim rm As Double = Settings().Settlement_Shaft_RM
+        Dim box = Ctl(frm, "TXT_Rm")
+        box.Text = "four"
+        Raise(box, "LostFocus")
+        Assert.Equal(rm, Settings().Settlement_Shaft_RM)
+        Assert.Equal(CStr(rm), box.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AnalysisSettingsDialogRefusesAWordForMaxSettlement()
+        ' Analysis settings, settlement page: a word in yMax is refused (its Validating handler) instead
+        ' of throwing InvalidCastException on OK; a number is stored.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim refused, accepted As Boolean
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_AnalysisSettings")),
+                                   Sub(f)
+                                       If TypeOf f Is FRM_HelicalAnalysisSettings Then
+                                           Dim box = Ctl(f, "TXT_Ymax")
+                                           box.Text = "large"
+                                           refused = Not f.ValidateChildren()
+                                           box.Text = "1.5"
+                                           accepted = f.ValidateChildren()
+                                           HelixPileTests.Press(f, "BTNOk")
+                                       Else
+                                           PressAny(f, "OK")
+                                       End If
+                                   End Sub)
+        Assert.True(refused)
+        Assert.True(accepted)
+        Assert.Equal(1.5, Settings().Settlement_Ymax)
+    End Sub
+
+    <Fact>
+    Public Sub AxialLoadTestImportIsNamedAfterItsFile()
+        ' Axial load test records > Import: a tab file (header, then load and settlement) becomes a
+        ' record named after the file, also with the forward slashes of a path under Mono.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "lt_" & Guid.NewGuid().ToString("N"), "PT-7.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        System.IO.File.WriteAllText(file, "Load" & vbTab & "Settlement" & vbLf & "0" & vbTab & "0" & vbLf & "50" & vbTab & "0.2" & vbLf & "90" & vbTab & "0.8" & vbLf)
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LoadTests")),
+                                       Sub(f)
+                                           If TypeOf f Is FRM_LoadTest Then
+                                               Dim dlg = CType(Ctl(f, "OpenFileDialog1"), OpenFileDialog)
+                                               dlg.FileName = file
+                                               Raise(dlg, "FileOk", New CancelEventArgs) ' the file chosen; add as a new record: Yes
+                                               HelixPileTests.Press(f, "BTNok")
+                                           Else
+                                               PressAny(f, "Yes")
+                                           End If
+                                       End Sub)
+            Assert.Equal("PT-7.txt", Project3D.LoadTestRecords(0).Name)
+            Assert.Equal({0.0, 50.0, 90.0}, Project3D.LoadTestRecords(0).PY.P)
+        Finally
+            Directory.Delete(Path.GetDirectoryName(file), True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LateralLoadTestRecordIsLinkedToTheStage()
+        ' Lateral load test records: a record added in the lateral editor, then picked for the stage.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LatTests")),
+                                   Sub(f)
+                                       HelixPileTests.Press(f, "RBTN_Add")
+                                       HelixPileTests.Press(f, "BTNok")
+                                   End Sub)
+        Assert.True(Project3D.LoadTestRecordsLat(0).IsLateralLoadTest)
+        Dim cbx = Ctl(frm, "CBX_LateralLoadTest")
+        Assert.Equal(2, cbx.Items.Count) ' "Not assigned" and the record
+        cbx.SelectedIndex = 1
+        Assert.Equal(0, Project3D.DesignSections(0).Stages(0).LateralLoadIndex)
+    End Sub
+
+    <Fact>
+    Public Sub LateralEditorKeepsTheStagesAxialLink()
+        ' The lateral editor maps the stages' lateral links through its list, not their axial ones:
+        ' a stage linked to axial test 2 of 2 keeps it when a lateral test is added.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.LoadTestRecords = {New MOD_LoadTest.LoadTest, New MOD_LoadTest.LoadTest}
+        Project3D.DesignSections(0).Stages(0).LoadTestIndex = 1
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LatTests")),
+                                   Sub(f)
+                                       HelixPileTests.Press(f, "RBTN_Add")
+                                       HelixPileTests.Press(f, "BTNok")
+                                   End Sub)
+        Assert.Equal(1, Project3D.DesignSections(0).Stages(0).LoadTestIndex)
+    End Sub
+
+    <Fact>
+    Public Sub LateralAnalysisTypeAndAssumptionsSetTheStage()
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(Ctl(frm, "TOG_LAT_PUSHOVER"))
+        Assert.Equal(1, Settings().LateralAssume.AnalysisType)
+        Assert.Equal("Pushover analysis", CType(Ctl(frm, "SPLT_LAT_ANALYSIS_TYPE"), Control).Text)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LATERAL_ASSUME")),
+                                   Sub(f)
+                                       CType(Ctl(f, "CHK_Cyclic"), CheckBox).Checked = True
+                                       HelixPileTests.Press(f, "BTNOk")
+                                   End Sub)
+        Assert.True(Settings().LateralAssume.IsCyclicLoading)
+    End Sub
+
+    <Fact>
+    Public Sub CalibrationOnTwoLoadTestsChangesTheSoils()
+        ' Perform calibration on the current stage: with settlement analysis on and two load tests
+        ' made from the pile's own curve (loads x 1.5 and x 0.8), the stage linked to the first, the
+        ' fit runs to its end and the fitted soils the user applies replace the project's.
+        Dim frm = HelixPileTests.MainWindow()
+        ExamineTemporaryFileDirectory() ' the start's working folders: the analysis log goes to ScratchFiles
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run needs gmsh.exe and OpenSees.exe
+        HelixPileTests.ClickOn(Ctl(frm, "CHK_PerformSettlement"))
+        frm.PerformAllCalcs(True)
+        Dim py = Project3D.DesignSections(0).PileSupports(0).MyRes.PYresponse(0)
+        Project3D.LoadTestRecords = {TestFromCurve("Stronger", py, 1.5), TestFromCurve("Weaker", py, 0.8)}
+        Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
+        Dim before = Project3D.Soils.Select(Function(s) s.E + s.FR + s.c + s.Su).ToList()
+        Dim titles As New List(Of String)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_Calibrate")),
+                                   Sub(f)
+                                       titles.Add(f.Text)
+                                       If TypeOf f Is FRM_SoilComparison Then
+                                           HelixPileTests.Press(f, "BTN_SelectAll")
+                                           HelixPileTests.Press(f, "BTNOk")
+                                       Else
+                                           PressAny(f, "Yes", "OK") ' complete; review the fitted soils: Yes; applied
+                                       End If
+                                   End Sub)
+        Assert.Contains(titles, Function(t) t.Contains("Parameter optimization completed"))
+        Dim after = Project3D.Soils.Select(Function(s) s.E + s.FR + s.c + s.Su).ToList()
+        Assert.NotEqual(before, after)
+    End Sub
+
+    <Fact>
+    Public Sub JsonExportHoldsThePileBesideTheMetadata()
+        ' Generate JSON file with calibrations: the default pile (no name, no CPT log) is written in
+        ' full, and project_metadata is closed before the root's own fields.
+        Dim frm = HelixPileTests.MainWindow()
+        ExamineTemporaryFileDirectory()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        Dim file As String = Path.Combine(Path.GetTempPath(), "json_" & Guid.NewGuid().ToString("N") & ".json")
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_ExportDaldaDextoJSON")),
+                                       Sub(f)
+                                           ' Mono's save dialog: its file-name box is the editable combo
+                                           Dim all As New List(Of Control) From {f}
+                                           For i = 0 To Integer.MaxValue
+                                               If i >= all.Count Then Exit For
+                                               all.AddRange(all(i).Controls.Cast(Of Control))
+                                           Next
+                                           all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                           PressAny(f, "Save", "OK")
+                                       End Sub)
+            Using doc = System.Text.Json.JsonDocument.Parse(System.IO.File.ReadAllText(file))
+                Dim root = doc.RootElement
+                Dim meta As System.Text.Json.JsonElement
+                Assert.True(root.TryGetProperty("project_metadata", meta))
+                Assert.False(meta.TryGetProperty("design_sections", Nothing))
+                Dim pile = root.GetProperty("design_sections")(0).GetProperty("piles")(0)
+                Assert.True(pile.TryGetProperty("pile_configuration", Nothing))
+                Assert.Equal(1, pile.GetProperty("stages").GetArrayLength())
+            End Using
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FindBestBoringsOffersTheBoringsForTheLoadTest()
+        ' Find best borings: a section with an axial load test is calculated with each boring and the
+        ' results are offered for reassignment.
+        Dim frm = HelixPileTests.MainWindow()
+        ExamineTemporaryFileDirectory()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        Dim second As New MOD_BoringClass.Boring(False, False)
+        Project3D.Borings(1).CopyTo(second, False, False)
+        Project3D.Borings.Add(second)
+        Dim t As New MOD_LoadTest.LoadTest
+        t.PY.P = {0.0, 50.0, 90.0} : t.PY.y = {0.0, 0.2, 0.8}
+        Project3D.LoadTestRecords = {t}
+        Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
+        Dim offered As Boolean
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_FitBestBoring")),
+                                   Sub(f)
+                                       offered = offered OrElse TypeOf f Is FRM_BoringReassignment
+                                       PressAny(f, "Cancel", "OK")
+                                   End Sub)
+        Assert.True(offered)
+    End Sub
+End Class
