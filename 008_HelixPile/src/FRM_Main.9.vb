@@ -524,6 +524,49 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
+    Private Sub CBX_LAT_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_LAT_FIXITY.SelectedIndexChanged, CBX_MomentXX.SelectedIndexChanged, CBX_MomentYY.SelectedIndexChanged, CBX_LAT_LOADTYPE.SelectedIndexChanged
+        If MyTabsAreUpdatingNow OrElse sender.SelectedIndex < 0 Then Exit Sub
+        ' The list indexes follow the stored values as UpdateHelicalPileAnalysisSettings shows them:
+        ' 1 = fixed head, moment directions offset by one (-1, 0, 1), 1 = cyclic loading.
+        Dim nParent As Integer
+        For Each H In SettingsOfStagesToChange(nParent)
+            If sender Is CBX_LAT_FIXITY Then H.LateralAssume.HeadIsFixedForRotation = (CBX_LAT_FIXITY.SelectedIndex = 1)
+            If sender Is CBX_MomentXX Then H.LateralAssume.MomentDirectionXX = CBX_MomentXX.SelectedIndex - 1
+            If sender Is CBX_MomentYY Then H.LateralAssume.MomentDirectionYY = CBX_MomentYY.SelectedIndex - 1
+            If sender Is CBX_LAT_LOADTYPE Then H.LateralAssume.IsCyclicLoading = (CBX_LAT_LOADTYPE.SelectedIndex = 1)
+        Next
+        If sender Is CBX_LAT_LOADTYPE Then TXT_LAT_NoCycles.Visible = (CBX_LAT_LOADTYPE.SelectedIndex = 1)
+        'Update
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+    ''' <summary>
+    ''' Runs on LostFocus, and also when Enter is pressed in the box. Text that is not a number puts
+    ''' back the stored count.
+    ''' </summary>
+    Private Sub TXT_LAT_NoCycles_Validated(sender As Object, e As System.EventArgs) Handles TXT_LAT_NoCycles.LostFocus
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim oldval As Integer = Project3D.DesignSections(nParent).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings.LateralAssume.NoCycles
+        Dim newval As Integer
+        Try
+            newval = TXT_LAT_NoCycles.Text
+        Catch
+            TXT_LAT_NoCycles.Text = oldval
+            Exit Sub
+        End Try
+        If newval = oldval Then Exit Sub
+        For Each H In SettingsOfStagesToChange(nParent)
+            H.LateralAssume.NoCycles = newval
+        Next
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+    Private Sub TXT_LAT_NoCycles_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_LAT_NoCycles.KeyDown
+        If e.KeyCode = System.Windows.Forms.Keys.Enter Then TXT_LAT_NoCycles_Validated(sender, Nothing)
+    End Sub
+
     Private Sub TabControlDesignSection_MouseUp(sender As Object, e As MouseEventArgs) Handles TabControlDesignSection.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' A right click only opens the tab menu at the cursor, in screen coordinates. It does

@@ -72,27 +72,40 @@ Public Class SettlementLateralTests
         Assert.Equal(CStr(rm), box.Text)
     End Sub
 
+    ' A left click of the mouse on control c (button down and up at a point inside it): as in a user's
+    ' click, the control takes the focus first, so the box being left is validated.
+    Private Shared Sub MouseClick(c As Control)
+        Dim wndProc = GetType(Control).GetMethod("WndProc", ALL)
+        Dim at As New IntPtr((5 << 16) Or 5)
+        wndProc.Invoke(c, {Message.Create(c.Handle, &H201, New IntPtr(1), at)}) ' WM_LBUTTONDOWN
+        wndProc.Invoke(c, {Message.Create(c.Handle, &H202, IntPtr.Zero, at)}) ' WM_LBUTTONUP
+        Application.DoEvents()
+    End Sub
+
     <Fact>
     Public Sub AnalysisSettingsDialogRefusesAWordForMaxSettlement()
-        ' Analysis settings, settlement page: a word in yMax is refused (its Validating handler) instead
-        ' of throwing InvalidCastException on OK; a number is stored.
+        ' Analysis settings, settlement page: a word typed in yMax keeps the dialog open when OK is
+        ' clicked (its Validating handler) instead of throwing InvalidCastException; a number is stored.
         Dim frm = HelixPileTests.MainWindow()
-        Dim refused, accepted As Boolean
+        Dim refused As Boolean
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_AnalysisSettings")),
                                    Sub(f)
                                        If TypeOf f Is FRM_HelicalAnalysisSettings Then
-                                           Dim box = Ctl(f, "TXT_Ymax")
+                                           Dim box = CType(Ctl(f, "TXT_Ymax"), Control)
+                                           Dim page = box.Parent
+                                           Do Until TypeOf page Is TabPage : page = page.Parent : Loop
+                                           CType(page.Parent, TabControl).SelectedTab = CType(page, TabPage)
+                                           box.Focus()
                                            box.Text = "large"
-                                           refused = Not f.ValidateChildren()
+                                           MouseClick(Ctl(f, "BTNOk"))
+                                           refused = f.Visible
                                            box.Text = "1.5"
-                                           accepted = f.ValidateChildren()
-                                           HelixPileTests.Press(f, "BTNOk")
+                                           MouseClick(Ctl(f, "BTNOk"))
                                        Else
                                            PressAny(f, "OK")
                                        End If
                                    End Sub)
         Assert.True(refused)
-        Assert.True(accepted)
         Assert.Equal(1.5, Settings().Settlement_Ymax)
     End Sub
 
@@ -155,11 +168,13 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
-    Public Sub LateralAnalysisTypeAndAssumptionsSetTheStage()
+    Public Sub LateralAnalysisOptionsSetTheStage()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.ClickOn(Ctl(frm, "TOG_LAT_PUSHOVER"))
         Assert.Equal(1, Settings().LateralAssume.AnalysisType)
         Assert.Equal("Pushover analysis", CType(Ctl(frm, "SPLT_LAT_ANALYSIS_TYPE"), Control).Text)
+        Ctl(frm, "CBX_LAT_FIXITY").SelectedIndex = 1 ' "Fixed against rotation"
+        Assert.True(Settings().LateralAssume.HeadIsFixedForRotation)
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LATERAL_ASSUME")),
                                    Sub(f)
                                        CType(Ctl(f, "CHK_Cyclic"), CheckBox).Checked = True
