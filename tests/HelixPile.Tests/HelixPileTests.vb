@@ -23,6 +23,7 @@ Public Class HelixPileTests
     ' The start's steps before a project exists (FRM_Main.New): the program folder, the unit tables,
     ' then the default project of File > New ("No" = hard coded project), without its view tab.
     Friend Shared Sub NewProject()
+        Project3D = New Project3D_Deep ' as in a process that has just started (the tests share one)
         ModMain.ParentDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "\"
         ModMain.SetNewUnitConversions(ModMain.UnitConvert)
         Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
