@@ -178,10 +178,20 @@ Partial Public Class FRM_Main
             Case 1
                 TOG_TORQUE_KT_USEMAXCAP.Pressed = True
         End Select
+        TOG_TORQUE_METHOD_Kt.Pressed = (H.TorqueMethod = 0)
+        TOG_TORQUE_METHOD_ADVANCED.Pressed = (H.TorqueMethod = 1)
+        TOG_TORQUE_METHOD_Kt_Perko.Pressed = (H.TorqueMethod = 2)
 
 
         UpdateDragMethodButton(H.DownDragSettings.ANALYSIS_TYPE)
         TOG_useTexasConeFriction.Pressed = H.UseTexasDOTcone
+        TOG_TEXAS_CONE_TXDOT.Pressed = (H.TXdotMethod = 0)
+        TOG_TXDOT_SALMAN.Pressed = (H.TXdotMethod = 1)
+        TOG_TXDOT_SALMAN_2024.Pressed = (H.TXdotMethod = 2)
+        TOG_SalmanForceHardShale.Pressed = H.ForceHardShale
+        TOG_SalmanUseRockQU.Pressed = H.SalmanUseRockQU
+        TOG_Salman24_NoTCPlimit.Pressed = H.SalmanDontLimitTCPto2INCH
+        Me.CBX_LimitShaftResistance.SelectedIndex = H.LimitShaftResistanceMode
         UpdateDCPopts(H.DCP_Method)
 
 

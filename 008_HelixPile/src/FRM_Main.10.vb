@@ -251,7 +251,7 @@ Partial Public Class FRM_Main
         Return DidRunCalcs
     End Function
 
-    Private Sub SplitButton1_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_TorqueProfiles.ButtonClick
+    Private Sub SplitButton1_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_TorqueProfiles.ButtonClick, Button4.Click
         ' After the profiles are edited, the combo list is rebuilt and every section is reset,
         ' because stored results may rest on the old profiles.
         If New FRM_TorqueProfiles(nDesignSection, 0).GetValues Then
@@ -301,6 +301,34 @@ Partial Public Class FRM_Main
         Catch ex As Exception
         End Try
     End Sub
+    Private Sub BTN_TORQUE_SET_TO_ALL_Click(sender As Object, e As EventArgs) Handles BTN_TORQUE_SET_TO_ALL.Click
+        ' Every section takes the torque profile of the current section's parent; their results
+        ' rest on the old profiles, so they are reset.
+        Dim nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        For I As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
+            Project3D.DesignSections(I).TorqueFactorProfile = Project3D.DesignSections(nParent).TorqueFactorProfile
+            ResetCalculatedDesignSection(Project3D.DesignSections(I), False)
+        Next
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The torque method toggles carry HelicalSettings.TorqueMethod in their Tag (0 Kt factors,
+    ''' 1 advanced, 2 Perko's Kt equation).
+    ''' </summary>
+    Private Sub TOG_TORQUE_METHOD_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_METHOD_Kt.Click, TOG_TORQUE_METHOD_ADVANCED.Click, TOG_TORQUE_METHOD_Kt_Perko.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CInt(sender.Tag)
+        SetStageHelicalSettings(Sub(H) H.TorqueMethod = n)
+    End Sub
+
+    Private Sub TOG_TORQUE_KT_USEMAXCAP_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_KT_USEMAXCAP.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = If(TOG_TORQUE_KT_USEMAXCAP.Pressed, 1, 0)
+        SetStageHelicalSettings(Sub(H) H.TorqueMethodKt_CapacityMode = n)
+    End Sub
+
     Private Sub CHK_TorqueCalculate_Clicked(sender As Object, e As EventArgs) Handles CHK_TorqueCalculate.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
@@ -582,6 +610,116 @@ Partial Public Class FRM_Main
             If e.KeyValue.ToString = "13" Then TXT_DFRP_Validated(sender, Nothing)
         Catch ex As Exception
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes one analysis setting (setH) into the current stage of the current section's parent,
+    ''' or into all its stages when the user agrees, then resets the section and its linked ones.
+    ''' </summary>
+    Private Sub SetStageHelicalSettings(ByVal setH As Action(Of Helical_Analysis_Settings))
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+        Dim nStageF = nStage
+        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+            nStage = 0
+            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        End If
+        For I As Integer = nStage To nStageF
+            setH(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
+        Next
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+        Invalidate()
+    End Sub
+
+    Private Sub CBX_BearingCapacityEQ_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingCapacityEQ.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CBX_BearingCapacityEQ.SelectedIndex
+        SetStageHelicalSettings(Sub(H) H.BearingCapEquation = n)
+    End Sub
+
+    Private Sub CBX_BearingFormula_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingFormula.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CBX_BearingFormula.SelectedIndex
+        SetStageHelicalSettings(Sub(H) H.BearingCapacityFormulation = n)
+    End Sub
+
+    Private Sub CBX_Creductions_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_Creductions.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CBX_Creductions.SelectedIndex
+        SetStageHelicalSettings(Sub(H) H.MyTB.Adhesion_Mode = n)
+        ' As UpdateHelicalPileAnalysisSettings: only the single factor mode shows its factor.
+        PAN_SingleFactorC.Visible = (n = 1)
+    End Sub
+
+    Private Sub CBX_LimitShaftResistance_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_LimitShaftResistance.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CBX_LimitShaftResistance.SelectedIndex
+        SetStageHelicalSettings(Sub(H) H.LimitShaftResistanceMode = n)
+    End Sub
+
+    ''' <summary>
+    ''' Runs on LostFocus, and when Enter is pressed in the box. Text that is not a number puts the
+    ''' stored factor back; an unchanged value changes nothing.
+    ''' </summary>
+    Private Sub TXT_Cdens_Validated(sender As Object, e As System.EventArgs) Handles TXT_Cdens.LostFocus
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim H = Project3D.DesignSections(nParent).Stages(Project3D.DesignSections(nDesignSection).StageCur).HelicalSettings
+        Dim newval As Double
+        If Not Double.TryParse(TXT_Cdens.Text, newval) Then
+            TXT_Cdens.Text = H.MyTB.Cmult
+            Exit Sub
+        End If
+        If newval = H.MyTB.Cmult Then Exit Sub
+        SetStageHelicalSettings(Sub(S) S.MyTB.Cmult = newval)
+    End Sub
+    Private Sub TXT_Cdens_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_Cdens.KeyDown
+        If e.KeyCode = Keys.Enter Then TXT_Cdens_Validated(sender, Nothing)
+    End Sub
+
+    Private Sub BTN_ConeUplift_Click(sender As Object, e As EventArgs) Handles BTN_ConeUplift.Click
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim F As New FRM_UpliftConeMethods(Project3D.DesignSections(nParent), Project3D.DesignSections(nDesignSection).StageCur, nParent)
+        If F.GetVals Then
+            ExamineAllLinks(nParent, Project3D.DesignSections)
+            refreshViews()
+            Invalidate()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The Texas cone method toggles carry HelicalSettings.TXdotMethod in their Tag (0 TxDOT,
+    ''' 1 Salman 2021, 2 Salman 2024).
+    ''' </summary>
+    Private Sub TOG_TEXAS_CONE_Click(sender As Object, e As EventArgs) Handles TOG_TEXAS_CONE_TXDOT.Click, TOG_TXDOT_SALMAN.Click, TOG_TXDOT_SALMAN_2024.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CInt(sender.Tag)
+        SetStageHelicalSettings(Sub(H) H.TXdotMethod = n)
+    End Sub
+
+    Private Sub TOG_useTexasConeFriction_Click(sender As Object, e As EventArgs) Handles TOG_useTexasConeFriction.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim b As Boolean = TOG_useTexasConeFriction.Pressed
+        SetStageHelicalSettings(Sub(H) H.UseTexasDOTcone = b)
+    End Sub
+
+    Private Sub TOG_SalmanForceHardShale_Click(sender As Object, e As EventArgs) Handles TOG_SalmanForceHardShale.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim b As Boolean = TOG_SalmanForceHardShale.Pressed
+        SetStageHelicalSettings(Sub(H) H.ForceHardShale = b)
+    End Sub
+
+    Private Sub TOG_SalmanUseRockQU_Click(sender As Object, e As EventArgs) Handles TOG_SalmanUseRockQU.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim b As Boolean = TOG_SalmanUseRockQU.Pressed
+        SetStageHelicalSettings(Sub(H) H.SalmanUseRockQU = b)
+    End Sub
+
+    Private Sub TOG_Salman24_NoTCPlimit_Click(sender As Object, e As EventArgs) Handles TOG_Salman24_NoTCPlimit.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim b As Boolean = TOG_Salman24_NoTCPlimit.Pressed
+        SetStageHelicalSettings(Sub(H) H.SalmanDontLimitTCPto2INCH = b)
     End Sub
 
 End Class

@@ -125,6 +125,32 @@ Partial Public Class FRM_Main
     End Sub
 
 
+    Private Sub TOG_ANALYSIS_WINKLER_Click(sender As Object, e As EventArgs) Handles TOG_ANALYSIS_WINKLER.Click, TOG_ANALYSIS_3D_FEM.Click
+        ' Each toggle's Tag holds its model type (DesignSection.ModelType: 0 Winkler springs, 1 3D
+        ' finite elements).
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = CInt(sender.Tag)
+        Try
+            Dim nDS = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+            If n <> Project3D.DesignSections(nDS).ModelType Then
+                Project3D.DesignSections(nDS).ModelType = n
+                ExamineAllLinks(nDS, Project3D.DesignSections)
+            End If
+        Catch ex As Exception
+
+        End Try
+        refreshViews()
+    End Sub
+
+    Private Sub BTN_MeshOptions_Click(sender As Object, e As EventArgs) Handles BTN_MeshOptions.Click
+        ' The mesh settings belong to the parent section; only OK changes them.
+        Dim nDS = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        If New FRM_meshoptions(Project3D.DesignSections(nDS)).ShowDialog() = DialogResult.OK Then
+            ExamineAllLinks(nDS, Project3D.DesignSections)
+            refreshViews()
+        End If
+    End Sub
+
     Private Sub BTN_EDIT_PILE_CAP_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_PILE_CAP.Click
         Try
             Dim nDSparent = GetMyDSparent(Project3D.DesignSections, nDesignSection)

@@ -491,7 +491,7 @@ Partial Public Class FRM_Main
             If FileList IsNot Nothing Then
                 For Each SourceFIle In FileList
                     Dim Bcklsh As Integer
-                    Bcklsh = SourceFIle.LastIndexOf("\")
+                    Bcklsh = SourceFIle.LastIndexOf(IO.Path.DirectorySeparatorChar)
                     DestFile = My3jgraphicsDir & SourceFIle.Substring(Bcklsh + 1, SourceFIle.Length - Bcklsh - 1)
                     ' Files already in the destination are never overwritten. Any error ends the
                     ' copy silently and leaves the remaining files uncopied.

@@ -12,7 +12,7 @@ Public Class FRM_UpliftConeMethods
         UpdateFRM(DS.Stages(MyN).HelicalSettings)
         Me.ShowDialog()
         If GetVals = True Then
-            GetFRM(DS.Stages(MyN).HelicalSettings)
+            GetFRMDS(DS, MyN)
             ' Other sections are updated only when more than one section exists.
             If CHK_ApplyToAll.Checked = True And DesignSections.GetUpperBound(0) <> 0 Then
                 For i = 0 To DesignSections().GetUpperBound(0)
@@ -21,7 +21,7 @@ Public Class FRM_UpliftConeMethods
                         ' Clamps the stage index so a section with fewer stages gets its last
                         ' stage instead, e.g. MyN 3 with 2 stages uses stage 2.
                         MyDSNval = Math.Min(MyDSNval, DesignSections(i).GetNumberOfStages)
-                        GetFRM(DesignSections(i).Stages(MyDSNval).HelicalSettings)
+                        GetFRMDS(DesignSections(i), MyDSNval)
                     End If
                 Next
             End If

@@ -34,6 +34,7 @@ Public Class FRM_meshoptions
         DSref.meshraftFEM = CDbl(TXT_DLraftFEM.Text)
 
         DSref.meshrefinement = CBX_meshrefinement.SelectedIndex
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 

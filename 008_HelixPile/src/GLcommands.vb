@@ -307,7 +307,12 @@ Module GLcommands
     End Sub
 
     Sub loadtexture(ByVal textureId As Integer, ByVal filename As String)
-        Dim bitmap As Bitmap = New Bitmap(filename)
+        ' GDI+ takes the path as it is (Mono's path remapping does not reach it), so the
+        ' backslashes become the system's separator.
+        Dim bitmap As Bitmap = New Bitmap(filename.Replace("\"c, IO.Path.DirectorySeparatorChar))
+        ' Without a current OpenGL context (the GLControl stand-in has none) there is nothing to
+        ' load the texture into, and a GL call would end the process.
+        If OpenTK.Graphics.GraphicsContext.CurrentContext Is Nothing Then Exit Sub
 
         Dim data As BitmapData = bitmap.LockBits(New System.Drawing.Rectangle(0, 0, bitmap.Width, bitmap.Height),
             ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppArgb)

@@ -579,7 +579,7 @@ Partial Module MOD_DesignSection
 
         For i = 1 To total_row
             n_index = i - 1
-            D.Rows(n_index).HeaderCell.Value = i
+            D.Rows(n_index).HeaderCell.Value = i.ToString
 
             For j = 0 To total_column
                 D.Item(j, n_index).Value = S(j, i)

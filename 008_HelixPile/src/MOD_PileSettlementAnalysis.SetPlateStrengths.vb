@@ -73,6 +73,14 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 End If
 
+                ' The uplift cone (Cone Uplift Resistance Options; method -1 ignores it): the plate's
+                ' uplift is at most the weight of the soil cone above it.
+                If HA.UpliftConeMethod >= 0 Then
+                    Dim Wcone As Double = ConeWedgeWeightResistance(R, SP, DS1, MyN, MySoils, tempUserCode, HA, P3)
+                    XL.Add_SimpleEqual("W", "cone", Math.Round(Wcone, Project3D.GeneralInfo.RoundF), GeneralInfo.UnitF & " (weight of the uplift cone)")
+                    R.CAPGEOULT_TENS(MyN) = Math.Min(R.CAPGEOULT_TENS(MyN), Wcone)
+                End If
+
                 Dim GB As Double = GammaBearing
                 If tempUserCode.HasAASHTOdefs And tempUserCode.S(0).RiskBasedMethodForPileCapacity = 0 Then
                     Dim PileType As Integer = DS1.Return_SoilCodePileType(MyN, DS1, SP.PileInstallMethod)
