@@ -126,6 +126,11 @@ Public Class FRM_CPT
 
     Private Sub StoreLogs()
         SaveLog(iCur)
+        ' The analysis reads the values interpreted from the readings (stresses, SBTn, strengths), as
+        ' the soils generated from the logs do (Project3D.ImportCPTautomaticIntoProject).
+        For Each C In LogsTemp
+            Try : C.ProcessProperties(Project3D.GeneralInfo, Project3D.DesignSections(0).Water.g) : Catch ex As Exception : End Try
+        Next
         Project3D.CPTlogs.Clear()
         Project3D.CPTlogs.AddRange(LogsTemp)
     End Sub

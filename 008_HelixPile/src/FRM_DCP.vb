@@ -314,6 +314,8 @@ L2:
         Dim i As Integer = e.Row.Index
         Dim Ci As Integer = BoringList.SelectedIndex
         Dim MyRows As Integer = DGV.Rows.Count
+        ' Mono also raises UserDeletedRow when it binds the grid as the form opens, with no record.
+        If Ci < 0 Then Exit Sub
         GetDCPFromDG(BorTemp(Ci), DGV)
         SortLayerData(BorTemp(Ci))
         If MyRows >= 1 Then UpdateDCPgrid(BorTemp(Ci))

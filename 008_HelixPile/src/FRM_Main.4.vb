@@ -506,5 +506,34 @@ L0:
         End Try
     End Sub
 
+    ' As the SPT picker: row r is log r-1 ("Not assigned" gives -1), stored on the parent section.
+    Private Sub CBX_CPTs_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_CPTs.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Try
+            Dim myPar As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+            If Project3D.DesignSections(myPar).CPTindex = CBX_CPTs.SelectedIndex - 1 Then Exit Sub
+            Project3D.DesignSections(myPar).CPTindex = CBX_CPTs.SelectedIndex - 1
+            ExamineAllLinks(myPar, Project3D.DesignSections)
+            refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub CBX_DCP_Index_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_DCP_Index.SelectedIndexChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Try
+            Dim myPar As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+            If Project3D.DesignSections(myPar).DCP_Index = CBX_DCP_Index.SelectedIndex - 1 Then Exit Sub
+            Project3D.DesignSections(myPar).DCP_Index = CBX_DCP_Index.SelectedIndex - 1
+            ExamineAllLinks(myPar, Project3D.DesignSections)
+            refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
 
 End Class

@@ -250,6 +250,43 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
+    Private Sub BTN_CPT_Click(sender As Object, e As EventArgs) Handles BTN_CPT.ButtonClick
+        ' The editor opens on the section's log: row 0 of the picker is "Not assigned".
+        If New FRM_CPT(CBX_CPTs.SelectedIndex - 1).GetvaluesB Then
+            ResetALLDesignSections(DesignSections)
+        End If
+
+        Update_CPTListElegant(CBX_CPTs, Project3D.CPTlogs)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    Private Sub SPLT_DCP_Click(sender As Object, e As EventArgs) Handles SPLT_DCP.ButtonClick
+        If New FRM_DCP(nDesignSection, CBX_DCP_Index.SelectedIndex - 1).GetValues Then
+            ResetALLDesignSections(DesignSections)
+        End If
+
+        Update_DCPListElegant(CBX_DCP_Index, Project3D.DCP_Records)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    ' The materials form edits copies and, on OK, writes them back and resets every section itself.
+    Private Sub SPLT_Materials_Click(sender As Object, e As EventArgs) Handles SPLT_Materials.ButtonClick
+        Dim F As New FRM_StructuralMaterials(0, 0, False)
+        refreshViews()
+    End Sub
+
+    Private Sub btnSteel_Click(sender As Object, e As EventArgs) Handles btnSteel.Click
+        Dim F As New FRM_StructuralMaterials(0, 0, False, True)
+        refreshViews()
+    End Sub
+
+    Private Sub btnMaterialConcrete_Click(sender As Object, e As EventArgs) Handles btnMaterialConcrete.Click
+        Dim F As New FRM_StructuralMaterials(0, 1, False, True)
+        refreshViews()
+    End Sub
+
     Private Sub BTN_SPT_Clone_DS_Click(sender As Object, e As EventArgs) Handles BTN_SPT_Clone_DS.Click
         'GetMyDSParent
         Dim NDS As Integer = DesignSections().GetUpperBound(0)

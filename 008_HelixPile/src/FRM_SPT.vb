@@ -398,6 +398,8 @@ Out:
         Dim MyRow As Integer = e.Row.Index
         Dim iRec As Integer = BoringList.SelectedIndex
         Dim NRows As Integer = DGV.Rows.Count
+        ' Mono also raises UserDeletedRow when it binds the grid as the form opens, with no record.
+        If iRec < 0 Then Exit Sub
         Call GetBoringFromDG(BorTemp(iRec), DGV)
         Call SortLayerData(BorTemp(iRec))
         If NRows >= 1 Then Call UpdateSPTgrid(BorTemp(iRec))

@@ -87,6 +87,70 @@ Partial Public Class FRM_StructuralMaterials
 
         End Try
     End Sub
+    ''' <summary>The steel library (stlw\materlib.CSV) entry picked in CBX_SteelMat replaces the selected steel.</summary>
+    Private Sub BTN_ImportSteel_Click(sender As Object, e As EventArgs) Handles BTN_ImportSteel.Click
+        Dim S As String
+        Dim ID As Integer
+
+        Try
+            S = CBX_SteelMat.SelectedItem.ToString
+            ID = LST_STL.SelectedIndex
+            Material_fromSteelWDatabase(S, tempDataFile, Msteel(ID), Project3D.GeneralInfo.UnitSystem)
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            Update_STL_Panel(Msteel(ID))
+            LST_STL.Items(ID) = Msteel(ID).Name
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>Adds the steel library entry picked in CBX_SteelMat as a new steel; a name the library lacks adds nothing.</summary>
+    Private Sub BTN_AddSteel_Click(sender As Object, e As EventArgs) Handles BTN_AddSteel.Click
+        Dim teeMatName As String = CBX_SteelMat.Text
+        Dim ii As Integer
+        Dim Tmat As StructuralMaterial
+        ResetMat(Tmat)
+
+        If Material_fromSteelWDatabase(teeMatName, tempDataFile, Tmat, Project3D.GeneralInfo.UnitSystem) Then
+            ii = Msteel.GetUpperBound(0) + 1
+            ReDim Preserve Msteel(ii)
+            ' MSindex is kept the same length as Msteel, and the new slot is set to -1.
+            ReDim Preserve MSindex(ii)
+            MSindex(ii) = -1
+            Copy_Material(Tmat, Msteel(ii))
+            LST_STL.Items.Add(Msteel(ii).Name)
+            LST_STL.SelectedIndex = ii
+        End If
+    End Sub
+
+    Private Sub LST_STL_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LST_STL.SelectedIndexChanged
+        Try
+            Update_STL_Panel(Msteel(LST_STL.SelectedIndex))
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub LST_CONC_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LST_CONC.SelectedIndexChanged
+        Try
+            Update_Conc_Panel(Mconc(LST_CONC.SelectedIndex))
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub LST_REB_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LST_REB.SelectedIndexChanged
+        Try
+            Update_REB_Panel(Mrebar(LST_REB.SelectedIndex))
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub BTN_Add_Conc_Click(sender As Object, e As EventArgs) Handles BTN_Add_Conc.Click
         Dim teeMatName As String
         Dim ii As Integer
