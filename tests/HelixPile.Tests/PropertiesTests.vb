@@ -50,7 +50,7 @@ Public Class PropertiesTests
                 HelixPileTests.Press(f, "RBTN_Add")
                 Dim g = CType(Ctl(f, "DGV"), DataGridView)
                 TypeCell(g, 0, 1, n1)
-                TypeCell(g, 1, 0, "40")
+                TypeCell(g, 1, 0, "200")
                 TypeCell(g, 1, 1, n2)
                 HelixPileTests.Press(f, "OK")
             End Sub)
@@ -63,12 +63,14 @@ Public Class PropertiesTests
         Assert.Equal(1, Project3D.SPT_Records.Count)
         Assert.Equal(2, Project3D.SPT_Records(0).DP.Length)
         Assert.Equal(30.0, Project3D.SPT_Records(0).DP(1).SPT)
-        ' The bearing method "SPT values" (CBX_BearingCapacityEQ of the Analysis tab).
+        ' The bearing method "SPT values" (CBX_BearingCapacityEQ of the Analysis tab) with the record
+        ' picked: the calculation keeps the method (with no record it says so and switches to
+        ' Meyerhof/Hansen).
         Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation = 2
-        Dim unassigned = Calculate(frm)
         CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
-        Assert.NotEqual(unassigned, Calculate(frm))
+        Assert.True(Calculate(frm) > 0)
+        Assert.Equal(2, Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation)
     End Sub
 
     <Fact>
@@ -154,5 +156,72 @@ Public Class PropertiesTests
                     Return hp.Kaxial_Shaft(0, h, 1.0, ds.Stages(0).HelicalSettings, ds.ProjectInfo, False, False, 0.5, ds.PileSupports(0).MyRes)
                 End Function
         Assert.True(k(nConc + 1) > k(nConc))
+    End Sub
+    <Fact>
+    Public Sub DeletingAnSptRecordMovesTheSectionsPickAndCancelKeepsTheRecords()
+        Dim frm = Window()
+        AddSptRecord(frm, "5", "10")
+        AddSptRecord(frm, "20", "40")
+        Assert.Equal(2, Project3D.SPT_Records.Count)
+        CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
+        Assert.Equal(1, Project3D.DesignSections(0).SPTindex)
+        ' Cancel: the records stay as they were.
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_SPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Delete")
+                HelixPileTests.Press(f, "Cancel")
+            End Sub)
+        Assert.Equal(2, Project3D.SPT_Records.Count)
+        ' Deleting the first record: the section's record becomes the first one.
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_SPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Delete")
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(1, Project3D.SPT_Records.Count)
+        Assert.Equal(40.0, Project3D.SPT_Records(0).DP(1).SPT)
+        Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
+    End Sub
+
+    <Fact>
+    Public Sub CptAnalysisOptionsSetOnlyTheirOwnStageSetting()
+        Dim frm = Window()
+        Dim h = Project3D.DesignSections(0).Stages(0).HelicalSettings
+        Dim ignore = h.IgnoreCPTsoilStrengths
+        HelixPileTests.ClickOn(Ctl(frm, "CHK_CPT_EstTipProp"))
+        Assert.Equal(CType(Ctl(frm, "CHK_CPT_EstTipProp"), Elegant.Ui.ToggleButton).Pressed, h.CPT_EstTipProperties)
+        Assert.Equal(ignore, h.IgnoreCPTsoilStrengths)
+        HelixPileTests.ClickOn(Ctl(frm, "TOG_CPT_IgnoreSamplePoints"))
+        Assert.Equal(Not ignore, h.IgnoreCPTsoilStrengths)
+        ' The tip method combo leaves the shaft method alone.
+        Dim side = h.CPT_fsSideMethod
+        CType(Ctl(frm, "CBX_CPT_TipMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
+        Assert.Equal(4, h.CPT_TipMethod)
+        Assert.Equal(side, h.CPT_fsSideMethod)
+    End Sub
+
+    <Fact>
+    Public Sub SteelLibraryFileGivesEachSteelWithItsThicknessRanges()
+        ModMain.ParentDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "\"
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Dim file = ModMain.ParentDirectory & "stlw\materlib.CSV"
+        ' The names start on line 4; the US set-up (SetUS_SteelBeamMaterials) asks for A36 and A50.
+        Dim names() As String = Nothing
+        Material_ReadNamesfromSteelWDatabase(names, file)
+        Assert.Equal("S235", names(0))
+        Assert.Contains("A36", names) : Assert.Contains("A50", names)
+        ' A name in any case; metric (unit system 2) as stored: t in cm, g = 7.85 * 9.806 kN/m3.
+        Dim m As StructuralMaterial
+        ResetMat(m)
+        Assert.True(Material_fromSteelWDatabase("s355", file, m, 2))
+        Assert.Equal("S355", m.Name)
+        Assert.Equal(2, m.Ft.Length)
+        Assert.Equal(335.0, m.Ft(1))
+        Assert.Equal(470.0, m.Fut(1))
+        Assert.Equal(8.0, m.TH(1), 9)
+        Assert.Equal(77.0, m.g, 9)
+        ' A name the library lacks leaves the material as it was.
+        Assert.False(Material_fromSteelWDatabase("S999", file, m, 2))
+        Assert.Equal("S355", m.Name)
     End Sub
 End Class
