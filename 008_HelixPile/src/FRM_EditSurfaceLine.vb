@@ -292,7 +292,7 @@ Public Class FRM_EditSurfaceLine
 
         Try
             For i = 0 To DGR_L.Rows.Count - 1
-                DGR_L.Rows(i).HeaderCell.Value = i
+                DGR_L.Rows(i).HeaderCell.Value = i.ToString
             Next
         Catch ex As Exception
 

@@ -154,8 +154,8 @@ Partial Public Class FRM_HelicalPileSupport
                     msg = "Normalmente la lunghezza del bulbo è >= " & minLf & " " & GeneralInfo.UnitL & vbCrLf
                 End If
                 MsgBox(msg, MsgBoxStyle.YesNo)
-                ' The minimum is written to TXT_Lfix whichever button the user pressed.
-                TXT_Lfix.Text = minLf
+                ' The minimum is written to the box whichever button the user pressed.
+                NH_TXT_Lfix.Text = minLf
 
             End If
 

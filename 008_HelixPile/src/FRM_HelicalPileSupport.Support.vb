@@ -174,7 +174,8 @@ Partial Public Class FRM_HelicalPileSupport
         If P IsNot MySP Then P.MyFins = PileFinArrangement.CloneList(MySP.MyFins)
         P.IsPermanent = (CBX_Permanent.SelectedIndex = 1)
         P.IsNotRedundant = CHK_IsNonRedundant.Checked
-        If CBX_PileTypeMethod.SelectedIndex >= 0 Then P.PileInstallMethod = CBX_PileTypeMethod.SelectedIndex + 1
+        ' A stored 0 shows as entry 0 too, so it is kept unless the user picks another entry.
+        If CBX_PileTypeMethod.SelectedIndex >= 0 AndAlso CBX_PileTypeMethod.SelectedIndex <> Math.Max(P.PileInstallMethod, 1) - 1 Then P.PileInstallMethod = CBX_PileTypeMethod.SelectedIndex + 1
         If CBX_DrivenConcType.SelectedIndex >= 0 Then P.PrecastTypeDriven = CBX_DrivenConcType.SelectedIndex
         P.PileTipPlugCondition = Math.Max(CBX_PlugCondition.SelectedIndex, 0)
         P.PileTypeDD = Math.Max(CBX_PileTypeDD.SelectedIndex, 0)

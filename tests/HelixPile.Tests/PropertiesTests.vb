@@ -65,12 +65,22 @@ Public Class PropertiesTests
         Assert.Equal(30.0, Project3D.SPT_Records(0).DP(1).SPT)
         ' The bearing method "SPT values" (CBX_BearingCapacityEQ of the Analysis tab) with the record
         ' picked: the calculation keeps the method (with no record it says so and switches to
-        ' Meyerhof/Hansen).
+        ' Meyerhof/Hansen). The method gives a plate's bearing: a helical pile's plates (the new
+        ' project's drilled pile bears by it only at its tip, which its settings leave out).
         Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation = 2
+        With Project3D.DesignSections(0).PileSupports(0).MyPile
+            .GeneralType = 1 : .Index = 0 : .Lfix = 6 : .Lfree = 0
+        End With
         CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
-        Assert.True(Calculate(frm) > 0)
+        Dim first = Calculate(frm)
+        Assert.True(first > 0)
         Assert.Equal(2, Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation)
+        ' A second record with half the blow counts, picked: the plate bears lambda N, so half.
+        AddSptRecord(frm, "6", "15")
+        CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
+        Assert.Equal(1, Project3D.DesignSections(0).SPTindex)
+        Assert.Equal(first / 2, Calculate(frm), 6)
     End Sub
 
     <Fact>
