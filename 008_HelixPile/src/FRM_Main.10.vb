@@ -337,13 +337,13 @@ Partial Public Class FRM_Main
     Private Sub TOG_TORQUE_METHOD_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_METHOD_Kt.Click, TOG_TORQUE_METHOD_ADVANCED.Click, TOG_TORQUE_METHOD_Kt_Perko.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CInt(sender.Tag)
-        SetStageHelicalSettings(Sub(H) H.TorqueMethod = n)
+        SetDesignStageSettings(Sub(H) H.TorqueMethod = n)
     End Sub
 
     Private Sub TOG_TORQUE_KT_USEMAXCAP_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_KT_USEMAXCAP.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = If(TOG_TORQUE_KT_USEMAXCAP.Pressed, 1, 0)
-        SetStageHelicalSettings(Sub(H) H.TorqueMethodKt_CapacityMode = n)
+        SetDesignStageSettings(Sub(H) H.TorqueMethodKt_CapacityMode = n)
     End Sub
 
     Private Sub CHK_TorqueCalculate_Clicked(sender As Object, e As EventArgs) Handles CHK_TorqueCalculate.Click
@@ -629,42 +629,22 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Writes one analysis setting (setH) into the current stage of the current section's parent,
-    ''' or into all its stages when the user agrees, then resets the section and its linked ones.
-    ''' </summary>
-    Private Sub SetStageHelicalSettings(ByVal setH As Action(Of Helical_Analysis_Settings))
-        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        For I As Integer = nStage To nStageF
-            setH(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
-        Invalidate()
-    End Sub
-
     Private Sub CBX_BearingCapacityEQ_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingCapacityEQ.SelectedIndexChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_BearingCapacityEQ.SelectedIndex
-        SetStageHelicalSettings(Sub(H) H.BearingCapEquation = n)
+        SetDesignStageSettings(Sub(H) H.BearingCapEquation = n)
     End Sub
 
     Private Sub CBX_BearingFormula_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingFormula.SelectedIndexChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_BearingFormula.SelectedIndex
-        SetStageHelicalSettings(Sub(H) H.BearingCapacityFormulation = n)
+        SetDesignStageSettings(Sub(H) H.BearingCapacityFormulation = n)
     End Sub
 
     Private Sub CBX_Creductions_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_Creductions.SelectedIndexChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_Creductions.SelectedIndex
-        SetStageHelicalSettings(Sub(H) H.MyTB.Adhesion_Mode = n)
+        SetDesignStageSettings(Sub(H) H.MyTB.Adhesion_Mode = n)
         ' As UpdateHelicalPileAnalysisSettings: only the single factor mode shows its factor.
         PAN_SingleFactorC.Visible = (n = 1)
     End Sub
@@ -672,7 +652,7 @@ Partial Public Class FRM_Main
     Private Sub CBX_LimitShaftResistance_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_LimitShaftResistance.SelectedIndexChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_LimitShaftResistance.SelectedIndex
-        SetStageHelicalSettings(Sub(H) H.LimitShaftResistanceMode = n)
+        SetDesignStageSettings(Sub(H) H.LimitShaftResistanceMode = n)
     End Sub
 
     ''' <summary>
@@ -689,7 +669,7 @@ Partial Public Class FRM_Main
             Exit Sub
         End If
         If newval = H.MyTB.Cmult Then Exit Sub
-        SetStageHelicalSettings(Sub(S) S.MyTB.Cmult = newval)
+        SetDesignStageSettings(Sub(S) S.MyTB.Cmult = newval)
     End Sub
     Private Sub TXT_Cdens_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_Cdens.KeyDown
         If e.KeyCode = Keys.Enter Then TXT_Cdens_Validated(sender, Nothing)
@@ -712,31 +692,31 @@ Partial Public Class FRM_Main
     Private Sub TOG_TEXAS_CONE_Click(sender As Object, e As EventArgs) Handles TOG_TEXAS_CONE_TXDOT.Click, TOG_TXDOT_SALMAN.Click, TOG_TXDOT_SALMAN_2024.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CInt(sender.Tag)
-        SetStageHelicalSettings(Sub(H) H.TXdotMethod = n)
+        SetDesignStageSettings(Sub(H) H.TXdotMethod = n)
     End Sub
 
     Private Sub TOG_useTexasConeFriction_Click(sender As Object, e As EventArgs) Handles TOG_useTexasConeFriction.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_useTexasConeFriction.Pressed
-        SetStageHelicalSettings(Sub(H) H.UseTexasDOTcone = b)
+        SetDesignStageSettings(Sub(H) H.UseTexasDOTcone = b)
     End Sub
 
     Private Sub TOG_SalmanForceHardShale_Click(sender As Object, e As EventArgs) Handles TOG_SalmanForceHardShale.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_SalmanForceHardShale.Pressed
-        SetStageHelicalSettings(Sub(H) H.ForceHardShale = b)
+        SetDesignStageSettings(Sub(H) H.ForceHardShale = b)
     End Sub
 
     Private Sub TOG_SalmanUseRockQU_Click(sender As Object, e As EventArgs) Handles TOG_SalmanUseRockQU.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_SalmanUseRockQU.Pressed
-        SetStageHelicalSettings(Sub(H) H.SalmanUseRockQU = b)
+        SetDesignStageSettings(Sub(H) H.SalmanUseRockQU = b)
     End Sub
 
     Private Sub TOG_Salman24_NoTCPlimit_Click(sender As Object, e As EventArgs) Handles TOG_Salman24_NoTCPlimit.Click
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_Salman24_NoTCPlimit.Pressed
-        SetStageHelicalSettings(Sub(H) H.SalmanDontLimitTCPto2INCH = b)
+        SetDesignStageSettings(Sub(H) H.SalmanDontLimitTCPto2INCH = b)
     End Sub
 
 End Class

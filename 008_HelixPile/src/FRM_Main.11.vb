@@ -115,51 +115,21 @@ Partial Public Class FRM_Main
     ' The CPT analysis options are stage settings of the parent section, as the other analysis
     ' toggles (TOG_Distrubance_Clicked).
     Private Sub CHK_CPT_EstTipProp_Click(sender As Object, e As EventArgs) Handles CHK_CPT_EstTipProp.Click, TOG_CPT_IgnoreSamplePoints.Click
-        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        If sender Is CHK_CPT_EstTipProp Then
+            SetDesignStageSettings(Sub(H) H.CPT_EstTipProperties = CHK_CPT_EstTipProp.Pressed)
+        Else
+            SetDesignStageSettings(Sub(H) H.IgnoreCPTsoilStrengths = TOG_CPT_IgnoreSamplePoints.Pressed)
         End If
-        For I As Integer = nStage To nStageF
-            If sender Is CHK_CPT_EstTipProp Then
-                Project3D.DesignSections(nParent).Stages(I).HelicalSettings.CPT_EstTipProperties = CHK_CPT_EstTipProp.Pressed
-            Else
-                Project3D.DesignSections(nParent).Stages(I).HelicalSettings.IgnoreCPTsoilStrengths = TOG_CPT_IgnoreSamplePoints.Pressed
-            End If
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
     End Sub
 
     ' The CPT shaft and tip methods, stage settings as the clay disturbance method
     ' (CBX_Helical_Su_Disturbance_SelectedIndexChanged); the combos list them by their codes.
     Private Sub CBX_CPT_Method_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_CPT_SideMethod.SelectedIndexChanged, CBX_CPT_TipMethod.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Then Exit Sub
-        Try
-            Dim nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-            Dim Ns = Project3D.DesignSections(nDesignSection).StageCur
-            Dim H = Project3D.DesignSections(nParent).Stages(Ns).HelicalSettings
-            If H.CPT_fsSideMethod = CBX_CPT_SideMethod.SelectedIndex AndAlso H.CPT_TipMethod = CBX_CPT_TipMethod.SelectedIndex Then Exit Sub
-            Dim st = Ns
-            Dim en = Ns
-            If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-                st = 0
-                en = Project3D.DesignSections(nParent).Stages.Count - 1
-            End If
-            For i As Integer = st To en
-                If sender Is CBX_CPT_SideMethod Then
-                    Project3D.DesignSections(nParent).Stages(i).HelicalSettings.CPT_fsSideMethod = CBX_CPT_SideMethod.SelectedIndex
-                Else
-                    Project3D.DesignSections(nParent).Stages(i).HelicalSettings.CPT_TipMethod = CBX_CPT_TipMethod.SelectedIndex
-                End If
-            Next
-            ExamineAllLinks(nParent, Project3D.DesignSections)
-            refreshViews()
-        Catch ex As Exception
-
-        End Try
+        If sender Is CBX_CPT_SideMethod Then
+            SetDesignStageSettings(Sub(H) H.CPT_fsSideMethod = CBX_CPT_SideMethod.SelectedIndex, Function(H) H.CPT_fsSideMethod = CBX_CPT_SideMethod.SelectedIndex)
+        Else
+            SetDesignStageSettings(Sub(H) H.CPT_TipMethod = CBX_CPT_TipMethod.SelectedIndex, Function(H) H.CPT_TipMethod = CBX_CPT_TipMethod.SelectedIndex)
+        End If
     End Sub
 
 

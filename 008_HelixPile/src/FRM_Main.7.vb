@@ -589,6 +589,7 @@ Partial Public Class FRM_Main
             Next
             ExamineAllLinks(nParent, Project3D.DesignSections)
             refreshViews()
+            Invalidate()
         Catch ex As Exception
         End Try
     End Sub

@@ -457,36 +457,13 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    ''' <summary>
-    ''' The helical settings that a control of the Settlement or Lateral tab changes: those of the
-    ''' parent section's current stage, or of all its stages when the user applies the change to all.
-    ''' </summary>
-    Private Function SettingsOfStagesToChange(ByRef nParent As Integer) As List(Of Helical_Analysis_Settings)
-        nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        Dim L As New List(Of Helical_Analysis_Settings)
-        For I As Integer = nStage To nStageF
-            L.Add(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
-        Next
-        Return L
-    End Function
-
     Private Sub CHK_PerformSettlement_Clicked(sender As Object, e As EventArgs) Handles CHK_PerformSettlement.Click, CHK_SETTLE_USEOPT.Click, CHK_DefineCapfromPY.Click, CHK_Settlement_IncludeCorrosion.Click
-        Dim nParent As Integer
-        For Each H In SettingsOfStagesToChange(nParent)
-            If sender Is CHK_PerformSettlement Then H.PerformSettlementAnalysis = CHK_PerformSettlement.Checked
-            If sender Is CHK_SETTLE_USEOPT Then H.Settlement_UseForOptimization = CHK_SETTLE_USEOPT.Checked
-            If sender Is CHK_DefineCapfromPY Then H.DefineCapFromSettlement = CHK_DefineCapfromPY.Checked
-            If sender Is CHK_Settlement_IncludeCorrosion Then H.Settlement_IncludeCorrosion = CHK_Settlement_IncludeCorrosion.Checked
-        Next
-        'Update
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
+        SetDesignStageSettings(Sub(H)
+                                   If sender Is CHK_PerformSettlement Then H.PerformSettlementAnalysis = CHK_PerformSettlement.Checked
+                                   If sender Is CHK_SETTLE_USEOPT Then H.Settlement_UseForOptimization = CHK_SETTLE_USEOPT.Checked
+                                   If sender Is CHK_DefineCapfromPY Then H.DefineCapFromSettlement = CHK_DefineCapfromPY.Checked
+                                   If sender Is CHK_Settlement_IncludeCorrosion Then H.Settlement_IncludeCorrosion = CHK_Settlement_IncludeCorrosion.Checked
+                               End Sub)
     End Sub
 
     Private Sub CHK_PerformSettlement_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_PerformSettlement.CheckedChanged
@@ -498,15 +475,9 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_SETTLE_Clicked(sender As Object, e As EventArgs) Handles TOG_SETTLE_DEFAULT.Click, TOG_SETTLE_ONEIL.Click
         ' The toggle's Tag is the settlement curve code: 0 default methods, 1 FHWA/O'Neil-Reese.
-        Dim nParent As Integer
-        For Each H In SettingsOfStagesToChange(nParent)
-            H.SettlementAnalysisCurves = CInt(sender.Tag)
-        Next
+        SetDesignStageSettings(Sub(H) H.SettlementAnalysisCurves = CInt(sender.Tag))
         SPLT_SETTLEMENT_METHOD.DefaultLargeImage = sender.DefaultLargeImage
         SPLT_SETTLEMENT_METHOD.DefaultSmallImage = sender.DefaultSmallImage
-        'Update
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
     End Sub
 
     ''' <summary>
@@ -526,14 +497,11 @@ Partial Public Class FRM_Main
             Exit Sub
         End Try
         If newval = oldval Then Exit Sub
-        For Each H In SettingsOfStagesToChange(nParent)
-            If sender Is TXT_Rm Then H.Settlement_Shaft_RM = newval
-            If sender Is TXT_yMax Then H.Settlement_Ymax = newval
-            If sender Is TXT_Settlement_Aeff Then H.Settlement_Aeffect = newval
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
-        Invalidate()
+        SetDesignStageSettings(Sub(H)
+                                   If sender Is TXT_Rm Then H.Settlement_Shaft_RM = newval
+                                   If sender Is TXT_yMax Then H.Settlement_Ymax = newval
+                                   If sender Is TXT_Settlement_Aeff Then H.Settlement_Aeffect = newval
+                               End Sub)
     End Sub
     Private Sub TXT_Settlement_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_Rm.KeyDown, TXT_yMax.KeyDown, TXT_Settlement_Aeff.KeyDown
         If e.KeyCode = System.Windows.Forms.Keys.Enter Then TXT_Settlement_Validated(sender, Nothing)
@@ -548,16 +516,10 @@ Partial Public Class FRM_Main
 
     Private Sub TOG_LAT_ANALYSIS_TYPE_Clicked(sender As Object, e As EventArgs) Handles TOG_LAT_DEFINED.Click, TOG_LAT_PUSHOVER.Click, TOG_LAT_DYNAMIC.Click
         ' The toggle's Tag is the lateral analysis type: 0 static, 1 pushover, 2 dynamic.
-        Dim nParent As Integer
-        For Each H In SettingsOfStagesToChange(nParent)
-            H.LateralAssume.AnalysisType = CInt(sender.Tag)
-        Next
+        SetDesignStageSettings(Sub(H) H.LateralAssume.AnalysisType = CInt(sender.Tag))
         SPLT_LAT_ANALYSIS_TYPE.Text = sender.Text
         SPLT_LAT_ANALYSIS_TYPE.DefaultLargeImage = sender.DefaultLargeImage
         SPLT_LAT_ANALYSIS_TYPE.DefaultSmallImage = sender.DefaultSmallImage
-        'Update
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
     End Sub
 
     Private Sub BTN_LATERAL_ASSUME_Click(sender As Object, e As EventArgs) Handles BTN_LATERAL_ASSUME.Click
@@ -573,17 +535,13 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow OrElse sender.SelectedIndex < 0 Then Exit Sub
         ' The list indexes follow the stored values as UpdateHelicalPileAnalysisSettings shows them:
         ' 1 = fixed head, moment directions offset by one (-1, 0, 1), 1 = cyclic loading.
-        Dim nParent As Integer
-        For Each H In SettingsOfStagesToChange(nParent)
-            If sender Is CBX_LAT_FIXITY Then H.LateralAssume.HeadIsFixedForRotation = (CBX_LAT_FIXITY.SelectedIndex = 1)
-            If sender Is CBX_MomentXX Then H.LateralAssume.MomentDirectionXX = CBX_MomentXX.SelectedIndex - 1
-            If sender Is CBX_MomentYY Then H.LateralAssume.MomentDirectionYY = CBX_MomentYY.SelectedIndex - 1
-            If sender Is CBX_LAT_LOADTYPE Then H.LateralAssume.IsCyclicLoading = (CBX_LAT_LOADTYPE.SelectedIndex = 1)
-        Next
+        SetDesignStageSettings(Sub(H)
+                                   If sender Is CBX_LAT_FIXITY Then H.LateralAssume.HeadIsFixedForRotation = (CBX_LAT_FIXITY.SelectedIndex = 1)
+                                   If sender Is CBX_MomentXX Then H.LateralAssume.MomentDirectionXX = CBX_MomentXX.SelectedIndex - 1
+                                   If sender Is CBX_MomentYY Then H.LateralAssume.MomentDirectionYY = CBX_MomentYY.SelectedIndex - 1
+                                   If sender Is CBX_LAT_LOADTYPE Then H.LateralAssume.IsCyclicLoading = (CBX_LAT_LOADTYPE.SelectedIndex = 1)
+                               End Sub)
         If sender Is CBX_LAT_LOADTYPE Then TXT_LAT_NoCycles.Visible = (CBX_LAT_LOADTYPE.SelectedIndex = 1)
-        'Update
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
     End Sub
 
     ''' <summary>
@@ -602,11 +560,7 @@ Partial Public Class FRM_Main
             Exit Sub
         End Try
         If newval = oldval Then Exit Sub
-        For Each H In SettingsOfStagesToChange(nParent)
-            H.LateralAssume.NoCycles = newval
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
+        SetDesignStageSettings(Sub(H) H.LateralAssume.NoCycles = newval)
     End Sub
     Private Sub TXT_LAT_NoCycles_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TXT_LAT_NoCycles.KeyDown
         If e.KeyCode = System.Windows.Forms.Keys.Enter Then TXT_LAT_NoCycles_Validated(sender, Nothing)

@@ -58,15 +58,35 @@ Public Class HelixPileTests
         Return frm
     End Function
 
+    Private Shared dialogDepth As Integer
+
     ' Runs act while a timer hands each modal dialog that it opens (message boxes too) to answer,
     ' once, from the message loop: answer stands for the user, filling the dialog and pressing a
-    ' button (Press).
+    ' button (Press). Called inside an answer, the inner call answers the dialogs opened after it. An
+    ' answer that fails closes its dialog and fails the test after act; the answered dialogs are
+    ' disposed then (the program only hides some, and Mono's finalizer fails on their owner).
     Friend Shared Sub WithDialogs(act As Action, answer As Action(Of Form))
-        Dim answered As New HashSet(Of Form)
+        dialogDepth += 1
+        Dim depth As Integer = dialogDepth
+        Dim answered As New List(Of Form)
+        Dim openBefore = Application.OpenForms.Cast(Of Form).ToList()
+        Dim failed As Exception = Nothing
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
+                               If dialogDepth <> depth Then Exit Sub
                                For Each f As Form In Application.OpenForms
-                                   If f.Modal AndAlso f.Visible AndAlso answered.Add(f) Then f.BeginInvoke(answer, f) : Exit For
+                                   If f.Modal AndAlso f.Visible AndAlso Not answered.Contains(f) AndAlso Not openBefore.Contains(f) Then
+                                       answered.Add(f)
+                                       f.BeginInvoke(Sub()
+                                                         Try
+                                                             answer(f)
+                                                         Catch ex As Exception
+                                                             If failed Is Nothing Then failed = ex
+                                                             f.Close()
+                                                         End Try
+                                                     End Sub)
+                                       Exit For
+                                   End If
                                Next
                            End Sub
         t.Start()
@@ -74,7 +94,12 @@ Public Class HelixPileTests
             act()
         Finally
             t.Dispose()
+            dialogDepth -= 1
+            For Each f In answered
+                f.Dispose()
+            Next
         End Try
+        If failed IsNot Nothing Then Throw New Exception("a dialog's answer failed", failed)
     End Sub
 
     ' Clicks control or menu item c as the user would (its OnClick, so the handlers joined to it
