@@ -349,6 +349,28 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
+    Private Sub BTN_KnowledgeBase_Click(sender As Object, e As EventArgs) Handles BTN_KnowledgeBase.Click
+        ' The knowledge base page of the start options (FRM_START_OPTIONS).
+        Dim webSiteUrl As String = "http://www.pilesupport.example/en/helical-pile-knowledge-base"
+        If VersionNonHelical Then webSiteUrl = "http://www.pilesupport.example/en/pile-load-tests"
+        Try
+            Process.Start(New ProcessStartInfo() With {.FileName = webSiteUrl, .UseShellExecute = True})
+        Catch ex As Exception
+            MessageBox.Show("Error launching website: " & ex.Message, "Error")
+        End Try
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click, Button3.Click
+        ' The button's Tag is the About form's page: 0 About (Button2), 1 License Agreement (Button3).
+        ' The form shows itself from its constructor.
+        Dim about As New AboutForm(CInt(CType(sender, Elegant.Ui.Button).Tag))
+    End Sub
+
+    Private Sub BTN_CheckUpdates_Click(sender As Object, e As EventArgs) Handles BTN_CheckUpdates.Click
+        Dim NewUpdate As New Deep_Updates
+        NewUpdate.AutoCheckUpdates()
+    End Sub
+
     Public Sub SaveProject()
         ' FileIsSaveAs is cleared so the save goes to the current project file. Errors are shown
         ' here rather than raised, so callers such as the autosave tick carry on.

@@ -734,4 +734,16 @@ DefaultOpened:
         printTool.ShowPreviewDialog()
     End Sub
 
+    Private Sub SPLT_Reports_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_Reports.ButtonClick
+        Dim MyFormRep As New FRM_Reports
+        MyFormRep.ShowDialog()
+        MyFormRep.Dispose()
+    End Sub
+
+    Private Sub RBTN_ShowSummary_Click(sender As Object, e As EventArgs) Handles RBTN_ShowSummary.Click, RBTN_ShowSummaryALL.Click
+        ' The summary page shows itself from its constructor: the current section's tables, or
+        ' those of all design sections.
+        Dim summary As New FRM_SummaryPage(nDesignSection, sender Is RBTN_ShowSummary)
+    End Sub
+
 End Class

@@ -341,7 +341,7 @@ Partial Public Class FRM_Reports
 #End Region
 
 #Region "Create Report - Quick Report"
-    Private Sub brep111_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep111.Click, brep1.ButtonClick
+    Private Sub brep111_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep111.Click, brep1.ButtonClick, repQuick1.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportQuickSummary(nDesignSection,True,True)
         If rep IsNot Nothing Then
@@ -355,7 +355,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep121_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep121.Click
+    Private Sub brep121_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep121.Click, repQuick2.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportQuickSummaryAllDS()
         If rep IsNot Nothing Then
@@ -367,7 +367,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep131_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep131.Click
+    Private Sub brep131_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep131.Click, repQuick3.Click, repQuickCurStage.Click
         Me.Cursor = Cursors.WaitCursor
         ' nDesignSection must be a valid index into designSections, or this line throws before any
         ' report is built.
@@ -384,7 +384,7 @@ Partial Public Class FRM_Reports
 #End Region
 
 #Region "Create Report - Advanced Report"
-    Private Sub brep211_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep2.ButtonClick, brep211.Click
+    Private Sub brep211_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep2.ButtonClick, brep211.Click, repTemplate1.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
@@ -396,7 +396,7 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep221_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep221.Click, brep221b.Click
+    Private Sub brep221_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep221.Click, brep221b.Click, repTemplate2.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(template,OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
@@ -408,9 +408,49 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep231_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep231.Click
+    Private Sub brep231_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep231.Click, repTemplate3.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateAllDS(template,OptionIncludeWallElementsB)
+        If rep IsNot Nothing Then
+            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
+            tool.PreviewForm.SaveState = False
+            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+            tool.ShowPreviewDialog()
+        End If
+        Me.Cursor = Cursors.Arrow
+    End Sub
+
+#End Region
+
+#Region "Create Report - Default Report"
+    ' The same reports as the template ones, from the shared default template.
+    Private Sub repDefault1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault1.Click
+        Me.Cursor = Cursors.WaitCursor
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(defaultTemplate, nDesignSection, True, True, OptionIncludeWallElementsB)
+        If rep IsNot Nothing Then
+            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
+            tool.PreviewForm.SaveState = False
+            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+            tool.ShowPreviewDialog()
+        End If
+        Me.Cursor = Cursors.Arrow
+    End Sub
+
+    Private Sub repDefault2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault2.Click
+        Me.Cursor = Cursors.WaitCursor
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(defaultTemplate, OptionIncludeWallElementsB)
+        If rep IsNot Nothing Then
+            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
+            tool.PreviewForm.SaveState = False
+            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+            tool.ShowPreviewDialog()
+        End If
+        Me.Cursor = Cursors.Arrow
+    End Sub
+
+    Private Sub repDefault3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault3.Click
+        Me.Cursor = Cursors.WaitCursor
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createAllSectionsReport(Nothing, OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
             Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
             tool.PreviewForm.SaveState = False
@@ -532,14 +572,14 @@ Partial Public Class FRM_Reports
     End Sub
 
     '============================================================================================
-    Private Sub brep222_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep222b.Click, brep222.Click
+    Private Sub brep222_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep222b.Click, brep222.Click, repExport1.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(template,OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep223_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep223.Click, brep223b.Click
+    Private Sub brep223_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep223.Click, brep223b.Click, repExport2.Click
         Me.Cursor = Cursors.WaitCursor
         ' This path builds and exports the document itself, without an XtraReport.
         askExportWordSelDS(template)

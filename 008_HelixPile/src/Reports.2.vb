@@ -57,7 +57,7 @@ Partial Module Reports
             ' ".rtf": "Report.doc" gives "Report0.rtf", "Report1.rtf" and so on, and "Report.docx"
             ' gives "Report0.rtfx". If the name has no ".doc", every export writes to the same
             ' path.
-            tmpFileName = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments).ToString & "\" & TemporaryFilesDirectory & fileName.Substring(fileName.LastIndexOf("\") + 1)
+            tmpFileName = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments).ToString & "\" & TemporaryFilesDirectory & IO.Path.GetFileName(fileName)
             ' File numbers run from 0 with no gaps, 0 being the cover page. The merge loop opens
             ' every number from 0 to RTFcounter, so each increment must be followed by an export
             ' to that number.
@@ -276,12 +276,10 @@ Partial Module Reports
 
 
             ' cycle all rtf files and add them one by one to the template file
-            Dim wordLate As Object
-            ' Word is bound late through its ProgID. If Word is not registered, the type is
-            ' Nothing, CreateInstance throws, and the function returns False after the loop has
-            ' already written the temp files.
-            wordLate = System.Type.GetTypeFromProgID("Word.Application")
-            word = Activator.CreateInstance(wordLate)
+            ' Word is bound late through its ProgID. If Word is not registered, CreateObject
+            ' throws, and the function returns False after the loop has already written the temp
+            ' files.
+            word = CreateObject("Word.Application")
 
             Dim documents As Object
             Dim document As Object
@@ -395,8 +393,28 @@ Partial Module Reports
         Exit Function
     End Function
 
+    ''' <summary>
+    ''' The quick summaries of the calculated design sections, one after the other in
+    ''' DesignSections order. Nothing when no section is calculated or the build fails.
+    ''' </summary>
     Function createReportQuickSummaryAllDS() As DevExpress.XtraReports.UI.XtraReport
-
+        Try
+            Dim output As DevExpress.XtraReports.UI.XtraReport = Nothing
+            For dsIndex As Integer = 0 To DesignSections.GetUpperBound(0)
+                Dim rep = createReportQuickSummary(dsIndex, True, True)
+                If rep Is Nothing Then Continue For
+                ' Pages exist only after CreateDocument; the later sections' pages follow the first's.
+                rep.CreateDocument()
+                If output Is Nothing Then
+                    output = rep
+                Else
+                    output.Pages.AddRange(rep.Pages)
+                End If
+            Next
+            Return output
+        Catch ex As Exception
+        End Try
+        Return Nothing
     End Function
 
     Function createQuickSummaryReport(ByVal dsIndex As Integer, ByRef rep As PrintReport, withSketch As Boolean) As DevExpress.XtraReports.UI.XtraReport
@@ -406,8 +424,19 @@ Partial Module Reports
 
     End Function
 
+    ''' <summary>
+    ''' The quick summary of one calculated design section (its sketch, piles, loads and
+    ''' capacities). Nothing for a section that is not calculated or when the build fails.
+    ''' </summary>
     Function createReportQuickSummary(ByVal dsIndex As Integer, ByVal withSketch As Boolean, ByVal withDiagrams As Boolean) As DevExpress.XtraReports.UI.XtraReport
-
+        Try
+            If Not DesignSections(dsIndex).IsCalculated Then Return Nothing
+            Dim rep = SubReport.quickSummary(dsIndex, withSketch, withDiagrams)
+            rep.ExportOptions.Rtf.ExportMode = DevExpress.XtraPrinting.RtfExportMode.SingleFile
+            Return rep
+        Catch ex As Exception
+        End Try
+        Return Nothing
     End Function
 
     ''' <summary>

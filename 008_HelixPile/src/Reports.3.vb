@@ -679,7 +679,7 @@ Partial Module Reports
                 ' j + 1 so that section is not added twice. If no section is calculated, j ends
                 ' one past the upper bound and the later loop does nothing.
                 If DesignSections(j).IsCalculated Then
-                    output = createReportFromTemplate(templ, j, True, False, OptionIncludeWallElementsB)
+                    output = createReportFromTemplate(templ, j, True, True, OptionIncludeWallElementsB)
                     Exit For
                 End If
             Next

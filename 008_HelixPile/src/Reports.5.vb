@@ -344,7 +344,7 @@ Partial Module Reports
                                 ' because this block is nested inside that check.
                                 If ds.PushOverLateralAnalysisToBePerformed Then
                                     Dim MyHeightScreenInches As Integer = 500
-                                    Dim SizeXSketch As Integer
+                                    Dim SizeXSketch As Integer = 700
 
                                     Dim objImg As Bitmap = New Bitmap(SizeXSketch, MyHeightScreenInches)
 

@@ -106,9 +106,10 @@ Partial Module Reports
                     report2.CreateDocument()
                     report2.Pages.Add(report.Pages(p))
                     report2.PrintingSystem.ContinuousPageNumbering = True
-                    report2.ShowPreviewDialog()
                     Dim name = fileName + p.ToString() + "_tmp.rtf"
                     report2.ExportToRtf(name)
+                    ' Each page's file goes in at the end of the document, as exportToWordSelDS does.
+                    d.Range().Paragraphs.Last.Range.InsertFile(name)
                     System.IO.File.Delete(name)
                 Next
                 d.SaveAs(fileName)

@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
 using System.Text;
 using DevExpress.XtraPrinting;
@@ -84,6 +85,11 @@ namespace DevExpress.XtraReports.UI
         public static void Write(IList<Page> pages, string path)
         {
             var doc = new PdfDocument();
+            // PDFsharp's flate encoder (its .NET Framework build) ends a stream without the zlib
+            // Adler-32 check, so readers take it for cut short: the page and font streams are
+            // written uncompressed, and the pictures' streams get their check before saving.
+            doc.Options.CompressContentStreams = false;
+            doc.Options.NoCompression = true;
             var images = new Dictionary<Image, XImage>();
             foreach (var p in pages)
             {
@@ -97,7 +103,20 @@ namespace DevExpress.XtraReports.UI
                 }
             }
             if (doc.PageCount == 0) doc.AddPage();
+            foreach (var o in doc.Internals.GetAllObjects())
+                if (o is PdfDictionary d && d.Stream != null && d.Elements.GetName("/Filter") == "/FlateDecode") d.Stream.Value = Checked(d.Stream.Value);
             doc.Save(path);
+        }
+
+        /// <summary>The zlib stream z with the Adler-32 check of its inflated data at its end.</summary>
+        static byte[] Checked(byte[] z)
+        {
+            var data = new MemoryStream();
+            using (var inflate = new DeflateStream(new MemoryStream(z, 2, z.Length - 2), CompressionMode.Decompress)) inflate.CopyTo(data);
+            uint a = 1, b = 0;
+            foreach (byte x in data.ToArray()) { a = (a + x) % 65521; b = (b + a) % 65521; }
+            var sum = new[] { (byte)(b >> 8), (byte)b, (byte)(a >> 8), (byte)a };
+            return z.Length > 6 && z.Skip(z.Length - 4).SequenceEqual(sum) ? z : z.Concat(sum).ToArray();
         }
 
         sealed class PdfPainter : IPainter

@@ -62,7 +62,8 @@ namespace DevExpress.XtraReports.UI
                 page.Items.AddRange(b.Items.Select(i => i.Moved(offset)));
                 empty = false;
             }
-            if (empty && Pages.Count > 1) Pages.RemoveAt(Pages.Count - 1); // nothing after the last break
+            // Nothing after the last break; a report with nothing in it has no pages at all.
+            if (empty && (Pages.Count > 1 || body.Count == 0 && head.Count == 0)) Pages.RemoveAt(Pages.Count - 1);
             for (int n = 0; n < Pages.Count; n++)
                 foreach (var it in Pages[n].Items.Where(i => i.Info == PageInfo.NumberOfTotal))
                 {
