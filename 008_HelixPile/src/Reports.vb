@@ -93,7 +93,9 @@ Partial Module Reports
 
             report.ExportOptions.Rtf.ExportMode = RtfExportMode.SingleFilePageByPage
 
-            report.CreateDocument()
+            ' A report whose pages were put together from several (all design sections) already
+            ' has them; creating its document again would keep only its own.
+            If report.Pages.Count = 0 Then report.CreateDocument()
 
             Dim wapp As New Microsoft.Office.Interop.Word.ApplicationClass()
             With wapp.Documents
