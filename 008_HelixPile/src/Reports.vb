@@ -93,7 +93,9 @@ Partial Module Reports
 
             report.ExportOptions.Rtf.ExportMode = RtfExportMode.SingleFilePageByPage
 
-            report.CreateDocument()
+            ' A report whose pages were put together from several (all design sections) already
+            ' has them; creating its document again would keep only its own.
+            If report.Pages.Count = 0 Then report.CreateDocument()
 
             Dim wapp As New Microsoft.Office.Interop.Word.ApplicationClass()
             With wapp.Documents
@@ -106,9 +108,10 @@ Partial Module Reports
                     report2.CreateDocument()
                     report2.Pages.Add(report.Pages(p))
                     report2.PrintingSystem.ContinuousPageNumbering = True
-                    report2.ShowPreviewDialog()
                     Dim name = fileName + p.ToString() + "_tmp.rtf"
                     report2.ExportToRtf(name)
+                    ' Each page's file goes in at the end of the document, as exportToWordSelDS does.
+                    d.Range().Paragraphs.Last.Range.InsertFile(name)
                     System.IO.File.Delete(name)
                 Next
                 d.SaveAs(fileName)
