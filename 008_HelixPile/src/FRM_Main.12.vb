@@ -78,6 +78,18 @@ Partial Public Class FRM_Main
 
     End Sub
 
+    ''' <summary>
+    ''' A new load importer of the tab-delimited file that SAP2000 or ETABS exports, whichever item
+    ''' was clicked; it joins the project if its form is confirmed.
+    ''' </summary>
+    Private Sub BTN_ImportTabFile_Click(sender As Object, e As EventArgs) Handles BTN_ImportSAP2000_TAB.Click, BTN_IMPORT_LOADS_ETABS_TAB.Click
+        Dim ExternalLoadX As New MOD_ExternalLoadImporter.ExternalLoadImporter With {
+            .NAME = "Importer " & Project3D.LoadImports.Count + 1,
+            .TYPE = If(sender Is BTN_ImportSAP2000_TAB, MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_SAP2000_TABFILE, MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_ETABS_TABFILE)
+        }
+        If HandleLoadImporterFormLaunch(ExternalLoadX) Then Project3D.LoadImports.Add(ExternalLoadX)
+    End Sub
+
     Private Sub BTN_ImportDINGO_Click(sender As Object, e As EventArgs) Handles BTN_ImportDingo.Click
 
         Try

@@ -318,6 +318,32 @@ Partial Public Class FRM_Main
 
 #End Region
 
+#Region "Clays"
+
+    ''' <summary>
+    ''' How clays behave in the current stage, or in all stages of the section when the user
+    ''' agrees: drained (UndrainedAnalysis 0), undrained (1) or as each soil is set (2).
+    ''' </summary>
+    Private Sub RBTM_Drained_Click(sender As Object, e As EventArgs) Handles RBTM_Drained_Drained.Click, RBTM_Drained_Undrained.Click, RBTM_Drained_SelectUndrained.Click
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Dim n As Integer = If(sender Is RBTM_Drained_Drained, 0, If(sender Is RBTM_Drained_Undrained, 1, 2))
+        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+        Dim nStageF As Integer = nStage
+        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
+            nStage = 0
+            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
+        End If
+        For I As Integer = nStage To nStageF
+            Project3D.DesignSections(nParent).Stages(I).UndrainedAnalysis = n
+        Next
+        ResetCalculatedDesignSection(Project3D.DesignSections(nParent), False)
+        ExamineAllLinks(nParent, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
+#End Region
+
 #Region "Helical Settings Wall FS"
 
     Private Sub TXT_FS_Bearing_Validated(sender As Object, e As EventArgs) _
@@ -377,7 +403,7 @@ Partial Public Class FRM_Main
             TXT_FS_Bearing.Text = MyBear
         Catch ex As Exception
             Try
-                TXT_FS_Bearing.Text = Project3D.DesignSections(MyID).Stages(ThisStage).FS_Bearing
+                TXT_FS_Bearing.Text = Project3D.DesignSections(MyID).Stages(ThisStage).HelicalSettings.FS_HelicalBearing
             Catch ex2 As Exception
                 TXT_FS_Bearing.Text = 1
             End Try

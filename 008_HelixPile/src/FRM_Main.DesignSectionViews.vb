@@ -51,8 +51,8 @@ Partial Public Class FRM_Main
 
     ''' <summary>
     ''' Shows the settings of section DS (its parent section for the shared ones) and of stage ST
-    ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings.
-    ''' MyTabsAreUpdatingNow keeps the controls' handlers from writing the values back.
+    ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings,
+    ''' the ground and water levels. MyTabsAreUpdatingNow keeps the controls' handlers from writing the values back.
     ''' </summary>
     Friend Sub UpdateNewGUIdesignSection(ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage)
         If DS Is Nothing OrElse ST Is Nothing Then Exit Sub
@@ -74,6 +74,8 @@ Partial Public Class FRM_Main
             RTXT_EQ_Ax.Value = ST.EQ_ax
             RTXT_EQ_Ay.Value = ST.EQ_ay
             RTXT_EQ_Az.Value = ST.EQ_az
+            RTXT_SurfaceEL_EL.Value = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
+            RTXT_Water_Left.Value = ST.Water.Z
         Catch ex As Exception
         Finally
             MyTabsAreUpdatingNow = wasUpdating

@@ -1,0 +1,600 @@
+' Tests of the main window's jobs through its own controls: File Open / Save / Save As, move model,
+' the borings editor and the boring in use, loads from SAP2000 and ETABS tab files, stages, the
+' analysis settings dialog, the water level, plate disturbance, plugging, clay behaviour, country
+' settings, safety factors, p-y tables, program settings and the language list, and the licence
+' form's refusals; then the rules and error paths these rest on.
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports Xunit
+
+Public Class ProgramJobsTests
+
+    ' The main window with the new project open, ready to calculate (axial only, with the start's
+    ' working folders).
+    Private Shared Function Window() As FRM_Main
+        Dim frm = HelixPileTests.MainWindow()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        MOD_DesignSection.ExamineTemporaryFileDirectory()
+        Return frm
+    End Function
+
+    ' The main window with the language list and the program settings as the start sets them up
+    ' (FRM_Main.New: Language\Lang.xml, the result series, then the settings CreateNewProject reads).
+    Private Shared Function WindowWithLanguages() As FRM_Main
+        Dim frm = Window()
+        MOD_Localization.Lang.initialize(ModMain.ParentDirectory)
+        MOD_DesignSection.ResetResultDataSeriesSettings(ModMain.DrawResultsSettings, ModMain.DrawMyResults, 75)
+        Dim list = C(frm, "listLanguages")
+        list.Items.Clear()
+        For Each L In MOD_Localization.Lang.GetLangaugesOrderedById()
+            list.Items.Add(L)
+        Next
+        MOD_Settings.ReadSettingsFromFile(False)
+        Return frm
+    End Function
+
+    ' The section's pile made a helical pile (the new project's anchor has one plate).
+    Private Shared Sub Helical()
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1
+    End Sub
+
+    ' A control of a form by its name (the main window's WithEvents fields are private).
+    Private Shared Function C(f As Object, name As String) As Object
+        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
+    End Function
+
+    ' The current section's ultimate compression capacity after Calculate.
+    Private Shared Function Capacity(frm As FRM_Main) As Double
+        frm.PerformAllCalcs(True)
+        Return Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+    End Function
+
+    ' Leaves a box, as a user tabbing out of it does.
+    Private Shared Sub LeaveBox(box As Object)
+        GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+    End Sub
+
+    ' Mono's file dialog: types the file name in its (editable) name box and presses button.
+    Private Shared Sub PickFile(f As Form, file As String, button As String)
+        Dim all As New List(Of Control) From {f}
+        For i = 0 To Integer.MaxValue
+            If i >= all.Count Then Exit For
+            all.AddRange(all(i).Controls.Cast(Of Control))
+        Next
+        all.OfType(Of ComboBox).Last(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+        HelixPileTests.Press(f, button)
+    End Sub
+
+    ' The text of a message box.
+    Private Shared Function MessageText(f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+    End Function
+
+    Private Shared Function TempFile(ext As String) As String
+        Return Path.Combine(Path.GetTempPath(), "i28_" & Guid.NewGuid().ToString("N") & ext)
+    End Function
+
+    <Fact>
+    Public Sub SaveAsThenOpenFromTheFileMenuBringsTheProjectBack()
+        Dim frm = Window()
+        Dim file = TempFile(".HELX")
+        Try
+            Project3D.DesignSections(0).Name = "Pier 7"
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_SaveAs")), Sub(f) PickFile(f, file, "Save"))
+            Assert.True(IO.File.Exists(file))
+            Assert.EndsWith(file, frm.Text)
+            Project3D.DesignSections(0).Name = "changed"
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Open")), Sub(f) PickFile(f, file, "Open"))
+            Assert.Equal("Pier 7", Project3D.DesignSections(0).Name)
+            Assert.EndsWith(file, frm.Text)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsksForANameOnlyUntilTheProjectHasOne()
+        Dim frm = Window()
+        Dim file = TempFile(".HELX")
+        Dim asked As Integer = 0
+        Try
+            MOD_DesignSection.MyProjectFilename = ""
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")), Sub(f)
+                                                                                  asked += 1
+                                                                                  PickFile(f, file, "Save")
+                                                                              End Sub)
+            Assert.Equal(1, asked)
+            Assert.Equal(file, MOD_DesignSection.MyProjectFilename)
+            Project3D.DesignSections(0).Name = "saved again"
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")), Sub(f)
+                                                                                  asked += 1
+                                                                                  HelixPileTests.Press(f, "Cancel")
+                                                                              End Sub)
+            Assert.Equal(1, asked)
+            Assert.Contains("saved again", IO.File.ReadAllText(file))
+        Finally
+            MOD_DesignSection.MyProjectFilename = ""
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MoveModelElevationMovesSurfaceWaterAndPile()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        Dim water As Double = DS.Stages(0).Water.Z
+        Dim pile As Double = DS.PileSupports(0).MyPile.Z
+        Dim boring As Double = Project3D.Borings(1).MyLayers(1).EL
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_MoveModel")),
+            Sub(f)
+                If TypeOf f Is FRM_LEVEL Then
+                    DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    Assert.Contains("READJUST ALL COORDINATES BY 5", MessageText(f))
+                    HelixPileTests.Press(f, "OK")
+                End If
+            End Sub)
+        Assert.Equal(5.0, DS.Stages(0).SurfaceL(0).Y)
+        Assert.Equal(water + 5, DS.Stages(0).Water.Z)
+        Assert.Equal(pile + 5, DS.PileSupports(0).MyPile.Z)
+        ' The section's boring moves with it (its soil layers are among the items moved by default).
+        Assert.Equal(boring + 5, Project3D.Borings(1).MyLayers(1).EL)
+        Assert.Equal(CDec(water + 5), C(frm, "RTXT_Water_Left").Value)
+    End Sub
+
+    <Fact>
+    Public Sub MoveModelCancelledAtTheWarningMovesNothing()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        Dim water As Double = DS.Stages(0).Water.Z
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_MoveModel")),
+            Sub(f)
+                If TypeOf f Is FRM_LEVEL Then
+                    DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    HelixPileTests.Press(f, "Cancel")
+                End If
+            End Sub)
+        Assert.Equal(0.0, DS.Stages(0).SurfaceL(0).Y)
+        Assert.Equal(water, DS.Stages(0).Water.Z)
+    End Sub
+
+    <Fact>
+    Public Sub BoringEditorAddsALayerAndASecondBoringThatTheSectionCanUse()
+        Dim frm = Window()
+        Dim layers As Integer = Project3D.Borings(1).MyLayers.Count
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_EditBoring2")),
+            Sub(f)
+                Dim d = DirectCast(f, LayerData)
+                HelixPileTests.ClickOn(d.BTN_AddLayer)
+                HelixPileTests.ClickOn(d.BTN_AddBoring)
+                HelixPileTests.Press(d, "OK")
+            End Sub)
+        Assert.Equal(layers + 1, Project3D.Borings(1).MyLayers.Count)
+        ' The new layer starts 10 ft below the lowest one, with its soil.
+        Dim B = Project3D.Borings(1).MyLayers
+        Assert.Equal(B(B.Count - 2).EL - 10, B(B.Count - 1).EL)
+        Assert.Equal(B(B.Count - 2).LayerIndx, B(B.Count - 1).LayerIndx)
+        Assert.Equal(3, Project3D.Borings.Count)
+        Dim list = C(frm, "ListBoringDS")
+        Assert.Equal(2, list.Items.Count)
+        list.SelectedIndex = 1
+        Assert.Equal(2, Project3D.DesignSections(0).BoringIndex)
+    End Sub
+
+    <Fact>
+    Public Sub BoringLayerWithoutASoilIsRefused()
+        Dim frm = Window()
+        Dim layers As Integer = Project3D.Borings(1).MyLayers.Count
+        Dim warned As String = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_EditBoring2")),
+            Sub(f)
+                If TypeOf f Is LayerData Then
+                    Dim d = DirectCast(f, LayerData)
+                    d.DGV_Layers.Rows.Add(-50, Nothing, 1, "")
+                    HelixPileTests.Press(d, "OK")
+                    If d.Visible Then HelixPileTests.Press(d, "Cancel")
+                Else
+                    warned = MessageText(f)
+                    HelixPileTests.Press(f, "OK")
+                End If
+            End Sub)
+        Assert.Contains("Select a soil", warned)
+        Assert.Equal(layers, Project3D.Borings(1).MyLayers.Count)
+    End Sub
+
+    ' A tab-delimited joint reaction table as SAP2000 exports it: a title line, the header, the units.
+    Private Const SapTable As String =
+        "TABLE:  Joint Reactions" & vbLf &
+        "Joint" & vbTab & "OutputCase" & vbTab & "CaseType" & vbTab & "F1" & vbTab & "F2" & vbTab & "F3" & vbTab & "M1" & vbTab & "M2" & vbTab & "M3" & vbLf &
+        "Text" & vbTab & "Text" & vbTab & "Text" & vbTab & "Kip" & vbTab & "Kip" & vbTab & "Kip" & vbTab & "Kip-ft" & vbTab & "Kip-ft" & vbTab & "Kip-ft" & vbLf &
+        "3507" & vbTab & "DEAD" & vbTab & "LinStatic" & vbTab & "1.5" & vbTab & "2" & vbTab & "80" & vbTab & "3" & vbTab & "0" & vbTab & "0" & vbLf &
+        "3507" & vbTab & "LIVE" & vbTab & "LinStatic" & vbTab & "0.5" & vbTab & "1" & vbTab & "40" & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbLf &
+        "3508" & vbTab & "DEAD" & vbTab & "LinStatic" & vbTab & "0" & vbTab & "0" & vbTab & "60" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbLf &
+        "3508" & vbTab & "LIVE" & vbTab & "LinStatic" & vbTab & "0" & vbTab & "0" & vbTab & "30" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbLf
+
+    ' Runs a tab-file import item: the importer form reads the file (Import), OK, then the answer
+    ' to "Import loads to design sections?".
+    Private Shared Sub ImportTabFile(frm As FRM_Main, item As String, file As String, toSections As String)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, item)),
+            Sub(f)
+                If TypeOf f Is FRM_ExternalLoadImporter Then
+                    Dim d = DirectCast(f, FRM_ExternalLoadImporter)
+                    d.TXT_FILENAME.Text = file
+                    HelixPileTests.ClickOn(d.BTN_IMPORT)
+                    HelixPileTests.Press(d, "OK")
+                Else
+                    HelixPileTests.Press(f, toSections)
+                End If
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Sap2000TabFileLoadsBecomeSectionsWithAStagePerCase()
+        Dim frm = Window()
+        Dim file = TempFile(".TXT")
+        IO.File.WriteAllText(file, SapTable)
+        Try
+            ImportTabFile(frm, "BTN_ImportSAP2000_TAB", file, "Yes")
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.Equal(MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_SAP2000_TABFILE, Project3D.LoadImports.Single().TYPE)
+        ' Joint 3507 takes the new project's section, joint 3508 a new one; the pile carries the
+        ' joint's load, one value per case and a stage named after each case.
+        Assert.Equal(2, Project3D.DesignSections.Length)
+        Dim DS = Project3D.DesignSections(0)
+        Assert.Equal("Joint 3507", DS.Name)
+        Assert.Equal("Joint 3508", Project3D.DesignSections(1).Name)
+        Dim L = DS.PileSupports(0).MyLoads.MyLoads.Single()
+        Assert.Equal(80.0, L.VAL(0).FZ)
+        Assert.Equal(40.0, L.VAL(1).FZ)
+        Assert.Equal(3.0, L.VAL(0).Mxx)
+        Assert.Equal({"DEAD", "LIVE"}, DS.Stages.Select(Function(s) s.Name).ToArray())
+        Assert.Equal(30.0, Project3D.DesignSections(1).PileSupports(0).MyLoads.MyLoads.Single().VAL(1).FZ)
+    End Sub
+
+    <Fact>
+    Public Sub EtabsTabFileLoadsAreConvertedToProjectUnitsAndKeptWhenNotImported()
+        ' ETABS tables name the joint in the second column and give the units under the values:
+        ' kN and kN-m into the new project's kips and kip-ft.
+        Dim frm = Window()
+        Dim file = TempFile(".TXT")
+        IO.File.WriteAllText(file,
+            "TABLE:  Joint Reactions" & vbLf &
+            "Story" & vbTab & "Joint" & vbTab & "Output Case" & vbTab & "Case Type" & vbTab & "FX" & vbTab & "FY" & vbTab & "FZ" & vbTab & "MX" & vbTab & "MY" & vbTab & "MZ" & vbLf &
+            "" & vbTab & "" & vbTab & "" & vbTab & "" & vbTab & "kN" & vbTab & "kN" & vbTab & "kN" & vbTab & "kN-m" & vbTab & "kN-m" & vbTab & "kN-m" & vbLf &
+            "Base" & vbTab & "12" & vbTab & "DEAD" & vbTab & "LinStatic" & vbTab & "0" & vbTab & "0" & vbTab & "100" & vbTab & "10" & vbTab & "0" & vbTab & "0" & vbLf)
+        Dim loads = Project3D.DesignSections(0).PileSupports(0).MyLoads.MyLoads.Count
+        Try
+            ImportTabFile(frm, "BTN_IMPORT_LOADS_ETABS_TAB", file, "No")
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Dim o = Project3D.LoadImports.Single()
+        Assert.Equal(MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_ETABS_TABFILE, o.TYPE)
+        Assert.Equal("12", o.Items.Single().JointName)
+        Dim v = o.Items.Single().MyLoad.VAL.Single()
+        Assert.Equal(22.5, v.FZ, 1)   ' 100 kN
+        Assert.Equal(7.4, v.Mxx, 1)   ' 10 kN-m
+        Assert.Equal("DEAD", v.OutputCase)
+        ' Not imported to the design sections: the section keeps its own loads.
+        Assert.Equal(1, Project3D.DesignSections.Length)
+        Assert.Equal(loads, Project3D.DesignSections(0).PileSupports(0).MyLoads.MyLoads.Count)
+    End Sub
+
+    <Fact>
+    Public Sub StagesAreAddedCopiedAndDeletedFromTheRibbon()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        Assert.Equal(2, DS.Stages.Count)
+        Assert.Equal(1, DS.StageCur) ' the new stage is the current one
+        ' Copy stage 0 (with its water level) onto stage 1.
+        DS.Stages(0).Water.Z = -7
+        DS.StageCur = 0
+        HelixPileTests.ClickOn(C(frm, "BTN_Stage_Copy"))
+        DS.StageCur = 1
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Paste")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        Assert.Equal(-7.0, DS.Stages(1).Water.Z)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        Assert.Equal(1, DS.Stages.Count)
+        Assert.Equal(0, DS.StageCur)
+    End Sub
+
+    <Fact>
+    Public Sub StageDeleteAnsweredNoKeepsTheStages()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "No"))
+        Assert.Equal(2, DS.Stages.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AnalysisSettingsDialogWritesTheStageAndTheCalculationUsesIt()
+        Dim frm = Window()
+        Helical()
+        Dim before As Double = Capacity(frm)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+            Sub(f)
+                If TypeOf f Is FRM_HelicalAnalysisSettings Then
+                    HelixPileTests.ClickOn(DirectCast(f, FRM_HelicalAnalysisSettings).CHK_IncludeShaftFriction)
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    HelixPileTests.Press(f, "OK") ' the results are reset
+                End If
+            End Sub)
+        Assert.True(Project3D.DesignSections(0).Stages(0).HelicalSettings.IncludeShaftFriction)
+        ' The shaft adds its friction to the plate's capacity.
+        Assert.True(Capacity(frm) > before)
+    End Sub
+
+    <Fact>
+    Public Sub AnalysisSettingsForOneStageOrCancelledLeaveTheOthers()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+            Sub(f)
+                Dim d = DirectCast(f, FRM_HelicalAnalysisSettings)
+                HelixPileTests.ClickOn(d.CHK_IncludeShaftFriction)
+                HelixPileTests.Press(d, "Cancel")
+            End Sub)
+        Assert.False(DS.Stages(0).HelicalSettings.IncludeShaftFriction)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+            Sub(f)
+                Dim d = DirectCast(f, FRM_HelicalAnalysisSettings)
+                HelixPileTests.ClickOn(d.CHK_IncludeShaftFriction)
+                d.CHK_ALLSTAGES.Checked = False
+                HelixPileTests.Press(d, "OK")
+            End Sub)
+        ' Only the current stage, the new one.
+        Assert.True(DS.Stages(1).HelicalSettings.IncludeShaftFriction)
+        Assert.False(DS.Stages(0).HelicalSettings.IncludeShaftFriction)
+    End Sub
+
+    <Fact>
+    Public Sub WaterLevelBoxShowsTheStageAndSetsIt()
+        Dim frm = Window()
+        Dim ST = Project3D.DesignSections(0).Stages(0)
+        Dim box = C(frm, "RTXT_Water_Left")
+        ' The box shows the open project's level.
+        Assert.Equal(CDec(ST.Water.Z), box.Value)
+        Dim before As Double = Capacity(frm)
+        box.Value = 0D
+        Assert.Equal(0.0, ST.Water.Z)
+        Assert.Equal(0.0, ST.Water.Zexc)
+        ' Water up to the surface lowers the effective stress, so the capacity of the sand.
+        Assert.True(Capacity(frm) < before)
+    End Sub
+
+    <Fact>
+    Public Sub WaterOptionsDialogSetsTheLevelThatTheBoxThenShows()
+        Dim frm = Window()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "btnWater")),
+            Sub(f)
+                Dim d = DirectCast(f, WaterData)
+                d.TXBhydrostaticWater.Text = "-8"
+                HelixPileTests.Press(d, "OK")
+            End Sub)
+        Assert.Equal(-8.0, Project3D.DesignSections(0).Stages(0).Water.Z)
+        Assert.Equal(-8D, C(frm, "RTXT_Water_Left").Value)
+    End Sub
+
+    <Fact>
+    Public Sub DisturbanceToggleAndPlateFactorsScaleThePlateCapacity()
+        Dim frm = Window()
+        Helical()
+        Dim before As Double = Capacity(frm)
+        HelixPileTests.ClickOn(C(frm, "TOG_ConsideDisturbance"))
+        Assert.True(Project3D.DesignSections(0).Stages(0).HelicalSettings.ConsiderDisturbanceEffects)
+        ' The pile's one plate is the lead plate, whose default factor is 1.
+        Assert.Equal(before, Capacity(frm), 6)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_DistrurbFactors2")),
+            Sub(f)
+                Dim d = DirectCast(f, FRM_PlateDistrurbanceEffectsvb)
+                d.DGV.Item(0, 0).Value = "0.5"
+                HelixPileTests.Press(d, "OK")
+            End Sub)
+        Assert.Equal(0.5, MOD_Helical.PlateInstallationDisturb.m(0))
+        Assert.Equal(before / 2, Capacity(frm), 6)
+    End Sub
+
+    <Fact>
+    Public Sub PluggingSettingsGoToTheStageOnOkOnly()
+        Dim frm = Window()
+        Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
+        Dim method As Integer = H.PlugAnalysisMethod
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PilePlugging")),
+            Sub(f)
+                DirectCast(f, FRM_PilePlugging).CBX_ANALYSIS.SelectedIndex = 2
+                HelixPileTests.Press(f, "Cancel")
+            End Sub)
+        Assert.Equal(method, H.PlugAnalysisMethod)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PilePlugging")),
+            Sub(f)
+                DirectCast(f, FRM_PilePlugging).CBX_ANALYSIS.SelectedIndex = 2
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(2, H.PlugAnalysisMethod)
+    End Sub
+
+    <Fact>
+    Public Sub ClayItemsSetHowTheStageTreatsClays()
+        Dim frm = Window()
+        ' The boring's soil made a clay with an undrained strength well below its drained one.
+        Dim soil = Project3D.Soils(Project3D.Borings(1).MyLayers(1).LayerIndx)
+        soil.SoilType = 1 : soil.c = 0.5 : soil.Su = 0.2
+        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Drained"))
+        Assert.Equal(0, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
+        Dim drained As Double = Capacity(frm)
+        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Undrained"))
+        Assert.Equal(1, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
+        Assert.False(Project3D.DesignSections(0).IsCalculated)
+        Assert.True(Capacity(frm) < drained)
+        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_SelectUndrained"))
+        Assert.Equal(2, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
+    End Sub
+
+    <Fact>
+    Public Sub ClayItemAppliesToAllStagesOnlyWhenTheUserAgrees()
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Undrained")), Sub(f) HelixPileTests.Press(f, "No"))
+        ' Only the current stage, the new one.
+        Assert.Equal({2, 1}, DS.Stages.Select(Function(s) s.UndrainedAnalysis).ToArray())
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Drained")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        Assert.Equal({0, 0}, DS.Stages.Select(Function(s) s.UndrainedAnalysis).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GeneralSettingsApplyTheCountryAndKeepItAsTheDefault()
+        Dim frm = Window()
+        ' The code modes of each country, as FRM_Main.New sets them up.
+        GetType(FRM_Main).GetMethod("SetCodeModesTemp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        Dim file = ModMain.FullTemporaryFilesDirectory & "Settings\CountrySettings.TXT"
+        Dim kept As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_StartSettings")),
+                Sub(f)
+                    If TypeOf f Is FRM_StartSettings Then
+                        DirectCast(f, FRM_StartSettings).TOG_EC7.Pressed = True
+                        HelixPileTests.Press(f, "OK")
+                    Else
+                        HelixPileTests.Press(f, "Yes")
+                    End If
+                End Sub)
+            ' Europe: European member sizes, and the start reads the country back from the file.
+            Assert.Equal(2, Project3D.DesignSections(0).SizeStandard)
+            Assert.Equal("2", IO.File.ReadAllText(file).Trim())
+        Finally
+            If kept Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, kept)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SafetyFactorBoxesDivideTheCapacity()
+        Dim frm = Window()
+        Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
+        Dim box = C(frm, "TXT_FS_Shaft")
+        box.Text = "3"
+        LeaveBox(box)
+        Assert.Equal(3.0, H.FS_HelicalShaft)
+        ' The new project's pile (not helical) carries its load on the shaft.
+        Capacity(frm)
+        Dim R = Project3D.DesignSections(0).PileSupports(0).MyRes
+        Assert.Equal(R.PultGEO(0) / 3, R.PallGEO(0), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SafetyFactorBelowOneOrNotANumberIsNotTaken()
+        Dim frm = Window()
+        Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
+        Dim box = C(frm, "TXT_FS_Bearing")
+        box.Text = "0.5"
+        LeaveBox(box)
+        Assert.Equal(1.0, H.FS_HelicalBearing)
+        Assert.Equal("1", box.Text)
+        box.Text = "two"
+        LeaveBox(box)
+        Assert.Equal(1.0, H.FS_HelicalBearing)
+        Assert.Equal("1", box.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PyTableShowsTheCalculatedResponse()
+        Dim frm = Window()
+        Project3D.DesignSections(0).Stages(0).HelicalSettings.PerformSettlementAnalysis = True
+        Capacity(frm)
+        Dim PY = Project3D.DesignSections(0).PileSupports(0).MyRes.PYresponse(0)
+        Dim rows As Integer = -1
+        Dim first As Object = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PY_Table")),
+            Sub(f)
+                Dim d = DirectCast(f, FRM_PY_Tables)
+                rows = d.DGV_Py.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
+                first = d.DGV_Py.Item(1, rows - 1).Value
+                d.Close()
+            End Sub)
+        Assert.True(PY.y.Length > 1)
+        Assert.Equal(PY.y.Length, rows)
+        Assert.Equal(Math.Round(PY.y(PY.y.Length - 1), Project3D.GeneralInfo.RoundDX), CDbl(first))
+    End Sub
+
+    <Fact>
+    Public Sub ProgramSettingsSetTheDefaultsAndTheAutosave()
+        Dim frm = WindowWithLanguages()
+        Dim company = ModMain.DefaultCompany, autoSave = ModMain.AutoSave, time = ModMain.AutoSaveTime
+        Dim file = MOD_Settings.settingsPath
+        Dim kept As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "btnSettings")),
+                Sub(f)
+                    Dim d = DirectCast(f, FRM_Settings)
+                    d.TXT_Company.Text = "Acme Foundations"
+                    d.CHK_AutoSave.Checked = True
+                    d.NUM_AutoSaveTime.Value = 10
+                    HelixPileTests.Press(d, "OK")
+                End Sub)
+            Assert.Equal("Acme Foundations", ModMain.DefaultCompany)
+            Dim timer = DirectCast(C(frm, "autosaveTimer"), Timer)
+            Assert.True(timer.Enabled)
+            Assert.Equal(600000, timer.Interval)
+            timer.Enabled = False
+        Finally
+            ModMain.DefaultCompany = company : ModMain.AutoSave = autoSave : ModMain.AutoSaveTime = time
+            If kept Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, kept)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LanguageListSetsTheLanguageAndKeepsTheTitle()
+        Dim frm = WindowWithLanguages()
+        Dim list = C(frm, "listLanguages")
+        ' Language\Lang.xml ships English only.
+        Assert.Equal(1, CInt(list.Items.Count))
+        ModMain.LangNumber = 5
+        ' Its last step reads the report strings from Language\ beside the running exe, which here
+        ' is the test runner.
+        Dim ex = Record.Exception(Sub() list.SelectedIndex = 0)
+        Assert.True(ex Is Nothing OrElse TypeOf ex Is DirectoryNotFoundException, CStr(If(ex Is Nothing, "", ex.ToString())))
+        Assert.Equal(0, ModMain.LangNumber)
+        ' The title is the language's title of the window, the version and the project, once.
+        Assert.StartsWith("HelixPile 2026 (", frm.Text)
+        Assert.EndsWith("): New Project", frm.Text)
+        Assert.Single(frm.Text.Split("("c).Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceFormRefusesWithoutADongle()
+        Dim said As New List(Of String)
+        Dim status As String = Nothing
+        Dim form As FRM_Marks = Nothing
+        Dim helicals As Boolean = ModMain.VersionEnableHelicals
+        HelixPileTests.WithDialogs(Sub() form = New FRM_Marks(),
+            Sub(f)
+                If TypeOf f Is FRM_Marks Then
+                    Dim d = DirectCast(f, FRM_Marks)
+                    status = d.TXT_Status.Text
+                    HelixPileTests.ClickOn(d.BTN_Check_MainLicense)
+                    HelixPileTests.ClickOn(d.BTN_CheckModule1)
+                    d.Close()
+                Else
+                    said.Add(MessageText(f))
+                    HelixPileTests.Press(f, "OK")
+                End If
+            End Sub)
+        Dim refused As Boolean = ModMain.VersionEnableHelicals
+        ModMain.VersionEnableHelicals = helicals
+        Assert.Equal({"USB key does not match software", "Helical piles is not active"}, said.ToArray())
+        Assert.False(refused)
+        Assert.False(String.IsNullOrEmpty(status))
+    End Sub
+End Class
