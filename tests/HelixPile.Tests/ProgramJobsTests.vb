@@ -239,12 +239,14 @@ Public Class ProgramJobsTests
         Dim frm = Window()
         Dim file = TempFile(".TXT")
         IO.File.WriteAllText(file, SapTable)
+        Dim importers As Integer = Project3D.LoadImports.Count
         Try
             ImportTabFile(frm, "BTN_ImportSAP2000_TAB", file, "Yes")
         Finally
             IO.File.Delete(file)
         End Try
-        Assert.Equal(MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_SAP2000_TABFILE, Project3D.LoadImports.Single().TYPE)
+        Assert.Equal(importers + 1, Project3D.LoadImports.Count)
+        Assert.Equal(MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_SAP2000_TABFILE, Project3D.LoadImports.Last().TYPE)
         ' Joint 3507 takes the new project's section, joint 3508 a new one; the pile carries the
         ' joint's load, one value per case and a stage named after each case.
         Assert.Equal(2, Project3D.DesignSections.Length)
@@ -271,12 +273,14 @@ Public Class ProgramJobsTests
             "" & vbTab & "" & vbTab & "" & vbTab & "" & vbTab & "kN" & vbTab & "kN" & vbTab & "kN" & vbTab & "kN-m" & vbTab & "kN-m" & vbTab & "kN-m" & vbLf &
             "Base" & vbTab & "12" & vbTab & "DEAD" & vbTab & "LinStatic" & vbTab & "0" & vbTab & "0" & vbTab & "100" & vbTab & "10" & vbTab & "0" & vbTab & "0" & vbLf)
         Dim loads = Project3D.DesignSections(0).PileSupports(0).MyLoads.MyLoads.Count
+        Dim importers As Integer = Project3D.LoadImports.Count
         Try
             ImportTabFile(frm, "BTN_IMPORT_LOADS_ETABS_TAB", file, "No")
         Finally
             IO.File.Delete(file)
         End Try
-        Dim o = Project3D.LoadImports.Single()
+        Assert.Equal(importers + 1, Project3D.LoadImports.Count)
+        Dim o = Project3D.LoadImports.Last()
         Assert.Equal(MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_ETABS_TABFILE, o.TYPE)
         Assert.Equal("12", o.Items.Single().JointName)
         Dim v = o.Items.Single().MyLoad.VAL.Single()
