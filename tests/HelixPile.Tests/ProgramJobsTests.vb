@@ -1,8 +1,8 @@
 ' Tests of the main window's jobs through its own controls: File Open / Save / Save As, move model,
 ' the borings editor and the boring in use, loads from SAP2000 and ETABS tab files, stages, the
 ' analysis settings dialog, the water level, plate disturbance, plugging, clay behaviour, country
-' settings, safety factors, p-y tables, program settings and the language list, and the licence
-' form's refusals; then the rules and error paths these rest on.
+' settings, safety factors, p-y tables, program settings and the language list, and the refusals
+' of the licence form and of the start's licence check; then the rules and error paths these rest on.
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -600,5 +600,23 @@ Public Class ProgramJobsTests
         Assert.Equal({"USB key does not match software", "Helical piles is not active"}, said.ToArray())
         Assert.False(refused)
         Assert.False(String.IsNullOrEmpty(status))
+    End Sub
+
+    <Fact>
+    Public Sub StartLicenceCheckIsRefusedByTheLicenceServer()
+        ' The check FRM_Main.New runs (the licence server's stand-in refuses every login).
+        Window()
+        Dim said As New List(Of String)
+        Dim granted As Boolean = True
+        Dim node As Object = "not run"
+        HelixPileTests.WithDialogs(Sub() node = MOD_DeepCalculator.InitialStructuralCodeSettings(0, "", MOD_ScratchWriter.AppLog, granted),
+            Sub(f)
+                said.Add(f.Text & ": " & MessageText(f))
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Null(node)
+        Assert.False(granted)
+        Assert.Contains("License Error", said.First())
+        Assert.Contains("License not found", said.Last())
     End Sub
 End Class
