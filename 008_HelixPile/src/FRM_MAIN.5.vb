@@ -447,6 +447,23 @@ Partial Public Class FRM_Main
         Me.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The wave pressure settings (FRM_WaveOptions) and the water stream and flood settings
+    ''' (FRM_FloodAnalysisSettings) of the current section's parent, opened on the current stage.
+    ''' </summary>
+    Private Sub BTN_WaveOptions_Click(sender As Object, e As EventArgs) Handles BTN_WaveOptions.Click, BTN_FloodAnalysisSettings.Click
+        Dim nDS As Integer = MOD_DesignSection.GetMyDSparent(Project3D.DesignSections, nDesignSection)
+        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
+        If sender Is BTN_WaveOptions Then
+            If Not New FRM_WaveOptions(nDS, 0, nStage).GetVals Then Exit Sub
+        Else
+            If Not New FRM_FloodAnalysisSettings(Project3D.DesignSections(nDS), 0, nStage).GetVals Then Exit Sub
+        End If
+        ResetCalculatedDesignSection(Project3D.DesignSections(nDS), False)
+        ExamineAllLinks(nDS, Project3D.DesignSections)
+        refreshViews()
+    End Sub
+
 
 #End Region
 

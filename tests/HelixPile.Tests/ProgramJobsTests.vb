@@ -1,8 +1,9 @@
 ' Tests of the main window's jobs through its own controls: File Open / Save / Save As, move model,
 ' the borings editor and the boring in use, loads from SAP2000 and ETABS tab files, stages, the
-' analysis settings dialog, the water level, plate disturbance, plugging, clay behaviour, country
-' settings, safety factors, p-y tables, program settings and the language list, and the refusals
-' of the licence form and of the start's licence check; then the rules and error paths these rest on.
+' analysis settings dialog, the water level, wave and flood settings, plate disturbance, plugging,
+' clay behaviour, country settings, safety factors, p-y tables, program settings and the language
+' list, and the refusals of the licence form and of the start's licence check; then the rules and
+' error paths these rest on.
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -389,6 +390,24 @@ Public Class ProgramJobsTests
             End Sub)
         Assert.Equal(-8.0, Project3D.DesignSections(0).Stages(0).Water.Z)
         Assert.Equal(-8D, C(frm, "RTXT_Water_Left").Value)
+    End Sub
+
+    <Fact>
+    Public Sub WaveAndFloodSettingsGoToTheCurrentStage()
+        Dim frm = Window()
+        Dim ST = Project3D.DesignSections(0).Stages(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_WaveOptions")),
+            Sub(f)
+                DirectCast(f, FRM_WaveOptions).TXT_H1_3.Text = "4"
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(4.0, ST.WaveSettings.H1_3)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_FloodAnalysisSettings")),
+            Sub(f)
+                DirectCast(f, FRM_FloodAnalysisSettings).CBX_CalcMode.SelectedIndex = 1 ' ASCE/SEI 7-22
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(1, ST.FloodSettings.CalculationMode)
     End Sub
 
     <Fact>
