@@ -52,7 +52,8 @@ Partial Public Class FRM_Main
     ''' <summary>
     ''' Shows the settings of section DS (its parent section for the shared ones) and of stage ST
     ''' in the ribbon: analysis mode toggles, pile analysis profiles, torque and seismic settings,
-    ''' the ground and water levels. MyTabsAreUpdatingNow keeps the controls' handlers from writing the values back.
+    ''' the ground and water levels. MyTabsAreUpdatingNow keeps the controls' handlers from writing
+    ''' the values back.
     ''' </summary>
     Friend Sub UpdateNewGUIdesignSection(ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage)
         If DS Is Nothing OrElse ST Is Nothing Then Exit Sub
