@@ -103,17 +103,19 @@ Public Class ProgramJobsTests
         Dim asked As Integer = 0
         Try
             MOD_DesignSection.MyProjectFilename = ""
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")), Sub(f)
-                                                                                  asked += 1
-                                                                                  PickFile(f, file, "Save")
-                                                                              End Sub)
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")),
+                Sub(f)
+                    asked += 1
+                    PickFile(f, file, "Save")
+                End Sub)
             Assert.Equal(1, asked)
             Assert.Equal(file, MOD_DesignSection.MyProjectFilename)
             Project3D.DesignSections(0).Name = "saved again"
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")), Sub(f)
-                                                                                  asked += 1
-                                                                                  HelixPileTests.Press(f, "Cancel")
-                                                                              End Sub)
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")),
+                Sub(f)
+                    asked += 1
+                    HelixPileTests.Press(f, "Cancel")
+                End Sub)
             Assert.Equal(1, asked)
             Assert.Contains("saved again", IO.File.ReadAllText(file))
         Finally
@@ -129,16 +131,17 @@ Public Class ProgramJobsTests
         Dim water As Double = DS.Stages(0).Water.Z
         Dim pile As Double = DS.PileSupports(0).MyPile.Z
         Dim boring As Double = Project3D.Borings(1).MyLayers(1).EL
+        Dim warned As String = Nothing
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_MoveModel")),
             Sub(f)
                 If TypeOf f Is FRM_LEVEL Then
                     DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
-                    HelixPileTests.Press(f, "OK")
                 Else
-                    Assert.Contains("READJUST ALL COORDINATES BY 5", MessageText(f))
-                    HelixPileTests.Press(f, "OK")
+                    warned = MessageText(f)
                 End If
+                HelixPileTests.Press(f, "OK")
             End Sub)
+        Assert.Contains("READJUST ALL COORDINATES BY 5", warned)
         Assert.Equal(5.0, DS.Stages(0).SurfaceL(0).Y)
         Assert.Equal(water + 5, DS.Stages(0).Water.Z)
         Assert.Equal(pile + 5, DS.PileSupports(0).MyPile.Z)
