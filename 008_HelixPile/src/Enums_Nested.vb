@@ -111,13 +111,15 @@ Partial Module MOD_ConcreteSections
     Public Enum EnumSectionType
         Circular = 0
     End Enum
+    ' The ConcreteSection.Type codes: 0 rectangular, 4 circular, 7 concrete in a steel tube, 8
+    ' octagonal, 9 steel section, 10 timber (Section_Type_Timber).
     Public Enum SecType
-        CircularConcrete = 0
-        RectangularConcrete = 1
-        CircularhollowConcrete = 2
-        OctagonalConcrete = 3
-        VariableThicknessCircularPipe = 4
-        Timber = 5
+        CircularConcrete = 4
+        RectangularConcrete = 0
+        CircularhollowConcrete = 7
+        OctagonalConcrete = 8
+        VariableThicknessCircularPipe = 9
+        Timber = 10
     End Enum
 End Module
 Partial Module MOD_DesignSectionTagManager
