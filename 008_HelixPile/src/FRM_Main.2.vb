@@ -383,9 +383,9 @@ Partial Public Class FRM_Main
 
                 Call SaveProject()
                 Dim LastBS As Integer
-                ' The backup takes the name after the last backslash, so "C:\Jobs\Site A.HELX" is
-                ' copied to BackUp_Directory as "Site A.HELX" and replaces any earlier backup.
-                LastBS = MyProjectFilename.LastIndexOf("\")
+                ' The backup takes the name after the last backslash or slash, so "C:\Jobs\Site A.HELX"
+                ' is copied to BackUp_Directory as "Site A.HELX" and replaces any earlier backup.
+                LastBS = MyProjectFilename.LastIndexOfAny({"\"c, "/"c})
                 MyMsg = MyProjectFilename.Substring(LastBS + 1, MyProjectFilename.Length - LastBS - 1)
                 MyMsg = BackUp_Directory + MyMsg
                 My.Computer.FileSystem.CopyFile(MyProjectFilename, MyMsg, True)
