@@ -326,6 +326,45 @@ Partial Public Class FRM_HelicalWizard
         End If
     End Sub
 
+    Private Sub BTN_SPT_Click(sender As Object, e As EventArgs) Handles BTN_SPT.Click
+        Dim i = CBX_SPTS.SelectedIndex
+        If New FRM_SPT(nDesignSection, 0).GetValues Then
+            ResetALLDesignSections(DesignSections())
+            FRM_Main.Update_SPTListElegant(CBX_SPTS, Project3D.SPT_Records)
+            CBX_SPTS.SelectedIndex = Math.Min(Math.Max(i, 0), CBX_SPTS.Items.Count - 1)
+        End If
+    End Sub
+
+    Private Sub BTN_BORINGS_Click(sender As Object, e As EventArgs) Handles BTN_BORINGS.Click
+        ' The boring editor opens on the chosen boring (row n is boring n + 1) and writes back on OK.
+        Dim i = CBX_Borings.SelectedIndex
+        Dim F As New LayerData(i + 1, nDesignSection, True, True)
+        F.Dispose()
+        FRM_Main.Update_BoringListElegant(CBX_Borings, Project3D.Borings)
+        CBX_Borings.SelectedIndex = Math.Min(i, CBX_Borings.Items.Count - 1)
+    End Sub
+
+    Private Sub BTN_EDIT_SOIL_TYPES_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_SOIL_TYPES.Click
+        Dim F As New SoilData(nDesignSection, 1, False)
+        F.ShowDialog()
+    End Sub
+
+    Private Sub BTN_SEC_Edit_Click(sender As Object, e As EventArgs) Handles BTN_SEC_Edit.Click
+        ' The section editor works on the project's sections, so the wizard's copies go there first
+        ' and come back as edited.
+        Dim i = CBX_PILE_SECTION.SelectedIndex
+        MOD_Helical.Helical_Anchor.Copy(Htemp, Project3D.HelicalAnchors)
+        Dim F As New FRM_Helical(i, nDesignSection)
+        MOD_Helical.Helical_Anchor.Copy(Project3D.HelicalAnchors, Htemp)
+        CBX_PILE_SECTION.Items.Clear()
+        For Each H As MOD_Helical.Helical_Anchor In Htemp
+            CBX_PILE_SECTION.Items.Add(H.Name)
+        Next
+        CBX_PILE_SECTION.SelectedIndex = Math.Min(Math.Max(i, 0), Htemp.GetUpperBound(0))
+        PileSectionEdited = True
+        UpdatePileSecDrawing()
+    End Sub
+
     Private Sub CBX_Formulation_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_Formulation.SelectedIndexChanged
         Dim j = Me.CBX_Formulation.SelectedIndex
         Select Case j

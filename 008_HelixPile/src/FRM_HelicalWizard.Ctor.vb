@@ -28,6 +28,20 @@ Partial Public Class FRM_HelicalWizard
         Update_TorqueProfileListElegant(CBX_TorqueProfile, TorqueInstallationProfiles)
         CBX_TorqueProfile.SelectedIndex = 0
         Update_CPTListElegant(CBX_CPTs, Project3D.CPTlogs)
+        FRM_Main.Update_SPTListElegant(CBX_SPTS, Project3D.SPT_Records)
+        FRM_Main.Update_DCPListElegant(CBX_DCP, Project3D.DCP_Records)
+        CBX_PileSTRmethod.Items.Add("Default settings")
+        For Each C As PileResistanceSTR In PileSTRCodes
+            CBX_PileSTRmethod.Items.Add(C.Decribe)
+        Next
+        UpdateNH_Labels(MyInfo)
+        UpdateNHtypeInitialProp()
+        ' A helical pile unless the start-up type says otherwise (its handler sets the method lists);
+        ' the other lists start at their first entry: a new stage's code 0, no record, default code.
+        RB_Type_HelicalPile.Checked = True
+        For Each L As Object In New Object() {CBX_SPTS, CBX_DCP, CBX_CPTs, CBX_PileSTRmethod, CBX_CORMETHOD, CBX_CPT_SideMethod, CBX_CPT_TipMethod, CBX_CODE, CBX_RiskBased, CBX_TXCONE}
+            If L.SelectedIndex < 0 AndAlso L.Items.Count > 0 Then L.SelectedIndex = 0
+        Next
         If OptUseStartUpPileType AndAlso MyStartUpPileSettings IsNot Nothing Then
             Dim T As Integer = MyStartUpPileSettings.StartupPileType
             RB_Type_HelicalPile.Checked = (T = -1) : RB_TYPE_COMMON.Checked = (T <> -1)

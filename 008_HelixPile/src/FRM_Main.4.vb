@@ -156,7 +156,7 @@ L0:
 
 
     End Sub
-    Private Sub Update_BoringListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of Boring))
+    Friend Shared Sub Update_BoringListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of Boring))
         Dim BI As Integer
         Dim MyText As String
 
@@ -170,7 +170,7 @@ L0:
 
         Next
     End Sub
-    Private Sub Update_SPTListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of SPT_Record))
+    Friend Shared Sub Update_SPTListElegant(ByRef L As Elegant.Ui.ComboBox, ByRef B As List(Of SPT_Record))
         Dim BI As Integer
         Dim MyText As String
 
