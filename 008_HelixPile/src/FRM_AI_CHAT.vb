@@ -100,8 +100,9 @@ Public Class FRM_AI_CHAT
                     SendMessage(Message, SLNew.FoundProjects, True)
                 End If
                 ' ShowDialog cannot open a form that is already visible, so the Show above must be
-                ' undone first.
+                ' undone first. Mono leaves the shown form disabled after the settings dialog.
                 Me.Hide()
+                Me.Enabled = True
                 Me.ShowDialog()
             Else
                 Me.Hide()
@@ -221,8 +222,8 @@ Public Class FRM_AI_CHAT
     Private Sub SaveChatHistory()
         Dim HistoryFolder As String = GetDeepEXDocumentsFolder() + "\" + TemporaryFilesDirectory + "AI\"
         Dim json As String = JsonSerializer.Serialize(chatHistory, New JsonSerializerOptions With {.WriteIndented = True})
-        ' Rewrites the whole history on every call. WriteAllText does not create the AI folder; it
-        ' must already exist.
+        ' Rewrites the whole history on every call, in the AI folder made on first use.
+        My.Computer.FileSystem.CreateDirectory(HistoryFolder)
         File.WriteAllText(HistoryFolder + Me.historyFile, json)
     End Sub
 
@@ -255,6 +256,7 @@ Public Class FRM_AI_CHAT
                 Refresh()
                 txtInput.Clear()  ' Clear input after history update.
                 controller.SendMessage_Query(GPT, usermessage)
+                Me.Enabled = True ' Mono leaves this window disabled after a message box in the query
                 ' With no connection, polling is skipped, but the request line already appended
                 ' stays in history and on disk.
                 If controller.CouldNotConnect Then Exit Sub
@@ -288,6 +290,7 @@ Public Class FRM_AI_CHAT
                 Refresh()
                 txtInput.Clear()
                 controller.SendMessage_Query(GPT, "")
+                Me.Enabled = True ' Mono leaves this window disabled after a message box in the query
                 ' A non-empty messagereturned means the controller answered without polling. It is
                 ' handled like a polled reply, then cleared so the next send does not reuse it.
                 If controller.CouldNotConnect = False And controller.messagereturned = "" Then
