@@ -1,0 +1,197 @@
+' Tests of the main window's project jobs through its own controls: File > New with the default
+' file, the backup made on closing with a save, the Dingo import of a file with a PILE row, the
+' Model Wizard's default run and the AI assistant's window; then the rules these rest on.
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports HelixPile
+Imports HelixPile.MOD_3D_Project
+Imports HelixPile.MOD_DesignSection
+Imports Xunit
+
+Public Class ProjectFileTests
+
+    ' A control of a form by its name (a WithEvents property or a field, private ones too).
+    Private Shared Function Member(o As Object, name As String) As Object
+        Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim p = o.GetType().GetProperty(name, F)
+        Return If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, F).GetValue(o))
+    End Function
+
+    ' The first pile of design section 0, calculated (axial only) as Calculate does.
+    Private Shared Function CalculatedCapacity() As Double
+        ExamineTemporaryFileDirectory()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' the lateral run needs gmsh.exe and OpenSees.exe, Windows programs not here
+        Project3D.DesignSections(0).CalculateDesignSection(Project3D.Soils, 0, Project3D)
+        Return Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+    End Function
+
+    <Fact>
+    Public Sub NewWithTheDefaultFileGivesAFullProjectThatCalculates()
+        ' File > New: OK, then "Yes" opens TXTdata\Default.HELX (the program's own save of the
+        ' hard-coded new project) in place of the current one.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.DesignSections(0).Name = "changed"
+        Project3D.Soils.RemoveAt(Project3D.Soils.Count - 1)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Member(frm, "ButtonNew")),
+                                   Sub(f) HelixPileTests.Press(f, If(f.Text.Contains("default file"), "Yes", "OK")))
+        Assert.EndsWith("Default.HELX", frm.Text) ' opened from the file, not rebuilt by the "No" branch
+        Assert.Equal("", MyProjectFilename)
+        Assert.Equal(8, Project3D.Soils.Count)
+        Assert.Equal(2, Project3D.Borings.Count)
+        Assert.Equal("Base model", Project3D.DesignSections(0).Name)
+        Assert.Equal(1, Project3D.DesignSections(0).PileSupports.Count)
+        Assert.True(CalculatedCapacity() > 0)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWithASaveBacksUpTheFileUnderItsName()
+        ' Closing the window, "Yes": the project is saved and copied to the backup folder under its
+        ' own file name (a Mono path has slashes, not backslashes). Its FormClosing handler is
+        ' called as the event would; FRM_Main.New, which MainWindow leaves out, joins it.
+        Dim frm = HelixPileTests.MainWindow()
+        ExamineTemporaryFileDirectory()
+        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        MyProjectFilename = Path.Combine(dir, "Site A.HELX")
+        Dim backup = BackUp_Directory & "Site A.HELX"
+        File.Delete(backup)
+        Try
+            Dim closing As New FormClosingEventArgs(CloseReason.UserClosing, False)
+            HelixPileTests.WithDialogs(Sub() GetType(FRM_Main).GetMethod("Me_Close", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {frm, closing}),
+                                       Sub(f) HelixPileTests.Press(f, "Yes"))
+            Assert.False(closing.Cancel)
+            Assert.True(File.Exists(MyProjectFilename))
+            Assert.True(File.Exists(backup))
+            Assert.Equal(File.ReadAllText(MyProjectFilename), File.ReadAllText(backup))
+        Finally
+            File.Delete(backup)
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DingoImportWithAPileRowGivesASectionWithThatPile()
+        ' Import > Dingo (CSV): DingoPile.csv holds a project, a location, two geology layers, SPT,
+        ' a bored concrete pile P1 (12 m, 0.6 m, ground level 10) and a static load test of P1.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim csv = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DingoPile.csv")
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_ImportDingo),
+                                   Sub(f)
+                                       If f.Text <> "Select Dingo CSV File" Then HelixPileTests.Press(f, "OK") : Return
+                                       ' Mono's file dialog: its file-name box is the editable combo box; the
+                                       ' folder first (the dialog's last folder may be gone), then the file
+                                       Dim all As New List(Of Control) From {f}
+                                       For i = 0 To Integer.MaxValue
+                                           If i >= all.Count Then Exit For
+                                           all.AddRange(all(i).Controls.Cast(Of Control))
+                                       Next
+                                       Dim box = all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                       For Each name In {Path.GetDirectoryName(csv), csv}
+                                           box.Text = name
+                                           HelixPileTests.Press(f, "Open")
+                                       Next
+                                   End Sub)
+        Dim ds = Project3D.DesignSections(0)
+        Assert.Equal(1, Project3D.DesignSections.Length)
+        Assert.Equal("P1", ds.PileSupports(0).MyPile.Name)
+        Assert.StartsWith("Pile: P1", ds.Name)
+        Assert.Equal(10.0, ds.PileSupports(0).MyPile.Z, 6)
+        Assert.Equal(12.0, ds.PileSupports(0).Lfix + ds.PileSupports(0).Lfree, 6)
+        Dim sec = NonHelicalSections(ds.PileSupports(0).MyPile.Li(0).NonHelicalIndex)
+        Assert.IsType(Of ConcreteCirSec)(sec)
+        Assert.Equal(60.0, CType(sec, ConcreteCirSec).D, 6)
+        Assert.Equal("P1", Project3D.Borings(ds.BoringIndex).Name)
+        Assert.True(CalculatedCapacity() > 0)
+    End Sub
+
+    <Fact>
+    Public Sub DingoPileSectionsBecomeTheSectionClassOfTheirShape()
+        ' A Dingo pile's section is built as a concrete section of Type 0 (rectangular), 4 (circular)
+        ' or 9 (steel) and handed to the pile section class of that type.
+        HelixPileTests.NewProject()
+        Dim imp As New MOD_ImportDingo.DingoImporter
+        Dim shapes = {
+            New MOD_ImportDingo.DingoPile With {.Id = "B", .Material = "Concrete", .InstallationMethod = "Bored", .Dimension = 0.9, .GroundLevel = 0},
+            New MOD_ImportDingo.DingoPile With {.Id = "S", .Material = "Concrete", .InstallationMethod = "Driven precast", .Shape = "Square", .Dimension = 0.35, .BaseDimension = 0.35, .GroundLevel = 0},
+            New MOD_ImportDingo.DingoPile With {.Id = "P", .Material = "Steel", .InstallationMethod = "Driven", .Shape = "Circular", .Dimension = 0.324, .WallThickness = 0.0125, .GroundLevel = 0}}
+        Dim made As New List(Of Object)
+        For Each p In shapes
+            Dim pile As New MOD_PileClass.Pile
+            made.AddRange(CType(imp.ImportPileNonHelicalSection(p, pile, Project3D.Borings(1), 0), List(Of Object)))
+        Next
+        Assert.Equal(3, made.Count)
+        Assert.IsType(Of ConcreteCirSec)(made(0))
+        Assert.Equal(90.0, CType(made(0), ConcreteCirSec).D, 6)
+        Assert.IsType(Of ConcreteRecSec)(made(1))
+        Assert.IsType(Of SteelVarSec)(made(2))
+    End Sub
+
+    <Fact>
+    Public Sub WizardDefaultRunGivesACapacityWithThePileAtTheGround()
+        ' Model Wizard: "Next" through every page with what the wizard starts with (a helical pile,
+        ' the first entry of each method list), then the analysis of all sections.
+        Dim frm = HelixPileTests.MainWindow()
+        ExamineTemporaryFileDirectory()
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Member(frm, "RBTN_Wizard")),
+                                   Sub(f)
+                                       For k = 1 To CType(Member(f, "TAB_WIZ"), TabControl).TabPages.Count
+                                           HelixPileTests.ClickOn(Member(f, "BTNOk"))
+                                       Next
+                                   End Sub)
+        Dim ds = Project3D.DesignSections(nDesignSection)
+        Dim pile = ds.PileSupports(0)
+        Assert.True(pile.IsHelical)
+        Assert.Equal(ds.Stages(0).SurfaceL(0).Y, pile.Z, 6)
+        Assert.Equal(Project3D.Borings(ds.BoringIndex).EL(1), pile.Z, 6)
+        Assert.True(ds.IsCalculated)
+        Assert.True(pile.MyRes.PultGEO(0) > 0)
+    End Sub
+
+    <Fact>
+    Public Sub WizardUnbracedLengthPresetIsInTheProjectUnits()
+        ' The preset "Firm soil Lu= 5 ft" gives 5 in a US project and 5 ft = 1.524 m in a metric one.
+        For Each units In {1, 2}
+            HelixPileTests.MainWindow()
+            Project3D.GeneralInfo.UnitSystem = units
+            Dim lu As String = Nothing
+            HelixPileTests.WithDialogs(Sub()
+                                           Dim w As New FRM_HelicalWizard(False)
+                                       End Sub,
+                                       Sub(f)
+                                           HelixPileTests.ClickOn(Member(f, "VeryStiffSoilLu5FtToolStripMenuItem"))
+                                           lu = CType(Member(f, "TXT_LuV"), Control).Text
+                                           f.Close()
+                                       End Sub)
+            Assert.Equal(If(units = 1, 5.0, 1.524), CDbl(lu), 6)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AiAssistantWindowOpensAndAQuestionEndsInTheNoConnectionMessage()
+        ' AI assistant: its settings dialog (OK), then the chat window; a question there meets no
+        ' online service and ends in the program's own "Could not connect" message.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim chatOpened, closable As Boolean, boxText As String = ""
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.SPLT_AI_CHAT),
+                                   Sub(f)
+                                       If TypeOf f Is FRM_ForeCastingSettings Then
+                                           HelixPileTests.ClickOn(Member(f, "BTNOk"))
+                                       ElseIf TypeOf f Is FRM_AI_CHAT Then
+                                           chatOpened = True
+                                           CType(Member(f, "txtInput"), TextBox).Text = "Which pile suits soft clay?"
+                                           HelixPileTests.ClickOn(Member(f, "btnSend"))
+                                           closable = f.Enabled ' Mono's close box does nothing on a disabled window
+                                           f.Enabled = True
+                                           f.Close()
+                                       Else
+                                           boxText = CStr(Member(f, "msgbox_text")) ' Mono's message box paints its text
+                                           HelixPileTests.Press(f, "OK")
+                                       End If
+                                   End Sub)
+        Assert.True(chatOpened)
+        Assert.Contains("Could not connect", boxText)
+        Assert.True(closable)
+    End Sub
+End Class
