@@ -150,6 +150,34 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub WizardEditorButtonsOpenTheirEditorsAndTheWizardGoesOn()
+        ' The wizard's "Manually edit the pile section", "Edit soil types" and "Edit borings" open
+        ' the program's editors; closed, the wizard is usable again.
+        HelixPileTests.MainWindow()
+        Dim seen As New List(Of String), usable As New List(Of Boolean)
+        HelixPileTests.WithDialogs(Sub()
+                                       Dim w As New FRM_HelicalWizard(False)
+                                   End Sub,
+                                   Sub(f)
+                                       If TypeOf f Is FRM_HelicalWizard Then
+                                           For Each b In {"BTN_SEC_Edit", "BTN_EDIT_SOIL_TYPES", "BTN_BORINGS"}
+                                               HelixPileTests.ClickOn(Member(f, b))
+                                               usable.Add(f.Enabled)
+                                           Next
+                                           f.DialogResult = DialogResult.Cancel
+                                       ElseIf TypeOf f Is SoilData Then
+                                           seen.Add(f.GetType().Name)
+                                           f.DialogResult = DialogResult.Cancel ' its OK and Cancel have no handler yet
+                                       Else
+                                           seen.Add(f.GetType().Name)
+                                           HelixPileTests.Press(f, "Cancel") ' the editor hides itself
+                                       End If
+                                   End Sub)
+        Assert.Equal({"FRM_Helical", "SoilData", "LayerData"}, seen)
+        Assert.Equal({True, True, True}, usable)
+    End Sub
+
+    <Fact>
     Public Sub WizardUnbracedLengthPresetIsInTheProjectUnits()
         ' The preset "Firm soil Lu= 5 ft" gives 5 in a US project and 5 ft = 1.524 m in a metric one.
         For Each units In {1, 2}
