@@ -82,10 +82,12 @@ Partial Public Class FRM_Main
     ''' A new load importer of the tab-delimited file that SAP2000 or ETABS exports, whichever item
     ''' was clicked; it joins the project if its form is confirmed.
     ''' </summary>
-    Private Sub BTN_ImportTabFile_Click(sender As Object, e As EventArgs) Handles BTN_ImportSAP2000_TAB.Click, BTN_IMPORT_LOADS_ETABS_TAB.Click
+    Private Sub BTN_ImportTabFile_Click(sender As Object, e As EventArgs) Handles BTN_ImportSAP2000_TAB.Click, BTN_IMPORT_LOADS_ETABS_TAB.Click, BTN_IMPORT_LOADS_SAP.Click, BTN_IMPORT_LOADS_ETABS.Click, BTN_IMPORT_LOADS_ROBOT.Click
+        ' The importer of the button's kind: a tab file, or the running program through its API.
+        Dim Kinds As Control() = {BTN_IMPORT_LOADS_SAP, BTN_ImportSAP2000_TAB, BTN_IMPORT_LOADS_ETABS, BTN_IMPORT_LOADS_ETABS_TAB, BTN_IMPORT_LOADS_ROBOT}
         Dim ExternalLoadX As New MOD_ExternalLoadImporter.ExternalLoadImporter With {
             .NAME = "Importer " & Project3D.LoadImports.Count + 1,
-            .TYPE = If(sender Is BTN_ImportSAP2000_TAB, MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_SAP2000_TABFILE, MOD_ExternalLoadImporter.ExternalLoadImporter.TYPE_ETABS_TABFILE)
+            .TYPE = Array.IndexOf(Kinds, sender) + 1
         }
         If HandleLoadImporterFormLaunch(ExternalLoadX) Then Project3D.LoadImports.Add(ExternalLoadX)
     End Sub
