@@ -325,21 +325,8 @@ Partial Public Class FRM_Main
     ''' agrees: drained (UndrainedAnalysis 0), undrained (1) or as each soil is set (2).
     ''' </summary>
     Private Sub RBTM_Drained_Click(sender As Object, e As EventArgs) Handles RBTM_Drained_Drained.Click, RBTM_Drained_Undrained.Click, RBTM_Drained_SelectUndrained.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = If(sender Is RBTM_Drained_Drained, 0, If(sender Is RBTM_Drained_Undrained, 1, 2))
-        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF As Integer = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        For I As Integer = nStage To nStageF
-            Project3D.DesignSections(nParent).Stages(I).UndrainedAnalysis = n
-        Next
-        ResetCalculatedDesignSection(Project3D.DesignSections(nParent), False)
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
+        SetStageSettings(Sub(S) S.UndrainedAnalysis = n)
     End Sub
 
 #End Region
@@ -594,24 +581,33 @@ Partial Public Class FRM_Main
 #Region "Design tab: load combinations, corrosion, risk, timber"
 
     ''' <summary>
-    ''' Sets an analysis setting of the current section's parent on the current stage, or on all its
+    ''' SetStageSettings for a setting of the stages' analysis settings (HelicalSettings).
+    ''' </summary>
+    Private Sub SetDesignStageSettings(ByVal SetIt As Action(Of Helical_Analysis_Settings), Optional ByVal Unchanged As Func(Of Helical_Analysis_Settings, Boolean) = Nothing)
+        Dim StageUnchanged As Func(Of MOD_StageClass.Stage, Boolean) = Nothing
+        If Unchanged IsNot Nothing Then StageUnchanged = Function(S) Unchanged(S.HelicalSettings)
+        SetStageSettings(Sub(S) SetIt(S.HelicalSettings), StageUnchanged)
+    End Sub
+
+    ''' <summary>
+    ''' Sets a stage setting of the current section's parent on the current stage, or on all its
     ''' stages when the user agrees (ApplyToAllStages), then resets the linked sections and redraws.
     ''' A value the current stage already has (Unchanged) changes nothing, nor does any control change
     ''' while the tabs are filled or before a project is open.
     ''' </summary>
-    Private Sub SetDesignStageSettings(ByVal SetIt As Action(Of Helical_Analysis_Settings), Optional ByVal Unchanged As Func(Of Helical_Analysis_Settings, Boolean) = Nothing)
+    Private Sub SetStageSettings(ByVal SetIt As Action(Of MOD_StageClass.Stage), Optional ByVal Unchanged As Func(Of MOD_StageClass.Stage, Boolean) = Nothing)
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
             Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
             Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-            If Unchanged IsNot Nothing AndAlso Unchanged(Project3D.DesignSections(nParent).Stages(nStage).HelicalSettings) Then Exit Sub
+            If Unchanged IsNot Nothing AndAlso Unchanged(Project3D.DesignSections(nParent).Stages(nStage)) Then Exit Sub
             Dim nStageF As Integer = nStage
             If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
                 nStage = 0
                 nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
             End If
             For I As Integer = nStage To nStageF
-                SetIt(Project3D.DesignSections(nParent).Stages(I).HelicalSettings)
+                SetIt(Project3D.DesignSections(nParent).Stages(I))
             Next
             ExamineAllLinks(nParent, Project3D.DesignSections)
             refreshViews()

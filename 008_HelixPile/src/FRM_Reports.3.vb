@@ -384,9 +384,9 @@ Partial Public Class FRM_Reports
 #End Region
 
 #Region "Create Report - Advanced Report"
-    Private Sub brep211_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep2.ButtonClick, brep211.Click, repTemplate1.Click
+    Private Sub brep211_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep2.ButtonClick, brep211.Click, repTemplate1.Click, repDefault1.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(If(sender Is repDefault1, defaultTemplate, template), nDesignSection,True,True,OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
             Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
             tool.PreviewForm.SaveState = False
@@ -396,9 +396,9 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep221_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep221.Click, brep221b.Click, repTemplate2.Click
+    Private Sub brep221_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep221.Click, brep221b.Click, repTemplate2.Click, repDefault2.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(template,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(If(sender Is repDefault2, defaultTemplate, template),OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
             Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
             tool.PreviewForm.SaveState = False
@@ -423,31 +423,8 @@ Partial Public Class FRM_Reports
 #End Region
 
 #Region "Create Report - Default Report"
-    ' The same reports as the template ones, from the shared default template.
-    Private Sub repDefault1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault1.Click
-        Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(defaultTemplate, nDesignSection, True, True, OptionIncludeWallElementsB)
-        If rep IsNot Nothing Then
-            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
-            tool.PreviewForm.SaveState = False
-            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-            tool.ShowPreviewDialog()
-        End If
-        Me.Cursor = Cursors.Arrow
-    End Sub
-
-    Private Sub repDefault2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault2.Click
-        Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(defaultTemplate, OptionIncludeWallElementsB)
-        If rep IsNot Nothing Then
-            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
-            tool.PreviewForm.SaveState = False
-            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-            tool.ShowPreviewDialog()
-        End If
-        Me.Cursor = Cursors.Arrow
-    End Sub
-
+    ' The report of all sections from the shared default template (the default items of one
+    ' section and of the selected ones are the template items' handlers, with that template).
     Private Sub repDefault3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault3.Click
         Me.Cursor = Cursors.WaitCursor
         Dim rep As DevExpress.XtraReports.UI.XtraReport = createAllSectionsReport(Nothing, OptionIncludeWallElementsB)
@@ -559,14 +536,14 @@ Partial Public Class FRM_Reports
 
     Private Sub brep212_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep212.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(If(sender Is repDefault1, defaultTemplate, template), nDesignSection,True,True,OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
 
     Private Sub brep213_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep213.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(If(sender Is repDefault1, defaultTemplate, template), nDesignSection,True,True,OptionIncludeWallElementsB)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
@@ -574,7 +551,7 @@ Partial Public Class FRM_Reports
     '============================================================================================
     Private Sub brep222_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep222b.Click, brep222.Click, repExport1.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(template,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(If(sender Is repDefault2, defaultTemplate, template),OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
