@@ -2,7 +2,6 @@
 ' structural codes and sizes, the load combination (pick, edit, generate a code's set), corrosion and
 ' exposure, the risk method and its settings, timber piles, and the location dialog's Cancel; then the
 ' rules and error paths these rest on.
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -10,68 +9,41 @@ Imports Xunit
 
 Public Class DesignTests
 
-    ' The main window with the new project open, ready to calculate (axial only, with the start's
-    ' working folders).
-    Private Shared Function Window() As FRM_Main
-        Dim frm = HelixPileTests.MainWindow()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        MOD_DesignSection.ExamineTemporaryFileDirectory()
-        Return frm
-    End Function
-
-    ' A control of the window by its name (the window's WithEvents fields are private).
-    Private Shared Function C(frm As FRM_Main, name As String) As Object
-        Return GetType(FRM_Main).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(frm)
-    End Function
-
-    ' The current section's pile results after Calculate.
-    Private Shared Function Calculated(frm As FRM_Main) As MOD_HelicalPileResults.HelicalPileResults
-        frm.PerformAllCalcs(True)
-        Return Project3D.DesignSections(0).PileSupports(0).MyRes
-    End Function
-
-    ' The analysis settings of the section's first stage, which the Design tab sets.
-    Private Shared ReadOnly Property Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
-        Get
-            Return Project3D.DesignSections(0).Stages(0).HelicalSettings
-        End Get
-    End Property
-
     <Fact>
     Public Sub StructuralMethodFromTheRibbonSetsTheStructuralCapacity()
         ' The new project's pile uses building code 3's stress factors; "Default settings" (code -1)
         ' divides the section's structural capacity by the safety factor instead.
-        Dim frm = Window()
-        Dim coded As Double = Calculated(frm).PallSTR(0)
-        Dim cbx = C(frm, "CBX_PileSTRmethod")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim coded As Double = HelixPileTests.Calculate(frm).PallSTR(0)
+        Dim cbx = HelixPileTests.Ctl(frm, "CBX_PileSTRmethod")
         cbx.SelectedIndex = 0
-        Assert.Equal(-1, Settings.PileSTRcode)
-        Assert.NotEqual(coded, Calculated(frm).PallSTR(0), 3)
+        Assert.Equal(-1, HelixPileTests.Settings.PileSTRcode)
+        Assert.NotEqual(coded, HelixPileTests.Calculate(frm).PallSTR(0), 3)
         cbx.SelectedIndex = cbx.Items.IndexOf("AASHTO LRFD 6th")
-        Assert.Equal("AASHTO LRFD 6th", MOD_PileStrFactors.PileSTRCodes(Settings.PileSTRcode).Decribe)
-        Assert.Equal(coded, Calculated(frm).PallSTR(0), 6)
+        Assert.Equal("AASHTO LRFD 6th", MOD_PileStrFactors.PileSTRCodes(HelixPileTests.Settings.PileSTRcode).Decribe)
+        Assert.Equal(coded, HelixPileTests.Calculate(frm).PallSTR(0), 6)
     End Sub
 
     <Fact>
     Public Sub SteelCodeAndSizeItemsApplyToEverySection()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "RBTM_ALL_EC3_2007"))
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_ALL_EC3_2007"))
         Assert.Equal(MOD_SteelCodes.STEELCODE_EC3_CEN, Project3D.DesignSections(0).SteelCodeIndex)
-        Assert.Equal("Steel-Design: EC3 2005-CEN", C(frm, "RibbonDrop_SteelCode_Allow").Text)
-        HelixPileTests.ClickOn(C(frm, "RBTM_STR_Standard_1_CAN"))
+        Assert.Equal("Steel-Design: EC3 2005-CEN", HelixPileTests.Ctl(frm, "RibbonDrop_SteelCode_Allow").Text)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_STR_Standard_1_CAN"))
         Assert.Equal(1, Project3D.DesignSections(0).SizeStandard)
         Assert.True(ModMain.ReadCanadianSteelMemberDatabase)
-        HelixPileTests.ClickOn(C(frm, "RBTM_STR_Standard_2"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_STR_Standard_2"))
         Assert.Equal(2, Project3D.DesignSections(0).SizeStandard)
         Assert.False(ModMain.ReadCanadianSteelMemberDatabase)
-        Assert.Equal("Members: EUR Sizes (Steel-Rebar)", C(frm, "RDROP_STR_Standard").Text)
+        Assert.Equal("Members: EUR Sizes (Steel-Rebar)", HelixPileTests.Ctl(frm, "RDROP_STR_Standard").Text)
     End Sub
 
     <Fact>
     Public Sub SelectedLoadCombinationIsUsedAndNoneDropsIt()
-        Dim frm = Window()
-        Dim before As Double = Calculated(frm).PallGEO(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_SelectSoilCode")),
+        Dim frm = HelixPileTests.MainWindow()
+        Dim before As Double = HelixPileTests.Calculate(frm).PallGEO(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SelectSoilCode")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_Select_SoilCode)
                 HelixPileTests.ClickOn(d.RB_Code_OneCase)
@@ -84,17 +56,17 @@ Public Class DesignTests
         Assert.Equal(2, st.SoilCode_Index)
         Assert.Equal(1, st.SoilCode_Case)
         ' EC7 2007 case 1's pile resistance factors instead of the section's safety factor.
-        Assert.NotEqual(before, Calculated(frm).PallGEO(0), 3)
-        HelixPileTests.ClickOn(C(frm, "RBTM_SCODE_None"))
+        Assert.NotEqual(before, HelixPileTests.Calculate(frm).PallGEO(0), 3)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_SCODE_None"))
         Assert.False(st.SoilCode_Use)
-        Assert.Equal(before, Calculated(frm).PallGEO(0), 6)
+        Assert.Equal(before, HelixPileTests.Calculate(frm).PallGEO(0), 6)
     End Sub
 
     <Fact>
     Public Sub EditedLoadCombinationIsUsedByTheSection()
-        Dim frm = Window()
-        Dim before As Double = Calculated(frm).PallGEO(0) ' ultimate / 2
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_SCODES_EDIT")),
+        Dim frm = HelixPileTests.MainWindow()
+        Dim before As Double = HelixPileTests.Calculate(frm).PallGEO(0) ' ultimate / 2
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_SCODES_EDIT")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_UserLoadComb)
                 d.TXT_F_LP.Text = "1.5"
@@ -108,15 +80,15 @@ Public Class DesignTests
         Assert.Equal(1.5, tmp.S(0).F_LP)
         Assert.True(MOD_SoilCodes.UserSoilCodes(0).S(0).HasAS1170Factors)
         ' The user combination's pile resistance factors (1.0) replace the section's safety factor (2).
-        Dim r = Calculated(frm)
+        Dim r = HelixPileTests.Calculate(frm)
         Assert.Equal(2 * before, r.PultGEO(0), 6)
         Assert.Equal(r.PultGEO(0), r.PallGEO(0), 6)
     End Sub
 
     <Fact>
     Public Sub GeneratedCodeCasesBecomeLinkedSections()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "BTN_SCODES_GEN_AASHTO2012"))
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SCODES_GEN_AASHTO2012"))
         Dim code = MOD_SoilCodes.SoilCodes(19)
         Assert.Equal(1 + code.S.Count, Project3D.DesignSections.Length)
         For k As Integer = 0 To code.S.Count - 1
@@ -128,53 +100,53 @@ Public Class DesignTests
             Assert.Equal(k, D.Stages(0).SoilCode_Case)
             Assert.EndsWith(code.S(k).Name, D.Name)
         Next
-        Assert.Equal(1 + code.S.Count, C(frm, "LST_Sections").Items.Count)
+        Assert.Equal(1 + code.S.Count, HelixPileTests.Ctl(frm, "LST_Sections").Items.Count)
     End Sub
 
     <Fact>
     Public Sub RiskMethodAndItsSettingsSetTheAllowableCapacity()
-        Dim frm = Window()
-        Dim before As Double = Calculated(frm).PallGEO(0)
-        C(frm, "CBX_RiskMethod").SelectedIndex = 1
-        Assert.Equal(1, Settings.RiskSettings.RiskMethod)
+        Dim frm = HelixPileTests.MainWindow()
+        Dim before As Double = HelixPileTests.Calculate(frm).PallGEO(0)
+        HelixPileTests.Ctl(frm, "CBX_RiskMethod").SelectedIndex = 1
+        Assert.Equal(1, HelixPileTests.Settings.RiskSettings.RiskMethod)
         ' AS 2159: the geotechnical reduction factor of the risk rating instead of the safety factor.
-        Dim risk As Double = Calculated(frm).PallGEO(0)
+        Dim risk As Double = HelixPileTests.Calculate(frm).PallGEO(0)
         Assert.Equal(24.6, before, 2)
         Assert.Equal(23.62, risk, 2)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_RiskSettings")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_RiskSettings")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_RiskSettings)
                 d.TXT_GeoComplex.Text = "5"
                 HelixPileTests.Press(d, "OK")
             End Sub)
-        Assert.Equal(5.0, CDbl(Settings.RiskSettings.GeologicalComplexity))
+        Assert.Equal(5.0, CDbl(HelixPileTests.Settings.RiskSettings.GeologicalComplexity))
         ' A higher geological complexity rating lowers the reduction factor.
-        Assert.True(Calculated(frm).PallGEO(0) < risk)
+        Assert.True(HelixPileTests.Calculate(frm).PallGEO(0) < risk)
     End Sub
 
     <Fact>
     Public Sub CorrosionSettingsAndExposureSetTheSteelLoss()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "CHK_ExamineCorrosion"))
-        Assert.True(Settings.ExamineDesignLife)
-        Dim t = C(frm, "TXT_DesignTime")
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_ExamineCorrosion"))
+        Assert.True(HelixPileTests.Settings.ExamineDesignLife)
+        Dim t = HelixPileTests.Ctl(frm, "TXT_DesignTime")
         t.Text = "50"
-        GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {EventArgs.Empty})
-        Assert.Equal(50.0, Settings.TimeDesign)
-        C(frm, "CBX_CORMETHOD").SelectedIndex = 2
-        Assert.Equal(2, Settings.CorrosionApproach)
+        HelixPileTests.Raise(t, "LostFocus")
+        Assert.Equal(50.0, HelixPileTests.Settings.TimeDesign)
+        HelixPileTests.Ctl(frm, "CBX_CORMETHOD").SelectedIndex = 2
+        Assert.Equal(2, HelixPileTests.Settings.CorrosionApproach)
         ' The steel loss over the design time, as a helical pile's calculation (CalculateCapacitiesBase)
         ' works it out for each stage before its capacities.
         Dim SP = Project3D.DesignSections(0).PileSupports(0).MyPile
-        Dim RES = Calculated(frm)
+        Dim RES = HelixPileTests.Calculate(frm)
         Dim loss = Function() As Double
-                       Call New PileAnalysisCalculator().CalculateCorrosionThickness(0, Project3D.HelicalAnchors(SP.Index), Settings, SP, RES)
+                       Call New PileAnalysisCalculator().CalculateCorrosionThickness(0, Project3D.HelicalAnchors(SP.Index), HelixPileTests.Settings, SP, RES)
                        Return RES.TlossSteel(0)
                    End Function
-        HelixPileTests.ClickOn(C(frm, "TOG_EXPOSURE_SEVERE"))
-        Assert.Equal(3, Settings.ExposureClassification)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_EXPOSURE_SEVERE"))
+        Assert.Equal(3, HelixPileTests.Settings.ExposureClassification)
         Dim severe As Double = loss()
-        HelixPileTests.ClickOn(C(frm, "TOG_EXPOSURE_NON"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_EXPOSURE_NON"))
         Dim non As Double = loss()
         ' AS 2159 rates: 0.1 (severe) and 0.01 (non aggressive) per year.
         Assert.True(non > 0)
@@ -183,11 +155,11 @@ Public Class DesignTests
 
     <Fact>
     Public Sub TimberWetFactorToggleSetsTheSetting()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "TOG_Timber_WetFactor"))
-        Assert.True(Settings.TimberPilesUseCMI)
-        HelixPileTests.ClickOn(C(frm, "TOG_Timber_WetFactor"))
-        Assert.False(Settings.TimberPilesUseCMI)
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_Timber_WetFactor"))
+        Assert.True(HelixPileTests.Settings.TimberPilesUseCMI)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_Timber_WetFactor"))
+        Assert.False(HelixPileTests.Settings.TimberPilesUseCMI)
     End Sub
 
     <Fact>
@@ -206,9 +178,9 @@ Public Class DesignTests
 
     <Fact>
     Public Sub CancelledEditKeepsTheCombinationAndTheSectionsCode()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim F_LP As Double = MOD_SoilCodes.UserSoilCodes(0).S(0).F_LP
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_SCODES_EDIT")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_SCODES_EDIT")),
             Sub(f)
                 DirectCast(f, FRM_UserLoadComb).TXT_F_LP.Text = "9"
                 HelixPileTests.Press(f, "Cancel")
@@ -219,10 +191,10 @@ Public Class DesignTests
 
     <Fact>
     Public Sub GeneratingAgainAppendsAfterTheCasesAlreadyMade()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "BTN_SCODES_GEN_AASHTO2012"))
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SCODES_GEN_AASHTO2012"))
         Dim names = Project3D.DesignSections.Select(Function(d) d.Name).ToList()
-        HelixPileTests.ClickOn(C(frm, "BTN_SCODES_GEN_DM08"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SCODES_GEN_DM08"))
         Dim n As Integer = MOD_SoilCodes.SoilCodes(3).S.Count
         Assert.Equal(names.Count + n, Project3D.DesignSections.Length)
         For k As Integer = 0 To names.Count - 1
@@ -235,13 +207,13 @@ Public Class DesignTests
 
     <Fact>
     Public Sub GeneratingFromALinkedSectionIsRefused()
-        Dim frm = Window()
-        HelixPileTests.ClickOn(C(frm, "BTN_SCODES_GEN_AASHTO2012"))
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SCODES_GEN_AASHTO2012"))
         Dim n As Integer = Project3D.DesignSections.Length
         Dim warned As String = Nothing
         ModMain.nDesignSection = 1 ' a generated case, linked to section 0
         Try
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_SCODES_GEN_DM08")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SCODES_GEN_DM08")),
                 Sub(f)
                     warned = f.Text
                     HelixPileTests.Press(f, "OK")
@@ -255,11 +227,11 @@ Public Class DesignTests
 
     <Fact>
     Public Sub DesignTimeThatIsNotANumberIsRefused()
-        Dim frm = Window()
-        Dim t = C(frm, "TXT_DesignTime")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim t = HelixPileTests.Ctl(frm, "TXT_DesignTime")
         t.Text = "ten"
-        GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {EventArgs.Empty})
-        Assert.Equal(0.0, Settings.TimeDesign)
+        HelixPileTests.Raise(t, "LostFocus")
+        Assert.Equal(0.0, HelixPileTests.Settings.TimeDesign)
         Assert.Equal("0", t.Text)
     End Sub
 End Class

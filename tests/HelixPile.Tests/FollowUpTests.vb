@@ -1,7 +1,5 @@
 ' Tests of follow-ups to the main window's jobs: the pile dialog (Edit pile) with its install method
 ' and minimum length, the surface line editor of the section view, and the torque-profile editor.
-Imports System.ComponentModel
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -9,59 +7,25 @@ Imports Xunit
 
 Public Class FollowUpTests
 
-    ' A control of a window (its WithEvents property, private or friend).
-    Private Shared Function Ctl(owner As Object, name As String) As Object
-        Return owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner)
-    End Function
-
-    ' HelixPileTests.MainWindow on the first section, with the start's working folders.
-    Private Shared Function Window() As FRM_Main
-        ModMain.nDesignSection = 0
-        Dim frm = HelixPileTests.MainWindow()
-        MOD_DesignSection.ExamineTemporaryFileDirectory()
-        Return frm
-    End Function
-
-    ' HelixPileTests.WithDialogs; the dialogs the program only hides are disposed after act (not
-    ' later by the finalizer, which under Mono fails on their owner).
-    Private Shared Sub Dialogs(act As Action, answer As Action(Of Form))
-        Dim seen As New List(Of Form)
-        HelixPileTests.WithDialogs(act, Sub(f)
-                                            seen.Add(f)
-                                            answer(f)
-                                        End Sub)
-        For Each f In seen
-            f.Dispose()
-        Next
-    End Sub
-
-    ' Types text into box c and leaves it, as a user does (its Validating, then Validated).
-    Private Shared Sub TypeInto(c As Control, text As String)
-        c.Text = text
-        Dim cancel As New CancelEventArgs
-        GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {cancel})
-        If Not cancel.Cancel Then GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub PileDialogKeepsAnUntouchedInstallMethodWithoutAsking()
         ' The new project's pile stores no install method (0), which the dialog shows as its first
         ' entry (Drilled): OK keeps it and asks nothing; another entry is written and asked about.
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim pile = Function() Project3D.DesignSections(0).PileSupports(0).MyPile
         Assert.Equal(0, pile().PileInstallMethod)
         Dim asked As New List(Of String)
         Dim answer = Sub(entry As Integer)
-                         Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EditPile")),
-                                 Sub(f)
-                                     If TypeOf f Is FRM_HelicalPileSupport Then
-                                         If entry >= 0 Then CType(Ctl(f, "CBX_PileTypeMethod"), ComboBox).SelectedIndex = entry
-                                         HelixPileTests.Press(f, "BTNOk")
-                                     Else
-                                         asked.Add(f.Text)
-                                         HelixPileTests.Press(f, "No") ' keep the analysis methods
-                                     End If
-                                 End Sub)
+                         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EditPile")),
+                                                    Sub(f)
+                                                        If TypeOf f Is FRM_HelicalPileSupport Then
+                                                            If entry >= 0 Then CType(HelixPileTests.Ctl(f, "CBX_PileTypeMethod"), ComboBox).SelectedIndex = entry
+                                                            HelixPileTests.Press(f, "BTNOk")
+                                                        Else
+                                                            asked.Add(f.Text)
+                                                            HelixPileTests.Press(f, "No") ' keep the analysis methods
+                                                        End If
+                                                    End Sub)
                      End Sub
         answer(-1)
         Assert.Empty(asked)
@@ -75,21 +39,21 @@ Public Class FollowUpTests
     Public Sub PileLengthBelowTheSectionsMinimumIsRaisedToIt()
         ' The drilled pile's embedded length typed below the minimum of the pile's helical section:
         ' the dialog says so and its box takes the minimum, which OK writes to the pile.
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim pile = Project3D.DesignSections(0).PileSupports(0).MyPile
         Dim minLf = Math.Round(HelicalAnchors(pile.Index).Return_MinFixedLength(), 2)
         Assert.True(minLf > 0)
         Dim told = 0
-        Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EditPile")),
-                Sub(f)
-                    If TypeOf f Is FRM_HelicalPileSupport Then
-                        TypeInto(CType(Ctl(f, "NH_TXT_Lfix"), Control), CStr(minLf / 2))
-                        HelixPileTests.Press(f, "BTNOk")
-                    Else
-                        told += 1
-                        HelixPileTests.Press(f, "No")
-                    End If
-                End Sub)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EditPile")),
+                                   Sub(f)
+                                       If TypeOf f Is FRM_HelicalPileSupport Then
+                                           HelixPileTests.TypeInto(CType(HelixPileTests.Ctl(f, "NH_TXT_Lfix"), Control), CStr(minLf / 2))
+                                           HelixPileTests.Press(f, "BTNOk")
+                                       Else
+                                           told += 1
+                                           HelixPileTests.Press(f, "No")
+                                       End If
+                                   End Sub)
         Assert.Equal(1, told)
         Assert.Equal(minLf, Project3D.DesignSections(0).PileSupports(0).MyPile.Lfix)
     End Sub
@@ -107,23 +71,22 @@ Public Class FollowUpTests
             ds.Stages(0).Water.CustomSurface.PT(i).Y = -5
         Next
         Dim headers As New List(Of String)
-        Dialogs(Sub()
-                    Dim e As New FRM_EditSurfaceLine(ds.Stages(0).Water.CustomSurface, ds, 0, 0)
-                End Sub,
-                Sub(f)
-                    Dim g = CType(Ctl(f, "DGR_L"), DataGridView)
-                    ' The Delete key's steps as Windows Forms takes them (Mono's grid raises neither
-                    ' user event there).
-                    Const ALL = BindingFlags.NonPublic Or BindingFlags.Instance
-                    g.CurrentCell = g(0, 1)
-                    Dim row = g.Rows(1), deleting As New DataGridViewRowCancelEventArgs(row)
-                    GetType(DataGridView).GetMethod("OnUserDeletingRow", ALL).Invoke(g, {deleting})
-                    Assert.False(deleting.Cancel)
-                    g.Rows.Remove(row)
-                    GetType(DataGridView).GetMethod("OnUserDeletedRow", ALL).Invoke(g, {New DataGridViewRowEventArgs(row)})
-                    headers.AddRange(g.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.HeaderCell.Value)))
-                    HelixPileTests.Press(f, "OK")
-                End Sub)
+        HelixPileTests.WithDialogs(Sub()
+                                       Dim e As New FRM_EditSurfaceLine(ds.Stages(0).Water.CustomSurface, ds, 0, 0)
+                                   End Sub,
+                                   Sub(f)
+                                       Dim g = CType(HelixPileTests.Ctl(f, "DGR_L"), DataGridView)
+                                       ' The Delete key's steps as Windows Forms takes them (Mono's grid raises neither
+                                       ' user event there).
+                                       g.CurrentCell = g(0, 1)
+                                       Dim row = g.Rows(1), deleting As New DataGridViewRowCancelEventArgs(row)
+                                       HelixPileTests.Raise(g, "UserDeletingRow", deleting)
+                                       Assert.False(deleting.Cancel)
+                                       g.Rows.Remove(row)
+                                       HelixPileTests.Raise(g, "UserDeletedRow", New DataGridViewRowEventArgs(row))
+                                       headers.AddRange(g.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.HeaderCell.Value)))
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
         Assert.Equal({"0", "1", "2"}, headers)
         Dim pt = ds.Stages(0).Water.CustomSurface.PT
         Assert.Equal({-20.0, 0.0, 10.0}, pt.Select(Function(p) p.X))
@@ -133,16 +96,16 @@ Public Class FollowUpTests
     Public Sub DeletingATorqueProfileMovesTheSectionsLinkToIt()
         ' "Torque Factor Profile" editor: with the first profile deleted, OK keeps the section on
         ' the profile it had picked (the second, now the first).
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Assert.Equal(2, MOD_Helical.TorqueInstallationProfiles.Length)
         Dim second = MOD_Helical.TorqueInstallationProfiles(1).Name
         Project3D.DesignSections(0).TorqueFactorProfile = 1
-        Dialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "Button4")),
-                Sub(f)
-                    CType(Ctl(f, "BoringList"), ListBox).SelectedIndex = 0
-                    HelixPileTests.Press(f, "RBTN_Delete")
-                    HelixPileTests.Press(f, "OK")
-                End Sub)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "Button4")),
+                                   Sub(f)
+                                       CType(HelixPileTests.Ctl(f, "BoringList"), ListBox).SelectedIndex = 0
+                                       HelixPileTests.Press(f, "RBTN_Delete")
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
         Assert.Single(MOD_Helical.TorqueInstallationProfiles)
         Assert.Equal(second, MOD_Helical.TorqueInstallationProfiles(0).Name)
         Assert.Equal(0, Project3D.DesignSections(0).TorqueFactorProfile)

@@ -1,6 +1,7 @@
 ' Tests of 008_HelixPile through its own code: one test per job (project file, new project and its
 ' analysis, SPT estimate, CFA pile friction, p-y curve, plate settlement, pile-cap punching with its
 ' calculation report), then the rules and error paths these rest on.
+Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.Serialization
@@ -44,6 +45,7 @@ Public Class HelixPileTests
     ' test sets the state a granted licence leaves itself): its controls, view tables and code
     ' tables, with the new project open in a section view (OpenAFile's WrapUpOpenFile).
     Friend Shared Function MainWindow() As FRM_Main
+        ModMain.nDesignSection = 0 ' the first section current, as at the start (a test before may have left another)
         NewProject()
         MOD_ecense.MyLicCheck = True
         Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(FRM_Main)), FRM_Main)
@@ -55,6 +57,8 @@ Public Class HelixPileTests
         frm.Tag = "HelixPile: "
         frm.UpdateCBX_PileSTRmethod()
         frm.WrapUpOpenFile("")
+        ExamineTemporaryFileDirectory() ' the start's working folders (FRM_Main.New): the analysis log goes to ScratchFiles
+        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run meshes with gmsh.exe and solves with OpenSees.exe, Windows programs not here
         Return frm
     End Function
 
@@ -105,19 +109,73 @@ Public Class HelixPileTests
     ' Clicks control or menu item c as the user would (its OnClick, so the handlers joined to it
     ' run), also in a window that is not shown, where PerformClick does nothing. A toggle flips.
     Friend Shared Sub ClickOn(c As Object)
-        c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
+        Raise(c, "Click")
     End Sub
 
     ' Presses the button of form f whose text (without its "&") or name is text.
     Friend Shared Sub Press(f As Form, text As String)
-        Dim all As New List(Of Control) From {f}
+        ClickOn(AllControls(f).OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = text OrElse x.Name = text))
+    End Sub
+
+    ' The controls inside c, level by level.
+    Friend Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Dim all = c.Controls.Cast(Of Control).ToList()
         For i = 0 To Integer.MaxValue
             If i >= all.Count Then Exit For
             all.AddRange(all(i).Controls.Cast(Of Control))
         Next
-        Dim b = all.OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = text OrElse x.Name = text)
-        ClickOn(b)
+        Return all
+    End Function
+
+    ' A control or member of owner by its property name (the designer's WithEvents fields are private).
+    Friend Shared Function Ctl(owner As Object, name As String) As Object
+        Return owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner)
+    End Function
+
+    ' Raises event eventName of control c (its protected OnXxx, e.g. LostFocus) as the user's action would.
+    Friend Shared Sub Raise(c As Object, eventName As String, Optional args As EventArgs = Nothing)
+        args = If(args, EventArgs.Empty)
+        c.GetType().GetMethod("On" & eventName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
     End Sub
+
+    ' Types text into box c and leaves it, as a user does: its Validating, then Validated unless
+    ' refused. Returns whether the box took it.
+    Friend Shared Function TypeInto(c As Control, text As String) As Boolean
+        c.Text = text
+        Dim e As New CancelEventArgs
+        Raise(c, "Validating", e)
+        If Not e.Cancel Then Raise(c, "Validated")
+        Return Not e.Cancel
+    End Function
+
+    ' Mono's file dialog f: types file in its file-name box (the editable combo box) and presses button.
+    Friend Shared Sub FileDialog(f As Form, file As String, button As String)
+        AllControls(f).OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+        Press(f, button)
+    End Sub
+
+    ' The text of Mono's message box f (Nothing for another window).
+    Friend Shared Function MessageText(f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))
+    End Function
+
+    ' A new file name with extension ext in the temporary folder.
+    Friend Shared Function TempFile(ext As String) As String
+        Return Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N") & ext)
+    End Function
+
+    ' Calculate (PerformAllCalcs), then the results of the first section's first pile.
+    Friend Shared Function Calculate(frm As FRM_Main) As MOD_HelicalPileResults.HelicalPileResults
+        frm.PerformAllCalcs(True)
+        Return Project3D.DesignSections(0).PileSupports(0).MyRes
+    End Function
+
+    ' The analysis settings of the first section's first stage.
+    Friend Shared ReadOnly Property Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
+        Get
+            Return Project3D.DesignSections(0).Stages(0).HelicalSettings
+        End Get
+    End Property
 
     <Fact>
     Public Sub ProjectSavedToHelxOpensWithItsData()
@@ -126,7 +184,7 @@ Public Class HelixPileTests
         Project3D.DesignSections(0).Name = "Pier 7"
         Project3D.Soils(4).FR = 33.5
         Project3D.Borings(1).Name = "B-12"
-        Dim file As String = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N") & ".HELX")
+        Dim file = TempFile(".HELX")
         Try
             SaveXMLFileProject(file)
             Project3D.DesignSections(0).Name = "changed"

@@ -2,7 +2,6 @@
 ' (FRM_Footing) and the section view's context menus: one test per job (cap editing, a result
 ' toggle, a section-view menu item, seismic options, dynamic settings), then the rules they rest on.
 Imports System.Drawing
-Imports System.IO
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -42,14 +41,9 @@ Public Class PileCapViewTests
         Return n
     End Function
 
-    ' A control of the main window that its designer declares Private, by name.
-    Private Shared Function Ctl(frm As FRM_Main, name As String) As Object
-        Return GetType(FRM_Main).GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
-    End Function
-
     ' Opens the cap editor (Edit pile cap) and hands it to act, message boxes answered Yes.
     Private Shared Sub InCapEditor(frm As FRM_Main, act As Action(Of FRM_Footing))
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_EDIT_PILE_CAP")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EDIT_PILE_CAP")),
                                    Sub(f)
                                        If TypeOf f Is FRM_Footing Then act(DirectCast(f, FRM_Footing)) Else HelixPileTests.Press(f, "Yes")
                                    End Sub)
@@ -61,7 +55,7 @@ Public Class PileCapViewTests
         ' linear load, and the reinforcement steps 1, 2, 4 and 6; OK keeps them on the cap.
         Dim frm = HelixPileTests.MainWindow()
         Dim ds = Project3D.DesignSections(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_Pile_CapWiz")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Pile_CapWiz")),
             Sub(f)
                 If TypeOf f Is FRM_PileCapWiz Then
                     DirectCast(f, FRM_PileCapWiz).TXT_nX.Text = "2" : DirectCast(f, FRM_PileCapWiz).TXT_nY.Text = "2"
@@ -165,21 +159,13 @@ Public Class PileCapViewTests
     Public Sub PilesImportFromATabFileSkipsTheHeader()
         Dim frm = HelixPileTests.MainWindow()
         TwoByTwoCap(Project3D.DesignSections(0))
-        Dim file As String = Path.Combine(Path.GetTempPath(), "piles_" & Guid.NewGuid().ToString("N") & ".txt")
+        Dim file = HelixPileTests.TempFile(".txt")
         IO.File.WriteAllLines(file, {"Name" & vbTab & "x" & vbTab & "y", "PA" & vbTab & "1.5" & vbTab & "-2.5"})
         Try
             InCapEditor(frm, Sub(e)
                                  ' The import's file dialog: its file-name box, then Open.
                                  HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(e.BTN_importPiles),
-                                     Sub(d)
-                                         Dim all As New List(Of Control) From {d}
-                                         For i = 0 To Integer.MaxValue
-                                             If i >= all.Count Then Exit For
-                                             all.AddRange(all(i).Controls.Cast(Of Control))
-                                         Next
-                                         all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                         HelixPileTests.Press(d, "Open")
-                                     End Sub)
+                                     Sub(d) HelixPileTests.FileDialog(d, file, "Open"))
                                  HelixPileTests.Press(e, "OK")
                              End Sub)
         Finally
@@ -216,11 +202,11 @@ Public Class PileCapViewTests
     <Fact>
     Public Sub StripResultNoneReleasesMomentAndShear()
         Dim frm = HelixPileTests.MainWindow()
-        HelixPileTests.ClickOn(Ctl(frm, "TOG_STRIPS_Mxx"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_STRIPS_Mxx"))
         Assert.Equal(1, DrawHelicalPileResults.SlabStripResultVisible)
         HelixPileTests.ClickOn(frm.TOG_STRIP_RES_NONE)
         Assert.Equal(-1, DrawHelicalPileResults.SlabStripResultVisible)
-        Assert.False(Ctl(frm, "TOG_STRIPS_Mxx").Pressed)
+        Assert.False(HelixPileTests.Ctl(frm, "TOG_STRIPS_Mxx").Pressed)
         Assert.False(frm.TOG_STRIP_RES_NONE.Pressed)
     End Sub
 

@@ -13,22 +13,13 @@ Imports Xunit
 
 Public Class ProgramJobsTests
 
-    ' The main window with the new project open, ready to calculate (axial only, with the start's
-    ' working folders).
-    Private Shared Function Window() As FRM_Main
-        Dim frm = HelixPileTests.MainWindow()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        MOD_DesignSection.ExamineTemporaryFileDirectory()
-        Return frm
-    End Function
-
     ' The main window with the language list and the program settings as the start sets them up
     ' (FRM_Main.New: Language\Lang.xml, the result series, then the settings CreateNewProject reads).
     Private Shared Function WindowWithLanguages() As FRM_Main
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         MOD_Localization.Lang.initialize(ModMain.ParentDirectory)
         MOD_DesignSection.ResetResultDataSeriesSettings(ModMain.DrawResultsSettings, ModMain.DrawMyResults, 75)
-        Dim list = C(frm, "listLanguages")
+        Dim list = HelixPileTests.Ctl(frm, "listLanguages")
         list.Items.Clear()
         For Each L In MOD_Localization.Lang.GetLangaugesOrderedById()
             list.Items.Add(L)
@@ -42,53 +33,17 @@ Public Class ProgramJobsTests
         Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1
     End Sub
 
-    ' A control of a form by its name (the main window's WithEvents fields are private).
-    Private Shared Function C(f As Object, name As String) As Object
-        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
-    End Function
-
-    ' The current section's ultimate compression capacity after Calculate.
-    Private Shared Function Capacity(frm As FRM_Main) As Double
-        frm.PerformAllCalcs(True)
-        Return Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
-    End Function
-
-    ' Leaves a box, as a user tabbing out of it does.
-    Private Shared Sub LeaveBox(box As Object)
-        GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
-    End Sub
-
-    ' Mono's file dialog: types the file name in its (editable) name box and presses button.
-    Private Shared Sub PickFile(f As Form, file As String, button As String)
-        Dim all As New List(Of Control) From {f}
-        For i = 0 To Integer.MaxValue
-            If i >= all.Count Then Exit For
-            all.AddRange(all(i).Controls.Cast(Of Control))
-        Next
-        all.OfType(Of ComboBox).Last(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-        HelixPileTests.Press(f, button)
-    End Sub
-
-    ' The text of a message box.
-    Private Shared Function MessageText(f As Form) As String
-        Return CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-    End Function
-
-    Private Shared Function TempFile(ext As String) As String
-        Return Path.Combine(Path.GetTempPath(), "i28_" & Guid.NewGuid().ToString("N") & ext)
-    End Function
-
     <Fact>
     Public Sub SaveAsThenOpenFromTheFileMenuBringsTheProjectBack()
-        Dim frm = Window()
-        Dim file = TempFile(".HELX")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file = HelixPileTests.TempFile(".HELX")
         Try
             Project3D.DesignSections(0).Name = "Pier 7"
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_SaveAs")), Sub(f) PickFile(f, file, "Save"))
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SaveAs")), Sub(f) HelixPileTests.FileDialog(f, file, "Save"))
             Assert.True(IO.File.Exists(file))
             Assert.EndsWith(file, frm.Text)
             Project3D.DesignSections(0).Name = "changed"
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Open")), Sub(f) PickFile(f, file, "Open"))
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Open")), Sub(f) HelixPileTests.FileDialog(f, file, "Open"))
             Assert.Equal("Pier 7", Project3D.DesignSections(0).Name)
             Assert.EndsWith(file, frm.Text)
         Finally
@@ -98,20 +53,20 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub SaveAsksForANameOnlyUntilTheProjectHasOne()
-        Dim frm = Window()
-        Dim file = TempFile(".HELX")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file = HelixPileTests.TempFile(".HELX")
         Dim asked As Integer = 0
         Try
             MOD_DesignSection.MyProjectFilename = ""
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Save")),
                 Sub(f)
                     asked += 1
-                    PickFile(f, file, "Save")
+                    HelixPileTests.FileDialog(f, file, "Save")
                 End Sub)
             Assert.Equal(1, asked)
             Assert.Equal(file, MOD_DesignSection.MyProjectFilename)
             Project3D.DesignSections(0).Name = "saved again"
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Save")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Save")),
                 Sub(f)
                     asked += 1
                     HelixPileTests.Press(f, "Cancel")
@@ -126,18 +81,18 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub MoveModelElevationMovesSurfaceWaterAndPile()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
         Dim water As Double = DS.Stages(0).Water.Z
         Dim pile As Double = DS.PileSupports(0).MyPile.Z
         Dim boring As Double = Project3D.Borings(1).MyLayers(1).EL
         Dim warned As String = Nothing
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_MoveModel")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_MoveModel")),
             Sub(f)
                 If TypeOf f Is FRM_LEVEL Then
                     DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
                 Else
-                    warned = MessageText(f)
+                    warned = HelixPileTests.MessageText(f)
                 End If
                 HelixPileTests.Press(f, "OK")
             End Sub)
@@ -147,15 +102,15 @@ Public Class ProgramJobsTests
         Assert.Equal(pile + 5, DS.PileSupports(0).MyPile.Z)
         ' The section's boring moves with it (its soil layers are among the items moved by default).
         Assert.Equal(boring + 5, Project3D.Borings(1).MyLayers(1).EL)
-        Assert.Equal(CDec(water + 5), C(frm, "RTXT_Water_Left").Value)
+        Assert.Equal(CDec(water + 5), HelixPileTests.Ctl(frm, "RTXT_Water_Left").Value)
     End Sub
 
     <Fact>
     Public Sub MoveModelCancelledAtTheWarningMovesNothing()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
         Dim water As Double = DS.Stages(0).Water.Z
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_MoveModel")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_MoveModel")),
             Sub(f)
                 If TypeOf f Is FRM_LEVEL Then
                     DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
@@ -170,9 +125,9 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub BoringEditorAddsALayerAndASecondBoringThatTheSectionCanUse()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim layers As Integer = Project3D.Borings(1).MyLayers.Count
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_EditBoring2")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_EditBoring2")),
             Sub(f)
                 Dim d = DirectCast(f, LayerData)
                 HelixPileTests.ClickOn(d.BTN_AddLayer)
@@ -185,7 +140,7 @@ Public Class ProgramJobsTests
         Assert.Equal(B(B.Count - 2).EL - 10, B(B.Count - 1).EL)
         Assert.Equal(B(B.Count - 2).LayerIndx, B(B.Count - 1).LayerIndx)
         Assert.Equal(3, Project3D.Borings.Count)
-        Dim list = C(frm, "ListBoringDS")
+        Dim list = HelixPileTests.Ctl(frm, "ListBoringDS")
         Assert.Equal(2, list.Items.Count)
         list.SelectedIndex = 1
         Assert.Equal(2, Project3D.DesignSections(0).BoringIndex)
@@ -193,10 +148,10 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub BoringLayerWithoutASoilIsRefused()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim layers As Integer = Project3D.Borings(1).MyLayers.Count
         Dim warned As String = Nothing
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTN_EditBoring2")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_EditBoring2")),
             Sub(f)
                 If TypeOf f Is LayerData Then
                     Dim d = DirectCast(f, LayerData)
@@ -204,7 +159,7 @@ Public Class ProgramJobsTests
                     HelixPileTests.Press(d, "OK")
                     If d.Visible Then HelixPileTests.Press(d, "Cancel")
                 Else
-                    warned = MessageText(f)
+                    warned = HelixPileTests.MessageText(f)
                     HelixPileTests.Press(f, "OK")
                 End If
             End Sub)
@@ -225,7 +180,7 @@ Public Class ProgramJobsTests
     ' Runs a tab-file import item: the importer form reads the file (Import), OK, then the answer
     ' to "Import loads to design sections?".
     Private Shared Sub ImportTabFile(frm As FRM_Main, item As String, file As String, toSections As String)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, item)),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, item)),
             Sub(f)
                 If TypeOf f Is FRM_ExternalLoadImporter Then
                     Dim d = DirectCast(f, FRM_ExternalLoadImporter)
@@ -240,8 +195,8 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub Sap2000TabFileLoadsBecomeSectionsWithAStagePerCase()
-        Dim frm = Window()
-        Dim file = TempFile(".TXT")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file = HelixPileTests.TempFile(".TXT")
         IO.File.WriteAllText(file, SapTable)
         Dim importers As Integer = Project3D.LoadImports.Count
         Try
@@ -269,8 +224,8 @@ Public Class ProgramJobsTests
     Public Sub EtabsTabFileLoadsAreConvertedToProjectUnitsAndKeptWhenNotImported()
         ' ETABS tables name the joint in the second column and give the units under the values:
         ' kN and kN-m into the new project's kips and kip-ft.
-        Dim frm = Window()
-        Dim file = TempFile(".TXT")
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file = HelixPileTests.TempFile(".TXT")
         IO.File.WriteAllText(file,
             "TABLE:  Joint Reactions" & vbLf &
             "Story" & vbTab & "Joint" & vbTab & "Output Case" & vbTab & "Case Type" & vbTab & "FX" & vbTab & "FY" & vbTab & "FZ" & vbTab & "MX" & vbTab & "MY" & vbTab & "MZ" & vbLf &
@@ -298,38 +253,38 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub StagesAreAddedCopiedAndDeletedFromTheRibbon()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
         Assert.Equal(2, DS.Stages.Count)
         Assert.Equal(1, DS.StageCur) ' the new stage is the current one
         ' Copy stage 0 (with its water level) onto stage 1.
         DS.Stages(0).Water.Z = -7
         DS.StageCur = 0
-        HelixPileTests.ClickOn(C(frm, "BTN_Stage_Copy"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Copy"))
         DS.StageCur = 1
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Paste")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Paste")), Sub(f) HelixPileTests.Press(f, "Yes"))
         Assert.Equal(-7.0, DS.Stages(1).Water.Z)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "Yes"))
         Assert.Equal(1, DS.Stages.Count)
         Assert.Equal(0, DS.StageCur)
     End Sub
 
     <Fact>
     Public Sub StageDeleteAnsweredNoKeepsTheStages()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "No"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Delete")), Sub(f) HelixPileTests.Press(f, "No"))
         Assert.Equal(2, DS.Stages.Count)
     End Sub
 
     <Fact>
     Public Sub AnalysisSettingsDialogWritesTheStageAndTheCalculationUsesIt()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Helical()
-        Dim before As Double = Capacity(frm)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+        Dim before As Double = HelixPileTests.Calculate(frm).PultGEO(0)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
             Sub(f)
                 If TypeOf f Is FRM_HelicalAnalysisSettings Then
                     HelixPileTests.ClickOn(DirectCast(f, FRM_HelicalAnalysisSettings).CHK_IncludeShaftFriction)
@@ -340,22 +295,22 @@ Public Class ProgramJobsTests
             End Sub)
         Assert.True(Project3D.DesignSections(0).Stages(0).HelicalSettings.IncludeShaftFriction)
         ' The shaft adds its friction to the plate's capacity.
-        Assert.True(Capacity(frm) > before)
+        Assert.True(HelixPileTests.Calculate(frm).PultGEO(0) > before)
     End Sub
 
     <Fact>
     Public Sub AnalysisSettingsForOneStageOrCancelledLeaveTheOthers()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_HelicalAnalysisSettings)
                 HelixPileTests.ClickOn(d.CHK_IncludeShaftFriction)
                 HelixPileTests.Press(d, "Cancel")
             End Sub)
         Assert.False(DS.Stages(0).HelicalSettings.IncludeShaftFriction)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_AnalysisSettings")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_HelicalAnalysisSettings)
                 HelixPileTests.ClickOn(d.CHK_IncludeShaftFriction)
@@ -369,43 +324,43 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub WaterLevelBoxShowsTheStageAndSetsIt()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim ST = Project3D.DesignSections(0).Stages(0)
-        Dim box = C(frm, "RTXT_Water_Left")
+        Dim box = HelixPileTests.Ctl(frm, "RTXT_Water_Left")
         ' The box shows the open project's level.
         Assert.Equal(CDec(ST.Water.Z), box.Value)
-        Dim before As Double = Capacity(frm)
+        Dim before As Double = HelixPileTests.Calculate(frm).PultGEO(0)
         box.Value = 0D
         Assert.Equal(0.0, ST.Water.Z)
         Assert.Equal(0.0, ST.Water.Zexc)
         ' Water up to the surface lowers the effective stress, so the capacity of the sand.
-        Assert.True(Capacity(frm) < before)
+        Assert.True(HelixPileTests.Calculate(frm).PultGEO(0) < before)
     End Sub
 
     <Fact>
     Public Sub WaterOptionsDialogSetsTheLevelThatTheBoxThenShows()
-        Dim frm = Window()
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "btnWater")),
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnWater")),
             Sub(f)
                 Dim d = DirectCast(f, WaterData)
                 d.TXBhydrostaticWater.Text = "-8"
                 HelixPileTests.Press(d, "OK")
             End Sub)
         Assert.Equal(-8.0, Project3D.DesignSections(0).Stages(0).Water.Z)
-        Assert.Equal(-8D, C(frm, "RTXT_Water_Left").Value)
+        Assert.Equal(-8D, HelixPileTests.Ctl(frm, "RTXT_Water_Left").Value)
     End Sub
 
     <Fact>
     Public Sub WaveAndFloodSettingsGoToTheCurrentStage()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim ST = Project3D.DesignSections(0).Stages(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_WaveOptions")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_WaveOptions")),
             Sub(f)
                 DirectCast(f, FRM_WaveOptions).TXT_H1_3.Text = "4"
                 HelixPileTests.Press(f, "OK")
             End Sub)
         Assert.Equal(4.0, ST.WaveSettings.H1_3)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_FloodAnalysisSettings")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_FloodAnalysisSettings")),
             Sub(f)
                 DirectCast(f, FRM_FloodAnalysisSettings).CBX_CalcMode.SelectedIndex = 1 ' ASCE/SEI 7-22
                 HelixPileTests.Press(f, "OK")
@@ -415,35 +370,35 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub DisturbanceToggleAndPlateFactorsScaleThePlateCapacity()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Helical()
-        Dim before As Double = Capacity(frm)
-        HelixPileTests.ClickOn(C(frm, "TOG_ConsideDisturbance"))
+        Dim before As Double = HelixPileTests.Calculate(frm).PultGEO(0)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_ConsideDisturbance"))
         Assert.True(Project3D.DesignSections(0).Stages(0).HelicalSettings.ConsiderDisturbanceEffects)
         ' The pile's one plate is the lead plate, whose default factor is 1.
-        Assert.Equal(before, Capacity(frm), 6)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_DistrurbFactors2")),
+        Assert.Equal(before, HelixPileTests.Calculate(frm).PultGEO(0), 6)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_DistrurbFactors2")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_PlateDistrurbanceEffectsvb)
                 d.DGV.Item(0, 0).Value = "0.5"
                 HelixPileTests.Press(d, "OK")
             End Sub)
         Assert.Equal(0.5, MOD_Helical.PlateInstallationDisturb.m(0))
-        Assert.Equal(before / 2, Capacity(frm), 6)
+        Assert.Equal(before / 2, HelixPileTests.Calculate(frm).PultGEO(0), 6)
     End Sub
 
     <Fact>
     Public Sub PluggingSettingsGoToTheStageOnOkOnly()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
         Dim method As Integer = H.PlugAnalysisMethod
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PilePlugging")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PilePlugging")),
             Sub(f)
                 DirectCast(f, FRM_PilePlugging).CBX_ANALYSIS.SelectedIndex = 2
                 HelixPileTests.Press(f, "Cancel")
             End Sub)
         Assert.Equal(method, H.PlugAnalysisMethod)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PilePlugging")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PilePlugging")),
             Sub(f)
                 DirectCast(f, FRM_PilePlugging).CBX_ANALYSIS.SelectedIndex = 2
                 HelixPileTests.Press(f, "OK")
@@ -453,42 +408,42 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub ClayItemsSetHowTheStageTreatsClays()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         ' The boring's soil made a clay with an undrained strength well below its drained one.
         Dim soil = Project3D.Soils(Project3D.Borings(1).MyLayers(1).LayerIndx)
         soil.SoilType = 1 : soil.c = 0.5 : soil.Su = 0.2
-        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Drained"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_Drained"))
         Assert.Equal(0, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
-        Dim drained As Double = Capacity(frm)
-        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Undrained"))
+        Dim drained As Double = HelixPileTests.Calculate(frm).PultGEO(0)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_Undrained"))
         Assert.Equal(1, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
         Assert.False(Project3D.DesignSections(0).IsCalculated)
-        Assert.True(Capacity(frm) < drained)
-        HelixPileTests.ClickOn(C(frm, "RBTM_Drained_SelectUndrained"))
+        Assert.True(HelixPileTests.Calculate(frm).PultGEO(0) < drained)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_SelectUndrained"))
         Assert.Equal(2, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
     End Sub
 
     <Fact>
     Public Sub ClayItemAppliesToAllStagesOnlyWhenTheUserAgrees()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim DS = Project3D.DesignSections(0)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Undrained")), Sub(f) HelixPileTests.Press(f, "No"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_Undrained")), Sub(f) HelixPileTests.Press(f, "No"))
         ' Only the current stage, the new one.
         Assert.Equal({2, 1}, DS.Stages.Select(Function(s) s.UndrainedAnalysis).ToArray())
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "RBTM_Drained_Drained")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_Drained")), Sub(f) HelixPileTests.Press(f, "Yes"))
         Assert.Equal({0, 0}, DS.Stages.Select(Function(s) s.UndrainedAnalysis).ToArray())
     End Sub
 
     <Fact>
     Public Sub GeneralSettingsApplyTheCountryAndKeepItAsTheDefault()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         ' The code modes of each country, as FRM_Main.New sets them up.
         GetType(FRM_Main).GetMethod("SetCodeModesTemp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         Dim file = ModMain.FullTemporaryFilesDirectory & "Settings\CountrySettings.TXT"
         Dim kept As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
         Try
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_StartSettings")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_StartSettings")),
                 Sub(f)
                     If TypeOf f Is FRM_StartSettings Then
                         DirectCast(f, FRM_StartSettings).TOG_EC7.Pressed = True
@@ -507,42 +462,40 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub SafetyFactorBoxesDivideTheCapacity()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
-        Dim box = C(frm, "TXT_FS_Shaft")
+        Dim box = HelixPileTests.Ctl(frm, "TXT_FS_Shaft")
         box.Text = "3"
-        LeaveBox(box)
+        HelixPileTests.Raise(box, "LostFocus")
         Assert.Equal(3.0, H.FS_HelicalShaft)
         ' The new project's pile (not helical) carries its load on the shaft.
-        Capacity(frm)
-        Dim R = Project3D.DesignSections(0).PileSupports(0).MyRes
+        Dim R = HelixPileTests.Calculate(frm)
         Assert.Equal(R.PultGEO(0) / 3, R.PallGEO(0), 6)
     End Sub
 
     <Fact>
     Public Sub SafetyFactorBelowOneOrNotANumberIsNotTaken()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Dim H = Project3D.DesignSections(0).Stages(0).HelicalSettings
-        Dim box = C(frm, "TXT_FS_Bearing")
+        Dim box = HelixPileTests.Ctl(frm, "TXT_FS_Bearing")
         box.Text = "0.5"
-        LeaveBox(box)
+        HelixPileTests.Raise(box, "LostFocus")
         Assert.Equal(1.0, H.FS_HelicalBearing)
         Assert.Equal("1", box.Text)
         box.Text = "two"
-        LeaveBox(box)
+        HelixPileTests.Raise(box, "LostFocus")
         Assert.Equal(1.0, H.FS_HelicalBearing)
         Assert.Equal("1", box.Text)
     End Sub
 
     <Fact>
     Public Sub PyTableShowsTheCalculatedResponse()
-        Dim frm = Window()
+        Dim frm = HelixPileTests.MainWindow()
         Project3D.DesignSections(0).Stages(0).HelicalSettings.PerformSettlementAnalysis = True
-        Capacity(frm)
-        Dim PY = Project3D.DesignSections(0).PileSupports(0).MyRes.PYresponse(0)
+        Dim PY = HelixPileTests.Calculate(frm).PYresponse(0)
         Dim rows As Integer = -1
         Dim first As Object = Nothing
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "BTN_PY_Table")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PY_Table")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_PY_Tables)
                 rows = d.DGV_Py.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
@@ -561,7 +514,7 @@ Public Class ProgramJobsTests
         Dim file = MOD_Settings.settingsPath
         Dim kept As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
         Try
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(C(frm, "btnSettings")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnSettings")),
                 Sub(f)
                     Dim d = DirectCast(f, FRM_Settings)
                     d.TXT_Company.Text = "Acme Foundations"
@@ -570,7 +523,7 @@ Public Class ProgramJobsTests
                     HelixPileTests.Press(d, "OK")
                 End Sub)
             Assert.Equal("Acme Foundations", ModMain.DefaultCompany)
-            Dim timer = DirectCast(C(frm, "autosaveTimer"), Timer)
+            Dim timer = DirectCast(HelixPileTests.Ctl(frm, "autosaveTimer"), Timer)
             Assert.True(timer.Enabled)
             Assert.Equal(600000, timer.Interval)
             timer.Enabled = False
@@ -583,7 +536,7 @@ Public Class ProgramJobsTests
     <Fact>
     Public Sub LanguageListSetsTheLanguageAndKeepsTheTitle()
         Dim frm = WindowWithLanguages()
-        Dim list = C(frm, "listLanguages")
+        Dim list = HelixPileTests.Ctl(frm, "listLanguages")
         ' Language\Lang.xml ships English only.
         Assert.Equal(1, CInt(list.Items.Count))
         ModMain.LangNumber = 5
@@ -613,7 +566,7 @@ Public Class ProgramJobsTests
                     HelixPileTests.ClickOn(d.BTN_CheckModule1)
                     d.Close()
                 Else
-                    said.Add(MessageText(f))
+                    said.Add(HelixPileTests.MessageText(f))
                     HelixPileTests.Press(f, "OK")
                 End If
             End Sub)
@@ -627,13 +580,13 @@ Public Class ProgramJobsTests
     <Fact>
     Public Sub StartLicenceCheckIsRefusedByTheLicenceServer()
         ' The check FRM_Main.New runs (the licence server's stand-in refuses every login).
-        Window()
+        HelixPileTests.MainWindow()
         Dim said As New List(Of String)
         Dim granted As Boolean = True
         Dim node As Object = "not run"
         HelixPileTests.WithDialogs(Sub() node = MOD_DeepCalculator.InitialStructuralCodeSettings(0, "", MOD_ScratchWriter.AppLog, granted),
             Sub(f)
-                said.Add(f.Text & ": " & MessageText(f))
+                said.Add(f.Text & ": " & HelixPileTests.MessageText(f))
                 HelixPileTests.Press(f, "OK")
             End Sub)
         Assert.Null(node)

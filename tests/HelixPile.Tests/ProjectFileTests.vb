@@ -11,17 +11,8 @@ Imports Xunit
 
 Public Class ProjectFileTests
 
-    ' A control of a form by its name (a WithEvents property or a field, private ones too).
-    Private Shared Function Member(o As Object, name As String) As Object
-        Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
-        Dim p = o.GetType().GetProperty(name, F)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, F).GetValue(o))
-    End Function
-
     ' The first pile of design section 0, calculated (axial only) as Calculate does.
     Private Shared Function CalculatedCapacity() As Double
-        ExamineTemporaryFileDirectory()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' the lateral run needs gmsh.exe and OpenSees.exe, Windows programs not here
         Project3D.DesignSections(0).CalculateDesignSection(Project3D.Soils, 0, Project3D)
         Return Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
     End Function
@@ -33,7 +24,7 @@ Public Class ProjectFileTests
         Dim frm = HelixPileTests.MainWindow()
         Project3D.DesignSections(0).Name = "changed"
         Project3D.Soils.RemoveAt(Project3D.Soils.Count - 1)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Member(frm, "ButtonNew")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "ButtonNew")),
                                    Sub(f) HelixPileTests.Press(f, If(f.Text.Contains("default file"), "Yes", "OK")))
         Assert.EndsWith("Default.HELX", frm.Text) ' opened from the file, not rebuilt by the "No" branch
         Assert.Equal("", MyProjectFilename)
@@ -50,7 +41,6 @@ Public Class ProjectFileTests
         ' own file name (a Mono path has slashes, not backslashes). Its FormClosing handler is
         ' called as the event would; FRM_Main.New, which MainWindow leaves out, joins it.
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
         Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         MyProjectFilename = Path.Combine(dir, "Site A.HELX")
@@ -79,17 +69,10 @@ Public Class ProjectFileTests
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_ImportDingo),
                                    Sub(f)
                                        If f.Text <> "Select Dingo CSV File" Then HelixPileTests.Press(f, "OK") : Return
-                                       ' Mono's file dialog: its file-name box is the editable combo box; the
-                                       ' folder first (the dialog's last folder may be gone), then the file
-                                       Dim all As New List(Of Control) From {f}
-                                       For i = 0 To Integer.MaxValue
-                                           If i >= all.Count Then Exit For
-                                           all.AddRange(all(i).Controls.Cast(Of Control))
-                                       Next
-                                       Dim box = all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                       ' Mono's file dialog: the folder first (the dialog's last folder may be
+                                       ' gone), then the file
                                        For Each name In {Path.GetDirectoryName(csv), csv}
-                                           box.Text = name
-                                           HelixPileTests.Press(f, "Open")
+                                           HelixPileTests.FileDialog(f, name, "Open")
                                        Next
                                    End Sub)
         Dim ds = Project3D.DesignSections(0)
@@ -132,12 +115,10 @@ Public Class ProjectFileTests
         ' Model Wizard: "Next" through every page with what the wizard starts with (a helical pile,
         ' the first entry of each method list), then the analysis of all sections.
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Member(frm, "RBTN_Wizard")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_Wizard")),
                                    Sub(f)
-                                       For k = 1 To CType(Member(f, "TAB_WIZ"), TabControl).TabPages.Count
-                                           HelixPileTests.ClickOn(Member(f, "BTNOk"))
+                                       For k = 1 To CType(HelixPileTests.Ctl(f, "TAB_WIZ"), TabControl).TabPages.Count
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTNOk"))
                                        Next
                                    End Sub)
         Dim ds = Project3D.DesignSections(nDesignSection)
@@ -161,7 +142,7 @@ Public Class ProjectFileTests
                                    Sub(f)
                                        If TypeOf f Is FRM_HelicalWizard Then
                                            For Each b In {"BTN_SEC_Edit", "BTN_EDIT_SOIL_TYPES", "BTN_BORINGS"}
-                                               HelixPileTests.ClickOn(Member(f, b))
+                                               HelixPileTests.ClickOn(HelixPileTests.Ctl(f, b))
                                                usable.Add(f.Enabled)
                                            Next
                                            f.DialogResult = DialogResult.Cancel
@@ -188,8 +169,8 @@ Public Class ProjectFileTests
                                            Dim w As New FRM_HelicalWizard(False)
                                        End Sub,
                                        Sub(f)
-                                           HelixPileTests.ClickOn(Member(f, "VeryStiffSoilLu5FtToolStripMenuItem"))
-                                           lu = CType(Member(f, "TXT_LuV"), Control).Text
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "VeryStiffSoilLu5FtToolStripMenuItem"))
+                                           lu = CType(HelixPileTests.Ctl(f, "TXT_LuV"), Control).Text
                                            f.Close()
                                        End Sub)
             Assert.Equal(If(units = 1, 5.0, 1.524), CDbl(lu), 6)
@@ -205,16 +186,16 @@ Public Class ProjectFileTests
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.SPLT_AI_CHAT),
                                    Sub(f)
                                        If TypeOf f Is FRM_ForeCastingSettings Then
-                                           HelixPileTests.ClickOn(Member(f, "BTNOk"))
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTNOk"))
                                        ElseIf TypeOf f Is FRM_AI_CHAT Then
                                            chatOpened = True
-                                           CType(Member(f, "txtInput"), TextBox).Text = "Which pile suits soft clay?"
-                                           HelixPileTests.ClickOn(Member(f, "btnSend"))
+                                           CType(HelixPileTests.Ctl(f, "txtInput"), TextBox).Text = "Which pile suits soft clay?"
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "btnSend"))
                                            closable = f.Enabled ' Mono's close box does nothing on a disabled window
                                            f.Enabled = True
                                            f.Close()
                                        Else
-                                           boxText = CStr(Member(f, "msgbox_text")) ' Mono's message box paints its text
+                                           boxText = HelixPileTests.MessageText(f) ' Mono's message box paints its text
                                            HelixPileTests.Press(f, "OK")
                                        End If
                                    End Sub)

@@ -1,7 +1,6 @@
 ' Tests of the Properties tab of the main window: CPT logs, SPT and DCP records and structural
 ' materials, each opened from its ribbon control, filled as a user would, picked for the section and
 ' calculated; then the rules these rest on (record remapping, the steel library file, the toggles).
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -11,44 +10,30 @@ Imports Xunit
 
 Public Class PropertiesTests
 
-    ' A control of a window (its WithEvents property, private or friend).
-    Private Shared Function Ctl(owner As Object, name As String) As Object
-        Return owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner)
-    End Function
-
     ' Types value into cell (row, col) of grid as a user would: rows are added through the new-row
     ' line (UserAddedRow) up to row, then the cell is set and validated.
     Private Shared Sub TypeCell(grid As DataGridView, row As Integer, col As Integer, value As String)
-        Const ALL = BindingFlags.NonPublic Or BindingFlags.Instance
         While grid.Rows.Count - 1 <= row
             grid.Rows.Add()
-            GetType(DataGridView).GetMethod("OnUserAddedRow", ALL).Invoke(grid, {New DataGridViewRowEventArgs(grid.Rows(grid.Rows.Count - 1))})
+            HelixPileTests.Raise(grid, "UserAddedRow", New DataGridViewRowEventArgs(grid.Rows(grid.Rows.Count - 1)))
         End While
         grid.Rows(row).Cells(col).Value = value
-        GetType(DataGridView).GetMethod("OnCellValidated", ALL).Invoke(grid, {New DataGridViewCellEventArgs(col, row)})
+        HelixPileTests.Raise(grid, "CellValidated", New DataGridViewCellEventArgs(col, row))
     End Sub
 
-    Private Shared Function Calculate(frm As FRM_Main) As Double
-        frm.PerformAllCalcs(True)
-        Return Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
-    End Function
-
-    ' The main window with the start's working folders (the analysis log goes to ScratchFiles) and
-    ' the lateral run off (it needs gmsh.exe and OpenSees.exe, not here), without records.
+    ' The main window without SPT, CPT or DCP records.
     Private Shared Function Window() As FRM_Main
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
         Project3D.SPT_Records.Clear() : Project3D.CPTlogs.Clear() : Project3D.DCP_Records.Clear()
         Return frm
     End Function
 
     ' SPT Records: a record of the blow counts given, added in the editor (which opens with no record).
     Private Shared Sub AddSptRecord(frm As FRM_Main, n1 As String, n2 As String)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_SPT")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
             Sub(f)
                 HelixPileTests.Press(f, "RBTN_Add")
-                Dim g = CType(Ctl(f, "DGV"), DataGridView)
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
                 TypeCell(g, 0, 1, n1)
                 TypeCell(g, 1, 0, "200")
                 TypeCell(g, 1, 1, n2)
@@ -71,47 +56,47 @@ Public Class PropertiesTests
         With Project3D.DesignSections(0).PileSupports(0).MyPile
             .GeneralType = 1 : .Index = 0 : .Lfix = 6 : .Lfree = 0
         End With
-        CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 1
+        CType(HelixPileTests.Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
-        Dim first = Calculate(frm)
+        Dim first = HelixPileTests.Calculate(frm).PultGEO(0)
         Assert.True(first > 0)
         Assert.Equal(2, Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation)
         ' A second record with half the blow counts, picked: the plate bears lambda N, so half.
         AddSptRecord(frm, "6", "15")
-        CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
+        CType(HelixPileTests.Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
         Assert.Equal(1, Project3D.DesignSections(0).SPTindex)
-        Assert.Equal(first / 2, Calculate(frm), 6)
+        Assert.Equal(first / 2, HelixPileTests.Calculate(frm).PultGEO(0), 6)
     End Sub
 
     <Fact>
     Public Sub CptLogIsKeptPickedAndChangesTheCapacity()
         Dim frm = Window()
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_CPT")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CPT")),
             Sub(f)
                 HelixPileTests.Press(f, "BTN_New")
-                Dim g = CType(Ctl(f, "DGV_Data"), DataGridView)
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView)
                 g.Rows.Add("1", "20", "0.1", "0")
                 g.Rows.Add("200", "150", "1.5", "0")
                 HelixPileTests.Press(f, "OK")
             End Sub)
         Assert.Equal(1, Project3D.CPTlogs.Count)
         Assert.Equal(2, Project3D.CPTlogs(0).Number_of_Samples)
-        Dim unassigned = Calculate(frm)
-        CType(Ctl(frm, "CBX_CPTs"), Elegant.Ui.ComboBox).SelectedIndex = 1
+        Dim unassigned = HelixPileTests.Calculate(frm).PultGEO(0)
+        CType(HelixPileTests.Ctl(frm, "CBX_CPTs"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).CPTindex)
         ' The shaft friction from the log, by LCPC 1982 (all pile types).
-        CType(Ctl(frm, "CBX_CPT_SideMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
+        CType(HelixPileTests.Ctl(frm, "CBX_CPT_SideMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
         Assert.Equal(4, Project3D.DesignSections(0).Stages(0).HelicalSettings.CPT_fsSideMethod)
-        Assert.NotEqual(unassigned, Calculate(frm))
+        Assert.NotEqual(unassigned, HelixPileTests.Calculate(frm).PultGEO(0))
     End Sub
 
     <Fact>
     Public Sub DcpRecordIsKeptPickedAndChangesTheCapacity()
         Dim frm = Window()
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_DCP")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_DCP")),
             Sub(f)
                 HelixPileTests.Press(f, "RBTN_Add")
-                Dim g = CType(Ctl(f, "DGV"), DataGridView)
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
                 TypeCell(g, 0, 0, "1")
                 TypeCell(g, 0, 1, "3")
                 TypeCell(g, 1, 0, "12")
@@ -121,23 +106,23 @@ Public Class PropertiesTests
         Assert.Equal(1, Project3D.DCP_Records.Count)
         Assert.Equal(2, Project3D.DCP_Records(0).DP.Count)
         Assert.Equal(25, Project3D.DCP_Records(0).DP(1).N10)
-        Dim unassigned = Calculate(frm)
-        CType(Ctl(frm, "CBX_DCP_Index"), Elegant.Ui.ComboBox).SelectedIndex = 1
+        Dim unassigned = HelixPileTests.Calculate(frm).PultGEO(0)
+        CType(HelixPileTests.Ctl(frm, "CBX_DCP_Index"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).DCP_Index)
         ' DCP Methods: "TRM Ductile Driven (2022)" takes the shaft resistance from the record's N10.
-        HelixPileTests.ClickOn(Ctl(frm, "TOG_DCP_TRM"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_DCP_TRM"))
         Assert.Equal(1, Project3D.DesignSections(0).Stages(0).HelicalSettings.DCP_Method)
-        Assert.Equal("DCP: TRM 22", CType(Ctl(frm, "SPLT_DCP_Methods"), Control).Text)
-        Assert.NotEqual(unassigned, Calculate(frm))
+        Assert.Equal("DCP: TRM 22", CType(HelixPileTests.Ctl(frm, "SPLT_DCP_Methods"), Control).Text)
+        Assert.NotEqual(unassigned, HelixPileTests.Calculate(frm).PultGEO(0))
     End Sub
 
     <Fact>
     Public Sub MaterialsFromTheLibrariesAreKeptAndThePickedConcreteIsUsed()
         Dim frm = Window()
         Dim nSteel = Project3D.Steel.Length, nConc = Project3D.Concrete.Length
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "btnSteel")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnSteel")),
             Sub(f)
-                Dim names = CType(Ctl(f, "CBX_SteelMat"), ComboBox)
+                Dim names = CType(HelixPileTests.Ctl(f, "CBX_SteelMat"), ComboBox)
                 names.SelectedItem = "S355" : HelixPileTests.Press(f, "BTN_AddSteel")
                 names.SelectedItem = "A500 Gr C" : HelixPileTests.Press(f, "BTN_AddSteel")
                 HelixPileTests.Press(f, "OK")
@@ -146,9 +131,9 @@ Public Class PropertiesTests
         Assert.Equal("S355", Project3D.Steel(nSteel).Name)
         ' 355 MPa in the project's ksi (the default project is in US units).
         Assert.Equal(51.5, Project3D.Steel(nSteel).Ft(0), 1)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "btnMaterialConcrete")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnMaterialConcrete")),
             Sub(f)
-                Dim names = CType(Ctl(f, "CBX_Conc"), ComboBox)
+                Dim names = CType(HelixPileTests.Ctl(f, "CBX_Conc"), ComboBox)
                 names.SelectedItem = "C20/25" : HelixPileTests.Press(f, "BTN_Add_Conc")
                 names.SelectedItem = "C35/45" : HelixPileTests.Press(f, "BTN_Add_Conc")
                 HelixPileTests.Press(f, "OK")
@@ -173,17 +158,17 @@ Public Class PropertiesTests
         AddSptRecord(frm, "5", "10")
         AddSptRecord(frm, "20", "40")
         Assert.Equal(2, Project3D.SPT_Records.Count)
-        CType(Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
+        CType(HelixPileTests.Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
         Assert.Equal(1, Project3D.DesignSections(0).SPTindex)
         ' Cancel: the records stay as they were.
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_SPT")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
             Sub(f)
                 HelixPileTests.Press(f, "RBTN_Delete")
                 HelixPileTests.Press(f, "Cancel")
             End Sub)
         Assert.Equal(2, Project3D.SPT_Records.Count)
         ' Deleting the first record: the section's record becomes the first one.
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_SPT")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
             Sub(f)
                 HelixPileTests.Press(f, "RBTN_Delete")
                 HelixPileTests.Press(f, "OK")
@@ -198,14 +183,14 @@ Public Class PropertiesTests
         Dim frm = Window()
         Dim h = Project3D.DesignSections(0).Stages(0).HelicalSettings
         Dim ignore = h.IgnoreCPTsoilStrengths
-        HelixPileTests.ClickOn(Ctl(frm, "CHK_CPT_EstTipProp"))
-        Assert.Equal(CType(Ctl(frm, "CHK_CPT_EstTipProp"), Elegant.Ui.ToggleButton).Pressed, h.CPT_EstTipProperties)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_CPT_EstTipProp"))
+        Assert.Equal(CType(HelixPileTests.Ctl(frm, "CHK_CPT_EstTipProp"), Elegant.Ui.ToggleButton).Pressed, h.CPT_EstTipProperties)
         Assert.Equal(ignore, h.IgnoreCPTsoilStrengths)
-        HelixPileTests.ClickOn(Ctl(frm, "TOG_CPT_IgnoreSamplePoints"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_CPT_IgnoreSamplePoints"))
         Assert.Equal(Not ignore, h.IgnoreCPTsoilStrengths)
         ' The tip method combo leaves the shaft method alone.
         Dim side = h.CPT_fsSideMethod
-        CType(Ctl(frm, "CBX_CPT_TipMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
+        CType(HelixPileTests.Ctl(frm, "CBX_CPT_TipMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
         Assert.Equal(4, h.CPT_TipMethod)
         Assert.Equal(side, h.CPT_fsSideMethod)
     End Sub

@@ -3,7 +3,6 @@
 ' Help tab's buttons; then the rules these rest on.
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Reflection
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
@@ -19,54 +18,31 @@ Public Class ReportsTests
     ' gmsh.exe and OpenSees.exe).
     Private Shared Function Calculated(sections As Integer) As FRM_Main
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
         MyProjectFilename = ""
         MOD_Localization.Lang.initialize(ModMain.ParentDirectory)
         ModMain.CurrentLanguage = MOD_Localization.Lang.GetLanguageById(ModMain.LangNumber)
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
         Project3D.DesignSections(0).Name = "Pier 1"
         If sections = 2 Then
             HelixPileTests.ClickOn(frm.MNU_Sections_AddAsNew)
-            nDesignSection = 0 ' back on the first section (the next tests' new project has only that one)
+            nDesignSection = 0 ' back on the first section
         End If
         frm.PerformAllCalcs(True)
         Return frm
     End Function
 
-    ' A control of the main window that its designer keeps private.
-    Private Shared Function Ctl(frm As FRM_Main, name As String) As Object
-        Return GetType(FRM_Main).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
-    End Function
-
-    ' Answers Mono's save dialog with file name path (again while the dialog, still filling its
-    ' folder view, lets the press pass).
-    Private Shared Sub SaveAs(f As Form, path As String)
-        Dim all As New List(Of Control) From {f}
-        For i = 0 To Integer.MaxValue
-            If i >= all.Count Then Exit For
-            all.AddRange(all(i).Controls.Cast(Of Control))
-        Next
-        For i = 1 To 50
-            all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-            HelixPileTests.Press(f, "Save")
-            If f.DialogResult <> DialogResult.None Then Exit For
-            Application.DoEvents() : Threading.Thread.Sleep(100)
-        Next
-    End Sub
-
     ' Report tab > Reports - Options, then the report dialog's button whose save dialog gets file;
     ' returns the titles of the other windows that opened (message boxes with their text).
     Private Shared Function ExportFromReportDialog(frm As FRM_Main, button As Func(Of FRM_Reports, Object), file As String) As List(Of String)
         Dim others As New List(Of String)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "SPLT_Reports")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_Reports")),
                                    Sub(f)
                                        If TypeOf f Is FRM_Reports Then
                                            HelixPileTests.ClickOn(button(DirectCast(f, FRM_Reports)))
                                            f.Close()
                                        ElseIf f.GetType().Name = "DialogForm" Then ' Mono's file dialog
-                                           SaveAs(f, file)
+                                           HelixPileTests.FileDialog(f, file, "Save")
                                        Else
-                                           others.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)))
+                                           others.Add(f.Text & ": " & HelixPileTests.MessageText(f))
                                            f.Close()
                                        End If
                                    End Sub)
@@ -102,16 +78,12 @@ Public Class ReportsTests
         Return res
     End Function
 
-    Private Shared Function TempFile(ext As String) As String
-        Return Path.Combine(Path.GetTempPath(), "rep_" & Guid.NewGuid().ToString("N") & ext)
-    End Function
-
     <Fact>
     Public Sub ReportDialogPdfOfTheCheckedSectionsHasItsTextAndPictures()
         ' Report tab > Reports - Options > Export PDF: the template report of the checked sections
         ' (every section is checked), with its sketches and diagrams.
         Dim frm = Calculated(1)
-        Dim pdf = TempFile(".pdf")
+        Dim pdf = HelixPileTests.TempFile(".pdf")
         Try
             Assert.Empty(ExportFromReportDialog(frm, Function(r) r.brep222, pdf))
             Dim streams = PdfStreams(pdf)
@@ -130,7 +102,7 @@ Public Class ReportsTests
         ' Export Word: each part of the report goes through an RTF file into the Word document (the
         ' stand-in Word program, found by its ProgId), saved as .doc.
         Dim frm = Calculated(1)
-        Dim doc = TempFile(".doc")
+        Dim doc = HelixPileTests.TempFile(".doc")
         Try
             Assert.Empty(ExportFromReportDialog(frm, Function(r) r.brep223, doc))
             Dim text = File.ReadAllText(doc)
@@ -148,7 +120,7 @@ Public Class ReportsTests
         ' Report dialog > Quick Summary > All Design Sections > Export Word: both sections' summaries,
         ' with the pile's critical-stage capacities, in one RTF file and without a preview window.
         Dim frm = Calculated(2)
-        Dim rtf = TempFile(".rtf")
+        Dim rtf = HelixPileTests.TempFile(".rtf")
         Try
             Assert.Empty(ExportFromReportDialog(frm, Function(r) r.brep123, rtf))
             Dim text = File.ReadAllText(rtf)
@@ -175,7 +147,7 @@ Public Class ReportsTests
         Dim frm = Calculated(2)
         Dim pages As New List(Of String), rows As Integer
         For Each b In {"RBTN_ShowSummary", "RBTN_ShowSummaryALL"}
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, b)),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, b)),
                                        Sub(f)
                                            Dim s = DirectCast(f, FRM_SummaryPage)
                                            pages.Add(s.TabControl1.SelectedTab.Name)
@@ -192,7 +164,7 @@ Public Class ReportsTests
         Dim frm = HelixPileTests.MainWindow()
         Dim pages As New List(Of String)
         For Each b In {"Button2", "Button3"}
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, b)),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, b)),
                                        Sub(f)
                                            pages.Add(DirectCast(f, AboutForm).TabControl1.SelectedTab.Text)
                                            HelixPileTests.Press(f, "OK")
@@ -207,9 +179,9 @@ Public Class ReportsTests
         ' address with, so the program says so.
         Dim frm = HelixPileTests.MainWindow()
         Dim said As String = Nothing
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_KnowledgeBase")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_KnowledgeBase")),
                                    Sub(f)
-                                       said = f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                                       said = f.Text & ": " & HelixPileTests.MessageText(f)
                                        f.Close()
                                    End Sub)
         Assert.StartsWith("Error: Error launching website", said)
@@ -219,12 +191,12 @@ Public Class ReportsTests
     Public Sub CheckForUpdatesRunsTheUpdateCheck()
         ' The update check of the start (Deep_Updates): with no update service it only logs that it ran.
         Dim frm = HelixPileTests.MainWindow()
-        Dim log = TempFile(".txt")
+        Dim log = HelixPileTests.TempFile(".txt")
         Dim saved = AppLog
         Try
             AppLog = New ScratchWriter(FreeFile()) With {.DestinationFile = log}
             AppLog.StartFile()
-            HelixPileTests.ClickOn(Ctl(frm, "BTN_CheckUpdates"))
+            HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CheckUpdates"))
             AppLog.CloseFile()
             Assert.Contains("Update check", File.ReadAllText(log))
         Finally
@@ -238,7 +210,7 @@ Public Class ReportsTests
         Calculated(2)
         Project3D.DesignSections(0).IsCalculated = False
         Assert.Null(Reports.createReportQuickSummary(0, True, True))
-        Dim rtf = TempFile(".rtf")
+        Dim rtf = HelixPileTests.TempFile(".rtf")
         Try
             Reports.createReportQuickSummaryAllDS().ExportToRtf(rtf)
             Dim text = File.ReadAllText(rtf)
@@ -256,7 +228,7 @@ Public Class ReportsTests
         ' Template report of all design sections: the first calculated section's own results come
         ' with the project-wide part, the later sections' after it.
         Calculated(2)
-        Dim rtf = TempFile(".rtf")
+        Dim rtf = HelixPileTests.TempFile(".rtf")
         Try
             Reports.createReportFromTemplateAllDS(FRM_Reports.defaultTemplate, True).ExportToRtf(rtf)
             Dim text = File.ReadAllText(rtf)

@@ -13,16 +13,6 @@ Public Class SettlementLateralTests
 
     Private Const ALL As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
-    ' A control of a window (WithEvents fields are properties in Visual Basic).
-    Private Shared Function Ctl(frm As Object, name As String) As Object
-        Return frm.GetType().GetProperty(name, ALL).GetValue(frm)
-    End Function
-
-    ' Raises an event of control c as the user's action would (e.g. LostFocus).
-    Private Shared Sub Raise(c As Object, eventName As String, Optional args As EventArgs = Nothing)
-        c.GetType().GetMethod("On" & eventName, ALL).Invoke(c, {If(args, EventArgs.Empty)})
-    End Sub
-
     ' Presses the first of the buttons named that the dialog has (message boxes: Yes or OK).
     Private Shared Sub PressAny(f As Form, ParamArray texts As String())
         For Each t In texts
@@ -32,10 +22,6 @@ Public Class SettlementLateralTests
             End Try
         Next
     End Sub
-
-    Private Shared Function Settings() As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
-        Return Project3D.DesignSections(0).Stages(0).HelicalSettings
-    End Function
 
     ' A load test of the default pile: its calculated load-settlement curve with the loads scaled.
     Private Shared Function TestFromCurve(name As String, py As MOD_HelicalPileResults.PYresponse, scale As Double) As MOD_LoadTest.LoadTest
@@ -48,27 +34,27 @@ Public Class SettlementLateralTests
     <Fact>
     Public Sub SettlementOptionsOfTheTabSetTheStage()
         Dim frm = HelixPileTests.MainWindow()
-        HelixPileTests.ClickOn(Ctl(frm, "CHK_PerformSettlement"))
-        Assert.True(Settings().PerformSettlementAnalysis)
-        Assert.True(CType(Ctl(frm, "RGB_Settlement"), Control).Enabled) ' its parameters open with it
-        HelixPileTests.ClickOn(Ctl(frm, "TOG_SETTLE_ONEIL"))
-        Assert.Equal(1, Settings().SettlementAnalysisCurves)
-        Dim box = Ctl(frm, "TXT_yMax")
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_PerformSettlement"))
+        Assert.True(HelixPileTests.Settings.PerformSettlementAnalysis)
+        Assert.True(CType(HelixPileTests.Ctl(frm, "RGB_Settlement"), Control).Enabled) ' its parameters open with it
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_SETTLE_ONEIL"))
+        Assert.Equal(1, HelixPileTests.Settings.SettlementAnalysisCurves)
+        Dim box = HelixPileTests.Ctl(frm, "TXT_yMax")
         box.Text = "0.75"
-        Raise(box, "LostFocus")
-        Assert.Equal(0.75, Settings().Settlement_Ymax)
-        HelixPileTests.ClickOn(Ctl(frm, "CHK_DefineCapfromPY"))
-        Assert.True(Settings().DefineCapFromSettlement)
+        HelixPileTests.Raise(box, "LostFocus")
+        Assert.Equal(0.75, HelixPileTests.Settings.Settlement_Ymax)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_DefineCapfromPY"))
+        Assert.True(HelixPileTests.Settings.DefineCapFromSettlement)
     End Sub
 
     <Fact>
     Public Sub SettlementBoxPutsBackTheStoredValueForAWord()
         Dim frm = HelixPileTests.MainWindow()
-        Dim rm As Double = Settings().Settlement_Shaft_RM
-        Dim box = Ctl(frm, "TXT_Rm")
+        Dim rm As Double = HelixPileTests.Settings.Settlement_Shaft_RM
+        Dim box = HelixPileTests.Ctl(frm, "TXT_Rm")
         box.Text = "four"
-        Raise(box, "LostFocus")
-        Assert.Equal(rm, Settings().Settlement_Shaft_RM)
+        HelixPileTests.Raise(box, "LostFocus")
+        Assert.Equal(rm, HelixPileTests.Settings.Settlement_Shaft_RM)
         Assert.Equal(CStr(rm), box.Text)
     End Sub
 
@@ -88,25 +74,25 @@ Public Class SettlementLateralTests
         ' clicked (its Validating handler) instead of throwing InvalidCastException; a number is stored.
         Dim frm = HelixPileTests.MainWindow()
         Dim refused As Boolean
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_AnalysisSettings")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
                                    Sub(f)
                                        If TypeOf f Is FRM_HelicalAnalysisSettings Then
-                                           Dim box = CType(Ctl(f, "TXT_Ymax"), Control)
+                                           Dim box = CType(HelixPileTests.Ctl(f, "TXT_Ymax"), Control)
                                            Dim page = box.Parent
                                            Do Until TypeOf page Is TabPage : page = page.Parent : Loop
                                            CType(page.Parent, TabControl).SelectedTab = CType(page, TabPage)
                                            box.Focus()
                                            box.Text = "large"
-                                           MouseClick(Ctl(f, "BTNOk"))
+                                           MouseClick(HelixPileTests.Ctl(f, "BTNOk"))
                                            refused = f.Visible
                                            box.Text = "1.5"
-                                           MouseClick(Ctl(f, "BTNOk"))
+                                           MouseClick(HelixPileTests.Ctl(f, "BTNOk"))
                                        Else
                                            PressAny(f, "OK")
                                        End If
                                    End Sub)
         Assert.True(refused)
-        Assert.Equal(1.5, Settings().Settlement_Ymax)
+        Assert.Equal(1.5, HelixPileTests.Settings.Settlement_Ymax)
     End Sub
 
     <Fact>
@@ -118,12 +104,12 @@ Public Class SettlementLateralTests
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         System.IO.File.WriteAllText(file, "Load" & vbTab & "Settlement" & vbLf & "0" & vbTab & "0" & vbLf & "50" & vbTab & "0.2" & vbLf & "90" & vbTab & "0.8" & vbLf)
         Try
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LoadTests")),
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_LoadTests")),
                                        Sub(f)
                                            If TypeOf f Is FRM_LoadTest Then
-                                               Dim dlg = CType(Ctl(f, "OpenFileDialog1"), OpenFileDialog)
+                                               Dim dlg = CType(HelixPileTests.Ctl(f, "OpenFileDialog1"), OpenFileDialog)
                                                dlg.FileName = file
-                                               Raise(dlg, "FileOk", New CancelEventArgs) ' the file chosen; add as a new record: Yes
+                                               HelixPileTests.Raise(dlg, "FileOk", New CancelEventArgs) ' the file chosen; add as a new record: Yes
                                                HelixPileTests.Press(f, "BTNok")
                                            Else
                                                PressAny(f, "Yes")
@@ -140,13 +126,13 @@ Public Class SettlementLateralTests
     Public Sub LateralLoadTestRecordIsLinkedToTheStage()
         ' Lateral load test records: a record added in the lateral editor, then picked for the stage.
         Dim frm = HelixPileTests.MainWindow()
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LatTests")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_LatTests")),
                                    Sub(f)
                                        HelixPileTests.Press(f, "RBTN_Add")
                                        HelixPileTests.Press(f, "BTNok")
                                    End Sub)
         Assert.True(Project3D.LoadTestRecordsLat(0).IsLateralLoadTest)
-        Dim cbx = Ctl(frm, "CBX_LateralLoadTest")
+        Dim cbx = HelixPileTests.Ctl(frm, "CBX_LateralLoadTest")
         Assert.Equal(2, cbx.Items.Count) ' "Not assigned" and the record
         cbx.SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).Stages(0).LateralLoadIndex)
@@ -159,7 +145,7 @@ Public Class SettlementLateralTests
         Dim frm = HelixPileTests.MainWindow()
         Project3D.LoadTestRecords = {New MOD_LoadTest.LoadTest, New MOD_LoadTest.LoadTest}
         Project3D.DesignSections(0).Stages(0).LoadTestIndex = 1
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LatTests")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_LatTests")),
                                    Sub(f)
                                        HelixPileTests.Press(f, "RBTN_Add")
                                        HelixPileTests.Press(f, "BTNok")
@@ -170,17 +156,17 @@ Public Class SettlementLateralTests
     <Fact>
     Public Sub LateralAnalysisOptionsSetTheStage()
         Dim frm = HelixPileTests.MainWindow()
-        HelixPileTests.ClickOn(Ctl(frm, "TOG_LAT_PUSHOVER"))
-        Assert.Equal(1, Settings().LateralAssume.AnalysisType)
-        Assert.Equal("Pushover analysis", CType(Ctl(frm, "SPLT_LAT_ANALYSIS_TYPE"), Control).Text)
-        Ctl(frm, "CBX_LAT_FIXITY").SelectedIndex = 1 ' "Fixed against rotation"
-        Assert.True(Settings().LateralAssume.HeadIsFixedForRotation)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_LATERAL_ASSUME")),
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_LAT_PUSHOVER"))
+        Assert.Equal(1, HelixPileTests.Settings.LateralAssume.AnalysisType)
+        Assert.Equal("Pushover analysis", CType(HelixPileTests.Ctl(frm, "SPLT_LAT_ANALYSIS_TYPE"), Control).Text)
+        HelixPileTests.Ctl(frm, "CBX_LAT_FIXITY").SelectedIndex = 1 ' "Fixed against rotation"
+        Assert.True(HelixPileTests.Settings.LateralAssume.HeadIsFixedForRotation)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_LATERAL_ASSUME")),
                                    Sub(f)
-                                       CType(Ctl(f, "CHK_Cyclic"), CheckBox).Checked = True
+                                       CType(HelixPileTests.Ctl(f, "CHK_Cyclic"), CheckBox).Checked = True
                                        HelixPileTests.Press(f, "BTNOk")
                                    End Sub)
-        Assert.True(Settings().LateralAssume.IsCyclicLoading)
+        Assert.True(HelixPileTests.Settings.LateralAssume.IsCyclicLoading)
     End Sub
 
     <Fact>
@@ -189,16 +175,13 @@ Public Class SettlementLateralTests
         ' made from the pile's own curve (loads x 1.5 and x 0.8), the stage linked to the first, the
         ' fit runs to its end and the fitted soils the user applies replace the project's.
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory() ' the start's working folders: the analysis log goes to ScratchFiles
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run needs gmsh.exe and OpenSees.exe
-        HelixPileTests.ClickOn(Ctl(frm, "CHK_PerformSettlement"))
-        frm.PerformAllCalcs(True)
-        Dim py = Project3D.DesignSections(0).PileSupports(0).MyRes.PYresponse(0)
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_PerformSettlement"))
+        Dim py = HelixPileTests.Calculate(frm).PYresponse(0)
         Project3D.LoadTestRecords = {TestFromCurve("Stronger", py, 1.5), TestFromCurve("Weaker", py, 0.8)}
         Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
         Dim before = Project3D.Soils.Select(Function(s) s.E + s.FR + s.c + s.Su).ToList()
         Dim titles As New List(Of String)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_Calibrate")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Calibrate")),
                                    Sub(f)
                                        titles.Add(f.Text)
                                        If TypeOf f Is FRM_SoilComparison Then
@@ -218,21 +201,10 @@ Public Class SettlementLateralTests
         ' Generate JSON file with calibrations: the default pile (no name, no CPT log) is written in
         ' full, and project_metadata is closed before the root's own fields.
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        Dim file As String = Path.Combine(Path.GetTempPath(), "json_" & Guid.NewGuid().ToString("N") & ".json")
+        Dim file = HelixPileTests.TempFile(".json")
         Try
-            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_ExportDaldaDextoJSON")),
-                                       Sub(f)
-                                           ' Mono's save dialog: its file-name box is the editable combo
-                                           Dim all As New List(Of Control) From {f}
-                                           For i = 0 To Integer.MaxValue
-                                               If i >= all.Count Then Exit For
-                                               all.AddRange(all(i).Controls.Cast(Of Control))
-                                           Next
-                                           all.OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                           PressAny(f, "Save", "OK")
-                                       End Sub)
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_ExportDaldaDextoJSON")),
+                                       Sub(f) HelixPileTests.FileDialog(f, file, "Save"))
             Using doc = System.Text.Json.JsonDocument.Parse(System.IO.File.ReadAllText(file))
                 Dim root = doc.RootElement
                 Dim meta As System.Text.Json.JsonElement
@@ -252,8 +224,6 @@ Public Class SettlementLateralTests
         ' Find best borings: a section with an axial load test is calculated with each boring and the
         ' results are offered for reassignment.
         Dim frm = HelixPileTests.MainWindow()
-        ExamineTemporaryFileDirectory()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
         Dim second As New MOD_BoringClass.Boring(False, False)
         Project3D.Borings(1).CopyTo(second, False, False)
         Project3D.Borings.Add(second)
@@ -262,7 +232,7 @@ Public Class SettlementLateralTests
         Project3D.LoadTestRecords = {t}
         Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
         Dim offered As Boolean
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(Ctl(frm, "BTN_FitBestBoring")),
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_FitBestBoring")),
                                    Sub(f)
                                        offered = offered OrElse TypeOf f Is FRM_BoringReassignment
                                        PressAny(f, "Cancel", "OK")

@@ -1,9 +1,6 @@
 ' Tests of the soil types editor (SoilData) as the ribbon opens it: its write-back to the project
 ' and the calculation, its estimator forms and preset menus, the soils import from another project
 ' and the Su profile lists; then the rules and error paths these rest on.
-Imports System.ComponentModel
-Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -11,15 +8,6 @@ Imports HelixPile.MOD_DesignSection
 Imports Xunit
 
 Public Class SoilsTests
-
-    ' Types text into box t and leaves it, as a user does: Validating, then Validated unless refused.
-    Private Shared Function TypeInto(t As TextBox, text As String) As Boolean
-        t.Text = text
-        Dim ce As New CancelEventArgs
-        GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {ce})
-        If Not ce.Cancel Then GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {EventArgs.Empty})
-        Return Not ce.Cancel
-    End Function
 
     ' Sets every layer of the first design section's boring to soil s.
     Private Shared Sub LayersTo(s As Integer)
@@ -33,19 +21,17 @@ Public Class SoilsTests
         ' Soil types (SPLT_SOILS): add two soils, type a friction angle, set a preset (saturated
         ' unit weight 1.90 gw), estimate N60 with its form, OK; then the pile capacity follows them.
         Dim frm = HelixPileTests.MainWindow()
-        MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False
-        ExamineTemporaryFileDirectory()
         Dim n0 = Project3D.Soils.Count, enabledAfter As Boolean
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.SPLT_SOILS),
                                    Sub(f)
                                        If TypeOf f Is ESTform_Base Then HelixPileTests.Press(f, "Accept") : Return
                                        Dim sd = DirectCast(f, SoilData)
                                        HelixPileTests.ClickOn(sd.BTN_New)
-                                       TypeInto(sd.TXTname, "Dense A") : TypeInto(sd.TXTfr, "40")
+                                       HelixPileTests.TypeInto(sd.TXTname, "Dense A") : HelixPileTests.TypeInto(sd.TXTfr, "40")
                                        HelixPileTests.ClickOn(sd.SandStandardOttawaX20GwToolStripMenuItem)
                                        HelixPileTests.ClickOn(sd.BTN_New)
-                                       TypeInto(sd.TXTname, "Loose B") : TypeInto(sd.TXTfr, "26")
-                                       TypeInto(sd.TXT_SPTave, "10") : TypeInto(sd.TXT_SVeff, "1") : TypeInto(sd.TXT_nHammer, "65")
+                                       HelixPileTests.TypeInto(sd.TXTname, "Loose B") : HelixPileTests.TypeInto(sd.TXTfr, "26")
+                                       HelixPileTests.TypeInto(sd.TXT_SPTave, "10") : HelixPileTests.TypeInto(sd.TXT_SVeff, "1") : HelixPileTests.TypeInto(sd.TXT_nHammer, "65")
                                        HelixPileTests.ClickOn(sd.Tool_n60Calc)
                                        enabledAfter = sd.Enabled ' the estimator form ends by hiding
                                        HelixPileTests.Press(sd, "OK")
@@ -59,12 +45,10 @@ Public Class SoilsTests
         Assert.Equal(16.41, B.N60, 2)
         Assert.False(String.IsNullOrEmpty(B.TAG))
         LayersTo(n0)
-        frm.PerformAllCalcs(True)
-        Dim QA = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+        Dim QA = HelixPileTests.Calculate(frm).PultGEO(0)
         LayersTo(n0 + 1)
         ResetCalculatedDesignSection(Project3D.DesignSections)
-        frm.PerformAllCalcs(True)
-        Dim QB = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
+        Dim QB = HelixPileTests.Calculate(frm).PultGEO(0)
         Assert.True(QB > 0)
         Assert.True(QA > 1.5 * QB, $"capacity in the 40 degree soil {QA}, in the 26 degree soil {QB}")
     End Sub
@@ -75,7 +59,7 @@ Public Class SoilsTests
         ' (FRpeak - FRcv) accepted, with the DR it shows; Jamiolkowski's DR from qc through ESTform_DR_qC.
         HelixPileTests.NewProject()
         Dim sd As New SoilData(0, 1, False)
-        TypeInto(sd.TXT_FRcv, "30") : TypeInto(sd.TXT_ConeQtip, "200") : TypeInto(sd.TXT_SVeff, "2")
+        HelixPileTests.TypeInto(sd.TXT_FRcv, "30") : HelixPileTests.TypeInto(sd.TXT_ConeQtip, "200") : HelixPileTests.TypeInto(sd.TXT_SVeff, "2")
         HelixPileTests.WithDialogs(Sub()
                                        HelixPileTests.ClickOn(sd.MN_FRpeak_Bolton)
                                        HelixPileTests.ClickOn(sd.MN_DR_EstNCqc)
@@ -127,7 +111,7 @@ Public Class SoilsTests
         Project3D.GeneralInfo.UnitSystem = 2
         Dim sd As New SoilData(0, 1, False)
         sd.CBX_SoilType.SelectedIndex = 1
-        TypeInto(sd.TXT_FRpeak, "30") : TypeInto(sd.TXT_FRcv, "20")
+        HelixPileTests.TypeInto(sd.TXT_FRpeak, "30") : HelixPileTests.TypeInto(sd.TXT_FRcv, "20")
         HelixPileTests.ClickOn(sd.SandStandardOttawaX20GwToolStripMenuItem)
         HelixPileTests.ClickOn(sd.SubmergedSandloose20PciToolStripMenuItem)
         HelixPileTests.ClickOn(sd.BTN_Est_KpP) : HelixPileTests.ClickOn(sd.MN_Kp_Est_Rankine)
@@ -147,9 +131,9 @@ Public Class SoilsTests
         HelixPileTests.NewProject()
         Dim E0 = Project3D.Soils(1).E, FR0 = Project3D.Soils(1).FR
         Dim sd As New SoilData(0, 1, False)
-        Assert.False(TypeInto(sd.TXTfr, "abc"))
+        Assert.False(HelixPileTests.TypeInto(sd.TXTfr, "abc"))
         Assert.Equal("Enter a numeric value", sd.ErrorProvider1.GetError(sd.TXTfr))
-        TypeInto(sd.TXT_SPTave, "0")
+        HelixPileTests.TypeInto(sd.TXT_SPTave, "0")
         Dim told As String = Nothing
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(sd.E25NsptMPaToolStripMenuItem),
                                    Sub(f)
@@ -158,7 +142,7 @@ Public Class SoilsTests
                                    End Sub)
         Assert.Contains("Estimate", told)
         Assert.Equal(E0, CDbl(sd.TXT_Eload.Text))
-        TypeInto(sd.TXTfr, "41")
+        HelixPileTests.TypeInto(sd.TXTfr, "41")
         HelixPileTests.ClickOn(sd.BTNCancel)
         Assert.Equal(FR0, Project3D.Soils(1).FR)
         Assert.False(sd.UserHasClickedOK)
@@ -209,17 +193,15 @@ Public Class SoilsTests
         Project3D.Soils(1).Name = "IMPSOIL_A" : Project3D.Soils(2).Name = "IMPSOIL_B"
         Dim src = Project3D.Borings(1)
         src.MyLayers.Add(New MOD_BoringClass.SoilLayer With {.EL = 90, .LayerIndx = 2, .OCR = 1})
-        Dim file As String = Path.Combine(Path.GetTempPath(), "impsoils_" & Guid.NewGuid().ToString("N") & ".HELX")
+        Dim file = HelixPileTests.TempFile(".HELX")
         SaveXMLFileProject(file)
         Try
             Dim frm = HelixPileTests.MainWindow()
             Dim nS = Project3D.Soils.Count, nB = Project3D.Borings.Count
             HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_ImportSoils),
                                        Sub(f)
-                                           Dim cbs = AllControls(f).OfType(Of ComboBox).ToList()
-                                           If cbs.Count = 0 Then HelixPileTests.Press(f, "No") : Return
-                                           cbs.Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                           HelixPileTests.Press(f, "Open")
+                                           If Not HelixPileTests.AllControls(f).OfType(Of ComboBox).Any() Then HelixPileTests.Press(f, "No") : Return
+                                           HelixPileTests.FileDialog(f, file, "Open")
                                        End Sub)
             Assert.Equal(nS + nS - 1, Project3D.Soils.Count)
             Assert.Equal(nB + nB - 1, Project3D.Borings.Count)
@@ -257,7 +239,7 @@ Public Class SoilsTests
         su.PT.Add(New MOD_SuProfile.SuProfilePoint With {.EL = 80, .Su = 1500, .OCR = 2})
         Project3D.SuProfiles = New List(Of MOD_SuProfile.SuProfile) From {su}
         Project3D.DesignSections(0).SuProfileTags = New List(Of String) From {su.TAG}
-        Dim file As String = Path.Combine(Path.GetTempPath(), "suprof_" & Guid.NewGuid().ToString("N") & ".HELX")
+        Dim file = HelixPileTests.TempFile(".HELX")
         Try
             SaveXMLFileProject(file)
             Project3D.SuProfiles = New List(Of MOD_SuProfile.SuProfile)
@@ -273,8 +255,4 @@ Public Class SoilsTests
         ' A profile made after the reopening gets a tag of its own.
         Assert.NotEqual(su.TAG, New MOD_SuProfile.SuProfile(True).TAG)
     End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
-    End Function
 End Class
