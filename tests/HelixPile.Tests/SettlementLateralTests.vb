@@ -181,16 +181,22 @@ Public Class SettlementLateralTests
         Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
         Dim before = Project3D.Soils.Select(Function(s) s.E + s.FR + s.c + s.Su).ToList()
         Dim titles As New List(Of String)
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Calibrate")),
-                                   Sub(f)
-                                       titles.Add(f.Text)
-                                       If TypeOf f Is FRM_SoilComparison Then
-                                           HelixPileTests.Press(f, "BTN_SelectAll")
-                                           HelixPileTests.Press(f, "BTNOk")
-                                       Else
-                                           PressAny(f, "Yes", "OK") ' complete; review the fitted soils: Yes; applied
-                                       End If
-                                   End Sub)
+        Dim console = System.Console.Out
+        System.Console.SetOut(IO.TextWriter.Null) ' the fit writes each generation's trials (some 50,000 lines)
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Calibrate")),
+                                       Sub(f)
+                                           titles.Add(f.Text)
+                                           If TypeOf f Is FRM_SoilComparison Then
+                                               HelixPileTests.Press(f, "BTN_SelectAll")
+                                               HelixPileTests.Press(f, "BTNOk")
+                                           Else
+                                               PressAny(f, "Yes", "OK") ' complete; review the fitted soils: Yes; applied
+                                           End If
+                                       End Sub)
+        Finally
+            System.Console.SetOut(console)
+        End Try
         Assert.Contains(titles, Function(t) t.Contains("Parameter optimization completed"))
         Dim after = Project3D.Soils.Select(Function(s) s.E + s.FR + s.c + s.Su).ToList()
         Assert.NotEqual(before, after)
