@@ -219,19 +219,8 @@ Partial Public Class FRM_Main
     ''' </summary>
     Private Sub TOG_DCP_Click(sender As Object, e As EventArgs) Handles TOG_DCP_IGNORE.Click, TOG_DCP_TRM.Click
         Dim n As Integer = CInt(sender.Tag)
-        Dim nParent As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage As Integer = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        For I As Integer = nStage To nStageF
-            Project3D.DesignSections(nParent).Stages(I).HelicalSettings.DCP_Method = n
-        Next
+        SetDesignStageSettings(Sub(H) H.DCP_Method = n)
         UpdateDCPopts(n)
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
     End Sub
     Private Sub UpdateForRiskSettings(ByRef r As HelixPile.PileRiskRating)
         Me.CBX_RiskMethod.SelectedIndex = r.RiskMethod

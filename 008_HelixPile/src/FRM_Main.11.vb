@@ -750,23 +750,6 @@ Partial Public Class FRM_Main
         End Using
     End Sub
 
-    Private Sub TOG_LAT_DYNAMIC_Click(sender As Object, e As EventArgs) Handles TOG_LAT_DYNAMIC.Click
-        ' The lateral analysis type of the Tag (2, dynamic) for this stage or, if the user agrees, all.
-        Dim nParent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-        Dim nStage = Project3D.DesignSections(nDesignSection).StageCur
-        Dim nStageF = nStage
-        If ApplyToAllStages(Project3D.DesignSections(nParent)) Then
-            nStage = 0
-            nStageF = Project3D.DesignSections(nParent).Stages.Count - 1
-        End If
-        For I As Integer = nStage To nStageF
-            Project3D.DesignSections(nParent).Stages(I).HelicalSettings.LateralAssume.AnalysisType = CInt(TOG_LAT_DYNAMIC.Tag)
-        Next
-        ExamineAllLinks(nParent, Project3D.DesignSections)
-        refreshViews()
-        Me.Invalidate()
-    End Sub
-
     Private Sub BTN_dynamicShowAnalysis_Click(sender As Object, e As EventArgs) Handles BTN_dynamicShowAnalysis.Click
         ' Runs or pauses the play-back of the dynamic analysis time steps (VideoTimerdyn).
         VideoTimerdyn.Enabled = Not VideoTimerdyn.Enabled
