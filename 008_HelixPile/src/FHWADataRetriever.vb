@@ -478,6 +478,9 @@ WHERE lng_KeyProject = ? AND txt_KeyExplorationName = ?"
 
         Public Function CreateConnection() As IDbConnection
             If isAccessDatabase Then
+                ' Mono's OleDbConnection throws this from its constructor and again from its
+                ' finalizer, which ends the program, so under Mono none is made.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotImplementedException("OleDb is not implemented.")
                 Return New OleDb.OleDbConnection(connectionString)
             Else
                 Return New SqlClient.SqlConnection(connectionString)

@@ -168,6 +168,7 @@ Public Class FRM_FHWADatabaseSelector
             If String.IsNullOrEmpty(txtFilePath.Text) Then
                 MessageBox.Show("Please select an Access database file.", "No File Selected",
                               MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Me.DialogResult = DialogResult.None
                 Return
             End If
 
@@ -176,6 +177,7 @@ Public Class FRM_FHWADatabaseSelector
             If Not IO.File.Exists(txtFilePath.Text) Then
                 MessageBox.Show("The selected file does not exist.", "File Not Found",
                               MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Me.DialogResult = DialogResult.None
                 Return
             End If
 
@@ -190,6 +192,7 @@ Public Class FRM_FHWADatabaseSelector
             Else
                 MessageBox.Show("Please select a valid Access database file (.mdb or .accdb).", "Invalid File Type",
                               MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Me.DialogResult = DialogResult.None
                 Return
             End If
 
@@ -198,6 +201,7 @@ Public Class FRM_FHWADatabaseSelector
             If String.IsNullOrWhiteSpace(txtConnectionString.Text) Then
                 MessageBox.Show("Please enter a SQL Server connection string.", "No Connection String",
                               MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Me.DialogResult = DialogResult.None
                 Return
             End If
 

@@ -252,6 +252,43 @@ Partial Public Class FRM_Main
 
     End Sub
 
+    ''' <summary>
+    ''' The FHWA database (an Access file or a SQL Server connection string), then its project
+    ''' browser; the project chosen there is imported into Project3D as the Dingo import does.
+    ''' </summary>
+    Private Sub btn_ImportFHWAdb_Click(sender As Object, e As EventArgs) Handles btn_ImportFHWAdb.Click
+
+        Try
+            Using dbSelector As New FRM_FHWADatabaseSelector()
+                If dbSelector.ShowDialog(Me) <> DialogResult.OK Then Exit Sub ' Cancelled
+                ' The browser connects with the selected database as it opens and reports its own
+                ' connection errors.
+                Using browser As New FRM_FHWAProjectBrowser(dbSelector.SelectedConnectionString)
+                    If browser.ShowDialog(Me) = DialogResult.OK Then
+                        FileIsBeingOpened = True
+                        Application.UseWaitCursor = True
+                        Application.DoEvents()
+
+                        ' Initialize a new project to avoid interference with open projects
+                        MyProjectFilename = ""
+                        MOD_ImportFHWAdatabase.ImportFHWAProjectData(browser.SelectedProjectKey, browser.ConnectionString, Project3D)
+                        WrapUpOpenFile(Project3D.GeneralInfo.Name)
+
+                        MessageBox.Show("FHWA project imported successfully!", MyProgName & ": Import Complete",
+                                      MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
+                End Using
+            End Using
+
+        Catch ex As Exception
+            MessageBox.Show("Error importing project: " & ex.Message, MyProgName & ": Import Error",
+                          MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Application.UseWaitCursor = False
+        End Try
+
+    End Sub
+
     Private Sub BTN_ExportDaldaDextoJSON_Click(sender As Object, e As EventArgs) Handles BTN_ExportDaldaDextoJSON.Click
         Try
             ' Create and configure the SaveFileDialog

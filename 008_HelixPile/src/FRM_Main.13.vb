@@ -409,6 +409,44 @@ Partial Public Class FRM_Main
         CorrectMetricPilotTests()
     End Sub
 
+    ''' <summary>
+    ''' The PILOT database file, then its project browser; the tests of the project chosen there
+    ''' are imported into Project3D as the Dingo import does.
+    ''' </summary>
+    Private Sub BTN_PilotDBbrowse_Click(sender As Object, e As EventArgs) Handles BTN_PilotDBbrowse.Click
+        Try
+            ' The selector's OK checks the file and opens it once, reporting its own connection errors.
+            Using dbSelector As New FRM_PilotDatabaseSelector()
+                If dbSelector.ShowDialog(Me) <> DialogResult.OK Then Exit Sub ' Cancelled
+                Using browser As New FRM_pilotprojectbrowser(dbSelector.SelectedFilePath)
+                    If browser.ShowDialog(Me) = DialogResult.OK Then
+                        FileIsBeingOpened = True
+                        Application.UseWaitCursor = True
+                        Application.DoEvents()
+
+                        ' Initialize a new project to avoid interference with open projects
+                        MyProjectFilename = ""
+                        MOD_ImportPILOTdatabase.ImportPILOTProjectData(browser.ConnectionString, Project3D, browser.SelectedProjectInfo.TestIDs)
+                        WrapUpOpenFile(Project3D.GeneralInfo.Name)
+
+                        MessageBox.Show("PILOT project imported successfully!", MyProgName & ": Import Complete",
+                                      MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
+                End Using
+            End Using
+
+        Catch ex As Exception
+            MessageBox.Show("Error importing project: " & ex.Message, MyProgName & ": Import Error",
+                          MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Application.UseWaitCursor = False
+        End Try
+    End Sub
+
+    Private Sub BTN_PILOT_Import_Multiple_Click(sender As Object, e As EventArgs) Handles BTN_PILOT_Import_Multiple.Click
+        BatchImportPilotTests()
+    End Sub
+
 
 #End Region
 

@@ -9,6 +9,9 @@ Partial Module MOD_ImportPILOTdatabase
     ''' <returns>An OleDbConnection that has not been opened yet</returns>
     Public Function CreatePILOTConnection(dbPath As String) As OleDbConnection
         Try
+            ' Mono's OleDbConnection throws this from its constructor and again from its finalizer,
+            ' which ends the program, so under Mono none is made.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotImplementedException("OleDb is not implemented.")
             ' Try ACE.OLEDB for newer Access files
             Dim connectionString As String = $"Provider=Microsoft.ACE.OLEDB.12.0;Data Source={dbPath};Persist Security Info=False;"
 

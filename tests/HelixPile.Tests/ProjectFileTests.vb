@@ -1,6 +1,7 @@
 ' Tests of the main window's project jobs through its own controls: File > New with the default
 ' file, the backup made on closing with a save, the Dingo import of a file with a PILE row, the
-' Model Wizard's default run and the AI assistant's window; then the rules these rest on.
+' PILOT database browse with a wrong file, the Model Wizard's default run and the AI assistant's
+' window; then the rules these rest on.
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -86,6 +87,44 @@ Public Class ProjectFileTests
         Assert.Equal(60.0, CType(sec, ConcreteCirSec).D, 6)
         Assert.Equal("P1", Project3D.Borings(ds.BoringIndex).Name)
         Assert.True(CalculatedCapacity() > 0)
+    End Sub
+
+    <Fact>
+    Public Sub PilotDatabaseBrowseWithAWrongFileShowsTheConnectionMessage()
+        ' File > Import from databases > Pilot Database browse: its dialog, Browse to a file that is
+        ' not an Access database, OK: the dialog's own connection check reports it (here OleDb,
+        ' which needs the Windows Access drivers, is not there) and nothing is imported.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim db = HelixPileTests.TempFile(".mdb")
+        File.WriteAllText(db, "not an Access database")
+        Dim messages As New List(Of String)
+        Dim caption = frm.Text
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_PilotDBbrowse),
+                                       Sub(f)
+                                           Select Case f.Text
+                                               Case "Select PILOT Database"
+                                                   HelixPileTests.Press(f, "Browse...")
+                                                   HelixPileTests.Press(f, "OK")
+                                                   If f.Visible Then HelixPileTests.Press(f, "Cancel")
+                                               Case "Select PILOT Iowa Database"
+                                                   For Each name In {Path.GetDirectoryName(db), db}
+                                                       HelixPileTests.FileDialog(f, name, "Open")
+                                                   Next
+                                               Case Else
+                                                   messages.Add(f.Text & ": " & HelixPileTests.MessageText(f))
+                                                   HelixPileTests.Press(f, "OK")
+                                           End Select
+                                       End Sub)
+        Finally
+            File.Delete(db)
+        End Try
+        Assert.Equal(1, messages.Count)
+        Assert.StartsWith("Connection Error: Unable to connect to the database:", messages(0))
+        Assert.Contains("Failed to connect to PILOT database", messages(0))
+        Assert.Equal(caption, frm.Text) ' no project was opened
+        ' No connection was left for the collector to finalize (Mono's throws there and ends the program).
+        GC.Collect() : GC.WaitForPendingFinalizers()
     End Sub
 
     <Fact>
