@@ -23,6 +23,10 @@ Public Class FRM_CPT
         For Each C In Project3D.CPTlogs
             Dim C2 As New MOD_ImportCPT.CPTlog(Project3D.GeneralInfo.UnitSystem)
             C.Copy(C, C2)
+            ' CPTlogPoint.Copy leaves the readings (MyData), so they are carried here.
+            If C.Samples IsNot Nothing Then
+                For k As Integer = 0 To C.Samples.GetUpperBound(0) : C2.Samples(k).MyData = C.Samples(k).MyData : Next
+            End If
             LogsTemp.Add(C2)
         Next
         Try

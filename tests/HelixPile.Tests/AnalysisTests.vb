@@ -35,6 +35,31 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub CptBearingMethodBearsByThePickedLog()
+        ' A strong and a weak CPT log (depths below the ground) entered in the CPT editor: with the
+        ' CPT method the plate 5.5 below the ground bears by the log picked for the section.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.CPTlogs.Clear()
+        MakeHelical(6)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CPT")),
+            Sub(f)
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView)
+                For Each qc In {"300", "30"}
+                    HelixPileTests.Press(f, "BTN_New")
+                    For Each d In {"5", "10", "20"}
+                        g.Rows.Add(d, qc, "1", "0")
+                    Next
+                Next
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        HelixPileTests.Ctl(frm, "CBX_BearingCapacityEQ").SelectedIndex = 3 ' CPT
+        HelixPileTests.Ctl(frm, "CBX_CPTs").SelectedIndex = 1
+        Dim strong = HelixPileTests.Calculate(frm).PultGEO(0)
+        HelixPileTests.Ctl(frm, "CBX_CPTs").SelectedIndex = 2
+        Assert.True(strong > HelixPileTests.Calculate(frm).PultGEO(0))
+    End Sub
+
+    <Fact>
     Public Sub ShaftCombosAndSingleFactorWriteTheStage()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.Ctl(frm, "CBX_BearingFormula").SelectedIndex = 3

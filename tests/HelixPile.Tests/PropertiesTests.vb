@@ -91,6 +91,29 @@ Public Class PropertiesTests
     End Sub
 
     <Fact>
+    Public Sub CptEditorOpenedAgainShowsAndKeepsTheReadings()
+        Dim frm = Window()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "BTN_New")
+                CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView).Rows.Add("5", "20", "0.1", "2")
+                HelixPileTests.Press(f, "BTN_New")
+                CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView).Rows.Add("5", "150", "1.5", "3")
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Dim shown As Object = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CPT")),
+            Sub(f)
+                shown = CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView).Rows(0).Cells(1).Value
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(20.0, CDbl(shown))
+        Assert.Equal(20.0, Project3D.CPTlogs(0).Samples(0).MyData.qc)
+        Assert.Equal(1.5, Project3D.CPTlogs(1).Samples(0).MyData.fs)
+        Assert.Equal(3.0, Project3D.CPTlogs(1).Samples(0).MyData.u2)
+    End Sub
+
+    <Fact>
     Public Sub DcpRecordIsKeptPickedAndChangesTheCapacity()
         Dim frm = Window()
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_DCP")),
