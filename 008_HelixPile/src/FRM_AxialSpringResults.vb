@@ -55,7 +55,7 @@ Public Class FRM_AxialSpringResults
             If STRP.AxialSpring.Count >= 0 Then
                 For i = 0 To STRP.AxialSpring.Count - 1
                     DGV.Rows.Add()
-                    DGV.Rows(i).HeaderCell.Value = i
+                    DGV.Rows(i).HeaderCell.Value = i.ToString
                     ' Side springs start unticked, so no side curve is drawn until the user ticks
                     ' a row.
                     DGV.Item(0, i).Value = 0
@@ -85,7 +85,7 @@ Public Class FRM_AxialSpringResults
             If latRes.Count > 0 Then
                 For i = 0 To latRes.Count - 1
                     DGV_LAT.Rows.Add()
-                    DGV_LAT.Rows(i).HeaderCell.Value = i
+                    DGV_LAT.Rows(i).HeaderCell.Value = i.ToString
                     DGV_LAT.Item(0, i).Value = 0
                     DGV_LAT.Item(1, i).Value = Math.Round(latRes(i).POS, 3)
 

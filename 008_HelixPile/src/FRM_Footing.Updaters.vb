@@ -147,6 +147,9 @@ Partial Friend Class FRM_Footing
         F.UserPerimeter = tempFT.UserPerimeter
         GetPileGrid(F)
         F.ResetPileXYZ(Project3D)
+        For Each FP In F.Piles
+            If FP.MyPile.IsHelical() Then FP.MyPile.MyPile.GeneratePlatePositions(True, Project3D.HelicalAnchors)
+        Next
 
         'Slab strips and preferred bars, from the copy
         GetPreferredBars()

@@ -204,6 +204,7 @@ Partial Public Class FRM_Main
                 TOG_ANALYSIS_PILE_CAP.Pressed = True
             End If
             Dim newfrm2 As New FRM_Footing(1, 0, 0, Project3D.DesignSections(nDesignSection).StageCur, False, 0, 0, 0, nDSparent)
+            Me.Enabled = True ' Mono leaves the main window disabled when the cap editor ends by hiding
             refreshViews()
         Catch ex As Exception
 
@@ -217,6 +218,7 @@ Partial Public Class FRM_Main
             Dim myFrm As New FRM_PileCapWiz(nDSparent, True, 0)
             If myFrm.GetVals = False Then Exit Sub
             Dim newfrm2 As New FRM_Footing(1, 0, 0, Project3D.DesignSections(nDesignSection).StageCur, False, 0, 0, 0, nDSparent)
+            Me.Enabled = True
             Project3D.DesignSections(nDSparent).DaldaDexanalysisMode = 1
             refreshViews()
             TOG_ANALYSIS_PILE_CAP.Pressed = True

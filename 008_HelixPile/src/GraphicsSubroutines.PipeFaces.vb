@@ -2,11 +2,11 @@ Partial Module GraphicsSubroutines
     ' Colour and side/wire index buffers of a pipe section with Nv vertices per ring (outer ring
     ' first, then inner ring), as SteelVarSec builds them for its fixed 32-vertex pipe.
 
-    ''' <summary>RGB per vertex: color 0 is a grey shade, any other value a lighter shade.</summary>
+    ''' <summary>RGB per vertex: Color.Gray (the shaft) is a grey shade, any other colour a lighter shade.</summary>
     Public Function SectionColorsPipe(ByVal color, ByVal Nv) As Single()
         Dim toR(6 * Nv - 1) As Single
         For j As Integer = 1 To Nv
-            Dim c As Single = If(color = 0, CSng(105 / 255 + Math.Sin(j * Math.PI / (Nv + 1)) * 0.1), CSng(0.7 - Math.Cos(j * 2 * Math.PI / (Nv + 1)) * 0.15))
+            Dim c As Single = If(color.Equals(System.Drawing.Color.Gray), CSng(105 / 255 + Math.Sin(j * Math.PI / (Nv + 1)) * 0.1), CSng(0.7 - Math.Cos(j * 2 * Math.PI / (Nv + 1)) * 0.15))
             For k As Integer = 0 To 2
                 toR(3 * j - 3 + k) = c
                 toR(3 * j - 3 + k + 3 * Nv) = c

@@ -236,6 +236,7 @@ Public Class AnalysisTests
         Dim frm = HelixPileTests.MainWindow()
         frm.CopyGraphics3DfontAndCreateDir()
         Assert.True(File.Exists(Path.Combine(ModMain.graphics3dDIR.Replace("\"c, "/"c), "3dgraphics", "colorbar2.png")))
+        MakeHelical(10) ' the helical pile's shaft and plate (pipe sections) are built for the view
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PileCap3D"))
         Dim tab = frm.TabControlDesignSection.TabPages.Cast(Of TabPage).Single(Function(t) t.Text = "3D view")
         Assert.IsType(Of FRM_3DVIEW)(tab.Controls(0))

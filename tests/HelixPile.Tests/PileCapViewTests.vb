@@ -146,13 +146,48 @@ Public Class PileCapViewTests
         ' The buttons work on the editor's copy of the cap: Cancel drops the added pile and load group.
         Dim frm = HelixPileTests.MainWindow()
         Dim cap = TwoByTwoCap(Project3D.DesignSections(0))
-        InCapEditor(frm, Sub(e)
-                             HelixPileTests.ClickOn(e.BTN_ADD_PILE)
-                             HelixPileTests.ClickOn(e.BTN_addLoad)
-                             HelixPileTests.Press(e, "Cancel")
-                         End Sub)
+        frm.Show()
+        Try
+            InCapEditor(frm, Sub(e)
+                                 HelixPileTests.ClickOn(e.BTN_ADD_PILE)
+                                 HelixPileTests.ClickOn(e.BTN_addLoad)
+                                 HelixPileTests.Press(e, "Cancel")
+                             End Sub)
+            Assert.True(frm.Enabled) ' the editor ends by hiding, which under Mono left the main window disabled
+        Finally
+            frm.Hide()
+            frm.Dispose()
+        End Try
         Assert.Equal(4, Project3D.DesignSections(0).Footings(0).Piles.Count)
         Assert.Empty(Project3D.DesignSections(0).Footings(0).MyLoads)
+    End Sub
+
+    <Fact>
+    Public Sub CapPilesFromTheWizardAreDrawnOnThePlan()
+        ' Pile Cap Wizard (2 x 2 helical piles, 12 x 10), OK in the cap editor: the plan shows a
+        ' plate in each quarter of the cap, and the main window is usable again.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        With ds.PileSupports(0).MyPile : .GeneralType = 1 : .Index = 0 : End With
+        frm.Show()
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Pile_CapWiz")),
+                Sub(f)
+                    If TypeOf f Is FRM_PileCapWiz Then
+                        Dim w = DirectCast(f, FRM_PileCapWiz)
+                        w.TXT_nX.Text = "2" : w.TXT_nY.Text = "2" : w.TXT_Bx.Text = "12" : w.TXT_By.Text = "10"
+                    End If
+                    HelixPileTests.Press(f, "OK")
+                End Sub)
+            Assert.True(frm.Enabled)
+        Finally
+            frm.Hide()
+            frm.Dispose()
+        End Try
+        Dim bmp = PlanImage(ds, ds.Footings(0))
+        Dim quarters = From x In Enumerable.Range(0, 400), y In Enumerable.Range(0, 400)
+                       Where bmp.GetPixel(x, y).ToArgb = Color.Crimson.ToArgb Select Math.Sign(x - 200) * 2 + Math.Sign(y - 200)
+        Assert.Equal(4, quarters.Distinct.Count)
     End Sub
 
     <Fact>

@@ -96,6 +96,21 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
+    Public Sub VerticalSpringResultsListTheStagesSprings()
+        ' Results > Vertical PY spring results: one row per T-z spring of the stage, with its elevation.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim sp = HelixPileTests.Calculate(frm).StressPoints(0)
+        Dim n = sp.AxialSpring.Length, z As Object = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PY_SoilSprings")),
+                                   Sub(f)
+                                       z = DirectCast(f, FRM_AxialSpringResults).DGV.Item(1, n - 1).Value
+                                       f.Close()
+                                   End Sub)
+        Assert.True(n > 0)
+        Assert.Equal(Math.Round(sp.Z(n - 1), 3), z)
+    End Sub
+
+    <Fact>
     Public Sub AxialLoadTestImportIsNamedAfterItsFile()
         ' Axial load test records > Import: a tab file (header, then load and settlement) becomes a
         ' record named after the file, also with the forward slashes of a path under Mono.
