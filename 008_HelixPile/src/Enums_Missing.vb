@@ -602,9 +602,9 @@ Public Enum eRTWALL_GenSectionType
 End Enum
 Public Enum eSectionType
     AXI_HOLLOW = 0
-    pipe = 1
-    tube = 2
-    solid = 3
+    pipe = 0 ' Helical_Anchor.SectionType_PIPE
+    tube = 2 ' Helical_Anchor.SectionType_HollowSquare
+    solid = 1 ' Helical_Anchor.SectionType_SS (square solid)
 End Enum
 Public Enum eSlopeSearchType
     Embankment_Side = 0

@@ -386,6 +386,7 @@ Partial Public Class FRM_Main
                     ' The file name is cleared so the next Save asks for a new name instead of
                     ' overwriting the default file.
                     MyProjectFilename = ""
+                    Text = Me.Tag & "New project"
                     GoTo DefaultOpened
                 End If
             Catch ex As Exception

@@ -429,9 +429,9 @@ Partial Module MODsoils
         ' The duplicate removal runs after every section has been appended, so layers shared
         ' between sections appear once.
         Array_removeDuplicates(Iused)
-        'remove if -1
+        'remove if -1 or marked as a duplicate
         For i = Iused.GetUpperBound(0) To 0 Step -1
-            If Iused(i) = -1 Then Array_RemoveItem(Iused, i)
+            If Iused(i) = -1 Or Iused(i) = -1000011 Then Array_RemoveItem(Iused, i)
         Next
     End Sub
 

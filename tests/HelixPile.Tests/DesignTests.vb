@@ -127,6 +127,8 @@ Public Class DesignTests
     <Fact>
     Public Sub CorrosionSettingsAndExposureSetTheSteelLoss()
         Dim frm = HelixPileTests.MainWindow()
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile, as the start's default file holds
+        Dim plain As Double = HelixPileTests.Calculate(frm).PallSTR(0)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_ExamineCorrosion"))
         Assert.True(HelixPileTests.Settings.ExamineDesignLife)
         Dim t = HelixPileTests.Ctl(frm, "TXT_DesignTime")
@@ -139,6 +141,10 @@ Public Class DesignTests
         ' works it out for each stage before its capacities.
         Dim SP = Project3D.DesignSections(0).PileSupports(0).MyPile
         Dim RES = HelixPileTests.Calculate(frm)
+        ' The pipe's structural capacity is scaled by the area ratio ((D - loss/2) / D)^2.
+        Dim D = Project3D.HelicalAnchors(SP.Index).Dp
+        Assert.True(RES.TlossSteel(0) > 0)
+        Assert.Equal(plain * ((D - RES.TlossSteel(0) / 2) / D) ^ 2, RES.PallSTR(0), 6)
         Dim loss = Function() As Double
                        Call New PileAnalysisCalculator().CalculateCorrosionThickness(0, Project3D.HelicalAnchors(SP.Index), HelixPileTests.Settings, SP, RES)
                        Return RES.TlossSteel(0)

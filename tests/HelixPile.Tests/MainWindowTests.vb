@@ -165,6 +165,7 @@ Public Class MainWindowTests
                                    End Sub)
         Assert.Equal("Old Company", shown) ' the dialog opens with the project's company
         Assert.Equal(2, Project3D.GeneralInfo.UnitSystem)
+        Assert.Equal(1, HelixPileTests.Ctl(frm, "listMeasurementUnits").SelectedIndex) ' the Units list shows it
         Assert.Equal("Acme Piling", Project3D.GeneralInfo.Company)
         Assert.Equal("J. Doe", Project3D.GeneralInfo.Engineer)
     End Sub

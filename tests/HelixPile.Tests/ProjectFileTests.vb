@@ -26,7 +26,7 @@ Public Class ProjectFileTests
         Project3D.Soils.RemoveAt(Project3D.Soils.Count - 1)
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "ButtonNew")),
                                    Sub(f) HelixPileTests.Press(f, If(f.Text.Contains("default file"), "Yes", "OK")))
-        Assert.EndsWith("Default.HELX", frm.Text) ' opened from the file, not rebuilt by the "No" branch
+        Assert.EndsWith("New project", frm.Text) ' no file name yet, as after "No"
         Assert.Equal("", MyProjectFilename)
         Assert.Equal(8, Project3D.Soils.Count)
         Assert.Equal(2, Project3D.Borings.Count)

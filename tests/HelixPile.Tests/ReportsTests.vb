@@ -100,8 +100,9 @@ Public Class ReportsTests
     <Fact>
     Public Sub ReportDialogWordExportOfTheCheckedSectionsHoldsTheirText()
         ' Export Word: each part of the report goes through an RTF file into the Word document (the
-        ' stand-in Word program, found by its ProgId), saved as .doc.
-        Dim frm = Calculated(1)
+        ' stand-in Word program, found by its ProgId), saved as .doc. Two sections on one boring
+        ' still give the soils part.
+        Dim frm = Calculated(2)
         Dim doc = HelixPileTests.TempFile(".doc")
         Try
             Assert.Empty(ExportFromReportDialog(frm, Function(r) r.brep223, doc))

@@ -205,8 +205,11 @@ Public Class SettlementLateralTests
     <Fact>
     Public Sub JsonExportHoldsThePileBesideTheMetadata()
         ' Generate JSON file with calibrations: the default pile (no name, no CPT log) is written in
-        ' full, and project_metadata is closed before the root's own fields.
+        ' full, and project_metadata is closed before the root's own fields. The project is the
+        ' default file's, as at the start (File > New > Yes).
         Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "ButtonNew")),
+                                   Sub(f) HelixPileTests.Press(f, If(f.Text.Contains("default file"), "Yes", "OK")))
         Dim file = HelixPileTests.TempFile(".json")
         Try
             HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_ExportDaldaDextoJSON")),
