@@ -163,7 +163,7 @@ Public Class GraphicsHelicalSolidSquare
         Me.Dgrout = Dgrout
         Me.Dex = Dex
         Me.ThEx = ThEx
-        dforscale = DforScale
+        Me.dforscale = DforScale
     End Sub
 
     Public Sub inputDrawdata_RC(ByRef D_Rc As Single, ByRef hc_rc As Single, ByRef N_RC_bar As Integer, ByRef d_RC_bar As Single)

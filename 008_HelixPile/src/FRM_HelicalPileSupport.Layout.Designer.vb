@@ -14,10 +14,10 @@ Partial Class FRM_HelicalPileSupport
         LAB_Windex = Mk(Of System.Windows.Forms.Label)("LAB_Windex", "Pile support")
         BTNOk = Mk(Of System.Windows.Forms.Button)("BTNOk", "OK")
         BTNCancel = Mk(Of System.Windows.Forms.Button)("BTNCancel", "Cancel")
-        VerySoftSoilLu20FtToolStripMenuItem = New ToolStripMenuItem("Very soft soil: Lu = 20 ft") With {.Name = "VerySoftSoilLu20FtToolStripMenuItem"}
-        SoftSoilLu15FtToolStripMenuItem = New ToolStripMenuItem("Soft soil: Lu = 15 ft") With {.Name = "SoftSoilLu15FtToolStripMenuItem"}
-        MediumSoilLuToolStripMenuItem = New ToolStripMenuItem("Medium soil: Lu = 10 ft") With {.Name = "MediumSoilLuToolStripMenuItem"}
-        VeryStiffSoilLu5FtToolStripMenuItem = New ToolStripMenuItem("Very stiff soil: Lu = 5 ft") With {.Name = "VeryStiffSoilLu5FtToolStripMenuItem"}
+        VerySoftSoilLu20FtToolStripMenuItem = New ToolStripMenuItem("Very soft soil: Lu = 12 ft") With {.Name = "VerySoftSoilLu20FtToolStripMenuItem", .Tag = "12"}
+        SoftSoilLu15FtToolStripMenuItem = New ToolStripMenuItem("Soft soil: Lu = 10 ft") With {.Name = "SoftSoilLu15FtToolStripMenuItem", .Tag = "10"}
+        MediumSoilLuToolStripMenuItem = New ToolStripMenuItem("Medium soil: Lu = 7.5 ft") With {.Name = "MediumSoilLuToolStripMenuItem", .Tag = "7.5"}
+        VeryStiffSoilLu5FtToolStripMenuItem = New ToolStripMenuItem("Firm soil: Lu = 5 ft") With {.Name = "VeryStiffSoilLu5FtToolStripMenuItem", .Tag = "5"}
         CantileverK20ToolStripMenuItem = New ToolStripMenuItem("Cantilever: k = 2.0") With {.Name = "CantileverK20ToolStripMenuItem"}
         SimpleBeamK10ToolStripMenuItem = New ToolStripMenuItem("Simple beam: k = 1.0") With {.Name = "SimpleBeamK10ToolStripMenuItem"}
         PartiallyFixedK085ToolStripMenuItem = New ToolStripMenuItem("Partially fixed: k = 0.85") With {.Name = "PartiallyFixedK085ToolStripMenuItem"}

@@ -214,4 +214,33 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
         Hide()
     End Sub
+
+    ''' <summary>As in the support dialog: the pile's calculation report of this stage, once the section is calculated.</summary>
+    Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles BTN_ShowCalcs.Click
+        If DesignSections(nSectionCur).IsCalculated Then
+            Try
+                Dim CalcForm As New FRM_XMLcalcReview(nSectionCur, MyresRef.MyXML(MyStage1), XMLcalcDirectory, "calc.html")
+            Catch ex As Exception
+                MsgBox(ex.ToString, , MyProgName & ":  Error generating report")
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>The helical section editor on the pile's section; the list then shows the edited sections.</summary>
+    Private Sub RBTN_EditSection_Click(sender As Object, e As EventArgs) Handles RBTN_EditSection.Click
+        Dim FRM As New FRM_Helical(Math.Max(CBX_Index.SelectedIndex, 0), nSectionCur)
+        UpdateHelicalAnchorList()
+    End Sub
+
+    Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles BTN_ToolLuV.Click
+        CNTM_LuV.Show(BTN_ToolLuV, BTN_ToolLuV.Width, 0)
+    End Sub
+
+    ''' <summary>The preset's Tag is Lu in ft; a metric project takes it in m.</summary>
+    Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerySoftSoilLu20FtToolStripMenuItem.Click, SoftSoilLu15FtToolStripMenuItem.Click,
+        MediumSoilLuToolStripMenuItem.Click, VeryStiffSoilLu5FtToolStripMenuItem.Click
+        Dim mydim As Double = sender.tag
+        If GeneralInfo.UnitSystem > 1 Then mydim = Math.Round(mydim * 0.3048, 3)
+        TXT_LuV.Text = mydim
+    End Sub
 End Class

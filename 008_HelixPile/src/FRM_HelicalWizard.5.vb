@@ -299,6 +299,23 @@ Partial Public Class FRM_HelicalWizard
         OpenStandardManufacturer("Ideal")
         PileSectionEdited = True
     End Sub
+    Private Sub BTN_CHANCE_Click(sender As Object, e As EventArgs) Handles BTN_CHANCE.Click
+        OpenStandardManufacturer("Chance")
+        PileSectionEdited = True
+    End Sub
+    Private Sub BTN_RamJack_Click(sender As Object, e As EventArgs) Handles BTN_RamJack.Click
+        OpenStandardManufacturer("RamJack")
+        PileSectionEdited = True
+    End Sub
+    Private Sub BTN_Magnum_Click(sender As Object, e As EventArgs) Handles BTN_Magnum.Click
+        OpenStandardManufacturer("Magnum")
+        PileSectionEdited = True
+    End Sub
+    ''' <summary>The database is the sections folder itself.</summary>
+    Private Sub BTN_DataBase_Click(sender As Object, e As EventArgs) Handles BTN_DataBase.Click
+        OpenStandardManufacturer("")
+        PileSectionEdited = True
+    End Sub
 
     Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs) Handles BTN_ImportDuctilePipe1.Click
         'Import Ductile Iron Piles CAST-IN-DUCTILE-IRON-PILE

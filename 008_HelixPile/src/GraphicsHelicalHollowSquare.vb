@@ -24,7 +24,7 @@ Public Class GraphicsHelicalHollowSquare
         Me.Dgrout = Dgrout
         Me.Dex = Dex
         Me.ThEx = ThEx
-        dforscale = DforScale
+        Me.dforscale = DforScale
         Me.th = th
     End Sub
     Sub inputDrawdata_RC(ByRef D_Rc As Single, ByRef hc_rc As Single, ByRef N_RC_bar As Integer, ByRef d_RC_bar As Single)

@@ -23,7 +23,7 @@ Public Class GraphicsHelicalPipe
         Me.Dgrout = Dgrout
         Me.Dex = Dex
         Me.ThEx = ThEx
-        dforscale = DforScale
+        Me.dforscale = DforScale
     End Sub
     Sub inputDrawdata_RC(ByRef D_Rc As Single, ByRef hc_rc As Single, ByRef N_RC_bar As Integer, ByRef d_RC_bar As Single)
         Me.D_RC = D_Rc

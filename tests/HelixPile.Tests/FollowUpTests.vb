@@ -1,5 +1,6 @@
-' Tests of follow-ups to the main window's jobs: the pile dialog (Edit pile) with its install method
-' and minimum length, the surface line editor of the section view, and the torque-profile editor.
+' Tests of follow-ups to the main window's jobs: the pile dialog (Edit pile) with its install method,
+' minimum length, section drawing and buttons, the surface line editor of the section view, and the
+' torque-profile editor.
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -56,6 +57,49 @@ Public Class FollowUpTests
                                    End Sub)
         Assert.Equal(1, told)
         Assert.Equal(minLf, Project3D.DesignSections(0).PileSupports(0).MyPile.Lfix)
+    End Sub
+
+    <Fact>
+    Public Sub PileDialogDrawsTheSectionAndItsButtonsWork()
+        ' Edit pile: the section is drawn; "..." offers the Lu presets; "Show full calculations"
+        ' shows the calculated pile's report; the section's "Edit" opens the section editor, whose
+        ' new section the list then shows.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile: its section is a pipe
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnCalcSelected"))
+        Dim n = Project3D.HelicalAnchors.Length, drawn, menuShown As Boolean, lu As String = "", report As String = "", listed As Integer
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EditPile")),
+                                   Sub(f)
+                                       Try
+                                           Dim pb = CType(HelixPileTests.Ctl(f, "PictureBox1"), PictureBox)
+                                           Using bmp As New Drawing.Bitmap(pb.Width, pb.Height), g = Drawing.Graphics.FromImage(bmp)
+                                               HelixPileTests.Raise(pb, "Paint", New PaintEventArgs(g, pb.ClientRectangle))
+                                               drawn = Enumerable.Range(0, bmp.Width \ 3).Any(Function(x) bmp.GetPixel(x, bmp.Height \ 2).ToArgb() <> Drawing.Color.White.ToArgb()) ' the pipe's wall
+                                           End Using
+                                           Dim menu = CType(HelixPileTests.Ctl(f, "CNTM_LuV"), ContextMenuStrip)
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTN_ToolLuV"))
+                                           menuShown = menu.Visible
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "MediumSoilLuToolStripMenuItem"))
+                                           menu.Close()
+                                           lu = CType(HelixPileTests.Ctl(f, "TXT_LuV"), Control).Text
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTN_ShowCalcs"))
+                                           Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text = "Calculation review").Close()
+                                           report = IO.File.ReadAllText(ModMain.XMLcalcDirectory & "calc.html")
+                                           HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RBTN_EditSection")),
+                                                                      Sub(h)
+                                                                          If TypeOf h Is FRM_Helical Then HelixPileTests.ClickOn(HelixPileTests.Ctl(h, "RBTN_New1"))
+                                                                          HelixPileTests.Press(h, "OK") ' the editor, then its warning that the results go
+                                                                      End Sub)
+                                           listed = CType(HelixPileTests.Ctl(f, "CBX_Index"), ComboBox).Items.Count
+                                       Finally
+                                           HelixPileTests.Press(f, "BTNCancel") ' it hides itself (its Close may be held by a box's check)
+                                       End Try
+                                   End Sub)
+        Assert.True(drawn)
+        Assert.True(menuShown)
+        Assert.Equal("7.5", lu)
+        Assert.Contains("Calculate pile capacities", report)
+        Assert.Equal(n + 1, listed)
     End Sub
 
     <Fact>

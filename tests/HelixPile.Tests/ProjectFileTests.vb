@@ -1,6 +1,7 @@
 ' Tests of the main window's project jobs through its own controls: File > New with the default
 ' file, the backup made on closing with a save, the Dingo import of a file with a PILE row, the
-' Model Wizard's default run and the AI assistant's window; then the rules these rest on.
+' Model Wizard's default run and its section catalogue buttons, and the AI assistant's window; then
+' the rules these rest on.
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -175,6 +176,28 @@ Public Class ProjectFileTests
                                        End Sub)
             Assert.Equal(If(units = 1, 5.0, 1.524), CDbl(lu), 6)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub WizardMakerButtonsAddTheSectionPickedInTheirFolder()
+        ' The wizard's Chance, RAM JACK, Magnum and Database buttons open their folder of helical
+        ' sections; the file picked there becomes (Yes: as a new section) the wizard's pile section.
+        HelixPileTests.MainWindow()
+        Dim picked As New List(Of String)
+        HelixPileTests.WithDialogs(Sub()
+                                       Dim w As New FRM_HelicalWizard(False)
+                                   End Sub,
+                                   Sub(f)
+                                       For Each b In {"BTN_CHANCE SS150_8-10-12.HELS", "BTN_RamJack RJ2875x217_12.HELS", "BTN_Magnum MH313BR12D.HELS", "BTN_DataBase RS2875x276_8-10-12.HELS"}
+                                           HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(f, b.Split(" "c)(0))),
+                                                                      Sub(d)
+                                                                          If HelixPileTests.MessageText(d) Is Nothing Then HelixPileTests.FileDialog(d, b.Split(" "c)(1), "Open") Else HelixPileTests.Press(d, "Yes")
+                                                                      End Sub)
+                                           picked.Add(CType(HelixPileTests.Ctl(f, "CBX_PILE_SECTION"), ComboBox).Text)
+                                       Next
+                                       f.Close()
+                                   End Sub)
+        Assert.Equal({"SS150 8-10-12", "Shaft 2-7/8 x 12 inch helix", "MH313BR12D", "RS2875x276 8-10-12"}, picked)
     End Sub
 
     <Fact>
