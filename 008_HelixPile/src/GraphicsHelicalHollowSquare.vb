@@ -28,10 +28,10 @@ Public Class GraphicsHelicalHollowSquare
         Me.th = th
     End Sub
     Sub inputDrawdata_RC(ByRef D_Rc As Single, ByRef hc_rc As Single, ByRef N_RC_bar As Integer, ByRef d_RC_bar As Single)
-        D_RC = D_Rc
-        hc_RC = hc_rc
+        Me.D_RC = D_Rc
+        Me.hc_RC = hc_rc
         Me.N_RC_bar = N_RC_bar
-        D_RC_bar = d_RC_bar
+        Me.D_RC_bar = d_RC_bar
     End Sub
 
     Overrides Sub draw()
