@@ -536,14 +536,14 @@ Partial Public Class FRM_Reports
 
     Private Sub brep212_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep212.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(If(sender Is repDefault1, defaultTemplate, template), nDesignSection,True,True,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
 
     Private Sub brep213_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep213.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(If(sender Is repDefault1, defaultTemplate, template), nDesignSection,True,True,OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplate(template, nDesignSection,True,True,OptionIncludeWallElementsB)
         askExportWord(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
@@ -551,7 +551,7 @@ Partial Public Class FRM_Reports
     '============================================================================================
     Private Sub brep222_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep222b.Click, brep222.Click, repExport1.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(If(sender Is repDefault2, defaultTemplate, template),OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateSelDS(template,OptionIncludeWallElementsB)
         askExportPDF(rep)
         Me.Cursor = Cursors.Arrow
     End Sub
