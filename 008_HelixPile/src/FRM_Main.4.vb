@@ -392,7 +392,6 @@ L0:
                 SetUpAllDefaultRebars(Rebars(), Project3D.GeneralInfo, Project3D)
                 ' The conversion takes GeneralInfo from section 0; the edited info goes back on it.
                 CopyProjectInfoLocationData(Project3D.DesignSections(nDesignSection).MyInfo, Project3D.GeneralInfo)
-                UpdateNewGUIdesignSection(Project3D.DesignSections(nDesignSection), Project3D.DesignSections(nDesignSection).Stages(Project3D.DesignSections(nDesignSection).StageCur))
             End If
         Catch ex As Exception
 

@@ -2,6 +2,7 @@
 ' (selected section / all sections), the sections list, Edit pile, Helical anchor sections, Edit
 ' pile loads, the Units list, the project information, the ribbon's view of the stage settings and
 ' the section tabs under Mono.
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -151,21 +152,31 @@ Public Class MainWindowTests
         Dim frm = HelixPileTests.MainWindow()
         Project3D.GeneralInfo.Company = "Old Company"
         Dim shown As String = Nothing
-        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnProjectInfo")),
-                                   Sub(f)
-                                       If TypeOf f Is ProjectData Then
-                                           shown = HelixPileTests.Ctl(f, "TXT_Company").Text
-                                           HelixPileTests.Ctl(f, "TXT_Company").Text = "Acme Piling"
-                                           HelixPileTests.Ctl(f, "TXT_Engineer").Text = "J. Doe"
-                                           HelixPileTests.Ctl(f, "CBX_Units").SelectedIndex = 1
-                                           HelixPileTests.Press(f, "OK")
-                                       Else
-                                           HelixPileTests.Press(f, "No") ' the water density question of the unit change
-                                       End If
-                                   End Sub)
+        ' The handler ends with Invalidate, whose handler (joined by FRM_Main.New, which MainWindow
+        ' skips) refreshes the left panel of the shown window.
+        Dim refresh = GetType(FRM_Main).GetMethod("Me_Invalidated", BindingFlags.NonPublic Or BindingFlags.Instance)
+        AddHandler frm.Invalidated, CType([Delegate].CreateDelegate(GetType(InvalidateEventHandler), frm, refresh), InvalidateEventHandler)
+        frm.Show()
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnProjectInfo")),
+                                       Sub(f)
+                                           If TypeOf f Is ProjectData Then
+                                               shown = HelixPileTests.Ctl(f, "TXT_Company").Text
+                                               HelixPileTests.Ctl(f, "TXT_Company").Text = "Acme Piling"
+                                               HelixPileTests.Ctl(f, "TXT_Engineer").Text = "J. Doe"
+                                               HelixPileTests.Ctl(f, "CBX_Units").SelectedIndex = 1
+                                               HelixPileTests.Press(f, "OK")
+                                           Else
+                                               HelixPileTests.Press(f, "No") ' the water density question of the unit change
+                                           End If
+                                       End Sub)
+            Assert.Equal(1, HelixPileTests.Ctl(frm, "listMeasurementUnits").SelectedIndex) ' the Units list shows it
+        Finally
+            frm.Hide()
+            frm.Dispose()
+        End Try
         Assert.Equal("Old Company", shown) ' the dialog opens with the project's company
         Assert.Equal(2, Project3D.GeneralInfo.UnitSystem)
-        Assert.Equal(1, HelixPileTests.Ctl(frm, "listMeasurementUnits").SelectedIndex) ' the Units list shows it
         Assert.Equal("Acme Piling", Project3D.GeneralInfo.Company)
         Assert.Equal("J. Doe", Project3D.GeneralInfo.Engineer)
     End Sub
