@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim zzJ As Double
                     Dim zzI As Double
                     zzJ = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
-                    zzI = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                    zzI = zzJ
                     Dim Tip_zA As Double
                     Dim Tip_zB As Double
                     GetCPT_EslamiFellenius_DepthAboveAndBelowTip(CPTrec, P, DS1.ProjectInfo, zzI, Tip_zA, Tip_zB, HP)
