@@ -100,9 +100,8 @@ Public Class FRM_AI_CHAT
                     SendMessage(Message, SLNew.FoundProjects, True)
                 End If
                 ' ShowDialog cannot open a form that is already visible, so the Show above must be
-                ' undone first. Mono leaves the shown form disabled after the settings dialog.
+                ' undone first.
                 Me.Hide()
-                Me.Enabled = True
                 Me.ShowDialog()
             Else
                 Me.Hide()
@@ -256,7 +255,6 @@ Public Class FRM_AI_CHAT
                 Refresh()
                 txtInput.Clear()  ' Clear input after history update.
                 controller.SendMessage_Query(GPT, usermessage)
-                Me.Enabled = True ' Mono leaves this window disabled after a message box in the query
                 ' With no connection, polling is skipped, but the request line already appended
                 ' stays in history and on disk.
                 If controller.CouldNotConnect Then Exit Sub
@@ -290,7 +288,6 @@ Public Class FRM_AI_CHAT
                 Refresh()
                 txtInput.Clear()
                 controller.SendMessage_Query(GPT, "")
-                Me.Enabled = True ' Mono leaves this window disabled after a message box in the query
                 ' A non-empty messagereturned means the controller answered without polling. It is
                 ' handled like a polled reply, then cleared so the next send does not reuse it.
                 If controller.CouldNotConnect = False And controller.messagereturned = "" Then

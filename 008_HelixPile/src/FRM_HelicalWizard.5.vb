@@ -345,9 +345,7 @@ Partial Public Class FRM_HelicalWizard
 
     Private Sub BTN_SPT_Click(sender As Object, e As EventArgs) Handles BTN_SPT.Click
         Dim i = CBX_SPTS.SelectedIndex
-        Dim Edited = New FRM_SPT(nDesignSection, 0).GetValues
-        Enabled = True ' Mono leaves the wizard disabled after the editor's dialog
-        If Edited Then
+        If New FRM_SPT(nDesignSection, 0).GetValues Then
             ResetALLDesignSections(DesignSections())
             FRM_Main.Update_SPTListElegant(CBX_SPTS, Project3D.SPT_Records)
             CBX_SPTS.SelectedIndex = Math.Min(Math.Max(i, 0), CBX_SPTS.Items.Count - 1)
@@ -359,7 +357,6 @@ Partial Public Class FRM_HelicalWizard
         Dim i = CBX_Borings.SelectedIndex
         Dim F As New LayerData(i + 1, nDesignSection, True, True)
         F.Dispose()
-        Enabled = True ' Mono leaves the wizard disabled after the editor's dialog
         FRM_Main.Update_BoringListElegant(CBX_Borings, Project3D.Borings)
         CBX_Borings.SelectedIndex = Math.Min(i, CBX_Borings.Items.Count - 1)
     End Sub
@@ -367,7 +364,6 @@ Partial Public Class FRM_HelicalWizard
     Private Sub BTN_EDIT_SOIL_TYPES_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_SOIL_TYPES.Click
         Dim F As New SoilData(nDesignSection, 1, False)
         F.ShowDialog()
-        Enabled = True ' Mono leaves the wizard disabled after the editor's dialog
     End Sub
 
     Private Sub BTN_SEC_Edit_Click(sender As Object, e As EventArgs) Handles BTN_SEC_Edit.Click
@@ -376,7 +372,6 @@ Partial Public Class FRM_HelicalWizard
         Dim i = CBX_PILE_SECTION.SelectedIndex
         MOD_Helical.Helical_Anchor.Copy(Htemp, Project3D.HelicalAnchors)
         Dim F As New FRM_Helical(i, nDesignSection)
-        Enabled = True ' Mono leaves the wizard disabled after the editor's dialog
         MOD_Helical.Helical_Anchor.Copy(Project3D.HelicalAnchors, Htemp)
         CBX_PILE_SECTION.Items.Clear()
         For Each H As MOD_Helical.Helical_Anchor In Htemp

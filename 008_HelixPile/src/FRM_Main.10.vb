@@ -238,8 +238,6 @@ Partial Public Class FRM_Main
         End If
 
         Dim F = New FRM_HelicalWizard(OptUseStartUpPileType)
-        ' Mono leaves this window disabled after a dialog that hides itself, as the wizard does.
-        Enabled = True
 
         If F.GetVals = True Then
             ' Existing tabs are cleared before the view for the current section is rebuilt from

@@ -197,7 +197,6 @@ Partial Public Class FRM_Main
             If Project3D.DesignSections(nDSparent).Footings.Count = 0 Then
                 If MsgBox("Would you like to add a new pile cap?", vbYesNo, MyProgName & ": Warning") = vbNo Then Exit Sub
                 Dim myFrm As New FRM_PileCapWiz(nDSparent, True, 0)
-                Me.Enabled = True ' also when the wizard is cancelled (Mono, as after the cap editor)
                 If myFrm.GetVals = False Then Exit Sub
                 ' Mode 1 is set together with pressing the pile-cap toggle, so the ribbon state
                 ' matches the stored mode.
@@ -205,7 +204,6 @@ Partial Public Class FRM_Main
                 TOG_ANALYSIS_PILE_CAP.Pressed = True
             End If
             Dim newfrm2 As New FRM_Footing(1, 0, 0, Project3D.DesignSections(nDesignSection).StageCur, False, 0, 0, 0, nDSparent)
-            Me.Enabled = True ' Mono leaves the main window disabled when the cap editor ends by hiding
             refreshViews()
         Catch ex As Exception
 
@@ -217,10 +215,8 @@ Partial Public Class FRM_Main
         Try
             Dim nDSparent = GetMyDSparent(Project3D.DesignSections, nDesignSection)
             Dim myFrm As New FRM_PileCapWiz(nDSparent, True, 0)
-            Me.Enabled = True
             If myFrm.GetVals = False Then Exit Sub
             Dim newfrm2 As New FRM_Footing(1, 0, 0, Project3D.DesignSections(nDesignSection).StageCur, False, 0, 0, 0, nDSparent)
-            Me.Enabled = True
             Project3D.DesignSections(nDSparent).DaldaDexanalysisMode = 1
             refreshViews()
             TOG_ANALYSIS_PILE_CAP.Pressed = True

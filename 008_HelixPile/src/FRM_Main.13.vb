@@ -457,8 +457,6 @@ Partial Public Class FRM_Main
     Private Sub SPLT_AI_CHAT_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_AI_CHAT.ButtonClick
         'Create the AI Chat form
         Dim mChat As New FRM_AI_CHAT()
-        ' Mono leaves this window disabled after a dialog that hides itself (the settings dialog).
-        Enabled = True
         Activate()
 
     End Sub

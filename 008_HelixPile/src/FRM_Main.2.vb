@@ -329,6 +329,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
             MyFileToOpen = " "
         End Try
+        AddHandler Application.Idle, AddressOf EnableFormsNoDialogCovers
         Try
             ' Errors thrown while the form is built are shown here, and then the program ends.
             Dim FRM As New FRM_Main(MyFileToOpen)
@@ -336,6 +337,16 @@ Partial Public Class FRM_Main
             MessageBox.Show(ex.ToString, "DEEP: Error Initializing", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub    ' ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+
+    ' Under Mono, ShowDialog gives the other forms back their Enabled only when the dialog closes, so
+    ' a dialog that ends by hiding leaves them disabled. When the program is idle, the open forms
+    ' from the last visible modal one onward (those that no visible dialog covers) are enabled again.
+    Private Shared Sub EnableFormsNoDialogCovers(sender As Object, e As EventArgs)
+        Dim Forms = Application.OpenForms.Cast(Of Form).ToList()
+        For i = Math.Max(Forms.FindLastIndex(Function(F) F.Visible AndAlso F.Modal), 0) To Forms.Count - 1
+            If Not Forms(i).Enabled Then Forms(i).Enabled = True
+        Next
+    End Sub
 
     ' ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 

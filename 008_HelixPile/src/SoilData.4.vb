@@ -452,7 +452,6 @@ Partial Public Class SoilData
     End If
     If F IsNot Nothing AndAlso F.Result Then SetEstimate(T, F.Value)
     If F IsNot Nothing Then F.Dispose()
-    Me.Enabled = True ' Mono leaves this dialog disabled when a dialog it opened ends by hiding, as the estimator forms do
   End Sub
 
 End Class

@@ -59,6 +59,10 @@ Public Class HelixPileTests
         frm.WrapUpOpenFile("")
         ExamineTemporaryFileDirectory() ' the start's working folders (FRM_Main.New): the analysis log goes to ScratchFiles
         MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False ' axial only: the lateral run meshes with gmsh.exe and solves with OpenSees.exe, Windows programs not here
+        ' FRM_Main.Main joins the idle handler that enables again the forms no visible dialog covers
+        ' (Mono leaves them disabled after a dialog that hides); a test's idle step is RaiseIdle.
+        Dim idle = CType([Delegate].CreateDelegate(GetType(EventHandler), GetType(FRM_Main).GetMethod("EnableFormsNoDialogCovers", BindingFlags.NonPublic Or BindingFlags.Static)), EventHandler)
+        RemoveHandler Application.Idle, idle : AddHandler Application.Idle, idle
         Return frm
     End Function
 

@@ -171,6 +171,8 @@ Public Class MainWindowTests
                                            End If
                                        End Sub)
             Assert.Equal(1, HelixPileTests.Ctl(frm, "listMeasurementUnits").SelectedIndex) ' the Units list shows it
+            Application.RaiseIdle(EventArgs.Empty)
+            Assert.True(frm.Enabled) ' the dialog ends by hiding, which under Mono left the main window disabled
         Finally
             frm.Hide()
             frm.Dispose()

@@ -153,6 +153,7 @@ Public Class PileCapViewTests
                                  HelixPileTests.ClickOn(e.BTN_addLoad)
                                  HelixPileTests.Press(e, "Cancel")
                              End Sub)
+            Application.RaiseIdle(EventArgs.Empty)
             Assert.True(frm.Enabled) ' the editor ends by hiding, which under Mono left the main window disabled
         Finally
             frm.Hide()
@@ -179,6 +180,7 @@ Public Class PileCapViewTests
                     End If
                     HelixPileTests.Press(f, "OK")
                 End Sub)
+            Application.RaiseIdle(EventArgs.Empty)
             Assert.True(frm.Enabled)
         Finally
             frm.Hide()

@@ -182,6 +182,7 @@ Public Class ProjectFileTests
                                        If TypeOf f Is FRM_HelicalWizard Then
                                            For Each b In {"BTN_SEC_Edit", "BTN_EDIT_SOIL_TYPES", "BTN_BORINGS"}
                                                HelixPileTests.ClickOn(HelixPileTests.Ctl(f, b))
+                                               Application.RaiseIdle(EventArgs.Empty)
                                                usable.Add(f.Enabled)
                                            Next
                                            f.DialogResult = DialogResult.Cancel
@@ -218,7 +219,7 @@ Public Class ProjectFileTests
 
     <Fact>
     Public Sub WizardMakerButtonsAddTheSectionPickedInTheirFolder()
-        ' The wizard's Chance, RAM JACK, Magnum and Database buttons open their folder of helical
+        ' The wizard's Chance, RAM JACK, Magnum, Ideal and Database buttons open their folder of helical
         ' sections; the file picked there becomes (Yes: as a new section) the wizard's pile section.
         HelixPileTests.MainWindow()
         Dim picked As New List(Of String)
@@ -226,7 +227,7 @@ Public Class ProjectFileTests
                                        Dim w As New FRM_HelicalWizard(False)
                                    End Sub,
                                    Sub(f)
-                                       For Each b In {"BTN_CHANCE SS150_8-10-12.HELS", "BTN_RamJack RJ2875x217_12.HELS", "BTN_Magnum MH313BR12D.HELS", "BTN_DataBase RS2875x276_8-10-12.HELS"}
+                                       For Each b In {"BTN_CHANCE SS150_8-10-12.HELS", "BTN_RamJack RJ2875x217_12.HELS", "BTN_Magnum MH313BR12D.HELS", "BTN_Ideal IS2875x203_10-12.HELS", "BTN_DataBase RS2875x276_8-10-12.HELS"}
                                            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(f, b.Split(" "c)(0))),
                                                                       Sub(d)
                                                                           If HelixPileTests.MessageText(d) Is Nothing Then HelixPileTests.FileDialog(d, b.Split(" "c)(1), "Open") Else HelixPileTests.Press(d, "Yes")
@@ -235,7 +236,7 @@ Public Class ProjectFileTests
                                        Next
                                        f.Close()
                                    End Sub)
-        Assert.Equal({"SS150 8-10-12", "Shaft 2-7/8 x 12 inch helix", "MH313BR12D", "RS2875x276 8-10-12"}, picked)
+        Assert.Equal({"SS150 8-10-12", "Shaft 2-7/8 x 12 inch helix", "MH313BR12D", "IS2875x203 10-12", "RS2875x276 8-10-12"}, picked)
     End Sub
 
     <Fact>
@@ -252,6 +253,7 @@ Public Class ProjectFileTests
                                            chatOpened = True
                                            CType(HelixPileTests.Ctl(f, "txtInput"), TextBox).Text = "Which pile suits soft clay?"
                                            HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "btnSend"))
+                                           Application.RaiseIdle(EventArgs.Empty)
                                            closable = f.Enabled ' Mono's close box does nothing on a disabled window
                                            f.Enabled = True
                                            f.Close()

@@ -33,6 +33,7 @@ Public Class SoilsTests
                                        HelixPileTests.TypeInto(sd.TXTname, "Loose B") : HelixPileTests.TypeInto(sd.TXTfr, "26")
                                        HelixPileTests.TypeInto(sd.TXT_SPTave, "10") : HelixPileTests.TypeInto(sd.TXT_SVeff, "1") : HelixPileTests.TypeInto(sd.TXT_nHammer, "65")
                                        HelixPileTests.ClickOn(sd.Tool_n60Calc)
+                                       Application.RaiseIdle(EventArgs.Empty)
                                        enabledAfter = sd.Enabled ' the estimator form ends by hiding
                                        HelixPileTests.Press(sd, "OK")
                                    End Sub)
