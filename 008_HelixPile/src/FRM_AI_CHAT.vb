@@ -100,8 +100,11 @@ Public Class FRM_AI_CHAT
                     SendMessage(Message, SLNew.FoundProjects, True)
                 End If
                 ' ShowDialog cannot open a form that is already visible, so the Show above must be
-                ' undone first.
+                ' undone first. Under Mono the settings dialog, ending by hiding, leaves this form
+                ' disabled, and ShowDialog refuses a disabled form; the idle handler
+                ' (FRM_Main.EnableFormsNoDialogCovers) may not have run yet.
                 Me.Hide()
+                Me.Enabled = True
                 Me.ShowDialog()
             Else
                 Me.Hide()
