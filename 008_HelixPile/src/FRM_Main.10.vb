@@ -335,13 +335,11 @@ Partial Public Class FRM_Main
     ''' 1 advanced, 2 Perko's Kt equation).
     ''' </summary>
     Private Sub TOG_TORQUE_METHOD_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_METHOD_Kt.Click, TOG_TORQUE_METHOD_ADVANCED.Click, TOG_TORQUE_METHOD_Kt_Perko.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CInt(sender.Tag)
         SetDesignStageSettings(Sub(H) H.TorqueMethod = n)
     End Sub
 
     Private Sub TOG_TORQUE_KT_USEMAXCAP_Click(sender As Object, e As EventArgs) Handles TOG_TORQUE_KT_USEMAXCAP.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = If(TOG_TORQUE_KT_USEMAXCAP.Pressed, 1, 0)
         SetDesignStageSettings(Sub(H) H.TorqueMethodKt_CapacityMode = n)
     End Sub
@@ -630,13 +628,11 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CBX_BearingCapacityEQ_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingCapacityEQ.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_BearingCapacityEQ.SelectedIndex
         SetDesignStageSettings(Sub(H) H.BearingCapEquation = n)
     End Sub
 
     Private Sub CBX_BearingFormula_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_BearingFormula.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_BearingFormula.SelectedIndex
         SetDesignStageSettings(Sub(H) H.BearingCapacityFormulation = n)
     End Sub
@@ -650,7 +646,6 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub CBX_LimitShaftResistance_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_LimitShaftResistance.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CBX_LimitShaftResistance.SelectedIndex
         SetDesignStageSettings(Sub(H) H.LimitShaftResistanceMode = n)
     End Sub
@@ -690,31 +685,26 @@ Partial Public Class FRM_Main
     ''' 1 Salman 2021, 2 Salman 2024).
     ''' </summary>
     Private Sub TOG_TEXAS_CONE_Click(sender As Object, e As EventArgs) Handles TOG_TEXAS_CONE_TXDOT.Click, TOG_TXDOT_SALMAN.Click, TOG_TXDOT_SALMAN_2024.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim n As Integer = CInt(sender.Tag)
         SetDesignStageSettings(Sub(H) H.TXdotMethod = n)
     End Sub
 
     Private Sub TOG_useTexasConeFriction_Click(sender As Object, e As EventArgs) Handles TOG_useTexasConeFriction.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_useTexasConeFriction.Pressed
         SetDesignStageSettings(Sub(H) H.UseTexasDOTcone = b)
     End Sub
 
     Private Sub TOG_SalmanForceHardShale_Click(sender As Object, e As EventArgs) Handles TOG_SalmanForceHardShale.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_SalmanForceHardShale.Pressed
         SetDesignStageSettings(Sub(H) H.ForceHardShale = b)
     End Sub
 
     Private Sub TOG_SalmanUseRockQU_Click(sender As Object, e As EventArgs) Handles TOG_SalmanUseRockQU.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_SalmanUseRockQU.Pressed
         SetDesignStageSettings(Sub(H) H.SalmanUseRockQU = b)
     End Sub
 
     Private Sub TOG_Salman24_NoTCPlimit_Click(sender As Object, e As EventArgs) Handles TOG_Salman24_NoTCPlimit.Click
-        If MyTabsAreUpdatingNow Then Exit Sub
         Dim b As Boolean = TOG_Salman24_NoTCPlimit.Pressed
         SetDesignStageSettings(Sub(H) H.SalmanDontLimitTCPto2INCH = b)
     End Sub

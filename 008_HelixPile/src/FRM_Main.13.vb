@@ -457,6 +457,7 @@ Partial Public Class FRM_Main
     Private Sub SPLT_AI_CHAT_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_AI_CHAT.ButtonClick
         'Create the AI Chat form
         Dim mChat As New FRM_AI_CHAT()
+
         Activate()
 
     End Sub

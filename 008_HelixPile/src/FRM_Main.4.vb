@@ -522,27 +522,17 @@ L0:
         End Try
     End Sub
 
-    ' As the SPT picker: row r is log r-1 ("Not assigned" gives -1), stored on the parent section.
-    Private Sub CBX_CPTs_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_CPTs.SelectedIndexChanged
+    ' The CPT and DCP pickers, as the SPT picker: row r is record r-1 ("Not assigned" gives -1),
+    ' stored on the parent section.
+    Private Sub CBX_CPTs_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_CPTs.SelectedIndexChanged, CBX_DCP_Index.SelectedIndexChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
             Dim myPar As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-            If Project3D.DesignSections(myPar).CPTindex = CBX_CPTs.SelectedIndex - 1 Then Exit Sub
-            Project3D.DesignSections(myPar).CPTindex = CBX_CPTs.SelectedIndex - 1
-            ExamineAllLinks(myPar, Project3D.DesignSections)
-            refreshViews()
-            Me.Invalidate()
-        Catch ex As Exception
-
-        End Try
-    End Sub
-
-    Private Sub CBX_DCP_Index_UserChangeIndex(sender As Object, e As EventArgs) Handles CBX_DCP_Index.SelectedIndexChanged
-        If MyTabsAreUpdatingNow Then Exit Sub
-        Try
-            Dim myPar As Integer = GetMyDSparent(Project3D.DesignSections, nDesignSection)
-            If Project3D.DesignSections(myPar).DCP_Index = CBX_DCP_Index.SelectedIndex - 1 Then Exit Sub
-            Project3D.DesignSections(myPar).DCP_Index = CBX_DCP_Index.SelectedIndex - 1
+            Dim n As Integer = sender.SelectedIndex - 1
+            With Project3D.DesignSections(myPar)
+                If n = If(sender Is CBX_CPTs, .CPTindex, .DCP_Index) Then Exit Sub
+                If sender Is CBX_CPTs Then .CPTindex = n Else .DCP_Index = n
+            End With
             ExamineAllLinks(myPar, Project3D.DesignSections)
             refreshViews()
             Me.Invalidate()

@@ -408,26 +408,9 @@ Partial Public Class FRM_Reports
         Me.Cursor = Cursors.Arrow
     End Sub
 
-    Private Sub brep231_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep231.Click, repTemplate3.Click
+    Private Sub brep231_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brep231.Click, repTemplate3.Click, repDefault3.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateAllDS(template,OptionIncludeWallElementsB)
-        If rep IsNot Nothing Then
-            Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
-            tool.PreviewForm.SaveState = False
-            tool.PreviewForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-            tool.ShowPreviewDialog()
-        End If
-        Me.Cursor = Cursors.Arrow
-    End Sub
-
-#End Region
-
-#Region "Create Report - Default Report"
-    ' The report of all sections from the shared default template (the default items of one
-    ' section and of the selected ones are the template items' handlers, with that template).
-    Private Sub repDefault3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles repDefault3.Click
-        Me.Cursor = Cursors.WaitCursor
-        Dim rep As DevExpress.XtraReports.UI.XtraReport = createAllSectionsReport(Nothing, OptionIncludeWallElementsB)
+        Dim rep As DevExpress.XtraReports.UI.XtraReport = createReportFromTemplateAllDS(If(sender Is repDefault3, defaultTemplate, template),OptionIncludeWallElementsB)
         If rep IsNot Nothing Then
             Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(rep)
             tool.PreviewForm.SaveState = False

@@ -66,6 +66,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim XX_2 As Double
             XX = P3.Borings(DS1.BoringIndex).MyLayers(1).EL
             XX_2 = P.Z
+            ' The plate's depth below the ground, where the log starts.
+            Dim zPlate As Double = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
 
             'Adjust D and DD according to Cp_tipSearchMethod
             Dim DSearchBelowPile As Double
@@ -82,7 +84,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 2  'Slope-Dependent Method
                     Dim zzJ As Double
                     Dim zzI As Double
-                    zzJ = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                    zzJ = zPlate
                     zzI = zzJ
                     Dim Tip_zA As Double
                     Dim Tip_zB As Double
@@ -104,7 +106,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim delta_soil As Double
 
             'Check New EZ added
-            zTipBelowSurface = Math.Max(Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z - P.D * DS1.ProjectInfo.ConvDX * DiameterExp, 0.05)
+            zTipBelowSurface = Math.Max(zPlate - P.D * DS1.ProjectInfo.ConvDX * DiameterExp, 0.05)
             zTipBelowSurface_2 = P.D * DS1.ProjectInfo.ConvDX * DiameterEmb
             Dim z_tip As Double
             Dim zL2 As Double
@@ -113,7 +115,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' scaled by |sin| of the pile angle in degrees, so at 90 degrees the full distance
             ' applies. Example: depth 6 m, D 0.3 m, DiameterEmb 1.5 and angle 90 give 6 + 0.45 =
             ' 6.45 m.
-            z_tip = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z + zTipBelowSurface_2 * Math.Abs(Math.Sin(HP.Angle * Math.PI / 180))
+            z_tip = zPlate + zTipBelowSurface_2 * Math.Abs(Math.Sin(HP.Angle * Math.PI / 180))
             Dim cptsample_top As Integer
             Dim cptsample_bot As Integer
 
@@ -540,8 +542,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The tension zone is measured upward: its bottom is the plate depth and its top lies
             ' DiameterEmb diameters above, scaled by the pile angle and kept at 0.25 or deeper.
-            cptsample_bot = CPTrec.FindIndexAtDepth(Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z)
-            z_tip = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z - zTipBelowSurface_2 * Math.Abs(Math.Sin(HP.Angle * Math.PI / 180))
+            cptsample_bot = CPTrec.FindIndexAtDepth(zPlate)
+            z_tip = zPlate - zTipBelowSurface_2 * Math.Abs(Math.Sin(HP.Angle * Math.PI / 180))
             z_tip = Math.Max(z_tip, 0.25)
             cptsample_top = CPTrec.FindIndexAtDepth(z_tip)
             If cptsample_bot >= 0 And cptsample_top >= 0 AndAlso (CPTrec.Samples(cptsample_top).SBTn > 0 And CPTrec.Samples(cptsample_bot).SBTn > 0) Then
