@@ -20,7 +20,9 @@ namespace CBIOS4NET {
 
 
 		public static void Register(IDisposable @object) {
-			CriticalFinalizerHeap._objects.Add(new WeakReference(@object));
+			lock (CriticalFinalizerHeap._objects) {
+				CriticalFinalizerHeap._objects.Add(new WeakReference(@object));
+			}
 		}
 
 		/// <summary>
@@ -51,9 +53,12 @@ namespace CBIOS4NET {
 			if (CriticalFinalizerHeap._objects.Count > 0) {
 				// Takes a snapshot and clears the list before disposing. Any Unregister called
 				// from inside Dispose then finds an empty list and returns at once.
-				WeakReference[] references = new WeakReference[CriticalFinalizerHeap._objects.Count];
-				CriticalFinalizerHeap._objects.CopyTo(references);
-				CriticalFinalizerHeap._objects.Clear();
+				WeakReference[] references;
+				lock (CriticalFinalizerHeap._objects) {
+					references = new WeakReference[CriticalFinalizerHeap._objects.Count];
+					CriticalFinalizerHeap._objects.CopyTo(references);
+					CriticalFinalizerHeap._objects.Clear();
+				}
 				for (int index = 0; index < references.Length; index++) {
 					IDisposable target = references[index].Target as IDisposable;
 					if (null != target) {
