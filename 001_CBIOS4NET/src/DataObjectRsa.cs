@@ -118,7 +118,7 @@ namespace CBIOS4NET
     {
       AttachPassword(password);
       // A failing result is reported through CheckResult rather than as a return value.
-      CheckResult(TeosIDispatch.CalcFileSignature(dwMode, fileName, signatureName, password));
+      CheckResult(TeosIDispatch.CalcFileSignature(m_pITeosIDispatch, dwMode, fileName, signatureName, password));
     }
 
     ///	<summary>
