@@ -90,10 +90,11 @@ namespace CBIOS4NET.RFP
         internal unsafe void free_data()
         {
             byte* pData = this._data;
-            // A null _data means get_data was never called, so there is nothing to release.
+            // A null _data means there is no current buffer, so there is nothing to release.
             if (pData != null)
             {
                 Module1.delete((void*) pData, (ulong) 1L);
+                this._data = null;
             }
         }
 
