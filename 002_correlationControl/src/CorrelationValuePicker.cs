@@ -1043,7 +1043,8 @@ namespace correlationControl
 
             // create canvas
             Bitmap bmp = new Bitmap((int)rect.Width, (int)rect.Height - 60, System.Drawing.Imaging.PixelFormat.Format24bppRgb);
-            Bitmap image = Bitmap.FromHbitmap(bmp.GetHbitmap());
+            Bitmap image = new Bitmap(bmp);
+            bmp.Dispose();
 
             Graphics gr = Graphics.FromImage(image);
 
@@ -1062,13 +1063,19 @@ namespace correlationControl
             zcg.Update();
 
             // draw the image
-            gr.DrawImage(zcg.GetImage(), -3, -3, rect.Width + 3, (rect.Height - 57));
+            Image zcgImage = zcg.GetImage();
+            gr.DrawImage(zcgImage, -3, -3, rect.Width + 3, (rect.Height - 57));
+            zcgImage.Dispose();
+            gr.Dispose();
+            zcg.Dispose();
 
             // insertInfoRectangle adds the 60 rows back, so the final image is as tall as the
             // scaled page area: 756 + 60 = 816. The block shows the static fields shared by every
             // instance, plus the current local time.
-            return Image.FromHbitmap(insertInfoRectangle(new Bitmap(image), this.GraphControl.GraphPane.Title.Text, author, company, owner,
-                version, fileName, System.DateTime.Now.ToString(), logo).GetHbitmap());
+            Image result = insertInfoRectangle(image, this.GraphControl.GraphPane.Title.Text, author, company, owner,
+                version, fileName, System.DateTime.Now.ToString(), logo);
+            image.Dispose();
+            return result;
         }
 
 
