@@ -440,7 +440,7 @@ namespace MitaRen
 
         public void AddBuilding(BuildingDx wp)
         {
-            if (this.GetWallPerimeter(wp.Tag) == null)
+            if (!this.BuildingsList.Any(b => b.Tag == wp.Tag))
             {
                 this.BuildingsList.Add(wp);
             }
