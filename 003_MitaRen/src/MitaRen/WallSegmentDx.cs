@@ -250,9 +250,13 @@ namespace MitaRen
             {
                 // For independent sections two overlapping secondary items are placed first, and
                 // element 1 is the second of them.
-                WallItemDx mainItem = AddSectionItemsIndividualy(Vertex.Zero(), ws, ref lastItem, useAlternateNamingForSecondary, true)[1];
-                // For example, a width of 1.0 at position -0.2 gives 1.0 + (-0.6) = 0.4.
-                xOffset = mainItem.Dimension.x + (mainItem.Transform.Position.x * 3);
+                List<WallItemDx> firstItems = AddSectionItemsIndividualy(Vertex.Zero(), ws, ref lastItem, useAlternateNamingForSecondary, true);
+                if (firstItems.Count > 1)
+                {
+                    WallItemDx mainItem = firstItems[1];
+                    // For example, a width of 1.0 at position -0.2 gives 1.0 + (-0.6) = 0.4.
+                    xOffset = mainItem.Dimension.x + (mainItem.Transform.Position.x * 3);
+                }
             }
 
 
@@ -341,9 +345,13 @@ namespace MitaRen
 
             if (ws.isItemsIndependent)
             {
-                WallItemDx mainItem = AddSectionItemsIndividualy(Vertex.Zero(), ws, ref lastItem, useAlternateNamingForSecondary, true)[1];
-                // For independent sections this value replaces the edge offset set above.
-                firstItemPosInSegmentWall = mainItem.Dimension.x + (mainItem.Transform.Position.x * 3);
+                List<WallItemDx> firstItems = AddSectionItemsIndividualy(Vertex.Zero(), ws, ref lastItem, useAlternateNamingForSecondary, true);
+                if (firstItems.Count > 1)
+                {
+                    WallItemDx mainItem = firstItems[1];
+                    // For independent sections this value replaces the edge offset set above.
+                    firstItemPosInSegmentWall = mainItem.Dimension.x + (mainItem.Transform.Position.x * 3);
+                }
             }
 
 
@@ -617,7 +625,7 @@ namespace MitaRen
                     }
                     else if (item.isRelativeTo == dxTypes.wallItemPosition.RELATIVE_TO_BELLOW)
                     {
-                        refPos.z -= refDim.z;
+                        refPos.z -= itemDim.z;
                     }
 
 
