@@ -152,6 +152,7 @@ namespace ValriLix.Dtm
         public void Triangulate()
         {
             RenumVertexIDs();
+            this.VertexListManager.InitializeExternalDictionary(vertexList, terrainPoints);
             sDelauney delaunay = new sDelauney();
             delaunay.ImportTerrainFromVertexL(this.vertexList);
             delaunay.Triangulate();
@@ -312,12 +313,14 @@ namespace ValriLix.Dtm
         public void importFromDTMlite(sDtmLite dtmLite)
         {
             terrainPoints.Clear();
+            vertexList.Clear();
             foreach (sDtmVertexL v in dtmLite.vertexList)
             {
                 sDtmVertexL vert = v.getClone();
                 this.VertexListManager.AddItem(vertexList, vert);
             }
             triangleDictionary.Clear();
+            triangleList.Clear();
             foreach (sDtmTriangleL t in dtmLite.triangleList)
             {
                 sDtmTriangleL cloneTriangle = t.getClone();
@@ -477,7 +480,7 @@ namespace ValriLix.Dtm
                 }
             }
             #endregion
-            newPointsOfSpit.AddRange(newVertexIntersections);
+            newPointsOfSpit.AddRange(newVertexIntersections.Where(v => !v.CheckCoincidence(p1, false) && !v.CheckCoincidence(p2, false)));
 
             bool isReversed = false;
             // The sort below runs by x then y. The result is reversed when the line runs the other
@@ -558,9 +561,10 @@ namespace ValriLix.Dtm
             int newTriKey = currentMaxKey + 1;
             sDtmTriangleL[] newTris = tri.SplitInside(vertexIndex, newTriKey);
             triangleDictionary.Remove(tri.id);
+            triangleList.Remove(tri);
             foreach (sDtmTriangleL t in newTris)
             {
-                triangleDictionary.Add(t.id, t);
+                this.TriangleListManager.AddItem(triangleList, t);
                 RegisterEdges(t);
             }
             #endregion
@@ -582,9 +586,10 @@ namespace ValriLix.Dtm
             int newTriKey = currentMaxKey + 1;
             sDtmTriangleL[] newTris = tri.SplitOnEdge(edgeIndex, vertexIndex, newTriKey);
             triangleDictionary.Remove(tri.id);
+            triangleList.Remove(tri);
             foreach (sDtmTriangleL t in newTris)
             {
-                triangleDictionary.Add(t.id, t);
+                this.TriangleListManager.AddItem(triangleList, t);
                 RegisterEdges(t);
             }
             #endregion
