@@ -106,9 +106,9 @@ namespace ValriLix.sMath
 
                 
                 
-                // Rejected triangles move the start forward one vertex; the iteration cap stops
-                // self-intersecting or degenerate input from looping forever, and the list may
-                // then be incomplete.
+                // Rejected triangles move the start forward one vertex; a full pass over the
+                // vertices without a clip stops self-intersecting or degenerate input from
+                // looping forever, and the list may then be incomplete.
                 do
                 {
                     int[] tri = getNextTriangle(lastVertexFound);
@@ -124,6 +124,7 @@ namespace ValriLix.sMath
                         // stays active.
                         lastVertexFound = vertexList[tri[2]].index;
                         found++;
+                        iter = 0;
                     }
                     else if ((chk == TRIANGLE_OUTSIDE) || (chk == TRIANGLE_INCLUDES_POINTS))
                     {
@@ -133,7 +134,7 @@ namespace ValriLix.sMath
                     {
                         break;
                     }
-                    if (iter > 1000)
+                    if (iter > vertexList.Count)
                     {
                         break;
 
