@@ -284,7 +284,7 @@ namespace Elegant.Ui
                 }
                 return false;
             }
-            VScrollBar.Value += valueChange;
+            VScrollBar.Value = Math.Max(VScrollBar.Minimum, VScrollBar.Value + valueChange);
             return true;
         }
 
@@ -332,6 +332,13 @@ namespace Elegant.Ui
         public NavigationBarHitTestResult HitTest(Point clientPoint)
         {
             System.Windows.Forms.Control control = GetChildAtPoint(clientPoint);
+            Point screenPoint = PointToScreen(clientPoint);
+            System.Windows.Forms.Control child = control;
+            while (child != null)
+            {
+                control = child;
+                child = control.GetChildAtPoint(control.PointToClient(screenPoint));
+            }
             // Only descendants of this control count. Other points give null rather than a result
             // of type Other.
             if (control == null || !Control.IsChild(this, control))
