@@ -227,9 +227,10 @@ namespace Elegant.Ui
                             }
                             else
                             {
-                                // Collapsing any group clears ExpandedGroup, even if this group
-                                // was not the expanded one.
-                                this.GroupedNavigationBar.ExpandedGroup = null;
+                                // Collapsing clears ExpandedGroup only if this group is the
+                                // expanded one.
+                                if (object.ReferenceEquals(this.GroupedNavigationBar.ExpandedGroup, this))
+                                    this.GroupedNavigationBar.ExpandedGroup = null;
                             }
                         }
                         break;
