@@ -77,7 +77,7 @@ namespace Elegant.Ui
 		protected override void OnDragOver(DragEventArgs de)
 		{
 			var components = GetDragComponents(de);
-			bool onlyGroups = true;
+			bool onlyGroups = components.Count > 0;
 			foreach (var item in components)
 			{
 				if (item.GetType() != typeof(RibbonGroup))
@@ -87,6 +87,8 @@ namespace Elegant.Ui
 			}
 			if (onlyGroups)
 			{
+				_groupToInsertAfter = null;
+				_insertAtFirstPosition = false;
 				RibbonGroup group = DetermineGroupToInsertAfter(new Point(de.X, de.Y));
 				if (group != null)
 				{
@@ -94,6 +96,7 @@ namespace Elegant.Ui
 					{
 						if (item == group)
 						{
+							Control.Invalidate();
 							return;
 						}
 					}
@@ -127,8 +130,12 @@ namespace Elegant.Ui
 		private static ICollection GetDragComponents(DragEventArgs de)
 		{
 			// Reads the dragged components by reflection from the framework's internal drag data
-			// object; this fails if that type or property is not found.
+			// object; any other data object gives an empty list.
 			var t = Type.GetType("System.Windows.Forms.Design.Behavior.DropSourceBehavior+BehaviorDataObject, System.Design");
+			if (!t.IsInstanceOfType(de.Data))
+			{
+				return new object[0];
+			}
 			return (ICollection)t.GetProperty("DragComponents").GetValue(de.Data, new object[0]);
 		}
 
