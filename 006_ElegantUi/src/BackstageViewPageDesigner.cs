@@ -39,6 +39,12 @@ namespace Elegant.Ui
             // Any child added or removed re-evaluates which side panels may still be added.
             BackstageViewPage.ControlAdded += BackstageViewPage_ControlAdded;
             BackstageViewPage.ControlRemoved += BackstageViewPage_ControlRemoved;
+            foreach (System.Windows.Forms.Control control in BackstageViewPage.Controls)
+            {
+                control.DockChanged += Child_DockChanged;
+            }
+
+            UpdateVerbs();
         }
 
         /// <summary>
@@ -51,6 +57,10 @@ namespace Elegant.Ui
             {
                 BackstageViewPage.ControlAdded -= BackstageViewPage_ControlAdded;
                 BackstageViewPage.ControlRemoved -= BackstageViewPage_ControlRemoved;
+                foreach (System.Windows.Forms.Control control in BackstageViewPage.Controls)
+                {
+                    control.DockChanged -= Child_DockChanged;
+                }
             }
 
             base.Dispose(disposing);
@@ -171,10 +181,17 @@ namespace Elegant.Ui
 
         private void BackstageViewPage_ControlAdded(object sender, ControlEventArgs e)
         {
+            e.Control.DockChanged += Child_DockChanged;
             UpdateVerbs();
         }
 
         private void BackstageViewPage_ControlRemoved(object sender, ControlEventArgs e)
+        {
+            e.Control.DockChanged -= Child_DockChanged;
+            UpdateVerbs();
+        }
+
+        private void Child_DockChanged(object sender, EventArgs e)
         {
             UpdateVerbs();
         }
