@@ -107,10 +107,6 @@ namespace Elegant.Ui
 			if (project == null)
                 return;
 
-			// The registry is cleared before reading the code, so on any early return below it
-			// stays empty.
-			CommandManager.UnregisterAllCommands();
-
 			CodeClass commandsClass = FindCommandsClass(project);
 			if (commandsClass == null)
 			{
@@ -118,9 +114,14 @@ namespace Elegant.Ui
 			}
 
 			List<CommandInfo> commandInfos = GetCommandsFromCode(commandsClass);
+			if (commandInfos == null)
+				return;
 			// An empty class leaves the registry empty rather than running the removal pass.
 			if (commandInfos.Count == 0)
+			{
+				CommandManager.UnregisterAllCommands();
 				return;
+			}
 
 			// Adding runs before removal; the removal pass then disposes any registered command
 			// whose name the code does not list.
@@ -153,6 +154,8 @@ namespace Elegant.Ui
 			}
 			
 			List<CommandInfo> commandInfos = GetCommandsFromCode(commandsClass);
+			if (commandInfos == null)
+				return;
 			// Adding and removal both compare against the same snapshot read before any edit.
 			AddNewCommandsToCode(commandsClass, commandInfos);
 			RemoveDeletedCommandsFromCode(commandsClass, commandInfos);
@@ -326,10 +329,14 @@ namespace Elegant.Ui
                         CompilerParameters compilerParameters = new CompilerParameters(new string[] { typeof(CommandManager).Assembly.Location });
                         compilerParameters.GenerateInMemory = true;
 
-                        // The compiled assembly is loaded into this domain; its result is not
-                        // checked, and FillCommandInfoObjects finds it by scanning loaded
+                        // The compiled assembly is loaded into this domain; a failed compilation
+                        // throws, and FillCommandInfoObjects finds it by scanning loaded
                         // assemblies for the attribute.
-                        provider.CompileAssemblyFromFile(compilerParameters, fPath);
+                        CompilerResults results = provider.CompileAssemblyFromFile(compilerParameters, fPath);
+                        if (results.Errors.HasErrors)
+                        {
+                            throw new InvalidOperationException("The commands class cannot be compiled.");
+                        }
 
                         return CommandCodeDesignerHelper.FillCommandInfoObjects();
                     }
@@ -360,7 +367,7 @@ namespace Elegant.Ui
 			catch (Exception e)
 			{
 				MessageBox.Show("An error occured when loading the designer: " + e.Message, CommandEditorTitle);
-				return new List<CommandInfo>();
+				return null;
 			}
 			finally
 			{
