@@ -403,6 +403,10 @@ namespace Elegant.Ui
 
 				index = commandData.IndexOf('(') + 1;
 				index2 = commandData.IndexOf(')');
+				if (index2 < index)
+				{
+					continue;
+				}
 				// Takes what lies between the first parenthesis pair, so the handler must be
 				// written as a qualified Class.Method.
 				string handler = commandData.Substring(index, index2 - index);
@@ -441,12 +445,12 @@ namespace Elegant.Ui
 				}
 
 				CodeFunction hdrFunc = null;
-				// Picks the first member of the class that fits the event signature rather than
-				// one matching methodName.
+				// Picks the first member of the class named methodName that fits the event
+				// signature.
 				foreach (object o in hdrClass.Members)
 				{
 					CodeFunction mtd = o as CodeFunction;
-					if (mtd != null)
+					if (mtd != null && mtd.Name == methodName)
 					{
 						if (IsMethodValidForCommandEventHandling(subscribeType, mtd))
 						{
