@@ -31,6 +31,13 @@ namespace Elegant.Ui {
         /// </summary>
         protected override void OnDragOver(DragEventArgs de) {
             ICollection dragComponents = GetDragComponents(de);
+            if (dragComponents == null) {
+                _controlToInsertAfter = null;
+                _insertAtFirstPosition = false;
+                Control.Invalidate();
+                base.OnDragOver(de);
+                return;
+            }
 
             Control controlToInsertAfter = DetermineControlToInsertAfter(new Point(de.X, de.Y));
             if (controlToInsertAfter != null) {
@@ -67,10 +74,13 @@ namespace Elegant.Ui {
 
         /// <summary>
         /// Reads the dragged components by name from the design infrastructure's internal drag data
-        /// type. de.Data must be an instance of that type.
+        /// type. Returns null when de.Data is not an instance of that type.
         /// </summary>
         private static ICollection GetDragComponents(DragEventArgs de) {
-            return (ICollection)Type.GetType("System.Windows.Forms.Design.Behavior.DropSourceBehavior+BehaviorDataObject, System.Design").GetProperty("DragComponents").GetValue(de.Data, new object[0]);
+            Type dataType = Type.GetType("System.Windows.Forms.Design.Behavior.DropSourceBehavior+BehaviorDataObject, System.Design");
+            if (!dataType.IsInstanceOfType(de.Data))
+                return null;
+            return (ICollection)dataType.GetProperty("DragComponents").GetValue(de.Data, new object[0]);
         }
 
         /// <summary>
