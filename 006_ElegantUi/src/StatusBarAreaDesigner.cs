@@ -73,6 +73,10 @@ namespace Elegant.Ui
 		protected override void OnDragOver(DragEventArgs de)
 		{
 			var dragComponents = GetDragComponents(de);
+			if(dragComponents == null)
+			{
+				return;
+			}
 			// The nearest child to the left of the cursor is the slot target; null means the
 			// cursor is left of every child.
 			var controlToInsertAfter = DetermineControlToInsertAfter(new Point(de.X, de.Y));
@@ -120,9 +124,12 @@ namespace Elegant.Ui
 		private static ICollection GetDragComponents(DragEventArgs de)
 		{
 			// Reads the designer's internal drag data type by reflection, because the dragged
-			// components are not exposed publicly. Any other data object makes the property lookup
-			// or GetValue fail.
+			// components are not exposed publicly. Any other data object yields null.
 			var localBehaviorDataObjectType = Type.GetType("System.Windows.Forms.Design.Behavior.DropSourceBehavior+BehaviorDataObject, System.Design");
+			if(localBehaviorDataObjectType == null || !localBehaviorDataObjectType.IsInstanceOfType(de.Data))
+			{
+				return null;
+			}
 			var dragComponentsProperty = localBehaviorDataObjectType.GetProperty("DragComponents");
 			return (ICollection)dragComponentsProperty.GetValue(de.Data, new object[0]);
 		}
@@ -150,6 +157,8 @@ namespace Elegant.Ui
 		protected override void OnDragLeave(EventArgs e)
 		{
 			_controlToInsertAfter = null;
+			_insertAtFirstPosition = false;
+			Control.Invalidate();
 
 			base.OnDragLeave(e);
 		}
