@@ -182,6 +182,11 @@ namespace Elegant.Ui.Grid.Design
                                         className = candidateClassName;
                                         break;
                                     }
+                                    if (host.Container.Components[candidateClassName] == null)
+                                    {
+                                        className = ncs.CreateName(host.Container, typeof(Column));
+                                        break;
+                                    }
                                     nameIndex++;
                                 }
 
