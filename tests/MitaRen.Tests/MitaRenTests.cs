@@ -100,6 +100,40 @@ public class MitaRenTests
         Assert.Empty(dtm.FindTriangleContainingPointInRange(new sDtmVertexL { x = 30, y = 30 }, true, dtm.VertexSearchRange));
     }
 
+    [Fact]
+    public void TerrainKeepsItsListsAndLookupsInStepThroughImportTriangulationAndSplit()
+    {
+        // Points whose ids are not list positions, imported into a model that already holds a terrain.
+        var dtm = new sDtm();
+        dtm.importFromTopoPoints(new List<sTopoPoint> { new sTopoPoint { x = 5, y = 5 } });
+        var lite = new sDtmLite();
+        lite.vertexList.Add(new sDtmVertexL { id = 10, x = 0, y = 0, z = 0 });
+        lite.vertexList.Add(new sDtmVertexL { id = 20, x = 10, y = 0, z = 10 });
+        lite.vertexList.Add(new sDtmVertexL { id = 30, x = 10, y = 10, z = 20 });
+        lite.vertexList.Add(new sDtmVertexL { id = 40, x = 0, y = 10, z = 10 });
+        dtm.importFromDTMlite(lite);
+        Assert.Equal(4, dtm.vertexList.Count);
+        dtm.Triangulate();
+        var tris = dtm.FindTriangleContainingPointInRange(new sDtmVertexL { x = 2, y = 3 }, true, dtm.VertexSearchRange);
+        Assert.Equal(5, dtm.InterpolatePointElevationInTriangle(2, 3, tris[0].id), 9);
+
+        // A committed split across the square: its points run from end to end once each, and the
+        // public triangle list holds the same triangles as the model.
+        List<sDtmVertexL> line = dtm.SplitByLine(new sDtmVertexL { x = 2, y = 1 }, new sDtmVertexL { x = 8, y = 9 }, true, true, true);
+        Assert.Equal(line.Count, line.Select(v => v.x + "," + v.y).Distinct().Count());
+        Assert.Equal(dtm.generateDTMlite().triangleList.Count, dtm.triangleList.Count);
+    }
+
+    [Fact]
+    public void LargePolygonIsTriangulatedWhole()
+    {
+        // A convex polygon of 1200 vertices clips into 1200 - 2 triangles.
+        var polygon = new ValriLix.sMath.Triangulations.triangulationPolyline();
+        for (int i = 0; i < 1200; i++)
+            polygon.AddVertex(Math.Cos(2 * Math.PI * i / 1200), Math.Sin(2 * Math.PI * i / 1200));
+        Assert.Equal(1198, polygon.GenerateTriangles().Count);
+    }
+
     static double InCircle(sDtmVertexL a, sDtmVertexL b, sDtmVertexL c, sDtmVertexL d)
     {
         double ax = a.x - d.x, ay = a.y - d.y, bx = b.x - d.x, by = b.y - d.y, cx = c.x - d.x, cy = c.y - d.y;
