@@ -1,5 +1,6 @@
 // Tests of 002_correlationControl through its own code: a value is picked on a correlation curve
-// as the soil estimator forms let a user do it (type Y, press Enter; or hover the graph).
+// as the soil estimator forms let a user do it (type Y, press Enter; or hover the graph), and the
+// diagram image that its copy, save and print buttons take.
 using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
@@ -35,6 +36,19 @@ public class CorrelationValuePickerTests
             Assert.Equal(60, cvp.SelectedXValue);
             Assert.Equal(5, cvp.SelectedYValue);
             Assert.Equal("60.00", Field<Elegant.Ui.TextBox>(cvp, "valueX").Text);
+        }
+    }
+
+    [Fact]
+    public void DiagramImageForCopySaveAndPrintFillsThePage()
+    {
+        using (var cvp = Picker())
+        {
+            Image image = cvp.getDiagramImage();
+            // The page area scaled to 96.1 percent: the chart 60 rows shorter, then the 60-row block.
+            Rectangle page = Field<PageSetupDialog>(cvp, "pageSetup").PageSettings.Bounds;
+            Assert.Equal((int)(page.Width * 0.961f), image.Width);
+            Assert.Equal((int)(page.Height * 0.961f), image.Height);
         }
     }
 
