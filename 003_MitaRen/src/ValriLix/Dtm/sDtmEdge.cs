@@ -375,7 +375,7 @@ namespace ValriLix.Dtm
         /// </summary>
         public List<sDtmVertexL> SplitByLine(sDtmVertexL p1, sDtmVertexL p2, bool insertP1, bool insertP2, bool commitToDtm)
         {
-            List<sDtmVertexL> newPointsOfSpit = new List<sDtmVertexL>();
+            List<sDtmVertexL> newPointsOfSplit = new List<sDtmVertexL>();
             #region insert p1 in dtm
             if (insertP1)
             {
@@ -403,7 +403,7 @@ namespace ValriLix.Dtm
                             InsertVertexInTriangleEdge(trigB.id, p1ID, newedgeKey);
                         }
                     }
-                    newPointsOfSpit.Add(p1);
+                    newPointsOfSplit.Add(p1);
                 }
                 else if (trigs.Count == 1)//interior
                 {
@@ -413,7 +413,7 @@ namespace ValriLix.Dtm
                         int p1ID = AddPoint(p1, true);
                         InsertVertexInTriangle(trigs[0].id, p1ID);
                     }
-                    newPointsOfSpit.Add(p1);
+                    newPointsOfSplit.Add(p1);
                 }
             }
             #endregion
@@ -438,7 +438,7 @@ namespace ValriLix.Dtm
                             InsertVertexInTriangleEdge(trigB.id, p2ID, newedgeKey);
                         }
                     }
-                    newPointsOfSpit.Add(p2);
+                    newPointsOfSplit.Add(p2);
                 }
                 else if (trigs.Count == 1)//interior
                 {
@@ -448,7 +448,7 @@ namespace ValriLix.Dtm
                         int p2ID = AddPoint(p2, true);
                         InsertVertexInTriangle(trigs[0].id, p2ID);
                     }
-                    newPointsOfSpit.Add(p2);
+                    newPointsOfSplit.Add(p2);
                 }
             }
             #endregion
@@ -469,8 +469,8 @@ namespace ValriLix.Dtm
                     // The index matches newVertexIntersections because both lists were filled
                     // together in GetEdgesAffectedByLine.
                     int newShapePointKey = AddPoint(newVertexIntersections[i], true);
-                    var tillsThatHaveCurrentEdge = GetTrianglesByEdge(currentEdge);
-                    foreach (var trig in tillsThatHaveCurrentEdge)
+                    var trianglesThatHaveCurrentEdge = GetTrianglesByEdge(currentEdge);
+                    foreach (var trig in trianglesThatHaveCurrentEdge)
                     {
                         InsertVertexInTriangleEdge(trig.id, newShapePointKey, currentEdge);
                     }
@@ -480,7 +480,7 @@ namespace ValriLix.Dtm
                 }
             }
             #endregion
-            newPointsOfSpit.AddRange(newVertexIntersections.Where(v => !v.CheckCoincidence(p1, false) && !v.CheckCoincidence(p2, false)));
+            newPointsOfSplit.AddRange(newVertexIntersections.Where(v => !v.CheckCoincidence(p1, false) && !v.CheckCoincidence(p2, false)));
 
             bool isReversed = false;
             // The sort below runs by x then y. The result is reversed when the line runs the other
@@ -490,13 +490,13 @@ namespace ValriLix.Dtm
 
             //make it into a line
             //sort points
-            var sortedPoints = newPointsOfSpit.OrderBy(a => a.x).ThenBy(a => a.y).ToList();
+            var sortedPoints = newPointsOfSplit.OrderBy(a => a.x).ThenBy(a => a.y).ToList();
 
             if (isReversed) sortedPoints.Reverse();
 
             if (!commitToDtm)
             {
-                for (int i = 0; i < newPointsOfSpit.Count; i++)
+                for (int i = 0; i < newPointsOfSplit.Count; i++)
                 {
                     sortedPoints[i].id = i;
                     sortedPoints[i].Name = string.Format("P{0:0}", i);
