@@ -36,7 +36,7 @@ namespace MitaRen
         /// </summary>
         private ListManager listManager = new ListManager();
 
-        public UtilityLineDx GetWallSegmentByTag(string tag)
+        public UtilityLineDx GetUtilityLineByTag(string tag)
         {
             return (UtilityLineDx)listManager.GetItemByTag<UtilityLineDx>(UtilityLines, tag);
         }
@@ -47,7 +47,7 @@ namespace MitaRen
         /// </summary>
         public void AddUtilityLine(UtilityLineDx ul)
         {
-            if (GetWallSegmentByTag(ul.Tag) == null)
+            if (GetUtilityLineByTag(ul.Tag) == null)
             {
                 UtilityLines.Add(ul);
             }
