@@ -34,7 +34,7 @@ namespace MitaRen
             return (WallSegmentDx)segmentListManager.GetItemByIndex<WallSegmentDx>(WallSegments, index);
         }
 
-        public int GetWallPerimeterIndexByTag(string tag)
+        public int GetWallSegmentIndexByTag(string tag)
         {
             return ListManager.GetTagIndex(WallSegments, tag);
         }
