@@ -608,7 +608,7 @@ namespace MitaRen
         /// </summary>
         public void Reset<T>(List<T> listRef)
         {
-            ((List<T>)listRef).Clear();
+            listRef.Clear();
             if (this.useDictionary)
             {
                 if (dictionary != null)
@@ -624,7 +624,7 @@ namespace MitaRen
 
         public void ResetCache<T>(List<T> listRef)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (this.useDictionary)
             {
                 if (dictionary != null)
@@ -654,7 +654,7 @@ namespace MitaRen
 
         public bool AddItem<T>(List<T> listRef, IUniqueKey newItem)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             //Should check for duplicate tags first
             if(listRef != null)
             {
@@ -745,7 +745,7 @@ namespace MitaRen
             }
             else
             {
-                List<T> list = ((List<T>)listRef);
+                List<T> list = listRef;
                 if (list != null)
                 {
                     foreach (T obj in list)
@@ -784,7 +784,7 @@ namespace MitaRen
         public static int GetTagIndex<T>(List<T> listRef, string tag)
         {
             int ret = -1;
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (list != null)
             {
                 for (int Index = 0; Index < list.Count; Index++)
@@ -798,7 +798,7 @@ namespace MitaRen
 
         public bool RemoveItemByTag<T>(List<T> listRef, String tag)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (list != null)
             {
                 IUniqueKey objToBeRemoved = this.GetItemByTag<T>(listRef, tag);

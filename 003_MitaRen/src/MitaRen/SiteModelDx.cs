@@ -197,8 +197,8 @@ namespace MitaRen
                 BeamTypeDx b = new BeamTypeDx();
 
                 b.SectionTag = wale.WaleSectionTag;
-                double offFromCorner1 = Math.Sin(Util.DegToRad((double)wale.AngleStartHor)) * wale.Dimension.z / 2.0;
-                double offFromCorner2 = Math.Sin(Util.DegToRad((double)wale.AngleEndHor)) * wale.Dimension.z / 2.0;
+                double offFromCorner1 = Math.Sin(Util.DegToRad(wale.AngleStartHor)) * wale.Dimension.z / 2.0;
+                double offFromCorner2 = Math.Sin(Util.DegToRad(wale.AngleEndHor)) * wale.Dimension.z / 2.0;
                 if (wale.ConnectionTypeStart == (int)WaleConnectionType.typeWale)
                 {
                     WaleSegmentDx w2 = GetWaleConnectedAtStart(wale);
@@ -206,7 +206,7 @@ namespace MitaRen
                     {
                         // The cosine nears zero as the angle nears 90°, so the offset grows
                         // without bound there.
-                        offFromCorner1 += w2.Dimension.z / Math.Cos(Util.DegToRad((double)wale.AngleStartHor));
+                        offFromCorner1 += w2.Dimension.z / Math.Cos(Util.DegToRad(wale.AngleStartHor));
                     }
                 }
 
@@ -215,7 +215,7 @@ namespace MitaRen
                     WaleSegmentDx w2 = GetWaleConnectedAtEnd(wale);
                     if (w2 != null)
                     {
-                        offFromCorner2 += w2.Dimension.z / Math.Cos(Util.DegToRad((double)wale.AngleEndHor));
+                        offFromCorner2 += w2.Dimension.z / Math.Cos(Util.DegToRad(wale.AngleEndHor));
                     }
                 }
                 // Centres the beam in the wale depth and starts it past the first corner offset.

@@ -771,12 +771,12 @@ out sDtmVertexL intersectionV, bool considerCollinearOverlapAsIntersect = false)
 
             public static Vector2D operator *(Vector2D v, double mult)
             {
-                return new Vector2D(v.X * (double)mult, v.Y * mult);
+                return new Vector2D(v.X * mult, v.Y * mult);
             }
 
             public static Vector2D operator *(double mult, Vector2D v)
             {
-                return new Vector2D(v.X * (double)mult, v.Y * mult);
+                return new Vector2D(v.X * mult, v.Y * mult);
             }
             public double Cross(Vector2D v)
             {
