@@ -283,7 +283,7 @@ namespace MitaRen
                     {
                         // Only the first item is tied to the segment start; every later item gets
                         // a link to the previous one.
-                        newItem.isRelativeTo = 0; //segment start
+                        newItem.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART; //segment start
                         if (i == 0)
                         {
                             newItem.RelativePosition.x = xOffset;
@@ -294,7 +294,7 @@ namespace MitaRen
                     else
                     {
                         //prev
-                        newItem.isRelativeTo = 3;
+                        newItem.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_PREVIOUS;
                         newItem.RelativeItemTag = lastItem.Tag;
                         // The offset is the gap after the previous item's far edge, which
                         // UpdatePositions adds back as the previous item's width.
@@ -374,7 +374,7 @@ namespace MitaRen
 
                     if (lastItem == null)
                     {
-                        newItem.isRelativeTo = 0; //segment start
+                        newItem.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART; //segment start
                         if (i == 0)
                         {
                             newItem.RelativePosition.x = firstItemPosInSegmentWall;
@@ -383,7 +383,7 @@ namespace MitaRen
                     else
                     {
                         //prev
-                        newItem.isRelativeTo = 3;
+                        newItem.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_PREVIOUS;
                         newItem.RelativeItemTag = lastItem.Tag;
                         newItem.RelativePosition = newItem.Transform.Position - lastItem.Transform.Position;
                         newItem.RelativePosition.x -= lastItem.Dimension.x;
@@ -443,7 +443,7 @@ namespace MitaRen
                 
                 WallItemDx item = new WallItemDx();
                 item.SectionTag = ws.Tag;
-                item.isRelativeTo = 0;
+                item.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART;
                 item.SetFromSectionAndHeight(Vertex.Zero(), ws, 1, true, Dimension.z);
                 // The two items sit on either side of the overlap; for example, an overlap of 0.2
                 // and a width of 1.0 give -0.9 and -0.1.
@@ -456,7 +456,7 @@ namespace MitaRen
 
                 WallItemDx item1 = new WallItemDx();
                 item1.SectionTag = ws.Tag;
-                item1.isRelativeTo = 0;
+                item1.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART;
                 item1.SetFromSectionAndHeight(Vertex.Zero(), ws, 1, true, Dimension.z);
                 item1.Transform.Position.x = -(xOverlap  / 2);
                 item1.RelativePosition = item1.Transform.Position.Clone();
@@ -493,13 +493,13 @@ namespace MitaRen
 
                     if (lastItem == null)
                     {
-                        item.isRelativeTo = 0; //segment start
+                        item.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART; //segment start
                         item.RelativePosition = item.Transform.Position.Clone();
                     }
                     else
                     {
                         //prev
-                        item.isRelativeTo = 3;
+                        item.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_PREVIOUS;
                         item.RelativeItemTag = lastItem.Tag;
                         item.RelativePosition = item.Transform.Position - lastItem.Transform.Position;
                         item.RelativePosition.x -= lastItem.Dimension.x;
@@ -540,7 +540,7 @@ namespace MitaRen
                     {
                         //it does not exist fix to 0
                         item.RelativePosition = item.Transform.Position.Clone();
-                        item.isRelativeTo = 0;
+                        item.isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART;
                         problemCount++;
                     }
                  

@@ -244,7 +244,7 @@ namespace MitaRen
 
         /// <summary>
         /// isRelativeTo values: 0 and 1 anchor to the segment ends, and all others need
-        /// RelativeItemTag. AutoComplete writes the literals 0 and 3 for these.
+        /// RelativeItemTag.
         /// </summary>
         public static class wallItemPosition
         {
