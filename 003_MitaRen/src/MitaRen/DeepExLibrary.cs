@@ -1086,8 +1086,7 @@ namespace MitaRen
         public int Type;
         public Polyline3D GetSectionGeneratorByType()
         {
-            Polyline3D generator = GetSectionGeneratorByType(this.Type);
-            return generator;
+            return GetSectionGeneratorByType(this.Type);
         }
 
         public string getTag()
@@ -1384,9 +1383,7 @@ namespace MitaRen
                 using (FileStream FileStream = new FileStream(filename, FileMode.Open))
                 {
                     StreamReader reader = new StreamReader(FileStream);
-                    DeepExProject NewProject = (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
-
-                    return NewProject;
+                    return (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
                 }
             }
             catch
@@ -1405,9 +1402,7 @@ namespace MitaRen
                 // The reader is not disposed here, so the caller's stream stays open and remains
                 // the caller's to close.
                 StreamReader reader = new StreamReader(stream);
-                DeepExProject NewProject = (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
-
-                return NewProject;
+                return (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
             }
             catch
             {

@@ -200,8 +200,7 @@ namespace ValriLix.Dtm
         public sDtmVertexL[] GetEdgePoints(edgeKey key)
         {
             var edge = edgeDictionary[key];
-            sDtmVertexL[] points = new sDtmVertexL[] { terrainPoints[edge.v0], terrainPoints[edge.v1] };
-            return points;
+            return new sDtmVertexL[] { terrainPoints[edge.v0], terrainPoints[edge.v1] };
         }
 
         public sDtmTriangleL GetTriangle(int id)
@@ -231,9 +230,7 @@ namespace ValriLix.Dtm
             var v3 = GetPoint(trig.v2);
 
             double[] baryCords = CalculationsPolygon.BarycentricCoordsTriangle(new double[] { px, py }, new double[] { v1.x, v1.y }, new double[] { v2.x, v2.y }, new double[] { v3.x, v3.y });
-            double pointElevation = v1.z * baryCords[0] + v2.z * baryCords[1] + v3.z * baryCords[2];
-
-            return pointElevation;
+            return v1.z * baryCords[0] + v2.z * baryCords[1] + v3.z * baryCords[2];
         }
 
         public sDtmEdge GetEdge(edgeKey key)
@@ -283,13 +280,12 @@ namespace ValriLix.Dtm
 
         public static sDtmVertexL DtmVertexFromTopoPoint(sTopoPoint pnt)
         {
-            sDtmVertexL result = new sDtmVertexL()
+            return new sDtmVertexL()
             {
                 x = pnt.x,
                 y = pnt.y,
                 z = pnt.z
             };
-            return result;
         }
 
         public void importFromTopoPoints(List<sTopoPoint> ptList)
