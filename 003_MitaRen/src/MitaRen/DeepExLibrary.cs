@@ -36,7 +36,7 @@ namespace MitaRen
         /// </summary>
         private ListManager listManager = new ListManager();
 
-        public UtilityLineDx GetWallSegmentByTag(string tag)
+        public UtilityLineDx GetUtilityLineByTag(string tag)
         {
             return (UtilityLineDx)listManager.GetItemByTag<UtilityLineDx>(UtilityLines, tag);
         }
@@ -47,7 +47,7 @@ namespace MitaRen
         /// </summary>
         public void AddUtilityLine(UtilityLineDx ul)
         {
-            if (GetWallSegmentByTag(ul.Tag) == null)
+            if (GetUtilityLineByTag(ul.Tag) == null)
             {
                 UtilityLines.Add(ul);
             }
@@ -608,7 +608,7 @@ namespace MitaRen
         /// </summary>
         public void Reset<T>(List<T> listRef)
         {
-            ((List<T>)listRef).Clear();
+            listRef.Clear();
             if (this.useDictionary)
             {
                 if (dictionary != null)
@@ -624,7 +624,7 @@ namespace MitaRen
 
         public void ResetCache<T>(List<T> listRef)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (this.useDictionary)
             {
                 if (dictionary != null)
@@ -654,7 +654,7 @@ namespace MitaRen
 
         public bool AddItem<T>(List<T> listRef, IUniqueKey newItem)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             //Should check for duplicate tags first
             if(listRef != null)
             {
@@ -745,7 +745,7 @@ namespace MitaRen
             }
             else
             {
-                List<T> list = ((List<T>)listRef);
+                List<T> list = listRef;
                 if (list != null)
                 {
                     foreach (T obj in list)
@@ -784,7 +784,7 @@ namespace MitaRen
         public static int GetTagIndex<T>(List<T> listRef, string tag)
         {
             int ret = -1;
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (list != null)
             {
                 for (int Index = 0; Index < list.Count; Index++)
@@ -798,7 +798,7 @@ namespace MitaRen
 
         public bool RemoveItemByTag<T>(List<T> listRef, String tag)
         {
-            List<T> list = ((List<T>)listRef);
+            List<T> list = listRef;
             if (list != null)
             {
                 IUniqueKey objToBeRemoved = this.GetItemByTag<T>(listRef, tag);
@@ -1086,8 +1086,7 @@ namespace MitaRen
         public int Type;
         public Polyline3D GetSectionGeneratorByType()
         {
-            Polyline3D generator = GetSectionGeneratorByType(this.Type);
-            return generator;
+            return GetSectionGeneratorByType(this.Type);
         }
 
         public string getTag()
@@ -1384,9 +1383,7 @@ namespace MitaRen
                 using (FileStream FileStream = new FileStream(filename, FileMode.Open))
                 {
                     StreamReader reader = new StreamReader(FileStream);
-                    DeepExProject NewProject = (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
-
-                    return NewProject;
+                    return (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
                 }
             }
             catch
@@ -1405,9 +1402,7 @@ namespace MitaRen
                 // The reader is not disposed here, so the caller's stream stays open and remains
                 // the caller's to close.
                 StreamReader reader = new StreamReader(stream);
-                DeepExProject NewProject = (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
-
-                return NewProject;
+                return (DeepExProject)XmlSerializer.Deserialize(CreateSafeReader(reader));
             }
             catch
             {

@@ -200,8 +200,7 @@ namespace ValriLix.Dtm
         public sDtmVertexL[] GetEdgePoints(edgeKey key)
         {
             var edge = edgeDictionary[key];
-            sDtmVertexL[] points = new sDtmVertexL[] { terrainPoints[edge.v0], terrainPoints[edge.v1] };
-            return points;
+            return new sDtmVertexL[] { terrainPoints[edge.v0], terrainPoints[edge.v1] };
         }
 
         public sDtmTriangleL GetTriangle(int id)
@@ -231,9 +230,7 @@ namespace ValriLix.Dtm
             var v3 = GetPoint(trig.v2);
 
             double[] baryCords = CalculationsPolygon.BarycentricCoordsTriangle(new double[] { px, py }, new double[] { v1.x, v1.y }, new double[] { v2.x, v2.y }, new double[] { v3.x, v3.y });
-            double pointElevation = v1.z * baryCords[0] + v2.z * baryCords[1] + v3.z * baryCords[2];
-
-            return pointElevation;
+            return v1.z * baryCords[0] + v2.z * baryCords[1] + v3.z * baryCords[2];
         }
 
         public sDtmEdge GetEdge(edgeKey key)
@@ -283,13 +280,12 @@ namespace ValriLix.Dtm
 
         public static sDtmVertexL DtmVertexFromTopoPoint(sTopoPoint pnt)
         {
-            sDtmVertexL result = new sDtmVertexL()
+            return new sDtmVertexL()
             {
                 x = pnt.x,
                 y = pnt.y,
                 z = pnt.z
             };
-            return result;
         }
 
         public void importFromTopoPoints(List<sTopoPoint> ptList)
@@ -375,7 +371,7 @@ namespace ValriLix.Dtm
         /// </summary>
         public List<sDtmVertexL> SplitByLine(sDtmVertexL p1, sDtmVertexL p2, bool insertP1, bool insertP2, bool commitToDtm)
         {
-            List<sDtmVertexL> newPointsOfSpit = new List<sDtmVertexL>();
+            List<sDtmVertexL> newPointsOfSplit = new List<sDtmVertexL>();
             #region insert p1 in dtm
             if (insertP1)
             {
@@ -403,7 +399,7 @@ namespace ValriLix.Dtm
                             InsertVertexInTriangleEdge(trigB.id, p1ID, newedgeKey);
                         }
                     }
-                    newPointsOfSpit.Add(p1);
+                    newPointsOfSplit.Add(p1);
                 }
                 else if (trigs.Count == 1)//interior
                 {
@@ -413,7 +409,7 @@ namespace ValriLix.Dtm
                         int p1ID = AddPoint(p1, true);
                         InsertVertexInTriangle(trigs[0].id, p1ID);
                     }
-                    newPointsOfSpit.Add(p1);
+                    newPointsOfSplit.Add(p1);
                 }
             }
             #endregion
@@ -438,7 +434,7 @@ namespace ValriLix.Dtm
                             InsertVertexInTriangleEdge(trigB.id, p2ID, newedgeKey);
                         }
                     }
-                    newPointsOfSpit.Add(p2);
+                    newPointsOfSplit.Add(p2);
                 }
                 else if (trigs.Count == 1)//interior
                 {
@@ -448,7 +444,7 @@ namespace ValriLix.Dtm
                         int p2ID = AddPoint(p2, true);
                         InsertVertexInTriangle(trigs[0].id, p2ID);
                     }
-                    newPointsOfSpit.Add(p2);
+                    newPointsOfSplit.Add(p2);
                 }
             }
             #endregion
@@ -469,8 +465,8 @@ namespace ValriLix.Dtm
                     // The index matches newVertexIntersections because both lists were filled
                     // together in GetEdgesAffectedByLine.
                     int newShapePointKey = AddPoint(newVertexIntersections[i], true);
-                    var tillsThatHaveCurrentEdge = GetTrianglesByEdge(currentEdge);
-                    foreach (var trig in tillsThatHaveCurrentEdge)
+                    var trianglesThatHaveCurrentEdge = GetTrianglesByEdge(currentEdge);
+                    foreach (var trig in trianglesThatHaveCurrentEdge)
                     {
                         InsertVertexInTriangleEdge(trig.id, newShapePointKey, currentEdge);
                     }
@@ -480,7 +476,7 @@ namespace ValriLix.Dtm
                 }
             }
             #endregion
-            newPointsOfSpit.AddRange(newVertexIntersections.Where(v => !v.CheckCoincidence(p1, false) && !v.CheckCoincidence(p2, false)));
+            newPointsOfSplit.AddRange(newVertexIntersections.Where(v => !v.CheckCoincidence(p1, false) && !v.CheckCoincidence(p2, false)));
 
             bool isReversed = false;
             // The sort below runs by x then y. The result is reversed when the line runs the other
@@ -490,13 +486,13 @@ namespace ValriLix.Dtm
 
             //make it into a line
             //sort points
-            var sortedPoints = newPointsOfSpit.OrderBy(a => a.x).ThenBy(a => a.y).ToList();
+            var sortedPoints = newPointsOfSplit.OrderBy(a => a.x).ThenBy(a => a.y).ToList();
 
             if (isReversed) sortedPoints.Reverse();
 
             if (!commitToDtm)
             {
-                for (int i = 0; i < newPointsOfSpit.Count; i++)
+                for (int i = 0; i < newPointsOfSplit.Count; i++)
                 {
                     sortedPoints[i].id = i;
                     sortedPoints[i].Name = string.Format("P{0:0}", i);
@@ -771,12 +767,12 @@ out sDtmVertexL intersectionV, bool considerCollinearOverlapAsIntersect = false)
 
             public static Vector2D operator *(Vector2D v, double mult)
             {
-                return new Vector2D(v.X * (double)mult, v.Y * mult);
+                return new Vector2D(v.X * mult, v.Y * mult);
             }
 
             public static Vector2D operator *(double mult, Vector2D v)
             {
-                return new Vector2D(v.X * (double)mult, v.Y * mult);
+                return new Vector2D(v.X * mult, v.Y * mult);
             }
             public double Cross(Vector2D v)
             {
