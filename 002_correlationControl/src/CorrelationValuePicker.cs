@@ -292,7 +292,7 @@ namespace correlationControl
                 {
                     // The nearest point's data coordinates are turned into pixels so its X can be
                     // compared with the mouse X below. Only the X of the result is used.
-                    nuovo = graph.GraphPane.GeneralTransform(new PointF((float)(((PointPair)curve.Points[index]).X), (float)(((PointPair)curve.Points[index]).Y)), CoordType.AxisXY2Scale);
+                    nuovo = graph.GraphPane.GeneralTransform(new PointF((float)(curve.Points[index].X), (float)(curve.Points[index].Y)), CoordType.AxisXY2Scale);
 
                     // The crosshair only moves when the nearest point lies within 10 pixels
                     // horizontally of the cursor. Vertical distance is not checked, so hovering
@@ -326,12 +326,12 @@ namespace correlationControl
                         graph.GraphPane.ReverseTransform(new PointF((float)graph.Size.Width, (float)graph.Size.Height), out maxX, out maxY);
                         graph.GraphPane.ReverseTransform(new PointF(0, 0), out minX, out minY);
 
-                        incrocioX = new LineObj(Color.DarkGray, ((PointPair)curve.Points[index]).X, minY, ((PointPair)curve.Points[index]).X, maxY);
+                        incrocioX = new LineObj(Color.DarkGray, curve.Points[index].X, minY, curve.Points[index].X, maxY);
                         // Scale coordinates tie the lines to data values, so they follow the curve
                         // on zoom or pan until the next update.
                         incrocioX.Location.CoordinateFrame = CoordType.AxisXYScale;
                         incrocioX.ZOrder = ZOrder.A_InFront;
-                        incrocioY = new LineObj(Color.DarkGray, minX, ((PointPair)curve.Points[index]).Y, maxX, ((PointPair)curve.Points[index]).Y);
+                        incrocioY = new LineObj(Color.DarkGray, minX, curve.Points[index].Y, maxX, curve.Points[index].Y);
                         incrocioY.Location.CoordinateFrame = CoordType.AxisXYScale;
                         incrocioY.ZOrder = ZOrder.A_InFront;
 
@@ -340,10 +340,10 @@ namespace correlationControl
                         graph.GraphPane.GraphObjList.Add(incrocioX);
 
                         graph.Invalidate();
-                        valueX.Text = ((PointPair)curve.Points[index]).X.ToString("f2");
-                        valueY.Text = ((PointPair)curve.Points[index]).Y.ToString("f2");
-                        selX = ((PointPair)curve.Points[index]).X;
-                        selY = ((PointPair)curve.Points[index]).Y;
+                        valueX.Text = curve.Points[index].X.ToString("f2");
+                        valueY.Text = curve.Points[index].Y.ToString("f2");
+                        selX = curve.Points[index].X;
+                        selY = curve.Points[index].Y;
 
                         EventArgs ev = new EventArgs();
                         // This is raised on every mouse move that lands within the 10 pixel
