@@ -777,8 +777,7 @@ namespace correlationControl
             try
             {
 
-                DialogResult result = printDialog.ShowDialog();
-                if (result == DialogResult.OK)
+                if (printDialog.ShowDialog() == DialogResult.OK)
                 {
                     document.Print();
                 }
