@@ -9,7 +9,7 @@ using System.Runtime.InteropServices;
 internal partial class Module1 : CbiosDriver.Driver
 {
 	/// <summary>C runtime operator new / sized delete for native buffers.</summary>
-	internal static unsafe void* bdl(ulong size) => (void*)Marshal.AllocHGlobal((IntPtr)(long)size);
+	internal static unsafe void* @new(ulong size) => (void*)Marshal.AllocHGlobal((IntPtr)(long)size);
 	internal static unsafe void delete(void* p, ulong size) => Marshal.FreeHGlobal((IntPtr)p);
 
 	// The data-protection client exports under the names the SDK calls them by.

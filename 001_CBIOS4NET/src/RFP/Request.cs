@@ -80,7 +80,7 @@ namespace CBIOS4NET.RFP
             // Each call allocates a new native buffer of Value.Length bytes and copies Value into
             // it. Pair it with free_data before calling again, since _data holds only the latest
             // buffer.
-            void* voidPtr = Module1.bdl((ulong) this.Value.Length);
+            void* voidPtr = Module1.@new((ulong) this.Value.Length);
             this._data = (byte*) voidPtr;
             IntPtr destination = new IntPtr(voidPtr);
             Marshal.Copy(this.Value, 0, destination, this.Value.Length);
