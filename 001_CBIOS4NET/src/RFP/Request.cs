@@ -225,7 +225,7 @@ namespace CBIOS4NET.RFP
             {
                 // Verify throws on a failing status before the handle is cleared, and in that case
                 // the fields below keep their old values.
-                CBIOSException.Verify(Module1.RFP_RequestFree((void*) hRequest));
+                CBIOSException.Verify(Module1.RFP_RequestFree(hRequest));
                 this.hRequest = null;
             }
             this._mask = RequestEncryptionMask.REQUEST_NONE;
