@@ -2058,16 +2058,16 @@ namespace Elegant.Ui
                 return;
             }
 
-            bool isThereOneExpendedGroup = false;
+            bool isThereOneExpandedGroup = false;
             // The first expanded visible group in Groups order stays expanded and every later one
             // is collapsed. Each collapse raises ExpandedChanged back into this control.
             foreach(NavigationBarGroup group in _visibleGroupsCache)
             {
                 if(group.Expanded)
                 {
-                    if(!isThereOneExpendedGroup)
+                    if(!isThereOneExpandedGroup)
                     {
-                        isThereOneExpendedGroup = true;
+                        isThereOneExpandedGroup = true;
                     }
                     else
                     {

@@ -456,7 +456,7 @@ namespace Elegant.Ui
 
 		private static void RemoveDeletedCommandsFromCommandManager(List<CommandInfo> commandInfos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandInfoPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandInfoPredicate.Compare;
 			// Copying first lets Dispose change the registry while the loop runs.
 			Command[] commands = new Command[CommandManager.Commands.Count];
 			CommandManager.Commands.CopyTo(commands, 0);
@@ -464,7 +464,7 @@ namespace Elegant.Ui
 			foreach (Command command in commands)
 			{
 				CommandInfoPredicate.CommandName = command.Name;
-				if (commandInfos.Find(commandInfpPredicate) == null)
+				if (commandInfos.Find(commandInfoPredicate) == null)
 				{
 					command.Dispose();
 				}
@@ -474,11 +474,11 @@ namespace Elegant.Ui
 
 		private static void AddNewCommandsToCode(CodeClass commandsClass, List<CommandInfo> infos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandInfoPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandInfoPredicate.Compare;
 			foreach (Command c in CommandManager.Commands)
 			{
 				CommandInfoPredicate.CommandName = c.Name;
-				if (infos.Find(commandInfpPredicate) == null)
+				if (infos.Find(commandInfoPredicate) == null)
 				{
 					// The variable is named after the command name, so the name must be a valid
 					// identifier in the project language.

@@ -190,14 +190,14 @@ namespace Elegant.Ui
 
 		private static void RemoveDeletedCommandsFromCommandManager(List<CommandInfo> infos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandPredicate.Compare;
 			Command[] commands = new Command[CommandManager.Commands.Count];
 			CommandManager.Commands.CopyTo(commands, 0);
 
 			foreach (Command command in commands)
 			{
 				CommandPredicate.CommandName = command.Name;
-				if (infos.Find(commandInfpPredicate) == null)
+				if (infos.Find(commandInfoPredicate) == null)
 				{
 					command.Dispose();
 				}
@@ -206,11 +206,11 @@ namespace Elegant.Ui
 
 		private static void AddNewCommandsToCode(CodeClass commandsClass, List<CommandInfo> infos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandPredicate.Compare;
 			foreach (Command c in CommandManager.Commands)
 			{
 				CommandPredicate.CommandName = c.Name;
-				if (infos.Find(commandInfpPredicate) == null)
+				if (infos.Find(commandInfoPredicate) == null)
 				{
 					// The type name is written out literally and position 0 puts each new field at
 					// the start of the class.
@@ -286,7 +286,7 @@ namespace Elegant.Ui
 			return infos;
 		}
 
-		private static CodeFunction CreateStaticContsructor(CodeClass cls)
+		private static CodeFunction CreateStaticConstructor(CodeClass cls)
 		{
 			CodeFunction func = cls.AddFunction(cls.Name, EnvDTE.vsCMFunction.vsCMFunctionConstructor, null, null, EnvDTE.vsCMAccess.vsCMAccessDefault, null);
 			if (func == null)
@@ -300,7 +300,7 @@ namespace Elegant.Ui
 			return func;
 		}
 
-		private static List<CommandEventHandler> GetAllSubsribersFromCode(CodeClass commandsClass)
+		private static List<CommandEventHandler> GetAllSubscribersFromCode(CodeClass commandsClass)
 		{
 			CodeFunction func = null;
 
@@ -316,7 +316,7 @@ namespace Elegant.Ui
 			}
 			if (func == null)
 			{
-				return GetSubsribersFromString(commandsClass, null);
+				return GetSubscribersFromString(commandsClass, null);
 			}
 
 			// find the function text and extract the list of the event handlers from it
@@ -324,14 +324,14 @@ namespace Elegant.Ui
 			TextPoint endPoint = func.GetEndPoint(vsCMPart.vsCMPartBody);
 			EditPoint startEditPoint = startPoint.CreateEditPoint();
 			string text = startEditPoint.GetText(endPoint);
-			return GetSubsribersFromString(commandsClass, text);
+			return GetSubscribersFromString(commandsClass, text);
 		}
 
 		/// <summary>
 		/// Expects statements like Save.Executed+=new Handler(Cls.Method); after whitespace is
 		/// removed, split on semicolons.
 		/// </summary>
-		private static List<CommandEventHandler> GetSubsribersFromString(CodeClass commandsClass, string text)
+		private static List<CommandEventHandler> GetSubscribersFromString(CodeClass commandsClass, string text)
 		{
 			List<CommandEventHandler> eventHandlers = new List<CommandEventHandler>();
 
@@ -352,7 +352,7 @@ namespace Elegant.Ui
 			text = text.Replace("\t", "");
 			text = text.Replace(" ", "");
 
-			Predicate<CommandInfo> commandInfpPredicate = CommandPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandPredicate.Compare;
 
 			string[] commandsData = text.Split(new char[] { ';' });
 			foreach (string commandData in commandsData)
@@ -373,7 +373,7 @@ namespace Elegant.Ui
 				}
 
 				CommandPredicate.CommandName = commandName;
-				CommandInfo command = commands.Find(commandInfpPredicate);
+				CommandInfo command = commands.Find(commandInfoPredicate);
 				if (command == null)
 				{
 					continue;
