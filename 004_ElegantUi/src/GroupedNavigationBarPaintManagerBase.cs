@@ -275,12 +275,12 @@ namespace Elegant.Ui
 			// The vertical title is centred across the control using the same measured width, so
 			// this and the width measure must use the same font and text.
 			int width = MeasureNavigationBarMinimizedContentDropDownWidth(control, g);
-			GroupedNavigationBar grid = control.GroupedNavigationBar;
+			GroupedNavigationBar navigationBar = control.GroupedNavigationBar;
 			Rectangle rectangle = control.DisplayRectangle;
 			rectangle.X += (rectangle.Width - width) / 2;
 			// This leaves the width equal to the measured text width.
 			rectangle.Width -= rectangle.Width - width;
-			GdiUtilities.DrawVerticalText(control, g, grid.MinimizedTitleFont, CaptionMinimizedContentDropDownTextColor, grid.GetMinimizedTitleText(), rectangle);
+			GdiUtilities.DrawVerticalText(control, g, navigationBar.MinimizedTitleFont, CaptionMinimizedContentDropDownTextColor, navigationBar.GetMinimizedTitleText(), rectangle);
 		}
 
 		/// <summary>
@@ -289,11 +289,11 @@ namespace Elegant.Ui
 		/// </summary>
 		public virtual int MeasureNavigationBarMinimizedContentDropDownWidth(NavigationBarOutlookMinimizedContentDropDown control, Graphics g)
 		{
-			GroupedNavigationBar grid = control.GroupedNavigationBar;
+			GroupedNavigationBar navigationBar = control.GroupedNavigationBar;
 			// StringFormat is disposable.
 			StringFormat format = new StringFormat();
 			format.FormatFlags = StringFormatFlags.DirectionVertical | StringFormatFlags.DisplayFormatControl | StringFormatFlags.MeasureTrailingSpaces | StringFormatFlags.NoWrap;
-			SizeF size = g.MeasureString(grid.GetMinimizedTitleText(), grid.MinimizedTitleFont, new PointF(0, 0), format);
+			SizeF size = g.MeasureString(navigationBar.GetMinimizedTitleText(), navigationBar.MinimizedTitleFont, new PointF(0, 0), format);
 			return Convert.ToInt32(Math.Ceiling(size.Width));
 		}
 

@@ -107,10 +107,10 @@ namespace Elegant.Ui
 
         public override void SetValue(object value)
         {
-            bool selectedCreateRibbonCommand = false;
+            bool selectedCreateBackstageViewCommand = false;
             if (value is string && (string)value == CreateBackstageViewCommandLabel)
             {
-                selectedCreateRibbonCommand = true;
+                selectedCreateBackstageViewCommand = true;
                 if (_serviceProvider != null)
                 {
                     IDesignerHost host = (IDesignerHost)_serviceProvider.GetService(typeof(IDesignerHost));
@@ -128,7 +128,7 @@ namespace Elegant.Ui
 
             // The drop-down is closed only for the create command, and only after the value has
             // been set.
-            if (_serviceProvider != null && selectedCreateRibbonCommand)
+            if (_serviceProvider != null && selectedCreateBackstageViewCommand)
             {
                 IWindowsFormsEditorService service = (IWindowsFormsEditorService)_serviceProvider.GetService(typeof(IWindowsFormsEditorService));
                 if (service != null)

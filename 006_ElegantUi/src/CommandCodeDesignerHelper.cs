@@ -66,8 +66,8 @@ namespace Elegant.Ui
 
 			// The first character of a generated literal is the language's quote, so stripping it
 			// and spaces leaves bare names, e.g. "A", "B" becomes A,B.
-			string assemblyAndClass = DTEHelper.GenerateLiteralString(project.DTE, " ");
-			attrVal = attrVal.Replace(new string(assemblyAndClass[0], 1), "");
+			string quotedSpace = DTEHelper.GenerateLiteralString(project.DTE, " ");
+			attrVal = attrVal.Replace(new string(quotedSpace[0], 1), "");
 			attrVal = attrVal.Replace(new string(' ', 1), "");
 
 			string[] valueParts = attrVal.Split(new char[] { ',' }); // parse the value

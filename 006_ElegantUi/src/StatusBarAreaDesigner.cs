@@ -233,9 +233,9 @@ namespace Elegant.Ui
 			}
 
 			// Get all of the controls contained
-			var controlsToMove = new Control[Control.Controls.Count];
-			Control.Controls.CopyTo(controlsToMove, 0);
-			var controls = new System.Collections.Generic.List<Control>(controlsToMove);
+			var controlsBeforeDrop = new Control[Control.Controls.Count];
+			Control.Controls.CopyTo(controlsBeforeDrop, 0);
+			var controls = new System.Collections.Generic.List<Control>(controlsBeforeDrop);
 
 			// Add any new controls (could be more than one because of a nested designer)
 			// to a new collection

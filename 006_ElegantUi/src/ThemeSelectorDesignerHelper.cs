@@ -112,10 +112,10 @@ namespace Elegant.Ui
 			EditPoint editPoint = null;
 			// Takes an edit point from the last code element and then moves it to the end of the
 			// document, which is where the new attribute is appended.
-			var codeElementStartPoint = fileCodeModel.CodeElements.Item(fileCodeModel.CodeElements.Count).GetEndPoint(vsCMPart.vsCMPartWholeWithAttributes);
-			if(codeElementStartPoint != null)
+			var codeElementEndPoint = fileCodeModel.CodeElements.Item(fileCodeModel.CodeElements.Count).GetEndPoint(vsCMPart.vsCMPartWholeWithAttributes);
+			if(codeElementEndPoint != null)
 			{
-				editPoint = codeElementStartPoint.CreateEditPoint();
+				editPoint = codeElementEndPoint.CreateEditPoint();
 			}
 
 			if(editPoint == null)

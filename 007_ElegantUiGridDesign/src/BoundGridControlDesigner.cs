@@ -159,14 +159,14 @@ namespace Elegant.Ui.Grid.Design
                             cc.Clear();
 
                             string dataPropertyName;
-                            string className;
-                            string candidateClassName;
+                            string columnName;
+                            string candidateColumnName;
                             int nameIndex;
 
                             for (int i = 0; i < dcc.Count; i++)
                             {
                                 dataPropertyName = dcc[i].ColumnName;
-                                className = dataPropertyName + "Column";
+                                columnName = dataPropertyName + "Column";
 
                                 // Appends 1, 2, and so on to the name until the host accepts it;
                                 // for example, if "NameColumn" is already taken, "NameColumn1" is
@@ -174,24 +174,24 @@ namespace Elegant.Ui.Grid.Design
                                 nameIndex = 0;
                                 while (true)
                                 {
-                                    candidateClassName = className;
+                                    candidateColumnName = columnName;
                                     if (nameIndex > 0)
-                                        candidateClassName += nameIndex.ToString();
-                                    if (ncs.IsValidName(candidateClassName))
+                                        candidateColumnName += nameIndex.ToString();
+                                    if (ncs.IsValidName(candidateColumnName))
                                     {
-                                        className = candidateClassName;
+                                        columnName = candidateColumnName;
                                         break;
                                     }
-                                    if (host.Container.Components[candidateClassName] == null)
+                                    if (host.Container.Components[candidateColumnName] == null)
                                     {
-                                        className = ncs.CreateName(host.Container, typeof(Column));
+                                        columnName = ncs.CreateName(host.Container, typeof(Column));
                                         break;
                                     }
                                     nameIndex++;
                                 }
 
                                 Column column = (Column)host.CreateComponent(
-                                    typeof(Column), className);
+                                    typeof(Column), columnName);
                                 column.DataPropertyName = dataPropertyName;
                                 column.CellType = CellsManager.GetCellTypeByDataType(
                                     dcc[i].DataType);
