@@ -79,16 +79,16 @@ namespace Elegant.Ui
 			{
 				colorCounts[item.Color]++;
 			}
-			var step1 = false;
+			var colorChosen = false;
 			// This loop always ends, because some colour has the lowest count and that pass
 			// reaches it.
-			for (int i = 0; step1 == false; i++)
+			for (int i = 0; colorChosen == false; i++)
 			{
 				foreach (var item in colorCounts)
 				{
 					if (item.Value == i)
 					{
-						step1 = true;
+						colorChosen = true;
 						contextualTabGroup.Color = item.Key;
 						break;
 					}

@@ -123,12 +123,12 @@ namespace Elegant.Ui
             }
             set
             {
-                ComboBox tf = (ComboBox)Component;
+                ComboBox comboBox = (ComboBox)Component;
 
                 IDesignerHost host = GetService(typeof(IDesignerHost)) as IDesignerHost;
                 IComponentChangeService service = GetService(typeof(IComponentChangeService)) as IComponentChangeService;
 
-                PropertyDescriptor property = TypeDescriptor.GetProperties(tf)["DisplayMember"];
+                PropertyDescriptor property = TypeDescriptor.GetProperties(comboBox)["DisplayMember"];
 
                 // Without a host or change service, the setter does nothing.
                 if (host != null && service != null)
@@ -138,7 +138,7 @@ namespace Elegant.Ui
                     using (DesignerTransaction trans = host.CreateTransaction("DGV DataSource TX Name"))
                     {
                         service.OnComponentChanging(Component, property);
-                        tf.DisplayMember = value;
+                        comboBox.DisplayMember = value;
                         service.OnComponentChanged(Component, property, null, null);
                         trans.Commit();
                     }
@@ -155,19 +155,19 @@ namespace Elegant.Ui
             }
             set
             {
-                ComboBox tf = (ComboBox)Designer.Component;
+                ComboBox comboBox = (ComboBox)Designer.Component;
 
                 IDesignerHost host = GetService(typeof(IDesignerHost)) as IDesignerHost;
                 IComponentChangeService service = GetService(typeof(IComponentChangeService)) as IComponentChangeService;
 
-                PropertyDescriptor property = TypeDescriptor.GetProperties(tf)["ValueMember"];
+                PropertyDescriptor property = TypeDescriptor.GetProperties(comboBox)["ValueMember"];
 
                 if (host != null && service != null)
                 {
                     using (DesignerTransaction trans = host.CreateTransaction("DGV DataSource TX Name"))
                     {
                         service.OnComponentChanging(Component, property);
-                        tf.ValueMember = value;
+                        comboBox.ValueMember = value;
                         service.OnComponentChanged(Component, property, null, null);
                         trans.Commit();
                     }
@@ -294,25 +294,25 @@ namespace Elegant.Ui
             }
             set
             {
-                ComboBox tf = (ComboBox)Component;
+                ComboBox comboBox = (ComboBox)Component;
 
                 IDesignerHost host = GetService(typeof(IDesignerHost)) as IDesignerHost;
                 IComponentChangeService service = GetService(typeof(IComponentChangeService)) as IComponentChangeService;
 
-                PropertyDescriptor property = TypeDescriptor.GetProperties(tf)["DataSource"];
+                PropertyDescriptor property = TypeDescriptor.GetProperties(comboBox)["DataSource"];
 
                 if (host != null && service != null)
                 {
                     using (DesignerTransaction trans = host.CreateTransaction("DGV DataSource TX Name"))
                     {
                         service.OnComponentChanging(Component, property);
-                        tf.DataSource = value;
+                        comboBox.DataSource = value;
                         // Clearing the source also blanks both members, so no member names remain
                         // from the removed source.
                         if (value == null)
                         {
-                            tf.DisplayMember = "";
-                            tf.ValueMember = "";
+                            comboBox.DisplayMember = "";
+                            comboBox.ValueMember = "";
                         }
                         service.OnComponentChanged(Component, property, null, null);
                         trans.Commit();

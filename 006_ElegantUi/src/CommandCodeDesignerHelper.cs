@@ -296,14 +296,14 @@ namespace Elegant.Ui
         {
             ProjectItem commandsClassFileItem = commandsClass.ProjectItem;
 
-            string tp = (string)commandsClassFileItem.Properties.Item("FullPath").Value;
+            string fullPath = (string)commandsClassFileItem.Properties.Item("FullPath").Value;
             if (!commandsClassFileItem.Saved)
             {
-                commandsClassFileItem.Save(tp);
+                commandsClassFileItem.Save(fullPath);
             }
 
             string tempFilePath = Path.GetTempFileName();
-            File.Copy(tp, tempFilePath, true);
+            File.Copy(fullPath, tempFilePath, true);
 
             return tempFilePath;
         }

@@ -167,14 +167,14 @@ namespace Elegant.Ui
 				MessageBox.Show("Cannot create a file with the name: " + filePath + "\nReason: " + e.Message);
 			}
 
-			ProjectItem item2 = project.ProjectItems.AddFromFile(filePath);
-			if (item2 == null)
+			ProjectItem projectItem = project.ProjectItems.AddFromFile(filePath);
+			if (projectItem == null)
 			{
 				throw new ApplicationException("Cannot add the file to the project.");
 			}
 			// Creates the class with no namespace, so it matches the top-level lookup in
 			// FindCommandsClass.
-			return item2.FileCodeModel.AddClass(CommandsClassName, 0, null, null, EnvDTE.vsCMAccess.vsCMAccessPublic);
+			return projectItem.FileCodeModel.AddClass(CommandsClassName, 0, null, null, EnvDTE.vsCMAccess.vsCMAccessPublic);
 		}
 
 		private static void AddNewCommandsToCommandManager(List<CommandInfo> infos)
@@ -274,10 +274,10 @@ namespace Elegant.Ui
 						throw new ApplicationException();
 					}
 
-					string item2 = expr.Substring(index + 1, index2 - index - 1);
+					string commandName = expr.Substring(index + 1, index2 - index - 1);
 
 					CommandInfo info = new CommandInfo();
-					info.Name = item2;
+					info.Name = commandName;
 					info.CodeElement = item;
 
 					infos.Add(info);

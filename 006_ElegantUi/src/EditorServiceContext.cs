@@ -143,7 +143,7 @@ namespace Elegant.Ui
         {
         }
 
-        void IWindowsFormsEditorService.DropDownControl(Control control1)
+        void IWindowsFormsEditorService.DropDownControl(Control control)
         {
         }
 
