@@ -18,8 +18,7 @@ namespace Elegant.Ui
       {
          get
          {
-            DesignerActionListCollection actionLists = new DesignerActionListCollection { new ComboBoxActionList(this.Component) };
-            return actionLists;
+            return new DesignerActionListCollection { new ComboBoxActionList(this.Component) };
          }
       }
 

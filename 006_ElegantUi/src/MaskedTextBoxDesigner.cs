@@ -12,8 +12,7 @@ namespace Elegant.Ui
       {
          get
          {
-            DesignerActionListCollection actionLists = new DesignerActionListCollection { new MaskedTextBoxActionList(this.Component) };
-            return actionLists;
+            return new DesignerActionListCollection { new MaskedTextBoxActionList(this.Component) };
          }
       }
 

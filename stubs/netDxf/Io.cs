@@ -248,8 +248,7 @@ namespace netDxf.IO
             Block target = null; bool inBlock = false;
             Layout Paper(string name)
             {
-                var l = doc.Layouts[name] ?? doc.Layouts.Add(new Layout(name));
-                return l;
+                return doc.Layouts[name] ?? doc.Layouts.Add(new Layout(name));
             }
             Layer LayerOf(Rec r) => doc.Layers[r.S(8, "0")] ?? doc.Layers.Add(new Layer(r.S(8, "0")));
             Block BlockNamed(string n) => doc.Blocks[n] ?? doc.Blocks.Add(new Block(n));
