@@ -243,7 +243,7 @@ namespace Elegant.Ui
 				if (tabPage != null && Ribbon.TabPages.Contains(tabPage))
 				{
 					ComponentChangeService.OnComponentChanging(Ribbon, null);
-					Ribbon.TabPages.Remove((RibbonTabPage)tabPage);
+					Ribbon.TabPages.Remove(tabPage);
 					ComponentChangeService.OnComponentChanged(Ribbon, null, null, null);
 					return;
 				}
