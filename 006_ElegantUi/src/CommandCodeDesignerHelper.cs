@@ -245,7 +245,7 @@ namespace Elegant.Ui
 				cls = cns.AddClass(CommandsClassName, 0, null, null, EnvDTE.vsCMAccess.vsCMAccessPublic);
 				// The attribute receives this name first and cls.FullName second;
 				// GetCommandsSource takes the second.
-				classFullName = defaultNamespaceName + ".ApplicationCommands";
+				classFullName = defaultNamespaceName + "." + CommandsClassName;
 				point = cns.StartPoint.CreateEditPoint();
 			}
 			else

@@ -83,7 +83,7 @@ namespace Elegant.Ui {
         protected override void WndProc(ref Message m) {
             // Acts only when the button is already selected, so the first click selects it and a
             // later click toggles the popup.
-            if (m.Msg == 0x201 /* WM_LBUTTONDOWN */ && SelectionService.GetComponentSelected(Control)) {
+            if (m.Msg == NativeMethods.WM_LBUTTONDOWN && SelectionService.GetComponentSelected(Control)) {
                 SplitButton splitButton = (SplitButton)Control;
                 // LParam packs the client x in its low word and y in its high word, which is how
                 // Point(int) unpacks it. The result is used without conversion.
