@@ -79,16 +79,16 @@ namespace Elegant.Ui
 			{
 				colorCounts[item.Color]++;
 			}
-			var step1 = false;
+			var colorChosen = false;
 			// This loop always ends, because some colour has the lowest count and that pass
 			// reaches it.
-			for (int i = 0; step1 == false; i++)
+			for (int i = 0; colorChosen == false; i++)
 			{
 				foreach (var item in colorCounts)
 				{
 					if (item.Value == i)
 					{
-						step1 = true;
+						colorChosen = true;
 						contextualTabGroup.Color = item.Key;
 						break;
 					}
@@ -243,7 +243,7 @@ namespace Elegant.Ui
 				if (tabPage != null && Ribbon.TabPages.Contains(tabPage))
 				{
 					ComponentChangeService.OnComponentChanging(Ribbon, null);
-					Ribbon.TabPages.Remove((RibbonTabPage)tabPage);
+					Ribbon.TabPages.Remove(tabPage);
 					ComponentChangeService.OnComponentChanged(Ribbon, null, null, null);
 					return;
 				}

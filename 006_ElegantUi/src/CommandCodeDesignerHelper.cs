@@ -66,8 +66,8 @@ namespace Elegant.Ui
 
 			// The first character of a generated literal is the language's quote, so stripping it
 			// and spaces leaves bare names, e.g. "A", "B" becomes A,B.
-			string assemblyAndClass = DTEHelper.GenerateLiteralString(project.DTE, " ");
-			attrVal = attrVal.Replace(new string(assemblyAndClass[0], 1), "");
+			string quotedSpace = DTEHelper.GenerateLiteralString(project.DTE, " ");
+			attrVal = attrVal.Replace(new string(quotedSpace[0], 1), "");
 			attrVal = attrVal.Replace(new string(' ', 1), "");
 
 			string[] valueParts = attrVal.Split(new char[] { ',' }); // parse the value
@@ -245,7 +245,7 @@ namespace Elegant.Ui
 				cls = cns.AddClass(CommandsClassName, 0, null, null, EnvDTE.vsCMAccess.vsCMAccessPublic);
 				// The attribute receives this name first and cls.FullName second;
 				// GetCommandsSource takes the second.
-				classFullName = defaultNamespaceName + ".ApplicationCommands";
+				classFullName = defaultNamespaceName + "." + CommandsClassName;
 				point = cns.StartPoint.CreateEditPoint();
 			}
 			else
@@ -296,14 +296,14 @@ namespace Elegant.Ui
         {
             ProjectItem commandsClassFileItem = commandsClass.ProjectItem;
 
-            string tp = (string)commandsClassFileItem.Properties.Item("FullPath").Value;
+            string fullPath = (string)commandsClassFileItem.Properties.Item("FullPath").Value;
             if (!commandsClassFileItem.Saved)
             {
-                commandsClassFileItem.Save(tp);
+                commandsClassFileItem.Save(fullPath);
             }
 
             string tempFilePath = Path.GetTempFileName();
-            File.Copy(tp, tempFilePath, true);
+            File.Copy(fullPath, tempFilePath, true);
 
             return tempFilePath;
         }
@@ -456,7 +456,7 @@ namespace Elegant.Ui
 
 		private static void RemoveDeletedCommandsFromCommandManager(List<CommandInfo> commandInfos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandInfoPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandInfoPredicate.Compare;
 			// Copying first lets Dispose change the registry while the loop runs.
 			Command[] commands = new Command[CommandManager.Commands.Count];
 			CommandManager.Commands.CopyTo(commands, 0);
@@ -464,7 +464,7 @@ namespace Elegant.Ui
 			foreach (Command command in commands)
 			{
 				CommandInfoPredicate.CommandName = command.Name;
-				if (commandInfos.Find(commandInfpPredicate) == null)
+				if (commandInfos.Find(commandInfoPredicate) == null)
 				{
 					command.Dispose();
 				}
@@ -474,11 +474,11 @@ namespace Elegant.Ui
 
 		private static void AddNewCommandsToCode(CodeClass commandsClass, List<CommandInfo> infos)
 		{
-			Predicate<CommandInfo> commandInfpPredicate = CommandInfoPredicate.Compare;
+			Predicate<CommandInfo> commandInfoPredicate = CommandInfoPredicate.Compare;
 			foreach (Command c in CommandManager.Commands)
 			{
 				CommandInfoPredicate.CommandName = c.Name;
-				if (infos.Find(commandInfpPredicate) == null)
+				if (infos.Find(commandInfoPredicate) == null)
 				{
 					// The variable is named after the command name, so the name must be a valid
 					// identifier in the project language.
