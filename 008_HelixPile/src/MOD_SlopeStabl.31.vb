@@ -385,7 +385,6 @@ Partial Module MOD_SlopeStabl
             End If
         End Sub
         Public Sub Qy_StripLoads(ByRef MyN As Integer, ByRef S As MOD_SlopeStabl.SlidingSurface, ByRef DS As MOD_DesignSection.DesignSection, ByRef TempUserCode As MOD_SoilCodes.General_SoilCode, ByRef SoilCase1 As Integer, ByRef DRside As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseSoilCode As Boolean, ByRef SLP As SlopePoint, ByRef P3 As MOD_3D_Project.Project3D_Deep)
-            'workLog Task 628
             If DS.Surcharges.Count = 0 Then Exit Sub
             Dim i As Integer, j As Integer, IC As Integer
             Dim QY As Double, Y1 As Double, Y2 As Double, LF As Double
@@ -395,7 +394,6 @@ Partial Module MOD_SlopeStabl
                 LF = TempUserCode.S(0).F_LV
                 IC = S.Slices.GetUpperBound(0)
                 For j = 0 To IB
-                    ' task 628
                     If DS.Surcharges(j).IsActive(MyN) Then
                         LF = LoadFactorSlope_StripSurcharge(MyN, DS.Surcharges(j), j, UseSoilCode, DS, TempUserCode, SoilCase1, Comment, DRside, UseStandardFactorB, StandardFactor, SLP.X, SLP.Y)
                         For i = 0 To IC
@@ -421,7 +419,6 @@ Partial Module MOD_SlopeStabl
                 LF = TempUserCode.S(0).F_LV
                 IC = S.Slices.GetUpperBound(0)
                 For j = 0 To IB
-                    ' task 628
                     If L(j).IsActive(MyN) Then
                         LF = LoadFactorSlope_StripSurcharge(MyN, L(j), j, UseSoilCode, DS, TempUserCode, SoilCase1, Comments, DRside, UseStandardFactorB, StandardFactor, SLP.X, SLP.Y)
                         For i = 0 To IC
