@@ -276,7 +276,7 @@ Partial Module MOD_SegmentalLining
             w.WriteElementString("PanelIndex", CType(PanelIndex, String))
             ' A Nothing name is written as an empty element, so after reloading, PanelSectionName
             ' is an empty string rather than Nothing.
-            w.WriteElementString("PanelSectionName", CType(PanelSectionName, String))
+            w.WriteElementString("PanelSectionName", PanelSectionName)
 
             w.WriteEndElement()
         End Sub
@@ -298,7 +298,7 @@ Partial Module MOD_SegmentalLining
                         ' panels by PanelSectionName instead.
                         Me.PanelIndex = CType(nd.InnerText, Integer)
                     Case "PanelSectionName"
-                        Me.PanelSectionName = CType(nd.InnerText, String)
+                        Me.PanelSectionName = nd.InnerText
                 End Select
             Next
 

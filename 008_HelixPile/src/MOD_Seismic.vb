@@ -145,7 +145,7 @@ Partial Module MOD_Seismic
                         If OptRecordXML = True Then
                             MyXML.Add_SimpleText("Seismic pressures added as external loads with user defined pressures:")
                         End If
-                        CALC_EQ_USER(MyN, CInt(DR_SIDE), MyW, ST, OptRecordXML, MyXML, MyI)
+                        CALC_EQ_USER(MyN, DR_SIDE, MyW, ST, OptRecordXML, MyXML, MyI)
                         GoTo MM150
                     ' Unknown method numbers add no soil seismic pressure, but hydrodynamic
                     ' pressures are still computed.
@@ -211,7 +211,7 @@ MM130: 'ISO - User defined pressures
             If OptRecordXML = True Then
                 MyXML.Add_SimpleText("Seismic pressures added as external loads with user defined values:")
             End If
-            CALC_EQ_USER(MyN, CInt(DR_SIDE), MyW, ST, OptRecordXML, MyXML, MyI)
+            CALC_EQ_USER(MyN, DR_SIDE, MyW, ST, OptRecordXML, MyXML, MyI)
             GoTo MM150
 MM140: 'ISO - user defined custom method
             tempECHO = tempECHO + MySpaceS + "* SEISMIC PRESSURES ADDED AS EXTERNAL LOADS WITH USER DEFINED PRESSURES (MANY POINTS)." & vbCrLf

@@ -297,7 +297,7 @@ Partial Module MOD_SlopeStabl
                 If ShowTransparentB Then
                     ' TranLevel becomes the alpha channel, so it must be 0 to 255. Outside that
                     ' range FromArgb throws and the handler ends drawing.
-                    bc.Color = Color.FromArgb(TranLevel, CType(bc, SolidBrush).Color.R, CType(bc, SolidBrush).Color.G, CType(bc, SolidBrush).Color.B)
+                    bc.Color = Color.FromArgb(TranLevel, bc.Color.R, bc.Color.G, bc.Color.B)
                 End If
 
 

@@ -54,7 +54,7 @@ Partial Module MOD_SoilCodes
                     ' entries than the element can fill. For example, Number=50 with 6 children
                     ' gives 0 To 6, which adds 7 entries.
                     dummy = Math.Min(dummy, wn.ChildNodes.Count)
-                    For jj As Integer = 0 To CInt(dummy)
+                    For jj As Integer = 0 To dummy
                         G.Add(New General_SoilCode)
                     Next
                 Case "General_SoilCode"

@@ -50,8 +50,8 @@ Partial Module MOD_WallPerimeters
                     Case "IsVar2" : EndPT.IsVAR = CBool(Nx.InnerText)
 
 
-                    Case "L1" : L1 = CDbl(CDbl(Nx.InnerText))
-                    Case "L2" : L2 = CDbl(CDbl(Nx.InnerText))
+                    Case "L1" : L1 = CDbl(Nx.InnerText)
+                    Case "L2" : L2 = CDbl(Nx.InnerText)
                     Case "ToeType" : ToeType = CInt(Nx.InnerText)
                     Case "UseCustomDS" : UseCustomDS = CBool(Nx.InnerText)
                     Case "DSindex" : DSindex = CInt(Nx.InnerText)

@@ -28,7 +28,7 @@ Partial Module MODgraphs
         ' 0) rather than from Xmin. With Xmin = 100, XminLog is 2 and x = 1000 lands one decade,
         ' kx pixels, from Xo.
         If MyG.Xmin >= 10.0# Then
-            XminLog = CDbl(Math.Log(MyG.Xmin, 10))
+            XminLog = Math.Log(MyG.Xmin, 10)
         End If
         ' Any exception, such as a log of x <= 0 on a log scale or an index past the end of PT,
         ' ends drawing at that point. What was already drawn stays, and nothing is reported.

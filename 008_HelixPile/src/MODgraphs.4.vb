@@ -82,7 +82,7 @@ Partial Module MODgraphs
 
                         ' Rounded to RoundDD decimals before formatting. CStr uses the current
                         ' culture's decimal separator.
-                        MyTextX = CStr(CDbl(Math.Round(Xval(k), RoundDD)))
+                        MyTextX = CStr(Math.Round(Xval(k), RoundDD))
 
 
                         ' Labels for X <= 0 are pushed left by 6 px per character so they end near
@@ -98,7 +98,7 @@ Partial Module MODgraphs
                         yleft = Yo + (Yval(k) - ymax) * ja * SCLy - 14
                         g.DrawString(MyTextX, MyFont, MySB, xleft, yleft)
 
-                        MyTextX2 = CStr(CDbl(Math.Round(Xval(k + 1), RoundDD)))
+                        MyTextX2 = CStr(Math.Round(Xval(k + 1), RoundDD))
 
                         If Xval(k + 1) <= 0.0 Then
                             BackExtend = -MyTextX.Length * 6
@@ -117,7 +117,7 @@ Partial Module MODgraphs
 
                 If k = imax And Not xright0 = 0 Then
 
-                    MyTextX = CStr(CDbl(Math.Round(Xval(k), RoundDD)))
+                    MyTextX = CStr(Math.Round(Xval(k), RoundDD))
 
                     If Xval(k) <= 0.0 Then
                         BackExtend = -MyTextX.Length * 6
@@ -134,7 +134,7 @@ Partial Module MODgraphs
                 ' Only 4 px per character are used for the backward shift here.
                 If k = imin And Not xmin0 = 0 Then
 
-                    MyTextX = CStr(CDbl(Math.Round(Xval(k), RoundDD)))
+                    MyTextX = CStr(Math.Round(Xval(k), RoundDD))
 
                     If Xval(k) <= 0.0 Then
                         BackExtend = -MyTextX.Length * 4
@@ -155,7 +155,7 @@ Partial Module MODgraphs
                 ' Its own Try keeps a failure here from reaching the outer one.
                 k = nData
 
-                MyTextX = CStr(CDbl(Math.Round(Xval(k), RoundDD)))
+                MyTextX = CStr(Math.Round(Xval(k), RoundDD))
 
                 If Xval(k) <= 0.0 Then
                     BackExtend = -MyTextX.Length * 6

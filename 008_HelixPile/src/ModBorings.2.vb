@@ -198,37 +198,37 @@ Partial Module ModBorings
                     'COLOR TYPE
                     sT = Soils(MyB.MyLayers(I).LayerIndx).Name & MyCF1(I)
                     'PRINT NAME
-                    g.DrawString(sT, MyFont, myB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(sT, MyFont).Width)), CInt(MyHeight))
+                    g.DrawString(sT, MyFont, myB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(sT, MyFont).Width)), MyHeight)
                     MyHeight = MyHeight + textI
                     ' Per-layer property text is drawn inside the column only when
                     ' CustomSoilLineTablePosition is negative.
                     If Show_Soil_CF And DS.CustomSoilLineTablePosition < 0 Then
                         If MyCname1(I) <> "" Then
-                            g.DrawString(MyCname1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyCname1(I), MyFontC).Width)), CInt(MyHeight))
+                            g.DrawString(MyCname1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyCname1(I), MyFontC).Width)), MyHeight)
                             MyHeight = MyHeight + sumCFI
                         End If
 
                         If MyC2(I) > 0 Then
                             'PRINT C
-                            g.DrawString(MyC1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyC1(I), MyFontC).Width)), CInt(MyHeight))
+                            g.DrawString(MyC1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyC1(I), MyFontC).Width)), MyHeight)
                             MyHeight = MyHeight + sumCFI
                         End If
                         If MyPhi2(I) > 0 Then
                             'PRINT phi-----------
-                            g.DrawString(Myphi1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(Myphi1(I), MyFontC).Width)), CInt(MyHeight))
+                            g.DrawString(Myphi1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(Myphi1(I), MyFontC).Width)), MyHeight)
                             MyHeight = MyHeight + sumCFI
                         End If
                         ' An unset entry compares equal to "" in VB, so layers without a bond
                         ' value skip this row.
                         If MyQ1(I) <> "" Then
                             'PRINT q-----------
-                            g.DrawString(MyQ1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyQ1(I), MyFontC).Width)), CInt(MyHeight))
+                            g.DrawString(MyQ1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyQ1(I), MyFontC).Width)), MyHeight)
                             MyHeight = MyHeight + sumCFI
                         End If
 
                         If DS.Stages(MyN).HelicalSettings.PerformSettlementAnalysis Then
                             'ELASTIC PARAMETERS
-                            g.DrawString(MyE1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyE1(I), MyFontC).Width)), CInt(MyHeight))
+                            g.DrawString(MyE1(I), MyFontC, MyB2, CSng(xc + LineX1 / 2 - 0.5 * (g.MeasureString(MyE1(I), MyFontC).Width)), MyHeight)
                             MyHeight = MyHeight + 2 * sumCFI
                         End If
                     End If
