@@ -186,37 +186,31 @@ Module MOD_SoilEquationList
             ' Literals 1 to 8 equal the SoilFrictionSPT_ constants, so the order is by id, not by
             ' declaration: Peck (4) comes before PILOT (5), and Kullhawy_Mayne (7) comes before
             ' Sabatini (8). The PI methods follow in lower, average, upper order.
-            Dim A = New List(Of Integer) From {1, 2, 3, 4, 5, 6, 7, 8, SoilFrictionPI_LowerBound, SoilFrictionPI_Average, SoilFrictionPI_UpperBound}
-            Return A
+            Return New List(Of Integer) From {1, 2, 3, 4, 5, 6, 7, 8, SoilFrictionPI_LowerBound, SoilFrictionPI_Average, SoilFrictionPI_UpperBound}
         End Function
         Public Shared Function ReturnListOfe50equations() As List(Of Integer)
-            Dim A = New List(Of Integer) From {e50_Clays_Reese}
-            Return A
+            Return New List(Of Integer) From {e50_Clays_Reese}
         End Function
         Public Shared Function ReturnListOfeKreeseEquations() As List(Of Integer)
-            Dim A = New List(Of Integer) From {kReese_Sands, kReese_Sands_DR}
-            Return A
+            Return New List(Of Integer) From {kReese_Sands, kReese_Sands_DR}
         End Function
         Public Shared Function ReturnListOfOCREquations() As List(Of Integer)
-            Dim A = New List(Of Integer) From {OCR_FHWA_GEC10_LRFD}
-            Return A
+            Return New List(Of Integer) From {OCR_FHWA_GEC10_LRFD}
         End Function
         Public Shared Function ReturnListOfElasticityEquations() As List(Of Integer)
             ' The order here is the order of ReturnListOfElasticityEquationsDescribe, so
             ' reordering one reorders the other.
-            Dim A = New List(Of Integer) From {E_DeepEX_Standard_Approach, E_Randolph_1981,
+            Return New List(Of Integer) From {E_DeepEX_Standard_Approach, E_Randolph_1981,
                                                 E_BowlesSandAndGravel1_1981, E_BowlesSandAndGravel2_1981, E_BowlesSiltySand_1981, E_AASHTO_LRFD8th}
-            Return A
         End Function
         Public Shared Function ReturnListOfBondEquations() As List(Of Integer)
-            Dim A = New List(Of Integer) From {BOND_FHWA_2003_GRAVITY_ANCHORS,
+            Return New List(Of Integer) From {BOND_FHWA_2003_GRAVITY_ANCHORS,
                                                 BOND_BUSTAMANTE_GRAVITY_ANCHORS,
                                                 BOND_BUSTAMANTE_PRESSURE_GROUTED,
                                                 BOND_XP_94_240_GRAVITY_ANCHORS,
                                                 BOND_XP_94_240_PRESSURE_ANCHORS,
                                                 BOND_France62_GRAVITY_ANCHORS,
                                                 BOND_France62_PRESSURE_ANCHORS}
-            Return A
         End Function
         Public Shared Function ReturnListOfFrictionEquationsDescribe() As List(Of String)
             Dim A = New List(Of String)

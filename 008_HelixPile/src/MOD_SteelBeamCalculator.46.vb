@@ -161,9 +161,8 @@ Partial Module MOD_SteelBeamCalculator
             End If
 
             ' Resistance is the critical stress times the clear web area tw (D - 2 tf).
-            Dim V_buckling As Double = CRITICAL_SHEAR_BUCKLINGSTRESS * S.tw * (S.D - 2 * S.tf)
+            Return CRITICAL_SHEAR_BUCKLINGSTRESS * S.tw * (S.D - 2 * S.tf)
 
-            Return V_buckling
 
         End Function
 

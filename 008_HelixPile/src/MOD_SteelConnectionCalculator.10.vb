@@ -390,8 +390,7 @@ Partial Module MOD_SteelConnectionCalculator
                 Dim newL As Double = L * CU.Dx
                 Return newweld * AKSI_CAR * newL * (1 / CU.F)
             Else
-                Dim w As Double = tWeld * AKSI_CAR * L
-                Return w
+                Return tWeld * AKSI_CAR * L
             End If
         End Function
 

@@ -80,8 +80,7 @@ Partial Module MOD_SteelConnectionInstance
             ' The counter is incremented before the tag is formatted. With the counter at 4, the
             ' tag returned is "STLCONNECT_5".
             NextItemTagCounter += 1
-            Dim NewTAG = "STLCONNECT_" & NextItemTagCounter
-            Return NewTAG
+            Return "STLCONNECT_" & NextItemTagCounter
         End Function
         ''' <summary>
         ''' Weld and stiffener lists are rebuilt through CloneList, while ConnectorBeam is assigned

@@ -197,8 +197,7 @@ Module MOD_StoneColumn
                     ' Area replacement ratio, column area over D times S. With the defaults D = 3
                     ' and S = 10 it is 7.069 / 30 = 0.236. A zero S is overwritten with D and
                     ' kept, which gives pi / 4 = 0.785.
-                    Dim K As Double = M / (D * S)
-                    Return K
+                    Return M / (D * S)
 
                 Case Strength_ModeUserPercent
                     Return Me.UserPercentStrength / 100.0

@@ -102,8 +102,7 @@ Partial Module MOD_Supports
         End If
         ' Half of the factored net line load over the span. For example, E=4, WD=3, WL=2, FS
         ' 1.2/1.6 and uBottom=1 give 4*(3.6+3.2-1)/2 = 11.6.
-        Dim Qfd As Double = E * (FS_DeadLoad * WD + FS_LiveLoad * WL - MySP.uBottom(MyN)) / 2
-        Return Qfd
+        Return E * (FS_DeadLoad * WD + FS_LiveLoad * WL - MySP.uBottom(MyN)) / 2
     End Function
     Public Function SlabSupportVerticalReaction(ByRef MySP As Support, ByRef MyN As Integer, ByRef FS_DeadLoad As Double, ByRef FS_LiveLoad As Double, ByRef MyI As ProjectInformation, ByRef FS_Uplift As Double, ByRef P3 As Project3D_Deep) As Double
         On Error Resume Next
@@ -116,8 +115,7 @@ Partial Module MOD_Supports
             E = MySP.LuV 'custom unbraced length
         End If
         ' Same as the other overload, except that the uplift uBottom is also scaled by FS_Uplift.
-        Dim Qfd As Double = E * (FS_DeadLoad * WD + FS_LiveLoad * WL - MySP.uBottom(MyN) * FS_Uplift) / 2
-        Return Qfd
+        Return E * (FS_DeadLoad * WD + FS_LiveLoad * WL - MySP.uBottom(MyN) * FS_Uplift) / 2
     End Function
 
     Public Sub SlabSupportFactoredMomentsShears(ByRef SP As Support, ByRef MyN As Integer, ByRef SLB As ConcreteSection, ByRef FSLive As Double, ByRef FSdead As Double, ByRef MyI As ProjectInformation, ByRef Slabs() As ConcreteSection, ByRef Concrete() As StructuralMaterial)

@@ -324,8 +324,7 @@ Module MOD_TexasDotPiles
                 ' Limestone and chalk have no tip curve of their own and use the TxDOT rock tip
                 ' curve.
                 Case Else
-                    Dim SuperReturn As Double = PointBearingHighNvals(InchesPer100BPF, conv, MyXML)
-                    Return SuperReturn
+                    Return PointBearingHighNvals(InchesPer100BPF, conv, MyXML)
             End Select
 
         End Function

@@ -359,8 +359,7 @@ Partial Module MOD_Wales3D
             Dim OneDeadEnd As List(Of NODE) = GetStartEndNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, W3, False)
             Dim OneOpposite As List(Of NODE) = GetStartEndNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, W3, True)
             If OneOpposite.Count > 1 Then
-                Dim dist0 As Double = Node_DistancePlan(OneOpposite(0), OneDeadEnd(0))
-                Return dist0
+                Return Node_DistancePlan(OneOpposite(0), OneDeadEnd(0))
             Else
                 Return 0
             End If
@@ -370,8 +369,7 @@ Partial Module MOD_Wales3D
             Dim OneDeadEnd As List(Of NODE) = GetStartEndNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, W3, False)
             Dim OneOpposite As List(Of NODE) = GetStartEndNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, W3, True)
             If OneOpposite.Count > 1 Then
-                Dim dist1 As Double = Node_DistancePlan(OneOpposite(1), OneDeadEnd(1))
-                Return dist1
+                Return Node_DistancePlan(OneOpposite(1), OneDeadEnd(1))
             Else
                 Return 0
             End If

@@ -395,9 +395,8 @@ Partial Module MOD_Wales3D
             Dim p1 As New CalnotoCad.sVertexType(N1.X, N1.Y, 0)
             Dim p2 As New CalnotoCad.sVertexType(N2.X, N2.Y, 0)
 
-            Dim L As Double = p1.distanceToVertex(p2) - LpinOffsetStart - LpinOffsetEnd
+            Return p1.distanceToVertex(p2) - LpinOffsetStart - LpinOffsetEnd
 
-            Return L
 
         End Function
         ''' <summary>

@@ -2595,9 +2595,8 @@ Module MOD_WaterFlowNet
             ' Safety, guard divide-by-zero
             If minKy <= kFloor Then minKy = kFloor
 
-            Dim ratio As Double = maxKy / minKy
+            Return maxKy / minKy
 
-            Return ratio
         End Function
 
         ' Adjust steady state detection parameters based on permeability ratio

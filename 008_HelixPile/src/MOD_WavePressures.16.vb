@@ -191,8 +191,7 @@ Partial Module MOD_WavePressures
 
             ' ^ binds tighter than /, so only the sinh term is raised to 1.35. The Min keeps scour
             ' depth from exceeding Hdesign.
-            Dim term3 As Double = Math.Min(term1 / sinh(term2) ^ 1.35, Hdesign)
-            Return term3
+            Return Math.Min(term1 / sinh(term2) ^ 1.35, Hdesign)
         End Function
         Public Shared Function ScourDepthSinglePile_ASCE722(ByRef dPILE As Double, IsSquare As Double) As Double
             ' IsSquare is a Double, so any nonzero value takes the 1.4·dPILE branch and zero gives

@@ -97,9 +97,8 @@ Partial Module MODsoils
         Dim A1 As Double = (N / (12.2 + 20.3 * SVE1 / SVE2)) ^ 0.34
         A1 = Math.Atan(A1)
         If Not IsRad Then A1 *= 57.29577951308232 'TO DEGREES
-        Dim y = A1
+        Return A1
 
-        Return y
     End Function
     Public Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInformation, ByRef IsRad As Boolean, ByRef MyXL As MyXML_Result) As Double
         'BASE VALUE OF SVE FOR A DATA SET OF SANDY SOILS IN PENN DOT (CPT TESTS)
@@ -120,8 +119,7 @@ Partial Module MODsoils
         End With
 
         If Not IsRad Then A1 *= 57.29577951308232 'TO DEGREES
-        Dim y = A1
-        Return y
+        Return A1
     End Function
 
     'KULLHAWY & CHEN (2007 METhOD)

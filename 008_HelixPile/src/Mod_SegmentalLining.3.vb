@@ -316,8 +316,7 @@ Partial Module MOD_SegmentalLining
             ' The inner radius is taken from the outer radius, whatever RADIUS_TYPE r was given
             ' in.
             Dim ri As Double = RO - T * MyI.ConvDX
-            Dim V As Double = 0.5 * THETAR * (RO ^ 2 - ri ^ 2) * gCONC * width * MyI.ConvDX
-            Return V
+            Return 0.5 * THETAR * (RO ^ 2 - ri ^ 2) * gCONC * width * MyI.ConvDX
 
 
         End Function

@@ -113,32 +113,27 @@ Friend Class encapSupport
             Case MOD_Supports.SupportType.Tieback
                 Dim thisTieback As MOD_Tiebacks.Tieback
                 thisTieback = parentDS.arrayRefs.rTiebacks(thisSupport.Index)
-                Dim dX As Double = parentDS.convDXtoBig(thisTieback.Dfix)
-                Return dX
+                Return parentDS.convDXtoBig(thisTieback.Dfix)
             'struts dirette
             Case MOD_Supports.SupportType.Strut, MOD_Supports.Raker, MOD_Supports.WaleSupport
                 Select Case thisSupport.StrutSectionType
                     Case MOD_Supports.StrutHydraulic
                         Dim thisStrut As MOD_HydraulicStruts.HydraulicStrut
                         thisStrut = parentDS.arrayRefs.rHydraulicStruts(thisSupport.Index)
-                        Dim dX As Double = parentDS.convDXtoBig(thisStrut.MainStrutSection.BM.D)
-                        Return dX
+                        Return parentDS.convDXtoBig(thisStrut.MainStrutSection.BM.D)
                     Case MOD_Supports.StrutSteel
                         Dim thisStrut As MOD_Struts.Strut
                         thisStrut = parentDS.arrayRefs.rStruts(thisSupport.Index)
-                        Dim dX As Double = parentDS.convDXtoBig(thisStrut.BM.D)
-                        Return dX
+                        Return parentDS.convDXtoBig(thisStrut.BM.D)
                     Case MOD_Supports.StrutTimber
                         Dim thisStrut As MOD_TimberSections.TimberSection
                         thisStrut = parentDS.arrayRefs.rTimberStruts(thisSupport.Index)
-                        Dim dX As Double = parentDS.convDXtoBig(thisStrut.D)
-                        Return dX
+                        Return parentDS.convDXtoBig(thisStrut.D)
                 End Select
             Case MOD_Supports.SupportType.Slab
                 Dim thisSlab As MOD_ConcreteSections.ConcreteSection
                 thisSlab = parentDS.arrayRefs.rSlabs(thisSupport.Index)
-                Dim dX As Double = parentDS.convDXtoBig(thisSlab.H)
-                Return dX
+                Return parentDS.convDXtoBig(thisSlab.H)
             Case MOD_Supports.Fixed
             Case MOD_Supports.Spring
             Case Else
