@@ -183,10 +183,12 @@ Module MOD_SoilEquationList
             ReturnListOfElasticityEquationsDescribe = A
         End Function
         Public Shared Function ReturnListOfFrictionEquations() As List(Of Integer)
-            ' Literals 1 to 8 equal the SoilFrictionSPT_ constants, so the order is by id, not by
+            ' The SoilFrictionSPT_ constants (1 to 8) come in order by id, not by
             ' declaration: Peck (4) comes before PILOT (5), and Kullhawy_Mayne (7) comes before
             ' Sabatini (8). The PI methods follow in lower, average, upper order.
-            Return New List(Of Integer) From {1, 2, 3, 4, 5, 6, 7, 8, SoilFrictionPI_LowerBound, SoilFrictionPI_Average, SoilFrictionPI_UpperBound}
+            Return New List(Of Integer) From {SoilFrictionSPT_Parry_1977, SoilFrictionSPT_Ftc, SoilFrictionSPT_Kullhawy_Chen2007, SoilFrictionSPT_Peck,
+                                              SoilFrictionSPT_PILOT, SoilFrictionSPT_CLAYS_Parry_1977, SoilFrictionSPT_Kullhawy_Mayne1990, SoilFrictionSPT_Sabatini_2002,
+                                              SoilFrictionPI_LowerBound, SoilFrictionPI_Average, SoilFrictionPI_UpperBound}
         End Function
         Public Shared Function ReturnListOfe50equations() As List(Of Integer)
             Return New List(Of Integer) From {e50_Clays_Reese}

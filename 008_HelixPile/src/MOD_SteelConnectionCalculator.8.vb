@@ -559,7 +559,7 @@ Partial Module MOD_SteelConnectionCalculator
             Dim bearLimit1, bearLimit2 As Double
 
             'setup
-            Dim BAF As Double = 3.141592653589793 * MyBoltD ^ 2 / 4 'area of one bolt-ASD
+            Dim BAF As Double = PI * MyBoltD ^ 2 / 4 'area of one bolt-ASD
 
             'Tension bolt stress-setup
             'Page 4-121-chapter 4-design example 4-22- equation 4-23

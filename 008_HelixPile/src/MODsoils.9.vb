@@ -96,7 +96,7 @@ Partial Module MODsoils
         ' about 49.8 degrees.
         Dim A1 As Double = (N / (12.2 + 20.3 * SVE1 / SVE2)) ^ 0.34
         A1 = Math.Atan(A1)
-        If Not IsRad Then A1 *= 57.29577951308232 'TO DEGREES
+        If Not IsRad Then A1 *= toDEG 'TO DEGREES
         Return A1
 
     End Function
@@ -118,7 +118,7 @@ Partial Module MODsoils
             .Add_ThreeParameterMerge(GREEK_PHI, "SPT.tc", "atan[", "", "", "", "", "a", "1", "0.34", "", ")", "", "", "", Math.Round((A1 * 180) / Math.PI, 2), " degrees (Triaxial compression eq)")
         End With
 
-        If Not IsRad Then A1 *= 57.29577951308232 'TO DEGREES
+        If Not IsRad Then A1 *= toDEG 'TO DEGREES
         Return A1
     End Function
 
@@ -146,7 +146,7 @@ Partial Module MODsoils
     Public Function EstimateFrictionFromSPT_Kullhawy_Mayne_1990(ByRef N60 As Double, ByRef IsRAD As Boolean, ByRef MySVE As Double, ByRef MyXL As MyXML_Result, ByRef PA As Double) As Double
         ' Only the ratio MySVE/PA is used, so both must be in the same units.
         Dim PHI As Double = Math.Atan(N60 / (12.2 + 20.3 * (MySVE / PA))) ^ 0.34
-        If IsRAD = False Then PHI *= 57.29577951308232 'TO DEGREES
+        If IsRAD = False Then PHI *= toDEG 'TO DEGREES
         Dim mystext1 As Double = (12.2 + 20.3 * (MySVE / PA))
         Dim MyText2 As Double = N60 / mystext1
         With MyXL

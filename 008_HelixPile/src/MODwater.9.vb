@@ -104,7 +104,7 @@ Partial Module MODwater
         Pw(0, 0).Y = ySmax
         ' Tangent of the wall inclination, given in degrees. A node at depth d below MyW.Top sits
         ' d * tan(beta) further right. For example, 10 m at 10 degrees gives about 1.76 m.
-        MyBetaWall = System.Math.Tan(MyW.BetaWall * 3.141592653589793 / 180.0#)
+        MyBetaWall = System.Math.Tan(MyW.BetaWall * System.Math.PI / 180.0#)
 
         Dim j As Integer
         Dim xwf As Double
