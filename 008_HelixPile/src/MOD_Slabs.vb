@@ -843,7 +843,7 @@ Module MOD_Slabs
                 mySlabThk = MyI.ConvDX
         End Select
 
-        Dim IsClosed As Double
+        Dim beamRotation As Double
         Dim Ci As NODE
         Dim Cj As NODE
         Dim Dx, Dy As Double
@@ -858,14 +858,14 @@ Module MOD_Slabs
             ' The drawn thickness is ScaleX times the unit factor chosen above. For example, in
             ' English units it is ScaleX times 12/144.
             Dy = Dx * mySlabThk
-            IsClosed = P3.Struts(N).BM.Rotation
+            beamRotation = P3.Struts(N).BM.Rotation
             ' The far end is Lfree projected by the plan angle and by the cosine of the support
             ' angle. For example, Lfree 10, THETArad PI/2 and Angle 0 give Cj = (Xcoord, Ycoord +
             ' 10).
             Cj.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180)
             Cj.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180)
             Dim pen1 As New SolidBrush(Color.FromArgb(125, Color.LightGray))
-            DrawPlan_ConcreteBeam(g, MySlab, Xo, Yo, MyG, Dx, Dy, Ci, Cj, IsClosed, 0.0#, False, 0.0#, 0.0#, MyPath, pen1)
+            DrawPlan_ConcreteBeam(g, MySlab, Xo, Yo, MyG, Dx, Dy, Ci, Cj, beamRotation, 0.0#, False, 0.0#, 0.0#, MyPath, pen1)
         End If
 
 

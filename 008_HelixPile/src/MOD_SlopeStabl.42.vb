@@ -225,7 +225,7 @@ Partial Module MOD_SlopeStabl
         End Function
 
 
-        Public Function HasZeroSliceWidths() As List(Of Integer)
+        Public Function ZeroWidthSliceIndices() As List(Of Integer)
             Dim zInt As New List(Of Integer)
             ' Unlike the sums, there is no Nothing check here, so Slices must be set.
             For i As Integer = 0 To Me.Slices.GetUpperBound(0)

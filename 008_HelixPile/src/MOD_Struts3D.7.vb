@@ -648,18 +648,18 @@ Partial Module MOD_Struts3D
         Public Sub SetMaxMinStressChecks()
 
             Dim stMAX, stMAX_STR, stMAX_GEO As Double
-            Dim IsMAX As Integer = 0
+            Dim iStageMax As Integer = 0
             Dim I As Integer
             For I = 0 To Me.IsActive.GetUpperBound(0)
                 ' The comparison is strict, so on equal stress checks the earlier stage is kept.
                 ' If all checks are 0 or less, stage 0 is reported.
-                If Me.MySupport.StressCheck(I) > stMAX Then IsMAX = I
+                If Me.MySupport.StressCheck(I) > stMAX Then iStageMax = I
                 stMAX = Math.Max(Me.MySupport.StressCheck(I), stMAX)
                 stMAX_STR = Math.Max(Me.MySupport.StressCheckSTR(I), stMAX_STR)
                 stMAX_GEO = Math.Max(Me.MySupport.StressCheckSTR(I), stMAX_GEO)
             Next
 
-            Me.MySupport.iSTmaxCHK = IsMAX
+            Me.MySupport.iSTmaxCHK = iStageMax
             Me.MySupport.StressCheckMax = stMAX
             Me.MySupport.StressCheckMaxSTR = stMAX_STR
             Me.MySupport.StressCheckMaxGEO = stMAX_GEO

@@ -285,13 +285,13 @@ Partial Module MOD_SubwayAlignment
 
 
                     If NodesInFirstNodeRange2_List(n)(1) > NodesInFirstNodeRange2_List(n1)(1) Then
-                        Dim dsdsdsd As New List(Of Double)
-                        dsdsdsd.Add(NodesInFirstNodeRange2_List(n)(0))
-                        dsdsdsd.Add(NodesInFirstNodeRange2_List(n)(1))
-                        dsdsdsd.Add(NodesInFirstNodeRange2_List(n)(2))
-                        dsdsdsd.Add(NodesInFirstNodeRange2_List(n)(3))
+                        Dim swapEntry As New List(Of Double)
+                        swapEntry.Add(NodesInFirstNodeRange2_List(n)(0))
+                        swapEntry.Add(NodesInFirstNodeRange2_List(n)(1))
+                        swapEntry.Add(NodesInFirstNodeRange2_List(n)(2))
+                        swapEntry.Add(NodesInFirstNodeRange2_List(n)(3))
                         NodesInFirstNodeRange2_List(n) = NodesInFirstNodeRange2_List(n1)
-                        NodesInFirstNodeRange2_List(n1) = dsdsdsd
+                        NodesInFirstNodeRange2_List(n1) = swapEntry
                     End If
                 Next
             Next

@@ -267,7 +267,7 @@ Partial Module MOD_SubwayAlignment
                     Dim Alignmentkindex As New List(Of SubwayAlignment)
 
                     Dim Aligmentkiodicies As New List(Of Integer)
-                    Dim testingparameterkj As Integer = 0
+                    Dim finishingIndex As Integer = 0
                     Dim stationindex As New List(Of Integer)
                     Dim onetrackdone As Boolean = True
                     Dim Atripback As Boolean = True
@@ -302,24 +302,24 @@ Partial Module MOD_SubwayAlignment
 
 
                         multipartline.Add(tempcounterparts(i).ST(0).PointOfRef)
-                        ' stationindex, Aligmentkiodicies and testingparameterkj are declared
+                        ' stationindex, Aligmentkiodicies and finishingIndex are declared
                         ' outside the attempt loop and carry over between attempts. multipartline
                         ' and jlk start empty each time. After this first call, at most 200 more
                         ' follow.
-                        onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, testingparameterkj, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
+                        onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
                         Dim countplz As Integer = 0
 
                         While onetrackdone
 
                             countplz += 1
-                            onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, testingparameterkj, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
+                            onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
 
                             If countplz >= 200 Then
                                 onetrackdone = False
                             End If
 
                         End While
-                        Aligmentkiodicies.Add(testingparameterkj)
+                        Aligmentkiodicies.Add(finishingIndex)
 
 
                         ' A traced path is kept only when it has more than two points and ends
