@@ -6,10 +6,6 @@ Module MOD_SoilEquationList
     ''' six-digit file name.
     ''' </summary>
     Public Class SoilEquationReferenceList
-        ''' <summary>
-        ''' Ids 1 to 8 are repeated as literals in ReturnListOfFrictionEquations, so renumbering
-        ''' them changes that list too.
-        ''' </summary>
         Public Const SoilFrictionSPT_Parry_1977 As Integer = 1
         Public Const SoilFrictionSPT_Ftc As Integer = 2
         Public Const SoilFrictionSPT_Kullhawy_Chen2007 As Integer = 3
