@@ -393,7 +393,7 @@ Partial Public Class DeepCommandCenters
         Dim Lindex2 As Integer = LayerIndexAtEL(B, EL2)
         ' The soil found at EL2 is captured before any insertion. The piece split off at EL2
         ' therefore keeps the soil originally there.
-        Dim istiposoil As Integer = B.MyLayers(Lindex2).LayerIndx
+        Dim soilIndexAtEL2 As Integer = B.MyLayers(Lindex2).LayerIndx
 
         ' The loop repeats until layer boundaries sit exactly, to 3 decimals, at both EL1 and EL2.
         ' Each insertion is followed by a new scan, because indices shift.
@@ -423,7 +423,7 @@ Partial Public Class DeepCommandCenters
                 Exit While
             Else
                 Dim istypos2 As Integer = B.MyLayers(Lindex2).LayerIndx
-                B.BoringInsertLayer(Lindex2, EL2, istiposoil)
+                B.BoringInsertLayer(Lindex2, EL2, soilIndexAtEL2)
             End If
         End While
     End Sub

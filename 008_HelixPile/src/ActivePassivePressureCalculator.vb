@@ -448,15 +448,15 @@ Partial Module MOD_SlopeActivePassive
                         ' Проверяем, превышает ли давление в точке давление ниже
                         If originalPressures(i) > originalPressures(i + 1) Then
                             ' Понижаем большее значение к значению ниже, смешивая его с
-                            ' уменьшенным нижним значением через коэффициент ParmalESmddingCoeff
+                            ' уменьшенным нижним значением через коэффициент blendCoeff
 
                             Dim subsidenceCoeff As Double = 0.98
                             Dim subsidence As Double = originalPressures(i + 1) * subsidenceCoeff
-                            Dim ParmalESmddingCoeff As Double = 0.3
+                            Dim blendCoeff As Double = 0.3
                             ' Each pass only pulls an excess partly down, so the profile is not
                             ' made strictly monotonic. Example: below 100, here 120: subsidence is
                             ' 98, and the new value is 0.3*98 + 0.7*120 = 113.4.
-                            originalPressures(i) = ParmalESmddingCoeff * subsidence + (1.0 - ParmalESmddingCoeff) * originalPressures(i)
+                            originalPressures(i) = blendCoeff * subsidence + (1.0 - blendCoeff) * originalPressures(i)
 
                         End If
                     End If

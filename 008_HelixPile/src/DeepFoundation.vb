@@ -143,8 +143,8 @@ Public Class Section
     ''' override can replace the caller's dictionary, not only fill it.
     ''' </summary>
     Public Overridable Function GetFiberSectionDeepFEM(ByRef Dict As Dictionary(Of Integer, Integer)) As FEfibersection
-        Dim zalptrompoulo As Double = 0
-        Return New FEfibersection(zalptrompoulo)
+        Dim GJ As Double = 0
+        Return New FEfibersection(GJ)
     End Function
 
 

@@ -629,15 +629,15 @@ Public Class FEM_Plotter
                 LineToLineIntersec(Nk, Nk1, Ni, Ni1, Cij, Dij, xp, yp)
                 Return True
             Else
-                Dim Xaxon As Double
+                Dim edgeSlope As Double
                 Dim Cij1 As Double
                 ' Slope of edge i–k, then the intercept of the parallel line through the crossing
                 ' point on edge k–j.
-                Xaxon = (Ni1 - Nk1) / (Ni - Nk)
+                edgeSlope = (Ni1 - Nk1) / (Ni - Nk)
                 Cij1 = -(Ni1 - Nk1) / (Ni - Nk) * (Nk - Aij * Nk + Aij * Nj) + Nk1 - Aij * Nk1 + Aij * Nj1
-                LineToLineIntersec(Ni, Ni1, Nj, Nj1, Xaxon, Cij1, xp, yp)
-                LineToLineIntersec(Nj, Nj1, Nk, Nk1, Xaxon, Cij1, xp, yp)
-                LineToLineIntersec(Nk, Nk1, Ni, Ni1, Xaxon, Cij1, xp, yp)
+                LineToLineIntersec(Ni, Ni1, Nj, Nj1, edgeSlope, Cij1, xp, yp)
+                LineToLineIntersec(Nj, Nj1, Nk, Nk1, edgeSlope, Cij1, xp, yp)
+                LineToLineIntersec(Nk, Nk1, Ni, Ni1, edgeSlope, Cij1, xp, yp)
                 Return True
             End If
         ElseIf Uj = Uk Then
@@ -662,13 +662,13 @@ Public Class FEM_Plotter
                 LineToLineIntersec(Nk, Nk1, Ni, Ni1, Cij, Dijx, xp, yp)
                 Return True
             Else
-                Dim Xaxon As Double
+                Dim edgeSlope As Double
                 Dim Cij2 As Double
-                Xaxon = (Nj1 - Nk1) / (Nj - Nk)
+                edgeSlope = (Nj1 - Nk1) / (Nj - Nk)
                 Cij2 = -(Nj1 - Nk1) / (Nj - Nk) * (Nk - Bij * Nk + Bij * Ni) + Nk1 - Bij * Nk1 + Bij * Ni1
-                LineToLineIntersec(Ni, Ni1, Nj, Nj1, Xaxon, Cij2, xp, yp)
-                LineToLineIntersec(Nj, Nj1, Nk, Nk1, Xaxon, Cij2, xp, yp)
-                LineToLineIntersec(Nk, Nk1, Ni, Ni1, Xaxon, Cij2, xp, yp)
+                LineToLineIntersec(Ni, Ni1, Nj, Nj1, edgeSlope, Cij2, xp, yp)
+                LineToLineIntersec(Nj, Nj1, Nk, Nk1, edgeSlope, Cij2, xp, yp)
+                LineToLineIntersec(Nk, Nk1, Ni, Ni1, edgeSlope, Cij2, xp, yp)
                 Return True
             End If
         Else

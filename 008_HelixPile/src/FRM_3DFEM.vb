@@ -370,7 +370,7 @@ Public Class FRM_3DFEM
         Dim pname As String = ""
         Dim cmin As Double = Nothing
         Dim cmax As Double = Nothing
-        Dim Rnbelts As Boolean = Nothing
+        Dim reverseBar As Boolean = Nothing
         Dim tstg As Boolean = Nothing
 
         'Parts rendered in 2D after this line
@@ -383,10 +383,10 @@ Public Class FRM_3DFEM
         GL.Ortho(0, glcontrol1.Width, 0, glcontrol1.Height, -1, 1) ' bottom-left corner 
 
         If renderPost = True Then
-            Project3D.systematic3d.getColorBarVars(TBC_Stages.SelectedIndex, pname, cmin, cmax, Rnbelts, tstg)
+            Project3D.systematic3d.getColorBarVars(TBC_Stages.SelectedIndex, pname, cmin, cmax, reverseBar, tstg)
             If tstg = True Then
                 colorbar = New colorbarGraphics3d(Arial14, pname, cmin, cmax, CSng(0.05 * glcontrol1.Width), CSng(0.05 * glcontrol1.Width), 80, 180)
-                colorbar.reversebarvalues = Rnbelts
+                colorbar.reversebarvalues = reverseBar
                 Me.colorbar.renderColorbar()
             End If
         End If
@@ -418,13 +418,13 @@ Public Class FRM_3DFEM
         Dim pname As String = ""
         Dim cmin As Double = Nothing
         Dim cmax As Double = Nothing
-        Dim Rnbelts As Boolean = Nothing
+        Dim reverseBar As Boolean = Nothing
         Dim tstg As Boolean = Nothing
 
-        Project3D.systematic3d.getColorBarVars(MyN, pname, cmin, cmax, Rnbelts, tstg)
+        Project3D.systematic3d.getColorBarVars(MyN, pname, cmin, cmax, reverseBar, tstg)
         If tstg = True Then
             colorbar = New colorbarGraphics3d(Arial14, pname, cmin, cmax, 0.05 * g.Width, 0.05 * g.Width, 80, 180)
-            colorbar.reversebarvalues = Rnbelts
+            colorbar.reversebarvalues = reverseBar
             colorbar.renderColorbar()
         End If
 

@@ -822,7 +822,7 @@ Public Class FRM_AI_CHAT
 
         ' 1 / fitness is computed before the range check. A fitness of 0 gives Infinity here, but
         ' the check below keeps it from being used.
-        Dim Keyinvers As Double = 1 / fitness
+        Dim strengthFactor As Double = 1 / fitness
 
         ' Fitness in [0.9, 1.08], or at most 0, leaves the strengths unchanged. Fitness 1.2 scales
         ' them by 1/1.2 ≈ 0.833.
@@ -831,9 +831,9 @@ Public Class FRM_AI_CHAT
             ' 0.05 × 0.2 / 0.8) = 0.9875, which gives about 1.646. Fitness 0.85 gets only the
             ' plain inverse, 1.176.
             If fitness < 0.8 Then
-                Keyinvers = Keyinvers * (1 - 0.05 * (0.8 - fitness) / 0.8)
+                strengthFactor = strengthFactor * (1 - 0.05 * (0.8 - fitness) / 0.8)
             End If
-            s.AdjustStrengthParameters(Keyinvers)
+            s.AdjustStrengthParameters(strengthFactor)
         End If
 
     End Sub

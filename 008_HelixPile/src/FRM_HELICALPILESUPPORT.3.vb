@@ -208,11 +208,11 @@ Partial Public Class FRM_HelicalPileSupport
     Friend Sub InitiateDataGrid()
         enableChanges = False
 
-        Dim Itakei As Integer()
+        Dim rowSectionIndex As Integer()
 
         ' Sections are captured as list positions, so after the rebuild each row shows whatever
         ' section now sits at its old position.
-        Itakei = getIdonChangedNames(DataGridView1)
+        rowSectionIndex = getIdonChangedNames(DataGridView1)
 
         For I = 1 To DataGridView1.Rows.Count
             DataGridView1.Rows(I - 1).Cells(2).Value = "Edit"
@@ -225,8 +225,8 @@ Partial Public Class FRM_HelicalPileSupport
 
         For I = 1 To DataGridView1.Rows.Count
             ' Rows that had no section get the first section in the list.
-            If Itakei(I) <> -1 Then
-                DataGridView1(1, I - 1).Value = DGV_Section.Items(Itakei(I))
+            If rowSectionIndex(I) <> -1 Then
+                DataGridView1(1, I - 1).Value = DGV_Section.Items(rowSectionIndex(I))
             Else
                 DataGridView1(1, I - 1).Value = DGV_Section.Items(0)
             End If
@@ -237,12 +237,12 @@ Partial Public Class FRM_HelicalPileSupport
         For I = 1 To DataGridView1.Rows.Count
             ' The first row, an empty row or a row that had no section can never be tapered, so
             ' its checkbox is cleared and locked.
-            If DataGridView1.Rows(I - 1).Cells(1).Value = "" Or I - 1 = 0 Or Itakei(I) = -1 Then
+            If DataGridView1.Rows(I - 1).Cells(1).Value = "" Or I - 1 = 0 Or rowSectionIndex(I) = -1 Then
                 DataGridView1(3, I - 1).Value = False 'Ensure false
                 DataGridView1(3, I - 1).ReadOnly = True ' Ensure False
-            ElseIf (MOD_3D_Project.NonHelicalSections(Itakei(I)).SectionType = 3 And MOD_3D_Project.NonHelicalSections(Itakei(I - 1)).SectionType = 3) Then
+            ElseIf (MOD_3D_Project.NonHelicalSections(rowSectionIndex(I)).SectionType = 3 And MOD_3D_Project.NonHelicalSections(rowSectionIndex(I - 1)).SectionType = 3) Then
                 DataGridView1(3, I - 1).ReadOnly = False 'Activate Checkbox
-            ElseIf (MOD_3D_Project.NonHelicalSections(Itakei(I)).SectionType = 4 And MOD_3D_Project.NonHelicalSections(Itakei(I - 1)).SectionType = 4) Then
+            ElseIf (MOD_3D_Project.NonHelicalSections(rowSectionIndex(I)).SectionType = 4 And MOD_3D_Project.NonHelicalSections(rowSectionIndex(I - 1)).SectionType = 4) Then
                 DataGridView1(3, I - 1).ReadOnly = False 'Activate Checkbox
             Else
                 DataGridView1(3, I - 1).Value = False 'Ensure false

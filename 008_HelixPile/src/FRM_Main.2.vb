@@ -501,9 +501,9 @@ Partial Public Class FRM_Main
             Dim DestFile As String
             If FileList IsNot Nothing Then
                 For Each SourceFIle In FileList
-                    Dim Bcklsh As Integer
-                    Bcklsh = SourceFIle.LastIndexOf(IO.Path.DirectorySeparatorChar)
-                    DestFile = My3jgraphicsDir & SourceFIle.Substring(Bcklsh + 1, SourceFIle.Length - Bcklsh - 1)
+                    Dim lastSeparatorIndex As Integer
+                    lastSeparatorIndex = SourceFIle.LastIndexOf(IO.Path.DirectorySeparatorChar)
+                    DestFile = My3jgraphicsDir & SourceFIle.Substring(lastSeparatorIndex + 1, SourceFIle.Length - lastSeparatorIndex - 1)
                     ' Files already in the destination are never overwritten. Any error ends the
                     ' copy silently and leaves the remaining files uncopied.
                     If My.Computer.FileSystem.FileExists(DestFile) = False Then

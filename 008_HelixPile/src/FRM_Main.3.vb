@@ -482,11 +482,11 @@ Partial Public Class FRM_Main
 
                 OpenFileDialog1.ShowDialog()
             Case 2
-                Dim Srerfg = "http://www.pilesupport.example/en/helical-pile-knowledge-base"
+                Dim helpUrl = "http://www.pilesupport.example/en/helical-pile-knowledge-base"
                 If VersionNonHelical Then
-                    Srerfg = "http://www.pilesupport.example/en/pile-load-tests"
+                    helpUrl = "http://www.pilesupport.example/en/pile-load-tests"
                 End If
-                System.Diagnostics.Process.Start(Srerfg)
+                System.Diagnostics.Process.Start(helpUrl)
         End Select
 
 

@@ -91,7 +91,7 @@ Class PilegroupSlab
         U(pyraftComp.P.Count) = 100
     End Sub
     Public Sub addraftproperties(ByVal pyraftComp As PYresponse, ByVal F As Footing, ByRef klat As Double)
-        Dim Veles As List(Of Double), totarea As Double
+        Dim nodeAreas As List(Of Double), totarea As Double
         treatasraft = True
         includeraftLatRes = F.PileRaftLateralResMethod <> FooPileRaftResMethod.NoResist
         raftfixedNodes.Clear()
@@ -101,9 +101,9 @@ Class PilegroupSlab
             raftfixedNodes.Add(slabnodes(i).copy)
             raftfixedNodes(i).id = i + slabnodes.Count + 1
         Next
-        Veles = calculateAreas()
-        For i = 0 To Veles.Count - 1
-            totarea += Veles(i)
+        nodeAreas = calculateAreas()
+        For i = 0 To nodeAreas.Count - 1
+            totarea += nodeAreas(i)
         Next
         raftElements.Clear()
         If F.PileRaftLateralResMethod = FooPileRaftResMethod.NoResist Then
@@ -124,7 +124,7 @@ Class PilegroupSlab
                 For z = 0 To pyraftComp.P.GetUpperBound(0)
                     ' The curve is given as pressure, so multiplying by the node's tributary area
                     ' turns it into a force for that node's spring; displacements stay as given.
-                    PyRes.P(z) = pyraftComp.P(z) * Veles(i)
+                    PyRes.P(z) = pyraftComp.P(z) * nodeAreas(i)
                     PyRes.y(z) = pyraftComp.y(z)
                 Next
                 For z = 0 To pyraftComp.P.GetUpperBound(0)
@@ -132,7 +132,7 @@ Class PilegroupSlab
                     ' secant stiffness matches the compression branch but the force reached is
                     ' 1/10000 of it. Example: P 100, y 0.01, area 2 gives +200 at 0.01 and -0.02
                     ' at -0.000001.
-                    Nyres.P(z) = -0.0001 * pyraftComp.P(z) * Veles(i)
+                    Nyres.P(z) = -0.0001 * pyraftComp.P(z) * nodeAreas(i)
                     Nyres.y(z) = -0.0001 * pyraftComp.y(z)
                 Next
                 CopyPYresponseAndMultY(PyRes, raftElements(i).PYresponsep, project3D.GeneralInfo.ConvDX)
@@ -148,7 +148,7 @@ Class PilegroupSlab
 
                 'Chanded Kx as -> Klat * Area /Sqrt(Area)
                 '[Klat/m] * [Area m2] /sqrt(Area m2)
-                raftElements(i).Klater = (klat * Veles(i)) / totarea * Math.Sqrt(4 * totarea / 3.14)
+                raftElements(i).Klater = (klat * nodeAreas(i)) / totarea * Math.Sqrt(4 * totarea / 3.14)
 
                 ' Three materials per node here (vertical, then two lateral). ModelTCL advances
                 ' matid by 3 * slabnodes.Count to match.
@@ -162,11 +162,11 @@ Class PilegroupSlab
                 Nyres.P = New Double(pyraftComp.P.GetUpperBound(0)) {}
                 Nyres.y = New Double(pyraftComp.y.GetUpperBound(0)) {}
                 For z = 0 To pyraftComp.P.GetUpperBound(0)
-                    PyRes.P(z) = pyraftComp.P(z) * Veles(i)
+                    PyRes.P(z) = pyraftComp.P(z) * nodeAreas(i)
                     PyRes.y(z) = pyraftComp.y(z)
                 Next
                 For z = 0 To pyraftComp.P.GetUpperBound(0)
-                    Nyres.P(z) = -0.0001 * pyraftComp.P(z) * Veles(i)
+                    Nyres.P(z) = -0.0001 * pyraftComp.P(z) * nodeAreas(i)
                     Nyres.y(z) = -0.0001 * pyraftComp.y(z)
                 Next
                 CopyPYresponseAndMultY(PyRes, raftElements(i).PYresponsep, project3D.GeneralInfo.ConvDX)
@@ -176,7 +176,7 @@ Class PilegroupSlab
         End If
     End Sub
     Public Sub addraftpropertiesFullPYanalysis(ByRef tempFTC As FootingSettlementCalculator, ByRef F As Footing, ByRef MySoils As List(Of Soil), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByVal qExpCorrectionMethod As Integer, ByRef MyN As Integer)
-        Dim Veles As List(Of Double), totarea As Double
+        Dim nodeAreas As List(Of Double), totarea As Double
         Dim limNo As Integer
         treatasraft = True
         raftfixedNodes.Clear()
@@ -184,7 +184,7 @@ Class PilegroupSlab
             raftfixedNodes.Add(slabnodes(i).copy)
             raftfixedNodes(i).id = i + slabnodes.Count + 1
         Next
-        Veles = calculateAreas()
+        nodeAreas = calculateAreas()
         raftElements.Clear()
         ' limNo is passed to SetPQresponse as the number of nodes to skip.
         limNo = 5 'setting of how many nodes to skip
@@ -208,11 +208,11 @@ Class PilegroupSlab
             Nyres.P = New Double(PyRes.P.GetUpperBound(0)) {}
             Nyres.y = New Double(PyRes.y.GetUpperBound(0)) {}
             For z = 0 To PyRes.P.GetUpperBound(0)
-                PyEleResp.P(z) = PyRes.P(z) * Veles(i)
+                PyEleResp.P(z) = PyRes.P(z) * nodeAreas(i)
                 PyEleResp.y(z) = PyRes.y(z)
             Next
             For z = 0 To PyRes.P.GetUpperBound(0)
-                Nyres.P(z) = -0.0001 * PyRes.P(z) * Veles(i)
+                Nyres.P(z) = -0.0001 * PyRes.P(z) * nodeAreas(i)
                 Nyres.y(z) = -0.0001 * PyRes.y(z)
             Next
             CopyPYresponseAndMultY(PyEleResp, raftElements(i).PYresponsep, project3D.GeneralInfo.ConvDX)
@@ -234,9 +234,9 @@ Class PilegroupSlab
     Public Function calculateAreas()
         Dim x1, x2, x3, x4, y1, y2, y3, y4, vel As Double
         Dim startnod As Integer = slabnodes(0).id - 1
-        Dim Veles As New List(Of Double)
+        Dim nodeAreas As New List(Of Double)
         For i = 0 To slabnodes.Count - 1
-            Veles.Add(0)
+            nodeAreas.Add(0)
         Next
 
         For i = 0 To slabElements.Count - 1
@@ -251,14 +251,14 @@ Class PilegroupSlab
 
             vel = (x1 - x2) * (y1 + y2) / 2 + (x2 - x3) * (y2 + y3) / 2 + (x3 - x4) * (y3 + y4) / 2 +
                  (x4 - x1) * (y4 + y1) / 2
-            Veles(slabElements(i).Node1 - 1 - startnod) += vel / 4
-            Veles(slabElements(i).node2 - 1 - startnod) += vel / 4
-            Veles(slabElements(i).node3 - 1 - startnod) += vel / 4
-            Veles(slabElements(i).node4 - 1 - startnod) += vel / 4
+            nodeAreas(slabElements(i).Node1 - 1 - startnod) += vel / 4
+            nodeAreas(slabElements(i).node2 - 1 - startnod) += vel / 4
+            nodeAreas(slabElements(i).node3 - 1 - startnod) += vel / 4
+            nodeAreas(slabElements(i).node4 - 1 - startnod) += vel / 4
 
         Next
 
-        calculateAreas = Veles
+        calculateAreas = nodeAreas
     End Function
     ''' <summary>
     ''' Same as calculateAreas, but only elements whose centroid lies inside area load ind
@@ -267,9 +267,9 @@ Class PilegroupSlab
     Public Function calculateAreasInRegion(ByRef ind As Integer)
         Dim x1, x2, x3, x4, y1, y2, y3, y4, vel As Double
         Dim startnod As Integer = slabnodes(0).id - 1
-        Dim Veles As New List(Of Double)
+        Dim nodeAreas As New List(Of Double)
         For i = 0 To slabnodes.Count - 1
-            Veles.Add(0)
+            nodeAreas.Add(0)
         Next
 
         For i = 0 To slabElements.Count - 1
@@ -286,15 +286,15 @@ Class PilegroupSlab
 
                 vel = (x1 - x2) * (y1 + y2) / 2 + (x2 - x3) * (y2 + y3) / 2 + (x3 - x4) * (y3 + y4) / 2 +
                      (x4 - x1) * (y4 + y1) / 2
-                Veles(slabElements(i).Node1 - 1 - startnod) += vel / 4
-                Veles(slabElements(i).node2 - 1 - startnod) += vel / 4
-                Veles(slabElements(i).node3 - 1 - startnod) += vel / 4
-                Veles(slabElements(i).node4 - 1 - startnod) += vel / 4
+                nodeAreas(slabElements(i).Node1 - 1 - startnod) += vel / 4
+                nodeAreas(slabElements(i).node2 - 1 - startnod) += vel / 4
+                nodeAreas(slabElements(i).node3 - 1 - startnod) += vel / 4
+                nodeAreas(slabElements(i).node4 - 1 - startnod) += vel / 4
             End If
 
         Next
 
-        calculateAreasInRegion = Veles
+        calculateAreasInRegion = nodeAreas
     End Function
     ''' <summary>
     ''' Grid lines run at both slab edges and at every distinct pile x and y, and each interval is
@@ -726,24 +726,24 @@ Class PilegroupSlab
             End If
         Next
         ' Tributary areas are recomputed here, so loads follow the current mesh.
-        Dim Veles As List(Of Double) = calculateAreas()
+        Dim nodeAreas As List(Of Double) = calculateAreas()
         If IgnorePileCapWeight = False Then
             For i = 0 To slabnodes.Count - 1
                 ' Self weight per node = tributary area * h * g, applied in -z.
-                PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-Veles(i) * h * g) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
+                PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-nodeAreas(i) * h * g) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
             Next
         End If
         Dim zz As Integer
         'slabArealoadS
         For zz = 0 To slabArealoadS.Count - 1
-            Dim Velesinzone As List(Of Double) = calculateAreasInRegion(zz)
+            Dim nodeAreasInRegion As List(Of Double) = calculateAreasInRegion(zz)
             For i = 0 To slabnodes.Count - 1
                 If slabArealoadS(zz).applyOnWholeArea Then
                     ' A whole-area load uses the full tributary area. A partial load uses only the
                     ' area from elements inside the region, and only at nodes inside it.
-                    PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-Veles(i) * slabArealoadS(zz).qz) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
+                    PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-nodeAreas(i) * slabArealoadS(zz).qz) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
                 ElseIf slabArealoadS(zz).isInArea(slabnodes(i).x, slabnodes(i).y) Then
-                    PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-Velesinzone(i) * slabArealoadS(zz).qz) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
+                    PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(0) + " " + CStr(0) + " " + CStr(-nodeAreasInRegion(i) * slabArealoadS(zz).qz) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
                 End If
             Next
         Next
@@ -751,15 +751,15 @@ Class PilegroupSlab
             For i = 0 To slabnodes.Count - 1
                 ' Equivalent static earthquake load per node: area * h * g times ax, ay and az in
                 ' each direction.
-                PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(Veles(i) * h * g * ax) + " " + CStr(Veles(i) * h * g * ay) + " " + CStr(Veles(i) * h * g * az) + " 0 0 0")
+                PrintLine(1, "load " + CStr(slabnodes(i).id) + " " + CStr(nodeAreas(i) * h * g * ax) + " " + CStr(nodeAreas(i) * h * g * ay) + " " + CStr(nodeAreas(i) * h * g * az) + " 0 0 0")
             Next
         End If
     End Sub
     Public Sub MassTCL()
         Dim i As Integer
-        Dim Veles As List(Of Double) = calculateAreas()
+        Dim nodeAreas As List(Of Double) = calculateAreas()
         For i = 0 To slabnodes.Count - 1
-            PrintLine(1, "mass " + CStr(slabnodes(i).id) + " " + CStr(Veles(i) * h * rho) + " " + CStr(Veles(i) * h * rho) + " " + CStr(Veles(i) * h * rho) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
+            PrintLine(1, "mass " + CStr(slabnodes(i).id) + " " + CStr(nodeAreas(i) * h * rho) + " " + CStr(nodeAreas(i) * h * rho) + " " + CStr(nodeAreas(i) * h * rho) + " " + CStr(0) + " " + CStr(0) + " " + CStr(0))
         Next
     End Sub
 

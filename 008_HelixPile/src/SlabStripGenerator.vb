@@ -2226,24 +2226,24 @@ Module MOD_SlabStripGenerator
                 If myBreakSeg(i) And myNodeType(i) > -1 Then myNodeType(i) = -2
             Next
 
-            ' NrenbasAccum counts the connector vertices that follow a vertex without one. That is
+            ' pieceCount counts the connector vertices that follow a vertex without one. That is
             ' the number of separate pieces the walk below must collect.
             Dim ULTIMATE_EXITS As Boolean = False
             If myNodeType(poly.vertex.Count - 1) = -1 Then ULTIMATE_EXITS = True
-            Dim NrenbasAccum As Integer = 0
+            Dim pieceCount As Integer = 0
             For i As Integer = 0 To poly.vertex.Count - 1
-                If ULTIMATE_EXITS And (myNodeType(i) > -1) Then NrenbasAccum += 1
+                If ULTIMATE_EXITS And (myNodeType(i) > -1) Then pieceCount += 1
                 If (myNodeType(i) = -1) Then ULTIMATE_EXITS = True Else ULTIMATE_EXITS = False
             Next
             Dim lengthCharac As Double = 0
             Dim FoundProperPath As Boolean = False
             Dim DistOK As Boolean = False
             Dim polyShort As New sPolylineType
-            Dim NrenbasCounter As Integer = 0
+            Dim piecesFound As Integer = 0
             Dim PathList As New List(Of sPolylineType)
             ' The walk goes round the polygon twice so it can start anywhere. It begins at a
             ' connector followed by a free vertex. It then records projection, the vertices along
-            ' the run, and projection again as one piece, and stops after NrenbasAccum pieces.
+            ' the run, and projection again as one piece, and stops after pieceCount pieces.
             For j As Integer = 0 To poly.vertex.Count * 2
                 Dim jj As Integer = j Mod poly.vertex.Count
                 Dim jjp As Integer = (j + 1) Mod poly.vertex.Count
@@ -2266,8 +2266,8 @@ Module MOD_SlabStripGenerator
                         polyShort.addVertex(poly.vertex(jjp))
                         polyShort.addVertex(myProjPoints(jjp))
                         PathList.Add(polyShort)
-                        NrenbasCounter += 1
-                        If NrenbasCounter >= NrenbasAccum Then
+                        piecesFound += 1
+                        If piecesFound >= pieceCount Then
                             DistOK = True
                             Exit For
                         Else
@@ -2424,9 +2424,9 @@ Module MOD_SlabStripGenerator
 
             Dim ULTIMATE_EXITS As Boolean = False
             If myNodeType(polyInnerKeep.vertex.Count - 1) = -1 Then ULTIMATE_EXITS = True
-            Dim NrenbasAccum As Integer = 0
+            Dim pieceCount As Integer = 0
             For i As Integer = 0 To polyInnerKeep.vertex.Count - 1
-                If ULTIMATE_EXITS And (myNodeType(i) > -1) Then NrenbasAccum += 1
+                If ULTIMATE_EXITS And (myNodeType(i) > -1) Then pieceCount += 1
                 If (myNodeType(i) = -1) Then ULTIMATE_EXITS = True Else ULTIMATE_EXITS = False
             Next
             Dim lengthCharac As Double = 0
@@ -2434,7 +2434,7 @@ Module MOD_SlabStripGenerator
             Dim DistOK As Boolean = False
             'initial path list
             Dim polyShort As New sPolylineType
-            Dim NrenbasCounter As Integer = 0
+            Dim piecesFound As Integer = 0
             Dim PathList As New List(Of sPolylineType)
             For j As Integer = 0 To polyInnerKeep.vertex.Count * 2
                 Dim jj As Integer = j Mod polyInnerKeep.vertex.Count
@@ -2458,8 +2458,8 @@ Module MOD_SlabStripGenerator
                         polyShort.addVertex(polyInnerKeep.vertex(jjp))
                         polyShort.addVertex(myProjPoints(jjp))
                         PathList.Add(polyShort)
-                        NrenbasCounter += 1
-                        If NrenbasCounter >= NrenbasAccum Then
+                        piecesFound += 1
+                        If piecesFound >= pieceCount Then
                             DistOK = True
                             Exit For
                         Else

@@ -109,11 +109,11 @@ Public Class deckGirder
         SectionSideIndices = indi
     End Function
     Public Function SectionWireIndices(vertexId)
-        Dim wirendic(Wireindices.GetUpperBound(0)) As Integer
+        Dim wireIndicesShifted(Wireindices.GetUpperBound(0)) As Integer
         For dd As Integer = 0 To Wireindices.GetUpperBound(0)
-            wirendic(dd) = Wireindices(dd) + vertexId
+            wireIndicesShifted(dd) = Wireindices(dd) + vertexId
         Next
-        SectionWireIndices = wirendic
+        SectionWireIndices = wireIndicesShifted
     End Function
 
     Public Function sectionWireSideIndices(vertexId)

@@ -33,6 +33,6 @@ Class optimization_problem
 
         Next
         fin = Now
-        Dim dddddd = fin.Subtract(strt).TotalSeconds
+        Dim elapsedSeconds = fin.Subtract(strt).TotalSeconds
     End Sub
 End Class

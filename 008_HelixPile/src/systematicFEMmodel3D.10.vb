@@ -245,28 +245,28 @@ Partial Friend Class systematicFEMmodel3D
             If qqq.Count <> 0 Then
 
                 Dim isactivecontraction(nST) As Boolean
-                Dim presspressansatz As Double = 0
-                Dim boolla As Boolean = False
+                Dim loadPressure As Double = 0
+                Dim hasPressureStage As Boolean = False
                 For Each item In qqq
                     ' Items for stages beyond nST are ignored.
                     If item.MyN <= nST Then
                         ' Only one pressure value is kept. The last qualifying item in list order
                         ' wins, and it applies to every active stage.
-                        presspressansatz = item.InternalPressure
+                        loadPressure = item.InternalPressure
                         isactivecontraction(item.MyN) = True
-                        boolla = True
+                        hasPressureStage = True
                     End If
                 Next
-                If boolla Then
+                If hasPressureStage Then
 
                     For Each FEslab In FElinings.Items
 
-                        Dim TRANE As New List(Of FEnode3D)
+                        Dim perimeterNodes As New List(Of FEnode3D)
                         For ic As Integer = 0 To FEslab.xp.GetUpperBound(0)
-                            TRANE.Add(New FEnode3D(0, FEslab.xp(ic), FEslab.yp(ic), FEslab.zp(ic), 0))
+                            perimeterNodes.Add(New FEnode3D(0, FEslab.xp(ic), FEslab.yp(ic), FEslab.zp(ic), 0))
                         Next
 
-                        Dim PLX As FEplaneloadSoil3D = Me.AddRadialSoilPressureAtSlab(FEslab, presspressansatz, isactivecontraction)
+                        Dim PLX As FEplaneloadSoil3D = Me.AddRadialSoilPressureAtSlab(FEslab, loadPressure, isactivecontraction)
 
                         Me.planeLoadsSoil.Add(PLX)
 
@@ -297,25 +297,25 @@ Partial Friend Class systematicFEMmodel3D
         If qqq.Count = 0 Then Return Nothing
 
         Dim isactivecontraction(nST) As Boolean
-        Dim presspressansatz As Double = 0
-        Dim boolla As Boolean = False
+        Dim loadPressure As Double = 0
+        Dim hasPressureStage As Boolean = False
         For Each item In qqq
             If item.MyN <= nST Then
                 ' As with radial pressure, the last qualifying item sets the single face pressure
                 ' used in all active stages.
-                presspressansatz = item.facePressure
+                loadPressure = item.facePressure
                 isactivecontraction(item.MyN) = True
-                boolla = True
+                hasPressureStage = True
             End If
         Next
-        If boolla Then
+        If hasPressureStage Then
 
-            Dim TRANE As New List(Of FEnode3D)
+            Dim perimeterNodes As New List(Of FEnode3D)
             For i = 0 To c.PER.PT.Count - 1 Step iSTEP
                 ' Each face node takes a new ID from the shared counter, and the caller sees the
                 ' counter advanced.
                 nodeIDcounter = nodeIDcounter + 1
-                TRANE.Add(New FEnode3D(nodeIDcounter, c.PER.PT(i).X, c.PER.PT(i).Y, c.PER.PT(i).Z, 0))
+                perimeterNodes.Add(New FEnode3D(nodeIDcounter, c.PER.PT(i).X, c.PER.PT(i).Y, c.PER.PT(i).Z, 0))
             Next
             Dim meshrefinmeent As Double = 10
             Dim surnorma As New MOD_RC_Slab.Node3D With {.X = p.DIR.x, .Y = p.DIR.y, .Z = p.DIR.z}
@@ -325,7 +325,7 @@ Partial Friend Class systematicFEMmodel3D
 
             surnorma.X = Round(surnorma.X, 6)
             surnorma.Y = Round(surnorma.Y, 6)
-            Dim Pl As FEplaneloadSoil3D = Me.AddSurchargeForOnPerimeter(TRANE, surnorma, presspressansatz, isactivecontraction, MyTAG, meshrefinmeent)
+            Dim Pl As FEplaneloadSoil3D = Me.AddSurchargeForOnPerimeter(perimeterNodes, surnorma, loadPressure, isactivecontraction, MyTAG, meshrefinmeent)
 
             Return Pl
 
@@ -452,11 +452,11 @@ Partial Friend Class systematicFEMmodel3D
                 Next
                 'create percentage, active state and apply to section plane perimeter
                 If Tsec.GenericSection.Areas.Count = 1 And OptRingLoss Then
-                    Dim TRANE As New List(Of FEnode3D)
+                    Dim perimeterNodes As New List(Of FEnode3D)
                     For i = 0 To c.PER.PT.Count - 1 Step iSTEP
                         ' Face contraction nodes carry ID 0 and take nothing from the node
                         ' counter.
-                        TRANE.Add(New FEnode3D(0, c.PER.PT(i).X, c.PER.PT(i).Y, c.PER.PT(i).Z, 0))
+                        perimeterNodes.Add(New FEnode3D(0, c.PER.PT(i).X, c.PER.PT(i).Y, c.PER.PT(i).Z, 0))
                     Next
 
                     Dim ffd As New MOD_RC_Slab.Node3D
@@ -472,7 +472,7 @@ Partial Friend Class systematicFEMmodel3D
                     ReDim Fe3.FactorField(Nstages)
 
                     ' The tag comes from p2, since the face lies at p2.
-                    Dim facecontr As FEplaneContractionSoil3D = New FEplaneContractionSoil3D("faceContr" & p2.TAG, TRANE, Fe3, isactiveloss, False)
+                    Dim facecontr As FEplaneContractionSoil3D = New FEplaneContractionSoil3D("faceContr" & p2.TAG, perimeterNodes, Fe3, isactiveloss, False)
 
                     For iStage = 0 To Nstages
                         If isactiveloss(iStage) Then

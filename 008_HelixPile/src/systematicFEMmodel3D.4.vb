@@ -456,12 +456,12 @@ DefFound:
                             Dim matidx(nST) As Integer
                             Dim Zmid(nST) As Double
                             Dim activestate(nST) As Boolean
-                            Dim PointinParolla As Boolean = False
+                            Dim hasSoilIndex As Boolean = False
                             For k As Integer = 0 To nST
                                 activestate(k) = sz.GetActiveState(k)
                                 matidx(k) = sz.GetSoilIndexAtStage(ist, Zmid(ist))
                                 If matidx(k) >= 0 Then
-                                    PointinParolla = True
+                                    hasSoilIndex = True
                                 End If
                             Next
                             Dim ztest As Double = 1.0
@@ -470,7 +470,7 @@ DefFound:
                             ' NewSoilZ is rebuilt for every active stage with a soil index found.
                             ' The last such stage sets the geometry and matid, while cat and
                             ' embedIdx keep one entry per stage.
-                            If PointinParolla Then
+                            If hasSoilIndex Then
                                 Dim xi() As Double
                                 Dim yi() As Double
                                 Dim xj() As Double

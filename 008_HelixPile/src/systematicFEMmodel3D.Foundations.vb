@@ -129,10 +129,10 @@ Partial Class systematicFEMmodel3D
         Next
         Dim [Long] As Double = Math.Max(maxX - minX, maxY - minY)
         Dim [short] As Double = Math.Min(maxX - minX, maxY - minY)
-        Dim parasito As Double = Math.Min(maxX - minX, maxY - minY)
+        Dim meshSize As Double = Math.Min(maxX - minX, maxY - minY)
         'This one below forces the mesh to get inside and elongate the short side... 
-        If [short] * 8 < [Long] Then parasito = Math.Max(parasito, [short] / 4)
-        getDmesh = parasito
+        If [short] * 8 < [Long] Then meshSize = Math.Max(meshSize, [short] / 4)
+        getDmesh = meshSize
     End Function
     Friend Sub ImportPilegroupProperties(ByRef DS As MOD_DesignSection.DesignSection, ByRef stg As Integer, ByRef F As MOD_Footings.Footing)
         For i = 0 To F.Piles.Count - 1
