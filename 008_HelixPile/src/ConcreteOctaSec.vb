@@ -284,7 +284,7 @@ Friend Class ConcreteOctaSec
         x.WriteElementString("ShearSpace", ShearSpace)
         x.WriteElementString("ClearanceType", ClearanceType)
         x.WriteElementString("hcClear", hcClear)
-        x.WriteElementString("hasUserDefinedReinforcement", CBool(hasUserDefinedReinforcement))
+        x.WriteElementString("hasUserDefinedReinforcement", hasUserDefinedReinforcement)
         If hasUserDefinedReinforcement Then
             For i = 1 To UserRebars.Count
                 InterfaceAdditionalFunctions.WriteReinforcementLayerXML(x, ID, UserRebars(i - 1))

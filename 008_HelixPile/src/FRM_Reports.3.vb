@@ -589,7 +589,7 @@ Partial Public Class FRM_Reports
                 If fileName IsNot Nothing Then fileName = defaultLogoFile
                 im = CType(Drawing.Image.FromFile(dialog.FileName), Bitmap)
                 If im IsNot Nothing Then
-                    bmp = CType(im, Bitmap)
+                    bmp = im
                 End If
                 ' If the file is in a different Directory copy it to the default Logo dir
                 If dialog.FileName <> defaultFile Then

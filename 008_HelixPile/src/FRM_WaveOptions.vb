@@ -101,7 +101,7 @@ Public Class FRM_WaveOptions
         CBX_RubbleMound.SelectedIndex = w.RubbleMoundReductions
         CHK_UseLowWaveFactor.Checked = w.UseLowWaveAdjustment
         TXT_LowWaveFactor.Text = CStr(w.lowWaveAdjust)
-        TXT_Cr.Text = CStr(CStr(w.Cr))
+        TXT_Cr.Text = CStr(w.Cr)
         MOD_WavePressures.WaveAnalysisSettings.PopulateOverTopComboBox(CBX_Overtopping)
         ' The index is set only after the list has been filled, because an index beyond the item
         ' count throws.
