@@ -1504,9 +1504,7 @@ Public Class FRM_RadiusAnalysis
     ''' gives 282.8.
     ''' </summary>
     Friend Function GetDet(ByRef theta As Double, ByRef radiusC As Double)
-        Dim det As Double
-        det = Math.Sqrt(2 * radiusC ^ 2 - 2 * radiusC ^ 2 * Math.Cos(theta))
-        Return det
+        Return Math.Sqrt(2 * radiusC ^ 2 - 2 * radiusC ^ 2 * Math.Cos(theta))
     End Function
     ''' <summary>
     ''' Plan distance; Z is ignored.
@@ -1514,8 +1512,7 @@ Public Class FRM_RadiusAnalysis
     Friend Function GetDet2(ByRef Point1 As Node3D, ByRef Point2 As Node3D)
         Dim detX As Double = Point1.X - Point2.X
         Dim detY As Double = Point1.Y - Point2.Y
-        Dim det As Double = Math.Sqrt(detX ^ 2 + detY ^ 2)
-        Return det
+        Return Math.Sqrt(detX ^ 2 + detY ^ 2)
     End Function
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
         ' getGauge's text change already recomputes through TextBox5_TextChanged. This call covers

@@ -317,14 +317,12 @@ Public Class DxLinkTopoPointWrapper
     Public Shared Function ExportToSingleLineXmlString(ByRef pointCollection As TopoPointCollection) As String
         ' The format and parsing are fully delegated to DeepExLink.Utilities.XML. This class adds
         ' no checks of its own.
-        Dim xmlString = MitaRen.Utilities.XML.ExportToSingleLineXmlString(pointCollection)
-        Return xmlString
+        Return MitaRen.Utilities.XML.ExportToSingleLineXmlString(pointCollection)
     End Function
 
     Public Shared Function ExportToXmlString(ByRef pointCollection As TopoPointCollection, ByVal omitDeclaration As Boolean) As String
 
-        Dim xmlString = MitaRen.Utilities.XML.ExportToXMLstring(pointCollection, omitDeclaration)
-        Return xmlString
+        Return MitaRen.Utilities.XML.ExportToXMLstring(pointCollection, omitDeclaration)
     End Function
 
     Public Shared Function ImportFromXml(ByVal xmlString As String) As TopoPointCollection
