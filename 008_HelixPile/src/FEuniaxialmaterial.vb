@@ -29,15 +29,15 @@ Public Class FEUniaxialMultiLinearElastic
     ''' needs at least as many entries.
     ''' </summary>
     Overrides Sub record(ByRef outputfile As StreamWriter)
-        Dim Srain_Str As String = Strain(0)
+        Dim Strain_str As String = Strain(0)
         Dim Stress_str As String = Stress(0)
         For i = 1 To Strain.GetUpperBound(0)
-            Srain_Str = Srain_Str & " " & Strain(i)
+            Strain_str = Strain_str & " " & Strain(i)
             Stress_str = Stress_str & " " & Stress(i)
 
         Next
 
-        outputfile.WriteLine("uniaxialMultilinearElastic " & MatID & " -strain " & Srain_Str & " -stress " & Stress_str)
+        outputfile.WriteLine("uniaxialMultilinearElastic " & MatID & " -strain " & Strain_str & " -stress " & Stress_str)
     End Sub
     ''' <summary>
     ''' Only stresses are scaled and strains are kept. With factor 0.5, stresses 10 and 20 become 5

@@ -907,11 +907,11 @@ Public Class geologicalModel3D
                 Dim sct As New GraphicsObjectInt
 
                 Dim Cyl As New Gr3D_Circle(1, 0, project.Soils(Boreholes(i).MyLayers(j).LayerIndx).Color)
-                Dim EIargeta As Double = boxZi
+                Dim layerBottomEL As Double = boxZi
                 If j < Boreholes(i).MyLayers.Count - 1 Then
-                    EIargeta = Boreholes(i).MyLayers(j + 1).EL
+                    layerBottomEL = Boreholes(i).MyLayers(j + 1).EL
                 End If
-                sct = Cyl.createGraphics(Boreholes(i).X, Boreholes(i).Y, Boreholes(i).MyLayers(j).EL, Boreholes(i).X, Boreholes(i).Y, EIargeta)
+                sct = Cyl.createGraphics(Boreholes(i).X, Boreholes(i).Y, Boreholes(i).MyLayers(j).EL, Boreholes(i).X, Boreholes(i).Y, layerBottomEL)
                 sct.drawWire()
                 sct.drawGraphicsLight()
             Next
