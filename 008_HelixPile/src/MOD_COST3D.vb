@@ -1421,8 +1421,7 @@ OUTSIDEE:
         End Sub
 
         Private Function ReturnExcavationTypeFactor(ByRef MyN1 As Integer, ByRef C As COST, ByRef S3() As Strut3DD, ByRef SL3() As Slab3D, ByRef SUR3() As Surface3D) As Double
-            Dim fe As Double = 1
-            Return fe
+            Return 1
         End Function
         Private Function ReturnExcavationTypeFactor(ByRef MyN1 As Integer, ByRef C As COST, ByRef S3() As Strut3DD, ByRef SL3() As Slab3D, ByRef SUR3 As Surface3D) As Double
             Dim fe, FexcavationUnder As Double

@@ -55,8 +55,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
 
                 Case 0 'u+So*(1+sin(ff))+c*cos(ff)+c*cot(ff))*((ro/rpmax)^2+(So*sin(ff)+c*cos(ff))/G)^(-sin(ff)/(1+sin(ff)))
 
-                    Dim B As Double = DelftEquation(SL, So, MyI, G, ConvertSoil, Ro, Rpmax, u)
-                    Return B
+                    Return DelftEquation(SL, So, MyI, G, ConvertSoil, Ro, Rpmax, u)
 
                 Case 1
 

@@ -446,8 +446,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim ty1 As Double = Ps / (PER * DL)
                 tz = CJ * (ty1 / (2 * G)) * Ds * (Ps / (Us - Ps)) ^ MyEXP
             End If
-            Dim disDX As Double = tz
-            Return disDX
+            Return tz
             '
         End Function
         Public Shared Sub ResizePYresponse(ByRef PY As MOD_HelicalPileResults.PYresponse, ByRef n As Integer)

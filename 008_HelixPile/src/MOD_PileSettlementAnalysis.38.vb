@@ -291,8 +291,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function PerformLateralAnalysisOneStageBasic(ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByRef DS As DesignSection, ByRef FS_RES As Double, ByRef iNeutralZone As Integer, ByVal OptPassCriticalToRES As Boolean, ByRef P3 As Project3D_Deep, ByVal OptExamineFINS As Boolean) As Integer
             ' Only the first pile support of the design section is analysed. The downdrag and wave
             ' loads are passed as Nothing, and capacity is always recalculated.
-            Dim vreturn As Integer = PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.PileSupports(0).MyPile, DS.Stages(iST).HelicalSettings, DS.PileSupports(0).MyRes, DS.PileSupports(0).MyLoads, DS.PileSupports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
-            Return vreturn
+            Return PerformLateralAnalysisOneStage(iST, LatAnalysisType, True, DS, DS.PileSupports(0).MyPile, DS.Stages(iST).HelicalSettings, DS.PileSupports(0).MyRes, DS.PileSupports(0).MyLoads, DS.PileSupports(0).myLoadsTrap, FS_RES, Nothing, iNeutralZone, OptPassCriticalToRES, Nothing, P3, OptExamineFINS)
         End Function
 
         ''' <summary>Perform basic lateral analysis of pile. This is typically wanted to analyze a preliminary design that is then used as the pass/fail criteria.</summary>

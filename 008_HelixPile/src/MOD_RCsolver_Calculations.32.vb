@@ -378,8 +378,7 @@ Partial Module MOD_RCsolver_Calculations
             ' exactly 0.85. Fc = 65 gives 0.805. Fc = 100 gives 0.70, raised to 0.72. The lower
             ' limit takes over above Fc ≈ 93.33. Zero or negative Fc gives a term of 1 or more,
             ' which is capped to 0.85.
-            Dim val = Math.Min(Math.Max(1 - 0.003 * Fc, 0.72), 0.85)
-            Return val
+            Return Math.Min(Math.Max(1 - 0.003 * Fc, 0.72), 0.85)
         End Function
     End Class
 
