@@ -2375,7 +2375,7 @@ Module MOD_BoreholeLog
                 Case 5 'Circle with cross
                     Dim Grpath As New Drawing2D.GraphicsPath
 
-                    X1 = CInt(Xo)
+                    X1 = Xo
                     Y1 = CInt(Yo - S / 2)
                     x2 = CInt(Xo - S / 2)
                     y2 = CInt(Yo + S / 2)
@@ -2395,8 +2395,8 @@ Module MOD_BoreholeLog
                     End Try
 
                 Case 6 'plus circle, circular hatched
-                    X1 = CInt(Xo)
-                    Y1 = CInt(Yo)
+                    X1 = Xo
+                    Y1 = Yo
                     Rad = CInt(S / 2)
                     Dim RadCross As Integer = Rad
                     Dim myBlackBrush As New SolidBrush(FrColor)
@@ -2423,8 +2423,8 @@ Module MOD_BoreholeLog
 
                 Case 7 'plus circle
 
-                    X1 = CInt(Xo)
-                    Y1 = CInt(Yo)
+                    X1 = Xo
+                    Y1 = Yo
                     Rad = CInt(S / 2)
                     Dim RadCross As Integer = Rad
                     Dim LonLine As Integer = Math.Max(Rad * 1.25, Rad + 1)
@@ -2442,8 +2442,8 @@ Module MOD_BoreholeLog
                     grp.AddEllipse(CInt(X1 - RadCross), CInt(Y1 - RadCross), S, S)
 
                 Case 8
-                    X1 = CInt(Xo)
-                    Y1 = CInt(Yo)
+                    X1 = Xo
+                    Y1 = Yo
                     Rad = CInt(S / 2)
                     Dim Radcross As Integer = S / 2
                     Dim LonLine As Integer = Math.Max(Rad * 1.25, Rad + 1)
@@ -2463,8 +2463,8 @@ Module MOD_BoreholeLog
                 Case 9 'Diagonal Hatched circle
                     Dim myBlackBrush As New SolidBrush(FrColor)
                     Dim whiteBrush As New SolidBrush(BackCol)
-                    X1 = CInt(Xo)
-                    Y1 = CInt(Yo)
+                    X1 = Xo
+                    Y1 = Yo
                     Rad = CInt(S / 2)
                     Dim RadCross As Integer = Rad
                     Dim LonLine As Integer = Math.Max(Rad * 1.25, Rad + 1)

@@ -61,10 +61,10 @@ Partial Module MOD_ConcreteDetailSection
             Dim NNAY As Single = Yo + (MyG.Top - (MyPoly.polygons(1).centroid.y)) * SCL
             Dim p As New Pen(Color.Red, 2)
             p.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
-            DrawLeaderFrom(g, CSng(NNAX), CSng(NNAY), 100, BTA, 2, 0, " ", p, MyFontMedium, 100)
+            DrawLeaderFrom(g, NNAX, NNAY, 100, BTA, 2, 0, " ", p, MyFontMedium, 100)
             p.Color = Color.DarkBlue
             p.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
-            DrawLeaderFrom(g, CSng(NNAX), CSng(NNAY), 40, BTA - System.Math.PI / 2, 20, 0, "M+", p, MyFontMedium, 0)
+            DrawLeaderFrom(g, NNAX, NNAY, 40, BTA - System.Math.PI / 2, 20, 0, "M+", p, MyFontMedium, 0)
             If BTA <> 0 Then
                 Dim c As String = ""
                 ' Above pi the angle is reduced by pi before labelling; 200 degrees is shown as
@@ -73,7 +73,7 @@ Partial Module MOD_ConcreteDetailSection
                     BTA -= System.Math.PI
                     c = "-"
                 End If
-                DrawLeaderAngle(g, CSng(NNAX), CSng(NNAY), 2 * System.Math.PI, 2 * System.Math.PI - BTA, 1, 4, 40, CStr(System.Math.Round(BTA * 180 / System.Math.PI, 1)) & "deg", Color.DarkBlue, MyFontMedium)
+                DrawLeaderAngle(g, NNAX, NNAY, 2 * System.Math.PI, 2 * System.Math.PI - BTA, 1, 4, 40, CStr(System.Math.Round(BTA * 180 / System.Math.PI, 1)) & "deg", Color.DarkBlue, MyFontMedium)
                 ' Horizontal 50 pixel reference line against which the angle arc is read.
                 g.DrawLine(Pens.DarkBlue, NNAX, NNAY, NNAX + 50, NNAY)
             End If

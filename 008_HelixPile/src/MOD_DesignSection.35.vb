@@ -860,30 +860,30 @@ Partial Module MOD_DesignSection
             ' From here on, the helper functions return text that is appended after all the fixes
             ' above.
             mess = ExamineWalerBeams(P3)
-            If mess <> "" Then tempECHO = tempECHO + CStr(mess)
+            If mess <> "" Then tempECHO = tempECHO + mess
 
             ExamineCustomWaterIntegrity(tempECHO)
             ExamineCustomSurfaceWaterSettings(tempECHO)
 
             mess = ""
             mess = ExamineSameXpointsStage()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineSlaveElementSettings()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = Examine2ndStageNumberOfStages()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineSurcharges()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineDSnlSameSurfaceZeroStage()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineWallBottomAndModelDimensions(P3)

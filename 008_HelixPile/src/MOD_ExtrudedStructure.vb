@@ -450,9 +450,8 @@ Partial Module MOD_ExtrudedStructure
 
             SaveXMLlist(writer, L, "ExtrudedStructures", i1, Nmax)
 
-            Dim x = CType(writer, XmlTextWriter)
-            x.WriteEndDocument()
-            x.Close()
+            writer.WriteEndDocument()
+            writer.Close()
         End Sub
 
         Public Shared Function GetFromXMLfile(ByRef FileToOpen As String, ByRef L As List(Of ExtrudedStructure), ByRef MyI As ProjectInformation) As Boolean

@@ -535,7 +535,7 @@ Module MOD_HydraulicWales
         '@V12.37 changes
         Public Function ToDataBaseString(ByRef DIVS As String, ByRef MyVER As Double, ByRef MyI As ProjectInformation) As String
             ToDataBaseString = ""
-            ToDataBaseString += CDbl(MyVER) & vbCrLf
+            ToDataBaseString += MyVER & vbCrLf
             ToDataBaseString += MyI.UnitSystem & vbCrLf
             ToDataBaseString += ToString(DIVS, MyVER)
         End Function
@@ -591,7 +591,7 @@ L0:
         Public Function JackToDatabaseString(ByRef DIVS As String, ByRef MyVER As Double, ByRef MyI As ProjectInformation) As String
 
             JackToDatabaseString = ""
-            JackToDatabaseString += CDbl(MyVER) & vbCrLf
+            JackToDatabaseString += MyVER & vbCrLf
             JackToDatabaseString += MyI.UnitSystem & vbCrLf
             If Me.JackDesignation = "" Then Me.JackDesignation = " "
             SteelBeamToString(JackToDatabaseString, Me.HYDinn, DIVS, MyVER)

@@ -68,7 +68,7 @@ Partial Module MOD_ImportCPT
             Dim y As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             GSt.CustomLocation.X = x
             GSt.CustomLocation.Y = y
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             ' The x axis and its title are drawn 40 px above the chart top, plus AddYtittle to
             ' clear titles already stacked there.
@@ -151,7 +151,7 @@ ErrHand:
             Dim y As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             GSt.CustomLocation.X = x
             GSt.CustomLocation.Y = y
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             DrawXAxis(g, x, y - 40 - AddYtittle, GSt, MyFontTitle, MyFont)
             MyWidth = 100
@@ -231,7 +231,7 @@ ErrHand:
             Dim y As Integer = Yo + (MyInfo.Top - Ymax) * SCLy
             GSt.CustomLocation.X = x
             GSt.CustomLocation.Y = y
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             DrawXAxis(g, x, y - 40 - AddYtittle, GSt, MyFontTitle, MyFont)
             MyWidth = 100
@@ -312,7 +312,7 @@ ErrHand:
             GSt.CustomLocation.Y = y
             ' The 0 to 10 range is spread across MyWidth pixels, so MyWidth 100 gives 10 px per
             ' SBTn unit.
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             DrawXAxis(g, x, y - 40 - AddYtittle, GSt, MyFontTitle, MyFont)
             Dim n As Integer = Samples.GetUpperBound(0)
@@ -407,7 +407,7 @@ ErrHand:
             Dim y As Integer = Yo + (GSt.Ymax - Ymax) * SCLy
             GSt.CustomLocation.X = x
             GSt.CustomLocation.Y = y
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             DrawXAxis(g, x, y - 40 - AddYtittle, GSt, MyFontTitle, MyFont)
             Dim n As Integer = Samples.GetUpperBound(0)
@@ -481,7 +481,7 @@ ErrHand:
             Dim y As Integer = Yo + (GSt.Ymax - Ymax) * SCLy
             GSt.CustomLocation.X = x
             GSt.CustomLocation.Y = y
-            GSt.ScaleX = CInt(MyWidth) / (GSt.Xmax - GSt.Xmin)
+            GSt.ScaleX = MyWidth / (GSt.Xmax - GSt.Xmin)
             GSt.CustomLocation = New Point(x, y)
             DrawXAxis(g, x, y - 40 - AddYtittle, GSt, MyFontTitle, MyFont)
             Dim n As Integer = Samples.GetUpperBound(0)

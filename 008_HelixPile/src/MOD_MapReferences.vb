@@ -490,7 +490,7 @@ Module MOD_MapReferences
             w.WriteElementString("RefLatitude", CStr(RefLatitude))
             w.WriteElementString("RefZoomLevel", CStr(RefZoomLevel))
             w.WriteElementString("RefZm", CStr(RefZm))
-            w.WriteElementString("MapType", CStr(MapType))
+            w.WriteElementString("MapType", MapType)
             w.WriteElementString("MapSourceType", CStr(MapSourceType))
             w.WriteElementString("MapProvider", MapProvider)
             w.WriteElementString("IsVisible", CStr(MapImageIsVisible))
@@ -534,7 +534,7 @@ Module MOD_MapReferences
                     Case "RefLatitude" : RefLatitude = CDbl(xn.InnerText)
                     Case "RefZoomLevel" : RefZoomLevel = CDbl(xn.InnerText)
                     Case "RefZm" : RefZm = CDbl(xn.InnerText)
-                    Case "MapType" : MapType = CStr(xn.InnerText)
+                    Case "MapType" : MapType = xn.InnerText
                     Case "MapSourceType" : MapSourceType = CInt(xn.InnerText)
                     Case "MapProvider" : MapProvider = xn.InnerText
                     Case "IsVisible" : MapImageIsVisible = CBool(xn.InnerText)
@@ -545,7 +545,7 @@ Module MOD_MapReferences
                     Case "MapGetHeight" : MapGetHeight = CInt(xn.InnerText)
                     Case "MapGetWidth" : MapGetWidth = CInt(xn.InnerText)
                     Case "UsePaidGoogleKey" : UsePaidGoogleKey = CBool(xn.InnerText)
-                    Case "EPSGCODE" : EPSGCODE = CStr(xn.InnerText)
+                    Case "EPSGCODE" : EPSGCODE = xn.InnerText
 
 
                 End Select

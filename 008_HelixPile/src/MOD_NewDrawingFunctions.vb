@@ -1303,8 +1303,8 @@ Module MOD_NewDrawingFunctions
                 H2 = H2 + 20
                 If PlaceAtRightIfApplicableB Then X0 = X0 - H2
                 ReDim PTS(3)
-                PTS(0).X = CInt(X0) : PTS(1).X = PTS(0).X : PTS(2).X = CInt(X0 + H2) : PTS(3).X = PTS(2).X
-                PTS(0).Y = CInt(yo1) : PTS(1).Y = Math.Max(PTS(0).Y, yo2) : PTS(2).Y = PTS(1).Y : PTS(3).Y = PTS(0).Y
+                PTS(0).X = X0 : PTS(1).X = PTS(0).X : PTS(2).X = CInt(X0 + H2) : PTS(3).X = PTS(2).X
+                PTS(0).Y = yo1 : PTS(1).Y = Math.Max(PTS(0).Y, yo2) : PTS(2).Y = PTS(1).Y : PTS(3).Y = PTS(0).Y
             End If
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -1509,8 +1509,8 @@ Module MOD_NewDrawingFunctions
                     MyS.Slices(i).DetectPath.GRP = New GraphicsPath
                     MyS.Slices(i).DetectPath.GRP.Reset()
                     MyS.Slices(i).DetectPath.GRP.AddLine(X1, y1, X2, y1b)
-                    MyS.Slices(i).DetectPath.GRP.AddLine(X2, y1b, X2, CInt(XsTop))
-                    MyS.Slices(i).DetectPath.GRP.AddLine(X2, CInt(XsTop), X1, CInt(XsTop2))
+                    MyS.Slices(i).DetectPath.GRP.AddLine(X2, y1b, X2, XsTop)
+                    MyS.Slices(i).DetectPath.GRP.AddLine(X2, XsTop, X1, XsTop2)
                     MyS.Slices(i).DetectPath.GRP.CloseFigure()
                     MyS.Slices(i).DetectPath.Index = i
 

@@ -456,13 +456,13 @@ Module MOD_PointLoads
             ' Ymax - Y flips the axis, so a larger plan Y is drawn higher on screen. The symbol is
             ' an 8-pixel circle with a cross, centred on the load.
             Dim yy As Integer = CInt((MyG.Ymax - S.Y) * MyG.ScaleY)
-            MyRECT.X = CInt(MyXo) + xx - 4
+            MyRECT.X = MyXo + xx - 4
             MyRECT.Y = MyYo + yy - 4
             MyRECT.Width = 8
             MyRECT.Height = 8
 
-            xx = xx + CInt(MyXo)
-            yy = yy + CInt(MyYo)
+            xx = xx + MyXo
+            yy = yy + MyYo
             Dim l1 As New Drawing2D.GraphicsPath
             l1.AddEllipse(MyRECT)
             l1.AddLine(xx - 4, yy, xx + 4, yy)
