@@ -26,7 +26,7 @@ Partial Module MOD_Buildings
             Dim nXc As Integer = nXcol - 1
             Dim nYc As Integer = nYcol - 1
             Dim nXYC As Integer = nXc * nYc
-            Dim Zbbnbm As Double
+            Dim ZFootBottom As Double
             Dim Ztcm As Double
             Dim Ztbm As Double
             Dim DZ As Double
@@ -43,7 +43,7 @@ Partial Module MOD_Buildings
             DebugOn = True
 
             'Z coordinate of the bottom of the footings
-            Zbbnbm = GradeEL - Hb - FootT
+            ZFootBottom = GradeEL - Hb - FootT
             'Z coordinate of top of Floor Beams
             Ztbm = GradeEL - Hb + FloorTBase
             ' Keeps the top of the base slab from rising above grade when FloorTBase exceeds Hb.
@@ -60,7 +60,7 @@ Partial Module MOD_Buildings
             Else
                 ' With no basement, the footing hangs below a slab whose top is at grade, so its
                 ' top meets the underside of that slab.
-                Zbbnbm = Ztcm - FootT - FloorTBase
+                ZFootBottom = Ztcm - FootT - FloorTBase
             End If
             'Vertical dimension between column levels (in the super)
             If nFloors > 0 Then
@@ -105,10 +105,10 @@ Partial Module MOD_Buildings
                     Foot(i, j).Dy = FootBy / 10
                     Foot(i, j).Dyw = 1
                     Foot(i, j).nMin = 2
-                    ' Footing top is Zbbnbm + FootT = GradeEL - Hb, which is the underside of the
+                    ' Footing top is ZFootBottom + FootT = GradeEL - Hb, which is the underside of the
                     ' level-0 slab when Ztbm is not capped. Without a basement it is GradeEL -
                     ' FloorTBase, again the slab underside.
-                    Foot(i, j).z = Zbbnbm
+                    Foot(i, j).z = ZFootBottom
                     For SC = 0 To nST
                         Foot(i, j).IsActive(SC) = True
                     Next

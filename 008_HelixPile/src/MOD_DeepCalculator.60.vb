@@ -248,14 +248,14 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
         ' Any exception ends the loop without a report. Nodes scaled before the failure stay
         ' scaled.
         Try
-            Dim lastkjh As Integer = MyW.SpLI.GetUpperBound(0)
+            Dim lastNode As Integer = MyW.SpLI.GetUpperBound(0)
             ' Holds the soil index of the last node written to the report. A row is written only
             ' where the layer changes with positive vertical stress, plus the last node, so the
             ' report does not list every node.
             Dim TIE_Layer_L As Integer = -1
             Dim TIE_Layer_R As Integer = -1
             If OptRecordXML = False Then
-                For NCRV = 0 To lastkjh
+                For NCRV = 0 To lastNode
                     ' The scaling is done in place, so running it twice on the same index stacks
                     ' the factors. For example, 1.35 applied twice gives 1.8225.
                     MyW.SpLI(NCRV).R(MyN) *= FSDrive
@@ -267,11 +267,11 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
                     MyW.WpresR(NCRV, MyN) *= FS_Water_Res
                 Next
             Else
-                For NCRV = 0 To lastkjh
+                For NCRV = 0 To lastNode
                     MyW.SpLI(NCRV).R(MyN) *= FSDrive
                     MyW.SpLJ(NCRV).R(MyN) *= FSDrive
                     If FSDrive <> 1 Then
-                        If MyW.SpLI(NCRV).SoilIndex(MyN) <> TIE_Layer_L And MyW.SvL(NCRV, MyN) > 0 Or NCRV = lastkjh Then
+                        If MyW.SpLI(NCRV).SoilIndex(MyN) <> TIE_Layer_L And MyW.SvL(NCRV, MyN) > 0 Or NCRV = lastNode Then
                             MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.L@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff.unfactored", Math.Round(FSDrive, 3), "", Math.Round(MyW.SpLI(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                             TIE_Layer_L = MyW.SpLI(NCRV).SoilIndex(MyN)
                         End If
@@ -284,7 +284,7 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
                     MyW.SpRI(NCRV).R(MyN) *= FSResist
                     MyW.SpRJ(NCRV).R(MyN) *= FSResist
                     If FSResist <> 1 Then
-                        If MyW.SpRI(NCRV).SoilIndex(MyN) <> TIE_Layer_R And MyW.SvR(NCRV, MyN) > 0 Or NCRV = lastkjh Then
+                        If MyW.SpRI(NCRV).SoilIndex(MyN) <> TIE_Layer_R And MyW.SvR(NCRV, MyN) > 0 Or NCRV = lastNode Then
                             MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.R@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff.unfactored", Math.Round(FSResist, 3), "", Math.Round(MyW.SpRI(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                             TIE_Layer_R = MyW.SpRI(NCRV).SoilIndex(MyN)
                         End If
@@ -329,22 +329,22 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
         End Select
 
         Try
-            Dim lastkjh As Integer = MyW.SpLI.GetUpperBound(0)
+            Dim lastNode As Integer = MyW.SpLI.GetUpperBound(0)
             ' If i1 is at or past the last node, nothing is scaled. The summary line above has
             ' already been written by then.
-            If i1 >= lastkjh Then Exit Sub
+            If i1 >= lastNode Then Exit Sub
 
             Dim TIE_Layer_L As Integer = -1
             Dim TIE_Layer_R As Integer = -1
             If OptRecordXML = False Then
                 Select Case DR_Side
                     Case Is <= 0 'Trunc left
-                        For NCRV = i1 To lastkjh
+                        For NCRV = i1 To lastNode
                             MyW.SpLI(NCRV).R(MyN) *= FSDrive
                             MyW.SpLJ(NCRV).R(MyN) *= FSDrive
                         Next
                     Case Else
-                        For NCRV = i1 To lastkjh
+                        For NCRV = i1 To lastNode
                             MyW.SpRI(NCRV).R(MyN) *= FSResist
                             MyW.SpRJ(NCRV).R(MyN) *= FSResist
                         Next
@@ -357,11 +357,11 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
                         NCRV = i1
                         MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.L@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff", Math.Round(FSDrive, 3), "", Math.Round(MyW.SpLJ(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                         TIE_Layer_L = MyW.SpLJ(NCRV).SoilIndex(MyN)
-                        For NCRV = i1 + 1 To lastkjh
+                        For NCRV = i1 + 1 To lastNode
                             MyW.SpLI(NCRV).R(MyN) *= FSDrive
                             MyW.SpLJ(NCRV).R(MyN) *= FSDrive
                             If FSDrive <> 1 Then
-                                If MyW.SpLI(NCRV).SoilIndex(MyN) <> TIE_Layer_L And MyW.SvL(NCRV, MyN) > 0 Or NCRV = lastkjh Then
+                                If MyW.SpLI(NCRV).SoilIndex(MyN) <> TIE_Layer_L And MyW.SvL(NCRV, MyN) > 0 Or NCRV = lastNode Then
                                     MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.L@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff", Math.Round(FSDrive, 3), "", Math.Round(MyW.SpLI(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                                     TIE_Layer_L = MyW.SpLI(NCRV).SoilIndex(MyN)
                                 End If
@@ -377,11 +377,11 @@ ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef
                         MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.R@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff.unfactored", Math.Round(FSResist, 3), "", Math.Round(MyW.SpRJ(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                         TIE_Layer_R = MyW.SpRI(NCRV).SoilIndex(MyN)
 
-                        For NCRV = i1 + 1 To lastkjh
+                        For NCRV = i1 + 1 To lastNode
                             MyW.SpRI(NCRV).R(MyN) *= FSResist
                             MyW.SpRJ(NCRV).R(MyN) *= FSResist
                             If FSResist <> 1 Then
-                                If MyW.SpRI(NCRV).SoilIndex(MyN) <> TIE_Layer_R And MyW.SvR(NCRV, MyN) > 0 Or NCRV = lastkjh Then
+                                If MyW.SpRI(NCRV).SoilIndex(MyN) <> TIE_Layer_R And MyW.SvR(NCRV, MyN) > 0 Or NCRV = lastNode Then
                                     MyXML.Add_TwoParameterMultiply(GREEK_Sigma, "h.eff.R@EL(" & Math.Round(MyW.RES.EL(NCRV), 3) & ")", GREEK_Sigma, "h.eff.unfactored", Math.Round(FSResist, 3), "", Math.Round(MyW.SpRI(NCRV).R(MyN), 3), MyI.UnitS & " (on left wall side)")
                                     TIE_Layer_R = MyW.SpRI(NCRV).SoilIndex(MyN)
                                 End If
