@@ -38,20 +38,20 @@ Module MOD_DXF_ELEVATION_TOOLS
             For i = 0 To R.Count - 1
 ' Removing or adding pieces shifts indices, and the For bound is fixed on entry, so the scan
 ' restarts from j = 0. Pieces already clear of this block come back unchanged.
-lll111:
+RestartScan:
                 For j = 0 To OUT_LIST.Count - 1
                     Dim X As New List(Of Split2DLine)
                     X = OUT_LIST(j).CutLineFromHorizontalBlock(R(i))
                     If X.Count = 0 Then
                         OUT_LIST.RemoveAt(j)
-                        GoTo lll111
+                        GoTo RestartScan
                     End If
                     If X.Count = 1 Then
                         OUT_LIST(j) = X(0).Clone
                     Else
                         OUT_LIST.RemoveAt(j)
                         OUT_LIST.AddRange(X)
-                        GoTo lll111
+                        GoTo RestartScan
                     End If
                 Next
             Next
