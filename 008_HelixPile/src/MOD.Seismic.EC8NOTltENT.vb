@@ -562,7 +562,7 @@ Partial Module MOD_Seismic
             If MyI.UnitSystem = 1 Then
                 c = 1.1000000000000001E-08 * b ^ 1.95
             Else
-                c = 3.3528000000000003E-09 * (b / 0.3048) ^ 1.95
+                c = 3.3528000000000003E-09 * (b / ft_m) ^ 1.95
             End If
             Return 5.2 * (c / b) * a
         End Function

@@ -20,7 +20,7 @@ Module MOD_BoreholeLog
             ' With any unit system above 1, DepthMax becomes 100 × 0.3048 = 30.48, rounded to
             ' 30.5.
             If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
-                DepthMax *= 0.3048
+                DepthMax *= ft_m
                 DepthMax = Math.Round(DepthMax, 1)
             End If
         End Sub

@@ -1088,7 +1088,7 @@ WRONG:
         ''' </summary>
         Private Function StrutExcavationCostFactorEquation(ByRef DC As COST, ByRef EQ_WIDTH As Double, ByRef MyI As ProjectInformation) As Double
             Dim x As Double = EQ_WIDTH
-            If MyI.UnitSystem > 1 Then x *= 0.3048
+            If MyI.UnitSystem > 1 Then x *= ft_m
             Return DC.C_EXC.F_Struts * 0.2625 * Math.Exp(27.189 * x)
         End Function
 

@@ -1704,7 +1704,7 @@ fff:
 
 
             If p3.GeneralInfo.UnitSystem = 1 Then
-                Conversi = 0.3048 'from feet to meteres
+                Conversi = ft_m 'from feet to meteres
             End If
 
 

@@ -771,7 +771,7 @@ Module MOD_DCP
             'ASSUME 1 25 mm to 3 m with 0.5 m of buildup
             Dim tempFtB As Double = 7.5
             ' UnitSystem above 1 takes the 7.5 ft depth in metres: 7.5 × 0.3048 = 2.286.
-            If GeneralInfo().UnitSystem > 1 Then tempFtB *= 0.3048
+            If GeneralInfo().UnitSystem > 1 Then tempFtB *= ft_m
             Dim MyVlimit As Double
             ' Keeps the unfloored initial stress for the current-stress ratio below.
             MyVlimit = MySVEinitial

@@ -105,7 +105,7 @@ Partial Module MOD_DeepCalculator
         If MyI.UnitSystem > 1 Then
             ' Conversion is applied only when UnitSystem > 1. The user-factor branch overwrites x,
             ' so a user value is used as entered.
-            PrU = DetermineUnitConvertorStress(1, MyI.UnitSystem) * 0.3048
+            PrU = DetermineUnitConvertorStress(1, MyI.UnitSystem) * ft_m
             x *= PrU
         End If
 

@@ -270,7 +270,7 @@ Partial Module MOD_ExtrudedStructure
                     For i = 0 To LL.Count - 1
                         ' When UnitSystem is 1, elevations are divided by 0.3048, for example
                         ' 3.048 becomes 10.
-                        Dim HZ = LL(i).Z / 0.3048
+                        Dim HZ = LL(i).Z / ft_m
                         SetNodeZ(LL(i), HZ)
                     Next
                 End If
@@ -336,8 +336,8 @@ Partial Module MOD_ExtrudedStructure
                 For i = 0 To H.GetUpperBound(0)
                     ' For UnitSystem > 1 both the bands and the results are scaled, for example
                     ' 150 becomes 45.72.
-                    H(i) *= 0.3048
-                    Ht(i) *= 0.3048
+                    H(i) *= ft_m
+                    Ht(i) *= ft_m
                 Next
             End If
             Dim T = TopEL - BaseEL
@@ -357,8 +357,8 @@ Partial Module MOD_ExtrudedStructure
             T(0) = 1.5 : T(1) = 2.0 : T(2) = 3.0 : T(3) = 5.0
             If MyI.UnitSystem > 1 Then
                 For i = 0 To H.GetUpperBound(0)
-                    H(i) *= 0.3048
-                    T(i) *= 0.3048
+                    H(i) *= ft_m
+                    T(i) *= ft_m
                     ' Metric thicknesses are rounded to one decimal, so 1.5, 2.0, 3.0 and 5.0
                     ' become 0.5, 0.6, 0.9 and 1.5.
                     T(i) = Math.Round(T(i), 1)

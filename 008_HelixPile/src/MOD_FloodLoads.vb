@@ -824,8 +824,8 @@ Module MOD_FloodLoads
             Dim L_Distance_Lim1 As Double = 10
             Dim L_Distance_Lim2 As Double = 30 'feet
             If MyI.UnitSystem > 1 Then
-                L_Distance_Lim1 = L_Distance_Lim1 * 0.3048
-                L_Distance_Lim2 = L_Distance_Lim2 * 0.3048
+                L_Distance_Lim1 = L_Distance_Lim1 * ft_m
+                L_Distance_Lim2 = L_Distance_Lim2 * ft_m
             End If
             Call MyXML.Add_SimpleEqual("L", "lim1", Math.Round(L_Distance_Lim1, 3), MyI.UnitL)
             Call MyXML.Add_SimpleEqual("L", "lim2", Math.Round(L_Distance_Lim2, 3), MyI.UnitL)
@@ -1104,7 +1104,7 @@ Module MOD_FloodLoads
                 Wdebris = Wdebris * DetermineUnitConvertorForce(1, MyI.UnitSystem)
                 ' Dividing by 0.3048 after the force conversion turns per-foot stiffness into
                 ' per-metre.
-                Ke = Ke * (DetermineUnitConvertorForce(1, MyI.UnitSystem) / 0.3048) 'stiffness is per length
+                Ke = Ke * (DetermineUnitConvertorForce(1, MyI.UnitSystem) / ft_m) 'stiffness is per length
                 'done this way to avoid problems due to ft to meter unit twists cases
                 Call MyXML.Add_SimpleEqual("w", "debris", Math.Round(Wdebris, MyI.RoundF), MyI.UnitF & " per ASCE 7-22 table")
                 Call MyXML.Add_SimpleEqual("k", "e.debris", Math.Round(Ke, MyI.RoundF + 1), MyI.UnitF & "/" & MyI.UnitL & " per ASCE 7-22 table")

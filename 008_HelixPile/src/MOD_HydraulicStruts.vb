@@ -100,7 +100,7 @@ Partial Module MOD_HydraulicStruts
                 tP = Math.Round(tP * 100 / 2.54, 3)
                 D = Math.Round(D, 3)
                 tP = Math.Round(tP, 3)
-                LHydraulicUnit = Math.Round(LHydraulicUnit / 0.3048, 1)
+                LHydraulicUnit = Math.Round(LHydraulicUnit / ft_m, 1)
                 Lhydraulics = Math.Round(LHydraulicUnit / 3, 1)
             Else
                 D *= 1 / MyI.ConvDX

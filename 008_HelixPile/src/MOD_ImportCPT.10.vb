@@ -297,10 +297,10 @@ Partial Module MOD_ImportCPT
                 ' systems multiply by 0.3048, so the two cancel to about 1. For Ic = 2 the metric
                 ' value is about 10^-5.13, or 7.4e-6.
                 EstimatePermeability = 3.28 * 10 ^ (0.952 - 3.04 * MyIC)
-                If MyI.UnitSystem <> UnitSystem.ImperialUS Then EstimatePermeability = EstimatePermeability * 0.3048
+                If MyI.UnitSystem <> UnitSystem.ImperialUS Then EstimatePermeability = EstimatePermeability * ft_m
             ElseIf MyIC > 3.27 And MyIC < 4 Then
                 EstimatePermeability = 3.28 * 10 ^ (-4.52 - 1.37 * MyIC)
-                If MyI.UnitSystem <> UnitSystem.ImperialUS Then EstimatePermeability = EstimatePermeability * 0.3048
+                If MyI.UnitSystem <> UnitSystem.ImperialUS Then EstimatePermeability = EstimatePermeability * ft_m
             Else
                 Select Case MySBTn
                     Case 1

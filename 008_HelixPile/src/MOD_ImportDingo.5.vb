@@ -1304,7 +1304,7 @@ Partial Module MOD_ImportDingo
                     ' into feet (/0.3048) and scaled by 0.09, so a top depth of 3.048 gives 10 ft
                     ' and N = 0.9. If TopDepth has no value, .Value throws, so this branch needs a
                     ' layer with a known top depth.
-                    Dim N As Double = (geo.TopDepth / 0.3048 * 0.09).Value
+                    Dim N As Double = (geo.TopDepth / ft_m * 0.09).Value
                     SoilClassifier.EstimateSoilProperties(tempSoil, soilClass, tempSoil.N60, N)
                     tempSoil.Color = SoilColorAssignment.GetColorFromDescription(geo.Description, tempSoil.SoilType)
 

@@ -26,7 +26,7 @@ Partial Module MOD_ImportFHWAdatabase
             ConversionToSI.Add("mm", 0.001)
             ConversionToSI.Add("cm", 0.01)
             ConversionToSI.Add("in", 0.0254)
-            ConversionToSI.Add("ft", 0.3048)
+            ConversionToSI.Add("ft", ft_m)
             ConversionToSI.Add("m", 1.0)
             ConversionToSI.Add("km", 1000.0)
             ConversionToSI.Add("yd", 0.9144)
@@ -111,7 +111,7 @@ Partial Module MOD_ImportFHWAdatabase
             ConversionToSI.Add("m/s", 1.0)                             ' Meters per second
             ConversionToSI.Add("cm/s", 0.01)                           ' Centimeters per second to m/s
             ConversionToSI.Add("mm/s", 0.001)                           ' Millimeters per second to m/s
-            ConversionToSI.Add("ft/s", 0.3048)                         ' Feet per second to m/s
+            ConversionToSI.Add("ft/s", ft_m)                         ' Feet per second to m/s
             ConversionToSI.Add("in/s", 0.0254)                         ' Inches per second to m/s
             ' 0.3048 / 60 = 0.00508, and km/h is 1000 / 3600.
             ConversionToSI.Add("ft/min", 0.00508)                          ' Feet per minute to m/s

@@ -427,7 +427,7 @@ Partial Module MOD_ImportFHWAdatabase
                             ' This reverse direction uses a fixed 0.3048, while the forward
                             ' direction goes through ConversionToSI. Round trips agree only when
                             ' the "ft" factor matches. For example, 3.048 m gives 10 ft.
-                            Return value / 0.3048
+                            Return value / ft_m
 
                         Case 2
                             Return value

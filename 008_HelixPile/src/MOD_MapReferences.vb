@@ -201,7 +201,7 @@ Module MOD_MapReferences
                 ELEV = ELEV * 3.0
             Else
 
-                ELEV = 99 / (SCL * 0.3048)
+                ELEV = 99 / (SCL * ft_m)
                 ELEV = ELEV * 3.0
             End If
             Return ELEV
@@ -796,7 +796,7 @@ Module MOD_MapReferences
         End Function
         Public Shared Function DistanceToLatitude(ByRef L As Double, ByRef MyI As ProjectInformation) As Double
             Dim LL = L
-            If MyI.UnitSystem = 1 Then LL = LL * 0.3048
+            If MyI.UnitSystem = 1 Then LL = LL * ft_m
             Return 90 * (LL) / 10000000
 
         End Function

@@ -27,7 +27,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
         Shared Function RPI1102_ImpactFactor(ByRef Depth As Double, ByRef LOAD_IS_TRAIN As Boolean, ByRef MyI As ProjectInformation) As Double
             Dim SecondDepth = Depth
             Dim IfSlope = 0.030
-            If MyI.UnitSystem > 1 Then SecondDepth *= 0.3048
+            If MyI.UnitSystem > 1 Then SecondDepth *= ft_m
             If LOAD_IS_TRAIN = True Then
                 If SecondDepth <= 5 Then
                     Return 1.75

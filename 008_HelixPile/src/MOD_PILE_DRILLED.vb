@@ -184,7 +184,7 @@ Module MOD_Pile_DRILLED
             Dim zMAX As Double = 40
             If MyI.UnitSystem > 1 Then
 
-                zMAX *= 0.3048
+                zMAX *= ft_m
             End If
 
 
@@ -521,7 +521,7 @@ insideSand:
 
             If MyI.UnitSystem > 1 Then
                 ' Depth is converted from meters to feet before it goes into the beta equations.
-                DepthX *= 1.0# / 0.3048
+                DepthX *= 1.0# / ft_m
             End If
 
             '    Figure 14-19	Figure 14-19	Development of side resistance correlated to SPT penetrometer resistance
@@ -1439,7 +1439,7 @@ insideSand:
             If MyI.UnitSystem > 1 Then 'qMAXlimit is in lb units and must be converted to units
 
                 qSideMax *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
-                zFt = z / 0.3048
+                zFt = z / ft_m
             End If
             Dim isSand As Boolean = False
 
@@ -1493,7 +1493,7 @@ insideSand:
             If MyI.UnitSystem > 1 Then
 
                 ' Depth is converted from meters to feet because the beta equations use feet.
-                zFt = z / 0.3048
+                zFt = z / ft_m
             End If
             Dim isSand As Boolean = False
 

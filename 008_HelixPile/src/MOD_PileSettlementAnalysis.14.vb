@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Dim RegolaDaMisuraUno As Double = 1.0
                                 ' The 60 and 90 thresholds are in feet. For UnitSystem > 1 they
                                 ' become 18.288 m and 27.432 m.
-                                If Project3D.GeneralInfo.UnitSystem > 1 Then RegolaDaMisuraUno = 0.3048
+                                If Project3D.GeneralInfo.UnitSystem > 1 Then RegolaDaMisuraUno = ft_m
                                 Dim D1 = 60.0 * RegolaDaMisuraUno
                                 Dim D2 = 90.0 * RegolaDaMisuraUno
 

@@ -58,9 +58,9 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Unit system 1 is converted from feet to metres because the plug factors below
                 ' expect metres. Example: D = 2 ft gives 0.61 m.
                 If DS1.ProjectInfo.UnitSystem = 1 Then
-                    D = D * 0.3048
-                    InnerBoxWidth = InnerBoxWidth * 0.3048
-                    InnerBoxHeight = InnerBoxHeight * 0.3048
+                    D = D * ft_m
+                    InnerBoxWidth = InnerBoxWidth * ft_m
+                    InnerBoxHeight = InnerBoxHeight * ft_m
                 End If
                 Dim DiffAb As Double = (Abearing - AbearingSoil)
                 ' -1 means no method produced a value. The check before the write-back then leaves

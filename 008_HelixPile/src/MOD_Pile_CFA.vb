@@ -133,7 +133,7 @@ Module MOD_Pile_CFA
             Dim QSU As Double = 200.0 'metric (kPa)
             If MyI.UnitSystem = 1 Then
                 ' The Alt beta formula needs meters; US depths arrive in feet.
-                DDX = MyDepth * 0.3048 '(ft to m)
+                DDX = MyDepth * ft_m '(ft to m)
                 QSU = 4.0 'US (tsf)
             End If
             ' Unit systems beyond metric rescale the metric limit.

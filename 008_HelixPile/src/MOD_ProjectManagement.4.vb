@@ -345,14 +345,14 @@ Partial Module MOD_ProjectManagement
                     A = "FEET" Or _
                     A = "L.F." Then
                     A = "m"
-                    LEN_F = 0.3048
+                    LEN_F = ft_m
                 End If
                 If A = "CF" Or _
                   A = "C.F." Or _
                   A = "FT^3" Or _
                   A = "FT3" Then
                     A = "m^3"
-                    LEN_F = 0.3048 ^ 3
+                    LEN_F = ft_m ^ 3
                 End If
                 If A = "TONS" Or A = "TON" Then
                     A = "Ton"
@@ -456,14 +456,14 @@ Partial Module MOD_ProjectManagement
                     A = "FEET" Or _
                     A = "L.F." Then
                     A = "m"
-                    LEN_F = 0.3048
+                    LEN_F = ft_m
                 End If
                 If A = "CF" Or _
                   A = "C.F." Or _
                   A = "FT^3" Or _
                   A = "FT3" Then
                     A = "m^3"
-                    LEN_F = 0.3048 ^ 3
+                    LEN_F = ft_m ^ 3
                 End If
                 If A = "TONS" Or A = "TON" Then
                     A = "Ton"

@@ -642,8 +642,8 @@ Calculation_Skip:
             'Table A2 for 1422
 
             If MyGeneralInfo.UnitSystem = 1 Then
-                temp1 = Math.Round(0.45 / 0.3048, 3)
-                temp2 = Math.Round(0.6 / 0.3048, 3)
+                temp1 = Math.Round(0.45 / ft_m, 3)
+                temp2 = Math.Round(0.6 / ft_m, 3)
             Else
                 temp1 = 0.45
                 temp2 = 0.6

@@ -21,7 +21,7 @@ Partial Module MOD_RCsolver_Calculations
         Public Function AS_BeamConcreteShearStrength(ByRef C As ConcreteSection, ByRef N As Double, ByRef M As Double, ByRef MyXML As MyXML_Result, ByRef OptionWriteXML As Boolean, ByRef MyI As ProjectInformation, ByRef OptLookAtBot As Boolean) As Double
             Dim b1, k1, k2, Asv, LA1, f1 As Double
             Dim ConFactor As Double = 1.0# : Dim Nfactor As Double = UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
-            If MyI.UnitSystem = 1 Then ConFactor = 0.3048
+            If MyI.UnitSystem = 1 Then ConFactor = ft_m
             Dim Nw As Double, Nu As Double, Mu As Double : Dim Tempb As Boolean
 
             If C.Type = CSType.Circular Then
