@@ -24,9 +24,9 @@ Module MOD_DM7_Calcs
             ' Works on copies so the ByRef arguments are not changed by the degree conversion.
             Dim beta As Double = BETAfromHOR
             Dim fr2 As Double = FR
-            ' 57.2957... is 180/π, which converts radians to degrees. The curves below take
+            ' toDEG is 180/π, which converts radians to degrees. The curves below take
             ' degrees only.
-            If IsRad Then fr2 *= 57.295779513082323 : beta *= 57.295779513082323
+            If IsRad Then fr2 *= toDEG : beta *= toDEG
             ' Converts the angle from horizontal to an angle from vertical. For example, a wall at
             ' 80° from horizontal is 10° from vertical, and a vertical wall gives 0.
             Dim dd As Double = 90 - beta

@@ -506,7 +506,7 @@ Partial Module MOD_DesignSection
                                     ' FRpeak = atan(tan(FRcv)/1.5) in degrees. For example, FRcv =
                                     ' 28 gives tan = 0.5317, divided by 1.5 gives 0.3545, and atan
                                     ' gives 19.52 deg.
-                                    P3.Soils(ii).FRpeak = Math.Round(Math.Atan(Math.Tan(P3.Soils(ii).FRcv * 3.141592653589793 / 180) / 1.5) * 180 / 3.141592653589793, 3)
+                                    P3.Soils(ii).FRpeak = Math.Round(Math.Atan(Math.Tan(P3.Soils(ii).FRcv * Math.PI / 180) / 1.5) * 180 / Math.PI, 3)
                                     tempECHO = tempECHO + "Clay soil: " + P3.Soils(ii).Name + " FRpeak >= FRconstant.volume Change FRpeak to atan(tan(FrCV)/1.5) = " + CStr(Math.Round(P3.Soils(ii).FRpeak, 3)) + " deg" & vbNewLine
                                     Flag2 = True
                                 End If

@@ -389,7 +389,7 @@ Partial Module MOD_RCsolver_Calculations
             d = Math.Max(d, 0.8 * SectionTemp.H)
             MyXML.Add_TwoParameterMaxComma("Shear depth d", "v", "d", "", "0.8 D", "", Round(d, 3), MyI.UnitD)
             ' Circular shear area from the shear depth. For example, d = 480 gives about 180956.
-            dy = 3.141592653589793 * d ^ 2 / 4
+            dy = Math.PI * d ^ 2 / 4
 
 
             If SL.IsDrilledPile Then
