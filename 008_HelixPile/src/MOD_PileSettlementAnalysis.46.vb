@@ -348,20 +348,20 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <remarks></remarks>
         Public Shared Function Nq_IS_2911_201(ByRef FR As Double, ByRef IsRAD As Double, ByRef MyPileType As Integer, ByRef MyXL As MyXML_Result) As Double
             Nq_IS_2911_201 = 0.0
-            Dim ToDeg As Double = FR
+            Dim FRdeg As Double = FR
             ' Any non-zero IsRAD means FR is in radians.
             If IsRAD <> 0.0 Then
-                ToDeg = DEG(ToDeg)
+                FRdeg = DEG(FRdeg)
             End If
             Select Case MyPileType
                 Case HelixPile.Type_Displacement.Driven
-                    Nq_IS_2911_201 = IS2911_GetNqDrivenPilesPiecewise(ToDeg)
+                    Nq_IS_2911_201 = IS2911_GetNqDrivenPilesPiecewise(FRdeg)
                     If MyXL Is Nothing = False Then
                         MyXL.Add_SimpleEqual("N", "q", Math.Round(Nq_IS_2911_201, 3), " Fig. 1 Appendix C, IS 2911-1-1")
                     End If
                 ' Every pile type other than Driven uses the bored-pile curve.
                 Case Else
-                    Nq_IS_2911_201 = IS2911_GetNqBoredPilesPiecewise(ToDeg)
+                    Nq_IS_2911_201 = IS2911_GetNqBoredPilesPiecewise(FRdeg)
                     If MyXL Is Nothing = False Then
                         MyXL.Add_SimpleEqual("N", "q", Math.Round(Nq_IS_2911_201, 3), " Fig. 1 Appendix B, IS 2911-1-2")
                     End If
