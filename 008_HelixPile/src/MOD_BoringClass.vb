@@ -996,8 +996,7 @@ Module MOD_BoringClass
             End If
             Dim D As Integer = ExplorationTypeBoring_Unknown
             If MyI.UnitSystem > 1 Then D = 2 'Meters
-            Dim ELBOT As Double = MyLayers(1).EL - (MyLayers(MyLayers.Count - 1).EL - D)
-            Return ELBOT
+            Return MyLayers(1).EL - (MyLayers(MyLayers.Count - 1).EL - D)
         End Function
         ''' <summary>
         ''' An empty tag never matches, so borings with the default TAG "" cannot be found this way.

@@ -711,8 +711,7 @@ Partial Module MOD_COST
         Dim ELExc As Double = ST.GetExcavationLevel
         ' Min keeps the height from going negative: top 100 with excavation at 85 gives 15, and
         ' excavation at 105 gives 0.
-        Dim LaggingHeight As Double = ST.WallTopActive - Min(ST.WallTopActive, ELExc)
-        Return LaggingHeight
+        Return ST.WallTopActive - Min(ST.WallTopActive, ELExc)
     End Function
 End Module
 '********** END MODULE ****************************************

@@ -198,8 +198,7 @@ Partial Module MOD_ExtrudedStructure
             ' The load is linear in the number of storeys h / Hfloor. For example, qLL = 2, qDL =
             ' 3, Hfloor = 3 and h = 9 give 15. With an Hfloor of zero, Double division gives
             ' Infinity or NaN instead of raising an exception.
-            Dim q As Double = (Me.qLL + Me.qDL) * h / Hfloor
-            Return q
+            Return (Me.qLL + Me.qDL) * h / Hfloor
         End Function
         Private Sub SetNodeZ(ByRef n As MOD_NodeClass.NODE, ByRef z As Double)
             n.Z = z

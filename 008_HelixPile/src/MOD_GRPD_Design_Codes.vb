@@ -163,8 +163,7 @@ Module MOD_GRPD_Design_Codes
             Dim fy As Double = M.GetFy(Rv.D) * Ce
             Dim fb As Double = (0.05 * r_bent / Rv.D + 0.3) * fy
             fb = Math.Min(fb, fy)
-            Dim ffv As Double = Math.Min(0.004 * M.E, fb)
-            Return ffv
+            Return Math.Min(0.004 * M.E, fb)
         End Function
 
         ''' <summary>
@@ -481,8 +480,7 @@ Module MOD_GRPD_Design_Codes
             End If
 
             ' The result is the smaller of smaxA and smaxB.
-            Dim smax As Double = Math.Min(Math.Min(smaxA, smaxB), smaxA)
-            Return smax
+            Return Math.Min(Math.Min(smaxA, smaxB), smaxA)
         End Function
 #End Region
 

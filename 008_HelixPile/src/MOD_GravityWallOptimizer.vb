@@ -617,8 +617,7 @@ Module MOD_GravityWallOptimizer
                 Dim DSindexC As Integer = DSindex
                 ' Every member of the last population is calculated for the sort, and the chosen
                 ' one is calculated once more.
-                Dim WallResults As BlockWallConfiguration = CalculateWall(params, population.OrderBy(Function(c) CalculateWall(paramsC, c, DSc, P3c, iWc, DSindexC).TotalArea).First(), DS, P3, iW, DSindex)
-                Return WallResults
+                Return CalculateWall(params, population.OrderBy(Function(c) CalculateWall(paramsC, c, DSc, P3c, iWc, DSindexC).TotalArea).First(), DS, P3, iW, DSindex)
             End If
 
             ' Return the best configuration found

@@ -229,8 +229,7 @@ Module MOD_MapReferences
             Dim R As Double = EarthRadius(BlatDeg, MyI) * Cos(HelixPile.Mod_Math.RAD(BlatDeg))
             ' DX must be in the same unit as EarthRadius returns. At latitude 0, DX = 1000 m gives
             ' 360000 / 40075017, about 0.008983 degrees.
-            Dim DLONG = DX * 360 / (2 * PI * R)
-            Return DLONG
+            Return DX * 360 / (2 * PI * R)
 
         End Function
         Public Shared Function MapAngleDiffDegLat(ByRef BlatDeg As Double, ByRef Dy As Double, ByRef MyI As ProjectInformation) As Double
@@ -238,8 +237,7 @@ Module MOD_MapReferences
             'DDEG = DY/(2*PI*R) * 360
             'US --> DY = RY VM
             Dim R As Double = EarthRadius(BlatDeg, MyI)
-            Dim DLAT = Dy * 360 / (2 * PI * R)
-            Return DLAT
+            Return Dy * 360 / (2 * PI * R)
         End Function
         Public Sub SetCenterOfScreenLatLong(ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphSetting, ByRef Width As Integer, ByRef Height As Integer, ByRef SCL As Double, ByRef GREF As MapReference, ByRef MyI As ProjectInformation)
 

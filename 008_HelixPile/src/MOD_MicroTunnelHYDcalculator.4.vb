@@ -214,8 +214,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
             Dim CALC As Double = -2 * Ka * Hcover / D * Math.Tan(DELTAangle / 2)
             ' k = (1 - e^(-2x))/(2x) with x = Ka·H/D·tan(δ/2). Example: x = 0.25 gives 0.787. k
             ' tends to 1 for small cover and falls as cover grows.
-            Dim k As Double = (1 - Math.Exp(CALC)) / (2 * (Ka * Hcover / D) * Math.Tan(DELTAangle / 2))
-            Return k
+            Return (1 - Math.Exp(CALC)) / (2 * (Ka * Hcover / D) * Math.Tan(DELTAangle / 2))
         End Function
         ''' <summary>
         ''' Each entry weights the top and centre resistances (aB, aA) and takes a share aC of the

@@ -186,8 +186,7 @@ PerformHDPEanalysis:
             Dim area As Double = Math.Sqrt(s * (s - a) * (s - b) * (s - c))
 
             ' Calculate and return the radius of curvature
-            Dim R As Double = (a * b * c) / (4 * area)
-            Return R
+            Return (a * b * c) / (4 * area)
         End Function
         ''' <summary>
         ''' The cross-product magnitude is |v1| * |v2| * sin(angle). It is compared with the mean of

@@ -394,8 +394,7 @@ Partial Module MOD_NL
     End Function
     Function SLAB_SUPPORT_EA(ByRef SP As MOD_Supports.Support, ByRef SL As MOD_ConcreteSections.ConcreteSection, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
         ' EA always starts from section-unit area (False), then applies E and ConvFY.
-        Dim EA As Double = SLAB_SUPPORT_A(SP, SL, MyI, False) * SL.E * MyI.ConvFY
-        Return EA
+        Return SLAB_SUPPORT_A(SP, SL, MyI, False) * SL.E * MyI.ConvFY
     End Function
     Function SLAB_SUPPORT_I(ByRef SP As MOD_Supports.Support, ByRef SL As MOD_ConcreteSections.ConcreteSection, ByRef MyI As MODprojectInfo.ProjectInformation, ReturnInLengthUnits As Boolean) As Double
         Dim I As Double

@@ -292,8 +292,7 @@ Module MOD_PileFins
        Dim myAngle As Double = Math.PI / Me.NPLATES
        Dim L1 As Double = (0.5 * dp + dFIN)
        Dim l2 As Double = L1 * Math.Sin(myAngle)
-       Dim l3 As Double = l2 * 2.0# * Me.NPLATES
-       Return l3
+       Return l2 * 2.0# * Me.NPLATES
       Case PileFinConfiguration.SECTION_T
 
        Dim myAngle As Double = Math.PI / Me.NPLATES

@@ -364,8 +364,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim FINT As New MOD_FootingCalculator.FootingCalculator  'use this call to get list of piles
 
-            Dim interactionFactor As Double = FINT.CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyFanglex, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI, P3)
-            Return interactionFactor
+            Return FINT.CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyFanglex, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI, P3)
         End Function
 
     End Class

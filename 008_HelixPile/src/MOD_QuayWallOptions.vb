@@ -203,8 +203,7 @@ Module MOD_QuayWallOptions
             Dim H As Double = TOP_EL - Me.EndToFromTop - (BOT_EL + StartFromBottom)
             EL_CENTR = BOT_EL + StartFromBottom + H / 2
 
-            Dim W As Double = gCONC * H * AREA
-            Return W
+            Return gCONC * H * AREA
 
         End Function
 

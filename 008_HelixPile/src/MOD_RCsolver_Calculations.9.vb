@@ -739,8 +739,7 @@ Partial Module MOD_RCsolver_Calculations
 
                 ' ACI receives the magnitude of M, so the sign of the moment does not matter
                 ' there.
-                Dim Asreq As Double = ACI_RECT_TensileArea(MyCE.Sections(Section_index), Math.Abs(M), MyI, MyCode, MyXML, AST_Comp, RebarSteel)
-                Return Asreq
+                Return ACI_RECT_TensileArea(MyCE.Sections(Section_index), Math.Abs(M), MyI, MyCode, MyXML, AST_Comp, RebarSteel)
 
             End If
             ' When the code is neither EC2 nor ACI this returns 0, because Nothing converts to 0
