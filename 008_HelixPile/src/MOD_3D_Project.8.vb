@@ -54,9 +54,7 @@ Partial Module MOD_3D_Project
             End If
         End Function
         Public Function GetSegmentDxByTag(ByVal tag As String) As MitaRen.WallSegmentDx
-            Dim nThis As MitaRen.WallSegmentDx
-            nThis = Me.DxLinkWrap.internalProject.CurrentModel.FindSegmentByTag(tag)
-            Return nThis
+            Return Me.DxLinkWrap.internalProject.CurrentModel.FindSegmentByTag(tag)
         End Function
 
         ''' <summary>

@@ -188,9 +188,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Rate As Double = TH1
             Rate = Rate * (1 / ConvertFactorThicknessLossToProperUnits(MyI))
 
-            Dim time As Double
-            time = Rate / 0.12
-            Return time
+            Return Rate / 0.12
         End Function
 
         Public Function ThicknessLoss_AASHTO_Galvanizing(ByRef timeDes As Double, ByRef MyI As ProjectInformation) As Double
