@@ -1088,7 +1088,7 @@ WRONG:
         ''' </summary>
         Private Function StrutExcavationCostFactorEquation(ByRef DC As COST, ByRef EQ_WIDTH As Double, ByRef MyI As ProjectInformation) As Double
             Dim x As Double = EQ_WIDTH
-            If MyI.UnitSystem > 1 Then x *= 0.3048
+            If MyI.UnitSystem > 1 Then x *= ft_m
             Return DC.C_EXC.F_Struts * 0.2625 * Math.Exp(27.189 * x)
         End Function
 
@@ -1421,8 +1421,7 @@ OUTSIDEE:
         End Sub
 
         Private Function ReturnExcavationTypeFactor(ByRef MyN1 As Integer, ByRef C As COST, ByRef S3() As Strut3DD, ByRef SL3() As Slab3D, ByRef SUR3() As Surface3D) As Double
-            Dim fe As Double = 1
-            Return fe
+            Return 1
         End Function
         Private Function ReturnExcavationTypeFactor(ByRef MyN1 As Integer, ByRef C As COST, ByRef S3() As Strut3DD, ByRef SL3() As Slab3D, ByRef SUR3 As Surface3D) As Double
             Dim fe, FexcavationUnder As Double

@@ -506,7 +506,7 @@ Partial Module MOD_DesignSection
                                     ' FRpeak = atan(tan(FRcv)/1.5) in degrees. For example, FRcv =
                                     ' 28 gives tan = 0.5317, divided by 1.5 gives 0.3545, and atan
                                     ' gives 19.52 deg.
-                                    P3.Soils(ii).FRpeak = Math.Round(Math.Atan(Math.Tan(P3.Soils(ii).FRcv * 3.141592653589793 / 180) / 1.5) * 180 / 3.141592653589793, 3)
+                                    P3.Soils(ii).FRpeak = Math.Round(Math.Atan(Math.Tan(P3.Soils(ii).FRcv * Math.PI / 180) / 1.5) * 180 / Math.PI, 3)
                                     tempECHO = tempECHO + "Clay soil: " + P3.Soils(ii).Name + " FRpeak >= FRconstant.volume Change FRpeak to atan(tan(FrCV)/1.5) = " + CStr(Math.Round(P3.Soils(ii).FRpeak, 3)) + " deg" & vbNewLine
                                     Flag2 = True
                                 End If
@@ -860,30 +860,30 @@ Partial Module MOD_DesignSection
             ' From here on, the helper functions return text that is appended after all the fixes
             ' above.
             mess = ExamineWalerBeams(P3)
-            If mess <> "" Then tempECHO = tempECHO + CStr(mess)
+            If mess <> "" Then tempECHO = tempECHO + mess
 
             ExamineCustomWaterIntegrity(tempECHO)
             ExamineCustomSurfaceWaterSettings(tempECHO)
 
             mess = ""
             mess = ExamineSameXpointsStage()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineSlaveElementSettings()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = Examine2ndStageNumberOfStages()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineSurcharges()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineDSnlSameSurfaceZeroStage()
-            tempECHO = tempECHO + CStr(mess)
+            tempECHO = tempECHO + mess
 
             mess = ""
             mess = ExamineWallBottomAndModelDimensions(P3)

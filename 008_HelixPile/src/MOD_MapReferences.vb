@@ -201,7 +201,7 @@ Module MOD_MapReferences
                 ELEV = ELEV * 3.0
             Else
 
-                ELEV = 99 / (SCL * 0.3048)
+                ELEV = 99 / (SCL * ft_m)
                 ELEV = ELEV * 3.0
             End If
             Return ELEV
@@ -229,8 +229,7 @@ Module MOD_MapReferences
             Dim R As Double = EarthRadius(BlatDeg, MyI) * Cos(HelixPile.Mod_Math.RAD(BlatDeg))
             ' DX must be in the same unit as EarthRadius returns. At latitude 0, DX = 1000 m gives
             ' 360000 / 40075017, about 0.008983 degrees.
-            Dim DLONG = DX * 360 / (2 * PI * R)
-            Return DLONG
+            Return DX * 360 / (2 * PI * R)
 
         End Function
         Public Shared Function MapAngleDiffDegLat(ByRef BlatDeg As Double, ByRef Dy As Double, ByRef MyI As ProjectInformation) As Double
@@ -238,8 +237,7 @@ Module MOD_MapReferences
             'DDEG = DY/(2*PI*R) * 360
             'US --> DY = RY VM
             Dim R As Double = EarthRadius(BlatDeg, MyI)
-            Dim DLAT = Dy * 360 / (2 * PI * R)
-            Return DLAT
+            Return Dy * 360 / (2 * PI * R)
         End Function
         Public Sub SetCenterOfScreenLatLong(ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphSetting, ByRef Width As Integer, ByRef Height As Integer, ByRef SCL As Double, ByRef GREF As MapReference, ByRef MyI As ProjectInformation)
 
@@ -490,7 +488,7 @@ Module MOD_MapReferences
             w.WriteElementString("RefLatitude", CStr(RefLatitude))
             w.WriteElementString("RefZoomLevel", CStr(RefZoomLevel))
             w.WriteElementString("RefZm", CStr(RefZm))
-            w.WriteElementString("MapType", CStr(MapType))
+            w.WriteElementString("MapType", MapType)
             w.WriteElementString("MapSourceType", CStr(MapSourceType))
             w.WriteElementString("MapProvider", MapProvider)
             w.WriteElementString("IsVisible", CStr(MapImageIsVisible))
@@ -534,7 +532,7 @@ Module MOD_MapReferences
                     Case "RefLatitude" : RefLatitude = CDbl(xn.InnerText)
                     Case "RefZoomLevel" : RefZoomLevel = CDbl(xn.InnerText)
                     Case "RefZm" : RefZm = CDbl(xn.InnerText)
-                    Case "MapType" : MapType = CStr(xn.InnerText)
+                    Case "MapType" : MapType = xn.InnerText
                     Case "MapSourceType" : MapSourceType = CInt(xn.InnerText)
                     Case "MapProvider" : MapProvider = xn.InnerText
                     Case "IsVisible" : MapImageIsVisible = CBool(xn.InnerText)
@@ -545,7 +543,7 @@ Module MOD_MapReferences
                     Case "MapGetHeight" : MapGetHeight = CInt(xn.InnerText)
                     Case "MapGetWidth" : MapGetWidth = CInt(xn.InnerText)
                     Case "UsePaidGoogleKey" : UsePaidGoogleKey = CBool(xn.InnerText)
-                    Case "EPSGCODE" : EPSGCODE = CStr(xn.InnerText)
+                    Case "EPSGCODE" : EPSGCODE = xn.InnerText
 
 
                 End Select
@@ -796,7 +794,7 @@ Module MOD_MapReferences
         End Function
         Public Shared Function DistanceToLatitude(ByRef L As Double, ByRef MyI As ProjectInformation) As Double
             Dim LL = L
-            If MyI.UnitSystem = 1 Then LL = LL * 0.3048
+            If MyI.UnitSystem = 1 Then LL = LL * ft_m
             Return 90 * (LL) / 10000000
 
         End Function
