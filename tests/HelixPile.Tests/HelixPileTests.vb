@@ -153,9 +153,23 @@ Public Class HelixPileTests
     End Function
 
     ' Mono's file dialog f: types file in its file-name box (the editable combo box) and presses button.
+    ' The dialog lists a folder on a worker thread that reports back to it, and a report after the
+    ' dialog has closed ends the process, so each step waits for the listing first.
     Friend Shared Sub FileDialog(f As Form, file As String, button As String)
+        WaitForFolderListing(f)
         AllControls(f).OfType(Of ComboBox).Last(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
         Press(f, button)
+        WaitForFolderListing(f)
+    End Sub
+
+    Private Shared Sub WaitForFolderListing(f As Form)
+        Dim view = AllControls(f).FirstOrDefault(Function(c) c.GetType().Name = "MWFFileView")
+        Dim vfs = view?.GetType().GetField("vfs", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(view)
+        Dim worker = TryCast(vfs?.GetType().GetField("worker", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(vfs), Threading.Thread)
+        While worker IsNot Nothing AndAlso worker.IsAlive
+            Application.DoEvents()
+        End While
+        Application.DoEvents()
     End Sub
 
     ' The text of Mono's message box f (Nothing for another window).
