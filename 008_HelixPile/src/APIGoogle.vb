@@ -58,7 +58,7 @@ Public Class APIGoogle
     End Function
     Public Shared Function GetPixelFeetPerPixel(ByRef zoomLevel As Double, ByRef latDeg As Double) As Double
         ' API Google determine la escala que corresponde a cada resolucion, segun el 
-        Return 156543.03392 * Math.Cos(latDeg * Math.PI / 180) / Math.Pow(2, zoomLevel) / 0.3048
+        Return 156543.03392 * Math.Cos(latDeg * Math.PI / 180) / Math.Pow(2, zoomLevel) / ft_m
     End Function
 
 End Class

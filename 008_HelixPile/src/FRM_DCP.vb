@@ -281,7 +281,7 @@ L2:
         Dim j As Int32
         ' The default step is 4 inches in metres: (4/12) * 0.3048 = 0.1016, rounded to 0.102. When
         ' UnitSystem is above 1 the step is 0.1.
-        Dim MaxGap As Double = Math.Round((4 / 12) * 0.3048, 3)
+        Dim MaxGap As Double = Math.Round((4 / 12) * ft_m, 3)
         If GeneralInfo.UnitSystem > 1 Then MaxGap = 0.1
         Try
             BorTemp(Ci).DP.Add(New DCP_Point)

@@ -240,7 +240,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerySoftSoilLu20FtToolStripMenuItem.Click, SoftSoilLu15FtToolStripMenuItem.Click,
         MediumSoilLuToolStripMenuItem.Click, VeryStiffSoilLu5FtToolStripMenuItem.Click
         Dim mydim As Double = sender.tag
-        If GeneralInfo.UnitSystem > 1 Then mydim = Math.Round(mydim * 0.3048, 3)
+        If GeneralInfo.UnitSystem > 1 Then mydim = Math.Round(mydim * ft_m, 3)
         TXT_LuV.Text = mydim
     End Sub
 End Class

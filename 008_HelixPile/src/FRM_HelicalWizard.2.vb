@@ -562,7 +562,7 @@ Partial Public Class FRM_HelicalWizard
             ' 3 decimals when UnitSystem > 1, so 15 becomes 4.572. A bad Tag is swallowed and the
             ' box is left unchanged.
             Dim mydim As Double = sender.tag
-            If GeneralInfo.UnitSystem > 1 Then mydim = Math.Round(mydim * 0.3048, 3)
+            If GeneralInfo.UnitSystem > 1 Then mydim = Math.Round(mydim * ft_m, 3)
             TXT_LuV.Text = mydim
         Catch ex As Exception
 

@@ -1581,7 +1581,7 @@ Public Class FRM_RadiusAnalysis
                 Radius = TrainMinRadius
 
             Case UnitSystemType.English
-                Radius = TrainMinRadius / 0.3048
+                Radius = TrainMinRadius / ft_m
 
         End Select
         Return Radius
@@ -1616,7 +1616,7 @@ Public Class FRM_RadiusAnalysis
                 Case UnitSystemType.English
                     ' Writing TextBox2 raises TextChanged, whose handler parses the shown value
                     ' back into Radius. Until then Radius holds the metric value computed above.
-                    MinimumCurveRadius = Radius / 0.3048
+                    MinimumCurveRadius = Radius / ft_m
                     Me.TextBox2.Text = MinimumCurveRadius
                 Case UnitSystemType.SI
                     MinimumCurveRadius = Radius

@@ -152,7 +152,7 @@ Public Class InelasticSection
 
         ' GJ accumulates across calls. Example: D = 0.5, t = 0.02 gives pi*(0.0625 - 0.04477)/64 ≈
         ' 8.70e-4, times Es/1.6.
-        GJ += Es / 1.6 * (3.141592653589793 * Dpipe ^ 4 / 64 - 3.141592653589793 * (Dpipe - 2 * tpipe) ^ 4 / 64)
+        GJ += Es / 1.6 * (Math.PI * Dpipe ^ 4 / 64 - Math.PI * (Dpipe - 2 * tpipe) ^ 4 / 64)
 
     End Sub
     Public Overrides Sub InputHS(ByVal mattag, ByVal B, ByVal H, ByVal t, ByVal Es)

@@ -722,7 +722,7 @@ exitP:
             TH = Math.Max(sh1, sv1)
             ' Spacings in feet (MyU = 1) become metres, so 5 ft becomes 1.524 m. The thresholds 1
             ' and 3 are in metres.
-            If MyU = 1 Then TH *= 0.3048
+            If MyU = 1 Then TH *= ft_m
             If TH <= valueIfive Then
                 ReturnNailFacingRatio = 0.6
             ElseIf TH >= vaLUEiFTHREE Then

@@ -2153,7 +2153,7 @@ Module MOD_SoilReinforcement
             ' The unit system comes from Project3D.GeneralInfo, not from any section passed in.
             ' ZLIM is 20 ft, or 6.096 m above system 1.
             If Project3D.GeneralInfo.UnitSystem > 1 Then
-                ZLIM = ZLIM * 0.3048
+                ZLIM = ZLIM * ft_m
             End If
 
 
@@ -2213,7 +2213,7 @@ Module MOD_SoilReinforcement
             ZLIM = 20
 
             If Project3D.GeneralInfo.UnitSystem > 1 Then
-                ZLIM = ZLIM * 0.3048
+                ZLIM = ZLIM * ft_m
             End If
 
             Select Case S.SteelStripType

@@ -362,9 +362,9 @@ Partial Module MOD_SteelBeams
         ' are used as given.
         Dim Um As Double = 1
         If ReadMetricDB Then
-            If MyU = 1 Then Um = 0.3048
+            If MyU = 1 Then Um = ft_m
         Else
-            If MyU <> 1 Then Um = 1 / 0.3048
+            If MyU <> 1 Then Um = 1 / ft_m
         End If
 
         BM_L = Nothing

@@ -9,7 +9,7 @@ Module MOD_Surcharges
         DepMinSurcharge = 3
         If MyI.UnitSystem > 1 Then
             ' With UnitSystem above 1 the value is metric, e.g. 3 * 0.3048 = 0.9144.
-            DepMinSurcharge = DepMinSurcharge * 0.3048
+            DepMinSurcharge = DepMinSurcharge * ft_m
         End If
         Dim MyiSur As Integer
         MyiSur = Find_iSur(MyW, ST)

@@ -75,7 +75,7 @@ Module MOD_TunnelCostEstimator
             Dim myuse As Double = D
             ' UnitSystem 1 means feet. The diameter goes to meters because the curves are fitted
             ' in meters; e.g. 20 ft becomes 6.096 m.
-            If MyI.UnitSystem = 1 Then myuse = D * 0.3048
+            If MyI.UnitSystem = 1 Then myuse = D * ft_m
 
             ' An unknown purpose or method returns -1, so the result becomes a negative value that
             ' callers must treat as invalid.
@@ -85,7 +85,7 @@ Module MOD_TunnelCostEstimator
             CostTunnelPerUnitLengthBase *= InflationFactor
 
             'adjust for units===================================== keep units consistent!!!!!!!!
-            If MyI.UnitSystem = 1 Then CostTunnelPerUnitLengthBase *= 0.3048
+            If MyI.UnitSystem = 1 Then CostTunnelPerUnitLengthBase *= ft_m
         End Function
 
         Public Shared Function CostTunnel2008(ByRef Dm As Double, ByRef MyPurpose As Integer, ByRef MyType As Integer, Optional ByRef CostCurve As Double = 75) As Double

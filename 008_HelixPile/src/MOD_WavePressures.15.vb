@@ -517,7 +517,7 @@ Partial Module MOD_WavePressures
 
             ' Unit system 1 is taken as feet. Every other value is taken as metres already.
             If MyI.UnitSystem = 1 Then
-                mys = mys * 0.3048
+                mys = mys * ft_m
             End If
 
             ' Example: Hmo = 10 ft becomes 3.048 m, and sqrt(9.81 × 28.32) = 16.67.

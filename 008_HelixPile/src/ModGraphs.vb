@@ -177,8 +177,8 @@ Partial Module MODgraphs
         If MyI.UnitSystem > 1 Then
             ' 0.3048 m is one foot, so dividing turns pixels per foot into pixels per metre. With
             ' the numbers above, 11.52 / 0.3048 ≈ 37.8. Any UnitSystem above 1 takes this path.
-            Sx = Sx / 0.3048
-            Sy = Sy / 0.3048
+            Sx = Sx / ft_m
+            Sy = Sy / ft_m
         End If
         MyG.ScaleX = Sx
         MyG.ScaleY = Sy

@@ -433,7 +433,7 @@ Partial Module ModMain
         U(1).fc = 6.8965517241379310344827586206897
         U(1).g = 0.157
         U(1).I = 41.623142560000005
-        U(1).L = 0.3048
+        U(1).L = ft_m
         U(1).M = 1.356
         U(1).S = 47.9
         U(1).Sx = 16.387064000000002
@@ -477,7 +477,7 @@ Partial Module ModMain
         U(i).fc = 6.8965517241379310344827586206897      'MPa to ksi
         U(i).g = 0.157                          'daN/cm^3 to lb/ft^3
         U(i).I = 41.623142560000005             'cm^4 to in^4
-        U(i).L = 0.3048                         'm to ft
+        U(i).L = ft_m                         'm to ft
         U(i).M = 1.356
         U(i).S = 47.9                           'MPa to psf
         U(i).Sx = 16.387064000000002            'cm^3 to in^3

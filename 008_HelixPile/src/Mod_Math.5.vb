@@ -95,7 +95,7 @@ Partial Module Mod_Math
                         xsol(i) = x1
                         ' At the left tangent point the angle about the centre is pi, and at
                         ' the right one it is 0, so both are set directly.
-                        tansol(i) = 3.141592653589793
+                        tansol(i) = Math.PI
                         IntersectionB = True
                     End If
                 ElseIf y2 <= yc And yc <= y1 Then
@@ -105,7 +105,7 @@ Partial Module Mod_Math
                     ReDim Preserve tansol(i)
                     ysol(i) = yc
                     xsol(i) = x1
-                    tansol(i) = 3.141592653589793
+                    tansol(i) = Math.PI
                     IntersectionB = True
                 End If
             End If

@@ -14,8 +14,8 @@ Public Class SteelPipe
         d_x = d
         d_y = d
         InputCirPatch(steelid, 20, 10, 0, 0, Din / 2, Dout / 2) 'patch for section discretisation49 to 11
-        GJ = Es / 1.6 * (3.141592653589793 * Dout ^ 4 / 64 - 3.141592653589793 * Din ^ 4 / 64)
-        EI += Es * (3.141592653589793 * Dout ^ 4 / 32 - 3.141592653589793 * Din ^ 4 / 32)
+        GJ = Es / 1.6 * (Math.PI * Dout ^ 4 / 64 - Math.PI * Din ^ 4 / 64)
+        EI += Es * (Math.PI * Dout ^ 4 / 32 - Math.PI * Din ^ 4 / 32)
         If Dgrout > 0 Then
             If Dgrout <= Dout Then
                 InputCirPatch(ConfconcId, 15, 10, 0, 0, 0, Dgrout / 2)
@@ -28,15 +28,15 @@ Public Class SteelPipe
             End If
             ' Grout stiffness is taken over the whole Dgrout disc, with nothing taken out for
             ' the pipe.
-            GJ = GJ + (Ec / 1.4 * (3.141592653589793 * Dgrout ^ 4 / 64))
-            EI += (Ec * (3.141592653589793 * Dgrout ^ 4 / 32))
+            GJ = GJ + (Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 64))
+            EI += (Ec * (Math.PI * Dgrout ^ 4 / 32))
         End If
 
         If Dexternal > 0 Then
             ' The casing ring is hexternal thick and lies inside Dexternal.
             InputCirPatch(steelid, 15, 3, 0, 0, Dexternal / 2 - hexternal, Dexternal / 2) 'patch for section discretisation49 to 11
-            GJ = GJ + (Es / 1.6 * (3.141592653589793 * Dexternal ^ 4 / 64 - 3.141592653589793 * (Dexternal - hexternal) ^ 4 / 64))
-            EI += (Es * (3.141592653589793 * Dexternal ^ 4 / 32 - 3.141592653589793 * (Dexternal - hexternal) ^ 4 / 32))
+            GJ = GJ + (Es / 1.6 * (Math.PI * Dexternal ^ 4 / 64 - Math.PI * (Dexternal - hexternal) ^ 4 / 64))
+            EI += (Es * (Math.PI * Dexternal ^ 4 / 32 - Math.PI * (Dexternal - hexternal) ^ 4 / 32))
         End If
     End Sub
 

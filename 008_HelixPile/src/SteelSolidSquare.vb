@@ -27,14 +27,14 @@ Public Class SteelSolidSquare
             End If
             ' This stiffness is added whenever Dgrout > 0, even when no grout fibres were
             ' made.
-            GJ = GJ + (Ec / 1.4 * (3.141592653589793 * (Dgrout - Math.Sqrt(2) * b) ^ 4 / 64))
-            EI += (Ec * (3.141592653589793 * (Dgrout - Math.Sqrt(2) * b) ^ 4 / 32))
+            GJ = GJ + (Ec / 1.4 * (Math.PI * (Dgrout - Math.Sqrt(2) * b) ^ 4 / 64))
+            EI += (Ec * (Math.PI * (Dgrout - Math.Sqrt(2) * b) ^ 4 / 32))
         End If
 
         If Dexternal > 0 Then
             InputCirPatch(steelid, 15, 10, 0, 0, Dexternal / 2 - hexternal, Dexternal / 2) 'patch for section discretisation49 to 11
-            GJ = GJ + (Es / 1.6 * (3.141592653589793 * Dexternal ^ 4 / 64 - 3.141592653589793 * (Dexternal - hexternal) ^ 4 / 64))
-            EI += (Es * (3.141592653589793 * Dexternal ^ 4 / 32 - 3.141592653589793 * (Dexternal - hexternal) ^ 4 / 32))
+            GJ = GJ + (Es / 1.6 * (Math.PI * Dexternal ^ 4 / 64 - Math.PI * (Dexternal - hexternal) ^ 4 / 64))
+            EI += (Es * (Math.PI * Dexternal ^ 4 / 32 - Math.PI * (Dexternal - hexternal) ^ 4 / 32))
         End If
     End Sub
 

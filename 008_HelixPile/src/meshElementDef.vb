@@ -28,7 +28,7 @@ Module meshElementDef
                 PrintLine(1, "element" & vbTab & "zeroLength " _
                                                & id & "  " & Nodei & "  " & Nodej _
                                                & " -mat   " & materialIDx & " -dir " _
-                                               & dir & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * 3.141592653589793) & " 0 1 1 0")
+                                               & dir & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 1 0")
 
             End If
 
@@ -43,7 +43,7 @@ Module meshElementDef
                 ' Here the rotation is in the X-Z plane, so local x is (cos, 0, sin).
                 PrintLine(1, "element" & vbTab & "zeroLength " _
                                                & id & "  " & Nodei & "  " & Nodej _
-                                               & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * 3.141592653589793) & " 1 0 1")
+                                               & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 1 0 1")
 
             End If
 
@@ -61,7 +61,7 @@ Module meshElementDef
                 PrintLine(1, "element" & vbTab & "zeroLength " _
                                                & id & "  " & Nodei & "  " & Nodej _
                                                & " -mat   10000001 -dir 1  " _
-                                               & "-orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * 3.141592653589793) & " 0 1 1 0")
+                                               & "-orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 1 0")
 
             End If
 
@@ -76,7 +76,7 @@ Module meshElementDef
                 PrintLine(1, "element" & vbTab & "zeroLength " _
                                                & id & "  " & Nodei & "  " & Nodej _
                                                & " -mat   10000001 10000001 -dir 1 2 " _
-                                               & "-orient " & Math.Cos(angle / 360 * 2 * 3.141592653589793) & " 0 " & Math.Sin(angle / 360 * 2 * 3.141592653589793) & " 1 0 1")
+                                               & "-orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 1 0 1")
 
             End If
 

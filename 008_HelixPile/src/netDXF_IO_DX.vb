@@ -72,7 +72,7 @@ Class netDXF_IO_DX : Inherits CalnotoCad.netDXF_IO
                     If ts.creationUnits = CalnotoCad.unitSets.cm Then
                         dxfUnitFactor = 1000
                         If MOD_3D_Project.GeneralInfo.UnitSystem = UnitsSystemTypes.imperial Then
-                            dxfUnitFactor = CInt(dxfUnitFactor * 0.3048)
+                            dxfUnitFactor = CInt(dxfUnitFactor * ft_m)
                         End If
                     ElseIf ts.creationUnits = CalnotoCad.unitSets.inch Then
                         dxfUnitFactor = 12

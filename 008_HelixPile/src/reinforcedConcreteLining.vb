@@ -36,19 +36,19 @@ Friend Class reinforcedConcreteLining
         Me.type = liningSectionType.reinforcedConcreteLining
         Me.name = name
         If Project3D.GeneralInfo.UnitSystem = units.MetricNmm Then
-            Wc = 0.3048 * Project3D.GeneralInfo.ConvLD
+            Wc = ft_m * Project3D.GeneralInfo.ConvLD
             Ws = 0.381 * Project3D.GeneralInfo.ConvLD
             hasrib = False
             hasLatticebeam = False
             HasSprayin = False
             WireMesh.Clear()
             Dim WM1 As New ReinforcementSet
-            WM1.Space = 0.3048 * Project3D.GeneralInfo.ConvLD
+            WM1.Space = ft_m * Project3D.GeneralInfo.ConvLD
             WM1.R = RebarFrom(Rebars, "#5")
             WM1.C = 0.03048 * Project3D.GeneralInfo.ConvLD
             WireMesh.Add(WM1)
             Dim WM2 As New ReinforcementSet
-            WM2.Space = 0.3048 * Project3D.GeneralInfo.ConvLD
+            WM2.Space = ft_m * Project3D.GeneralInfo.ConvLD
             WM2.R = RebarFrom(Rebars, "#5")
             WM2.C = 0.24 * Project3D.GeneralInfo.ConvLD
             WireMesh.Add(WM2)

@@ -253,7 +253,7 @@ Friend Class classProject
                 Select Case tmpTemplateSettings.creationUnits
                     Case Is = units.metric
                         factor = 1000
-                        If GeneralInfo.UnitSystem = 1 Then factor *= 0.3048 'project in Us units
+                        If GeneralInfo.UnitSystem = 1 Then factor *= ft_m 'project in Us units
 
                     Case Is = units.imperial
                         factor = 12
