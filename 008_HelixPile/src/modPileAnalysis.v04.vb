@@ -123,7 +123,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim qvz As Double = 0.0
                 ' The 0.1 start value is used only when the deep loop makes no pass before the top
                 ' segment below.
-                Dim Rakez As Double = 0.1
+                Dim SegLength As Double = 0.1
                 Dim ResTotal_0 As Double = 0.0
 
                 ' Min and max Ku start from the plate value and widen as the layers are read. They
@@ -159,7 +159,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' a trapezoid.
                         For Z = iP - 1 To iZERO Step -1
                             Dim L As Integer = Z + 1
-                            Rakez = StressPointDistanceFromNodes(Z, L, SP)
+                            SegLength = StressPointDistanceFromNodes(Z, L, SP)
 
                             Dim kut1 As Double = Meyrhoff_Ku(SP.fr(Z), False)
                             smin_Ku = Math.Min(kut1, smin_Ku)
@@ -178,12 +178,12 @@ Partial Module MOD_PileSettlementAnalysis
                             FR2 = RAD(SP.fr(Z))
 
                             'accumulate the resistance up to the plate in question
-                            ResTotal_0 += Rakez * 0.5 * (C2 + C1) + Rakez * (0.5 * (qv * Math.Tan(FR1) + Suz * Math.Tan(FR2))) * PER
+                            ResTotal_0 += SegLength * 0.5 * (C2 + C1) + SegLength * (0.5 * (qv * Math.Tan(FR1) + Suz * Math.Tan(FR2))) * PER
 
                             'the last part of the above equation is based on the vertical effective overburden at the assumed failure
                             'plane surface....at the failure surface we compute the normal stress by summing the applied P/A
                             'load and the buoyant soil weight of the plate.
-                            qvz = (SP.SVeff(Z) - SP.SVeff(L)) * Rakez * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(Z) - SP.SVeff(L)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * Rakez * Math.Cos(Ang_RAD) * AREA
+                            qvz = (SP.SVeff(Z) - SP.SVeff(L)) * SegLength * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(Z) - SP.SVeff(L)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * SegLength * Math.Cos(Ang_RAD) * AREA
                             ' The first term depends on the sign of the stress change across the
                             ' segment. The friction term uses its absolute value, so it is never
                             ' negative.
@@ -214,7 +214,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' at the highest node reached, or at iP if no node is within H1.
                             If StressPointDistanceFromNodes(iP, Z, SP) > H1 Then Exit For
                             Dim L As Integer = Z + 1
-                            Rakez = StressPointDistanceFromNodes(Z, L, SP)
+                            SegLength = StressPointDistanceFromNodes(Z, L, SP)
 
                             Dim kut1 As Double = Meyrhoff_Ku(SP.fr(Z), False)
                             smin_Ku = Math.Min(kut1, smin_Ku)
@@ -234,10 +234,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                             'accumulate the resistance up to the plate in question
                             'Add the perimeter resistance
-                            ResTotal_0 += Rakez * 0.5 * (C2 + C1) + Rakez * (0.5 * (qv * Math.Tan(FR1) + Suz * Math.Tan(FR2))) * PER
+                            ResTotal_0 += SegLength * 0.5 * (C2 + C1) + SegLength * (0.5 * (qv * Math.Tan(FR1) + Suz * Math.Tan(FR2))) * PER
 
                             'Add the uplift resistance due to the effective overburden above the plate areas
-                            qvz = (SP.SVeff(Z) - SP.SVeff(L)) * Rakez * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(Z) - SP.SVeff(L)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * Rakez * Math.Cos(Ang_RAD) * AREA
+                            qvz = (SP.SVeff(Z) - SP.SVeff(L)) * SegLength * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(Z) - SP.SVeff(L)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * SegLength * Math.Cos(Ang_RAD) * AREA
                             ResTotal_0 += qvz
 
                             C1 = C2
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         'Add the top of plate to surface segment
                         FR2 = RAD(SP.fr(iZERO))
-                        qvz = (SP.SVeff(jmin) - SP.SVeff(iZERO)) * Rakez * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(jmin) - SP.SVeff(iZERO)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * Rakez * Math.Cos(Ang_RAD) * AREA
+                        qvz = (SP.SVeff(jmin) - SP.SVeff(iZERO)) * SegLength * Math.Sin(Ang_RAD) + Math.Abs(SP.SVeff(jmin) - SP.SVeff(iZERO)) * 0.5 * (Math.Tan(FR1) + Math.Tan(FR2)) * SegLength * Math.Cos(Ang_RAD) * AREA
                         ResTotal_0 += qvz
 
                     End If
