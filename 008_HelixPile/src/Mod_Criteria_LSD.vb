@@ -52,14 +52,12 @@ Module MOD_Norlund_Method
             Dim y30 = PolyVal(Pa30, frictionAngle)
             Dim y20 = PolyVal(Pa20, frictionAngle)
             Dim sp = New Splines({20, 30, 45}, {y20, y30, y45})
-            Dim aCoeff = sp.SplineValue(LbyD)
-            Return aCoeff
+            Return sp.SplineValue(LbyD)
         End Function
         Function getNc(ByVal frictionAngle)
             ' Clamped to 15..45 degrees before the Pnq polynomial is evaluated.
             frictionAngle = Math.Max(Math.Min(frictionAngle, 45), 15)
-            Dim nc = PolyVal(Pnq, frictionAngle)
-            Return nc
+            Return PolyVal(Pnq, frictionAngle)
         End Function
         Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef MyI As ProjectInformation)
             ' Clamped to 25..40 degrees, the range of the Pcd curves.

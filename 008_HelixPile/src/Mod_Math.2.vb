@@ -707,8 +707,7 @@ L0:
         LN1_X_AT_Y = False
         Try
             ' With a = 0 this gives Infinity or NaN rather than an exception.
-            Dim x1 As Double = Math.Exp((Y - c) / a) - b
-            X = x1
+            X = Math.Exp((Y - c) / a) - b
             LN1_X_AT_Y = True
         Catch ex As Exception
         End Try

@@ -173,8 +173,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                             Suz = SP.SVeff(Z) * kut1 * s2
 
-                            Dim loc_lc As Double = SP.c(Z)
-                            C2 = loc_lc
+                            C2 = SP.c(Z)
                             FR2 = RAD(SP.fr(Z))
 
                             'accumulate the resistance up to the plate in question
@@ -228,8 +227,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                             Suz = SP.SVeff(Z) * kut1 * s2
 
-                            Dim loc_lc As Double = SP.c(Z)
-                            C2 = loc_lc
+                            C2 = SP.c(Z)
                             FR2 = RAD(SP.fr(Z))
 
                             'accumulate the resistance up to the plate in question
