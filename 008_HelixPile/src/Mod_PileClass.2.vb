@@ -184,8 +184,8 @@ Partial Module MOD_PileClass
             EndPtS.Y = CInt(Yo + (MyPile.Z - ofsetY) * reverseconstant2 * ScaleY)
             ' This takes the midpoint of the head and the free-length end, raised 5 px. The
             ' Integer assignment rounds the halved value.
-            EndPtS.X = CInt(EndPtS.X + EndPtL.X) / 2
-            EndPtS.Y = CInt(EndPtS.Y + EndPtL.Y) / 2 - 5
+            EndPtS.X = (EndPtS.X + EndPtL.X) / 2
+            EndPtS.Y = (EndPtS.Y + EndPtL.Y) / 2 - 5
 
             Dim TT As String
             Dim Dmax As Double = 0
@@ -267,8 +267,8 @@ Partial Module MOD_PileClass
             EndPtS.X = CInt(Xo + (MyRes.MyPlates(N).X - ofsetX) * reverseconstant1 * ScaleX)
             EndPtS.Y = CInt(Yo + (MyRes.MyPlates(N).Z - ofsetY) * reverseconstant2 * ScaleY)
 
-            EndPtS.X = CInt(EndPtS.X + EndPtL.X) / 2
-            EndPtS.Y = CInt(EndPtS.Y + EndPtL.Y) / 2 - 5
+            EndPtS.X = (EndPtS.X + EndPtL.X) / 2
+            EndPtS.Y = (EndPtS.Y + EndPtL.Y) / 2 - 5
 
             Dim TT As String
             Dim lineHT As Integer = Math.Max(MyTB.Dp * MyI.ConvDX * ScaleX, 2)
