@@ -529,14 +529,14 @@ L0:
     ''' The range i1..i2 is inclusive. With i2 &lt; i1 the result is 0 / 0, which is NaN.
     ''' </summary>
     Function List_FindAverage(ByRef AA As List(Of Double), ByVal i1 As Integer, ByVal i2 As Integer) As Double
-        Dim iTrue As Integer
+        Dim nItems As Integer
         Dim i As Integer
         If AA.Count < 1 Then Exit Function
         For i = i1 To i2
             List_FindAverage += AA(i)
-            iTrue += 1
+            nItems += 1
         Next
-        List_FindAverage /= iTrue
+        List_FindAverage /= nItems
     End Function
 
     Function List_FindMAX(ByRef AA As List(Of Double)) As Double

@@ -182,10 +182,10 @@ Partial Module MOD_SlopeStabl
             DF_Yp12 = 0.0#
             DF_Yp22 = 0.0#
 
-            Dim TestTB As Double
+            Dim Mwalls As Double
             ' Wall moments come from Me, so the caller must set them on this instance when it
             ' differs from S.
-            TestTB = MexternalWalls
+            Mwalls = MexternalWalls
 
 
             Dim PWF2() As Double
@@ -280,7 +280,7 @@ Partial Module MOD_SlopeStabl
 
             ' Resisting moment is base strength plus supports, walls and tieback moments. For
             ' example, R1 = 1200 and N2 = 800 give FSrot = 1.5.
-            R1 = VS + S.MexternalSupports + TestTB + MDPsum
+            R1 = VS + S.MexternalSupports + Mwalls + MDPsum
 
             Try
                 ' Double division never throws. N2 = 0 gives Infinity or NaN, and that value is

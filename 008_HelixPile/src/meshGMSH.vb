@@ -363,28 +363,28 @@ Public Class meshGMSH
             segments(i).Active = False
             ' Looks the endpoint up by coordinates and adds it only if absent; False leaves an
             ' existing node's meshD unchanged.
-            Dim dum As Double = CheckIfExistingElseNewPoint(segments(z).n1.x, segments(z).n1.y, 0, False)
-            addNewsegment(segments(i).n1, points(dum))
-            addNewsegment(points(dum), segments(i).n2)
+            Dim ptIndex As Double = CheckIfExistingElseNewPoint(segments(z).n1.x, segments(z).n1.y, 0, False)
+            addNewsegment(segments(i).n1, points(ptIndex))
+            addNewsegment(points(ptIndex), segments(i).n2)
         ElseIf intersec(1) = 1 And intersec(2) = 2 Then
             'p1 And p4
             segments(i).Active = False
-            Dim dum As Double = CheckIfExistingElseNewPoint(segments(z).n2.x, segments(z).n2.y, 0, False)
-            addNewsegment(segments(i).n1, points(dum))
-            addNewsegment(points(dum), segments(i).n2)
+            Dim ptIndex As Double = CheckIfExistingElseNewPoint(segments(z).n2.x, segments(z).n2.y, 0, False)
+            addNewsegment(segments(i).n1, points(ptIndex))
+            addNewsegment(points(ptIndex), segments(i).n2)
         ElseIf intersec(1) = 2 And intersec(2) = 1 Then
             'p2 And p3
             segments(z).Active = False
-            Dim dum As Double = CheckIfExistingElseNewPoint(segments(i).n1.x, segments(i).n1.y, 0, False)
-            addNewsegment(segments(z).n1, points(dum))
-            addNewsegment(points(dum), segments(z).n2)
+            Dim ptIndex As Double = CheckIfExistingElseNewPoint(segments(i).n1.x, segments(i).n1.y, 0, False)
+            addNewsegment(segments(z).n1, points(ptIndex))
+            addNewsegment(points(ptIndex), segments(z).n2)
 
         ElseIf intersec(1) = 2 And intersec(2) = 2 Then
             'p2 And p4
             segments(z).Active = False
-            Dim dum As Double = CheckIfExistingElseNewPoint(segments(i).n2.x, segments(i).n2.y, 0, False)
-            addNewsegment(segments(z).n1, points(dum))
-            addNewsegment(points(dum), segments(z).n2)
+            Dim ptIndex As Double = CheckIfExistingElseNewPoint(segments(i).n2.x, segments(i).n2.y, 0, False)
+            addNewsegment(segments(z).n1, points(ptIndex))
+            addNewsegment(points(ptIndex), segments(z).n2)
         End If
     End Sub
     ''' <summary>
