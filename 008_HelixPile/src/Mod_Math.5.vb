@@ -428,11 +428,11 @@ Handle_error:
         ' NL.y goes in as the northing and NL.x as the easting, matching the callee's order.
         ' The foot lies on the infinite line through NL, not on a segment.
         FindProjectionPointToLine(C2, C1, angle, P1.x, P1.y, P1xp, p1yp)
-        Dim NewPMG As New sNodeCl
-        NewPMG.x = P1xp
-        NewPMG.y = p1yp
+        Dim FootPt As New sNodeCl
+        FootPt.x = P1xp
+        FootPt.y = p1yp
 
-        Return Sqrt((P1.x - NewPMG.x) ^ 2 + (P1.y - NewPMG.y) ^ 2 + (P1.z - NewPMG.z) ^ 2)
+        Return Sqrt((P1.x - FootPt.x) ^ 2 + (P1.y - FootPt.y) ^ 2 + (P1.z - FootPt.z) ^ 2)
 
     End Function
 

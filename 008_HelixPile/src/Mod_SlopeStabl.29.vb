@@ -651,8 +651,8 @@ Partial Module MOD_SlopeStabl
                 Next i
             End If
 
-            Dim LSiliding As Double
-            LSiliding = 0
+            Dim XsliceMid As Double
+            XsliceMid = 0
 
             Dim NW As Integer
             NW = DS.GetNumberOfWalls()
@@ -752,11 +752,11 @@ Partial Module MOD_SlopeStabl
                 Slices(i).CalculateWeightAndAverageParameters(Slices(i))
                 Slices(i).SetRadius(SLP.X, SLP.Y)
                 'set narm arm between moment centers x values
-                LSiliding = (Slices(i).Xs1 + Slices(i).Xs2) * 0.5R
+                XsliceMid = (Slices(i).Xs1 + Slices(i).Xs2) * 0.5R
                 ' Narm is the horizontal arm from the circle center and is positive when the slice
                 ' lies left of the center. For example, SLP.X = 20 with Xs1 = 4 and Xs2 = 8 gives
                 ' Narm = 14.
-                Slices(i).Narm = SLP.X - LSiliding
+                Slices(i).Narm = SLP.X - XsliceMid
             Next
 
 
