@@ -1041,9 +1041,7 @@ namespace correlationControl
             rect.Height *= 0.961f;
 
             // create canvas
-            Bitmap bmp = new Bitmap((int)rect.Width, (int)rect.Height - 60, System.Drawing.Imaging.PixelFormat.Format24bppRgb);
-            Bitmap image = new Bitmap(bmp);
-            bmp.Dispose();
+            Bitmap image = new Bitmap((int)rect.Width, (int)rect.Height - 60, System.Drawing.Imaging.PixelFormat.Format24bppRgb);
 
             Graphics gr = Graphics.FromImage(image);
 
