@@ -308,15 +308,13 @@ namespace ValriLix.Dtm
         /// </summary>
         public void importFromDTMlite(sDtmLite dtmLite)
         {
-            terrainPoints.Clear();
-            vertexList.Clear();
+            this.VertexListManager.Reset(vertexList);
             foreach (sDtmVertexL v in dtmLite.vertexList)
             {
                 sDtmVertexL vert = v.getClone();
                 this.VertexListManager.AddItem(vertexList, vert);
             }
-            triangleDictionary.Clear();
-            triangleList.Clear();
+            this.TriangleListManager.Reset(triangleList);
             foreach (sDtmTriangleL t in dtmLite.triangleList)
             {
                 sDtmTriangleL cloneTriangle = t.getClone();
