@@ -440,7 +440,7 @@ namespace MitaRen
 
         public void AddBuilding(BuildingDx wp)
         {
-            if (!this.BuildingsList.Any(b => b.Tag == wp.Tag))
+            if (this.GetBuildingIndexByTag(wp.Tag) == -1)
             {
                 this.BuildingsList.Add(wp);
             }
