@@ -43,7 +43,7 @@ Partial Public Class DeepCommandCenters
                 If i <> DSindex Then
                     If DS(i).LinkToDesignSection Then
                         If DS(i).LinkIndex = DSindex Then
-                            If DS(i).GeneneralAnalysisTypeIndex() = analTypeId Then
+                            If DS(i).GeneneralAnalysisTypeIndex() = newIndx Then
                                 FoundIsFem = i
                                 Exit For
                             End If
@@ -581,13 +581,21 @@ Partial Public Class DeepCommandCenters
         If ORG_Elev_SP_Index.Count > 1 Then
             For j = 0 To ORG_Elev_SP_Index.Count - 2
                 For k = j + 1 To ORG_Elev_SP_Index.Count - 1
-                    If ORG_Elev_SP_Index(k).EL > ORG_Elev_SP_Index(k).EL Then
+                    If ORG_Elev_SP_Index(k).EL > ORG_Elev_SP_Index(j).EL Then
                         Dim el1 As Double = ORG_Elev_SP_Index(k).EL
                         Dim el2 As Double = ORG_Elev_SP_Index(j).EL
                         SwapValues(el1, el2)
                         Dim i1 As Integer = ORG_Elev_SP_Index(k).iSP
                         Dim i2 As Integer = ORG_Elev_SP_Index(j).iSP
                         SwapValues(i1, i2)
+                        Dim swK As Support_EL_Index
+                        swK.EL = el1
+                        swK.iSP = i1
+                        Dim swJ As Support_EL_Index
+                        swJ.EL = el2
+                        swJ.iSP = i2
+                        ORG_Elev_SP_Index(k) = swK
+                        ORG_Elev_SP_Index(j) = swJ
 
                     End If
                 Next
@@ -725,7 +733,7 @@ Partial Public Class DeepCommandCenters
                 ' GetNumberOfWalls is used as an inclusive upper bound.
                 For I = 0 To DS.GetNumberOfWalls
                     For j = MyN1 To MyN2
-                        If DS.ListOfSupportsAtWall(0, j, False, False).Count = 0 Then
+                        If DS.ListOfSupportsAtWall(I, j, False, False).Count = 0 Then
                             Apply_DrivingPressureMethods(DS.Staging(I).S(j), 1000)
                         End If
                     Next
@@ -733,7 +741,7 @@ Partial Public Class DeepCommandCenters
 
             Else
                 For j = MyN1 To MyN2
-                    If DS.ListOfSupportsAtWall(0, j, False, False).Count = 0 Then
+                    If DS.ListOfSupportsAtWall(Windex, j, False, False).Count = 0 Then
                         Apply_DrivingPressureMethods(DS.Staging(Windex).S(j), 1000)
                     End If
                 Next
