@@ -155,9 +155,11 @@ Module AIDatabaseGeneration
                 ' Example: L 20 m and Deq 0.8 m give 25.
                 Dim L_over_D As Double = If(Deq > 0, L / Deq, 0.0)
                 Dim tipPlugged As Boolean = ToBool(pileConf?("installation_details")?("pile_tip_is_plugged"))
-                ' Both branches yield areaToe, and the unplugged branch only clamps it at zero.
-                ' tip_plugged therefore changes the flag written to the record, not A_toe.
-                Dim AreaTip As Double = If(tipPlugged, areaToe, Math.Max(areaToe, 0.0))
+                ' The plugged branch yields areaToe. For a circular pile, the unplugged branch
+                ' deducts the inner-diameter core from areaToe and clamps the result at zero.
+                Dim dinToe As Double = 0.0
+                If Not ToStr(secArray(0)?("structural_properties")?("Shape_description")).ToLowerInvariant().Contains("rect") Then dinToe = ParseCircDims(stageSecDims).Item2
+                Dim AreaTip As Double = If(tipPlugged, areaToe, Math.Max(areaToe - Math.PI * dinToe * dinToe / 4.0, 0.0))
 
                 Dim installationMethod As String = ToStr(pileConf?("installation_method"))
 
@@ -289,12 +291,12 @@ Module AIDatabaseGeneration
         If cleaned.Contains("dout=") Then
             Dim pipeParts = cleaned.Split(","c)
             For Each part In pipeParts
-                If part.StartsWith("dout=") Then
-                    If Double.TryParse(part.Substring(5).Replace("cm", ""), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, diameter) Then
+                If part.Contains("dout=") Then
+                    If Double.TryParse(part.Substring(part.IndexOf("dout=") + 5).Split("]"c)(0).Replace("cm", ""), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, diameter) Then
                         diameter = diameter / 100.0
                     End If
-                ElseIf part.StartsWith("din=") Then
-                    If Double.TryParse(part.Substring(4).Replace("cm", ""), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, thickness) Then
+                ElseIf part.Contains("din=") Then
+                    If Double.TryParse(part.Substring(part.IndexOf("din=") + 4).Split("]"c)(0).Replace("cm", ""), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, thickness) Then
                         thickness = thickness / 100.0
                     End If
                 End If
@@ -406,8 +408,8 @@ Module AIDatabaseGeneration
             ' Toe area: for closed-end piles this equals gross cross-section;
             ' the plugged-vs-open logic is handled by the caller via tip_plugged.
             Dim aIn As Double = If(innerDiameter > 0, Math.PI * Math.Pow(innerDiameter, 2) / 4.0, 0.0)
-            ' toeArea is always the gross outer area, even when an inner diameter is parsed, so
-            ' A_toe in the record never deducts a hollow core.
+            ' toeArea is always the gross outer area, even when an inner diameter is parsed; the
+            ' caller deducts the hollow core for an unplugged tip.
             Dim toeArea As Double = aOut  ' caller decides if toe = outer or inner
 
             ' Example: D = 0.8 m gives perimeter 2.513 m and toe area 0.503 m².
