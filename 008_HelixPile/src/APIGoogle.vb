@@ -39,7 +39,9 @@ Public Class APIGoogle
                     Using Stream = response.GetResponseStream
                         ' Copying into a new Bitmap lets the image outlive the response stream,
                         ' which Image.FromStream needs kept open.
-                        result = New Bitmap(Image.FromStream(Stream))
+                        Using img = Image.FromStream(Stream)
+                            result = New Bitmap(img)
+                        End Using
                     End Using
 
                 End Using
