@@ -98,9 +98,12 @@ Public Class AbutmentDeckConnection
         Me.gapdy = gaptransverse
     End Sub
     Public Sub New(bearingsId As List(Of Integer), bearlocation As List(Of pointLornetia))
+        predefined = False
         For i As Integer = 0 To bearingsId.Count - 1
             bearings.Add(bearingsId(i))
             Me.bearLocation.Add(bearlocation(i))
+            bearingStatSet.Add(New StatisticSet)
+            bearingFragility.Add(New Fragility)
         Next
     End Sub
     ''' <summary>
@@ -236,7 +239,8 @@ Public Class AbutmentDeckConnection
     End Sub
     Public Sub exportFragilityFilesOpen(analysisID As Object, abutid As Object)
         For i As Integer = 0 To TopNodes.Count - 1
-            PrintLine(1, "set fileAn" & analysisID & "AbutBearingNode" & TopNodes(i).id & "  [ open " & dir & " w+]")
+            Dim filename As Object = "AnalysisResults/eq" & analysisID & "AbutBearingNode" & TopNodes(i).id & ".out"
+            PrintLine(1, "set fileAn" & analysisID & "AbutBearingNode" & TopNodes(i).id & "  [ open " & filename & " w+]")
         Next
     End Sub
     Public Sub exportFragilityFiles(analysisID As Object, abutid As Object)
@@ -357,8 +361,8 @@ Public Class AbutmentDeckConnection
         Dim spanx, spany As Double
         spanx = (nx - 1) * Sx
         spany = (ny - 1) * Sy
-        ' Bearings are appended, not replaced, so this is meant for an empty instance. Unlike the
-        ' constructors, no statistic sets or fragilities are added here.
+        ' Bearings are appended, not replaced, so this is meant for an empty instance. As in the
+        ' constructors, each bearing gets its own statistic set and fragility.
         For i As Integer = 1 To nx
             For j As Integer = 1 To ny
                 bearings.Add(bearid)
@@ -366,6 +370,8 @@ Public Class AbutmentDeckConnection
                 Dim yb As Double = -spany / 2 + (j - 1) * Sy
                 rotatePointLORNETIA(xb, yb, 0, 0, 0, 0, 0, 0, Me.rzo)
                 bearLocation.Add(New pointLornetia(xb, yb, 0, 0))
+                bearingStatSet.Add(New StatisticSet)
+                bearingFragility.Add(New Fragility)
             Next
         Next
     End Sub
