@@ -324,7 +324,10 @@ Module MOD_BasementWall
             Dim LS As New List(Of BasementWall)
             For Each Bs In L
                 For Each ItmConn In Bs.ConnectionSlabs
-                    LS.Add(Bs)
+                    If (ItmConn.ConnectionItemTag = SLAB_TAG) Then
+                        LS.Add(Bs)
+                        Exit For
+                    End If
                 Next
             Next
             Return LS
