@@ -462,11 +462,11 @@ Public Class BatchDaldaDexProcessor
                 End If
 
                 ' Get bearing layer properties (deepest layer)
-                Dim bearingLayer As DataRow = soilRows.OrderBy(Function(r) SafeDouble(r("TopElevation"))).FirstOrDefault()
+                Dim bearingLayer As DataRow = soilRows.OrderBy(Function(r) Double.IsNaN(SafeDouble(r("TopElevation")))).ThenBy(Function(r) SafeDouble(r("TopElevation"))).FirstOrDefault()
                 ' Layers are sorted by TopElevation ascending and the first is taken, so the
                 ' lowest top elevation counts as deepest. A missing or unparsable TopElevation
-                ' becomes NaN, which sorts before every number, so such a layer is chosen over all
-                ' others. Values are copied raw and may be DBNull.
+                ' becomes NaN, and such layers are placed after all others, so one is chosen only
+                ' when no layer has a top elevation. Values are copied raw and may be DBNull.
                 If bearingLayer IsNot Nothing Then
                     newRow("BearingLayerFrictionAngle") = bearingLayer("FrictionAngle")
                     newRow("BearingLayerCohesion") = bearingLayer("Cohesion")
@@ -624,10 +624,10 @@ Public Class BatchDaldaDexProcessor
             End If
             ' Previous point of the same curve
             Dim prevPointIndex As Integer = pointIndex - 1
-            ' The previous point is found by case, file, data source and PointIndex minus one;
-            ' StageName is not part of this key. A missing index, including a gap in the
+            ' The previous point is found by case, file, stage, data source and PointIndex minus
+            ' one. A missing index, including a gap in the
             ' numbering, makes the point handled as the first of its curve.
-            Dim prevPointRows() As DataRow = lddTable.Select($"CaseID = '{EscapeFilterValue(caseId)}' AND FileSource = '{EscapeFilterValue(fileSource)}' AND DataSource = '{EscapeFilterValue(dataSource)}' AND PointIndex = {prevPointIndex}")
+            Dim prevPointRows() As DataRow = lddTable.Select($"CaseID = '{EscapeFilterValue(caseId)}' AND FileSource = '{EscapeFilterValue(fileSource)}' AND StageName = '{EscapeFilterValue(stageName)}' AND DataSource = '{EscapeFilterValue(dataSource)}' AND PointIndex = {prevPointIndex}")
 
             ' For IsLoadingPhase below, equal loads count as loading. A NaN load on either side
             ' makes the comparison false, so the point is marked as unloading.
