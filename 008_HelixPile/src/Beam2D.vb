@@ -60,7 +60,7 @@ Public Class Beam2D
         ' Example: nodes at (0, 0) and (3, 4) give L = 5.
         L = Math.Sqrt((nodes(Me.nj).x - nodes(Me.ni).x) ^ 2 + (nodes(Me.nj).y - nodes(Me.ni).y) ^ 2)
 
-        theta = Math.Atan((nodes(Me.nj).y - nodes(Me.ni).y) / (nodes(Me.nj).x - nodes(Me.ni).x))
+        theta = Math.Atan2(nodes(Me.nj).y - nodes(Me.ni).y, nodes(Me.nj).x - nodes(Me.ni).x)
 
 
     End Sub
@@ -226,12 +226,12 @@ Public Class Beam2D
             End If
         Next i
 
-        ' Po is changed here as in GlobalForce, and clearLoads never resets it, so Po depends on
-        ' how many times either routine has run.
-        Po(2, 1) = Po(2, 1) - Pn(2, 1)
-        Po(3, 1) = Po(3, 1) - Pn(3, 1)
-        Po(5, 1) = Po(5, 1) - (-Pn(5, 1))
-        Po(6, 1) = Po(6, 1) - (-Pn(6, 1))
+        ' Po is set here as in GlobalForce, so it does not depend on how many times either
+        ' routine has run.
+        Po(2, 1) = -Pn(2, 1)
+        Po(3, 1) = -Pn(3, 1)
+        Po(5, 1) = Pn(5, 1)
+        Po(6, 1) = Pn(6, 1)
 
         If theta <> 0 Then
             Pg = MatrixMod.multiplyMatrix(MatrixMod.TransposeMatrix(getLocalT()), Pn)
@@ -286,9 +286,10 @@ Public Class Beam2D
 
             ElseIf x >= x1 And x <= x2 Then
 
-                Dim w As Single = w1 + (w2 - w1) * (x - x1)
+                Dim w As Single = w1 + (w2 - w1) * If(x2 > x1, (x - x1) / (x2 - x1), 0)
                 Pnqm(2, 1) = Pnqm(2, 1) _
-                + w1 * (x - x1)
+                + w1 * (x - x1) _
+                + (w - w1) * (x - x1) / 2
                 Pnqm(3, 1) = Pnqm(3, 1) _
                     + w1 * (x - x1) * (x - x1) / 2 _
                     + (w - w1) * (x - x1) / 2 * (x - x1) / 3
@@ -296,7 +297,7 @@ Public Class Beam2D
             ElseIf x > x2 Then
                 'apply entire w-distribution:
                 Pnqm(2, 1) = Pnqm(2, 1) + w1 * (x2 - x1) + (w2 - w1) * (x2 - x1) / 2
-                Pnqm(3, 1) = Pnqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x - x1) / 3 + (x - x2))
+                Pnqm(3, 1) = Pnqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x2 - x1) / 3 + (x - x2))
             End If
         Next i
 
@@ -338,9 +339,10 @@ Public Class Beam2D
 
             ElseIf x >= x1 And x <= x2 Then
 
-                Dim w As Single = w1 + (w2 - w1) * (x - x1)
+                Dim w As Single = w1 + (w2 - w1) * If(x2 > x1, (x - x1) / (x2 - x1), 0)
                 Pnqm(2, 1) = Pnqm(2, 1) _
-                + w1 * (x - x1)
+                + w1 * (x - x1) _
+                + (w - w1) * (x - x1) / 2
                 Pnqm(3, 1) = Pnqm(3, 1) _
                     + w1 * (x - x1) * (x - x1) / 2 _
                     + (w - w1) * (x - x1) / 2 * (x - x1) / 3
@@ -348,7 +350,7 @@ Public Class Beam2D
             ElseIf x > x2 Then
                 'apply entire w-distribution:
                 Pnqm(2, 1) = Pnqm(2, 1) + w1 * (x2 - x1) + (w2 - w1) * (x2 - x1) / 2
-                Pnqm(3, 1) = Pnqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x - x1) / 3 + (x - x2))
+                Pnqm(3, 1) = Pnqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x2 - x1) / 3 + (x - x2))
             End If
         Next i
 
@@ -402,11 +404,11 @@ Public Class Beam2D
 
 
         For i = 1 To 6
-            If i < 3 Then pos1 = ni * 3 + i
-            If i >= 3 Then pos1 = nj * 3 + i - 3
+            If i <= 3 Then pos1 = ni * 3 + i
+            If i > 3 Then pos1 = nj * 3 + i - 3
             For j = 1 To 6
-                If j < 3 Then pos2 = ni * 3 + j
-                If j >= 3 Then pos2 = nj * 3 + j - 3
+                If j <= 3 Then pos2 = ni * 3 + j
+                If j > 3 Then pos2 = nj * 3 + j - 3
                 ' Terms are added, not assigned, so GlobalK must start at zero and each element
                 ' must be added only once.
                 GlobalK(pos1, pos2) = GlobalK(pos1, pos2) + kg(i, j)
@@ -465,12 +467,12 @@ Public Class Beam2D
             MsgBox("Error NAN in global force beam analysis ", MsgBoxStyle.OkOnly, MyProgName & ": Analysis error")
         End If
 
-        ' Po collects the fixed-end forces later combined with k*T*U in updateElements. The j-end
+        ' Po holds the fixed-end forces later combined with k*T*U in updateElements. The j-end
         ' rows take the opposite sign, matching the subtraction of Pe(5) and Pe(6) there.
-        Po(2, 1) = Po(2, 1) - Pn(2, 1)
-        Po(3, 1) = Po(3, 1) - Pn(3, 1)
-        Po(5, 1) = Po(5, 1) - (-Pn(5, 1))
-        Po(6, 1) = Po(6, 1) - (-Pn(6, 1))
+        Po(2, 1) = -Pn(2, 1)
+        Po(3, 1) = -Pn(3, 1)
+        Po(5, 1) = Pn(5, 1)
+        Po(6, 1) = Pn(6, 1)
 
         ' T is orthogonal, so its transpose takes local forces to global ones.
         If theta <> 0 Then
@@ -480,8 +482,8 @@ Public Class Beam2D
         End If
 
         For k = 1 To 6
-            If k > 3 Then pos1 = ni * 3 + k
-            If k <= 3 Then pos1 = nj * 3 + k - 3
+            If k <= 3 Then pos1 = ni * 3 + k
+            If k > 3 Then pos1 = nj * 3 + k - 3
             GlobalF(pos1, 1) = GlobalF(pos1, 1) + Pg(k, 1)
         Next k
 
