@@ -29,8 +29,8 @@ Public Class Beam2DRi
 		Me.Iy = CSng(I)
 		Me.nifem = nifem - 1
 		Me.L = CSng(Math.Sqrt((nodes(Me.nj).x - nodes(Me.ni).x)^2 + (nodes(Me.nj).y - nodes(Me.ni).y)^2))
-		' theta comes from Atan, not Atan2, so it lies between -90 and 90 degrees.
-		Me.theta = CSng(Math.Atan((nodes(Me.nj).y - nodes(Me.ni).y) / (nodes(Me.nj).x - nodes(Me.ni).x)))
+		' theta comes from Atan2, so it lies between -180 and 180 degrees.
+		Me.theta = CSng(Math.Atan2(nodes(Me.nj).y - nodes(Me.ni).y, nodes(Me.nj).x - nodes(Me.ni).x))
 	End Sub
 	Public Sub inputPointLoad(x As Object, P As Object)
 		Dim tempload As New FemPointLoad()
@@ -112,12 +112,11 @@ Public Class Beam2DRi
             End If
 		Next pl
 
-		' Po is added to and never reset. Each call of recordLoads or GlobalForce adds the load
-		' terms once more.
-		Me.Po(2,1) = Me.Po(2,1) - PGquiv(2,1)
-		Me.Po(3,1) = Me.Po(3,1) - PGquiv(3,1)
-		Me.Po(5,1) = Me.Po(5,1) +PGquiv(5,1)
-		Me.Po(6,1) = Me.Po(6,1) +PGquiv(6,1)
+		' Po is set from the load terms on each call of recordLoads or GlobalForce.
+		Me.Po(2,1) = - PGquiv(2,1)
+		Me.Po(3,1) = - PGquiv(3,1)
+		Me.Po(5,1) = PGquiv(5,1)
+		Me.Po(6,1) = PGquiv(6,1)
 
 		If Me.theta <> 0 Then
 			' Equivalent loads are rotated back to global axes with the transpose of T.
@@ -156,14 +155,14 @@ Public Class Beam2DRi
 					G(2,1) = G(2,1)
 					G(3,1) = G(3,1)
 				ElseIf (x >= lr And x <= l2) Then
-					Dim cl As Single = ar + (a2 - ar) * (x - lr)
-					G(2,1) = CSng(G(2,1) + ar * (x - lr))
+					Dim cl As Single = ar + (a2 - ar) * (x - lr) / (l2 - lr)
+					G(2,1) = CSng(G(2,1) + ar * (x - lr) + ((cl - ar) * (x - lr)) / 2)
 					G(3,1) = CSng(G(3,1) + (ar * (x - lr) * (x - lr)) / 2 + (((cl - ar) * (x - lr)) / 2 * (x - lr)) / 3)
 				ElseIf x > l2 Then
 					' Past the load end, shear takes the full trapezoid resultant: the uniform
 					' part ar*(l2-lr) plus the triangle (a2-ar)*(l2-lr)/2.
 					G(2,1) = G(2,1) + ar * (l2 - lr) + ((a2 - ar) * (l2 - lr)) / 2
-					G(3,1) = CSng(G(3,1) + ar * (l2 - lr) * ((l2 - lr) / 2 + (x - l2)) + ((a2 - ar) * (l2 - lr)) / 2 * ((x - lr) / 3 + (x - l2)))
+					G(3,1) = CSng(G(3,1) + ar * (l2 - lr) * ((l2 - lr) / 2 + (x - l2)) + ((a2 - ar) * (l2 - lr)) / 2 * ((l2 - lr) / 3 + (x - l2)))
 				End If
 			End If
 
@@ -195,12 +194,12 @@ Public Class Beam2DRi
 					G(2,1) = G(2,1)
 					G(3,1) = G(3,1)
 				ElseIf (x >= lr And x <= l2) Then
-					Dim cl As Single = ar + (a2 - ar) * (x - lr)
-					G(2,1) = CSng(G(2,1) + ar * (x - lr))
+					Dim cl As Single = ar + (a2 - ar) * (x - lr) / (l2 - lr)
+					G(2,1) = CSng(G(2,1) + ar * (x - lr) + ((cl - ar) * (x - lr)) / 2)
 					G(3,1) = CSng(G(3,1) + (ar * (x - lr) * (x - lr)) / 2 + (((cl - ar) * (x - lr)) / 2 * (x - lr)) / 3)
 				ElseIf x > l2 Then
 					G(2,1) = G(2,1) + ar * (l2 - lr) + ((a2 - ar) * (l2 - lr)) / 2
-					G(3,1) = CSng(G(3,1) + ar * (l2 - lr) * ((l2 - lr) / 2 + (x - l2)) + ((a2 - ar) * (l2 - lr)) / 2 * ((x - lr) / 3 + (x - l2)))
+					G(3,1) = CSng(G(3,1) + ar * (l2 - lr) * ((l2 - lr) / 2 + (x - l2)) + ((a2 - ar) * (l2 - lr)) / 2 * ((l2 - lr) / 3 + (x - l2)))
 				End If
 			End If
 
@@ -276,13 +275,13 @@ Public Class Beam2DRi
             End If
 		Next pl
 
-		Me.Po(2,1) = Me.Po(2,1) - PGquiv(2,1)
+		Me.Po(2,1) = - PGquiv(2,1)
 
-		Me.Po(3,1) = Me.Po(3,1) - PGquiv(3,1)
+		Me.Po(3,1) = - PGquiv(3,1)
 
-		Me.Po(5,1) = Me.Po(5,1) +PGquiv(5,1)
+		Me.Po(5,1) = PGquiv(5,1)
 
-		Me.Po(6,1) = Me.Po(6,1) +PGquiv(6,1)
+		Me.Po(6,1) = PGquiv(6,1)
 
 		If Me.theta <> 0 Then
 			Pquiv = MatrixMod.multiplyMatrix(MatrixMod.TransposeMatrix(Me.getLocalT()), PGquiv)
@@ -292,7 +291,7 @@ Public Class Beam2DRi
 		Dim i As Integer
 		Dim ni2 As Integer
 		For i = 1 To 6
-			If i > 3 Then
+			If i <= 3 Then
 				ni2 = Me.ni*3 + i
 			Else
 				ni2 = Me.nj*3 + i - 3
@@ -372,16 +371,16 @@ Public Class Beam2DRi
 	End Function
 	''' <summary>
 	''' Point load P at X from node i, where b is the distance to node j. At b = L/2 the rows are
-	''' -11P/16, -5P/16 and 3PL/16. At b = L all of -P goes to row 2, and at b = 0 all of it goes to
+	''' -5P/16, -11P/16 and -3PL/16. At b = L all of -P goes to row 2, and at b = 0 all of it goes to
 	''' row 5.
 	''' </summary>
 	Public Function GetEquivNodalForcesPoint(X As Object, P As Object) As Object
 		Dim a0 As Single = X
 		Dim b As Single = L - a0
 		Dim PEquiv As Single(,) = New Single(6,1) {}
-		PEquiv(2,1) = CSng((-1 * P * b) / L / 2 * (3 - b^2 / L^2))
-		PEquiv(5,1) = - P / 2 * (2 - 3 * b / L + b^3 / L^3)
-		PEquiv(6,1) = P * b / 2 * (1 - b^2 / L^2)
+		PEquiv(2,1) = CSng((-1 * P * b^2) / L^2 / 2 * (3 - b / L))
+		PEquiv(5,1) = - P / 2 * (2 - 3 * b^2 / L^2 + b^3 / L^3)
+		PEquiv(6,1) = - P * a0 * b / 2 * (L + a0) / L^2
 		Return PEquiv
 	End Function
 	Public type As Integer = 1
