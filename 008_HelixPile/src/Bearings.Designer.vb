@@ -392,7 +392,7 @@ Partial Class Bearings
         '
         'deletesection
         '
-        Me.deletesection.Location = New System.Drawing.Point(3, 457)
+        Me.deletesection.Location = New System.Drawing.Point(3, 418)
         Me.deletesection.Name = "deletesection"
         Me.deletesection.Size = New System.Drawing.Size(107, 23)
         Me.deletesection.TabIndex = 2
@@ -401,7 +401,7 @@ Partial Class Bearings
         '
         'addsection
         '
-        Me.addsection.Location = New System.Drawing.Point(3, 429)
+        Me.addsection.Location = New System.Drawing.Point(3, 390)
         Me.addsection.Name = "addsection"
         Me.addsection.Size = New System.Drawing.Size(107, 23)
         Me.addsection.TabIndex = 1
@@ -414,7 +414,7 @@ Partial Class Bearings
         Me.ListBox1.FormattingEnabled = True
         Me.ListBox1.Location = New System.Drawing.Point(3, 16)
         Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Size = New System.Drawing.Size(107, 407)
+        Me.ListBox1.Size = New System.Drawing.Size(107, 368)
         Me.ListBox1.TabIndex = 0
         '
         'GroupBox2
