@@ -655,6 +655,7 @@ Public Class Bent
     Public Function getGridValues(ByVal url)
 
         FileOpen(2, url & "/results.txt", OpenMode.Output)
+        Try
         Dim T = SECOPTgetAccuracy(url, 40, 10)
 
         Dim L As New List(Of Object)
@@ -665,8 +666,10 @@ Public Class Bent
                 PrintLine(2, Nmesh & " " & Nintg & " " & Value(0) & " " & Value(1))
             Next
         Next
-        FileClose(2)
         Return L
+        Finally
+            FileClose(2)
+        End Try
 
     End Function
     Public Function ObjectiveFunction(ByVal url, ByVal Nmesh, ByVal Nintg, ByVal tarVal)
@@ -797,8 +800,8 @@ Public Class Bent
             Dim SectionEvolution As New PierSectionEvolution(ids, Li, Lf)
             modifyPierProperties(SectionEvolution, Math.Abs(Lf(0) - Li(0)))
         ElseIf line(0) = "NonPrism{" Then
-            ' Lines of the form "id Li Lf" are read until "}". The pier length comes from the
-            ' first entry's span only: entries (1, -10, -4) and (2, -4, 0) give a length of 6.
+            ' Lines of the form "id Li Lf" are read until "}". The pier length keeps the saved
+            ' PierLength value.
             While line(0) <> "}"
                 line = sr.ReadLine().Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
                 If line(0) = "}" Then
@@ -810,7 +813,7 @@ Public Class Bent
                 End If
             End While
             Dim SectionEvolution = New PierSectionEvolution(ids, Li, Lf)
-            modifyPierProperties(SectionEvolution, Math.Abs(Lf(0) - Li(0)))
+            modifyPierProperties(SectionEvolution, Length)
         End If
 
         line = sr.ReadLine().Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
