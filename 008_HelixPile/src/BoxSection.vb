@@ -223,8 +223,12 @@ Public Class BoxSection
         vertex2(3) = New pointLornetia(-wo / 2 + hw - Hh, -H + tfb + H / 2, 0, 0)
         ' The void is painted in the background colour over the filled outline, so it must be
         ' drawn after it.
-        sectionGraphics.drawFillPolygon(pencontur, New SolidBrush(illustration.BackColor), vertex2, factor, 0, 0)
+        Dim voidBrush As New SolidBrush(illustration.BackColor)
+        sectionGraphics.drawFillPolygon(pencontur, voidBrush, vertex2, factor, 0, 0)
         sectionGraphics.RenderInPicture(graphics)
+        voidBrush.Dispose()
+        penfill.Dispose()
+        pencontur.Dispose()
     End Sub
 
     ''' <summary>
@@ -382,11 +386,13 @@ Public Class BoxSection
 
     ''' <summary>
     ''' per = 0 reproduces Me and per = 1 reproduces sec2; per is not clamped. Example: w1 going
-    ''' from 6 to 8 at per = 0.25 gives 6.5. tilt and internalWebs are taken from Me only.
+    ''' from 6 to 8 at per = 0.25 gives 6.5. tilt, internalWebs and the material are taken from
+    ''' Me only.
     ''' </summary>
     Public Function getIntermediateSectionLinear(sec2 As BoxSection, per As Double)
         Dim sec3 As New BoxSection
         sec3.name = "intermediate"
+        sec3.material = Me.material
         sec3.w1 = Me.w1 + (sec2.w1 - Me.w1) * per
         sec3.wo = Me.wo + (sec2.wo - Me.wo) * per
         sec3.H = Me.H + (sec2.H - Me.H) * per
@@ -407,6 +413,7 @@ Public Class BoxSection
     Public Function getIntermediateSection(ByRef Li As Double, ByRef splineList As ParabolaSectionData)
         Dim sec3 As New BoxSection
         sec3.name = "intermediate"
+        sec3.material = Me.material
         ' Spline indices 0–7 must follow the same order as GetSplineValue.
         sec3.w1 = splineList.splines(0).SplineValue(Li)
         sec3.wo = splineList.splines(1).SplineValue(Li)
