@@ -123,7 +123,7 @@ Friend Class BridgeAnalysis
         Dim sampleCount As Integer = 0
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
             For j = 0 To GroundMotionSelection.GMbuckets.Item(i).GMlist.Count - 1
-                Bridgemodel.TclModelCreationParallel(analysisPath, sampleCount, False)
+                Bridgemodel.TclModelCreationParallel(analysisPath, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id, False)
             Next
         Next
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
@@ -131,7 +131,7 @@ Friend Class BridgeAnalysis
                 GetGMs(databaseUrl, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).getName, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id, analysisPath)
                 'multithread earthquake analysis
                 TclEarthquakeAnalysisParallel(analysisPath, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j), GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).N, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id)
-                RunOpenSeesAnalysis(analysisPath, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id)
+                RunOpenSeesAnalysisParallel(analysisPath, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id)
 
             Next
         Next
@@ -145,7 +145,7 @@ Friend Class BridgeAnalysis
         'for each defined intensity level
         For j = 0 To GroundMotionSelection.GMbuckets.Count - 1
             'generate a list of sorted random angles 
-            Dim angleList = StatisticFunctions.LHSUniformDistribution(SamplingPointsPerIM, 0, 2 * Math.PI)
+            Dim angleList = StatisticFunctions.LHSUniformDistribution(SamplingPointsPerIM, 0, 360)
             Dim repeatedlist = repeatedEQs(SamplingPointsPerIM, GroundMotionSelection.GMbuckets.Item(j))
 
             ' All scripts are written on this thread before any process starts. Every writer here
@@ -213,7 +213,7 @@ Friend Class BridgeAnalysis
         For j = 0 To GroundMotionSelection.GMbuckets.Count - 1
 
             'generate a list of sorted random angles 
-            Dim angleList = StatisticFunctions.LHSUniformDistribution(SamplingPointsPerIM, 0, 2 * Math.PI)
+            Dim angleList = StatisticFunctions.LHSUniformDistribution(SamplingPointsPerIM, 0, 360)
             Dim repeatedlist = repeatedEQs(SamplingPointsPerIM, GroundMotionSelection.GMbuckets.Item(j))
             ' The model is built once per level, but the single Analysis.tcl is overwritten for
             ' each sample. This works only because RunOpenSeesAnalysis waits for each run to
@@ -473,6 +473,7 @@ Friend Class BridgeAnalysis
         NewProcess.WaitForExit()
 
         Dim ExitCode As Integer = NewProcess.ExitCode
+        NewProcess.Dispose()
         If ExitCode <> 0 Then
             MsgBox("Analysis - error code: " & ExitCode)
         End If
@@ -488,6 +489,7 @@ Friend Class BridgeAnalysis
         NewProcess.WaitForExit()
 
         Dim ExitCode As Integer = NewProcess.ExitCode
+        NewProcess.Dispose()
         ' This runs on a thread-pool thread, so several message boxes can appear at once, and each
         ' one holds its work item until dismissed.
         If ExitCode <> 0 Then
@@ -573,7 +575,7 @@ Friend Class BridgeAnalysis
     Public Function ReadNGA(ByVal path As String)
         'This reads a NGA earthquake file and produces a list with the acceleration records (and empty lines are not considered)
         Dim ReturnList As New List(Of Double)
-        Dim reader As StreamReader = New StreamReader(path)
+        Using reader As StreamReader = New StreamReader(path)
         Do While Not reader.EndOfStream
             ' Every token is parsed with CDbl, so the file must hold only numbers. A text header
             ' line would throw.
@@ -582,7 +584,7 @@ Friend Class BridgeAnalysis
                 ReturnList.Add(CDbl(row(j)))
             Next
         Loop
-        reader.Dispose()
+        End Using
         Return ReturnList
     End Function
     Public Sub AriaIntensity(ByRef a, pc1, pc2, ByRef index1, ByRef index2)
