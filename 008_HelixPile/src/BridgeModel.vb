@@ -167,9 +167,11 @@ Class BridgeModel
                 DS.PileSupports(0).Copy(A2, True, True)
                 A2.MyPile.Index = 0
                 A2.MyPile.GeneralType = 0
-                ' A segment is appended, but Li(0) below is the first entry. That is the new
-                ' segment only when the copied list was empty.
-                A2.MyPile.Li.Add(New Lsection(0, 0))
+                ' A segment is appended only when the copied list is empty, so Li(0) below is
+                ' always the first entry.
+                If A2.MyPile.Li.Count = 0 Then
+                    A2.MyPile.Li.Add(New Lsection(0, 0))
+                End If
                 A2.MyPile.Li(0).Li = 0
                 A2.MyPile.Li(0).Lf = 10
                 A2.MyPile.Li(0).NonHelicalIndex = 0
@@ -303,10 +305,10 @@ Class BridgeModel
         Return bridge
     End Function
     Public Sub copyFromExisting(modelFrom As BridgeModel)
-        ' The deck is taken as the same object as modelFrom's, not a copy, and only when this
+        ' The deck is copied from modelFrom's, and only when this
         ' model already has a deck. Pier components and abutments are copied.
         If Not IsNothing(Deck) Then
-            Deck = modelFrom.Deck
+            Deck = modelFrom.Deck.copyMe
         End If
         pierComponents.Clear()
         For i = 0 To modelFrom.pierComponents.Count - 1
@@ -534,10 +536,9 @@ Class BridgeModel
         ' example, a midpoint at (24.4, 5, 0) gives 7.32, and a midpoint at the origin gives 0,
         ' which puts the camera on the target.
         Dim scaleDist As Double = 0.3 * Math.Max(Math.Max(Math.Abs(center.x), Math.Abs(center.y)), Math.Abs(center.z))
-        ' Camera y is Ym - center.y - scaleDist, mirrored about Ym rather than offset from the
-        ' target's y.
+        ' Camera y is Ym + center.y - scaleDist, offset from the target's y.
         camera = New pointLornetia(center.x + Me.Xm + scaleDist,
-                                Me.Ym - center.y - scaleDist,
+                                Me.Ym + center.y - scaleDist,
                                 +Me.Zm + center.z + scaleDist)
 
     End Sub
