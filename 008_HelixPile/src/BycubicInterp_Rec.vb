@@ -153,7 +153,11 @@ LoopNext2:
         Dim dl As Double = (GridMaxValue - GridMinValue) / NumberOfSquares
         Dim GridNode As New List(Of Double)
         For i As Integer = 0 To NumberOfSquares
-            GridNode.Add(GridMinValue + dl * i)
+            If i = NumberOfSquares Then
+                GridNode.Add(GridMaxValue)
+            Else
+                GridNode.Add(GridMinValue + dl * i)
+            End If
         Next
         Return GridNode
     End Function
