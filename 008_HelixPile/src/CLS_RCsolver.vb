@@ -352,7 +352,7 @@ Partial Public Class RCsolver
         Dim TopReinforcement2 As Boolean = True
         myNed_2 = Return_Ned(MyCE, 2)
         myVED_2 = Return_VED(MyCE, 2)
-        myV1_2 = Return_VED(MyCE, 2)
+        myV1_2 = Return_VE1(MyCE, 2)
         myMc_2 = Return_MedZ(MyCE, 2)
         Calculate_Shear_Reinforcement_for_Beam_Section(MyCE.Sections(2), Calc_progress_S_Beam_Shear_Right, MyI, MyCode, MyXML, SectionIsAdequateForShearB(2), TopReinforcement2, myNed_2, myVED_2, myV1_2, MyCE.Type, myMc_2)
 
@@ -373,8 +373,8 @@ Partial Public Class RCsolver
             Dim Naxial_1, VED_1 As Double
             Dim TopReinforcement1 As Boolean = False
             Naxial_1 = Return_Ned(MyCE, 1)
-            myVED_2 = Return_VED(MyCE, 1)
             MyCE.Load_Min(1).Vyy = V_Center
+            VED_1 = Math.Abs(MyCE.Load_Min(1).Vyy)
             Calculate_Shear_Reinforcement_for_Beam_Section(MyCE.Sections(1), Calc_progress_S_Beam_Shear_Middle, MyI, MyCode, MyXML, SectionIsAdequateForShearB(1), TopReinforcement1, Naxial_1, VED_1, 0, MyCE.Type, myMc_2)
             MyCE.Sections(1).Shear_Spacing = Int(MyCE.Sections(1).Sv)
         Else
@@ -453,6 +453,7 @@ Partial Public Class RCsolver
             End If
         Else
             MyCE.Sections(1).Shear_Spacing = Math.Min(MyCE.Sections(0).Shear_Spacing, MyCE.Sections(2).Shear_Spacing)
+            d = Return_D(MyCE, 0)
             Ln_notcrit = Le - 2 * d
         End If
         ' The centre zone has no critical spacing of its own.
