@@ -51,7 +51,7 @@ Module MOD_CPT_EC7_Methods
                 Case PileType.DISPLACEMENT_CONC_SQUARE
                     alphaP = 0.8
                 Case PileType.DISPLACEMENT_CONC_CIRCULAR
-                    alphaP = 8.8
+                    alphaP = 0.8
                 Case PileType.DISPLACEMENT_STEEL_PLATE
                     alphaP = 1
             End Select
