@@ -606,6 +606,7 @@ Public Class classProjectSettings
         settingPressureRenderAllStages = inputSettings.settingPressureRenderAllStages
         settingPressureColumns = inputSettings.settingPressureColumns
         baseTxtHt = inputSettings.baseTxtHt
+        scaleToBaseTextHtFactor = inputSettings.scaleToBaseTextHtFactor
         settingDefaultFontFamily = inputSettings.settingDefaultFontFamily
         settingFlagUseCustomFont = inputSettings.settingFlagUseCustomFont
         settingDiagramConsolidatePressures = inputSettings.settingDiagramConsolidatePressures
