@@ -259,6 +259,7 @@ Class accessory
 
                 End Try
         End Select
+        drawPen.Dispose()
 
     End Sub
 
@@ -347,10 +348,12 @@ Public Class sPointerType
                 Dim L = 50 / transform.scale
                 surf.DrawLine(pn, New PointF(X - L, -Y), New PointF(X + L, -Y))
                 surf.DrawLine(pn, New PointF(X, -Y - L), New PointF(X, -Y + L))
+                pn.Dispose()
             Case sPointerWidget.PICKBOX
                 Dim pn As Pen = New Pen(Brushes.Cyan, 1 / transform.scale)
                 Dim L = 17 / transform.scale
                 surf.DrawRectangles(pn, {New RectangleF(X - L / 2, -Y - L / 2, L, L)})
+                pn.Dispose()
         End Select
 
         ' Only ENDPOINT, POINT and INCLINOMETER draw a marker. Other snap types show nothing.
@@ -365,6 +368,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    pn.Dispose()
 
                 Case sSnapType.POINT
                     Dim pn As Pen = New Pen(Brushes.Blue, 2 / transform.scale)
@@ -374,6 +378,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    pn.Dispose()
                 Case sSnapType.INCLINOMETER
                     Dim pn As Pen = New Pen(Brushes.Blue, 2 / transform.scale)
 
@@ -388,6 +393,7 @@ Public Class sPointerType
                     Catch ex As Exception
 
                     End Try
+                    pn.Dispose()
                 Case Else
             End Select
         End If
