@@ -143,18 +143,20 @@ Public MustInherit Class baseClassProject
 
         End If
         flag.drawOverlays = fla
+        bmGraph.Dispose()
         Return bmMap
     End Function
 
     Friend Function exportViewportAsBitmap(fname As String, vport As sViewport, pixelWidth As Integer, pixelHeight As Integer) As Boolean
         Dim bmMap As Bitmap = getViewportBitmap(vport, pixelWidth, pixelHeight)
         ' Only names ending in .jpg or .png, in any case, are written. Other names write nothing,
-        ' yet True is still returned.
+        ' and False is returned.
         Select Case Right(fname, 4).ToLower
             Case ".jpg" : bmMap.Save(fname, Imaging.ImageFormat.Jpeg)
             Case ".png" : bmMap.Save(fname, Imaging.ImageFormat.Png)
-            Case Else
+            Case Else : bmMap.Dispose() : Return False
         End Select
+        bmMap.Dispose()
         Return True
     End Function
 
