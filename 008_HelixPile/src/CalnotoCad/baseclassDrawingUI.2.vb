@@ -369,8 +369,8 @@ Namespace calnotoCad
 
             ' Margins in world units that centre the extent. For the example: (800/2 - 400)/2 = 0
             ' and (600/2 - 100)/2 = 100.
-            e_cx = ((w_width + padding) / draw_transform.scale - e_w) / 2
-            e_cy = ((w_height + padding) / draw_transform.scale - e_h) / 2
+            e_cx = (w_width / draw_transform.scale - e_w) / 2
+            e_cy = (w_height / draw_transform.scale - e_h) / 2
 
             draw_transform.dx = -(extend.X - e_cx) * draw_transform.scale
             ' w_height is added because world Y is flipped, so extend.Y - e_cy lands on the bottom
