@@ -97,12 +97,14 @@ Namespace calnotoCad
 
                     surf.DrawLine(pen, New System.Drawing.PointF(X - d, -Y), New System.Drawing.PointF(X + d, -Y))
                     surf.DrawLine(pen, New System.Drawing.PointF(X, -Y - d), New System.Drawing.PointF(X, -Y + d))
+                    pen.Dispose()
 
                 Case sPointerWidget.PICKBOX
                     Dim pen As System.Drawing.Pen = New System.Drawing.Pen(Brushes.Cyan, 1 / transform.scale)
                     Dim d As Double = 17 / transform.scale
 
                     surf.DrawRectangles(pen, {New System.Drawing.RectangleF(X - d / 2, -Y - d / 2, d, d)})
+                    pen.Dispose()
 
             End Select
 
@@ -125,6 +127,7 @@ Namespace calnotoCad
                             surf.DrawRectangles(pen, {New System.Drawing.RectangleF(snapX - d / 2, -snapY - d / 2, d, d)})
                         Catch ex As Exception
                         End Try
+                        pen.Dispose()
                         Return
 
                     Case sSnapType.POINT
@@ -136,6 +139,7 @@ Namespace calnotoCad
                         Catch ex As Exception
 
                         End Try
+                        pen.Dispose()
                         Return
 
                     Case sSnapType.INCLINOMETER
@@ -150,6 +154,7 @@ Namespace calnotoCad
                         Catch ex As Exception
 
                         End Try
+                        pen.Dispose()
                 End Select
 
 
