@@ -178,13 +178,14 @@ Class classDrawingUI
         saveFileDialog.Title = "Export points to DXF file"
         saveFileDialog.OverwritePrompt = True
 
-        If saveFileDialog.ShowDialog(picBoxRef) = DialogResult.OK Then
-            Dim outFile = saveFileDialog.FileName
+        ' A file name given by the caller is written without the save dialog.
+        If Not String.IsNullOrEmpty(fname) OrElse saveFileDialog.ShowDialog(picBoxRef) = DialogResult.OK Then
+            Dim outFile = If(String.IsNullOrEmpty(fname), saveFileDialog.FileName, fname)
             Dim dxfExport = New netDXF_IO_DX()
 
             dxfExport.export(getProject, outFile, getProject.settings.baseTxtHt)
 
-            If MsgBox("Do you want to open the exported file?", MsgBoxStyle.YesNo, "Open DXF") = MsgBoxResult.Yes Then
+            If String.IsNullOrEmpty(fname) AndAlso MsgBox("Do you want to open the exported file?", MsgBoxStyle.YesNo, "Open DXF") = MsgBoxResult.Yes Then
                 Try
                     ' This opens the file with the application associated with .dxf. Any failure,
                     ' such as no associated application, is ignored because the export has already
