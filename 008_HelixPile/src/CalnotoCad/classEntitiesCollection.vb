@@ -186,7 +186,10 @@ Public Class classEntitiesCollection
     Public Function getTextureBrushFromAttributes(ent As sHatchType, Optional baseScale As Double = 1.0) As System.Drawing.TextureBrush
         Dim drPen As New System.Drawing.Pen(System.Drawing.Color.FromArgb(ent.fillAlpha, getDXFcolor(ent.fillColor)))
 
-        Dim retBrush As New System.Drawing.TextureBrush(Me.getTextureFromName(ent.pattern, drPen))
+        Dim texture As Bitmap = Me.getTextureFromName(ent.pattern, drPen)
+        Dim retBrush As New System.Drawing.TextureBrush(texture)
+        texture.Dispose()
+        drPen.Dispose()
 
         Dim ent_scale As Double
         If ent.fixedScale Then
@@ -222,6 +225,7 @@ Public Class classEntitiesCollection
                 surf.DrawLine(drPen, 15, 5, 5, 15)
         End Select
 
+        surf.Dispose()
         Return Bmp
     End Function
 
@@ -511,7 +515,7 @@ Public Class classEntitiesCollection
 
     ''' <summary>
     ''' Topo points are not filtered by layer. Stations draw in red with name and height only; other
-    ''' points add their code.
+    ''' points add their code when f_drawPtCode is set.
     ''' </summary>
     Public Sub drawTopoPoints(ByRef surf As System.Drawing.Graphics, Optional textscale As Double = 1, Optional f_drawPtNum As Boolean = True, Optional f_drawPtHt As Boolean = True, Optional f_drawPtCode As Boolean = True)
         If f_drawPtNum Then
@@ -537,7 +541,9 @@ Public Class classEntitiesCollection
                             If f_drawPtHt Then
                                 surf.DrawString(n.position.z.ToString, f, Brushes.Orange, n.position.x, -n.position.y)
                             End If
-                            surf.DrawString(n.pcode, f, Brushes.Blue, n.position.x, -n.position.y + 12 / textscale)
+                            If f_drawPtCode Then
+                                surf.DrawString(n.pcode, f, Brushes.Blue, n.position.x, -n.position.y + 12 / textscale)
+                            End If
                         End If
                         ' symbolSize does not depend on textscale, so the cross is a fixed size in
                         ' drawing units.
@@ -545,6 +551,8 @@ Public Class classEntitiesCollection
                         surf.DrawLine(pen, n.position.convert2offsetScreenPointF(symbolSize, -symbolSize), n.position.convert2offsetScreenPointF(-symbolSize, symbolSize))
                     End If
                 Next
+                pen.Dispose()
+                f.Dispose()
 
             Else
                 ' The tick branch draws every point without a visibility check.
@@ -728,7 +736,7 @@ Public Class classEntitiesCollection
                 End If
             Next
         End If
-
+        Return sbList
     End Function
 
 
@@ -888,10 +896,10 @@ Public Class classEntitiesCollection
     End Function
 
     Friend Function importLayersFromFileToCollection(filename As String) As Collection
+        Dim txtLine As StreamReader = Nothing
         Try
             Dim s As String
             Dim retc As New Collection
-            Dim txtLine As StreamReader
             txtLine = New StreamReader(filename)
             Dim temp(4) As String
             While txtLine.EndOfStream = False
@@ -913,7 +921,7 @@ Public Class classEntitiesCollection
                     ' whole file, so even a blank line makes the import return Nothing.
                     Dim lay As New sLayerClass(m(1), Val(m(2)), m(3))
                     lay.tag = m(0)
-                    If m(4).ToUpper <> "ON" Then lay.isLayerFrozen = False
+                    If m(4).ToUpper <> "ON" Then lay.isLayerON = False
                     Dim newLw As Integer = Val(m(5))
                     ' Zero, negative or non-numeric weights (Val gives 0) keep the layer's default
                     ' weight.
@@ -931,6 +939,7 @@ Public Class classEntitiesCollection
             txtLine.Close()
             Return retc
         Catch ex As Exception
+            If txtLine IsNot Nothing Then txtLine.Close()
             Return Nothing
         End Try
     End Function
