@@ -15,8 +15,6 @@ Public Class HatchPatternStorage
         If Directory.Exists(fname) Then
             filelist = Directory.GetFiles(fname)
         End If
-        ' The store is emptied on every call, so it holds only this directory's patterns.
-        Me.patternStorage.Clear()
         Dim patternfiles As Integer
         Dim patterns As Integer
         Dim duplicates As Integer
@@ -189,12 +187,17 @@ Public Class HatchPatternStorage
         Dim myPen As New Pen(foreColor, 0.01)
         Dim pattern = Me.GetPattern(patternName)
         If pattern Is Nothing Then
+            myPen.Dispose()
             Dim patternBit As New Bitmap(30, 30)
-            Dim GR = Graphics.FromImage(patternBit)
-            GR.Clear(foreColor)
+            Using GR = Graphics.FromImage(patternBit)
+                GR.Clear(foreColor)
+            End Using
             Return New TextureBrush(patternBit)
         Else
-            Return New TextureBrush(GenerateTextureFromPattern(pattern, myPen, backColor, scale))
+            Using patternBmp = GenerateTextureFromPattern(pattern, myPen, backColor, scale)
+                myPen.Dispose()
+                Return New TextureBrush(patternBmp)
+            End Using
         End If
 
     End Function
@@ -241,10 +244,10 @@ Public Class HatchPatternStorage
                         ' by its magnitude without drawing, and 0 neither draws nor advances.
                         If lineVal > 0 Then
                             'draw Dot or line with lenth line.values(index)
-                            GR.DrawLine(currpen, Xstart1 + Xstart2 + PatternLine.Xorigin + deltaPos * cosb,
-                                        ystart1 + ystart2 + PatternLine.Yorigin + deltaPos * sinb,
-                                        Xstart1 + Xstart2 + PatternLine.Xorigin + (deltaPos + lineVal) * cosb,
-                                        ystart1 + ystart2 + PatternLine.Yorigin + (deltaPos + lineVal) * sinb
+                            GR.DrawLine(currpen, (Xstart1 + Xstart2 + PatternLine.Xorigin + deltaPos * cosb) * scale,
+                                        (ystart1 + ystart2 + PatternLine.Yorigin + deltaPos * sinb) * scale,
+                                        (Xstart1 + Xstart2 + PatternLine.Xorigin + (deltaPos + lineVal) * cosb) * scale,
+                                        (ystart1 + ystart2 + PatternLine.Yorigin + (deltaPos + lineVal) * sinb) * scale
                                         )
                             deltaPos += lineVal
                         Else
@@ -276,6 +279,7 @@ Public Class HatchPatternStorage
                 Next
             Next
         Next
+        GR.Dispose()
         Return bmp
     End Function
 End Class
