@@ -53,6 +53,7 @@ Friend Class classProject
     Friend Function importDeepXproject(ByRef globalArrays As globalArrayReferenceClass) As deepXprojectClass
 
         deepXlink = New deepXprojectClass(globalArrays)
+        Return deepXlink
 
     End Function
 
@@ -162,9 +163,9 @@ Friend Class classProject
     Friend Function render(setViewType As Integer, keepLayers As Boolean) As Boolean
 
 
-        ' viewType still holds the value from the previous call here, because setViewType is
-        ' assigned further down.
-        If viewType = 3 Then
+        ' The test uses setViewType, since viewType still holds the previous call's value until it
+        ' is assigned further down.
+        If setViewType = 3 Then
             getCurrentSection.renderPressuresView(Me, 0)
         End If
 
