@@ -85,7 +85,7 @@ Namespace calnotoCad
 
             Public Function getPointByIndex(ByVal index As Integer) As searchableByPosition Implements vertexProvider.getPointByIndex
                 Dim pt As sTopoPointType = points(index)
-                Return New sTopoPointType
+                Return pt
             End Function
 
             ''' <summary>
@@ -160,8 +160,8 @@ Namespace calnotoCad
             Dim minX As Double
             Dim minY As Double
             If rawIntersections.Count > 0 Then
-                minX = rawIntersections(0).position.x
-                minY = rawIntersections(0).position.y
+                minX = rawIntersections(v3index(0)).position.x
+                minY = rawIntersections(v3index(0)).position.y
             End If
 
             ' A point is emitted only when x increases, carrying the largest y seen at the
@@ -182,11 +182,9 @@ Namespace calnotoCad
             Next
 
             ' The last x run is still pending when the loop ends, so it is appended here.
-            If envelope3end.Count > 0 Then
-                If minX > envelope3end(envelope3end.Count - 1).x Then
-                    Dim tp As New sVertexType(minX, minY, 0)
-                    envelope3end.Add(tp)
-                End If
+            If rawIntersections.Count > 0 Then
+                Dim tp As New sVertexType(minX, minY, 0)
+                envelope3end.Add(tp)
             End If
 
             Return envelope3end
@@ -308,9 +306,9 @@ Namespace calnotoCad
         Friend Function exportToXML(filename As String) As Boolean
             Try
                 Dim mxs = New XmlSerializer(Me.GetType)
-                Dim myWriter As New System.IO.StreamWriter(filename)
-                mxs.Serialize(myWriter, Me)
-                myWriter.Close()
+                Using myWriter As New System.IO.StreamWriter(filename)
+                    mxs.Serialize(myWriter, Me)
+                End Using
                 Return True
             Catch ex As Exception
                 Beep()
@@ -326,9 +324,9 @@ Namespace calnotoCad
             Dim checkxml As deepSectionGenerator
             Try
                 Dim mxs = New XmlSerializer(GetType(deepSectionGenerator))
-                Dim myreader As New System.IO.StreamReader(filename)
-                checkxml = mxs.Deserialize(myreader)
-                myreader.Close()
+                Using myreader As New System.IO.StreamReader(filename)
+                    checkxml = mxs.Deserialize(myreader)
+                End Using
                 Return checkxml
             Catch ex As Exception
                 Beep()
