@@ -77,7 +77,7 @@ Public Class deepSectionGenerator
 		Public Function getPointByIndex(index As Integer) As searchableByPosition Implements vertexProvider.getPointByIndex
 			'restituisce un punto per la ricerca/ordinamneto
 			Dim temp As sTopoPointType = Me.points(index)
-			Return New sTopoPointType()
+			Return temp
 
 		End Function
 
@@ -153,8 +153,8 @@ Public Class deepSectionGenerator
 		'orderedPoints --> returnlist
 		returnlist = New List(Of sVertexType)
 		If pointlist.Count > 0 Then
-			x = pointlist(0).position.x
-			y = pointlist(0).position.y
+			x = pointlist(orderedPoints(0)).position.x
+			y = pointlist(orderedPoints(0)).position.y
 		End If
 		' A vertex is emitted only when a larger x arrives, so the pending (x, y) holds the max y
 		' of its x. Example: points (0,1), (0,3), (2,2) give (0,3), (2,2). Comparison is exact, so
@@ -172,7 +172,7 @@ Public Class deepSectionGenerator
 		Next
 
 		'close
-		If (returnlist.Count > 0) AndAlso (x > (returnlist(returnlist.Count - 1).x)) Then
+		If (pointlist.Count > 0) Then
 			Dim tmpvertex = New sVertexType(x, y, 0.0)
 			returnlist.Add(tmpvertex)
 		End If
@@ -302,9 +302,9 @@ Public Class deepSectionGenerator
 	Friend Function exportToXML(filename As String) As Boolean
 		Try
 			Dim serializer As New XmlSerializer(Me.GetType)
-			Dim myfile As New StreamWriter(filename)
-			serializer.Serialize(myfile, Me)
-			myfile.Close()
+			Using myfile As New StreamWriter(filename)
+				serializer.Serialize(myfile, Me)
+			End Using
 		Catch ex As Exception
 			Beep()
 			Return False
@@ -319,9 +319,9 @@ Public Class deepSectionGenerator
 		Dim returnobj As deepSectionGenerator
 		Try
 			Dim serializer As New XmlSerializer(GetType(deepSectionGenerator))
-			Dim myfile As New StreamReader(filename)
-			returnobj = CType(serializer.Deserialize(myfile), deepSectionGenerator)
-			myfile.Close()
+			Using myfile As New StreamReader(filename)
+				returnobj = CType(serializer.Deserialize(myfile), deepSectionGenerator)
+			End Using
 		Catch ex As Exception
 			Beep()
 			Return Nothing
