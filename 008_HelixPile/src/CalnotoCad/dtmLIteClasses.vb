@@ -238,10 +238,11 @@ Namespace calnotoCad
 
             Try
                 Dim writer As XmlSerializer = New XmlSerializer(Me.GetType)
-                Dim file = New StreamWriter(filename)
+                Using file = New StreamWriter(filename)
 
                 writer.Serialize(file, Me)
                 file.Close()
+                End Using
 
             Catch ex As Exception
                 Beep()
@@ -259,7 +260,7 @@ Namespace calnotoCad
 
             Try
                 Dim reader As XmlSerializer = New XmlSerializer(Me.GetType)
-                Dim file = New StreamReader(filename)
+                Using file = New StreamReader(filename)
 
                 Dim overview = CType(reader.Deserialize(file), sDtmLite)
                 file.Close()
@@ -270,6 +271,7 @@ Namespace calnotoCad
                 Me.generateVertexDictionary()
 
                 output = True
+                End Using
 
             Catch ex As Exception
                 output = False
