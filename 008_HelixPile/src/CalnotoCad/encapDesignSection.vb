@@ -1619,6 +1619,7 @@ Friend Class encapDesignSection
 
           Dim dimWalloffX As Double = 0
           Dim renderSSPD As Boolean = False
+          wallRef = If(prj.settings.flagProfileRenderLeftWall And prj.settings.flagProfileRenderRightWall, 2, If(prj.settings.flagProfileRenderLeftWall, 0, 1))
 
           If cSup.thisSupport.Type = 1 Or cSup.thisSupport.Type = 3 Then
 
