@@ -37,7 +37,7 @@ Namespace CalnotoCad
                 ' The test above forces |sin(startCutAngle)| above zero here, so this division
                 ' cannot be by zero. For example, cutOffLength 4 at startCutAngle 30 is drawn 8
                 ' long.
-                If endCutAngle <> 90 Then
+                If startCutAngle <> 90 Then
                     cutBeamLength /= System.Math.Abs(Math.Sin(Math.PI * startCutAngle / 180))
                 End If
 
