@@ -593,6 +593,7 @@ Friend Class encapSupport
                     renderHydraulics(blck, parentDS, pt, thisStrut, LfreeDraw, True, (thisSupport.Angle - 90), cutOffLfree, layerName)
                 Else
                     Dim beamDS As New encapSteelBeam(parentDS.arrayRefs.rStruts(thisSupport.Index).BM)
+                    ' renderWithCuts takes the horizontal cut-off and divides it by the sine of the start cut angle itself.
                     beamDS.renderWithCuts(blck, parentDS, pt.x, pt.y, locRot, LfreeDraw, cutOffDist, layerName, (thisSupport.Angle - 90), (thisSupport.Angle - 90))
                 End If
 
@@ -764,7 +765,7 @@ Friend Class encapSupport
 
         'connettore finale
         If Not flagCutStrut Then
-            Dim cnRight As sSimpleBlock = renderConnectorBlock(insPt, parentDS, hydraulic.EndConnector, hydraulic.EndPlate, Lconnect, showConnectorNormal, True, layername)
+            Dim cnRight As sSimpleBlock = renderConnectorBlock(New sVertexType(0, 0, 0), parentDS, hydraulic.EndConnector, hydraulic.EndPlate, Lconnect, showConnectorNormal, True, layername)
             If showConnectorNormal Then
                 Dim b_cn As sSimpleBlock = renderConnectorBlock(p0, parentDS, hydraulic.EndConnector, hydraulic.EndPlate, Lconnect, showConnectorNormal, False, layername)
                 b_cn.addEntity(New sCircleType(New sVertexType(0, p0.y + Lconnect / 2, 0), Lconnect / 10), False).layer = layername
@@ -974,7 +975,7 @@ Friend Class encapSupport
         End If
         If tr.HasStiffenersEnd Then
             'calcola lo Z iniziale
-            Dim ysbig As Double = y + Lbetween + tf
+            Dim ysbig As Double = y + L - tf
             ' Negative lengths make the end stiffeners grow back toward the start.
             renderStiffeners(blck, parentDS, New sVertexType(x, ysbig, 0), -Lstiff2 / 2, -Lstiff2 / 2, Dstiff2, TstiffL, -Lbetween, D_end, D_start, layername)
         End If
