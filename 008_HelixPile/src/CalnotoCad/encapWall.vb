@@ -434,6 +434,7 @@ Namespace CalnotoCad
 
                         Case MOD_Walls.laggingType.concreteSLAB
                             Dim tmpPoint As New sVertexType
+                            tmpPoint.y = insertPoint.y
                             Dim myLagging As MOD_Lagging.ConcreteLagging
                             ' A negative index selects the first concrete lagging section.
                             If thisWall.LagIndex_Conc < 0 Then
@@ -518,7 +519,7 @@ Namespace CalnotoCad
                             End If
                             Th2 = 0.95 * Th1
                             Dim newPnt As New sVertexType(insertPoint.x + currentW / 2.0, insertPoint.y, 0.0)
-                            Dim flagSPACEDlagging As Boolean = (thisWall.W > beamD) Or (thisWall.WallTypeClassIndex = 0) Or (thisWall.WallTypeClassIndex = 0)
+                            Dim flagSPACEDlagging As Boolean = (thisWall.W > beamD) Or (thisWall.WallTypeClassIndex = 0) Or (thisWall.WallTypeClassIndex = 40)
                             Dim myLeft As Double
                             Select Case thisWall.LagPosition
                                 Case -2
@@ -562,10 +563,10 @@ Namespace CalnotoCad
                                 newHatch1.drawBoundary = True
                                 newHatch1.fillColor = 163
                             Else
-                                ' vertNum is the board count minus one, and the Double is rounded
-                                ' when stored. Example: raccord 2.5 and pitch 1.0 give vertNum 2,
+                                ' vertNum is the board count minus one, with the count rounded
+                                ' up to whole boards. Example: raccord 2.5 and pitch 1.0 give vertNum 2,
                                 ' so three boards start at 0, 1 and 2 below the top.
-                                Dim vertNum As Integer = (raccord / Th1 - 1)
+                                Dim vertNum As Integer = CInt(Math.Ceiling(raccord / Th1)) - 1
                                 For i As Integer = 0 To vertNum
                                     Dim th_corr As Double = Th2
                                     ' A board whose full pitch would pass the bottom is cut to end
@@ -1530,7 +1531,7 @@ Namespace CalnotoCad
                     Dim myLagging = rWall.Diaphragm(0)
                     Dim myCover As MOD_Concrete.Rebar = myLagging.Rv
                     Dim myDiameter As Double = parentDS.convDXtoBig(myCover.D)
-                    Dim myL = thisWallInstance.L
+                    Dim myL As Double = If(isElement, thisElement.L, thisWallInstance.L)
                     Dim newP As New sVertexType(insertPnt.x + beamOffset, insertPnt.y)
 
                     Dim mytopSet As MOD_ConcreteSections.ReinforcementSet = myLagging.RStop(0).clone
@@ -1547,7 +1548,7 @@ Namespace CalnotoCad
                     ' 60, 120 and 180.
                     For i As Double = 0.0 To 180 Step angStep
                         Dim tmpX As Double = newP.themA_deg(i - 90.0, Rmedio).x
-                        Dim tmpLine As New slineType(tmpX, newP.y, tmpX, newP.y - thisWallInstance.L, layerName_Rebars)
+                        Dim tmpLine As New slineType(tmpX, newP.y, tmpX, newP.y - myL, layerName_Rebars)
                         Dim tmpPline As sPolylineType = tmpLine.extrude(myRr0, True, False)
                         blck.addPolyline(tmpPline)
                         blck.addHatch(New sHatchType(tmpPline))
@@ -3155,8 +3156,8 @@ Namespace CalnotoCad
                         Next
 
                     Case 39
-                        ' The apparent envelope draws nothing for a stage whose PressI is Nothing.
-                        If Not thisWallRes.TotalApparentEnv(stageI).PressI Is Nothing Then
+                        ' The apparent envelope draws nothing without an envelope array or for a stage whose PressI is Nothing.
+                        If Not thisWallRes.TotalApparentEnv Is Nothing AndAlso Not thisWallRes.TotalApparentEnv(stageI).PressI Is Nothing Then
                             Dim DiagramL As New wallDiagram(thisWallRes.RES.EL, thisWallRes.TotalApparentEnv(stageI).PressI, thisWallRes.TotalApparentEnv(stageI).PressJ, stageI)
                             If flagCommonMinMax Then DiagramL.importMinMax(minMax(0), minMax(1))
                             Dim lpList As List(Of sSimpleBlock) = DiagramL.renderDiagram(insPnt, availableWidth, stageI, txtHt, "APPARENT_ENVELOPE", flagRenderAxis,
