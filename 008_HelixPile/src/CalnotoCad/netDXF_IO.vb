@@ -209,7 +209,7 @@ Friend Class netDXF_IO
         End If
     End Function
     ''' <summary>
-    ''' A load that throws returns silently. A load that returns Nothing shows a message instead.
+    ''' A load that throws shows its error message. A load that returns Nothing shows a message instead.
     ''' </summary>
     Public Sub import(ByRef pr As classProject, ByVal fname As String, fromLayout As String)
         Dim thelayout As String
@@ -223,6 +223,7 @@ Friend Class netDXF_IO
         Try
             doc = DxfDocument.Load(fname)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Problem importing")
             Return
         End Try
 
@@ -605,7 +606,7 @@ Friend Class netDXF_IO
                 .DIMSE2 = True, 'suppress Extension line 2
                 .DIMTXT = baseTxtHt 'text height
                 }
-            dimStyleAng = New DimensionStyle("XdimStyle") With {
+            dimStyleAng = New DimensionStyle("XdimStyleAng") With {
                 .DIMBLK = Entities.DimensionArrowhead.Closed,
                 .DIMADEC = 2, 'degrees to 0.00
                 .DIMSE1 = False, 'do not suppress extension line 1
@@ -698,13 +699,16 @@ Friend Class netDXF_IO
 
         For Each sb As sBlockReference In pr.entities.blockRefs
             ' dxfOut.Blocks is looked up by name, so the block definitions loop above must run
-            ' before this one. The insert is placed with a Vector2, so the position's z is not
-            ' written.
-            Dim blockIn As Insert = New Insert(dxfOut.Blocks(sb.blockName), New Vector2(sb.position.x, sb.position.y)) With {
-                .Rotation = sb.rotation,
-                .Scale = New Vector3(sb.scale.x, sb.scale.y, sb.scale.z)
-            }
-            dxfOut.AddEntity(blockIn)
+            ' before this one; inserts of blocks it did not write ("*" names) are left out. The
+            ' insert is placed with a Vector2, so the position's z is not written.
+            If dxfOut.Blocks.Contains(sb.blockName) Then
+                Dim blockIn As Insert = New Insert(dxfOut.Blocks(sb.blockName), New Vector2(sb.position.x, sb.position.y)) With {
+                    .Rotation = sb.rotation,
+                    .Scale = New Vector3(sb.scale.x, sb.scale.y, sb.scale.z),
+                    .Layer = New netDxf.Tables.Layer(sb.layer)
+                }
+                dxfOut.AddEntity(blockIn)
+            End If
         Next
 
         If thereAreTopoPoints Then
@@ -859,9 +863,11 @@ Friend Class netDXF_IO
     Friend Function getAvailableLayouts(fname As String) As List(Of String)
         Dim allOut As New List(Of String)
         Dim doc As DxfDocument = DxfDocument.Load(fname)
-        For Each lay As Objects.Layout In doc.Layouts
-            allOut.Add(lay.Name)
-        Next
+        If doc IsNot Nothing Then
+            For Each lay As Objects.Layout In doc.Layouts
+                allOut.Add(lay.Name)
+            Next
+        End If
         Return allOut
     End Function
 End Class
