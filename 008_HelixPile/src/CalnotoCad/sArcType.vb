@@ -101,9 +101,9 @@ Namespace CalnotoCad
             Dim rrr As RectangleF = getBoundBox()
             Try
                 surf.DrawArc(p1, rrr.X, -rrr.Y, rrr.Width, rrr.Height, drawStartAng, drawEndAng)
-
+                Return True
             Catch ex As Exception
-
+                Return False
             End Try
 
         End Function
