@@ -96,6 +96,7 @@ Public Class sCircleType
                 path.AddEllipse(rect.X, -rect.Y, rect.Width, rect.Height)
                 path.AddEllipse(CSng(center.x - ir), CSng(-(center.y + ir)), ir * 2, ir * 2)
                 surf.FillPath(nb, path)
+                path.Dispose()
             Else
                 surf.FillEllipse(nb, rect.X, -rect.Y, rect.Width, rect.Height)
             End If
