@@ -110,12 +110,14 @@ Namespace CalnotoCad
             For Each ver In vertex
                 ver.move(dx, dy, dz)
             Next
+            boundBox = Nothing
             cacheDirty = True
         End Sub
         Friend Overrides Sub rotateDeg(angleDeg As Double)
             For Each ver In vertex
                 ver.rotateDeg(angleDeg)
             Next
+            boundBox = Nothing
             cacheDirty = True
         End Sub
 
@@ -460,9 +462,11 @@ Namespace CalnotoCad
             Dim ray1Angle As Double = angleVertex.ThemBproper(ray1Vertex).getAngleDeg()
             Dim ray2Angle As Double = angleVertex.ThemBproper(ray2Vertex).getAngleDeg()
 
-            ' The label direction is the plain mean of the two ray angles. Rays at 0° and 90° give
-            ' 45°, and a text rotation of 360 - 45 = 315.
-            Dim lineAngle As Double = ray1Angle + (ray2Angle - ray1Angle) / 2
+            ' The label direction halves the clockwise sweep from ray 1 to ray 2 (the angles are
+            ' azimuths, clockwise from +y). Rays at 0° and 90° give 45°, and a text rotation of
+            ' 360 - 45 = 315.
+            Dim raySweep As Double = ((ray2Angle - ray1Angle) Mod 360 + 360) Mod 360
+            Dim lineAngle As Double = ((ray1Angle + raySweep / 2) Mod 360 + 360) Mod 360
             Dim textRotation As Double = 360 - lineAngle
             Dim supp As Double = dimOffset + 0.3 * textHeight
             ' Labels on the left half are turned by 180° so they read upright, and are pushed one
