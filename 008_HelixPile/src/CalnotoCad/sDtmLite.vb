@@ -114,9 +114,10 @@ Public Class sDtmLite
     Friend Sub exportToXML(filename As String)
         Try
             Dim myS As New System.Xml.Serialization.XmlSerializer(Me.GetType)
-            Dim myW As New System.IO.StreamWriter(filename)
-            myS.Serialize(myW, Me)
-            myW.Close()
+            Using myW As New System.IO.StreamWriter(filename)
+                myS.Serialize(myW, Me)
+                myW.Close()
+            End Using
         Catch ex As Exception
             ' Failure only beeps, and the caller gets no signal.
             Beep()
@@ -125,9 +126,11 @@ Public Class sDtmLite
     Friend Function importFromXML(filename As String) As Boolean
         Try
             Dim myS As New System.Xml.Serialization.XmlSerializer(Me.GetType)
-            Dim myW As New System.IO.StreamReader(filename)
-            Dim dtmBase As sDtmLite = CType(myS.Deserialize(myW), sDtmLite)
-            myW.Close()
+            Dim dtmBase As sDtmLite
+            Using myW As New System.IO.StreamReader(filename)
+                dtmBase = CType(myS.Deserialize(myW), sDtmLite)
+                myW.Close()
+            End Using
             Me.vertexList = dtmBase.vertexList
             Me.triangleList = dtmBase.triangleList
             ' vertexDictionary is Friend, so XmlSerializer neither writes nor reads it and it must
