@@ -30,7 +30,9 @@ Namespace CalnotoCad
 
                 surf.DrawLine(p1, position.convert2offsetScreenPointF(r1, r1), position.convert2offsetScreenPointF(-r1, -r1))
                 surf.DrawLine(p1, position.convert2offsetScreenPointF(r1, -r1), position.convert2offsetScreenPointF(-r1, r1))
+                Return True
             Catch ex As Exception
+                Return False
 
             End Try
 
@@ -41,10 +43,12 @@ Namespace CalnotoCad
             position.x += dx
             position.y += dy
             position.z += dz
+            boundBox = Nothing
         End Sub
 
         Friend Overrides Sub rotateDeg(angleDeg As Double)
             position.rotateDeg(angleDeg)
+            boundBox = Nothing
         End Sub
 
         Public Function getPosition() As sVertexType Implements searchableByPosition.getPosition
