@@ -226,7 +226,7 @@ Public Class sPolylineType
                 For sideB = 0 To maxVertB - 1
                     If CrossMatrix(actualVertex, sideB) <> 0 Then
                         If mixsides = False Then
-                            For ser = closeSegment To sideB
+                            For ser = closeSegment + 1 To sideB
                                 retPoly.addVertex(xPoly.vertex(ser))
                             Next
                         End If
@@ -279,8 +279,8 @@ Public Class sPolylineType
                 ' Does nothing when the polyline is empty.
                 If lastVertex IsNot Nothing Then
                     For i = 0 To 1
-                        If lastVertex.checkCoincidence(lin.vertex(1), False, 0.000001) = False Then
-                            Me.addVertex(lin.vertex(1))
+                        If Me.getLastVertex.checkCoincidence(lin.vertex(i), False, 0.000001) = False Then
+                            Me.addVertex(lin.vertex(i))
                         End If
                     Next
 
@@ -348,6 +348,7 @@ Public Class sPolylineType
             If Me.closed Then
                 Dim l As slineType = Me.getSegmentFromIndex(Me.maxVertex).calcOffset(distance)
                 retPline.addSegment(l, sPolylineType.IMPORT_LINE_TYPE_INTERSECT_AND_CLOSE)
+                retPline.closed = True
             End If
             Return retPline
         Else
@@ -450,13 +451,13 @@ Public Class sPolylineType
     Public Sub reverse()
         Me.vertex.Reverse()
         If Me.vertex.Count > 1 Then
-            Dim firstB As Double = Me.vertex(Me.vertex.Count - 1).bulge
+            Dim firstB As Double = Me.vertex(0).bulge
             ' Each segment's bulge sits on its start vertex. After the list is reversed that
             ' vertex is the segment's end, so the value moves one index down with opposite sign.
             For i As Integer = 1 To Me.vertex.Count - 1
                 Me.vertex(i - 1).bulge = -Me.vertex(i).bulge
             Next
-            Me.vertex(0).bulge = -firstB
+            Me.vertex(Me.vertex.Count - 1).bulge = -firstB
         End If
 
 
@@ -660,7 +661,7 @@ Public Class sPolylineType
         End If
         For index = 0 To mv
             Dim locSeg As slineType
-            If index < mv Then
+            If index < Me.maxVertex Then
                 locSeg = New slineType(Me.vertex(index), Me.vertex(index + 1))
             Else
                 locSeg = New slineType(Me.vertex(index), Me.vertex(0))
@@ -680,7 +681,6 @@ Public Class sPolylineType
                 cont = cont + 1
             End If
             If index = mv Then
-                activePoly.addVertex(locSeg.vertex(1).clone)
                 retList.Add(activePoly)
                 cont = cont + 1
             End If
@@ -703,6 +703,11 @@ Public Class sPolylineType
 
             Dim returnPolyList As New List(Of sPolylineType)
 
+            If retList.Count < 2 Then
+                retList.Clear()
+                retList.Add(Me)
+                Return retList
+            End If
             Dim startPoly As sPolylineType = retList(0)
             Dim startVertex As sPolylineVertexType = retList(1).vertex(0)
             Dim firstSegment As New slineType(retList(0).vertex(0), retList(0).vertex(1))
@@ -898,6 +903,7 @@ Public Class sPolylineType
             v.y = v.y + dy
             v.z = v.z + dz
         Next
+        Me.cacheDirty = True
     End Sub
 
     Friend Overrides Sub rotateDeg(angleDeg As Double)
