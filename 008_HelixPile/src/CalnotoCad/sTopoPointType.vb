@@ -45,8 +45,8 @@ Namespace CalnotoCad
         End Function
         ''' <summary>
         ''' The name goes on layer ONOM_SHM at the point, and the elevation on layer HT one unit
-        ''' lower. Both use text height 0.5. ToString follows the current culture, which decides the
-        ''' decimal separator.
+        ''' lower. Both use text height 0.5. Coordinates are formatted in the invariant culture; the
+        ''' elevation text follows the current culture.
         ''' </summary>
         Public Function toDXF() As String
 
@@ -56,17 +56,17 @@ Namespace CalnotoCad
             str1 = ""
             str1 &= "  0" & dl & "TEXT" & dl
             str1 &= "  8" & dl & "ONOM_SHM" & dl 'layer
-            str1 &= " 10" & dl & position.x.ToString & dl
-            str1 &= " 20" & dl & position.y.ToString & dl
-            str1 &= " 30" & dl & position.z.ToString & dl
+            str1 &= " 10" & dl & position.x.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= " 20" & dl & position.y.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= " 30" & dl & position.z.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
             str1 &= " 40" & dl & "0.5" & dl 'ύψος γράμματος
             str1 &= "  1" & dl & " " & name & dl 'απο εδώ και πέρα παίζει ρόλο το κενό
 
             str1 &= "  0" & dl & "TEXT" & dl
             str1 &= "  8" & dl & "HT" & dl 'layer
-            str1 &= " 10" & dl & position.x.ToString & dl
-            str1 &= " 20" & dl & (position.y - 1).ToString & dl 'μια μονάδα χαμηλότερα
-            str1 &= " 30" & dl & position.z.ToString & dl
+            str1 &= " 10" & dl & position.x.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= " 20" & dl & (position.y - 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & dl 'μια μονάδα χαμηλότερα
+            str1 &= " 30" & dl & position.z.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
             str1 &= " 40" & dl & "0.5" & dl
             str1 &= "  1" & dl & position.z.ToString & dl
             Return str1
@@ -85,8 +85,8 @@ Namespace CalnotoCad
         End Sub
         Public Overrides Function getBoundBox() As System.Drawing.RectangleF
 
-            ' The box has zero size at the point and is cached after the first call.
-            If boundBox = Nothing Then boundBox = New RectangleF(position.x, position.y, 0, 0)
+            ' The box has zero size at the point and is refreshed on every call.
+            boundBox = New RectangleF(position.x, position.y, 0, 0)
             Return boundBox
         End Function
         Friend Overrides Sub move(dx As Double, dy As Double, dz As Double)
