@@ -76,9 +76,20 @@ Public Class sBlockReference
     Friend Overloads Function getBoundBox(ByRef blockDict As Dictionary(Of String, classEntitiesCollection)) As RectangleF
         If blockDict.ContainsKey(blockName) Then
             Dim bb As RectangleF = blockDict(blockName).getBoundBox
-            ' Position shifts the box and scale stretches only its size: box (0,0,10,5) at (3,4)
-            ' with scale (2,2) gives (3,4,20,10).
-            Dim newRCT As New RectangleF(bb.X + position.x, bb.Y + position.y, bb.Width * scale.x, bb.Height * scale.y)
+            ' The box corners are scaled, rotated and shifted like the block itself: box (0,0,10,5)
+            ' at (3,4) with scale (2,2) and no rotation gives (3,4,20,10).
+            Dim rad As Double = rotation * Math.PI / 180
+            Dim c As Double = Math.Cos(rad), s As Double = Math.Sin(rad)
+            Dim minX As Double = Double.MaxValue, minY As Double = Double.MaxValue
+            Dim maxX As Double = Double.MinValue, maxY As Double = Double.MinValue
+            For Each p As PointF In {New PointF(bb.Left, bb.Top), New PointF(bb.Right, bb.Top), New PointF(bb.Left, bb.Bottom), New PointF(bb.Right, bb.Bottom)}
+                Dim px As Double = p.X * scale.x, py As Double = p.Y * scale.y
+                Dim wx As Double = position.x + px * c - py * s
+                Dim wy As Double = position.y + px * s + py * c
+                minX = Math.Min(minX, wx) : maxX = Math.Max(maxX, wx)
+                minY = Math.Min(minY, wy) : maxY = Math.Max(maxY, wy)
+            Next
+            Dim newRCT As New RectangleF(CSng(minX), CSng(minY), CSng(maxX - minX), CSng(maxY - minY))
             Return newRCT
         Else
             ' An unknown block name yields a zero-size box at the insertion point.
@@ -197,9 +208,10 @@ Public Class sViewport
             surf.Transform = oldTx
         End If
     End Function
-    Friend Overloads Sub move(dx As Double, dy As Double, dz As Double)
-        ' Only position is shifted; the frame is drawn from origin.
+    Friend Overrides Sub move(dx As Double, dy As Double, dz As Double)
+        ' Position and origin are both shifted; the frame is drawn from origin.
         position.x += dx : position.y += dy : position.z += dz
+        origin.x += dx : origin.y += dy : origin.z += dz
     End Sub
 End Class
 
