@@ -50,7 +50,7 @@ Namespace CalnotoCad
 
 
         ''' <summary>
-        ''' The box uses the minimum corner and absolute sizes and is cached on first call. For
+        ''' The box uses the minimum corner and absolute sizes and is cached until the line changes. For
         ''' (3,5)-(1,2) it gives X=1, Y=2, W=2, H=3.
         ''' </summary>
         Public Overrides Function getBoundBox() As System.Drawing.RectangleF
@@ -120,11 +120,11 @@ Namespace CalnotoCad
             Dvy = v.y - vertex(0).y
 
 
-            ' x is used when the line runs toward +x, otherwise y when it runs toward +y. Any
-            ' other line, including a zero-length one, yields 0.
-            If dx > 0 Then
+            ' x is used when the line has an x extent, otherwise y when it has a y extent. A
+            ' zero-length line yields 0.
+            If dx <> 0 Then
                 df = Dvx / dx
-            ElseIf dy > 0 Then 'ortho me a xeri: v. arkou=0, v.telous=1
+            ElseIf dy <> 0 Then 'ortho me a xeri: v. arkou=0, v.telous=1
                 df = Dvy / dy
             Else
                 df = 0 'den mporw na kanw kati parapano gia apeiro.
@@ -158,7 +158,7 @@ Namespace CalnotoCad
 
         ''' <summary>
         ''' Group 8 is the layer, 10/20/30 the start and 11/21/31 the end. Numbers are formatted in
-        ''' the current culture.
+        ''' the invariant culture.
         ''' </summary>
         Public Function toDXF() As String
             Dim str1 As String
@@ -167,12 +167,12 @@ Namespace CalnotoCad
             str1 = ""
             str1 &= "  0" & dl & "LINE" & dl
             str1 &= "  8" & dl & Me.layer & dl
-            str1 &= "  10" & dl & vertex(0).x.ToString & dl
-            str1 &= "  20" & dl & vertex(0).y.ToString & dl
-            str1 &= "  30" & dl & vertex(0).z.ToString & dl
-            str1 &= "  11" & dl & vertex(1).x.ToString & dl
-            str1 &= "  21" & dl & vertex(1).y.ToString & dl
-            str1 &= "  31" & dl & vertex(1).z.ToString & dl
+            str1 &= "  10" & dl & vertex(0).x.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= "  20" & dl & vertex(0).y.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= "  30" & dl & vertex(0).z.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= "  11" & dl & vertex(1).x.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= "  21" & dl & vertex(1).y.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
+            str1 &= "  31" & dl & vertex(1).z.ToString(System.Globalization.CultureInfo.InvariantCulture) & dl
             Return str1
         End Function
 
@@ -181,6 +181,7 @@ Namespace CalnotoCad
         ''' vertices with the points.
         ''' </summary>
         Public Sub setFromPoints(ByVal pp1 As sTopoPointType, pp2 As sTopoPointType)
+            boundBox = Nothing
 
             vertex(0).x = pp1.position.x
             vertex(0).y = pp1.position.y
@@ -193,6 +194,7 @@ Namespace CalnotoCad
         End Sub
 
         Public Sub setFromPoints(ByVal pp1 As sVertexType, pp2 As sVertexType)
+            boundBox = Nothing
 
             vertex(0).x = pp1.x
             vertex(0).y = pp1.y
@@ -309,6 +311,7 @@ Namespace CalnotoCad
                 Else
                     Me.vertex(1) = ver
                 End If
+                boundBox = Nothing
                 Return True
             Else
                 Return False
@@ -403,12 +406,14 @@ Namespace CalnotoCad
         End Function
 
         Friend Overrides Sub move(dx As Double, dy As Double, dz As Double)
+            boundBox = Nothing
             For Each v In vertex
                 v.move(dx, dy, dz)
             Next
         End Sub
 
         Friend Overrides Sub rotateDeg(angleDeg As Double)
+            boundBox = Nothing
             For Each v In vertex
                 v.rotateDeg(angleDeg)
             Next
