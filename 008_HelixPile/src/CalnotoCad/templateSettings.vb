@@ -100,13 +100,14 @@ Public Class templateSettings
 
 
             Dim AXml As New System.Xml.Serialization.XmlSerializer(Me.GetType())
-            Dim AReader As New System.IO.StreamReader(filename)
+            Dim Res As templateSettings
+            Using AReader As New System.IO.StreamReader(filename)
 
-            ' A new object is returned and this instance stays unchanged. Any read or parse error
-            ' gives Nothing. Elements missing from the file keep the initial values declared
-            ' above.
-            Dim Res As templateSettings = CType(AXml.Deserialize(AReader), templateSettings)
-            AReader.Close()
+                ' A new object is returned and this instance stays unchanged. Any read or parse error
+                ' gives Nothing. Elements missing from the file keep the initial values declared
+                ' above.
+                Res = CType(AXml.Deserialize(AReader), templateSettings)
+            End Using
 
             Return Res
 
