@@ -51,7 +51,7 @@ Public Class sDtmTriangleL
     End Function
     Friend Function getVertex(ByVal triangleVertexIndex As Integer, ByRef terrainPoints As List(Of sDtmVertexL)) As sDtmVertexL
         Dim i As Integer
-        If triangleVertexIndex >= 0 And triangleVertexIndex < terrainPoints.Count - 1 Then
+        If triangleVertexIndex >= 0 And triangleVertexIndex <= 2 Then
             Select Case triangleVertexIndex
                 Case 0
                     i = Me.v0
