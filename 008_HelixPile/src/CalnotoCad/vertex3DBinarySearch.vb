@@ -127,6 +127,15 @@ Class vertex3DBinarySearch
                                               Optional tolerance As Double = 0.0001) As List(Of Integer)
         Dim result As New List(Of Integer)
         Dim firstIndex As Integer = Me.findFirstMatchingIndex(startTarget, coordindex, tolerance)
+        If firstIndex = -1 Then
+            For sindex = 0 To Me.sortedX.Count - 1
+                Dim sval = Me.getXYZsortedVal(sindex, coordindex)
+                If sval > startTarget - tolerance Then
+                    If sval <= endTarget + tolerance Then firstIndex = sindex
+                    Exit For
+                End If
+            Next
+        End If
         If firstIndex > -1 Then
             If hitList IsNot Nothing Then
                 If hitList.Contains(Me.getXYZsortedIndex(firstIndex, coordindex)) Then
