@@ -245,7 +245,7 @@ Class wallDiagram
                 End While
                 Me.minScale = _min
                 Me.maxScale = _max
-                If test > wallDiagram.DIAGRAM_DEFLECTION Then
+                If test > wallDiagram.DIAGRAM_DEFLECTION And step1 <> 1000 Then
                     si = si + 1
                 End If
             Loop Until test <= wallDiagram.DIAGRAM_DEFLECTION Or step1 = 1000
@@ -326,7 +326,7 @@ Class wallDiagram
 
         If flagRenderAxis Then
             Dim axisblock As sSimpleBlock = renderHorizontalScaleAxis(scaleVertex, minScale, maxScale, stepScale, scale, txtHt, axisLabel, "AXES", 0)
-            Dim l2 As New slineType(basePnt.x, Me.topElevation - basePnt.y, basePnt.x, Me.bottomElevation - basePnt.y, "0", "ByLayer")
+            Dim l2 As New slineType(basePnt.x, basePnt.y + Me.topElevation, basePnt.x, basePnt.y + Me.bottomElevation, "0", "ByLayer")
             axisblock.addEntity(l2, False)
             pcblock.Add(axisblock)
         End If
@@ -407,7 +407,7 @@ Class wallDiagram
             If sk < 1 Then sk = 1
             For i = 0 To Me.valuesList.Count - 1 Step sk
                 Dim v0 As New sVertexType(basePnt.x + polarity * Me.valuesList(i).value * scale, basePnt.y + Me.valuesList(i).elevation)
-                Dim sl As New slineType(v0, New sVertexType(basePnt.x, Me.valuesList(i).elevation), "0", "ByLayer")
+                Dim sl As New slineType(v0, New sVertexType(basePnt.x, basePnt.y + Me.valuesList(i).elevation), "0", "ByLayer")
                 Dim flEnt As sEntityGeneric = pcad.addEntity(sl, False)
                 flEnt.layer = layerName
                 ' Arrow heads are only added when the shaft is longer than the text height, so a
