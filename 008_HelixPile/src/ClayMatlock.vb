@@ -105,12 +105,12 @@ Public Class ClayMatlock
             ss = ss & " " & Umult * xXp & " " & L * Pmult * (0.5 * pult * (xXp / y50) ^ (1 / 3))
             If -xx < Xfull Then
                 xXp = 15 * y50
-                ss = ss & " " & Umult * xXp & " " & L * Pmult * Math.Max(0.72 * (xx / Xfull) * pult, 0.1 * pult)
+                ss = ss & " " & Umult * xXp & " " & L * Pmult * Math.Max(0.72 * (-xx / Xfull) * pult, 0.1 * pult)
 
                 xXp = 20 * y50
                 ' The 1.00001 and 0.100001 factors keep the 20·y50 force just above the 15·y50
                 ' force, so the last segment never lies exactly flat.
-                ss = ss & " " & Umult * xXp & " " & L * Pmult * Math.Max(0.72 * (xx / Xfull) * pult * 1.00001, 0.100001 * pult)
+                ss = ss & " " & Umult * xXp & " " & L * Pmult * Math.Max(0.72 * (-xx / Xfull) * pult * 1.00001, 0.100001 * pult)
             Else
                 xXp = 15 * y50
                 ss = ss & " " & Umult * xXp & " " & L * Pmult * (0.72 * pult * 1.00001)
@@ -180,11 +180,11 @@ Public Class ClayMatlock
             If -xx < Xfull Then
                 xxn = 15 * y50
                 Ufem(15) = Umult * xxn
-                Pfem(15) = L * Pmult * Math.Max(0.72 * (xx / Xfull) * pult, 0.1 * pult)
+                Pfem(15) = L * Pmult * Math.Max(0.72 * (-xx / Xfull) * pult, 0.1 * pult)
 
                 xxn = 20 * y50
                 Ufem(16) = Umult * xxn
-                Pfem(16) = L * Pmult * Math.Max(0.72 * (xx / Xfull) * pult * 1.00001, 0.100001 * pult)
+                Pfem(16) = L * Pmult * Math.Max(0.72 * (-xx / Xfull) * pult * 1.00001, 0.100001 * pult)
             Else
                 xxn = 15 * y50
                 Ufem(15) = Umult * xxn
