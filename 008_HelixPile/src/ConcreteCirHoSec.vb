@@ -215,6 +215,7 @@ Friend Class ConcreteCirHoSec
             Next
         End If
         ' Ieq and Aeq are not copied; getI and getA recompute them.
+        PRS.Copy(ny.PRS)
         ny.ParametrizationConcreteSection()
         Return ny
 
