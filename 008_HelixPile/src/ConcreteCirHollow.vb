@@ -28,7 +28,7 @@ Public Class ConcreteCirHollow
         ' GJ is overwritten while EI accumulates; Dout = 1 and Di = 0.5 give pi/64 * 0.9375 ≈
         ' 0.046.
         GJ = Ec / 1.4 * (Math.PI * (Dout ^ 4) / 64 - Math.PI * (Di ^ 4) / 64)
-        Me.EI += Ec * (Math.PI * (Dout ^ 4) / 32 - Math.PI * (Di ^ 4) / 32)
+        Me.EI += Ec * (Math.PI * (Dout ^ 4) / 64 - Math.PI * (Di ^ 4) / 64)
 
     End Sub
 
