@@ -312,6 +312,8 @@ Friend Class ConcreteCirSec
         myCirSect.Nbundle = Nbundle
         myCirSect.Atrans = Atrans
         myCirSect.Strans = Strans
+        myCirSect.ShearSpace = ShearSpace
+        myCirSect.sh = sh
         myCirSect.nameLong = nameLong
         myCirSect.nameTrans = nameTrans
         myCirSect.ConcreteId = ConcreteId
@@ -1098,7 +1100,7 @@ Friend Class ConcreteCirSec
             Next
         End If
         'inerzia
-        Ipoint += Concrete(ConcreteId).E * a / 1.4 * (Math.PI * D ^ 4 / 64)
+        Ipoint += Concrete(ConcreteId).E * a / 1.4 * (Math.PI * (D * ul) ^ 4 / 64)
 
         mysect.PrintSection(sectionId, Ipoint)
         ' sectionId is ByRef and is advanced so the next section gets a new id.
