@@ -98,6 +98,8 @@ Public Class ConcreteCircularLORNETIA
         Me.longD = 2 * Math.Sqrt(longArea / Math.PI)
         Me.transarea = TransArea
         Me.S = S
+        Me.concMat = concmat
+        Me.steelMat = steelmat
 
         Dim fced As Double = ConcreteMaterials.concretes(concmat).FcMean
         Dim eco As Double = ConcreteMaterials.concretes(concmat).ec
@@ -281,7 +283,7 @@ Public Class ConcreteCircularLORNETIA
         Dim llayer As Double = 0.15707963267948966
 
         Dim croordinates = (D - hc) / 2 * Math.Cos(2 * Math.PI * (i - 1) / 20 + llayer) & " " & (D - hc) / 2 * Math.Sin(2 * Math.PI * (i - 1) / 20 + llayer)
-        Dim texto As String = " [eleResponse " & eleId & " section  " & intPoint & " fiber " & croordinates & " strain] "
+        Dim texto As String = """ [eleResponse " & eleId & " section  " & intPoint & " fiber " & croordinates & " strain] "
 
         i = 2
         croordinates = (D - hc) / 2 * Math.Cos(2 * Math.PI * (i - 1) / 20 + llayer) & " " & (D - hc) / 2 * Math.Sin(2 * Math.PI * (i - 1) / 20 + llayer)
@@ -289,7 +291,7 @@ Public Class ConcreteCircularLORNETIA
 
         i = 3
         croordinates = (D - hc) / 2 * Math.Cos(2 * Math.PI * (i - 1) / 20 + llayer) & " " & (D - hc) / 2 * Math.Sin(2 * Math.PI * (i - 1) / 20 + llayer)
-        texto += " [eleResponse " & eleId & " section  " & intPoint & " fiber " & croordinates & " strain] "
+        texto += " [eleResponse " & eleId & " section  " & intPoint & " fiber " & croordinates & " strain] " & """"
 
         PrintLine(1, "puts $fileAn" & analysisID & "Pier" & pierid & "EleId" & eleId & " " & texto)
 
@@ -300,6 +302,7 @@ Public Class ConcreteCircularLORNETIA
         Dim reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
+        Try
         Dim i As Integer = 0
         ' The first line is a header and is skipped; a file with no lines makes ReadLine return
         ' Nothing and the Split call throws.
@@ -316,7 +319,9 @@ Public Class ConcreteCircularLORNETIA
                 Exit Do
             End If
         Loop
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
 
     End Sub
@@ -338,6 +343,7 @@ Public Class ConcreteCircularLORNETIA
         Dim reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
+        Try
         Dim i As Integer
         words = reader.ReadLine.Split(New String() {" ", ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)  'read header and discard
 
@@ -359,7 +365,9 @@ Public Class ConcreteCircularLORNETIA
 
         Loop
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
         ' Element 0 is the most compressive concrete strain over all steps, element 1 the largest
         ' bar strain.
         Dim ret(1) As Double
@@ -476,7 +484,7 @@ Public Class ConcreteCircularLORNETIA
 
         Dim filename As String
         filename = url + "/AnalysisResults/eq" & analysisid & "Pier" & pierid & "EleId" & eleid & ".out"
-        Dim reader As StreamReader = New StreamReader(filename)
+        Using reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
         words = reader.ReadLine.Split(New String() {" ", ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)  'read header and discard
@@ -500,7 +508,7 @@ Public Class ConcreteCircularLORNETIA
         Loop
 
 
-        reader.Close()
+        End Using
         ' Reference lines are defined after the data, so their series indices are 2, 3 and 4 in
         ' ChartDefine order; each spans from 0 to the last time.
         ChartSubroutines.ChartDefine(Chart2, "Steel Yielding Strain", True, Color.Blue, True)
@@ -538,7 +546,7 @@ Public Class ConcreteCircularLORNETIA
 
         Dim filename As String
         filename = url + "/AnalysisResults/eq" & analysisid & "Pier" & pierid & "EleId" & eleid & ".out"
-        Dim reader As StreamReader = New StreamReader(filename)
+        Using reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
         words = reader.ReadLine.Split(New String() {" ", ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)  'read header and discard
@@ -566,7 +574,7 @@ Public Class ConcreteCircularLORNETIA
         Loop
 
 
-        reader.Close()
+        End Using
 
     End Sub
 
@@ -632,7 +640,7 @@ Public Class ConcreteCircularLORNETIA
             Dim angle As Single = 2 * Math.PI * (i - 1) / numbars
             Dim yloc As Single = (D - hc) / 2 * Math.Sin(angle)
             Dim xLoc As Single = (D - hc) / 2 * Math.Cos(angle)
-            If getStrain(plane, yloc, xLoc) >= reinforcementSteel.Fy / reinforcementSteel.Es Then
+            If getStrain(plane, xLoc, yloc) >= reinforcementSteel.Fy / reinforcementSteel.Es Then
                 sectionGraphics.drawFillCircle(penb, Brushes.LightSeaGreen, longD, scalar, yloc, xLoc, False)
                 damagelevel = Math.Max(damagelevel, 1)
             Else
@@ -783,12 +791,13 @@ Public Class ConcreteCircularLORNETIA
     End Function
     Function WireSideIndices(ByVal vertexId)
         Dim ind((2 * 32) - 1) As Short
+        Dim VertexPerSection = 33
         For i = 1 To 31
             ind(2 * (i - 1)) = vertexId + (i - 1)
-            ind(2 * (i - 1) + 1) = vertexId + i
+            ind(2 * (i - 1) + 1) = vertexId + (i - 1) - VertexPerSection
         Next
-        ind(2 * 31) = vertexId + 0
-        ind(2 * 31 + 1) = vertexId + 31
+        ind(2 * 31) = vertexId + 31
+        ind(2 * 31 + 1) = vertexId + 31 - VertexPerSection
 
         Return ind
     End Function
