@@ -562,7 +562,7 @@ Friend Class ConcreteOctaSec
     ''' water unit weight times ConvG.
     ''' </summary>
     Function getMass()
-        Dim gc As Double = (Math.PI * D ^ 2 / 4 * Concrete(ConcreteId).g)
+        Dim gc As Double = (0.828 * D ^ 2 * Concrete(ConcreteId).g)
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
                 gc = gc + Steel(0).g * PositionedBeams(i - 1).BM.A
