@@ -131,7 +131,7 @@ Friend Class ConcreteRecHoSec
                 ' contributes Iyy here instead of Ixx.
                 teta = PI / 2 + PositionedBeams(i - 1).BM.Rotation / 360 * PI * 2   'in rad
                 As1 = PositionedBeams(i - 1).BM.A
-                Ieq = Ieq + Ebf / Es * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * teta) + As1 * PositionedBeams(i - 1).y ^ 2)
+                Ieq = Ieq + Ebf / Es * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * teta) + As1 * PositionedBeams(i - 1).x ^ 2)
             Next
         End If
         getIz = Ieq
