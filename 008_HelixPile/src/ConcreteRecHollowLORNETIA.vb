@@ -77,7 +77,7 @@ Public Class ConcreteRecHollowLORNETIA
         Dim rol = (nbarsXout + nbarsXin) * Dlong ^ 2 * 3.14 / 4 / (tx * Bx)
         Dim row = (Dtrans ^ 2) * 3.14 / 4 * Math.PI * s1 / (Math.PI * S * s1 ^ 2 / 4)
         Dim flry = (1 - S / 2 / s1 / (1 - rol)) * fyMean * row / 2
-        Dim Fc = 1.3 * Fcmean * (-1.254 + 2.254 * Math.Sqrt(1 + 7.94 * flry / Fcmean) - 2 * flry / Fcmean)
+        Dim Fc = Fcmean * (-1.254 + 2.254 * Math.Sqrt(1 + 7.94 * flry / Fcmean) - 2 * flry / Fcmean)
         Dim Ecc = ec0 * (1 + 5 * (Fc / Fcmean - 1))
         Dim eccu = 2 * (0.004 + 0.028 * (2 * row * fyMean / Fc))
         confinedConcrete = New concPopovicLORNETIA(Fc, Ecc, eccu, Ec, rho)
@@ -150,6 +150,8 @@ Public Class ConcreteRecHollowLORNETIA
         Me.ty = ty
         Me.hcx = hcx
         Me.hcy = hcy
+        Me.concMat = concMat
+        Me.steelMat = steelMat
         Dim Fcmean = ConcreteMaterials.concretes(concMat).FcMean
         Dim ec0 = ConcreteMaterials.concretes(concMat).ec
         Dim fyMean = SteelMaterials.steels(steelMat).FyMean
@@ -348,7 +350,7 @@ Public Class ConcreteRecHollowLORNETIA
     ''' </summary>
     Public Sub ImportPerformanceRecorders(url, analysisID, pierid, eleId, timestep, ByRef strainDistribution)
         Dim sectionFile As String = url + "/AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
-        Dim readerx As New StreamReader(sectionFile)
+        Using readerx As New StreamReader(sectionFile)
         Dim values As String()
         Dim counter As Integer = 0
         values = readerx.ReadLine.Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
@@ -362,7 +364,7 @@ Public Class ConcreteRecHollowLORNETIA
                 Exit While
             End If
         End While
-        readerx.Close()
+        End Using
     End Sub
 
     Public Sub exportFragilityFilesOpen(analysisID, intPoint, pierid, eleId)
@@ -383,7 +385,7 @@ Public Class ConcreteRecHollowLORNETIA
         Dim maxStrain = -1000.0
         Dim minStrain = 1000.0
         Dim sectionFile As String = url + "/AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
-        Dim readerx As New StreamReader(sectionFile)
+        Using readerx As New StreamReader(sectionFile)
         Dim values As String()
         values = readerx.ReadLine.Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         While Not readerx.EndOfStream
@@ -396,7 +398,7 @@ Public Class ConcreteRecHollowLORNETIA
                 maxStrain = Math.Max(maxStrain, getStrain(Plane, RebarFibers.rebarlist(i).x, RebarFibers.rebarlist(i).y))
             Next
         End While
-        readerx.Close()
+        End Using
         Return {minStrain, maxStrain}
     End Function
     ''' <summary>
@@ -493,7 +495,7 @@ Public Class ConcreteRecHollowLORNETIA
         ChartDefine(Chart2, "max strain Steel", False, Drawing.Color.Blue, True)
         Dim time = 0.0
         Dim sectionFile As String = url + "/AnalysisResults/eq" & analysisid & "Pier" & pierid & "EleId" & eleid & ".out"
-        Dim readerx As New StreamReader(sectionFile)
+        Using readerx As New StreamReader(sectionFile)
         Dim values As String()
         values = readerx.ReadLine.Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         While Not readerx.EndOfStream
@@ -509,7 +511,7 @@ Public Class ConcreteRecHollowLORNETIA
             ChartaddLine(Chart2, 0, time, ecmin)
             ChartaddLine(Chart2, 1, time, esmax)
         End While
-        readerx.Close()
+        End Using
         ChartDefine(Chart2, "Steel Yielding Strain", True, Drawing.Color.Blue, True)
         ChartaddLine(Chart2, 2, 0, reinforcementSteel.Fy / reinforcementSteel.Es)
         ChartaddLine(Chart2, 2, time, reinforcementSteel.Fy / reinforcementSteel.Es)
@@ -533,7 +535,7 @@ Public Class ConcreteRecHollowLORNETIA
         vlist.add(New List(Of Double))
         Dim time = 0.0
         Dim sectionFile As String = url + "/AnalysisResults/eq" & analysisid & "Pier" & pierid & "EleId" & eleid & ".out"
-        Dim readerx As New StreamReader(sectionFile)
+        Using readerx As New StreamReader(sectionFile)
         Dim values As String()
         values = readerx.ReadLine.Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         While Not readerx.EndOfStream
@@ -550,7 +552,7 @@ Public Class ConcreteRecHollowLORNETIA
             vlist(1).add(ecmin)
             vlist(2).add(esmax)
         End While
-        readerx.Close()
+        End Using
     End Sub
 
     Public Sub Draw2DSectionNoStrains(ByRef illustration As PictureBox, ByRef graphics As Drawing.Graphics)
