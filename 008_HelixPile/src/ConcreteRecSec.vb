@@ -117,7 +117,7 @@ Partial Friend Class ConcreteRecSec
                 ' contributes Iyy here and Ixx in getI.
                 thetap = PI / 2 + Me.PositionedBeams(i - 1).BM.Rotation / 360.0 * PI * 2.0
                 Ig = Me.PositionedBeams(i - 1).BM.A
-                Ieq += eSteel / eConc * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * thetap) + Ig * Me.PositionedBeams(i - 1).y ^ 2)
+                Ieq += eSteel / eConc * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * thetap) + Ig * Me.PositionedBeams(i - 1).x ^ 2)
             Next
         End If
         Return Ieq
@@ -223,7 +223,7 @@ Partial Friend Class ConcreteRecSec
         cloned.NlongTop = Me.NlongTop : cloned.NlongBottom = Me.NlongBottom : cloned.NlongRight = Me.NlongRight : cloned.NlongLeft = Me.NlongLeft
         cloned.DlongTop = Me.DlongTop : cloned.DlongBottom = Me.DlongBottom : cloned.DlongRight = Me.DlongRight : cloned.DlongLeft = Me.DlongLeft
         cloned.Atrans = Me.Atrans : cloned.Strans = Me.Strans : cloned.Nstirrups = Me.Nstirrups : cloned.Ieq = Me.Ieq : cloned.Aeq = Me.Aeq
-        cloned.ConcreteId = Me.ConcreteId : cloned.SteelRebarId = Me.SteelRebarId
+        cloned.ConcreteId = Me.ConcreteId : cloned.SteelRebarId = Me.SteelRebarId : cloned.ShearSpace = Me.ShearSpace
         cloned.NameLongTop = Me.NameLongTop : cloned.NameLongBottom = Me.NameLongBottom : cloned.NameTrans = Me.NameTrans
         cloned.hasUserDefinedReinforcement = Me.hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -349,6 +349,12 @@ Partial Friend Class ConcreteRecSec
                     Me.SteelRebarId = x.InnerText
                 Case "ShearSpace"
                     Me.ShearSpace = x.InnerText
+                Case "SectionType"
+                    Me.SectionType = x.InnerText
+                Case "ClearanceType"
+                    Me.ClearanceType = x.InnerText
+                Case "hcClear"
+                    Me.hcClear = x.InnerText
                 Case "hasSteelBeams"
                     Me.hasSteelBeams = x.InnerText
                 Case "PositionedSteelBeam"
@@ -421,8 +427,8 @@ Partial Friend Class ConcreteRecSec
         Me.SectionConcreteSection.UseUserRebars = Me.hasUserDefinedReinforcement
         If Me.hasUserDefinedReinforcement Then
             If Not (Me.SectionConcreteSection.UserRebars Is Nothing) Then
-                For i = 1 To Me.SectionConcreteSection.UserRebars.Count
-                    Me.UserRebars.Add(copyReinforcmentLayer(Me.SectionConcreteSection.UserRebars(i - 1)))
+                For i = 1 To Me.UserRebars.Count
+                    Me.SectionConcreteSection.UserRebars.Add(copyReinforcmentLayer(Me.UserRebars(i - 1)))
                 Next
             End If
         End If
