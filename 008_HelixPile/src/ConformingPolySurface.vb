@@ -182,6 +182,7 @@ Public Class ConformingPolySurface
             ' sol comes back as (t, u, v). t runs along the segment from the origin (0) to the
             ' point (1), and u, v are barycentric on the triangle. sol is written only when the
             ' system is non-singular.
+            sol = New Double(2) {}
             IntersectSurface(i, xdir, xc, sol)
 
             ' u, v and u+v within tolerance of the triangle means the hit is inside it or on an
