@@ -130,17 +130,19 @@ Public Class ConnectionBeamToBeam
     ''' Creates the interface at the sides of the two beams specified
     ''' </summary>
     Public Sub createInterface_side(ByRef beam1 As FEgenericBeam3D, ByRef beam2 As FEgenericBeam3D)
-        ' Side 0 takes the first node of the beam and side 1 the last. Any other value adds
-        ' nothing to that list.
-        If Beam1Side = 0 Then
-            Me.nodei.Add(beam1.beamNodes(0))
-        ElseIf Beam1Side = 1 Then
-            Me.nodei.Add(beam1.beamNodes(beam1.beamNodes.Count - 1))
-        End If
-        If Beam2side = 0 Then
-            Me.nodej.Add(beam2.beamNodes(0))
-        ElseIf Beam2side = 1 Then
-            Me.nodej.Add(beam2.beamNodes(beam2.beamNodes.Count - 1))
+        ' Side 0 takes the first node of the beam and side 1 the last. Any other value on either
+        ' beam adds nothing to either list, so the lists stay parallel.
+        If (Beam1Side = 0 Or Beam1Side = 1) And (Beam2side = 0 Or Beam2side = 1) Then
+            If Beam1Side = 0 Then
+                Me.nodei.Add(beam1.beamNodes(0))
+            ElseIf Beam1Side = 1 Then
+                Me.nodei.Add(beam1.beamNodes(beam1.beamNodes.Count - 1))
+            End If
+            If Beam2side = 0 Then
+                Me.nodej.Add(beam2.beamNodes(0))
+            ElseIf Beam2side = 1 Then
+                Me.nodej.Add(beam2.beamNodes(beam2.beamNodes.Count - 1))
+            End If
         End If
     End Sub
     ''' <summary>
