@@ -22,6 +22,7 @@ Public Class ConnectionBeamToFixedSpring
 
     Public Sub createInterface(ByRef beam As FEgenericBeam3D, ByRef eleid As Integer)
         ' Uses the first beam node within 0.0001 of the point in each coordinate.
+        Me.nodei = Nothing
         For i = 0 To beam.beamNodes.Count - 1
             If Math.Abs(beam.beamNodes(i).x - xc) <= 0.0001 Then
                 If Math.Abs(beam.beamNodes(i).y - yc) <= 0.0001 Then
@@ -32,6 +33,9 @@ Public Class ConnectionBeamToFixedSpring
                 End If
             End If
         Next
+        If Me.nodei Is Nothing Then
+            Throw New System.InvalidOperationException("No node of beam " + beamtag + " lies at the spring point.")
+        End If
         Me.spring = New FEspring6DOFuniaxial3Dfixed(eleid + 1, Me.nodei, Me.UniaxialMats)
         eleid = eleid + 1
     End Sub
