@@ -38,13 +38,15 @@ Public Class connectionBeamToSoil
     ''' Create the interface nodes at the soil
     ''' </summary>
     Public Sub CreateInterface(ByRef beam As FEgenericBeam3D, ByRef eleid As Integer)
+        Dim matchedSoil As New List(Of FEnode3D)
         For i = 0 To Me.nodesSoil.Count - 1
             For j = 0 To beam.beamNodes.Count - 1
-                ' Coordinates must be exactly equal; no tolerance is applied. Index pairing with
-                ' nodesSoil requires every collected soil node to have a coincident beam node.
+                ' Coordinates must be exactly equal; no tolerance is applied. Soil nodes without a
+                ' coincident beam node are dropped so that nodesSoil and nodesBeam stay paired.
                 If Me.nodesSoil(i).x = beam.beamNodes(j).x Then
                     If Me.nodesSoil(i).y = beam.beamNodes(j).y Then
                         If Me.nodesSoil(i).z = beam.beamNodes(j).z Then
+                            matchedSoil.Add(Me.nodesSoil(i))
                             Me.nodesBeam.Add(beam.beamNodes(j))
                             Exit For
                         End If
@@ -52,6 +54,7 @@ Public Class connectionBeamToSoil
                 End If
             Next
         Next
+        Me.nodesSoil = matchedSoil
         Me.createELements(eleid)
     End Sub
     ''' <summary>
@@ -88,7 +91,7 @@ Public Class connectionBeamToSoil
                     End If
                 End If
             Next
-        Else
+        ElseIf Me.connectionType = 1 Then
             For i = 0 To Me.springElements.Count - 1
                 outputfile.writeline("EleDeactivate " + CStr(springElements(i).eleid))
             Next
