@@ -40,6 +40,7 @@ Public Class ContineousPierToDeckConnection
         Next
     End Sub
     Public Sub New(ByVal bearingsId, ByVal bearlocation) 'deck bearing
+        predefined = False
         For i = 0 To bearingsId.count - 1
             bearings.Add(bearingsId(i))
             Me.bearLocation.Add(bearlocation(i))
@@ -145,6 +146,7 @@ Public Class ContineousPierToDeckConnection
         Dim filestring As String
         filestring = url + "/AnalysisResults/eq" & analysisID & "pier" & pierid & c & "conn.out"
         Dim dispFile As New System.IO.StreamReader(filestring)
+        Try
         Dim line As String()
         Dim counter As Integer = 0
         Do Until dispFile.EndOfStream = True
@@ -176,7 +178,9 @@ Public Class ContineousPierToDeckConnection
                 Exit Do
             End If
         Loop
+        Finally
         dispFile.Close()
+        End Try
     End Sub
     Public Function ho()
         Dim h As Double
