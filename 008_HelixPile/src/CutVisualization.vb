@@ -1,14 +1,16 @@
 Public Class CutVisualization
     Dim cutPlane As FEplane3D
+    Dim cutSide As Integer
     Sub New(ByRef plane As FEplane3D, ByRef side As Integer)
         Me.cutPlane = plane
+        Me.cutSide = side
     End Sub
     ''' <summary>
-    ''' True when SideOfPlane gives 0 or 1; any other result hides the point.
+    ''' True when SideOfPlane gives 0 or the requested side; any other result hides the point.
     ''' </summary>
     Function Visualize(ByRef x As Double, ByRef y As Double, ByRef z As Double) As Boolean
         Dim side As Integer = cutPlane.SideOfPlane(x, y, z)
-        If side = 0 Or side = 1 Then
+        If side = 0 Or side = cutSide Then
             Return True
         Else
             Return False
