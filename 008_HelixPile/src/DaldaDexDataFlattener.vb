@@ -17,7 +17,7 @@ Public Class DaldaDexDataFlattener
 
         Try
             ' Parse the JSON
-            Dim jsonDoc As JsonDocument = JsonDocument.Parse(jsonString)
+            Using jsonDoc As JsonDocument = JsonDocument.Parse(jsonString)
             ' Malformed JSON throws here and is wrapped by the catch below.
             Dim root As JsonElement = jsonDoc.RootElement
 
@@ -34,6 +34,7 @@ Public Class DaldaDexDataFlattener
             result.Add("SettlementResults", ExtractSettlementData(root))
             result.Add("AnalysisResults", ExtractAnalysisResultsData(root))
             result.Add("FittedSoilLayers", ExtractFittedSoilData(root))
+            End Using
 
         Catch ex As Exception
             ' Any failure, in parsing or in any extractor, discards every table built so far.
@@ -1037,7 +1038,7 @@ Public Class DaldaDexDataFlattener
             For Each row As DataRow In dt.Rows
                 ' Every value is wrapped in double quotes and formatted with the current culture.
                 ' DBNull becomes "", NaN becomes "NaN", and booleans become "True" or "False".
-                Dim fields As String() = row.ItemArray.Select(Function(field) $"""{field}""").ToArray()
+                Dim fields As String() = row.ItemArray.Select(Function(field) $"""{field.ToString().Replace("""", """""")}""").ToArray()
                 writer.WriteLine(String.Join(",", fields))
             Next
         End Using
