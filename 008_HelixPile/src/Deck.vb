@@ -284,6 +284,7 @@ Public Class Deck
     Function getGridValues(url, spanid)
         'file for results
         FileOpen(2, url & "/results.txt", OpenMode.Output)
+        Try
         ' The 40-element mesh serves as the reference. Every run sets NumMesh as a side effect, so
         ' it is left at 40 afterwards.
         Dim tarVal = SECOPTgetAccuracy(url, 40, spanid)
@@ -293,8 +294,10 @@ Public Class Deck
             Dim v = ObjectiveFunction(url, i, tarVal, spanid)
             PrintLine(2, i & " " & v)
         Next
-        FileClose(2)
-        Return eval
+            Return eval
+        Finally
+            FileClose(2)
+        End Try
     End Function
 
     Function ObjectiveFunction(url, Nmesh, tarVal, ByVal spanid)
@@ -351,13 +354,16 @@ Public Class Deck
         Dim sr As New IO.StreamReader(periodFile)
         Dim val As New List(Of Double)
         Dim line() As String
+        Try
         ' The file must hold at least three lines. Otherwise ReadLine returns Nothing and Split
         ' fails.
         For i = 1 To 3
             line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
             val.Add(line(0))
         Next
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
         Return {val(0), val(1), val(2)}
     End Function
 
