@@ -706,14 +706,14 @@ jumpsz:
             FAC = 2 / Math.PI * temp1
         Else
             beta = 0
-            If ELEV >= FAC_2 Then
-                beta = Math.PI
-                K = 1
-            End If
             m = F.By / alpha
             n = F.Bx / alpha
             FAC_2 = n ^ 2 + m ^ 2 + 1
             ELEV = (n * m) ^ 2
+            If ELEV >= FAC_2 Then
+                beta = Math.PI
+                K = 1
+            End If
             FAC = 0.07957747154594767 * (2 * n * m * Math.Sqrt(FAC_2) * (FAC_2 + 1) / ((FAC_2 + ELEV) * FAC_2) + Math.Atan(2 * n * m * Math.Sqrt(FAC_2) / (FAC_2 - K * ELEV)) + beta)
         End If
         T_SZ = FAC * F.P(MyN) / (F.Bx * F.By)
