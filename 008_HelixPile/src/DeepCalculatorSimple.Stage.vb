@@ -428,6 +428,9 @@ Partial Module MOD_DeepCalculator
                     StageMSG = "Completed Conventional analysis, Left wall, Stage No. " & CStr(MyN) & ", name: " & MyST.Name & vbCrLf
                 ElseIf Windex = 1 Then
                     StageMSG = "Completed Conventional analysis, Right wall, Stage No. " & CStr(MyN) & ", name: " & MyST.Name & vbCrLf
+                Else
+                    ' Walls past the second are labelled by their index.
+                    StageMSG = "Completed Conventional analysis, wall " & CStr(Windex) & "  Stage No. " & CStr(MyN) & ", name: " & MyST.Name & vbCrLf
                 End If
                 If MyScratch IsNot Nothing Then MyScratch.WriteMSG(vbCrLf & vbTab & StageMSG)
 
