@@ -93,11 +93,11 @@ Partial Module MOD_DeepCalculator
 
                 'crack  equations
                 'For tension cracks equations are the same as corrected mindlin no tension cracks
-                σx1 = -(Py / (8 * Math.PI * (1 - 2 * v))) * ((1 - 2 * v) * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 3 - 3 * ΔΑx ^ 2 * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 5 + (1 + 2 * v) * (3 * (ΔΑz - ΔΑz_Cz) - 4 * v * (ΔΑz + ΔΑz_Cz)) / r1 ^ 3 - (3 * (3 - 4 * v) * ΔΑx ^ 2 * (ΔΑz - ΔΑz_Cz) - 6 * ΔΑz_Cz * (ΔΑz + ΔΑz_Cz) * ((1 - 2 * v) * ΔΑz - 2 * v * ΔΑz_Cz)) / r1 ^ 5 - 30 * ΔΑz_Cz * ΔΑx ^ 2 * ΔΑz * (ΔΑz + ΔΑz_Cz) / r1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) * (1 - ΔΑx ^ 2 / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) - ΔΑx ^ 2 / r1 ^ 2))
-                σy1 = -(Py / (8 * Math.PI * (1 - 2 * v))) * ((1 - 2 * v) * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 3 - 3 * ΔΑy ^ 2 * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 5 + (1 + 2 * v) * (3 * (ΔΑz - ΔΑz_Cz) - 4 * v * (ΔΑz + ΔΑz_Cz)) / r1 ^ 3 - (3 * (3 - 4 * v) * ΔΑy ^ 2 * (ΔΑz - ΔΑz_Cz) - 6 * ΔΑz_Cz * (ΔΑz + ΔΑz_Cz) * ((1 - 2 * v) * ΔΑz - 2 * v * ΔΑz_Cz)) / r1 ^ 5 - 30 * ΔΑz_Cz * ΔΑy ^ 2 * ΔΑz * (ΔΑz + ΔΑz_Cz) / r1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) * (1 - ΔΑy ^ 2 / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) - ΔΑy ^ 2 / r1 ^ 2))
+                σx1 = -(Py / (8 * Math.PI * (1 - v))) * ((1 - 2 * v) * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 3 - 3 * ΔΑx ^ 2 * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 5 + (1 + 2 * v) * (3 * (ΔΑz - ΔΑz_Cz) - 4 * v * (ΔΑz + ΔΑz_Cz)) / r1 ^ 3 - (3 * (3 - 4 * v) * ΔΑx ^ 2 * (ΔΑz - ΔΑz_Cz) - 6 * ΔΑz_Cz * (ΔΑz + ΔΑz_Cz) * ((1 - 2 * v) * ΔΑz - 2 * v * ΔΑz_Cz)) / r1 ^ 5 - 30 * ΔΑz_Cz * ΔΑx ^ 2 * ΔΑz * (ΔΑz + ΔΑz_Cz) / r1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) * (1 - ΔΑx ^ 2 / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) - ΔΑx ^ 2 / r1 ^ 2))
+                σy1 = -(Py / (8 * Math.PI * (1 - v))) * ((1 - 2 * v) * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 3 - 3 * ΔΑy ^ 2 * (ΔΑz - ΔΑz_Cz) / r_Mirror ^ 5 + (1 + 2 * v) * (3 * (ΔΑz - ΔΑz_Cz) - 4 * v * (ΔΑz + ΔΑz_Cz)) / r1 ^ 3 - (3 * (3 - 4 * v) * ΔΑy ^ 2 * (ΔΑz - ΔΑz_Cz) - 6 * ΔΑz_Cz * (ΔΑz + ΔΑz_Cz) * ((1 - 2 * v) * ΔΑz - 2 * v * ΔΑz_Cz)) / r1 ^ 5 - 30 * ΔΑz_Cz * ΔΑy ^ 2 * ΔΑz * (ΔΑz + ΔΑz_Cz) / r1 ^ 7 - 4 * (1 - v) * (1 - 2 * v) / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) * (1 - ΔΑy ^ 2 / (r1 * (r1 + ΔΑz + ΔΑz_Cz)) - ΔΑy ^ 2 / r1 ^ 2))
 
                 ' σx1 uses the x offset and σy1 the y offset, and they are combined through the
-                ' wall angle. The leading factor divides by (1 - 2 * v), so v = 0.5 gives Infinity
+                ' wall angle. The leading factor divides by (1 - v), so v = 1 gives Infinity
                 ' or NaN instead of an exception, and the Catch does not see it.
                 Point_Load_Mindlin_Sx_3D = σx1 * Math.Cos(THETArad) + σy1 * Math.Sin(THETArad)
             Catch ex As Exception
@@ -260,7 +260,8 @@ Partial Module MOD_DeepCalculator
             Area = dx * dy
 
             Dim Py As Double
-            Py = F.P(MyN) * Area / (F.Bx * F.By)
+            Dim MyNI As Double = Math.Min(CDbl(F.IsActive.GetUpperBound(0)), MyN)
+            Py = F.P(MyNI) * Area / (F.Bx * F.By)
             If Z = F.z Then
                 'if the depth of the point is same as the footing depth, then we check if the point is within the footing or not, if it is within the poiint, 
                 'then it is oaded and we add it to the final answer, other wise there is no effect and we add no load
@@ -279,7 +280,7 @@ Partial Module MOD_DeepCalculator
                 Dim yDum() As Double
                 If Inter_ClosedPath_MultiYatX(xCor, yCor, yDum, X, Y <> 0) Then
                     If Y <= Math.Max(yDum(0), yDum(yDum.GetUpperBound(0))) And Y >= Math.Min(yDum(0), yDum(yDum.GetUpperBound(0))) Then
-                        Sum_sz = F.P(MyN) / (F.Bx * F.By) 'vertical pressure fully transfers wit  no load linear dispesion = 1:0
+                        Sum_sz = F.P(MyNI) / (F.Bx * F.By) 'vertical pressure fully transfers wit  no load linear dispesion = 1:0
                     Else
                         Sum_sz = 0
                     End If
@@ -539,8 +540,8 @@ Partial Module MOD_DeepCalculator
                     End If
                     QLJ(i) = QLI(i)
                 Next
-                ' Both sides of the last node are zeroed in the averaged case.
-                QLI(MyW.Nd) = 0
+                ' Side I of the first node and side J of the last node are zeroed in the averaged case.
+                QLI(0) = 0
                 QLJ(MyW.Nd) = 0
             End If
             Dim QLItemp As String
