@@ -198,6 +198,8 @@ Public Class Piles
 
     Sub clearSections(ByRef section)
         sections.Clear()
+        Lin.Clear()
+        Lfinal.Clear()
     End Sub
 
 
