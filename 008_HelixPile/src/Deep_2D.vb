@@ -157,7 +157,7 @@ Partial Public Class DrawDeepEX2D
                 X1 = Xo + ((xGr(NL) - MyG.Xmin) * SCLX)
                 Y1 = Yo + ((MyG.Ymax - SZ0) * SCLY)
                 X2 = Xo + ((xGr(NL) - MyG.Xmin) * SCLX)
-                g.DrawLine(MyPEN5, X1, Y2, X2, Y1)
+                g.DrawLine(MyPENQ, X1, Y2, X2, Y1)
 
             Catch ex As Exception
             End Try
@@ -268,6 +268,10 @@ Partial Public Class DrawDeepEX2D
             End If
 
         End If
+        VARg.Dispose()
+        p.Dispose()
+        MyPEN5.Dispose()
+        MyPENQ.Dispose()
     End Sub
 
     ''' <summary>
@@ -472,8 +476,12 @@ Partial Public Class DrawDeepEX2D
                 MybrushRED.Color = Color.FromArgb(TranLevel, MybrushRED.Color.R, MybrushRED.Color.G, MybrushRED.Color.B)
             End If
             g.DrawString([tO], tFONT, MybrushRED, X3, Y3)
+            tFONT.Dispose()
 
         End If
+        GraphPath.Dispose()
+        MyPEN.Dispose()
+        MybrushRED.Dispose()
 
 
     End Sub
