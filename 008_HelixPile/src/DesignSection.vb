@@ -43,7 +43,7 @@ Partial Module MOD_DesignSection
             ' With more than one wall, each later wall's Y is rebuilt from its X distance to the
             ' first wall. Example: angle 30 degrees and X 10 ahead gives Y = Y0 + 5. Any Y offset
             ' applied in the loop above is overwritten.
-            If GetNumberOfWalls() > 1 Then
+            If GetNumberOfWalls() > 0 Then
                 For i = 1 To GetNumberOfWalls()
                     Staging(i).MyWall.Y = Staging(0).MyWall.Y + (Staging(i).MyWall.X - Staging(0).MyWall.X) * Math.Sin(RAD(angleNEW))
                 Next
