@@ -116,7 +116,9 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
             Dim ref As Integer() = {2, 0, 1}
             L12 = Math.Sqrt((surc.x(1) - surc.x(0)) ^ 2 + (surc.z(1, stg) - surc.z(0, stg)) ^ 2)
             ' The load line is z = alpha_s * x + gamma_s; an edge qualifies when its own slope and
-            ' intercept match within 1e-5.
+            ' intercept match within 1e-5, or, for a load at a single x, when both its ends lie at
+            ' that x within 1e-5.
+            Dim vert As Boolean = (surc.x(1) = surc.x(0))
             Dim alpha_s As Double = (surc.z(1, stg) - surc.z(0, stg)) / (surc.x(1) - surc.x(0))
             Dim gamma_s As Double = surc.z(0, stg) - (surc.z(1, stg) - surc.z(0, stg)) / (surc.x(1) - surc.x(0)) * surc.x(0)
             Dim edgelist As New List(Of MeshSegment)
@@ -131,8 +133,8 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
                     alpha = (z12 - z11) / (x12 - x11)
                     gamma = z11 - (z12 - z11) / (x12 - x11) * x11
 
-                    If Math.Abs(alpha - alpha_s) <= 0.00001 Then
-                        If Math.Abs(gamma - gamma_s) <= 0.00001 Then
+                    If vert OrElse Math.Abs(alpha - alpha_s) <= 0.00001 Then
+                        If If(vert, Math.Abs(x11 - surc.x(0)) <= 0.00001 AndAlso Math.Abs(x12 - surc.x(0)) <= 0.00001, Math.Abs(gamma - gamma_s) <= 0.00001) Then
                             ' These bounds keep the edge within the load's extent, so edges on the
                             ' extension of the line are ignored.
                             If Math.Min(x11, x12) - Math.Min(surc.x(0), surc.x(1)) >= -0.00001 Then
@@ -157,7 +159,7 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
                                                     ' Vertical values are written negated, horizontal
                                                     ' ones end 2 first; the triangle number is
                                                     ' one-based.
-                                                    outputFile.WriteLine("Traction " & i + 1 & " 0 0 " & m & " " & n & " 0 0  0 0 " & -x0 & " " & -y0 & " 0 0 ")
+                                                    outputFile.WriteLine("Traction " & i + 1 & " 0 0 " & m & " " & n & " 0 0  0 0 " & -y0 & " " & -x0 & " 0 0 ")
                                                 ElseIf i1 = 1 Then
                                                     outputFile.WriteLine("Traction " & i + 1 & " " & m & " " & n & " 0 0 0 0 " & -y0 & " " & -x0 & " 0 0 0 0 ")
                                                 Else
@@ -221,7 +223,7 @@ Friend Class DistributedLoadSoil   ' They are actually line loads
                                             x0 = factor * (L1_12 / L12 * (surc.Qz(1, stg) - surc.Qz(0, stg)) + surc.Qz(0, stg)) : y0 = factor * (L2_12 / L12 * (surc.Qz(1, stg) - surc.Qz(0, stg)) + surc.Qz(0, stg))
                                             n = factor * (L1_12 / L12 * (surc.Qx(1, stg) - surc.Qx(0, stg)) + surc.Qx(0, stg)) : m = factor * (L2_12 / L12 * (surc.Qx(1, stg) - surc.Qx(0, stg)) + surc.Qx(0, stg))
                                             If i1 = 0 Then
-                                                outputFile.WriteLine("Traction " & i + 1 & " 0 0 " & m & " " & n & " 0 0  0 0 " & -x0 & " " & -y0 & " 0 0 ")
+                                                outputFile.WriteLine("Traction " & i + 1 & " 0 0 " & m & " " & n & " 0 0  0 0 " & -y0 & " " & -x0 & " 0 0 ")
                                             ElseIf i1 = 1 Then
                                                 outputFile.WriteLine("Traction " & i + 1 & " " & m & " " & n & " 0 0 0 0 " & -y0 & " " & -x0 & " 0 0 0 0 ")
                                             Else
