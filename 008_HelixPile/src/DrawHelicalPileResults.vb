@@ -129,8 +129,8 @@ Partial Module MOD_DrawHelicalPileResults
             End Select
 
             ' Xmax is rounded up to the next minor gridline. With RTemp = 137 and minor spacing 5:
-            ' Int(27.4) * 5 = 135, which is below 137, so Xmax = 140. The loop below does not
-            ' reassign Xmax.
+            ' Int(27.4) * 5 = 135, which is below 137, so Xmax = 140. The loop below may
+            ' widen Xmax to the new major grid.
             MyGS.Xmax = Int(RTemp / MyGS.MinorGridX) * MyGS.MinorGridX
             If MyGS.Xmax < RTemp Then MyGS.Xmax += MyGS.MinorGridX
 
@@ -155,6 +155,7 @@ Partial Module MOD_DrawHelicalPileResults
                         RTemp = Int(RTemp / MyGS.MajorGridX) * MyGS.MajorGridX
                     End If
                 Loop
+                MyGS.Xmax = RTemp
             End If
             MyGS.XaxisPen = New Pen(Color.Black)
             MyGS.XaxisPen.Width = 1
@@ -232,7 +233,7 @@ err_:
         Public Shared Function SettlementPY_ReturnYmax(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef RES As HelicalPileResults) As Double
 
             SettlementPY_ReturnYmax = 4 'default
-            If RES.PYcriteria IsNot Nothing Then
+            If RES.PYcriteria IsNot Nothing AndAlso RES.PYcriteria(MyN).PY IsNot Nothing Then
                 For i = 0 To RES.PYcriteria(MyN).PY.GetUpperBound(0)
                     If RES.PYcriteria(MyN).PY IsNot Nothing Then
                         SettlementPY_ReturnYmax = Math.Max( _
