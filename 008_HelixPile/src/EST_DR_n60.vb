@@ -209,10 +209,10 @@ Public Class EST_DR_n60
         End Try
     End Sub
     ''' <summary>
-    ''' This also handles TXT_n60.Validating, so N60 is held to 0 through 100; either handler
-    ''' failing cancels the focus change.
+    ''' This handles TXT_DR.Validating, so DR is held to 0 through 100; a failure cancels the
+    ''' focus change.
     ''' </summary>
-    Private Sub TXT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_n60.Validating
+    Private Sub TXT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_DR.Validating
         Try
             ValidateNumber(sender)
             Dim YY As Double = CDbl(sender.text)
