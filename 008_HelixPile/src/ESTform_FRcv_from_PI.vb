@@ -141,10 +141,14 @@ Public Class ESTform_FRcv_from_PI
 
     Private Sub BTN_Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_Accept.Click
         Try
-            FRcv = CDbl(TXT_FRcv.Text)
-            PIindex = CDbl(TXT_PI.Text)
+            Dim MyFR As Double = CDbl(TXT_FRcv.Text)
+            Dim MyPI As Double = CDbl(TXT_PI.Text)
+            FRcv = MyFR
+            PIindex = MyPI
             GetValsB = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Invalid Value", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
         End Try
         ' Hide rather than Close ends ShowDialog, and the caller can still read FRcv and PIindex
         ' afterwards.
@@ -190,10 +194,10 @@ Public Class ESTform_FRcv_from_PI
     End Sub
 
     ''' <summary>
-    ''' This runs on TXT_FRcv alongside TXT_Validating, so FRcv must lie in 0 to 100. A failure
+    ''' This runs on TXT_PI, so PIindex must lie in 0 to 100. A failure
     ''' keeps focus in the box and shows the message beside it.
     ''' </summary>
-    Private Sub TXT_PAR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_FRcv.Validating
+    Private Sub TXT_PAR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_PI.Validating
         Try
             ValidateNumber(sender)
             Dim myval As Double = sender.text
