@@ -174,7 +174,7 @@ Public Class ESTform_FpeakFromDR_Bolton
             ErrorProvider1.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_PAR_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_DFR.Validating
+    Private Sub TXT_PAR_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_DR.Validating
         Try
             ValidateNumber(sender)
             Dim A As Double = sender.text
