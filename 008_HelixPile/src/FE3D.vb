@@ -387,9 +387,20 @@ Public Class FEplaneloadSoil3D
             meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, xp(0), yp(0), zp(0)), New surfacePoint(0, xp(1), yp(1), zp(1)), New surfacePoint(0, xp(2), yp(2), zp(2))))
             meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, xp(0), yp(0), zp(0)), New surfacePoint(0, xp(2), yp(2), zp(2)), New surfacePoint(0, xp(3), yp(3), zp(3))))
         ElseIf xp.GetUpperBound(0) = 2 Then 'simple triangle 
-            ' With five or more points no triangles are made. withinperimeter then returns
-            ' False everywhere and no faces get loaded.
+            ' With five or more points the outline is triangulated by Gmsh below.
             meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, xp(0), yp(0), zp(0)), New surfacePoint(0, xp(1), yp(1), zp(1)), New surfacePoint(0, xp(2), yp(2), zp(2))))
+        Else
+            Dim TriangleMesh As New Gmsh3D
+            TriangleMesh.addplanarSurfaceMultiPoints(xp, yp, zp)
+            TriangleMesh.outMesh2Dsurfaces(ModMain.GMSH3Ddirectory & "\MeshInput.geo")
+            TriangleMesh.meshorder = 1
+            TriangleMesh.rungmsh3D(ModMain.GMSH3Ddirectory)
+            TriangleMesh.ReadMesh(ModMain.GMSH3Ddirectory)
+            For i = 0 To TriangleMesh.TriangleLinearElements.Count - 1
+                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N1.x, TriangleMesh.TriangleLinearElements(i).N1.y, TriangleMesh.TriangleLinearElements(i).N1.z),
+                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N2.x, TriangleMesh.TriangleLinearElements(i).N2.y, TriangleMesh.TriangleLinearElements(i).N2.z),
+                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N3.x, TriangleMesh.TriangleLinearElements(i).N3.y, TriangleMesh.TriangleLinearElements(i).N3.z)))
+            Next
         End If
     End Sub
 
@@ -487,6 +498,7 @@ Public Class FEplaneloadSoil3D
         graphicObjects3D.Clear()
         'plot arrows per node
         For i = 0 To xp.Count - 1
+            If NonConstantPressure Then Exit For
             Dim dummyArrow = New GraphicsObjectInt
             dummyArrow.createArrow(New Single() {xp(i), yp(i), 0.1 + zp(i)}, New Single() {qx(stg), qy(stg), qz(stg)}, Arrow_t, scale_trap * Math.Sqrt(qx(stg) ^ 2 + qy(stg) ^ 2 + qz(stg) ^ 2), color)
             graphicObjects3D.Add(dummyArrow)
@@ -499,9 +511,9 @@ Public Class FEplaneloadSoil3D
         Dim ztractionArrow(xp.Count - 1) As Double
         For i = 0 To xp.Count - 1
             'draw two points at either side of the arrow, then extend part of the figure by the traction force scale_trap 
-            xtractionArrow(i) = xp(i) - qx(stg) * scale_trap
-            ytractionArrow(i) = yp(i) - qy(stg) * scale_trap
-            ztractionArrow(i) = zp(i) + 0.1 - qz(stg) * scale_trap
+            xtractionArrow(i) = xp(i) - If(NonConstantPressure, 0, qx(stg)) * scale_trap
+            ytractionArrow(i) = yp(i) - If(NonConstantPressure, 0, qy(stg)) * scale_trap
+            ztractionArrow(i) = zp(i) + 0.1 - If(NonConstantPressure, 0, qz(stg)) * scale_trap
         Next
         tractionArrow.createPerimeter(xtractionArrow, ytractionArrow, ztractionArrow, color)
         graphicObjects3D.Add(tractionArrow)
