@@ -120,6 +120,8 @@ Public Class FEM3D_Stage_properties
         WS.FlowBoundary_Ymin = Me.FlowBoundary_Ymin
         WS.FlowBoundary_Ymax = Me.FlowBoundary_Ymax
         WS.FlowBoundary_Zmin = Me.FlowBoundary_Zmin
+        WS.Cons_Duration = Me.Cons_Duration
+        WS.Cons_timestep = Me.Cons_timestep
         WS.dynaDt = Me.dynaDt
         WS.dynaN = Me.dynaN
         WS.currentDtIndex = Me.currentDtIndex
