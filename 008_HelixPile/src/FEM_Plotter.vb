@@ -216,7 +216,7 @@ Public Class FEM_Plotter
         Dim Mdx As Integer = (Math.Max(Math.Max(TrianC(0).X, TrianC(1).X), TrianC(2).X) - Math.Min(Math.Min(TrianC(0).X, TrianC(1).X), TrianC(2).X))
         ' Two corners on the same pixel leave no area for the gradient brush. The triangle is then
         ' skipped entirely, frame and arrows included.
-        If TrianC(0).X = TrianC(1).X And TrianC(0).Y = TrianC(1).Y Or TrianC(0).X = TrianC(2).X And TrianC(0).Y = TrianC(2).Y Or TrianC(2).X = TrianC(1).X And TrianC(2).Y = TrianC(1).Y Then Exit Sub
+        If TrianC(0).X = TrianC(1).X And TrianC(0).Y = TrianC(1).Y Or TrianC(0).X = TrianC(2).X And TrianC(0).Y = TrianC(2).Y Or TrianC(2).X = TrianC(1).X And TrianC(2).Y = TrianC(1).Y Then GPTriangle.Dispose() : Exit Sub
         ' Three corners in one pixel column or row are spread by one pixel so the path still has
         ' an area.
         If TrianC(0).X = TrianC(1).X And TrianC(0).X = TrianC(2).X Then TrianC(1).X += 1
@@ -448,6 +448,7 @@ Public Class FEM_Plotter
 
             End Try
         End If
+        If SurfX IsNot Nothing Then SurfX.Dispose()
 
         If ShowFrame Then
             g.DrawPath(MyPen, GPTriangle)
@@ -456,6 +457,9 @@ Public Class FEM_Plotter
                 Dim drawFont As New System.Drawing.Font("Arial", 8)
                 Dim drawBrush As New System.Drawing.SolidBrush(Color.SlateGray)
                 g.DrawString(T.triangleid, drawFont, drawBrush, TrianCC.X, TrianCC.Y - 5)
+                drawFont.Dispose()
+                drawBrush.Dispose()
+                Mybrush.Dispose()
             End If
             If NODEIDS_VISIBLE Then
                 Dim Mybrush As Brush = New System.Drawing.SolidBrush(Color.DarkGreen)
@@ -468,6 +472,9 @@ Public Class FEM_Plotter
                 g.DrawString(T.idl, drawFont, drawBrush, (TrianC(0).X + TrianC(1).X) / 2, (TrianC(0).Y + TrianC(1).Y) / 2 + 5)
                 g.DrawString(T.idm, drawFont, drawBrush, (TrianC(1).X + TrianC(2).X) / 2, (TrianC(1).Y + TrianC(2).Y) / 2 + 5)
                 g.DrawString(T.idn, drawFont, drawBrush, (TrianC(0).X + TrianC(2).X) / 2, (TrianC(2).Y + TrianC(0).Y) / 2 + 5)
+                drawFont.Dispose()
+                drawBrush.Dispose()
+                Mybrush.Dispose()
             End If
         End If
 
@@ -548,6 +555,7 @@ Public Class FEM_Plotter
             End If
 
         End If
+        GPTriangle.Dispose()
 
     End Sub
     ''' <summary>
@@ -574,6 +582,8 @@ Public Class FEM_Plotter
                 g.DrawPath(WTpen, GP)
             End If
         End If
+        GP.Dispose()
+        WTpen.Dispose()
     End Sub
     ''' <summary>
     ''' Finds where pressure, interpolated linearly from PressureUn at the three corners, equals
@@ -689,7 +699,7 @@ Public Class FEM_Plotter
                 LineToLineIntersec(Nk, Nk1, Ni, Ni1, Cij3, xp, yp)
 
                 Return True
-            ElseIf BB2 = 0 Then
+            ElseIf AA21 = 0 Then
                 Dim Dij1 As Double = BB21
                 Cij = 0
                 LineToLineIntersec(Ni, Ni1, Nj, Nj1, Cij, Dij1, xp, yp)
@@ -724,7 +734,7 @@ Public Class FEM_Plotter
                 checkaddonlynewXY(xi, yi, x1, y1)
                 checkaddonlynewXY(xi, yi, x2, y2)
             End If
-        Else
+        ElseIf Math.Round(xo, 8) >= Math.Round(Math.Min(x1, x2), 8) AndAlso Math.Round(xo, 8) <= Math.Round(Math.Max(x1, x2), 8) Then
             If Math.Round(y2, 8) = Math.Round(y1, 8) Then
                 checkaddonlynewXY(xi, yi, xo, y1)
             Else
@@ -1131,8 +1141,8 @@ Public Class FEM_Plotter
     End Function
     ''' <summary>
     ''' Samples the field selected by c at every section point, taking the first active triangle
-    ''' that contains it, then draws the profile. Points outside every active triangle add no value,
-    ''' so VALUES can be shorter than X and Y. c = 0 only samples and draws nothing.
+    ''' that contains it, then draws the profile. Points outside every active triangle get the value
+    ''' 0, so VALUES stays aligned with X and Y. c = 0 only samples and draws nothing.
     ''' </summary>
     Friend  Sub plotSectionResults(ByVal X As List(Of Double), ByVal Y As List(Of Double), ByVal c As Integer, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer)
         Dim VALUES As New List(Of Double)
@@ -1164,6 +1174,7 @@ Public Class FEM_Plotter
                     End If
                 End If
             Next
+            If VALUES.Count = i Then VALUES.Add(0)
         Next
         Dim maxV As Double = -1
         For i = 0 To VALUES.Count - 1
