@@ -36,6 +36,11 @@ Public Class FEManalysis
                     Dim Beam As New Beam2D
                     Beam.inputProperties(nodelist, nodei, nodej, E, I, A, -1)
                     Me.elementlist.Add(Beam)
+                Else
+                    ' Release on J only: the same member laid from J to I, released at its first end.
+                    Dim Beam As New Beam2DRi
+                    Beam.inputProperties(nodelist, nodej, nodei, E, I, A, 0)
+                    Me.elementlist.Add(Beam)
                 End If
             End If
 
@@ -69,6 +74,20 @@ Public Class FEManalysis
                 Dim Beam As New Beam2D
                 Beam.inputProperties(nodelist, nodei, nodej, E, I, A, -1)
                 Me.elementlist.Add(Beam)
+            Else
+                ' Release on J only: the same member laid from J to I, released at its first end.
+                Dim NewNode As New FemNode
+                NewNode.x = nodelist(nodej - 1).x
+                NewNode.y = nodelist(nodej - 1).y
+                NewNode.id = nodelist.Count + 1
+                nodelist.Add(NewNode)
+                Dim Beam As New Beam2D
+                Beam.inputProperties(nodelist, nodej, nodei, E, I, A, NewNode.id)
+                Me.elementlist.Add(Beam)
+
+                Dim release As New springRelease2D
+                release.inputProperties(nodelist, nodej, NewNode.id, 10 * (4 * E * I), plasticrelease)
+                Me.springlist.Add(release)
             End If
         End If
 
