@@ -131,9 +131,13 @@ Public Class FEMssi3D
         ' idcolor is sized by the id of the last node, so that node must carry the largest id.
         Dim idcolor(Nodes(Nodes.Count - 1).id), maxmat, cont3 As Integer
         maxmat = 0
+        colorenabler = False
+        colorR.Clear()
+        colorG.Clear()
+        colorB.Clear()
         For cont1 = 0 To Nodes.Count - 1
             idcolor(Nodes(cont1).id) = cont1
-            ' The lists are appended on every call. They are indexed by position in Nodes, so only
+            ' The lists are cleared and refilled on every call. They are indexed by position in Nodes, so only
             ' the first Nodes.Count entries are read.
             colorR.Add(0.8)
             colorG.Add(0.4)
