@@ -114,9 +114,9 @@ Public Class FEbeamEuler3D
     End Function
     Function getM3(ByRef L As Double, ByRef n2() As Double)
         Dim m3val As Double
-        ' The moment at distance L is the end moment, plus shear times distance, plus the
+        ' The moment at distance L is the negated end moment, plus shear times distance, plus the
         ' parabolic uniform-load term.
-        m3val = M3(0) + Q2(0) * L + gw * (n2(2)) * L ^ 2 / 2
+        m3val = -M3(0) + Q2(0) * L + gw * (n2(2)) * L ^ 2 / 2
         Return m3val
     End Function
     Function getQ3(ByRef L As Double, ByRef n3() As Double)
@@ -124,7 +124,7 @@ Public Class FEbeamEuler3D
     End Function
     Function getM2(ByRef L As Double, ByRef n3() As Double)
         Dim m2val As Double
-        ' M2(0) enters here with a minus sign, while M3(0) enters getM3 with a plus sign.
+        ' M2(0) enters here with a minus sign, as M3(0) does in getM3.
         m2val = -M2(0) + Q3(0) * L + gw * (n3(2)) * L ^ 2 / 2
         Return m2val
     End Function
@@ -174,7 +174,7 @@ Public Class FEbeamEuler3D
     End Function
     Function getM2max(ByRef n3() As Double)
         Dim L = Math.Sqrt((nodei.x - nodej.x) ^ 2 + (nodei.y - nodej.y) ^ 2 + (nodei.z - nodej.z) ^ 2)
-        Dim vres = M2(0)
+        Dim vres = -M2(0)
         For i = 0 To 10
 
             Dim Ni = i * L / N_ref
@@ -184,7 +184,7 @@ Public Class FEbeamEuler3D
     End Function
     Function getM2min(ByRef n3() As Double)
         Dim L = Math.Sqrt((nodei.x - nodej.x) ^ 2 + (nodei.y - nodej.y) ^ 2 + (nodei.z - nodej.z) ^ 2)
-        Dim vres = M2(0)
+        Dim vres = -M2(0)
         For i = 0 To 10
 
             Dim Ni = i * L / N_ref
@@ -194,7 +194,7 @@ Public Class FEbeamEuler3D
     End Function
     Function getM3max(ByRef n2() As Double)
         Dim L = Math.Sqrt((nodei.x - nodej.x) ^ 2 + (nodei.y - nodej.y) ^ 2 + (nodei.z - nodej.z) ^ 2)
-        Dim vres = M3(0)
+        Dim vres = -M3(0)
         For i = 0 To 10
 
             Dim Ni = i * L / N_ref
@@ -204,7 +204,7 @@ Public Class FEbeamEuler3D
     End Function
     Function getM3min(ByRef n2() As Double)
         Dim L = Math.Sqrt((nodei.x - nodej.x) ^ 2 + (nodei.y - nodej.y) ^ 2 + (nodei.z - nodej.z) ^ 2)
-        Dim vres = M3(0)
+        Dim vres = -M3(0)
         For i = 0 To 10
 
             Dim Ni = i * L / N_ref
