@@ -311,7 +311,7 @@ Public Class FEbuilding3D
         Next i
 
         For i = 0 To slabs.Count - 1
-            outputfile.WriteLine("//*// Building beam " & slabs(i).tag)
+            outputfile.WriteLine("//*// Building slab " & slabs(i).tag)
             slabs(i).record(outputfile)
         Next i
         For i = 0 To foundations.Count - 1
