@@ -147,17 +147,18 @@ Public Class FEanchor3D
         Dim v1() As Double = {0, 0, 1}
         ' Global z parallel to the anchor would project to a zero l2, so -x is used instead. The
         ' test is exact, so only a perfectly vertical anchor switches. A nearly vertical one still
-        ' gives a short, nonzero l2.
+        ' gives a short, nonzero projection.
         If l1(0) = 0 And l1(1) = 0 And (l1(2) = 1 Or l1(2) = -1) Then
             v1 = {-1, 0, 0}
         End If
-        ' l2 is v1 minus its projection on l1 and is not normalized, so its length is
-        ' sqrt(1-(v1·l1)^2). For l1=(0.707,0,0.707) this gives l2=(-0.5,0,0.5) with length 0.707.
-        ' l3 has the same length, and since l2 serves as the transverse axis of the force diagram,
-        ' the drawn offset scales with it.
+        ' l2 is v1 minus its projection on l1, normalized to unit length. For l1=(0.707,0,0.707)
+        ' this gives l2=(-0.707,0,0.707). l3 is then also of unit length, and since l2 serves as
+        ' the transverse axis of the force diagram, the drawn offset does not depend on inclination.
         l2(0) = v1(0) - l1(0) * dotproduct3D(v1, l1)
         l2(1) = v1(1) - l1(1) * dotproduct3D(v1, l1)
         l2(2) = v1(2) - l1(2) * dotproduct3D(v1, l1)
+        Dim L2len As Double = Math.Sqrt(l2(0) ^ 2 + l2(1) ^ 2 + l2(2) ^ 2)
+        l2 = {l2(0) / L2len, l2(1) / L2len, l2(2) / L2len}
         l3 = crossproduct3D(l2, l1)
     End Sub
     ''' <summary>
