@@ -707,6 +707,8 @@ Public Class FEgenericBeam3D
             updateGraphics_PostContour(beamResults, resultIndex, showdeform, deformscale)
             'clear outline
             graphicObjects3D_postMNQ.Clear()
+            MNQ_Text.Clear()
+            MNQ_TextA.Clear()
         End If
 
     End Sub
@@ -862,6 +864,7 @@ Public Class FEgenericBeam3D
             'open stress output     
             Dim stressfile As String = FEMsolutionsDirectory & "FEM3D/results/OUTstress" & stg + 1 & ".txt"
             Dim inputfile As System.IO.StreamReader = New System.IO.StreamReader(stressfile)
+            Try
 
             Dim parts() As String
 
@@ -942,7 +945,9 @@ Public Class FEgenericBeam3D
                 Next
             End If
 
-            inputfile.Close()
+            Finally
+                inputfile.Close()
+            End Try
         End If
     End Sub
 
@@ -1169,7 +1174,7 @@ Public Class FEgenericBeam3D
                 If beamNodes.Count <> ConnectionSoil.nodesBeam.Count Then
                     MsgBox("beam element " & Me.tag & "not connected properly.")
                 End If
-            Else
+            ElseIf beamToShellConnections.Count > 0 Then
                 If beamNodes.Count <> beamToShellConnections(0).nodei.Count Then
                     MsgBox("beam element " & Me.tag & "not connected properly.")
                 End If
