@@ -285,7 +285,7 @@ Public Class FEhelix3D
     ''' <summary>
     ''' True when the point lies in the plate's plane within 1e-6 and inside the outer outline. A
     ''' flat plate (theta = 90) is tested in global x and y directly. Otherwise the point is first
-    ''' turned by +(theta - 90) about y and then by -planangle about z around the centre, and is
+    ''' turned by -planangle about z and then by +(theta - 90) about y around the centre, and is
     ''' then tested against the flat outline.
     ''' </summary>
     Public Function withinSurface(ByVal xo As Double, ByVal yo As Double, ByVal zo As Double) As Boolean
@@ -304,12 +304,12 @@ Public Class FEhelix3D
             xProj = xo
             yProj = yo
             zProj = zo
-            If theta <> 90 Then
-                rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, (theta - 90) / 360 * 2 * Math.PI, 0)
-            End If
-
             If planangle <> 0 And theta <> 90 Then
                 rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, 0, -planangle / 360 * 2 * Math.PI)
+            End If
+
+            If theta <> 90 Then
+                rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, (theta - 90) / 360 * 2 * Math.PI, 0)
             End If
             ' After the rotation the point is compared against z = zc with the same band.
             If zProj <= zc + 0.000001 And zProj >= zc - 0.000001 Then
@@ -324,8 +324,8 @@ Public Class FEhelix3D
     ''' <summary>
     ''' Even-odd ray test of (xo, yo) against the global outline xp/yp. The ray runs from the query
     ''' point to a point beyond the outline's largest x and y, so its far end is always outside. An
-    ''' odd number of proper crossings means inside, and any edge or vertex contact returns True at
-    ''' once.
+    ''' odd number of crossings means inside, and a point on an edge or vertex returns True at once.
+    ''' A ray passing through a vertex is counted by RayHit.
     ''' </summary>
     Function withinperimeter(ByVal xo As Double, ByVal yo As Double) As Boolean
         Dim maxmyx As Double = -1 * 10 ^ 6
@@ -351,22 +351,21 @@ Public Class FEhelix3D
         ' is tested separately below.
         For i = 0 To xp.Count - 2
             Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xp(i), yp(i), 0), New dpNode(0, xp(i + 1), yp(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-            If check(0) = 1 Or check(0) = 2 Then
+            Dim hit As Integer = RayHit(check, xp(i), yp(i), xp(i + 1), yp(i + 1), xo, yo, minx, miny)
+            If hit < 0 Then
                 Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-            ElseIf check(0) = 3 Then
-                countIntersections += 1
             End If
+            countIntersections += hit
         Next i
         Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xp.Last, yp.Last, 0), New dpNode(0, xp(0), yp(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        If check2(0) = 1 Or check2(0) = 2 Then
+        Dim hit2 As Integer = RayHit(check2, xp.Last, yp.Last, xp(0), yp(0), xo, yo, minx, miny)
+        If hit2 < 0 Then
             Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-        ElseIf check2(0) = 3 Then
-            countIntersections += 1
         End If
+        countIntersections += hit2
 
 
-        ' Only code-3 crossings reach this count, because collinear and end-point contacts have
-        ' already returned.
+        ' Points on the outline have already returned, so only crossings reach this count.
         If countIntersections Mod 2 = 0 Then
             Return False
         Else
@@ -397,18 +396,18 @@ Public Class FEhelix3D
         For i = 0 To xpRot.Count - 2
             Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot(i), ypRot(i), 0), New dpNode(0, xpRot(i + 1), ypRot(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
 
-            If check(0) = 1 Or check(0) = 2 Then
+            Dim hit As Integer = RayHit(check, xpRot(i), ypRot(i), xpRot(i + 1), ypRot(i + 1), xo, yo, minx, miny)
+            If hit < 0 Then
                 Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-            ElseIf check(0) = 3 Then
-                countIntersections += 1
             End If
+            countIntersections += hit
         Next i
         Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot.Last, ypRot.Last, 0), New dpNode(0, xpRot(0), ypRot(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        If check2(0) = 1 Or check2(0) = 2 Then
+        Dim hit2 As Integer = RayHit(check2, xpRot.Last, ypRot.Last, xpRot(0), ypRot(0), xo, yo, minx, miny)
+        If hit2 < 0 Then
             Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-        ElseIf check2(0) = 3 Then
-            countIntersections += 1
         End If
+        countIntersections += hit2
         If countIntersections Mod 2 = 0 Then
             Return False
         Else
@@ -437,12 +436,12 @@ Public Class FEhelix3D
             xProj = xo
             yProj = yo
             zProj = zo
-            If theta <> 90 Then
-                rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, (theta - 90) / 360 * 2 * Math.PI, 0)
-            End If
-
             If planangle <> 0 And theta <> 90 Then
                 rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, 0, -planangle / 360 * 2 * Math.PI)
+            End If
+
+            If theta <> 90 Then
+                rotatePoint(xProj, yProj, zProj, xc, yc, zc, 0, (theta - 90) / 360 * 2 * Math.PI, 0)
             End If
             If zProj <= zc + 0.000001 And zProj >= zc - 0.000001 Then
                 result = withinperimeterRot_Internal(xProj, yProj)
@@ -477,18 +476,18 @@ Public Class FEhelix3D
 
         For i = 0 To xp_internal.Count - 2
             Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xp_internal(i), yp_internal(i), 0), New dpNode(0, xp_internal(i + 1), yp_internal(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-            If check(0) = 1 Or check(0) = 2 Then
+            Dim hit As Integer = RayHit(check, xp_internal(i), yp_internal(i), xp_internal(i + 1), yp_internal(i + 1), xo, yo, minx, miny)
+            If hit < 0 Then
                 Return IncludePerimeter 'the point lays on the boundary perimeter of the plate or is equal to the vertices of the plate
-            ElseIf check(0) = 3 Then
-                countIntersections += 1
             End If
+            countIntersections += hit
         Next
         Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xp_internal.Last, yp_internal.Last, 0), New dpNode(0, xp_internal(0), yp_internal(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        If check2(0) = 1 Or check2(0) = 2 Then
+        Dim hit2 As Integer = RayHit(check2, xp_internal.Last, yp_internal.Last, xp_internal(0), yp_internal(0), xo, yo, minx, miny)
+        If hit2 < 0 Then
             Return IncludePerimeter 'the point lays on the boundary perimeter of the plate or is equal to the vertices of the plate
-        ElseIf check2(0) = 3 Then
-            countIntersections += 1
         End If
+        countIntersections += hit2
 
         If countIntersections Mod 2 = 0 Then
             Return False
@@ -519,20 +518,19 @@ Public Class FEhelix3D
         For i = 0 To xpRot_internal.Count - 2
             Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal(i), ypRot_internal(i), 0), New dpNode(0, xpRot_internal(i + 1), ypRot_internal(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
 
-            If check(0) = 1 Or check(0) = 2 Then
-
+            Dim hit As Integer = RayHit(check, xpRot_internal(i), ypRot_internal(i), xpRot_internal(i + 1), ypRot_internal(i + 1), xo, yo, minx, miny)
+            If hit < 0 Then
                 Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-            ElseIf check(0) = 3 Then
-                countIntersections += 1
             End If
+            countIntersections += hit
         Next
 
         Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal.Last, ypRot_internal.Last, 0), New dpNode(0, xpRot_internal(0), ypRot_internal(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        If check2(0) = 1 Or check2(0) = 2 Then
+        Dim hit2 As Integer = RayHit(check2, xpRot_internal.Last, ypRot_internal.Last, xpRot_internal(0), ypRot_internal(0), xo, yo, minx, miny)
+        If hit2 < 0 Then
             Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-        ElseIf check2(0) = 3 Then
-            countIntersections += 1
         End If
+        countIntersections += hit2
 
         If countIntersections Mod 2 = 0 Then
             Return False
@@ -667,6 +665,23 @@ Public Class FEhelix3D
         Return u.x * v.y - u.y * v.x
     End Function
 
+    ''' <summary>
+    ''' Reads a SegmentsIntersecting result for the edge (xa, ya)-(xb, yb) and the ray from (minx,
+    ''' miny) to (xo, yo): -1 when (xo, yo) is on the edge, 1 for a crossing, or for a ray through a
+    ''' vertex when the edge's other end lies strictly left of the ray, else 0.
+    ''' </summary>
+    Private Function RayHit(ByVal check As Object, ByVal xa As Double, ByVal ya As Double, ByVal xb As Double, ByVal yb As Double,
+                            ByVal xo As Double, ByVal yo As Double, ByVal minx As Double, ByVal miny As Double) As Integer
+        If check(0) = 1 Then Return -1
+        If check(0) = 3 Then Return 1
+        If check(0) <> 2 Then Return 0
+        If check.Length < 3 OrElse check(1) <> 2 Then Return -1
+        Dim xk As Double = If(check(2) = 2, xa, xb)
+        Dim yk As Double = If(check(2) = 2, ya, yb)
+        If (minx - xo) * (yk - yo) - (miny - yo) * (xk - xo) > 0 Then Return 1
+        Return 0
+    End Function
+
 
     Sub recordNodesOpensees()
         For i = 0 To helixnodes.Count - 1
@@ -756,6 +771,7 @@ Public Class FEhelix3D
         WaitIfFileExists(tclsaveDir + "dispPilegroupFEM" & pilegroupid & "Pile" & pileid & "Plate" & plateid & "stg" & stg & ".txt", 0.1, 1.5)
         filepath = tclsaveDir + "dispPilegroupFEM" & pilegroupid & "Pile" & pileid & "Plate" & plateid & "stg" & stg & ".txt"
         sr = New IO.StreamReader(filepath)
+        Try
         i = 0
         While Not (sr.EndOfStream)
             ' Only the first three entries, the translations, are used, each multiplied by ConvLD.
@@ -766,7 +782,9 @@ Public Class FEhelix3D
             i = i + 1
         End While
 
-        sr.Dispose()
+        Finally
+            sr.Dispose()
+        End Try
         helixplateResults.getDuMinMax()
 
         WaitFileToOpen(tclsaveDir + "stressPilegroupFEM" & pilegroupid & "Pile" & pileid & "Plate" & plateid & "stg" & stg & ".txt", 0.1, 1.5)
@@ -775,6 +793,7 @@ Public Class FEhelix3D
         WaitIfFileExists(tclsaveDir + "stressPilegroupFEM" & pilegroupid & "Pile" & pileid & "Plate" & plateid & "stg" & stg & ".txt", 0.1, 1.5)
         filepath = tclsaveDir + "stressPilegroupFEM" & pilegroupid & "Pile" & pileid & "Plate" & plateid & "stg" & stg & ".txt"
         sr = New IO.StreamReader(filepath)
+        Try
         i = 0
         ' Row i belongs to helixElements(i). Each row must hold 32 numbers in four blocks of eight
         ' (S11, S22, S12, M11, M22, M12, Q1, Q2), with block n filling index n; for example
@@ -832,7 +851,9 @@ Public Class FEhelix3D
             helixElements(i).allocateStressesandRotate()
             i = i + 1
         End While
-        sr.Dispose()
+        Finally
+            sr.Dispose()
+        End Try
         ' Smoothing needs every element's stresses, so it runs after the loop.
         helixplateResults.SmoothingStresses(helixnodes, helixElements)
         helixplateResults.getStressMinMax()
@@ -1468,7 +1489,8 @@ Public Class FEhelix3D
     ''' </summary>
     Friend Sub drawSectionPlot(ByRef illustration As PictureBox, ByRef graphics As Graphics, ByRef slabfemresults As Integer)
 
-        Dim bfSec As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(illustration.CreateGraphics, illustration.DisplayRectangle)
+        Dim ctlGr As System.Drawing.Graphics = illustration.CreateGraphics
+        Dim bfSec As BufferedGraphics = BufferedGraphicsManager.Current.Allocate(ctlGr, illustration.DisplayRectangle)
 
         Dim ww As Integer = illustration.Width
         Dim hh As Integer = illustration.Height
@@ -1654,6 +1676,8 @@ Public Class FEhelix3D
 
 
         bfSec.Render(graphics)
+        bfSec.Dispose()
+        ctlGr.Dispose()
 
     End Sub
 
@@ -1733,6 +1757,10 @@ Public Class FEhelix3D
         Catch ex As Exception
 
         End Try
+        PenBl.Dispose()
+        BrushR.Dispose()
+        FontGrp.Dispose()
+        RrushGrph.Dispose()
 
     End Sub
     ''' <summary>
