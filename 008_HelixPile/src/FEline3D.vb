@@ -16,7 +16,7 @@ Public Class FEline3D
     Private onz As Boolean
     ''' <summary>
     ''' One tolerance serves three roles: the constant-coordinate check, the cross-product threshold
-    ''' divided by the extent, and the 0..1 parameter bounds.
+    ''' multiplied by the extent, and the 0..1 parameter bounds.
     ''' </summary>
     Private tol As Double = 0.00001
     Private maxXY As Double
@@ -46,7 +46,7 @@ Public Class FEline3D
         End If
 
         ' These are the largest extents per pair of axes. A pair whose extent is zero has both
-        ' flags set, so its tolerance division is never reached.
+        ' flags set, so its tolerance threshold is never reached.
         Me.maxXY = Math.Max(System.Math.Abs(x2 - x1), System.Math.Abs(y2 - y1))
         Me.maxYZ = Math.Max(System.Math.Abs(z2 - z1), System.Math.Abs(y2 - y1))
         Me.maxXZ = Math.Max(System.Math.Abs(x2 - x1), System.Math.Abs(z2 - z1))
@@ -67,7 +67,7 @@ Public Class FEline3D
     ''' <summary>
     ''' Tests whether a point lies on the infinite line, including points beyond the ends. For
     ''' example, on (0,0,0)-(2,2,0) the point (1,1,0) gives an xy cross product of 0 and passes. The
-    ''' point (1,1.1,0) gives 0.2, which exceeds 1e-5/2, so it fails.
+    ''' point (1,1.1,0) gives 0.2, which exceeds 1e-5*2, so it fails.
     ''' </summary>
     Public Function isInLine(ByRef xp As Double, ByRef yp As Double, ByRef zp As Double) As Boolean
         'given the coordinates of a point it checks whether it falls on the current line (segment)
@@ -93,7 +93,7 @@ Public Class FEline3D
         ElseIf onz AndAlso System.Math.Abs(zp - z1) > tol Then
             'line 123 is on the plane ZY  (if on plane YX then normal to z constant and if on YZ then is o plane x=constant)
             isInLine = False
-        ElseIf Not (onx) And Not (ony) AndAlso System.Math.Abs((xp - x1) * (y2 - y1) - (yp - y1) * (x2 - x1)) > (tol / maxXY) Then
+        ElseIf Not (onx) And Not (ony) AndAlso System.Math.Abs((xp - x1) * (y2 - y1) - (yp - y1) * (x2 - x1)) > (tol * maxXY) Then
             'line 123 decides on plane XY (normal to z when plane X-Y constant, face in Z when plane is X-Z.
             'best not to check the db value to 0 (given double floating point point may be slightly different)
             'However, I note that if I tolerate any distance when the total value
@@ -101,11 +101,11 @@ Public Class FEline3D
             ' I need to make db such that it tolerates dlt distance. This is the length of the line (segment)
             isInLine = False
 
-        ElseIf Not (onx) And Not (onz) AndAlso System.Math.Abs((xp - x1) * (z2 - z1) - (zp - z1) * (x2 - x1)) > (tol / maxXZ) Then
+        ElseIf Not (onx) And Not (onz) AndAlso System.Math.Abs((xp - x1) * (z2 - z1) - (zp - z1) * (x2 - x1)) > (tol * maxXZ) Then
             'line 123 is on plane XZ (normal to y when both x and z are not constant)
             isInLine = False
 
-        ElseIf Not (onz) And Not (ony) AndAlso System.Math.Abs((zp - z1) * (y2 - y1) - (yp - y1) * (z2 - z1)) > (tol / maxYZ) Then
+        ElseIf Not (onz) And Not (ony) AndAlso System.Math.Abs((zp - z1) * (y2 - y1) - (yp - y1) * (z2 - z1)) > (tol * maxYZ) Then
             'line 123 is on plane YZ (normal to x when both y and z are not constant)
             isInLine = False
 
