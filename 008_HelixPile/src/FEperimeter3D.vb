@@ -64,7 +64,7 @@ Public Class FEperimeter3D
         Next
 
         Dim segexc2 As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(xi.Count - 1), yi(xi.Count - 1), 0), New MeshNode(0, xi(0), yi(0), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-        If segexc2(0) = 1 Or segexc2(0) = 2 Then
+        If Not (xi(xi.Count - 1) = xi(0) And yi(xi.Count - 1) = yi(0)) AndAlso (segexc2(0) = 1 Or segexc2(0) = 2) Then
             Return True
         ElseIf segexc2(0) = 3 Then
             number_intersections += 1
