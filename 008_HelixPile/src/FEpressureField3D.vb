@@ -115,14 +115,14 @@ Public Class FEpressureField3D_linear
         Per2 = getP(X(1), Y(1), Z(1))
         Per3 = getP(X(2), Y(2), Z(2))
 
-        ' Each point is weighted 1/3. For uniform P the N1 column sums to 0 and the N4 column to
-        ' 1, so corners get 0 and midsides get P/3.
-        Feq(0) = (Per1 * N1(0) + Per2 * N1(1) + Per3 * N1(2)) * 1.0# / 3.0#
-        Feq(1) = (Per1 * N2(0) + Per2 * N2(1) + Per3 * N2(2)) * 1.0# / 3.0#
-        Feq(2) = (Per1 * N3(0) + Per2 * N3(1) + Per3 * N3(2)) * 1.0# / 3.0#
-        Feq(3) = (Per1 * N4(0) + Per2 * N4(1) + Per3 * N4(2)) * 1.0# / 3.0#
-        Feq(4) = (Per1 * N5(0) + Per2 * N5(1) + Per3 * N5(2)) * 1.0# / 3.0#
-        Feq(5) = (Per1 * N6(0) + Per2 * N6(1) + Per3 * N6(2)) * 1.0# / 3.0#
+        ' Each point is weighted area/3. For uniform P the N1 column sums to 0 and the N4 column to
+        ' 1, so corners get 0 and midsides get P*area/3.
+        Feq(0) = (Per1 * N1(0) + Per2 * N1(1) + Per3 * N1(2)) * area / 3.0#
+        Feq(1) = (Per1 * N2(0) + Per2 * N2(1) + Per3 * N2(2)) * area / 3.0#
+        Feq(2) = (Per1 * N3(0) + Per2 * N3(1) + Per3 * N3(2)) * area / 3.0#
+        Feq(3) = (Per1 * N4(0) + Per2 * N4(1) + Per3 * N4(2)) * area / 3.0#
+        Feq(4) = (Per1 * N5(0) + Per2 * N5(1) + Per3 * N5(2)) * area / 3.0#
+        Feq(5) = (Per1 * N6(0) + Per2 * N6(1) + Per3 * N6(2)) * area / 3.0#
 
     End Sub
 
