@@ -269,20 +269,20 @@ Public Class FEquadTetrahedral3D
             ' that length.
             Case 15
                 result = norm({N1.ux, N1.uy, N1.uz}) * Beta + norm({N2.ux, N2.uy, N2.uz}) * gamma + norm({N3.ux, N3.uy, N3.uz}) * delta + norm({N4.ux, N4.uy, N4.uz}) * alpha
-            ' Sxx(0) to Sxx(3) take the weights of N1 to N4 here; the other stress cases follow
-            ' the same pattern.
+            ' Sxx(0) to Sxx(3) take the weights of N2, N3, N4 and N1 here, as in UpdateStresses;
+            ' the other stress cases follow the same pattern.
             Case 0 'sx
-                result = Sxx(0) * Beta + Sxx(1) * gamma + Sxx(2) * delta + Sxx(3) * alpha
+                result = Sxx(3) * Beta + Sxx(0) * gamma + Sxx(1) * delta + Sxx(2) * alpha
             Case 1 's_y
-                result = Syy(0) * Beta + Syy(1) * gamma + Syy(2) * delta + Syy(3) * alpha
+                result = Syy(3) * Beta + Syy(0) * gamma + Syy(1) * delta + Syy(2) * alpha
             Case 2 's_z
-                result = Szz(0) * Beta + Szz(1) * gamma + Szz(2) * delta + Szz(3) * alpha
+                result = Szz(3) * Beta + Szz(0) * gamma + Szz(1) * delta + Szz(2) * alpha
             Case 3 't xy
-                result = Sxy(0) * Beta + Sxy(1) * gamma + Sxy(2) * delta + Sxy(3) * alpha
+                result = Sxy(3) * Beta + Sxy(0) * gamma + Sxy(1) * delta + Sxy(2) * alpha
             Case 4 't zx
-                result = Szx(0) * Beta + Szx(1) * gamma + Szx(2) * delta + Szx(3) * alpha
+                result = Szx(3) * Beta + Szx(0) * gamma + Szx(1) * delta + Szx(2) * alpha
             Case 5 't yz
-                result = Syz(0) * Beta + Syz(1) * gamma + Syz(2) * delta + Syz(3) * alpha
+                result = Syz(3) * Beta + Syz(0) * gamma + Syz(1) * delta + Syz(2) * alpha
         End Select
 
         Return result
