@@ -873,6 +873,7 @@ Public Class FEslab3D
         shellResults.CalculateMinMaxDisp(slabNodes)
     End Sub
     Friend Sub ImportPointResults(ByRef stg As Integer, ByRef p() As MOD_NodeClass.NODE, ByRef dx() As Double, ByRef dy() As Double, ByRef dz() As Double)
+        If slabNodes.Count = 0 Then Exit Sub
         Dim pth As String
         ' Stage 0 reads OUTdisp1.txt, as in ImportStress.
         pth = FEMsolutionsDirectory & "FEM3D/results/OUTdisp" & stg + 1 & ".txt"
