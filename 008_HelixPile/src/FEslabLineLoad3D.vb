@@ -175,7 +175,7 @@ Public Class FEslabLineLoad3D
 
         If Not (Me.mx(stg) = 0.0# And Me.my(stg) = 0.0# And Me.mz(stg) = 0.0#) Then
             Dim g1m As New GraphicsObjectInt
-            g1m.createArrow(New Single() {Me.x1, Me.y1, 0.1 + Me.z1}, New Single() {Me.mx(stg), Me.my(stg), Me.mz(stg)}, Arrow_t, scale_trap * Math.Sqrt(Me.qx(stg) ^ 2 + Me.qy(stg) ^ 2 + Me.qz(stg) ^ 2), color)
+            g1m.createArrow(New Single() {Me.x1, Me.y1, 0.1 + Me.z1}, New Single() {Me.mx(stg), Me.my(stg), Me.mz(stg)}, Arrow_t, scale_trap * Math.Sqrt(Me.mx(stg) ^ 2 + Me.my(stg) ^ 2 + Me.mz(stg) ^ 2), color)
             Me.graphicObjects3D.Add(g1m)
 
             Dim g1mp As New GraphicsObjectInt
@@ -184,7 +184,7 @@ Public Class FEslabLineLoad3D
             Dim pos = New Double() {Me.mx(stg) / mnorm, Me.my(stg) / mnorm, Me.mz(stg) / mnorm}
             ' This second arrow sits Arrow_t back along the moment direction, giving a double
             ' arrow at each end.
-            g1mp.createArrow(New Single() {Me.x1 - Arrow_t * pos(0), Me.y1 - Arrow_t * pos(1), 0.1 + Me.z1 - Arrow_t * pos(2)}, New Single() {Me.mx(stg), Me.my(stg), Me.mz(stg)}, Arrow_t, scale_trap * Math.Sqrt(Me.qx(stg) ^ 2 + Me.qy(stg) ^ 2 + Me.qz(stg) ^ 2), color)
+            g1mp.createArrow(New Single() {Me.x1 - Arrow_t * pos(0), Me.y1 - Arrow_t * pos(1), 0.1 + Me.z1 - Arrow_t * pos(2)}, New Single() {Me.mx(stg), Me.my(stg), Me.mz(stg)}, Arrow_t, scale_trap * Math.Sqrt(Me.mx(stg) ^ 2 + Me.my(stg) ^ 2 + Me.mz(stg) ^ 2), color)
             Me.graphicObjects3D.Add(g1mp)
 
             Dim g2m As New GraphicsObjectInt
