@@ -449,12 +449,12 @@ Public Class FEsurface3D
         Dim n1(2) As Double
 
 
-        ' The start point is the minimum corner scaled by a different factor per axis, e.g. xmin =
-        ' -20 gives -27.4. A zero coordinate would stay zero under scaling, so it is replaced by a
-        ' fixed negative value.
-        n1(0) = 1.37 * Me.xmin
-        n1(1) = 1.53 * Me.ymin
-        n1(2) = 1.77 * Me.zmin
+        ' The start point lies below the minimum corner by a fraction that differs per axis, e.g.
+        ' xmin = -20 or 20 gives -27.4 or 12.6. A zero coordinate would stay zero, so it is
+        ' replaced by a fixed negative value.
+        n1(0) = Me.xmin - Math.Abs(Me.xmin) * 0.37
+        n1(1) = Me.ymin - Math.Abs(Me.ymin) * 0.53
+        n1(2) = Me.zmin - Math.Abs(Me.zmin) * 0.77
         If n1(0) = 0.0 Then n1(0) = -10.23
         If n1(1) = 0.0 Then n1(1) = -10.15
         If n1(2) = 0.0 Then n1(2) = -10.37
@@ -479,6 +479,7 @@ Public Class FEsurface3D
 
         ' Check for intersection surfaces
         For i = 0 To Me.meshTriangles.Count - 1
+            x = {Double.NaN, Double.NaN, Double.NaN}
             Call IntersectSurface(i, la, n1, x)
 
             '  is in range v1+v2<1 and v1>0, v2>0
@@ -516,9 +517,9 @@ Public Class FEsurface3D
         Dim n1(2) As Double
 
 
-        n1(0) = 1.37 * Me.xmin
-        n1(1) = 1.53 * Me.ymin
-        n1(2) = 1.77 * Me.zmin
+        n1(0) = Me.xmin - Math.Abs(Me.xmin) * 0.37
+        n1(1) = Me.ymin - Math.Abs(Me.ymin) * 0.53
+        n1(2) = Me.zmin - Math.Abs(Me.zmin) * 0.77
         If n1(0) = 0.0 Then n1(0) = -10.23
         If n1(1) = 0.0 Then n1(1) = -10.15
         If n1(2) = 0.0 Then n1(2) = -10.37
@@ -543,6 +544,7 @@ Public Class FEsurface3D
 
         ' Check for intersection surfaces
         For i = 0 To Me.meshTriangles.Count - 1
+            x = {Double.NaN, Double.NaN, Double.NaN}
             Call IntersectSurface(i, la, n1, x)
 
             '  is in range v1+v2<1 and v1>0, v2>0
@@ -863,7 +865,7 @@ Public Class FEsurface3D
                 localgraphics3D.Wireindices(2 * (FI_count + Me.ExcavationsBackfills(i).xi.Count + Me.ExcavationsBackfills(i).xi.Count - 1) + 2 - 1) = FV_count + Me.ExcavationsBackfills(i).xi.Count + Me.ExcavationsBackfills(i).xi.Count - 1
 
                 ' Connectors join point j of the initial ring to point j of the final ring.
-                For j = 0 To Me.ExcavationsBackfills(i).xi.Count - 2
+                For j = 0 To Me.ExcavationsBackfills(i).xi.Count - 1
                     localgraphics3D.Wireindices(2 * (FI_count + 2 * Me.ExcavationsBackfills(i).xi.Count + j) + 1 - 1) = FV_count + j
                     localgraphics3D.Wireindices(2 * (FI_count + 2 * Me.ExcavationsBackfills(i).xi.Count + j) + 2 - 1) = FV_count + Me.ExcavationsBackfills(i).xi.Count + j
                 Next
