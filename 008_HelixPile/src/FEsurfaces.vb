@@ -54,9 +54,9 @@ Public Class FEsurfaces
 
             If (xo > x(i)) And (xo < x(i + 1)) Then
 
-                Me.x.Insert(i, xo)
-                Me.yL.Insert(i, yL)
-                Me.yR.Insert(i, yR)
+                Me.x.Insert(i + 1, xo)
+                Me.yL.Insert(i + 1, yL)
+                Me.yR.Insert(i + 1, yR)
                 Exit For
             End If
 
@@ -91,13 +91,13 @@ Public Class FEsurfaces
 
             If (xo > x(i)) And (xo < x(i + 1)) Then
 
-                Me.x.Insert(i, xo)
+                Me.x.Insert(i + 1, xo)
 
                 ' The new vertex takes the mean of the segment's end heights, not the height at
                 ' xo, and gets no step. Example: yR(i)=2 and yL(i+1)=4 give 3 for any xo inside
                 ' the segment.
-                Me.yL.Insert(i, (yR(i) + yL(i + 1)) / 2)
-                Me.yR.Insert(i, (yR(i) + yL(i + 1)) / 2)
+                Me.yL.Insert(i + 1, (yR(i) + yL(i + 1)) / 2)
+                Me.yR.Insert(i + 1, yL(i + 1))
 
                 Exit For
             End If
@@ -964,11 +964,11 @@ CONTINUE_NextPoint:
             ysi = getY(xp, 1) : ysiICorectionPoint = surface.getY(xp, 1)
 
             ' The start is the first sample where the gap on either side is nonzero and at most 5%
-            ' of DistMax. Both branches size the mesh from the left-side gap. Example: DistMax 10
+            ' of DistMax. Each branch sizes the mesh from the gap it tested. Example: DistMax 10
             ' gives a threshold of 0.5, and a gap of 0.2 gives a mesh size of 0.3.
             If (Math.Abs(ysi - ysiICorectionPoint) <= 0.05 * DistMax) And (Math.Round(Math.Abs(ysi - ysiICorectionPoint), 7) > 0) Then
                 xmeshi = xp
-                CorrectedMesh = 1.5 * Math.Abs(ysl - yslICorectionPoint)
+                CorrectedMesh = 1.5 * Math.Abs(ysi - ysiICorectionPoint)
                 hascorectedMesh = True
                 FlagCorected = True
                 Exit For
