@@ -108,7 +108,7 @@ Public Class FEtrack3D
     ''' </summary>
     Function calculateTop() As Double
         Dim ballastHeight As Double
-        Dim maxz As Integer
+        Dim maxz As Double
         For hh = 0 To ballastLayers.Count - 1
             ballastHeight = ballastHeight + ballastLayers(hh).H
         Next
@@ -369,7 +369,7 @@ Public Class FEtrack3D
             ' Discards BallastNodes(0).id lines. The rows read next are taken as the ballast
             ' nodes, one per line, in BallastNodes order.
             For i = 0 To BallastNodes(0).id - 1
-                OPensectionsINstream.ReadLine.Split(New String() {" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
+                OPensectionsINstream.ReadLine()
             Next
 
 
