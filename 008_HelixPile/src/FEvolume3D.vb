@@ -90,10 +90,10 @@ Public Class FEvolume3D
         Return False
     End Function
     Public Function pointInVolume(ByVal xp As Double, ByVal yp As Double, ByVal zp As Double)
-        ' The ray origin comes from the minimum bounds scaled differently per axis, so
-        ' calculateMinMaxCord must have run first. For xmin = 10 the origin x is 13.7. A zero
+        ' The ray origin lies below the minimum bounds by a fraction that differs per axis, so
+        ' calculateMinMaxCord must have run first. For xmin = 10 the origin x is 6.3. A zero
         ' component is replaced by a fixed offset, because scaling zero leaves it at zero.
-        Dim La0 As Double() = {Me.xmin * 1.37, Me.ymin * 1.53, Me.zmin * 3.77}
+        Dim La0 As Double() = {Me.xmin - Math.Abs(Me.xmin) * 0.37, Me.ymin - Math.Abs(Me.ymin) * 0.53, Me.zmin - Math.Abs(Me.zmin) * 2.77}
         If La0(0) = 0 Then La0(0) = -(10.23)
         If La0(1) = 0 Then La0(1) = -(10.15)
         If La0(2) = 0 Then La0(2) = -(10.37)
@@ -107,6 +107,7 @@ Public Class FEvolume3D
         ' Counts crossings on the segment from La0 to the query point; an odd count means the
         ' point is inside.
         For I = 0 To meshTriangles.Count - 1
+            x = {Double.NaN, Double.NaN, Double.NaN}
             IntersectSurface(I, Lab, La0, x)
             ' The hit must lie in the triangle (u >= 0, v >= 0, u + v <= 1), each limit widened by
             ' tol_RayCast so that hits on edges still count.
@@ -145,7 +146,7 @@ Public Class FEvolume3D
     Public Function pointInVolumeExcludeSurface(ByVal xp As Double, ByVal yp As Double, ByVal zp As Double)
         ' Uses the same ray origin and crossing count as pointInVolume; only the on-surface case
         ' differs.
-        Dim La0 As Double() = {Me.xmin * 1.37, Me.ymin * 1.53, Me.zmin * 3.77}
+        Dim La0 As Double() = {Me.xmin - Math.Abs(Me.xmin) * 0.37, Me.ymin - Math.Abs(Me.ymin) * 0.53, Me.zmin - Math.Abs(Me.zmin) * 2.77}
         If La0(0) = 0 Then La0(0) = -(10.23)
         If La0(1) = 0 Then La0(1) = -(10.15)
         If La0(2) = 0 Then La0(2) = -(10.37)
@@ -157,6 +158,7 @@ Public Class FEvolume3D
         Dim x(2) As Double
 
         For I = 0 To meshTriangles.Count - 1
+            x = {Double.NaN, Double.NaN, Double.NaN}
             IntersectSurface(I, Lab, La0, x)
 
             If (x(1) >= 0 - tol_RayCast And x(1) <= 1 + tol_RayCast) AndAlso (x(2) >= 0 - tol_RayCast And x(2) <= 1 + tol_RayCast) AndAlso
