@@ -71,7 +71,7 @@ ORDER BY lng_KeyDeepFoundation, dbl_KeyDepthToBottom", foundationKeys)
                     While reader.Read()
                         Dim layer As New FHWASoilLayer()
 
-                        layer.LayerKey = SafeGetInt32(reader, "lng_KeyProject", 0)
+                        layer.LayerKey = layers.Count + 1
                         layer.FoundationKey = SafeGetInt32(reader, "lng_KeyDeepFoundation", 0)
                         ' A default of 0 keeps the result non-null, so .Value cannot throw; a
                         ' missing bottom depth therefore reads as 0.
@@ -161,7 +161,8 @@ ORDER BY txt_KeyExplorationName, dbl_KeyDepthToBottom"
                         layer.GeologicUnit = SafeGetString(reader, "txt_GeologicUnit", "")
 
                         ' Raw test data preserved for display
-                        layer.BlowCountInterpreted = SafeGetInt32Nullable(reader, "dbl_BlowCountInterpreted")
+                        Dim blowCount = SafeGetDouble(reader, "dbl_BlowCountInterpreted")
+                        layer.BlowCountInterpreted = If(blowCount.HasValue, CInt(blowCount.Value), New Integer?())
                         layer.BlowIncrement = SafeGetDouble(reader, "dbl_BlowIncrement")
                         layer.CohesionInterpreted = SafeGetDouble(reader, "dbl_CohesionInterpreted")
                         layer.FrictionAngleInterpreted = SafeGetDouble(reader, "dbl_FrictionAngleInterpreted")
@@ -223,7 +224,7 @@ ORDER BY txt_KeyExplorationName"
                     While reader.Read()
                         Dim boring As New FHWABoring()
 
-                        boring.BoringKey = SafeGetInt32(reader, "lng_KeyProject", 0)
+                        boring.BoringKey = borings.Count + 1
                         boring.ProjectKey = SafeGetInt32(reader, "lng_KeyProject", 0)
                         boring.BoringName = SafeGetString(reader, "txt_KeyExplorationName", "")
 
