@@ -692,7 +692,7 @@ Public Class FRM_3DFEM
         Dim width As Integer = glControl.Width
         Dim height As Integer = glControl.Height
 
-        Dim bitmap As New Bitmap(width, height)
+        Using bitmap As New Bitmap(width, height)
         Dim data As BitmapData
 
         Dim bitmapBounds As New Rectangle(0, 0, width, height)
@@ -710,6 +710,7 @@ Public Class FRM_3DFEM
         bitmap.RotateFlip(RotateFlipType.RotateNoneFlipY)
         ' The file is always written as PNG, whatever extension the name has.
         bitmap.Save(fileName, ImageFormat.Png)
+        End Using
 
     End Sub
 
