@@ -96,6 +96,7 @@ Public Class FRM_3DVIEW
                 update3DGraphics()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
     Private Sub glcontrol1_Paint(sender As Object, e As PaintEventArgs) Handles glcontrol1.Paint
@@ -587,10 +588,10 @@ Public Class FRM_3DVIEW
                     Ftemp = Project3D.DesignSections(currentds).Footings(ifoot)
                     Dim PtsX() As Double, PtsY() As Double
                     Ftemp.GeneratePathPTS(PtsX, PtsY, True, False)
-                    Dim minX As Double, minY As Double
-                    Dim maxX As Double, maxY As Double
-                    ' minX, minY, maxX and maxY start at 0, so the box always contains the origin.
-                    ' A cap with points from x 5 to 15 gives minX 0, maxX 15 and a width of 15.
+                    Dim minX As Double = If(PtsX.Length > 0, PtsX(0), 0), minY As Double = If(PtsY.Length > 0, PtsY(0), 0)
+                    Dim maxX As Double = minX, maxY As Double = minY
+                    ' minX, minY, maxX and maxY start at the first point, so the box covers only the outline.
+                    ' A cap with points from x 5 to 15 gives minX 5, maxX 15 and an x span of 10.
                     For k As Integer = 0 To PtsX.GetUpperBound(0)
                         minX = Math.Min(minX, PtsX(k))
                         minY = Math.Min(minY, PtsY(k))
@@ -600,9 +601,9 @@ Public Class FRM_3DVIEW
                     Dim foundationWidth As Double = Math.Max(Math.Abs(minX - maxX), Math.Abs(minY - maxY))
                     Dim condition As Boolean = ModMain.SlabDeformedMeshIsVisible And Project3D.DesignSections(currentds).IsCalculated
                     Dim deformScale As Double
-                    ' This scale is computed whenever the deformed mesh is visible, but the piles
-                    ' use it only when the section is also calculated.
-                    If ModMain.SlabDeformedMeshIsVisible Then
+                    ' This scale is computed whenever the deformed mesh is visible and cap mesh results
+                    ' exist for the stage, but the piles use it only when the section is also calculated.
+                    If ModMain.SlabDeformedMeshIsVisible AndAlso Ftemp.CapMeshResults.Count > iStg Then
                         deformScale = Project3D.DesignSections(currentds).userscale * 0.1 * foundationWidth * Ftemp.CapMeshResults(iStg).getDeformScale()
                     End If
                     ' Load graphics are sized to 15% of the foundation width, so a width of 20
