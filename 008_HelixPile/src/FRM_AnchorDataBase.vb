@@ -317,10 +317,10 @@ Public Class FRM_AnchorDataBase
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
-        ' This runs after the swallowed exception too, so the file is released. Rows read before a
+        ' This runs after a reported exception too, so the file is released. Rows read before a
         ' failure stay in the grid.
         FileClose(myfile)
 
@@ -414,6 +414,7 @@ Public Class FRM_AnchorDataBase
         ReDim Preserve Project3D.RebarSteel(0 To nMat)
         mymat1 = RebarSteel(nMat)
         ResetMat(mymat1)
+        Project3D.RebarSteel(nMat) = mymat1
         Project3D.RebarSteel(nMat).Name = MyName & " steel"
         Project3D.RebarSteel(nMat).Fb = Math.Round(Fsteel, 3)
         Project3D.RebarSteel(nMat).Ft(0) = Math.Round(Fsteel, 3)
@@ -459,7 +460,7 @@ Public Class FRM_AnchorDataBase
         TB.Zyy = TB.Zxx
 
         TB.tw = TB.tP
-        TB.tf = TB.tf
+        TB.tf = TB.tP
         TB.bf = TB.D
         ' A circular section has equal radii of gyration about every axis, hence rY and rT below.
         ' An Anet of zero makes this infinite.
