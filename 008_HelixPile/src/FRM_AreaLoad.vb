@@ -32,6 +32,7 @@ Public Class FRM_AreaLoad
 
         L.Name = Me.TXT_Name.Text
         L.IsFullAreaLoad = Me.CHK_ApplyToFullArea.Checked
+        If L.Load.Count = 0 Then L.Load.Add(New StageAreaLoadParameters())
         Try
             L.Load.Item(0).q = CDbl(Me.TXT_q.Text)
         Catch ex As Exception
@@ -40,13 +41,13 @@ Public Class FRM_AreaLoad
         L.Type = Me.CBX_Type.SelectedIndex
         L.IsSameAllStages = Me.CHK_ApplySameAllStages.Checked
         If L.IsSameAllStages Then
-            L.Load.Item(0).q = CDbl(Me.TXT_q.Text)
-            ' Clamped to the last stage entry so a current stage past the list still marks an
-            ' existing entry active.
+            If IsNumeric(Me.TXT_q.Text) Then L.Load.Item(0).q = CDbl(Me.TXT_q.Text)
+            ' Clamped to the last stage entry so a current stage past the list still sets the
+            ' active state of an existing entry.
             Dim j As Int32 = Math.Min(MyN, L.Load.Count - 1)
-            L.Load(j).IsActive = True
+            L.Load(j).IsActive = Me.CHK_IsActive.Checked
             For i = 0 To L.Load.Count - 1
-                L.Load.Item(i).q = CDbl(Me.TXT_q.Text)
+                If IsNumeric(Me.TXT_q.Text) Then L.Load.Item(i).q = CDbl(Me.TXT_q.Text)
             Next i
 
         Else
