@@ -97,6 +97,8 @@ Public Class FRM_AxialSpringResults
 
     Private Sub UpdateMyTable(ByRef DS As MOD_DesignSection.DesignSection, ByRef iST As Integer)
         DGV.Rows.Clear()
+        DGV_LAT.Rows.Clear()
+        DGV_PLATES.Rows.Clear()
 
         ' Springs are listed only for stages with IsCalculated set, and results always come from
         ' the first pile support.
@@ -181,7 +183,7 @@ Public Class FRM_AxialSpringResults
 
         CVP_PY.clearCurves()
 
-        If DS(I1).IsCalculated = True Then
+        If DS(I1).IsCalculated = True AndAlso DS(I1).Stages(I2).IsCalculated = True Then
             If CHK_AxialOnX.Checked = True Then
 
 
@@ -235,7 +237,7 @@ Public Class FRM_AxialSpringResults
         Dim I2 As Integer = CBX_Stage.SelectedIndex
 
         CVP_PY_LAT.clearCurves()
-        If DS(I1).IsCalculated = True Then
+        If DS(I1).IsCalculated = True AndAlso DS(I1).Stages(I2).IsCalculated = True Then
             For i = 0 To DS(I1).PileSupports(0).MyRes.PYlateralSprings.Count - 1
 
                 If DGV_LAT.Item(0, i).Value = "1" Then
@@ -255,8 +257,8 @@ Public Class FRM_AxialSpringResults
             Next
 
 
-            CVP_PY.GraphControl.GraphPane.YAxis.Scale.MaxAuto = True
-            CVP_PY.GraphControl.GraphPane.XAxis.Scale.MaxAuto = True
+            CVP_PY_LAT.GraphControl.GraphPane.YAxis.Scale.MaxAuto = True
+            CVP_PY_LAT.GraphControl.GraphPane.XAxis.Scale.MaxAuto = True
         End If
     End Sub
 
@@ -340,18 +342,18 @@ Public Class FRM_AxialSpringResults
     Private Sub CHK_AxialOnPLATES_click(sender As Object, e As EventArgs) Handles CHK_PonXaxisPlates.Click
         If CHK_PonXaxisPlates.Checked = False Then
 
-            CVP_PY.GraphControl.GraphPane.YAxis.Scale.IsReverse = False
-            CVP_PY.GraphControl.GraphPane.YAxis.Title.Text = "Bearing resistance load (" & MOD_3D_Project.GENERALINFO.UnitF & ")"
-            CVP_PY.GraphControl.GraphPane.XAxis.Title.Text = "Settlement (" & MOD_3D_Project.GENERALINFO.UnitD & ")"
+            CVP_TIP.GraphControl.GraphPane.YAxis.Scale.IsReverse = False
+            CVP_TIP.GraphControl.GraphPane.YAxis.Title.Text = "Bearing resistance load (" & MOD_3D_Project.GENERALINFO.UnitF & ")"
+            CVP_TIP.GraphControl.GraphPane.XAxis.Title.Text = "Settlement (" & MOD_3D_Project.GENERALINFO.UnitD & ")"
 
         Else
 
-            CVP_PY.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
-            CVP_PY.GraphControl.GraphPane.XAxis.Title.Text = "Bearing resistance load (" & MOD_3D_Project.GENERALINFO.UnitF & ")"
-            CVP_PY.GraphControl.GraphPane.YAxis.Title.Text = "Settlement (" & MOD_3D_Project.GENERALINFO.UnitD & ")"
+            CVP_TIP.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
+            CVP_TIP.GraphControl.GraphPane.XAxis.Title.Text = "Bearing resistance load (" & MOD_3D_Project.GENERALINFO.UnitF & ")"
+            CVP_TIP.GraphControl.GraphPane.YAxis.Title.Text = "Settlement (" & MOD_3D_Project.GENERALINFO.UnitD & ")"
         End If
 
-        UpdateMyGraph(MOD_3D_Project.Project3D.DesignSections)
+        UpdateMyGraphPlates(MOD_3D_Project.Project3D.DesignSections)
     End Sub
 #Region "WIP Plates"
     Private Sub UpdateDGV_PLATES(ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef D As DataGridView, ByRef MyN As Integer)
@@ -425,7 +427,7 @@ Public Class FRM_AxialSpringResults
         Dim iSTG As Integer = CBX_Stage.SelectedIndex
 
         CVP_TIP.clearCurves()
-        If DS(iDS).IsCalculated = True Then
+        If DS(iDS).IsCalculated = True AndAlso DS(iDS).Stages(iSTG).IsCalculated = True Then
             Dim IrowCounter As Integer
             If CHK_PonXaxisPlates.Checked = True Then
                 ' Uses the same row counter as UpdateDGV_PLATES: the tip first if present, then
@@ -469,7 +471,7 @@ Public Class FRM_AxialSpringResults
 
                     IrowCounter += 1
                     If DGV_PLATES.Item(0, IrowCounter).Value = "1" Then
-                        UpdateMyGraphsPY_PLATE(DS(iDS).PileSupports(0).MyRes.MyTipPlate.MyPY(iSTG), "Tip bearing")
+                        UpdateMyGraphsYP_PLATES(DS(iDS).PileSupports(0).MyRes.MyTipPlate.MyPY(iSTG), "Tip bearing")
                     End If
 
                 End If
@@ -491,7 +493,7 @@ Public Class FRM_AxialSpringResults
                 CVP_TIP.GraphControl.GraphPane.XAxis.Scale.MaxAuto = False
 
                 CVP_TIP.GraphControl.GraphPane.YAxis.Scale.MaxAuto = True
-                CVP_TIP.GraphControl.GraphPane.YAxis.Scale.Min = 0
+                CVP_TIP.GraphControl.GraphPane.XAxis.Scale.Min = 0
                 CVP_TIP.GraphControl.GraphPane.XAxis.Scale.Max = DS(iDS).Stages(iSTG).HelicalSettings.Settlement_Ymax
 
                 CVP_TIP.GraphControl.GraphPane.XAxis.Scale.MajorUnit = ZedGraph.DateUnit.Month
@@ -547,7 +549,7 @@ Public Class FRM_AxialSpringResults
         control_pressed = False
 
         Dim maxNumPoint As Integer = 0
-        If DS(I1).IsCalculated = True Then
+        If DS(I1).IsCalculated = True AndAlso DS(I1).Stages(I2).IsCalculated = True Then
             ' One list per lateral spring. Unticked springs keep an empty list and add nothing to
             ' the text.
             Dim lista(DS(I1).PileSupports(0).MyRes.PYlateralSprings.Count - 1) As List(Of String)
@@ -573,7 +575,11 @@ Public Class FRM_AxialSpringResults
             Dim string1 As String = ""
             For k = 0 To maxNumPoint
                 For i = 0 To lista.Count - 1
-                    If k <= lista(i).Count - 1 Then string1 = string1 & lista(i).Item(k)
+                    If k <= lista(i).Count - 1 Then
+                        string1 = string1 & lista(i).Item(k)
+                    ElseIf lista(i).Count > 0 Then
+                        string1 = string1 & "        "
+                    End If
                 Next
                 string1 = string1 & Environment.NewLine
             Next
