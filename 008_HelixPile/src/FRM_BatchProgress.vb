@@ -108,6 +108,7 @@ Public Class FRM_BatchProgress
         lblStatus.Text = "Batch processing completed!"
         lblCurrentProject.Text = $"Finished: {successCount} successful, {errorCount} errors"
         btnCancel.Text = "Close"
+        btnCancel.Enabled = True
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -125,11 +126,11 @@ Public Class FRM_BatchProgress
     End Sub
 
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
-        If btnCancel.Text <> "Close" Then
+        If btnCancel.Text <> "Close" AndAlso e.CloseReason = CloseReason.UserClosing Then
             ' If not completed, set cancel flag instead of closing
             e.Cancel = True
-            ' Closing before completion is refused and treated as a cancel request, so the window
-            ' stays open until SetCompleted has run.
+            ' A user close before completion is refused and treated as a cancel request, so the window
+            ' stays open until SetCompleted has run. Other close reasons proceed.
             btnCancel_Click(Nothing, Nothing)
         End If
         MyBase.OnFormClosing(e)
