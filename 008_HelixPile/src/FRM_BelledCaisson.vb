@@ -23,12 +23,18 @@ Public Class FRM_BelledCaisson
                 ' to survive repaints.
                 BelledGraphics.define(PictureBox1, PictureBox1.BackColor, False, 0)
                 BelledGraphics.inputDrawdata(TXT_Ho.Text, TXT_H.Text, TXT_W.Text, TXT_Wo.Text, 0, 0, False, 0)
-                BelledGraphics.rendering(PictureBox1.CreateGraphics)
+                Using g As System.Drawing.Graphics = PictureBox1.CreateGraphics
+                    BelledGraphics.rendering(g)
+                End Using
             Else
-                BelledGraphics.DrawEmpty(PictureBox1, PictureBox1.CreateGraphics)
+                Using g As System.Drawing.Graphics = PictureBox1.CreateGraphics
+                    BelledGraphics.DrawEmpty(PictureBox1, g)
+                End Using
             End If
         Else
-            BelledGraphics.DrawEmpty(PictureBox1, PictureBox1.CreateGraphics)
+            Using g As System.Drawing.Graphics = PictureBox1.CreateGraphics
+                BelledGraphics.DrawEmpty(PictureBox1, g)
+            End Using
         End If
 
     End Sub
@@ -80,6 +86,7 @@ Public Class FRM_BelledCaisson
 
     Private Sub BTNOk_Click(sender As System.Object, e As System.EventArgs) Handles BTNOk.Click
 
+        If Not (IsNumeric(TXT_H.Text) And IsNumeric(TXT_Ho.Text) And IsNumeric(TXT_W.Text)) Then Exit Sub
         PileRef.BelledHeight = CDbl(TXT_H.Text)
         PileRef.BelledTbase = CDbl(TXT_Ho.Text)
         ' The shaft diameter is display-only and never written back.
