@@ -37,6 +37,7 @@ Public Class FRM_Bench
         nSectionCur = GetMyDSparent(DesignSections, nSectionCur)
 
         nWA = nW1
+        MySideL = IsLeft
         Update_BenchForm(MyN, 100, IsLeft, MyType, nW1)
         ' check current alpha
         Dim alpha As Double
@@ -57,6 +58,8 @@ Public Class FRM_Bench
         TXT_Pr2.Text = DesignSections(nSectionCur).Stages.Count - 1
         myYmax = DesignSections(nSectionCur).ProjectInfo.Top
         MyYmin = DesignSections(nSectionCur).ProjectInfo.Bottom
+        MyYmaxW = myYmax
+        MyYminW = MyYmin
         ' OK and Cancel only Hide the form, which ends ShowDialog. getvals decides whether
         ' anything is applied.
         ShowDialog()
@@ -147,7 +150,7 @@ Public Class FRM_Bench
         If (Not isNum) Then
             Throw New Exception("Enter a numeric value")
         End If
-        If (isNum AndAlso CLng(sender.Text) < 0) Then
+        If (isNum AndAlso CDbl(sender.Text) < 0) Then
             Throw New Exception("Enter a positive value")
         End If
     End Sub
@@ -342,9 +345,9 @@ Public Class FRM_Bench
         alpha = Math.Atan(myV / myH) * 180 / Math.PI
         If alpha > 70 Or alpha < -70 Then
             myV = alpha / Math.Abs(alpha) * Math.Tan(70 * Math.PI / 180)
-            ' H is reset to 1 and V is set to the clamped value divided by the old H.
+            ' H is reset to 1 and V is set to the clamped value.
             TXT_H.Text = 1
-            TXT_V.Text = myV / myH
+            TXT_V.Text = myV
         End If
     End Sub
     Private Sub TXT_V_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_V.Validating
