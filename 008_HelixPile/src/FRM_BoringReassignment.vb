@@ -288,6 +288,8 @@ Public Class FRM_BoringReassignment
                 End If
 
             ElseIf e.ColumnIndex = dgvResults.Columns("RecommendedMethod").Index Then
+                ' Color coding for method
+                ApplyMethodColorCoding(e.CellStyle, e.Value?.ToString())
                 ' Highlight if different from current method
                 Dim currentMethod = GetCurrentBoringMethod(result)
                 ' Compares display forms: an empty BestMethod becomes "Description", as it is
