@@ -333,7 +333,7 @@ Public Class FRM_Complete_Soil_Description
     Shared Function NameStartsFromRockForSoil(ByRef SoilName As String, ByRef SoilDescription As String) As Boolean
         If Not SoilName Is Nothing Then
             Dim StringArraysoilname = SoilName.ToLower.Split(" ")
-            If Not StringArraysoilname Is Nothing AndAlso StringArraysoilname.GetUpperBound(0) > 0 Then
+            If Not StringArraysoilname Is Nothing AndAlso StringArraysoilname.GetUpperBound(0) >= 0 Then
                 For i = 0 To StringArraysoilname.GetUpperBound(0)
                     ' Each space-separated token must equal a rock type exactly. "shale," with a
                     ' comma does not match, and the two-word "quartz diorite" can never equal a
@@ -344,7 +344,7 @@ Public Class FRM_Complete_Soil_Description
         End If
         If Not SoilDescription Is Nothing Then
             Dim StringArraysoilDescription = SoilDescription.ToLower.Split(" ")
-            If Not StringArraysoilDescription Is Nothing AndAlso StringArraysoilDescription.GetUpperBound(0) > 0 Then
+            If Not StringArraysoilDescription Is Nothing AndAlso StringArraysoilDescription.GetUpperBound(0) >= 0 Then
                 For i = 0 To StringArraysoilDescription.GetUpperBound(0)
                     If RockTypes.Contains(StringArraysoilDescription(i)) Then Return True
                 Next
