@@ -178,8 +178,8 @@ Partial Public Class FRM_ConcreteSectionsNew
                 ' For types 0 to 3, missing flange and web sizes get defaults: Tf = H/4, Bf =
                 ' 3·Tw, Tw = H/2. With H = 600 and Tw = 250, Tf becomes 150 and Bf becomes 750.
                 If MyC1(LST_ConcreteSections.SelectedIndex).Tf = 0 Then MyC1(LST_ConcreteSections.SelectedIndex).Tf = Math.Round(MyC1(LST_ConcreteSections.SelectedIndex).H / 4, 3)
-                If MyC1(LST_ConcreteSections.SelectedIndex).Bf = 0 Then MyC1(LST_ConcreteSections.SelectedIndex).Bf = Math.Round(MyC1(LST_ConcreteSections.SelectedIndex).Tw * 3, 3)
                 If MyC1(LST_ConcreteSections.SelectedIndex).Tw = 0 Then MyC1(LST_ConcreteSections.SelectedIndex).Tw = Math.Round(MyC1(LST_ConcreteSections.SelectedIndex).H / 2, 3)
+                If MyC1(LST_ConcreteSections.SelectedIndex).Bf = 0 Then MyC1(LST_ConcreteSections.SelectedIndex).Bf = Math.Round(MyC1(LST_ConcreteSections.SelectedIndex).Tw * 3, 3)
             Case ConcreteSectionType.SteelBeam
                 ' A steel-beam section keeps exactly one positioned beam. Its concrete height and
                 ' user rebars are switched off.
