@@ -12,9 +12,9 @@ Partial Public Class FRM_ConcreteSectionsNew
         ' Pressing one tool releases the other two and drops any partly placed bars.
         COMM_Current = 0
         If TOG_Add_Line.Pressed = True Then
-            COMM_Current = COMM_Draw_RebarLine
             Me.TOG_Add_Single.Pressed = False
             Me.TOG_Add_Circular.Pressed = False
+            COMM_Current = COMM_Draw_RebarLine
             tempBars = Nothing
         End If
     End Sub
@@ -22,9 +22,9 @@ Partial Public Class FRM_ConcreteSectionsNew
     Private Sub TOG_Add_Single_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TOG_Add_Single.PressedChanged
         COMM_Current = 0
         If TOG_Add_Single.Pressed = True Then
-            COMM_Current = COMM_Draw_RebarSingle
             Me.TOG_Add_Line.Pressed = False
             Me.TOG_Add_Circular.Pressed = False
+            COMM_Current = COMM_Draw_RebarSingle
             tempBars = Nothing
         End If
     End Sub
@@ -32,9 +32,9 @@ Partial Public Class FRM_ConcreteSectionsNew
     Private Sub TOG_Add_Circular_PressedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TOG_Add_Circular.PressedChanged
         COMM_Current = 0
         If TOG_Add_Circular.Pressed = True Then
-            COMM_Current = COMM_Draw_RebarCircle
             Me.TOG_Add_Line.Pressed = False
             Me.TOG_Add_Single.Pressed = False
+            COMM_Current = COMM_Draw_RebarCircle
             tempBars = Nothing
         End If
     End Sub
@@ -75,14 +75,20 @@ Partial Public Class FRM_ConcreteSectionsNew
         End Select
     End Sub
 
+    Private userRowBeingDeleted As Integer = -1
+
+    Private Sub DGV_User_RecordDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DGV_User.UserDeletingRow
+        userRowBeingDeleted = e.Row.Index
+    End Sub
+
     ''' <summary>
-    ''' This handles UserDeletedRow, so the grid row is already gone; the grid is then rebuilt from
-    ''' the model's layers.
+    ''' This handles UserDeletedRow, so the grid row is already gone; the layer removed is the
+    ''' row index recorded by UserDeletingRow, and the grid is then rebuilt from the model's layers.
     ''' </summary>
     Private Sub DGV_User_RowDeleted(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles DGV_User.UserDeletedRow
         On Error Resume Next
         Dim ID As Integer = LST_ConcreteSections.SelectedIndex
-        MyC1(ID).DeleteUserReinforcementLayer(DGV_User.CurrentRow.Index)
+        MyC1(ID).DeleteUserReinforcementLayer(userRowBeingDeleted)
         UpdateUserGrid(MyC1(ID), DGV_User)
         PIC_Draw1.Invalidate()
     End Sub
@@ -184,12 +190,13 @@ kr:
     End Sub
 
     Private Sub DGR_SteelBeams_RowDeleting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DGR_SteelBeams.UserDeletingRow
-        ' This handles UserDeletingRow, which runs before the grid drops the row, so CurrentRow is
-        ' still the row being deleted. SteelBMS must keep the same order as the grid rows.
+        ' This handles UserDeletingRow, which runs before the grid drops the row, once for each
+        ' row being deleted. SteelBMS must keep the same order as the grid rows.
         On Error Resume Next
         Dim I As Integer = LST_ConcreteSections.SelectedIndex
-        Dim R As Integer = DGR_SteelBeams.CurrentRow.Index
+        Dim R As Integer = e.Row.Index
         MyC1(I).SteelBMS.RemoveAt(R)
+        ResetDetailedSection(I)
 
         SCL = DetailSec(I).SetDrawScale(0, 0, PIC_Draw1.Height, PIC_Draw1.Width, LocalInfo)
         Me.Invalidate()
@@ -503,7 +510,7 @@ kr:
     Private Sub BTN_GEN_ENV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_GEN_ENV.Click
         Try
 
-            ' The old curves are cleared first, so any exception below, which is swallowed, leaves
+            ' The old curves are cleared first, so any exception below, which is reported, leaves
             ' the plot empty instead of showing a stale envelope.
             Me.CVP.clearCurves()
             Dim Detail As New ConcreteDetailedSection, MYCS As New ConcreteSection(0)
@@ -532,7 +539,7 @@ kr:
             CVP.addCurve(New GraphCurve("M-N", Color.Red, Detail.Menv, Detail.Nenv))
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
