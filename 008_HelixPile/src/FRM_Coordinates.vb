@@ -145,6 +145,8 @@ Public Class FRM_Coordinates
             Else
                 MyP1.X = CDbl(TXT_X.Text)
                 MyP1.Y = CDbl(TXT_Z.Text)
+                GetValues = False
+                Exit Sub
             End If
         End If
 
