@@ -98,9 +98,9 @@ Public Class FRM_CoordinatesUtm
                 ' exactly, in lowercase, once punctuation is removed.
                 For index = 1 To cleanedlines.Count - 1
                     If cleanedlines(index - 1) = "easting" Then
-                        Me.EASTING = CDbl(cleanedlines(index))
+                        Me.EASTING = Double.Parse(cleanedlines(index), Globalization.CultureInfo.InvariantCulture)
                     ElseIf cleanedlines(index - 1) = "northing" Then
-                        Me.NORTHING = CDbl(cleanedlines(index))
+                        Me.NORTHING = Double.Parse(cleanedlines(index), Globalization.CultureInfo.InvariantCulture)
                     ElseIf cleanedlines(index - 1) = "zone" Then
                         Me.UTM_ZONE = CInt(cleanedlines(index))
                     End If
