@@ -305,6 +305,10 @@ L2:
         Dim MyUnit As String
         If DGV.Rows.Count > 1 Then
             DGV.Rows.RemoveAt(i)
+            e.Cancel = True
+            GetDCPFromDG(BorTemp(Ci), DGV)
+            SortLayerData(BorTemp(Ci))
+            UpdateDCPgrid(BorTemp(Ci))
         Else
             ' The last remaining row cannot be deleted by the user.
             e.Cancel = True
@@ -465,6 +469,7 @@ L2:
     Private Sub BoringList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BoringList.SelectedIndexChanged
         Dim C As Int32
         C = BoringList.SelectedIndex
+        If BorTemp.Count = 0 Then Exit Sub
         ' A selection of -1 is treated as the first record.
         C = Math.Max(C, 0)
         UpdateDCP(BorTemp(C))
