@@ -151,7 +151,8 @@ Public Class FRM_DrawPlanNew
         currentContext = BufferedGraphicsManager.Current
         ' The whole frame is drawn into an off-screen buffer and shown with one Render call.
         ' Without this, every mouse move would flicker.
-        Dim myBuffer As BufferedGraphics = currentContext.Allocate(Me.CreateGraphics, Me.DisplayRectangle)
+        Dim formGraphics As Graphics = Me.CreateGraphics
+        Dim myBuffer As BufferedGraphics = currentContext.Allocate(formGraphics, Me.DisplayRectangle)
         Dim g As Graphics = myBuffer.Graphics
         g.Clear(Color.White)
         Dim ShowLoads As Boolean = ShowLoadsOnDrawing
@@ -189,6 +190,8 @@ Public Class FRM_DrawPlanNew
         ' Temporary items are drawn last so the previews sit on top of the plan.
         Call DrawTemporaryItems(g, DesignSections(nSectionCur), iStage, myG, MyXo, MyYo, 1.0R, 1.0R)
         myBuffer.Render()
+        myBuffer.Dispose()
+        formGraphics.Dispose()
     End Sub
     Private Sub TLB_Zoom_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         TrackCommand = 1
@@ -506,6 +509,7 @@ Public Class FRM_DrawPlanNew
             ' its own refresh.
             If DeepCommandManager.IsActive("PushDrawPileCap") Then
                 tempLineIsVisible = False
+                ClickIs = 0
                 Call Handle_Perimeter3DdrawCompleted(tempLINE, True, True)
                 Return
             End If
@@ -672,6 +676,9 @@ UPDATECOMMAND:
                                     IsCalculated = False
                                     Call ResetCalculatedDesignSection(DesignSections(nSectionCur), False)
                                 Case Else
+                                    Object_Dragging = False
+                                    PictureBox1.Visible = False
+                                    SEL_T = -1
                                     Exit Sub
                             End Select
                         End If
@@ -878,6 +885,7 @@ UPDATECOMMAND:
                 Next I
             End If
         Catch : End Try
+        MyPen.Dispose()
     End Function
     Public Function DrawSelectedPaths_DSplan(ByRef g As Graphics, ByRef MyColor As Color)
         Dim MyPen As New Pen(MyColor)
@@ -902,6 +910,7 @@ UPDATECOMMAND:
                 Next
             End If
         Catch : End Try
+        MyPen.Dispose()
     End Function
     Private Function DetectionString3D(ByRef valDETstr3D() As Int32, ByRef valDETwales3D() As Int32, ByRef valNode3d() As Int32, ByRef valAnch3D() As Int32, ByRef valDETwallperimeters3D() As Int32, ByRef valDetFootings As List(Of Integer)) As String
         If valNode3d IsNot Nothing Then
@@ -913,7 +922,7 @@ UPDATECOMMAND:
         If IsProjectPlan = False Then
             If valDetFootings.Count > 0 Then
                 For X As Integer = 0 To (valDetFootings.Count - 1)
-                    DetectionString3D &= "Pile cap: " & DesignSections(nSectionCur).Footings(X).Name
+                    DetectionString3D &= "Pile cap: " & DesignSections(nSectionCur).Footings(valDetFootings(X)).Name
                 Next
             End If
         End If
@@ -997,14 +1006,14 @@ UPDATECOMMAND:
 
     End Sub
     Private Sub Handle_Perimeter3DdrawCompleted(ByRef s As SurfaceLine, Optional AskWhatIsNext As Boolean = True, Optional OptRemoveLastPT As Boolean = False)
+        ' With Enter, the last point is the one still following the cursor and was never
+        ' clicked. It is dropped before the outline is edited or used.
+        If OptRemoveLastPT Then
+            Dim U = tempLINE.PT.GetUpperBound(0)
+            ReDim Preserve tempLINE.PT(U - 1)
+        End If
         If MsgBox("Would you like to edit the points in this perimeter?", MsgBoxStyle.YesNo, MyProgName & ": What's next?") = MsgBoxResult.Yes Then
 
-            ' With Enter, the last point is the one still following the cursor and was never
-            ' clicked. It is dropped only on this edit path.
-            If OptRemoveLastPT Then
-                Dim U = tempLINE.PT.GetUpperBound(0)
-                ReDim Preserve tempLINE.PT(U - 1)
-            End If
             Dim FRME As New FRM_EditSurfaceLine(tempLINE)
         End If
 
