@@ -67,7 +67,7 @@ Public Class FRM_DuctileIronPiles
                     ' it differs from the project's.
                     If T <> MyI.UnitSystem Then
                         Dim FF As UnitConversion
-                        FF = DetermineUnitConvertor(2, MyI.UnitSystem)
+                        FF = DetermineUnitConvertor(T, MyI.UnitSystem)
                         Do1 *= FF.D
                         T1 *= FF.D
                         fy *= FF.fc
