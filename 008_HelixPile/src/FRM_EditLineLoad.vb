@@ -40,7 +40,7 @@ Public Class FRM_EditLineLoad
 
         RB_PrestALL.Text += ": " & MyStage
         Dim myWallnumber As Integer = DesignSections(nSectionCur1).LineLoads(MyCurrentLP).WallIndex
-        ' Range limits are set only for loads not on a wall. For wall loads TXT_X stays disabled,
+        ' X range limits are set only for loads not on a wall. For wall loads TXT_X stays disabled,
         ' so its range check is skipped.
         If Me.MyLD.IsOnWall = False Then
             MyXmin = DesignSections(nSectionCur).GlobalXY.Xmin
@@ -63,11 +63,14 @@ Public Class FRM_EditLineLoad
         If Me.MyLD.IsOnWall = False Then
             MyZmin = DesignSections(nSectionCur).ProjectInfo.Bottom
             MyZmax = DesignSections(nSectionCur).ProjectInfo.Top
+        Else
+            MyZmin = DesignSections(nSectionCur).ProjectInfo.Bottom
+            MyZmax = DesignSections(nSectionCur).ProjectInfo.Top
         End If
 
         If MyLD.IsSurface Then
             'SURFACE LOAD--------------------
-            Me.TXT_X.Enabled = True
+            Me.TXT_X.Enabled = Not Me.MyLD.IsOnWall
             Me.TXT_Z.Enabled = False
 
         End If
@@ -96,15 +99,14 @@ Public Class FRM_EditLineLoad
     End Sub
 
     ''' <summary>
-    ''' CLng rounds before the sign test. "-0.4" becomes 0 and passes, while "-0.6" becomes -1 and
-    ''' fails. Zero is accepted.
+    ''' Any value below zero, such as "-0.4", fails. Zero is accepted.
     ''' </summary>
     Private Sub ValidatePositiveNumber(sender As Object)
         If sender.Text.Length = 0 Then Throw New Exception("This is a required field")
         Dim valid As Boolean = IsNumeric(sender.Text)
         If valid = False Then Throw New Exception("Enter a numeric value")
         If valid = True Then
-            If CLng(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
+            If CDbl(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
         End If
     End Sub
     ''' <summary>
