@@ -143,6 +143,8 @@ Public Class FRM_EditSurfaceLine
         GRB_Properties.Visible = False
         GRB_Parameters.Visible = False
 
+        SurTemp = New SurfaceLine
+        SurTemp.Copy(SLINE, SurTemp)
         Call Update_GRID(SLINE)
 
         Me.ShowDialog()
@@ -194,7 +196,7 @@ Public Class FRM_EditSurfaceLine
     ''' entry, headed Stage0, Stage1 and so on.
     ''' </summary>
     Private Sub Update_GRIDPROP(ByRef PS As SurfaceLine)
-        Dim VAL() As String
+        Dim VAL(DGV_P.Columns.Count - 1) As String
         If PS.ParametersUsed = 0 Then
             Me.DGV_P.Columns.RemoveAt(2)
             Me.DGV_P.Columns.RemoveAt(1)
@@ -267,8 +269,9 @@ Public Class FRM_EditSurfaceLine
 
 
         Dim i, j As Int32
-        i = DGR_L.CurrentCell.RowIndex
+        i = e.Row.Index
         j = DGR_L.Rows.Count - 1
+        If DGR_L.Rows(j).IsNewRow = True Then j = j - 1
 
         If i = 0 Then
             MsgBox("First row can not be deleted", vbOKOnly, "DEEP: Row can not be deleted")
@@ -311,7 +314,7 @@ Public Class FRM_EditSurfaceLine
         jr = DGR_L.CurrentCell.RowIndex
         i = DGR_L.Rows.Count - 1
         Try
-            j = CDbl(DGR_L.Item(jc, jr).Value)
+            If e.FormattedValue IsNot Nothing AndAlso e.FormattedValue.ToString <> "" Then j = CDbl(e.FormattedValue)
         Catch ex As Exception
             MsgBox(ex.ToString, vbOKOnly, "DEEP: Value not acceptable")
             e.Cancel = True
@@ -346,6 +349,7 @@ Public Class FRM_EditSurfaceLine
     Private Sub BTN_MoveUp_Click(sender As Object, e As System.EventArgs) Handles BTN_MoveUp.Click
         Try
             Dim DY As Double = TXT_MoveUp.Text
+            Call GetGrid(SurTemp.PT)
             SurTemp.Move(0, DY)
             Call Update_GRID(SurTemp)
         Catch ex As Exception
@@ -358,6 +362,7 @@ Public Class FRM_EditSurfaceLine
             ' The amount is negated, so entering 1 lowers every Z by 1 and a negative entry raises
             ' them.
             Dim DY As Double = TXT_MoveDown.Text
+            Call GetGrid(SurTemp.PT)
             SurTemp.Move(0, -DY)
             Call Update_GRID(SurTemp)
         Catch ex As Exception
@@ -373,6 +378,7 @@ Public Class FRM_EditSurfaceLine
         Try
             Dim X, Y As Double
             Dim U As Int32 = DGR_L.CurrentRow.Index
+            Call GetGrid(SurTemp.PT)
             If U >= 1 And SurTemp.PT.GetUpperBound(0) > 1 Then
                 X = 0.5 * (SurTemp.PT(U - 1).X + SurTemp.PT(U).X)
                 Y = 0.5 * (SurTemp.PT(U - 1).Y + SurTemp.PT(U).Y)
