@@ -308,8 +308,8 @@ Public MustInherit Class baseclassDrawingUI
         ' Centers the extent on the looser axis. For example, an 800x600 window and a 100x50
         ' extent give scale 8, tempx 0, tempy 12.5, dx 0 and dy 500, leaving 100 px above and
         ' below.
-        tempx = ((w_width + padding) / draw_transform.scale - ww) / 2
-        tempy = ((w_height + padding) / draw_transform.scale - hh) / 2
+        tempx = (w_width / draw_transform.scale - ww) / 2
+        tempy = (w_height / draw_transform.scale - hh) / 2
         draw_transform.dx = -(extend.X - tempx) * draw_transform.scale
         draw_transform.dy = (extend.Y - tempy) * draw_transform.scale + w_height
 
