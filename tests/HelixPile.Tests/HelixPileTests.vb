@@ -277,6 +277,17 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub CptEc7TipResistanceOfConcreteDisplacementPiles()
+        ' CPT tip resistance, EC7 method (pile settlement, method 3): 0.5 alphaP Bcoeff Nc ((qCI + qCII) / 2 + qCIII),
+        ' capped at 15000. Concrete displacement piles, square or circular: alphaP 0.8 halved to 0.4.
+        ' Lb/D 1 gives Nc 1 and no base height Bcoeff 1: 0.5 * 0.4 * (10000 + 8000) = 3600.
+        Dim m As New MOD_CPT_EC7_Methods.CPT_EC7_Method
+        Dim si As New ProjectInformation : si.UnitSystem = 2
+        Assert.Equal(3600.0, m.Return_qUlt(PileType.DISPLACEMENT_CONC_CIRCULAR, 0, 10000, 10000, 8000, si, 0.5, 1, 0, 0.5, 0.5), 6)
+        Assert.Equal(3600.0, m.Return_qUlt(PileType.DISPLACEMENT_CONC_SQUARE, 0, 10000, 10000, 8000, si, 0.5, 1, 0, 0.5, 0.5), 6)
+    End Sub
+
+    <Fact>
     Public Sub SoftClayPyCurveUltimateResistanceFollowsMatlock()
         ' Lateral p-y (PyPile's ClayMatlock layer): pu = min(9 cu D, cu D (3 + g'z/cu + s/cu + J z/D)).
         ' cu 20, g 18, J 0.5, D 0.5, layer from 0: at 2 below the top 10 * (3 + 1.8 + 0 + 2) = 68 < 90.
