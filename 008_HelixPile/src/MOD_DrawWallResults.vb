@@ -1039,7 +1039,7 @@ Module MOD_DrawWallResults
                                     End If
 
 
-                                    If (MyDrawMyResults(39)) Then
+                                    If (MyDrawMyResults(39)) AndAlso Wres(Yi).TotalApparentEnv IsNot Nothing Then
                                         minMinN = Wres(Yi).TotalApparentEnv(MyN).PressI(i)
                                         maxx = Wres(Yi).TotalApparentEnv(MyN).PressJ(i)
 
