@@ -83,12 +83,14 @@ Namespace CalnotoCad
 
         End Function
         Friend Overrides Sub move(dx As Double, dy As Double, dz As Double)
+            boundBox = Nothing
             insertP.x += dx
             insertP.y += dy
             insertP.z += dz
         End Sub
 
         Friend Overrides Sub rotateDeg(angleDeg As Double)
+            boundBox = Nothing
             insertP.rotateDeg(angleDeg)
             rotation -= angleDeg
         End Sub
