@@ -311,6 +311,17 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub MatlockCyclicShallowResidualGrowsWithDepth()
+        ' Cyclic clay above the transition depth Xr = 6 cu D / (g' D + cu J) = 60 / 19 = 3.158:
+        ' the residual at 15 y50 is 0.72 pu z / Xr, at 2 below 0.72 * 68 * 2 / 3.158 = 31.01.
+        Dim clay As New ClayMatlock
+        clay.inputClayMatlock(-100, 0, -20, 20, 0, 18, 0.5, 0.01, True)
+        Dim p() As Object = Nothing, y() As Object = Nothing
+        clay.MaterialRecorderDeepFEM(p, y, 0, -2, 0.5, 1, 0)
+        Assert.Equal(31.008, CDbl(p(15)), 2)
+    End Sub
+
+    <Fact>
     Public Sub PlateSettlementFollowsElasticCircularFooting()
         ' Plate load-settlement (SetPYresponse_Plate): s = (pi/4) (q/E) D (1 - v^2) 0.85.
         ' q 200, E 5000, D 0.5, v 0.5: 0.785398 * 0.04 * 0.5 * 0.75 * 0.85 = 0.0100138.
