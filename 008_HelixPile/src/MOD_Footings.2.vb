@@ -354,8 +354,8 @@ Partial Module MOD_Footings
             rr2 = Math.Sqrt(rr1 ^ 2 + z1 ^ 2)
             ZZ = Math.Sqrt(rr1 ^ 2 + z2 ^ 2)
 
-            ' The prefactor divides by 1 - 2*v, so v must stay below 0.5.
-            BigSigxx = -Py / (8 * PI * (1 - 2 * v)) * _
+            ' The prefactor divides by 1 - v, so v must stay below 1.
+            BigSigxx = -Py / (8 * PI * (1 - v)) * _
                                                     ((1 - 2 * v) * (z1 - Radz) / ZZ ^ 3 - _
                                                     3 * Radx ^ 2 * (z1 - Radz) / ZZ ^ 5 + _
                                                     (1 + 2 * v) * (3 * (z1 - Radz) - 4 * v * (z1 + Radz)) / rr2 ^ 3 - _
@@ -364,7 +364,7 @@ Partial Module MOD_Footings
                                                     4 * (1 - v) * (1 - 2 * v) / (rr2 * (rr2 + z1 + Radz)) * _
                                                     (1 - Radx ^ 2 / (rr2 * (rr2 + z1 + Radz)) - Radx ^ 2 / rr2 ^ 2))
 
-            BigSigyy = -Py / (8 * PI * (1 - 2 * v)) * _
+            BigSigyy = -Py / (8 * PI * (1 - v)) * _
                                                     ((1 - 2 * v) * (z1 - Radz) / ZZ ^ 3 - _
                                                     3 * Rady ^ 2 * (z1 - Radz) / ZZ ^ 5 + _
                                                     (1 + 2 * v) * (3 * (z1 - Radz) - 4 * v * (z1 + Radz)) / rr2 ^ 3 - _
