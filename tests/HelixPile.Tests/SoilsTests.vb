@@ -84,6 +84,28 @@ Public Class SoilsTests
     End Sub
 
     <Fact>
+    Public Sub EstimatorChartsHoldDRAndPIToTheirRange()
+        ' Bolton's DR box and the PI box of the FRcv-from-PI chart take 0 to 100; 150 is refused.
+        HelixPileTests.NewProject()
+        Dim sd As New SoilData(0, 1, False)
+        Dim refused As New List(Of Boolean)
+        HelixPileTests.WithDialogs(Sub()
+                                       HelixPileTests.ClickOn(sd.MN_FRpeak_Bolton)
+                                       HelixPileTests.ClickOn(sd.CNTM_FrCV_Clay1)
+                                   End Sub,
+                                   Sub(f)
+                                       If TypeOf f Is ESTform_FpeakFromDR_Bolton Then
+                                           refused.Add(Not HelixPileTests.TypeInto(DirectCast(f, ESTform_FpeakFromDR_Bolton).TXT_DR, "150"))
+                                       Else
+                                           refused.Add(Not HelixPileTests.TypeInto(DirectCast(f, ESTform_FRcv_from_PI).TXT_PI, "150"))
+                                       End If
+                                       HelixPileTests.Press(f, "BTN_EXIT")
+                                   End Sub)
+        Assert.Equal({True, True}, refused)
+        sd.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub PresetsSetTheValueTheirTextGivesInProjectUnits()
         ' US project: permeability in ft/day (0.1 cm/sec = 86.4 m/day = 283.46 ft/day), Kx = 3 Kz,
         ' subgrade modulus in pci, Pref 1 atm = 101.325 kPa = 2.1153 ksf, exponent m, Poisson ratio.
