@@ -1262,6 +1262,10 @@ Class PileGroupFEM
         'this is a somewhat complicated function concerning a renumbering of the node list at the current project, followed by the assignment of colors, using the global node lists .
         Dim index(soilNodes(soilNodes.Count - 1).id) As Integer
         Dim matmaterials As Integer
+        colorenabler = False
+        colorR.Clear()
+        colorG.Clear()
+        colorB.Clear()
         ' first put the nodes 
         For i As Integer = 0 To NODES.Count - 1
             index(soilNodes(i).id) = i
