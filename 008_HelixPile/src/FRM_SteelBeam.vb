@@ -337,9 +337,7 @@ Public Class FRM_SteelBeam
     End Function
 
     ''' <summary>
-    ''' Rejects empty, non-numeric and negative text. Zero passes. Because CLng rounds, values above
-    ''' -0.5, such as -0.4, also pass, and values beyond the Long range raise an overflow that
-    ''' callers show as the error.
+    ''' Rejects empty, non-numeric and negative text, such as -0.4. Zero passes.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         Dim value As Boolean
@@ -351,7 +349,7 @@ Public Class FRM_SteelBeam
                 Throw New Exception("Enter a numeric value")
             Else
                 If value = True Then
-                    If CLng(sender.Text) < 0 Then
+                    If CDbl(sender.Text) < 0 Then
                         Throw New Exception("Enter a positive value")
                     End If
                 End If
