@@ -111,7 +111,7 @@ Public Class FRM_EditSurfaceLoad
     End Sub
 
     ''' <summary>
-    ''' Empty or non-numeric text throws. CLng rounds before the sign test, and zero is accepted.
+    ''' Empty, non-numeric or negative text throws, and zero is accepted.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         If sender.Text.Length = 0 Then
@@ -123,7 +123,7 @@ Public Class FRM_EditSurfaceLoad
             Throw New Exception("Enter a numeric value")
         End If
         If IsNumber Then
-            If CLng(sender.Text) < 0 Then
+            If CDbl(sender.Text) < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
         End If
