@@ -239,8 +239,8 @@ Public Class FRM_LEVEL
         If Not bNumeric Then
             Throw New System.Exception("Enter a numeric value")
         End If
-        ' Negative whole numbers are rejected. Zero is allowed.
-        If (bNumeric AndAlso CLng(sender.Text) < 0) Then
+        ' Negative numbers are rejected. Zero is allowed.
+        If (bNumeric AndAlso CDbl(sender.Text) < 0) Then
             Throw New System.Exception("Enter a positive value")
         End If
     End Sub
