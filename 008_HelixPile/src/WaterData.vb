@@ -64,9 +64,8 @@ Public Class WaterData
             Throw New Exception("Enter a numeric value")
         End If
 
-        ' CLng rounds before the sign test, so an entry such as "-0.4" becomes 0 and passes. Zero
-        ' is accepted.
-        If IsNumber AndAlso CLng(sender.Text) < 0 Then
+        ' Any value below zero, such as "-0.4", is rejected. Zero is accepted.
+        If IsNumber AndAlso CDbl(sender.Text) < 0 Then
             Throw New Exception("Enter a positive value")
         End If
     End Sub
