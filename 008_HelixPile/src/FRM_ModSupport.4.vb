@@ -325,9 +325,8 @@ Partial Public Class FRM_ModSupport
     End Sub
 
     ''' <summary>
-    ''' Blank and non-numeric text are rejected. The sign test uses CLng, which rounds first, so
-    ''' "-0.4" becomes 0 and passes. Zero is accepted, and a value beyond the Long range throws
-    ''' OverflowException, whose message the caller shows.
+    ''' Blank and non-numeric text are rejected, and so is any value below zero, such as "-0.4".
+    ''' Zero is accepted.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         If sender.Text.Length = 0 Then _
@@ -337,7 +336,7 @@ Partial Public Class FRM_ModSupport
             Throw New Exception("Enter a numeric value")
 
         If IsNum = True Then
-            If CLng(sender.Text) < 0 Then _
+            If CDbl(sender.Text) < 0 Then _
                 Throw New Exception("Enter a positive value")
         End If
     End Sub
