@@ -354,8 +354,7 @@ Public Class FRM_Geotextiles
     End Sub
 
     ''' <summary>
-    ''' Rejects empty or non-numeric text. The sign test runs on CLng, which rounds first, so "-0.4"
-    ''' becomes 0 and is accepted, while "-0.6" becomes -1 and is rejected. Zero passes.
+    ''' Rejects empty or non-numeric text, and any value below zero, such as "-0.4". Zero passes.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
 
@@ -364,7 +363,7 @@ Public Class FRM_Geotextiles
 
         If Not MyBoole Then Throw New Exception("Enter a numeric value")
 
-        If MyBoole = True Then If CLng(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
+        If MyBoole = True Then If CDbl(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
 
     End Sub
 
