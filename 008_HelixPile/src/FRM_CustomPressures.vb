@@ -127,7 +127,7 @@ Public Class FRM_CustomPressures
             Throw New Exception("Enter a numeric value")
         End If
         If valid Then
-            If CLng(sender.Text) < 0 Then
+            If CDbl(sender.Text) < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
         End If
