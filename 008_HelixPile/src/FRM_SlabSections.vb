@@ -320,7 +320,7 @@ Public Class FRM_SlabSections
         End If
 
         If bNumeric Then
-            If CLng(sender.Text) < 0 Then
+            If CDbl(sender.Text) < 0 Then
                 Throw New System.Exception("Enter a positive value")
             End If
         End If
