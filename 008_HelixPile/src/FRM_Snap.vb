@@ -51,7 +51,7 @@ Public Class FRM_Snap
             Throw New Exception("Enter a numeric value")
         End If
         If isItNumber AndAlso _
-            CLng(sender.Text) < 0 Then
+            CDbl(sender.Text) < 0 Then
             Throw New Exception("Enter a positive value")
         End If
 
