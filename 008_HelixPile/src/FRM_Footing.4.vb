@@ -21,7 +21,7 @@ Partial Friend Class FRM_Footing
         Dim Res1 As Boolean = IsNumeric(CStr(sender.Text))
         If Not Res1 Then Throw New Exception("Enter a numeric value")
         If Res1 Then
-            If CLng(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
+            If CDbl(sender.Text) < 0 Then Throw New Exception("Enter a positive value")
         End If
     End Sub
     ''' <summary>
