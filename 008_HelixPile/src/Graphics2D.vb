@@ -27,7 +27,9 @@ Public Class Graphics2D
         If PredefinedBuff = True Then
             myBuffer = PredefinedBuffer
         Else
-            myBuffer = currentContext.Allocate(illustrationObject.CreateGraphics, illustrationObject.DisplayRectangle)
+            Using targetGraphics As Graphics = illustrationObject.CreateGraphics
+                myBuffer = currentContext.Allocate(targetGraphics, illustrationObject.DisplayRectangle)
+            End Using
         End If
 
         width = illustrationObject.width
