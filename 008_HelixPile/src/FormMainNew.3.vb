@@ -95,7 +95,8 @@ Partial Public Class FormMainNew
         currentContext = BufferedGraphicsManager.Current
         ' Each draw goes into an off-screen buffer over the display rectangle, and Render below
         ' copies it to the control in one step, so partial drawing is never shown.
-        myBuffer = currentContext.Allocate(Me.CreateGraphics(), Me.DisplayRectangle)
+        Dim formGraphics As Graphics = Me.CreateGraphics()
+        myBuffer = currentContext.Allocate(formGraphics, Me.DisplayRectangle)
         Dim g As Graphics
 
         g = myBuffer.Graphics
@@ -155,6 +156,8 @@ L0:
 
 
         myBuffer.Render()
+        myBuffer.Dispose()
+        formGraphics.Dispose()
 
     End Sub
 
