@@ -140,6 +140,30 @@ Public Class PropertiesTests
     End Sub
 
     <Fact>
+    Public Sub DcpPointDeletedWithTheDeleteKeyGoesAlone()
+        ' DCP records: a point deleted with the Delete key goes, and the points around it stay.
+        Dim frm = Window()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_DCP")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Add")
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
+                TypeCell(g, 0, 0, "1") : TypeCell(g, 0, 1, "3")
+                TypeCell(g, 1, 0, "2") : TypeCell(g, 1, 1, "5")
+                TypeCell(g, 2, 0, "3") : TypeCell(g, 2, 1, "7")
+                ' The Delete key's steps as Windows Forms takes them (Mono's grid raises neither
+                ' user event there): the row at that index goes unless the handler cancels.
+                Dim row = g.Rows(1), deleting As New DataGridViewRowCancelEventArgs(row)
+                HelixPileTests.Raise(g, "UserDeletingRow", deleting)
+                If Not deleting.Cancel Then
+                    g.Rows.RemoveAt(1)
+                    HelixPileTests.Raise(g, "UserDeletedRow", New DataGridViewRowEventArgs(row))
+                End If
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal({1.0, 3.0}, Project3D.DCP_Records(0).DP.Select(Function(p) CDbl(p.Z)))
+    End Sub
+
+    <Fact>
     Public Sub MaterialsFromTheLibrariesAreKeptAndThePickedConcreteIsUsed()
         Dim frm = Window()
         Dim nSteel = Project3D.Steel.Length, nConc = Project3D.Concrete.Length
