@@ -137,6 +137,30 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub SurfaceLineMoveKeepsAPointTypedBeforeIt()
+        ' The custom water surface's editor: a Z typed in the grid, then "Move Z." by 1 moves
+        ' every point, the typed one included.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.Stages(0).Water.UseCustomSurface = True
+        ReDim ds.Stages(0).Water.CustomSurface.PT(2)
+        For i = 0 To 2
+            ds.Stages(0).Water.CustomSurface.PT(i).X = -20 + 10 * i
+            ds.Stages(0).Water.CustomSurface.PT(i).Y = -5
+        Next
+        HelixPileTests.WithDialogs(Sub()
+                                       Dim e As New FRM_EditSurfaceLine(ds.Stages(0).Water.CustomSurface, ds, 0, 0)
+                                   End Sub,
+                                   Sub(f)
+                                       CType(HelixPileTests.Ctl(f, "DGR_L"), DataGridView)(1, 1).Value = "-3"
+                                       CType(HelixPileTests.Ctl(f, "TXT_MoveUp"), Control).Text = "1"
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTN_MoveUp"))
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.Equal({-4.0, -2.0, -4.0}, ds.Stages(0).Water.CustomSurface.PT.Select(Function(p) p.Y))
+    End Sub
+
+    <Fact>
     Public Sub DeletingATorqueProfileMovesTheSectionsLinkToIt()
         ' "Torque Factor Profile" editor: with the first profile deleted, OK keeps the section on
         ' the profile it had picked (the second, now the first).
