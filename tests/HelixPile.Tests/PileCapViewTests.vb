@@ -113,6 +113,23 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub SlopeMenuTakesAWallElevationWithinTheSection()
+        ' Section view, "Left slope": a wall elevation typed in, halfway between the section's
+        ' bottom and top, is taken when the box is left.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim view = frm.tabFormHash.Values.First()
+        Dim info = Project3D.DesignSections(0).ProjectInfo
+        Dim taken As Boolean
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(view, "MNU_LeftSlope")),
+                                   Sub(f)
+                                       taken = HelixPileTests.TypeInto(CType(HelixPileTests.Ctl(f, "TXT_Elwall"), Control), CStr((info.Top + info.Bottom) / 2))
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTNCancel"))
+                                   End Sub)
+        Assert.NotEqual(0.0, (info.Top + info.Bottom) / 2)
+        Assert.True(taken)
+    End Sub
+
+    <Fact>
     Public Sub SeismicOptionsButtonEditsTheStageSeismicSettings()
         Dim frm = HelixPileTests.MainWindow()
         Dim st = Project3D.DesignSections(0).Stages(0)
