@@ -100,8 +100,9 @@ Class PileGroupFEM
         Dim xpath As Double()
         Dim ypath As Double()
         Ftemp.GeneratePathPTS(xpath, ypath, True, False)
+        XCmin = xpath(0) : XCmax = xpath(0) : YCmin = ypath(0) : YCmax = ypath(0)
         For i = 0 To xpath.GetUpperBound(0)
-            ' The accumulators start at 0, so the footprint box always includes the origin.
+            ' The accumulators start at the first point, so the footprint box covers only the outline.
             XCmin = Math.Min(XCmin, xpath(i))
             YCmin = Math.Min(YCmin, ypath(i))
             XCmax = Math.Max(XCmax, xpath(i))
