@@ -540,11 +540,11 @@ Class Pier
                 Dim py() As Double
                 .GeneratePathPTS(px, py, True, False)
 
-                Dim xm, ym, xM1, yM1 As Double
+                Dim xm As Double = px(0), ym As Double = py(0), xM1 As Double = px(0), yM1 As Double = py(0)
                 For jk = 0 To px.GetUpperBound(0)
 
-                    ' The extents start at zero, so the bounds always include the origin of the
-                    ' path points.
+                    ' The extents start at the first path point, so the bounds cover only the
+                    ' outline.
                     xm = Math.Min(xm, px(jk))
                     ym = Math.Min(ym, py(jk))
                     xM1 = Math.Max(xM1, px(jk))
@@ -555,8 +555,8 @@ Class Pier
                 Dim B As Double = Math.Max(Math.Abs(xm - xM1), Math.Abs(ym - yM1)) 'maximum projection on the longitudinal axis
                 Dim b1 As Boolean = (SlabDeformedMeshIsVisible And MOD_3D_Project.DesignSections(currentDS).IsCalculated)
                 Dim dscale As Double
-                ' dscale stays 0 when the deformed mesh is hidden.
-                If SlabDeformedMeshIsVisible Then dscale = 0.1 * B * .CapMeshResults.Item(currentstg).getDeformScale()
+                ' dscale stays 0 when the deformed mesh is hidden or the stage has no cap mesh results.
+                If SlabDeformedMeshIsVisible AndAlso .CapMeshResults.Count > currentstg Then dscale = 0.1 * B * .CapMeshResults.Item(currentstg).getDeformScale()
                 .updateloadgraphics(currentstg, B * 0.1)
                 .updateSlabGraphics(currentDS, currentstg, B, xm, xM1, ym, yM1, dscale)
                 .updatepilegraphics(currentstg, b1, dscale)
