@@ -256,6 +256,27 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub ThreeDViewOfAnUncalculatedCapOpensWithTheDeformedMeshOn()
+        ' View > Deformed mesh on, then the pile cap's 3D button: a cap whose section is not yet
+        ' calculated has no cap mesh results, and its 3D view opens all the same.
+        Dim frm = HelixPileTests.MainWindow()
+        frm.CopyGraphics3DfontAndCreateDir()
+        MakeHelical(10)
+        Dim ds = Project3D.DesignSections(0)
+        Dim cap = ds.PileCapWizard(0, 5, 20, 20, 0, 2, 2, 0, 3, 0, 0, True, 40, 0, 0, 0, False)
+        ds.Footings.Clear() : ds.Footings.Add(cap) : ds.DaldaDexanalysisMode = 1
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_DeformedMesh"))
+        Try
+            Assert.True(ModMain.SlabDeformedMeshIsVisible)
+            HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PileCap3D"))
+        Finally
+            HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_DeformedMesh"))
+        End Try
+        Dim tab = frm.TabControlDesignSection.TabPages.Cast(Of TabPage).Single(Function(t) t.Text = "3D view")
+        Assert.IsType(Of FRM_3DVIEW)(tab.Controls(0))
+    End Sub
+
+    <Fact>
     Public Sub ThreeDViewOpensWithTheRendererNotice()
         ' The start copies the 3D font and colour bar to the working folder, which the view reads.
         Dim frm = HelixPileTests.MainWindow()
