@@ -227,21 +227,27 @@ Public Class FEplaneContractionSoil3D
         ElseIf xp.GetUpperBound(0) = 2 Then 'simple triangle 
             meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, xp(0), yp(0), zp(0)), New surfacePoint(0, xp(1), yp(1), zp(1)), New surfacePoint(0, xp(2), yp(2), zp(2))))
         Else
-            Dim TriangleMesh As New Gmsh3D
-            TriangleMesh.addplanarSurfaceMultiPoints(xp, yp, zp)
-            ' The geometry and mesh files go through the shared GMSH3Ddirectory, so runs that
-            ' use the same directory overwrite each other's files.
-            TriangleMesh.outMesh2Dsurfaces(ModMain.GMSH3Ddirectory & "\MeshInput.geo")
-            TriangleMesh.meshorder = 1
-            TriangleMesh.rungmsh3D(ModMain.GMSH3Ddirectory)
-            TriangleMesh.ReadMesh(ModMain.GMSH3Ddirectory)
-            For i = 0 To TriangleMesh.TriangleLinearElements.Count - 1
-                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N1.x, TriangleMesh.TriangleLinearElements(i).N1.y, TriangleMesh.TriangleLinearElements(i).N1.z),
-                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N2.x, TriangleMesh.TriangleLinearElements(i).N2.y, TriangleMesh.TriangleLinearElements(i).N2.z),
-                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N3.x, TriangleMesh.TriangleLinearElements(i).N3.y, TriangleMesh.TriangleLinearElements(i).N3.z)))
-            Next
+            AddGmshTriangles(xp, yp, zp, meshTriangles)
         End If
 
+    End Sub
+    ''' <summary>
+    ''' Triangulates the outline with Gmsh and adds the triangles to meshTriangles.
+    ''' </summary>
+    Friend Shared Sub AddGmshTriangles(xp() As Double, yp() As Double, zp() As Double, meshTriangles As List(Of surfaceTriangle))
+        Dim TriangleMesh As New Gmsh3D
+        TriangleMesh.addplanarSurfaceMultiPoints(xp, yp, zp)
+        ' The geometry and mesh files go through the shared GMSH3Ddirectory, so runs that
+        ' use the same directory overwrite each other's files.
+        TriangleMesh.outMesh2Dsurfaces(ModMain.GMSH3Ddirectory & "\MeshInput.geo")
+        TriangleMesh.meshorder = 1
+        TriangleMesh.rungmsh3D(ModMain.GMSH3Ddirectory)
+        TriangleMesh.ReadMesh(ModMain.GMSH3Ddirectory)
+        For i = 0 To TriangleMesh.TriangleLinearElements.Count - 1
+            meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N1.x, TriangleMesh.TriangleLinearElements(i).N1.y, TriangleMesh.TriangleLinearElements(i).N1.z),
+                                                  New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N2.x, TriangleMesh.TriangleLinearElements(i).N2.y, TriangleMesh.TriangleLinearElements(i).N2.z),
+                                                  New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N3.x, TriangleMesh.TriangleLinearElements(i).N3.y, TriangleMesh.TriangleLinearElements(i).N3.z)))
+        Next
     End Sub
     Friend Sub addMesh(ByRef mesh3d As Gmsh3D)
 
@@ -390,17 +396,7 @@ Public Class FEplaneloadSoil3D
             ' With five or more points the outline is triangulated by Gmsh below.
             meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, xp(0), yp(0), zp(0)), New surfacePoint(0, xp(1), yp(1), zp(1)), New surfacePoint(0, xp(2), yp(2), zp(2))))
         Else
-            Dim TriangleMesh As New Gmsh3D
-            TriangleMesh.addplanarSurfaceMultiPoints(xp, yp, zp)
-            TriangleMesh.outMesh2Dsurfaces(ModMain.GMSH3Ddirectory & "\MeshInput.geo")
-            TriangleMesh.meshorder = 1
-            TriangleMesh.rungmsh3D(ModMain.GMSH3Ddirectory)
-            TriangleMesh.ReadMesh(ModMain.GMSH3Ddirectory)
-            For i = 0 To TriangleMesh.TriangleLinearElements.Count - 1
-                meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N1.x, TriangleMesh.TriangleLinearElements(i).N1.y, TriangleMesh.TriangleLinearElements(i).N1.z),
-                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N2.x, TriangleMesh.TriangleLinearElements(i).N2.y, TriangleMesh.TriangleLinearElements(i).N2.z),
-                                                      New surfacePoint(0, TriangleMesh.TriangleLinearElements(i).N3.x, TriangleMesh.TriangleLinearElements(i).N3.y, TriangleMesh.TriangleLinearElements(i).N3.z)))
-            Next
+            FEplaneContractionSoil3D.AddGmshTriangles(xp, yp, zp, meshTriangles)
         End If
     End Sub
 

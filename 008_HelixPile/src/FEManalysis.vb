@@ -76,18 +76,7 @@ Public Class FEManalysis
                 Me.elementlist.Add(Beam)
             Else
                 ' Release on J only: the same member laid from J to I, released at its first end.
-                Dim NewNode As New FemNode
-                NewNode.x = nodelist(nodej - 1).x
-                NewNode.y = nodelist(nodej - 1).y
-                NewNode.id = nodelist.Count + 1
-                nodelist.Add(NewNode)
-                Dim Beam As New Beam2D
-                Beam.inputProperties(nodelist, nodej, nodei, E, I, A, NewNode.id)
-                Me.elementlist.Add(Beam)
-
-                Dim release As New springRelease2D
-                release.inputProperties(nodelist, nodej, NewNode.id, 10 * (4 * E * I), plasticrelease)
-                Me.springlist.Add(release)
+                AddNewElementsPLastic(id, nodej, nodei, A, E, I, True, False, plasticrelease)
             End If
         End If
 
