@@ -8,27 +8,17 @@ Public Class FEslabHole3D
     Private meshTriangles As New List(Of surfaceTriangle)
     Private graphicObjects3D_pre As GraphicsObjectInt
     ''' <summary>
-    ''' Meshing goes through files in GMSH3Ddirectory. The geometry is written, gmsh is run and the
-    ''' result is read back, so these calls must stay in this order.
+    ''' Meshing goes through files in GMSH3Ddirectory (FEplaneContractionSoil3D.AddGmshTriangles):
+    ''' the geometry is written, gmsh is run and the result is read back.
     ''' </summary>
     Public Sub New(ByRef xp() As Double, ByRef yp() As Double, ByRef zp() As Double, isactive() As Boolean)
         Me.isactive = isactive
-        Dim MeshObj3D As New Gmsh3D
         Me.xp = xp
         Me.yp = yp
         Me.zp = zp
-        MeshObj3D.addplanarSurfaceMultiPoints(xp, yp, zp)
-        MeshObj3D.outMesh2Dsurfaces(GMSH3Ddirectory & "\MeshInput.geo")
-        MeshObj3D.meshorder = 1
-        MeshObj3D.rungmsh3D(GMSH3Ddirectory)
-        MeshObj3D.ReadMesh(GMSH3Ddirectory)
         ' Only linear triangles are read. The point tags are 0 because the triangles serve
         ' geometry tests here, not model nodes.
-        For i = 0 To MeshObj3D.TriangleLinearElements.Count - 1
-            meshTriangles.Add(New surfaceTriangle(0, New surfacePoint(0, MeshObj3D.TriangleLinearElements(i).N1.x, MeshObj3D.TriangleLinearElements(i).N1.y, MeshObj3D.TriangleLinearElements(i).N1.z),
-                                                 New surfacePoint(0, MeshObj3D.TriangleLinearElements(i).N2.x, MeshObj3D.TriangleLinearElements(i).N2.y, MeshObj3D.TriangleLinearElements(i).N2.z),
-                                                 New surfacePoint(0, MeshObj3D.TriangleLinearElements(i).N3.x, MeshObj3D.TriangleLinearElements(i).N3.y, MeshObj3D.TriangleLinearElements(i).N3.z)))
-        Next
+        FEplaneContractionSoil3D.AddGmshTriangles(xp, yp, zp, meshTriangles)
 
     End Sub
     Friend Sub addMesh(ByRef mesh3d As Gmsh3D)
