@@ -209,30 +209,18 @@ Public Class FEextrudedPerimeter3D
         For i = 0 To xi.Count - 2
             'STP2 compare this segment if it intersects any of the boundary segments
             Dim segexc As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(i), yi(i), 0), New MeshNode(0, xi(i + 1), yi(i + 1), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-            ' Code 1 (collinear) and code 2 with (xo, yo) on the edge return True at once, so a
-            ' point on the outline counts as inside.
-            If segexc(0) = 1 Then
-                Return True
-            ElseIf segexc(0) = 2 Then
-                Dim touch As Integer = EndpointTouch(segexc, i, i + 1, xo, yo, TOO, DELTAO)
-                If touch < 0 Then Return True
-                number_intersections += touch
-            ElseIf segexc(0) = 3 Then
-                number_intersections += 1
-            End If
+            ' Collinear contact and an end touch with (xo, yo) on the edge return True at once, so
+            ' a point on the outline counts as inside; a ray through a vertex is counted by RayHit.
+            Dim touch As Integer = FEhelix3D.RayHit(segexc, xi(i), yi(i), xi(i + 1), yi(i + 1), xo, yo, TOO, DELTAO)
+            If touch < 0 Then Return True
+            number_intersections += touch
         Next
 
         ' Closing edge from the last vertex back to the first.
         Dim segexc2 As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(xi.Count - 1), yi(xi.Count - 1), 0), New MeshNode(0, xi(0), yi(0), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-        If segexc2(0) = 1 Then
-            Return True
-        ElseIf segexc2(0) = 2 Then
-            Dim touch2 As Integer = EndpointTouch(segexc2, xi.Count - 1, 0, xo, yo, TOO, DELTAO)
-            If touch2 < 0 Then Return True
-            number_intersections += touch2
-        ElseIf segexc2(0) = 3 Then
-            number_intersections += 1
-        End If
+        Dim touch2 As Integer = FEhelix3D.RayHit(segexc2, xi(xi.Count - 1), yi(xi.Count - 1), xi(0), yi(0), xo, yo, TOO, DELTAO)
+        If touch2 < 0 Then Return True
+        number_intersections += touch2
 
         ' Even-odd rule: an odd number of proper crossings means inside.
         If number_intersections Mod 2 = 0 Then
@@ -269,27 +257,15 @@ Public Class FEextrudedPerimeter3D
         For i = 0 To xi.Count - 2
             'STP2 compare this segment if it intersects any of the boundary segments
             Dim segexc As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(i), yi(i), 0), New MeshNode(0, xi(i + 1), yi(i + 1), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-            If segexc(0) = 1 Then
-                Return 2
-            ElseIf segexc(0) = 2 Then
-                Dim touch As Integer = EndpointTouch(segexc, i, i + 1, xo, yo, TOO, DELTAO)
-                If touch < 0 Then Return 2
-                number_intersections += touch
-            ElseIf segexc(0) = 3 Then
-                number_intersections += 1
-            End If
+            Dim touch As Integer = FEhelix3D.RayHit(segexc, xi(i), yi(i), xi(i + 1), yi(i + 1), xo, yo, TOO, DELTAO)
+            If touch < 0 Then Return 2
+            number_intersections += touch
         Next
 
         Dim segexc2 As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(xi.Count - 1), yi(xi.Count - 1), 0), New MeshNode(0, xi(0), yi(0), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-        If segexc2(0) = 1 Then
-            Return 2
-        ElseIf segexc2(0) = 2 Then
-            Dim touch2 As Integer = EndpointTouch(segexc2, xi.Count - 1, 0, xo, yo, TOO, DELTAO)
-            If touch2 < 0 Then Return 2
-            number_intersections += touch2
-        ElseIf segexc2(0) = 3 Then
-            number_intersections += 1
-        End If
+        Dim touch2 As Integer = FEhelix3D.RayHit(segexc2, xi(xi.Count - 1), yi(xi.Count - 1), xi(0), yi(0), xo, yo, TOO, DELTAO)
+        If touch2 < 0 Then Return 2
+        number_intersections += touch2
 
         If number_intersections Mod 2 = 0 Then
             Return 0
@@ -384,20 +360,6 @@ Public Class FEextrudedPerimeter3D
     ''' </summary>
     Function cross2D(ByVal u As Object, ByVal v As Object) As Object
         Return u.x * v.y - u.y * v.x
-    End Function
-
-    ''' <summary>
-    ''' For a code 2 result on the edge from vertex ia to vertex ib: -1 when (xo, yo) is on the
-    ''' edge, otherwise 1 when the ray passes through a vertex and the edge's other end lies
-    ''' strictly left of the ray, else 0.
-    ''' </summary>
-    Private Function EndpointTouch(ByVal segexc As Object, ByVal ia As Integer, ByVal ib As Integer,
-                                   ByVal xo As Double, ByVal yo As Double, ByVal TOO As Double, ByVal DELTAO As Double) As Integer
-        If segexc.Length < 3 OrElse segexc(1) <> 2 Then Return -1
-        Dim k As Integer = If(segexc(2) = 2, ia, ib)
-        Dim side As Double = (TOO - xo) * (yi(k) - yo) - (DELTAO - yo) * (xi(k) - xo)
-        If side > 0 Then Return 1
-        Return 0
     End Function
 
 End Class

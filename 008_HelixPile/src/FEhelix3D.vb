@@ -666,11 +666,11 @@ Public Class FEhelix3D
     End Function
 
     ''' <summary>
-    ''' Reads a SegmentsIntersecting result for the edge (xa, ya)-(xb, yb) and the ray from (minx,
-    ''' miny) to (xo, yo): -1 when (xo, yo) is on the edge, 1 for a crossing, or for a ray through a
+    ''' Reads a SegmentsIntersecting result (this class's or FEextrudedPerimeter3D's, which use the
+    ''' same codes) for the edge (xa, ya)-(xb, yb) and the ray from (minx, miny) to (xo, yo): -1 when (xo, yo) is on the edge, 1 for a crossing, or for a ray through a
     ''' vertex when the edge's other end lies strictly left of the ray, else 0.
     ''' </summary>
-    Private Function RayHit(ByVal check As Object, ByVal xa As Double, ByVal ya As Double, ByVal xb As Double, ByVal yb As Double,
+    Friend Shared Function RayHit(ByVal check As Object, ByVal xa As Double, ByVal ya As Double, ByVal xb As Double, ByVal yb As Double,
                             ByVal xo As Double, ByVal yo As Double, ByVal minx As Double, ByVal miny As Double) As Integer
         If check(0) = 1 Then Return -1
         If check(0) = 3 Then Return 1
