@@ -138,16 +138,17 @@ Module AIDatabaseGeneration
 
                 ' ── Global section geometry (from Global_stage, NOT per-section) ────────
                 Dim stageSecDims As String = ToStr(globalStage?("pile_analysis_assumptions")?("general")?("Section Dimensions"))
-                Dim perimeter As Double, areaToe As Double, Deq As Double
+                Dim perimeter As Double, areaToe As Double, Deq As Double, coreArea As Double
                 Try
                     Dim gs = OuterPerimeterAndArea(TryCast(secArray(0), JObject), stageSecDims)
                     perimeter = gs.Item1
                     areaToe = gs.Item2
                     Deq = gs.Item3
+                    coreArea = gs.Item4
                 Catch
                     ' A geometry failure does not drop the pile. It leaves zeros, and L_over_D
                     ' then becomes 0.
-                    perimeter = 0.0 : areaToe = 0.0 : Deq = 0.0
+                    perimeter = 0.0 : areaToe = 0.0 : Deq = 0.0 : coreArea = 0.0
                 End Try
 
                 ' ── From stage results / pile_configuration ──────────────────────────────
@@ -155,11 +156,9 @@ Module AIDatabaseGeneration
                 ' Example: L 20 m and Deq 0.8 m give 25.
                 Dim L_over_D As Double = If(Deq > 0, L / Deq, 0.0)
                 Dim tipPlugged As Boolean = ToBool(pileConf?("installation_details")?("pile_tip_is_plugged"))
-                ' The plugged branch yields areaToe. For a circular pile, the unplugged branch
-                ' deducts the inner-diameter core from areaToe and clamps the result at zero.
-                Dim dinToe As Double = 0.0
-                If Not ToStr(secArray(0)?("structural_properties")?("Shape_description")).ToLowerInvariant().Contains("rect") Then dinToe = ParseCircDims(stageSecDims).Item2
-                Dim AreaTip As Double = If(tipPlugged, areaToe, Math.Max(areaToe - Math.PI * dinToe * dinToe / 4.0, 0.0))
+                ' The plugged branch yields areaToe. The unplugged branch deducts the hollow core
+                ' (none for a rectangular pile) and clamps the result at zero.
+                Dim AreaTip As Double = If(tipPlugged, areaToe, Math.Max(areaToe - coreArea, 0.0))
 
                 Dim installationMethod As String = ToStr(pileConf?("installation_method"))
 
@@ -350,7 +349,7 @@ Module AIDatabaseGeneration
     ' ─────────────────────────────────────────────────────────────────────────────
     '  OuterPerimeterAndArea
     '
-    '  Returns (perimeter, toeArea, Deq) from SECTION-LEVEL Shape_description,
+    '  Returns (perimeter, toeArea, Deq, coreArea) from SECTION-LEVEL Shape_description,
     '  with stage-level general dimensions as fallback for circular piles.
     '
     '  Parameters:
@@ -360,7 +359,7 @@ Module AIDatabaseGeneration
     Private Function OuterPerimeterAndArea(
             section As JObject,
             stageGeneralDims As String
-        ) As (Double, Double, Double)
+        ) As (Double, Double, Double, Double)
 
         ' Parse shape info from SECTION-LEVEL Shape_description
         Dim shapeDescLower As String = ToStr(section?("structural_properties")?("Shape_description")).ToLowerInvariant()
@@ -393,7 +392,7 @@ Module AIDatabaseGeneration
             ' sqrt(0.96/π) ≈ 0.553 m and perimeter 2.0 m.
             Dim Deq = Math.Sqrt(4.0 * area / Math.PI)
             Dim perimeter = 2 * (w + h)
-            Return (perimeter, area, Deq)
+            Return (perimeter, area, Deq, 0.0)
         Else
             ' ── Circular – use STAGE-LEVEL Dout/Din ──
             If outerDiameter <= 0 Then
@@ -409,14 +408,14 @@ Module AIDatabaseGeneration
             ' the plugged-vs-open logic is handled by the caller via tip_plugged.
             Dim aIn As Double = If(innerDiameter > 0, Math.PI * Math.Pow(innerDiameter, 2) / 4.0, 0.0)
             ' toeArea is always the gross outer area, even when an inner diameter is parsed; the
-            ' caller deducts the hollow core for an unplugged tip.
+            ' caller deducts the hollow core aIn for an unplugged tip.
             Dim toeArea As Double = aOut  ' caller decides if toe = outer or inner
 
             ' Example: D = 0.8 m gives perimeter 2.513 m and toe area 0.503 m².
             Dim perimeter As Double = Math.PI * outerDiameter
             Dim D_eq As Double = outerDiameter
 
-            Return (perimeter, toeArea, D_eq)
+            Return (perimeter, toeArea, D_eq, aIn)
         End If
 
     End Function
