@@ -128,13 +128,15 @@ Class vertex3DBinarySearch
         Dim result As New List(Of Integer)
         Dim firstIndex As Integer = Me.findFirstMatchingIndex(startTarget, coordindex, tolerance)
         If firstIndex = -1 Then
-            For sindex = 0 To Me.sortedX.Count - 1
-                Dim sval = Me.getXYZsortedVal(sindex, coordindex)
-                If sval > startTarget - tolerance Then
-                    If sval <= endTarget + tolerance Then firstIndex = sindex
-                    Exit For
-                End If
-            Next
+            ' No entry lies at the lower bound, so the range starts at the first entry above it,
+            ' found by bisection, if that entry is within the range.
+            Dim lo As Integer = 0
+            Dim hi As Integer = Me.sortedX.Count
+            While lo < hi
+                Dim mid As Integer = (lo + hi) \ 2
+                If Me.getXYZsortedVal(mid, coordindex) > startTarget - tolerance Then hi = mid Else lo = mid + 1
+            End While
+            If lo < Me.sortedX.Count AndAlso Me.getXYZsortedVal(lo, coordindex) <= endTarget + tolerance Then firstIndex = lo
         End If
         If firstIndex > -1 Then
             If hitList IsNot Nothing Then
