@@ -120,7 +120,6 @@ Friend Class BridgeAnalysis
     End Sub
     Public Sub PerformStochasticAnalysisParallel(ByVal analysisPath, ByVal databaseUrl)
         'Function used to spin the loop for the analysis of each earthquake in series
-        Dim sampleCount As Integer = 0
         For i = 0 To GroundMotionSelection.GMbuckets.Count - 1
             For j = 0 To GroundMotionSelection.GMbuckets.Item(i).GMlist.Count - 1
                 Bridgemodel.TclModelCreationParallel(analysisPath, GroundMotionSelection.GMbuckets.Item(i).GMlist.Item(j).id, False)

@@ -133,16 +133,8 @@ Public Class ConnectionBeamToBeam
         ' Side 0 takes the first node of the beam and side 1 the last. Any other value on either
         ' beam adds nothing to either list, so the lists stay parallel.
         If (Beam1Side = 0 Or Beam1Side = 1) And (Beam2side = 0 Or Beam2side = 1) Then
-            If Beam1Side = 0 Then
-                Me.nodei.Add(beam1.beamNodes(0))
-            ElseIf Beam1Side = 1 Then
-                Me.nodei.Add(beam1.beamNodes(beam1.beamNodes.Count - 1))
-            End If
-            If Beam2side = 0 Then
-                Me.nodej.Add(beam2.beamNodes(0))
-            ElseIf Beam2side = 1 Then
-                Me.nodej.Add(beam2.beamNodes(beam2.beamNodes.Count - 1))
-            End If
+            Me.nodei.Add(If(Beam1Side = 0, beam1.beamNodes(0), beam1.beamNodes(beam1.beamNodes.Count - 1)))
+            Me.nodej.Add(If(Beam2side = 0, beam2.beamNodes(0), beam2.beamNodes(beam2.beamNodes.Count - 1)))
         End If
     End Sub
     ''' <summary>

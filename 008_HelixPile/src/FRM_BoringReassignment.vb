@@ -301,8 +301,7 @@ Public Class FRM_BoringReassignment
                     e.CellStyle.ForeColor = Color.DarkGreen
                 End If
 
-            ElseIf e.ColumnIndex = dgvResults.Columns("CurrentMethod").Index OrElse
-                   e.ColumnIndex = dgvResults.Columns("RecommendedMethod").Index Then
+            ElseIf e.ColumnIndex = dgvResults.Columns("CurrentMethod").Index Then
                 ' Color coding for method
                 ApplyMethodColorCoding(e.CellStyle, e.Value?.ToString())
 

@@ -60,13 +60,8 @@ Public Class FRM_EditLineLoad
         Me.TXT_X.Text = MyLD.X
         ' Z, Px and Pz hold one value per stage. The dialog shows and edits the value for MyStage.
         Me.TXT_Z.Text = MyLD.Z(MyStage)
-        If Me.MyLD.IsOnWall = False Then
-            MyZmin = DesignSections(nSectionCur).ProjectInfo.Bottom
-            MyZmax = DesignSections(nSectionCur).ProjectInfo.Top
-        Else
-            MyZmin = DesignSections(nSectionCur).ProjectInfo.Bottom
-            MyZmax = DesignSections(nSectionCur).ProjectInfo.Top
-        End If
+        MyZmin = DesignSections(nSectionCur).ProjectInfo.Bottom
+        MyZmax = DesignSections(nSectionCur).ProjectInfo.Top
 
         If MyLD.IsSurface Then
             'SURFACE LOAD--------------------
