@@ -40,8 +40,9 @@ Partial Module MOD_SteelBeamCalculator
 
 
                 'slender for y-y
-                MY_Lamda = MyS.bf / MyS.tf
-                ' λ here is the full flange width over tf. With E = 29000 and Fy = 50, λp =
+                MY_Lamda = If(MyS.Type = 0, MyS.bf / (2 * MyS.tf), MyS.bf / MyS.tf)
+                ' λ here is half the flange width over tf for W shapes and the full width for
+                ' the others, as for channels. With E = 29000 and Fy = 50, λp =
                 ' 0.38·√580 ≈ 9.15.
                 MY_Lamdap = 0.38 * (MyS.E / MyS.Fy) ^ 0.5
                 MY_Lamdar = 1 * ((MyS.E / MY_FL) ^ 0.5)
@@ -133,7 +134,7 @@ Partial Module MOD_SteelBeamCalculator
             If MyS.Type = 2 Then
 
                 'Mn=Mp=Fy Z     Eq F7-1
-                l_MnX = MyS.Fy * MyS.Zxx
+                l_MnX = MyS.Fy * MyS.Zyy
                 MY_Mp = l_MnX
                 'width to thickness
                 MyEQ = "AISC 360-10: EQ. F7-1"
@@ -171,7 +172,7 @@ Partial Module MOD_SteelBeamCalculator
                         'bf_ef=1.92 t( E/Fy)^0.5(1-0.38/(b/t)( E/Fy)^0.5)<=b
                         Dim l_bf_ef As Double = 1.92 * MyS.tw * Math.Sqrt(MyS.E / MyS.Fy) * (1 - 0.38 / MY_Lamda2 * Math.Sqrt(MyS.E / MyS.Fy))
                         l_bf_ef = Math.Min(l_bf_ef, MY_Lamda)
-                        MY_Fcr = 2 * (l_bf_ef * MyS.tw ^ 3 / 12 + l_bf_ef * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2)
+                        MY_Fcr = 2 * ((MY_Lamda - l_bf_ef) * MyS.tw ^ 3 / 12 + (MY_Lamda - l_bf_ef) * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2)
                         'effective section modulus
                         Dim l_Ief As Double = (MyS.Iyy - MY_Fcr) / (0.5 * MyS.D)
                         MY_Fcr = MyS.Fy * l_Ief
@@ -329,7 +330,7 @@ Partial Module MOD_SteelBeamCalculator
             ' starts the report.
             Str &= l_Str & vbNewLine
 
-            l_Str = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            l_Str = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             Str &= l_Str & vbNewLine
             'physical check
 
@@ -472,6 +473,9 @@ Partial Module MOD_SteelBeamCalculator
                 If MyR <= CritR Then
                     WebIsCompact = 0
                     FlangeIsCompact = 0
+                Else
+                    WebIsCompact = 1
+                    FlangeIsCompact = 1
                 End If
             End If
             Return Math.Max(WebIsCompact, FlangeIsCompact)
