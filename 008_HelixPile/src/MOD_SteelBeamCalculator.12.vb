@@ -137,14 +137,14 @@ Partial Module MOD_SteelBeamCalculator
                     MyEQ = "AASHTO SERVICE LOAD COMBINATION"
                 Else 'it fails because axial load exceeds the max allowable compression force
                     'Check the total stress capacity
-                    CheckCapacity = FoS + fbxx / MyB.Fbx + fbyy / MyB.Fbx
+                    CheckCapacity = FoS + fbxx / MyB.Fbx + fbyy / MyB.Fby
                     MyEQ = "WARNING: AXIAL FORCE EXCEEDS MAX. ALLOWABLE"
                 End If
             End If
 
             ' Tension replaces the whole check with a plain linear sum and no amplification.
             If actual_fa < 0 Then 'axial tension
-                CheckCapacity = Math.Abs(actual_fa) / MyB.Fa + fbxx / MyB.Fbx + fbyy / MyB.Fbx
+                CheckCapacity = Math.Abs(actual_fa) / MyB.Fa + fbxx / MyB.Fbx + fbyy / MyB.Fby
                 MyEQ = "AASHTO TENSION EQ."
             End If
 
@@ -206,7 +206,7 @@ Partial Module MOD_SteelBeamCalculator
             If MyS.IsCustom Then MyLine = MyLine + "Section is custom" + vbCrLf
             MyLine = MyLine + MyS.Section + vbCrLf
             CheckResult = CheckResult + MyLine + vbCrLf
-            MyLine = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            MyLine = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             CheckResult = CheckResult + MyLine + vbCrLf
 
             MyLine = Check_KLR(MyS, MyL, MyB)
@@ -302,7 +302,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 'a.)evaluate the flange compactness
                 MyLambda = MyS.bf / MyS.tf
-                lambda_p = 4110 / Math.Sqrt(MyS.Fy)
+                lambda_p = 4110 / Math.Sqrt(MyS.Fy * 1000)
                 If MyLambda <= lambda_p Then
                     FlangeIsCompact = 0
                 Else
@@ -311,7 +311,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 'evaluate the web compactness
                 MyLambdaW = MyS.D / MyS.tw
-                lambda_pw = 19230 / Math.Sqrt(MyS.Fy)
+                lambda_pw = 19230 / Math.Sqrt(MyS.Fy * 1000)
                 If MyLambdaW <= lambda_pw Then
                     WebIsCompact = 0
                 Else
@@ -324,11 +324,11 @@ Partial Module MOD_SteelBeamCalculator
 
                     lambda_b = MyLambdaW + 4.68 * MyLambda
                     Dim lambda_r2 As Double
-                    lambda_r2 = 33650 / Math.Sqrt(MyS.Fy)
+                    lambda_r2 = 33650 / Math.Sqrt(MyS.Fy * 1000)
                     If lambda_b > lambda_r2 Then
                         ' Fmax is written only when lambda_b exceeds the limit. Otherwise it keeps
                         ' whatever value MyS already held.
-                        MyS.Fmax = Math.Pow(33650 / lambda_b, 2) 'taken in units of ksi
+                        MyS.Fmax = Math.Pow(33650 / lambda_b, 2) / 1000 'taken in units of ksi
                         MyS.Fmax = Math.Min(MyS.Fy, MyS.Fmax)
                     End If
                 End If
@@ -337,12 +337,12 @@ Partial Module MOD_SteelBeamCalculator
             'pipe evaluation
             If MyS.Type = BeamType.Pipe Or MyS.Type = BeamType.Hollow Then
 
-                ' For pipe and hollow sections, both flags become 1 when D/tP is within 0.11E/Fy
+                ' For pipe and hollow sections, both flags become 1 when D/tP exceeds 0.11E/Fy
                 ' and stay 0 otherwise. For example, E = 29000 and Fy = 35 give a limit of 91.1.
                 ' The B flags use the 0/1/2 scale with 0.07E/Fy = 58.0 and 0.31E/Fy = 256.9.
                 MyLambda = MyS.D / MyS.tP
                 lambda_p = 0.11 * MyS.E / MyS.Fy
-                If MyLambda <= lambda_p Then
+                If MyLambda > lambda_p Then
                     WebIsCompact = 1
                     FlangeIsCompact = 1
                 End If
@@ -468,9 +468,9 @@ Partial Module MOD_SteelBeamCalculator
                     Else
                         'Non Compact Criteria
                         'Case B
-                        Rpc = 1 - 0.002 * (ho * MyS.tw / (MyS.bf * MyS.tf)) * (MyS.D / MyS.tw - lambda_p / Math.Sqrt(fa_Bending))
-                        Mu_Bending = MyS.Fy * MyS.Sxx
-                        Mn = Fcr_Fy * Sxc * Rpc
+                        Rpc = 1 - 0.002 * (ho * MyS.tw / (MyS.bf * MyS.tf)) * (MyS.D / MyS.tw - lambda_p / Math.Sqrt(fa_Bending * 1000))
+                        Mu_Bending = MyS.Fy * MyS.Sxx / 1000
+                        Mn = Fcr_Fy * Sxc * Rpc / 1000
                         If Mu_Bending < Mn Then
                             MyEQ = "AASHTO 2000 Strength Non Compact: Eq. 10-98"
                             Mn = Mu_Bending
@@ -618,7 +618,7 @@ Partial Module MOD_SteelBeamCalculator
                     End If
                 End If
                 If lambda_p > lambda_r_limit Then
-                    Mn = 0.69 * MyS.E / Math.Pow(lambda_p, 2) * MyS.Sxx
+                    Mn = 0.69 * MyS.E / Math.Pow(lambda_p, 2) * MyS.Syy
 
                     If Mn < Mny Then
                         MyEQ = "LRFD 3rd: Eq. Mny A-F1-4 Local Flange Buckling"
