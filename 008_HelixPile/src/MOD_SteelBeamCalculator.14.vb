@@ -39,7 +39,8 @@ Partial Module MOD_SteelBeamCalculator
                     Dim IsCompactLTB As Boolean
                     MyXML.Add_SimpleText("Examine local buckling:")
                     Mnx = AASHTO_9TH_H_Mnx(S, MyB, MyI, MyXML, Rpc, IsCompactFlex)
-                    AASHTO_9TH_H_Mnx_LTB(S, MyB, MyI, Rpc, MyXML, IsCompactLTB)
+                    Dim Mnx_LTB As Double = AASHTO_9TH_H_Mnx_LTB(S, MyB, MyI, Rpc, MyXML, IsCompactLTB)
+                    Mnx = Math.Min(Mnx, Mnx_LTB)
                     If Not IsCompactLTB Then
                         IsCompactFlex = False
                     End If
@@ -226,9 +227,9 @@ Partial Module MOD_SteelBeamCalculator
                                                 "<c><x v=' = " & Math.Round(Lp, 3) & ", Eq. 6.12.2.2.5-7'/></c></row>")
 
             ' val2 is rts, used in Lr and in the elastic Fcr expression.
-            Dim val2 As Double = (s.Iyy * s.Cw) ^ 0.5 / s.Sxx
+            Dim val2 As Double = ((s.Iyy * s.Cw) ^ 0.5 / s.Sxx) ^ 0.5
             Dim Lr As Double
-            MyXML.Add_SimpleEqual("r", "ts", "(Iyy Cw)^0.5/Sxx = " & Math.Round(val2, 3), "in, Eq. 6.12.2.2.5-9")
+            MyXML.Add_SimpleEqual("r", "ts", "((Iyy Cw)^0.5/Sxx)^0.5 = " & Math.Round(val2, 3), "in, Eq. 6.12.2.2.5-9")
             ' ho is the distance between flange centroids, taken as the depth less one flange
             ' thickness.
             Dim ho As Double = s.D - s.tf
@@ -242,11 +243,10 @@ Partial Module MOD_SteelBeamCalculator
             #Region "Capacity for lateral torsional buckling"
             Dim val1 As Double
             Mp = s.Fy * s.Zxx
-            val1 = 1 - 6.76 * (0.7 * s.E * s.Sxx * ho / (s.E * s.J * c))
-            MyXML.Add_SimpleEqual("val", "1", "1 - 6.76 (0.7 E Sxx ho /(E J c)))", "= " & Math.Round(val1, 3))
+            val1 = 1 + 6.76 * (0.7 * s.Fy * s.Sxx * ho / (s.E * s.J * c)) ^ 2
+            MyXML.Add_SimpleEqual("val", "1", "1 + 6.76 (0.7 Fy Sxx ho /(E J c))^2", "= " & Math.Round(val1, 3))
             MyXML.Add_TwoParameterMultiply("M", "p", "f", "y", "Z", "xx", Math.Round(Mp, 3), "k-in")
-            ' If val1 is negative, its square root is NaN and so is Lr. Lb <= Lr is then false, so
-            ' the Fcr branch runs.
+            ' val1 is at least 1, so its square root and Lr are finite.
             Lr = 1.95 * val2 * (s.E / (0.7 * s.Fy)) * (s.J / (s.Sxx * ho)) ^ 0.5 * (1 + (val1) ^ 0.5) ^ 0.5
             MyXML.Add_SimpleEqual("L", "r", "1.95 rts (E/(0.7 Fy)) (J/(Sxx ho))^0.5 * ((1 + (val1)^0.5))^0,5 =", Math.Round(Lr, 3) & "in, Eq. 6.12.2.2.5-8")
             ' Inelastic range. It also covers Lb < Lp, which the Mp cap below handles.
