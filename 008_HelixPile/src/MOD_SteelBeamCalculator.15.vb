@@ -123,22 +123,22 @@ Partial Module MOD_SteelBeamCalculator
                     Rh_Web = 1
                     MyXML.Add_SimpleEqual("R", "h", System.Math.Round(Rh_Web, 3), " hybrid factor=1, 6.10.1.10.1 for symmetrical sections")
 
-                    ' The inner term 1 - (1 - Rh Myce/Mpe) reduces to Rh Myce/Mpe, the (1 - val1)
-                    ' shown in the report. Example: lamdaW = 90 with the limits above gives val2 =
+                    ' m is 1 minus the product of (1 - Rh Myce/Mpe), the val1 shown in the report,
+                    ' and val2. Example: lamdaW = 90 with the limits above gives val2 =
                     ' 15.34/36.14 = 0.424.
-                    Prime_lamda = (1 - (1 - Rh_Web * Mp / Myfcth)) * (lamdaW - lamdaPW1) / (lamdaPW2 - lamdaPW1)
+                    Prime_lamda = 1 - (1 - Rh_Web * Mp / Myfcth) * (lamdaW - lamdaPW1) / (lamdaPW2 - lamdaPW1)
                     Val1 = 1 - Rh_Web * Mp / Myfcth
                     MyXML.Add_OneParameterMergeTwoParameterFraction("val", "1", "1", "", "-", "Rf M", "yce", "M", "pe", System.Math.Round(Val1, 3), " intermediate parameter")
                     bu = (lamdaW - lamdaPW1) / (lamdaPW2 - lamdaPW1)
                     MyXML.Add_FractionTwoByTwo("val", "2", Mod_Math.GREEK_Lamda, "w", "", "-" & Mod_Math.GREEK_Lamda, "pw", "", Mod_Math.GREEK_Lamda, "rw", "", "-" & Mod_Math.GREEK_Lamda, "pw", "", System.Math.Round(bu, 3), " interim parameter")
 
-                    MyXML.Add_TwoParameterMultiply("m", "", "(1 - val", "1", ") val", "2", System.Math.Round(Prime_lamda, 3), " from Eq. 6.12.2.2.c-7")
+                    MyXML.Add_TwoParameterMultiply("m", "", "1 - val", "1", " val", "2", System.Math.Round(Prime_lamda, 3), " from Eq. 6.12.2.2.c-7")
                     ' m is capped at 1 before it scales Rpc.
                     Prime_lamda = System.Math.Min(Prime_lamda, 1)
 
                     MyXML.Add_TwoParameterMinComma("m", "", "m", "", "1", "", System.Math.Round(Prime_lamda, 3), "")
-                    Rpc = Prime_lamda * Mp / Myfcth
-                    MyXML.Add_FractionSimple("R", "pc", "", "m M", "yce", "", "", "M", "pe", "", "", System.Math.Round(Rpc, 3), ", Eq. 6.12.2.2.c-7")
+                    Rpc = Prime_lamda * Myfcth / Mp
+                    MyXML.Add_FractionSimple("R", "pc", "", "m M", "pe", "", "", "M", "yce", "", "", System.Math.Round(Rpc, 3), ", Eq. 6.12.2.2.c-7")
                 Else
                     'AASHTO will copy the same webs calculation of Mu
                     MyXML.Add_SimpleText("Calculate effective width factors for flange with Table 6.9.4.2.2b-1, Rpc set to 1")
@@ -160,7 +160,7 @@ Partial Module MOD_SteelBeamCalculator
                         Kfc_LamdaRange = 0
                     Else
                         kc = 0.2
-                        Kfc = 0.138
+                        Kfc = 1.38
                         Kfc_LamdaRange = 0
                     End If
                     MyXML.Add_SimpleEqual("c", "1", System.Math.Round(kc, 3), " ")
@@ -205,7 +205,7 @@ Partial Module MOD_SteelBeamCalculator
                         Ao = 2 * S.bf * S.tP
                         bu = b0 * S.tP
                         PassK = 4 * S.tP * S.tP
-                        bf_b = 4 * S.D * S.tP
+                        bf_b = S.D * S.tP
                         H_Dashed = S.bf
                     End If
 
@@ -271,7 +271,7 @@ Partial Module MOD_SteelBeamCalculator
                 Rf = 0.85
                 MyXML.Add_SimpleEqual("R", "f", "0.85", " for slender sections 6.12.2.2.2c-16")
             Else
-                MyXML.Add_TwoParameterMultiply(Mod_Math.GREEK_Lamda, "pf", "1.56", "", Mod_Math.GREEK_Lamda, "rf", System.Math.Round(Lamda_pf, 3), ", Eq. 6.12.2.2.2c-13")
+                MyXML.Add_TwoParameterMultiply(Mod_Math.GREEK_Lamda, "rf", "1.56", "", Mod_Math.GREEK_Lamda, "pf", System.Math.Round(Lamda_rf, 3), ", Eq. 6.12.2.2.2c-13")
                 ' Rf falls linearly from 1 to 0.85. With the limits above, lamda = 43.15 is
                 ' halfway and gives Rf = 0.925.
                 Rf = 1 - 0.15 * (lamda - Lamda_pf) / (Lamda_rf - Lamda_pf)
@@ -290,10 +290,10 @@ Partial Module MOD_SteelBeamCalculator
             Dim D_Dash As Double
             Dim SumB_t As Double
 
-            ' Ao is reassigned here as half the gross area, so the value from the slender-web
-            ' branch no longer applies.
-            Ao = S.A * 0.5
-            MyXML.Add_SimpleEqual("A", "o", "0.5 A =" & System.Math.Round(Ao, 3), "in2")
+            ' Ao is reassigned here as the area enclosed by the wall midlines, so the value from
+            ' the slender-web branch no longer applies.
+            Ao = (S.bf - S.tP) * (S.D - S.tP)
+            MyXML.Add_SimpleEqual("A", "o", "(bf - tP)(D - tP) =" & System.Math.Round(Ao, 3), "in2")
             BF_Dash = S.bf - S.tP
             D_Dash = S.D - S.tP
             ' Uses midline widths bf - tP and D - tP. Example: a 10 x 6 x 0.5 box gives 2(9.5/0.5
@@ -349,7 +349,7 @@ Partial Module MOD_SteelBeamCalculator
                 MyXML.Add_SimpleEqual("val", "2", "Rpc Rf Myce - Fyr Sxce = " & System.Math.Round(my_minus_Fyr_Sxce, 3), "k-in, partial parameter")
                 MyXML.Add_FractionTwoByTwo("val", "3", "L", "b", "", "L", "p", "", "L", "r", "", "L", "p", "", System.Math.Round(LB_minus_LP, 3), " partial parameter")
 
-                Mn = MyB.Cb * Rb * (Rpc * Rf * Mp - (Rpc * Rf * Mp - Fyr * Add_Sxce) * (Lb - Lp) / (Lr - Lp))
+                Mn = System.Math.Min(MyB.Cb * Rb * (Rpc * Rf * Mp - (Rpc * Rf * Mp - Fyr * Add_Sxce) * (Lb - Lp) / (Lr - Lp)), Rb * Rf * Rpc * Mp)
                 MyXML.Add_SimpleEqual("M", "n", "Cb Rb (val1 - val2 val3)= " & System.Math.Round(Mn, 3), " k-in, Eq. 6.12.2.2.2e-2")
             End If
 
