@@ -185,12 +185,12 @@ Partial Module MOD_SteelBeamCalculator
                 ' needs by axis itself.
                 Awc = AASHTO_9TH_Awc(S, IsXaxis, Fcr, MyXML, Lamda_rweb, lamda_rflange)
 
-                ' Example: awc=2 gives a coefficient of 0.24/1800 = 1.33e-4, so Rb reaches 1.0
-                ' only when m exceeds Lamda_rw by about 525.
-                Rb = 1.07 - 0.12 * Awc / (1200 + 300 * Awc) * (2 * D / tw - Lamda_rw) 'Eq. 6.10.1.10.2-3
-                MyXML.Add_SimpleEqual("R", "b", "1.07 - 0.12 awc /(1200 + 300 awc) (2 Dc/ tw - " & GREEK_Lamda & " rw)=" & CStr(Round(Rb, 3)), ", Eq. 6.10.1.10.2-3")
+                ' Example: awc=2 gives a coefficient of 2/1800 = 1.11e-3, so Rb drops by about
+                ' 0.11 when m exceeds Lamda_rw by 100.
+                Rb = 1 - Awc / (1200 + 300 * Awc) * (2 * D / tw - Lamda_rw) 'Eq. 6.10.1.10.2-3
+                MyXML.Add_SimpleEqual("R", "b", "1 - awc /(1200 + 300 awc) (2 Dc/ tw - " & GREEK_Lamda & " rw)=" & CStr(Round(Rb, 3)), ", Eq. 6.10.1.10.2-3")
 
-                ' Just past Lamda_rw the expression gives about 1.07, so this cap keeps Rb from
+                ' Just past Lamda_rw the expression gives about 1, so this cap keeps Rb from
                 ' rising above 1.
                 Rb = Math.Min(Rb, 1)
                 MyXML.Add_SimpleEqual("R", "b", CStr(Round(Rb, 3)), " but one or smaller")
@@ -271,7 +271,7 @@ Partial Module MOD_SteelBeamCalculator
                             C3 = 0.0#
                         Else
                             C1 = 0.2
-                            C2 = 0.138
+                            C2 = 1.38
                             C3 = 0.0#
                         End If
                         AddTwice = True
@@ -308,7 +308,7 @@ Partial Module MOD_SteelBeamCalculator
                             C3 = 0.0#
                         Else
                             C1 = 0.2
-                            C2 = 0.138
+                            C2 = 1.38
                             C3 = 0.0#
                         End If
                         AddTwice = True
