@@ -49,8 +49,13 @@ Partial Public Class SteelBeamCalculator
         ' With E = 29000 and Fy = 50, Lim1 = 46.4 and Lim2 = 1102.
         Lim1 = (0.08 * S.E) / (S.Fy)
         MyXML.Add_FractionSimple("lim", "1", "", "0.08 E", "s", "", "", "f", "y", "", "", Math.Round(Lim1, 3), " in")
-        Mx = S.Fy * S.Zxx
-        MyXML.Add_TwoParameterMultiply("M", "p", "f", "y", "Z", "xx", Math.Round(Mx, 5), "k-in")
+        If IsXaxis OrElse S.Type = SteelBeamSectionType.Rectangular_Rod Then
+            Mx = S.Fy * S.Zxx
+            MyXML.Add_TwoParameterMultiply("M", "p", "f", "y", "Z", "xx", Math.Round(Mx, 5), "k-in")
+        Else
+            Mx = S.Fy * S.Zyy
+            MyXML.Add_TwoParameterMultiply("M", "p", "f", "y", "Z", "yy", Math.Round(Mx, 5), "k-in")
+        End If
         If L <= Lim1 Then
             If IsXaxis Then
                 Mn = 1.6 * S.Sxx * S.Fy
@@ -83,7 +88,7 @@ Partial Public Class SteelBeamCalculator
                 End If
             End If
         End If
-        ' Caps the result at Mx, which holds Fy·Zxx unless the L ≤ Lim1 branch reset it.
+        ' Caps the result at Mx, which holds Fy·Z for the bending axis unless the L ≤ Lim1 branch reset it.
         Mnx = Math.Min(Mnx, Mx)
         If IsXaxis Then
             MyXML.Add_TwoParameterMinComma("M", "nx", "M", "n", "M", "p", Math.Round(Mnx, 3), "k-in")
