@@ -171,20 +171,19 @@ Partial Module MOD_SteelBeamCalculator
                     .Add_SimpleText(GREEK_ALPHA & " 0.5 or smaller thus classification limits:")
                 End With
 
-                ' When alpha is 1/13 or below, 13 alpha - 1 is zero or negative, so these limits
-                ' become infinite or negative.
-                mcLim1 = 36 * epsilon / (13 * mxxT - 1)
+                ' When alpha is 0, these limits become infinite, so the web stays Class 1 or 2.
+                mcLim1 = 36 * epsilon / mxxT
 
-                mcLim2 = 41.5 * epsilon / (13 * mxxT - 1)
+                mcLim2 = 41.5 * epsilon / mxxT
 
                 With MyCalc
-                    .Add_FractionOneByTwoExtended("Limit Class 1: LIM", "1", "36 " & GREEK_Epsilon, "", "", "13 " & GREEK_ALPHA, "", "", "-1", "", "",
-                                                  Math.Round(mcLim1, 3), ", Class 1 webs bending/compression", Math.Round(36 * epsilon, 4), 0, 0, Math.Round(13 * mxxT, 4), 0, -1)
+                    .Add_TwoParameterFractionExtended("Limit Class 1: LIM", "1", "36 " & GREEK_Epsilon, "", "", GREEK_ALPHA, "", "",
+                                                  Math.Round(mcLim1, 3), ", Class 1 webs bending/compression", Math.Round(36 * epsilon, 4), 0, 0, Math.Round(mxxT, 4))
                 End With
 
                 With MyCalc
-                    .Add_FractionOneByTwoExtended("Limit Class 2: LIM", "2", "41.5 " & GREEK_Epsilon, "", "", "13 " & GREEK_ALPHA, "", "", "-1", "", "",
-                                                  Math.Round(mcLim2, 3), ", Class 2 webs bending/compression", Math.Round(41.5 * epsilon, 4), 0, 0, Math.Round(13 * mxxT, 4), 0, -1)
+                    .Add_TwoParameterFractionExtended("Limit Class 2: LIM", "2", "41.5 " & GREEK_Epsilon, "", "", GREEK_ALPHA, "", "",
+                                                  Math.Round(mcLim2, 3), ", Class 2 webs bending/compression", Math.Round(41.5 * epsilon, 4), 0, 0, Math.Round(mxxT, 4))
                 End With
 
             End If
@@ -197,10 +196,9 @@ Partial Module MOD_SteelBeamCalculator
             End With
 
 
-            ' This formula is used when the peak corner stress stays below fy or the extreme
-            ' negative stress passes -fy. With psi = 0 it gives 42 epsilon / 0.67 = 62.7 epsilon.
-            ' The denominator reaches zero at psi = -2.03.
-            If (mcRatio1 < ribnikFy Or Mc_yy < -ribnikFy) Then
+            ' This formula is used when psi is above -1, so its denominator stays above 0.34. With
+            ' psi = 0 it gives 42 epsilon / 0.67 = 62.7 epsilon.
+            If psi > -1 Then
                 mcLim3 = 42 * epsilon / (0.67 + 0.33 * psi)
 
                 With MyCalc
