@@ -13,11 +13,11 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_SimpleEqual("Unbraced length for strong axis L", "y", Math.Round(MyB.Lx, 3), MyI.UnitL)
                 MyCalc.Add_SimpleEqual("Unbraced length for weak axis L", "z", Math.Round(MyB.Ly, 3), MyI.UnitL)
                 MyCalc.Add_SimpleEqual("Unbraced length for compression flange L", "b", Math.Round(MyB.Lb, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "y", Math.Round(MyB.Kx, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "z", Math.Round(MyB.Ky, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Equivalent strong axis uniform moment factor C", "my0", Math.Round(MyB.CmX, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Equivalent weak axis uniform moment factor C", "mz0", Math.Round(MyB.CmY, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Lateral torsional uniform moment factor C", "b", Math.Round(MyB.Cb, 3), MyI.UnitL)
+                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "y", Math.Round(MyB.Kx, 3), "")
+                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "z", Math.Round(MyB.Ky, 3), "")
+                MyCalc.Add_SimpleEqual("Equivalent strong axis uniform moment factor C", "my0", Math.Round(MyB.CmX, 3), "")
+                MyCalc.Add_SimpleEqual("Equivalent weak axis uniform moment factor C", "mz0", Math.Round(MyB.CmY, 3), "")
+                MyCalc.Add_SimpleEqual("Lateral torsional uniform moment factor C", "b", Math.Round(MyB.Cb, 3), "")
                 MyCalc.Add_SimpleEqual("Axial load N", "ed", Math.Round(MyL.P, MyI.RoundF), MyI.UnitF)
                 MyCalc.Add_SimpleEqual("Bending moment in strong axis M", "y.ed", Math.Round(MyL.Mx, MyI.RoundF), MyI.UnitM)
                 MyCalc.Add_SimpleEqual("Bending moment in weak axis M", "z.ed", Math.Round(MyL.Myy, MyI.RoundF), MyI.UnitM)
@@ -25,8 +25,8 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_SimpleEqual("Unbraced length for strong axis L", "xx", Math.Round(MyB.Lx, 3), MyI.UnitL)
                 MyCalc.Add_SimpleEqual("Unbraced length for weak axis L", "yy", Math.Round(MyB.Ly, 3), MyI.UnitL)
                 MyCalc.Add_SimpleEqual("Unbraced length for compression flange L", "b", Math.Round(MyB.Lb, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "xx", Math.Round(MyB.Kx, 3), MyI.UnitL)
-                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "yy", Math.Round(MyB.Ky, 3), MyI.UnitL)
+                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "xx", Math.Round(MyB.Kx, 3), "")
+                MyCalc.Add_SimpleEqual("Effective unbraced length factor K", "yy", Math.Round(MyB.Ky, 3), "")
                 MyCalc.Add_SimpleEqual("Axial load P", "", Math.Round(MyL.P, MyI.RoundF), MyI.UnitF)
                 MyCalc.Add_SimpleEqual("Bending moment in strong axis M", "xx", Math.Round(MyL.Mx, MyI.RoundF), MyI.UnitM)
                 MyCalc.Add_SimpleEqual("Bending moment in weak axis M", "yy", Math.Round(MyL.Myy, MyI.RoundF), MyI.UnitM)
@@ -85,7 +85,7 @@ Partial Module MOD_SteelBeamCalculator
             ' reaches only the result text, not the report rows.
             Txt = Txt & MyS.Section & vbCrLf
             ResultTxt = ResultTxt & Txt & vbCrLf
-            Txt = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            Txt = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             ResultTxt = ResultTxt & Txt & vbCrLf
             Dim Result As Integer
 
@@ -369,6 +369,7 @@ Partial Module MOD_SteelBeamCalculator
                     FlangeIsCompact = 1
                     StrTxt = GREEK_Lamda & " greater than " & GREEK_Lamda & "p, section web is non-compact."
                 End If
+                MyCalc.Add("<row><c><x v='" & StrTxt & "'/></c></row>")
 
             End If
             'for hollow sections
@@ -379,6 +380,7 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add("<row><c><x v='" & StrTxt & "'/></c></row>")
                 rLamdaP = 190 / (MyS.Fy ^ 0.5)
                 StrTxt = GREEK_Lamda & "p = 190/(Fy^0.5)= " & Math.Round(rLamdaP, 3)
+                MyCalc.Add("<row><c><x v='" & StrTxt & "'/></c></row>")
 
                 rLamdaR = 238 / (MyS.Fy ^ 0.5)
                 StrTxt = GREEK_Lamda & "np = 238/(Fy^0.5)= " & Math.Round(rLamdaR, 3)
@@ -396,6 +398,7 @@ Partial Module MOD_SteelBeamCalculator
                     FlangeIsCompact = 2
                     StrTxt = GREEK_Lamda & " greater than " & GREEK_Lamda & "np, section web is slender"
                 End If
+                MyCalc.Add("<row><c><x v='" & StrTxt & "'/></c></row>")
 
 
             End If
