@@ -108,14 +108,14 @@ Partial Module MOD_SteelBeamCalculator
                                                     (456.0 * pe).Round(4), 0, 0, (13.0 * AL).Round(4), 0, -1)
             Else
                 MyCalc.Add_SimpleText(GREEK_ALPHA & " 0.5 or smaller thus classification limits:")
-                ' For α ≤ 0.5 the divisor 13α - 1 is zero at α = 1/13 and negative below it, which
-                ' gives infinite or negative Class 1 and 2 limits.
-                T2 = 36.0 * pe / (13.0 * AL - 1.0)
-                T3 = 41.5 * pe / (13.0 * AL - 1.0)
-                MyCalc.Add_FractionOneByTwoExtended("Limit Class 1: LIM", "1", "36 " & GREEK_Epsilon, "", "", "13 " & GREEK_ALPHA, "", "", "-1", "", "", T2.Round(3), ", Class 1 flange bending/compression",
-                                                    (36.0 * pe).Round(4), 0, 0, (13.0 * AL).Round(4), 0, -1)
-                MyCalc.Add_FractionOneByTwoExtended("Limit Class 2: LIM", "2", "41.5 " & GREEK_Epsilon, "", "", "13 " & GREEK_ALPHA, "", "", "-1", "", "", T3.Round(3), ", Class 2 flange bending/compression",
-                                                    (41.5 * pe).Round(4), 0, 0, (13.0 * AL).Round(4), 0, -1)
+                ' For α ≤ 0.5 the limits are divided by α, so α = 0 gives infinite Class 1 and 2
+                ' limits.
+                T2 = 36.0 * pe / AL
+                T3 = 41.5 * pe / AL
+                MyCalc.Add_TwoParameterFractionExtended("Limit Class 1: LIM", "1", "36 " & GREEK_Epsilon, "", "", GREEK_ALPHA, "", "", T2.Round(3), ", Class 1 flange bending/compression",
+                                                    (36.0 * pe).Round(4), 0, 0, AL.Round(4))
+                MyCalc.Add_TwoParameterFractionExtended("Limit Class 2: LIM", "2", "41.5 " & GREEK_Epsilon, "", "", GREEK_ALPHA, "", "", T3.Round(3), ", Class 2 flange bending/compression",
+                                                    (41.5 * pe).Round(4), 0, 0, AL.Round(4))
             End If
             '------------------------
             Dim VAL As Double = sigmin / Fy2
@@ -124,14 +124,12 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_TwoParameterFractionExtended(GREEK_PSI, "", GREEK_Sigma, "max.Tension", "", "f", "y", "", VAL.Round(3), " ", sigmin.Round(3), 0, 0, Fy2.Round(3))
 
             '------------------------
-            If (sigmax < Fy2) Or (sigmin < -Fy2) Then
-                ' This limit is used while the peak compression stays below Fy2 or the peak
-                ' tension goes past -Fy2. Its divisor reaches zero near ψ = -2.03.
+            If VAL > -1.0 Then
+                ' This limit is used while ψ is above -1.
                 T1 = 42.0 * pe / (0.67 + 0.33 * VAL)
                 MyCalc.Add_TwoParameterFraction("Limit Class 3: LIM", "3", "42 " & GREEK_Epsilon, "", "0.67 + 0.33 " & GREEK_PSI, "", T1.Round(3), ", Class 3 bending compression")
             Else
-                ' With ψ = 0, which happens whenever no corner stress is negative, this limit is
-                ' 0, so any positive C/T is classed as Class 4.
+                ' This limit is used while ψ is -1 or below.
                 T1 = 62.0 * pe * (1 - VAL) * Math.Sqrt(Math.Abs(VAL))
                 MyCalc.Add_ParameterMultiplyParenthesesTwoParametersTimesLastParameterPower("Limit Class 3: LIM", "3", "62 " & GREEK_Epsilon, "", "1", "", GREEK_PSI, "", "|" & GREEK_PSI & "|", "", "0.5", T1.Round(3), "Class 3 bending compression")
 
