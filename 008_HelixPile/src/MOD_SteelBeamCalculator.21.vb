@@ -165,21 +165,19 @@ Partial Module MOD_SteelBeamCalculator
             ' stresses of any sign, including both zero, give 0.43.
             If sigmaIn > 0 And sigmaIn > sigmaOut Then
 
-                ' Here the inner point carries the larger positive stress. PSIeq is still inner
-                ' over outer, so it exceeds 1 when both are positive and is negative when the tip
+                ' Here the inner point carries the larger positive stress. PSIeq is outer over
+                ' inner, so it stays below 1 and is negative when the tip
                 ' is in tension.
-                PSIeq = sigmaIn / sigmaOut
+                PSIeq = sigmaOut / sigmaIn
 
                 With MyCalc
-                    .Add_TwoParameterFractionExtended(Mod_Math.GREEK_PSI, "", Mod_Math.GREEK_Sigma, "in." & subnote, "", Mod_Math.GREEK_Sigma, "out." & subnote, "", Math.Round(PSIeq, 3), "", Math.Round(sigmaIn, 3), 0, 0, Math.Round(sigmaOut, 3))
+                    .Add_TwoParameterFractionExtended(Mod_Math.GREEK_PSI, "", Mod_Math.GREEK_Sigma, "out." & subnote, "", Mod_Math.GREEK_Sigma, "in." & subnote, "", Math.Round(PSIeq, 3), "", Math.Round(sigmaOut, 3), 0, 0, Math.Round(sigmaIn, 3))
 
                     If PSIeq >= 0 And PSIeq <= 1 Then
                         Kc = 0.578 / (PSIeq + 0.34)
 
                         .Add_TwoParameterFraction("K", Mod_Math.GREEK_Sigma & "." & subnote, "0.578", "", "0.34 + " & Mod_Math.GREEK_PSI, "", Math.Round(Kc, 3), " since " & Mod_Math.GREEK_PSI & " is between 0 and 1")
-                    End If
-
-                    If 0 > PSIeq And PSIeq > -1 Then
+                    ElseIf 0 > PSIeq And PSIeq > -1 Then
                         Kc = 1.7 - 5 * PSIeq + 17.1 * PSIeq ^ 2
                         .Add_ThreeParameterAdd("K", Mod_Math.GREEK_Sigma & "." & subnote, "1.7", "", "", "-", "5 " & Mod_Math.GREEK_PSI, "", "", "+", "17.1" & Mod_Math.GREEK_PSI, "", "2", 1.7, Math.Round(5 * PSIeq, 3), Math.Round(17.1 * PSIeq ^ 2, 3), Math.Round(Kc, 3), ", must be greater than 23.8.")
                         If Kc < 23.8 Then
