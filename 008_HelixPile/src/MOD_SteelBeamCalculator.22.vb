@@ -197,7 +197,7 @@ Partial Module MOD_SteelBeamCalculator
                     End If
 
                     'Check weak axis 6.37 or 6.38
-                    Dim Nlimit3 As Double = S.T * S.tw * S.Fy * MyI.ConvFY
+                    Dim Nlimit3 As Double = S.T * S.tw * MyFy * MyI.ConvFY
                     ' Nlimit3 is the full T tw fy web term, twice the web term of Nlimit2. Below
                     ' it the weak axis keeps its full plastic moment.
                     MyCalc.Add_ThreeParameterMultiply("Weak axis Axial N", "LIM3", "T", "", "t", "w", "F", "y", Math.Round(S.T, MyI.RoundDX), Math.Round(S.tw, MyI.RoundDX), Math.Round(MyFy, MyI.RoundF), Math.Round(Nlimit3, MyI.RoundF), MyI.UnitF)
@@ -259,7 +259,7 @@ Partial Module MOD_SteelBeamCalculator
                     End If
 
                     'Check weak axis 6.37 or 6.38
-                    Dim Nlimit3 As Double = S.T * S.tw * S.Fy * MyI.ConvFY
+                    Dim Nlimit3 As Double = S.T * S.tw * MyFy * MyI.ConvFY
                     MyCalc.Add_ThreeParameterMultiply("Weak axis Axial N", "LIM3", "T", "", "t", "w", "F", "y", Math.Round(S.T, MyI.RoundDX), Math.Round(S.tw, MyI.RoundDX), Math.Round(MyFy, MyI.RoundF), Math.Round(Nlimit3, MyI.RoundF), MyI.UnitF)
                     If Ned <= Nlimit3 Then
                         'no reduction required in weak axis
