@@ -37,7 +37,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' For example, n = 0.5 gives 1.66 / (1 - 0.2825) = 2.314. The result is capped
                     ' at 6 on the next line.
                     Alpha = 1.66 / (1 - 1.13 * EpsY ^ 2)
-                    Alpha = Math.Min(Alpha, 6)
+                    If Alpha < 0 Or Alpha > 6 Then Alpha = 6
                     Beta = Alpha
                     MyCalc.Add_SimpleText("HS type sections, from paragraph 6.2.9.1 (6):")
                     MyCalc.Add_SimpleEqual(GREEK_ALPHA, "", GREEK_BETA, "")
@@ -86,12 +86,12 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_GenericEquations("Biaxial bending stress check RAT", "bx", NumParts, Math.Round(Ans, 3), " Eq. 6.41")
 
             ' GET THE DESIGN BENDING MOMENT STRENGTH
-            MXdes = MnyRd * (1 - (Math.Abs(MzEd) / MnZRD) ^ Beta) ^ (1 / Alpha)
+            MXdes = MnyRd * Math.Max(1 - (Math.Abs(MzEd) / MnZRD) ^ Beta, 0) ^ (1 / Alpha)
             MXdes = Math.Max(MXdes, 0)
             MyCalc.Add_SimpleEqual("Strong axis bending capacity, M", "yCAP", Math.Round(MXdes, MyI.RoundM), MyI.UnitM & " from Eq. 6.41")
 
             ' Mirrors the strong axis solution, with the roles of Alpha and Beta swapped.
-            MYdes = MnZRD * (1 - (Math.Abs(MyEd) / MnyRd) ^ Alpha) ^ (1 / Beta)
+            MYdes = MnZRD * Math.Max(1 - (Math.Abs(MyEd) / MnyRd) ^ Alpha, 0) ^ (1 / Beta)
             MYdes = Math.Max(MYdes, 0)
             MyCalc.Add_SimpleEqual("Weak axis bending capacity, M", "zCAP", Math.Round(MYdes, MyI.RoundM), MyI.UnitM & " from Eq. 6.41")
 
