@@ -33,7 +33,7 @@ Partial Module MOD_SteelBeamCalculator
             With MyCalc
                 .Add_SimpleText("Determine buckling curve according to table 6.2:")
                 Select Case S.Type
-                    Case SteelBeamType.IWELDED_SQUARE, SteelBeamType.IWELDED_IRREGULAR
+                    Case SteelBeamType.IROLLED
                         'D/B_f > 1.2
                         If S.D / S.bf > 1.2 Then
                             .Add_SimpleEqual("D/b", "f", Math.Round(S.D / S.bf, 3), " greater than 1.2")
@@ -61,8 +61,7 @@ Partial Module MOD_SteelBeamCalculator
                         Else
                             'D/B_f <= 1.2
                             .Add_SimpleEqual("D/b", "f", Math.Round(S.D / S.bf, 3), " smaller equal to 1.2")
-                            ' In this branch the strong axis is checked against LimitCold and the
-                            ' weak axis against LimitHot.
+                            ' In this branch both axes are checked against LimitCold.
                             If Not isWeakAxis Then
                                 'Strong axis
                                 .Add_SimpleText("Examine strong axis buckling curve:")
@@ -76,19 +75,25 @@ Partial Module MOD_SteelBeamCalculator
                             Else
                                 'Weak axis
                                 .Add_SimpleText("Examine weak axis buckling curve:")
-                                If S.tf <= LimitHot Then
+                                If S.tf <= LimitCold Then
                                     EC7_ReturnBucklingCurve = 3
-                                    .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " smaller equal to " & Math.Round(LimitHot, MyI.RoundDX))
+                                    .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " smaller equal to " & Math.Round(LimitCold, MyI.RoundDX))
                                 Else
                                     EC7_ReturnBucklingCurve = 4
-                                    .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " greater than " & Math.Round(LimitHot, MyI.RoundDX))
+                                    .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " greater than " & Math.Round(LimitCold, MyI.RoundDX))
                                 End If
                             End If
                         End If
-                    ' Rolled, U and any-rolled sections get curve c directly, with no flange
-                    ' thickness check.
-                    Case SteelBeamType.IROLLED
-                        EC7_ReturnBucklingCurve = 3
+                    ' Welded sections use the flange thickness against LimitHot. U and any-rolled
+                    ' sections get curve c directly, with no flange thickness check.
+                    Case SteelBeamType.IWELDED_SQUARE, SteelBeamType.IWELDED_IRREGULAR
+                        If S.tf <= LimitHot Then
+                            EC7_ReturnBucklingCurve = If(isWeakAxis, 3, 2)
+                            .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " smaller equal to " & Math.Round(LimitHot, MyI.RoundDX))
+                        Else
+                            EC7_ReturnBucklingCurve = If(isWeakAxis, 4, 3)
+                            .Add_SimpleEqual("t", "f", Math.Round(S.tf, MyI.RoundDX), MyI.UnitD & " greater than " & Math.Round(LimitHot, MyI.RoundDX))
+                        End If
                     Case SteelBeamType.UBeams
                         EC7_ReturnBucklingCurve = 3
                     Case SteelBeamType.AnyRolled
@@ -247,19 +252,27 @@ Partial Module MOD_SteelBeamCalculator
         ''' Lateral Torsional Buckling, assign curves for lateral torsional buckling
         ''' </summary>
         Private Function EC7_ReturnLateralTorsionalBucklingCurve(ByRef S As SteelBeam, ByRef MyCalc As MyXML_Result) As Integer
-            ' Only IWELDED_SQUARE gets curve a or b. Every other type, including IWELDED_IRREGULAR
-            ' and the rolled types, keeps curve d.
+            ' IROLLED gets curve a or b and the welded I types get curve c or d. Every other type
+            ' keeps curve d.
             EC7_ReturnLateralTorsionalBucklingCurve = 4 'Default value 
             'Informative commentary EN 1993 - 1 - 1 Clause 6.3.2.4(4) recommends:
             'Recommendation is made to use buckling curve: for rolled sectionsH / h≤2 a for rolled sectionsH / h > 2 b for welded sectionsH / h≤2 c for welded sectionsH / h > 2 d
             'Buckling curve Note: The recommended buckling curves for cross sections are as follows: b or c for rolled sections of constant cross-section throughout the length of the member; c for welded sections of constant cross-section throughout the length of the member; d for all cross-sections of members of variable cross-section throughout the length of the member.
-            If S.Type = SteelBeamType.IWELDED_SQUARE Then
+            If S.Type = SteelBeamType.IROLLED Then
                 If S.D / S.bf <= 2 Then
                     EC7_ReturnLateralTorsionalBucklingCurve = 1
                     MyCalc.Add_SimpleEqual("D /B", "f", Math.Round(S.D / S.bf, 3) & " smaller equal to 2, lateral torsional buckling curve a.", " ")
                 Else
                     EC7_ReturnLateralTorsionalBucklingCurve = 2
                     MyCalc.Add_SimpleEqual("D /B", "f", Math.Round(S.D / S.bf, 3) & " greater than 2, lateral torsional buckling curve b.", " ")
+                End If
+            ElseIf S.Type = SteelBeamType.IWELDED_SQUARE OrElse S.Type = SteelBeamType.IWELDED_IRREGULAR Then
+                If S.D / S.bf <= 2 Then
+                    EC7_ReturnLateralTorsionalBucklingCurve = 3
+                    MyCalc.Add_SimpleEqual("D /B", "f", Math.Round(S.D / S.bf, 3) & " smaller equal to 2, lateral torsional buckling curve c.", " ")
+                Else
+                    EC7_ReturnLateralTorsionalBucklingCurve = 4
+                    MyCalc.Add_SimpleEqual("D /B", "f", Math.Round(S.D / S.bf, 3) & " greater than 2, lateral torsional buckling curve d.", " ")
                 End If
             Else
                 MyCalc.Add_SimpleText("Lateral torsional buckling curve d")
