@@ -171,15 +171,19 @@ Partial Module MOD_SteelBeamCalculator
 
                 '2.2: mLT >= 1.0
                 'intermediate term:
-                Dim Mydy As Double = MyEd / i * S.A / S.Sxx
+                Dim Mydy As Double = If(i = 0, If(MyEd = 0, 0.0, Double.PositiveInfinity), Math.Abs(MyEd) / i * S.A / S.Sxx)
                 ' Example: MyEd = 50, Ned = 500, A = 100, Wel.y = 20 gives epsilon y = 0.1 * 5 =
-                ' 0.5. MyEd is not made absolute, so a negative moment makes the square roots
-                ' below NaN.
+                ' 0.5. The magnitude of MyEd is used, and zero axial force with a moment gives an
+                ' unbounded epsilon y.
                 MyCalc.Add_FractionTwoByTwo(GREEK_Epsilon, "y", "M", "yEd", "", "A", "", "", "N", "ed", "", "W", "el.y", "", Math.Round(Mydy, 4), " Table A.1 cont.")
 
                 ' Example: CmX = 0.6, epsilon y = 0.25, alphaLT = 1 gives 0.6 + 0.4 * 0.5/1.5 =
                 ' 0.733.
-                Cmy_ = B.CmX + (1 - B.CmX) * Math.Sqrt(Mydy) * ay / (1 + Math.Sqrt(Mydy) * ay)
+                If Double.IsPositiveInfinity(Mydy) Then
+                    Cmy_ = If(ay > 0, 1.0, B.CmX)
+                Else
+                    Cmy_ = B.CmX + (1 - B.CmX) * Math.Sqrt(Mydy) * ay / (1 + Math.Sqrt(Mydy) * ay)
+                End If
                 MyCalc.Add_SimpleEqual("C", "my", "CmY,0 + (1 - CmY,0) " & GREEK_Epsilon & "Y^0.5 " & GREEK_ALPHA & "LT /(1 + " & GREEK_Epsilon & "Y^0.5 " & GREEK_ALPHA & "LT)= " & Math.Round(Cmy_, 3), "Table A.1 cont.")
 
                 Cmz_ = B.CmY
@@ -243,9 +247,9 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_SimpleEqual("C", "yz", " 1 + (wZ - 1)[(2 - 14 Cmz^2 " & Mod_Math.GREEK_Lamda & ".MAX^2 /wZ^5) nPL - Clt]= " & Math.Round(ky_yz, 3), " auxiliary term Table A.1")
 
             'yz
-            Dim ky_yz_2 As Double = 0.6 * Math.Sqrt(wy / wz) * (S.Syy / S.Zyy)
-            ' Floor at 0.6 sqrt(wy/wz) Wel.z/Wpl.z. Example: wy = 1.14, wz = 1.5, Syy/Zyy = 1/1.5
-            ' gives 0.6 * 0.872 * 0.667 = 0.349. The max is taken before the report lines, so both
+            Dim ky_yz_2 As Double = 0.6 * Math.Sqrt(wz / wy) * (S.Syy / S.Zyy)
+            ' Floor at 0.6 sqrt(wz/wy) Wel.z/Wpl.z. Example: wy = 1.14, wz = 1.5, Syy/Zyy = 1/1.5
+            ' gives 0.6 * 1.147 * 0.667 = 0.459. The max is taken before the report lines, so both
             ' show the bounded value.
             ky_yz = Math.Max(ky_yz, ky_yz_2)
 
@@ -265,13 +269,13 @@ Partial Module MOD_SteelBeamCalculator
 
 
             UyZ(0) = "0.6 w"
-            LyZUp(0) = "y"
+            LyZUp(0) = "z"
             LyZLo(0) = "0.5"
             UyZ(1) = "W"
             LyZUp(1) = "el.z"
 
             UyZFr(0) = "w"
-            LyZFr(0) = "z"
+            LyZFr(0) = "y"
             LyZFrLo(0) = "0.5"
             UyZFr(1) = "W"
             LyZFr(1) = "pl.yz"
