@@ -37,7 +37,7 @@ Partial Module MOD_SteelBeamCalculator
             ' The imperfection factor depends only on the curve index returned for this section.
             AlphaLT = EC7_LateralTorsional_ImperfectionFactor_AlphaLT(LambLT)
 
-            MyCalc.Add_SimpleEqual("Based on lateral torsional buckling curve for " & GREEK_Lamda & "0 , imperfection factor " & GREEK_ALPHA, "LT", Math.Round(AlphaLT), " Table 6.3")
+            MyCalc.Add_SimpleEqual("Based on lateral torsional buckling curve for " & GREEK_Lamda & "0 , imperfection factor " & GREEK_ALPHA, "LT", Math.Round(AlphaLT, 3), " Table 6.3")
 
             Dim Lamb0 As Double
 
@@ -129,7 +129,7 @@ Partial Module MOD_SteelBeamCalculator
                         ReDim DenSup(2)
                         ReDim DenPre(2)
                         NumText(0) = "C"
-                        NumSub(0) = "my"
+                        NumSub(0) = "mz"
                         NumText(1) = "(1+ min(" & GREEK_Lamda
                         NumSub(1) = "z"
                         NumText(2) = "- 0.2, 0.8)"
@@ -157,7 +157,7 @@ Partial Module MOD_SteelBeamCalculator
                         ReDim DenSup(2)
                         ReDim DenPre(2)
                         NumText(0) = "C"
-                        NumSub(0) = "my"
+                        NumSub(0) = "mz"
                         NumText(1) = "(1+ min(2 " & GREEK_Lamda
                         NumSub(1) = "z"
                         NumText(2) = "- 0.6, 1.4)"
