@@ -84,7 +84,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' the term is min(0.4, 1.4) = 0.4, and from LamdaZ = 1.0 upward the cap
                     ' governs.
                     If S.Type = 0 Or S.Type = 3 Then 'I, HSS
-                        kzz = Cy * (1 + Math.Min(2 * LamdaZ - 0.6, 1.4) * Ned / (Xz * NrK / GammaM1))
+                        kzz = Cz * (1 + Math.Min(2 * LamdaZ - 0.6, 1.4) * Ned / (Xz * NrK / GammaM1))
 
                         ReDim MySt(3)
                         ReDim MySd(3)
@@ -97,7 +97,7 @@ Partial Module MOD_SteelBeamCalculator
 
 
                         MySt(0) = "C"
-                        MySd(0) = "my"
+                        MySd(0) = "mz"
                         MySt(1) = "(1+ min(2 " & GREEK_Lamda
                         MySd(1) = "z"
                         MySt(2) = "- 0.6, 1.4)"
@@ -133,7 +133,7 @@ Partial Module MOD_SteelBeamCalculator
 
 
                         MySt(0) = "C"
-                        MySd(0) = "my"
+                        MySd(0) = "mz"
                         MySt(1) = "(1+ min(" & GREEK_Lamda
                         MySd(1) = "z"
                         MySt(2) = "- 0.2, 0.8)"
@@ -243,6 +243,9 @@ Partial Module MOD_SteelBeamCalculator
 
                         MySt(0) = "0.1"
                         MySd(0) = ""
+                        MySimple(0) = MyCalc.Return_FractionGeneric("1 -", "",
+                                                             MySdsub, MySt, MySd, MySsub,
+                                                             MyNdsub, MyNt, MyNd, MyNsub)
                         Dim Kzy_min As Double = 1 - 0.1 * Ned / ((CmLT - 0.25) * Xz * NrK / GammaM1)
                         MyCalc.Add_GenericEquations("min K", "zy", MySimple,
                                                 Math.Round(Kzy_min, 3), " Table B.2")
@@ -349,6 +352,9 @@ Partial Module MOD_SteelBeamCalculator
 
                     MySt(0) = "0.05"
                     MySd(0) = ""
+                    MySimple(0) = MyCalc.Return_FractionGeneric("1 -", "",
+                                                         MySdsub, MySt, MySd, MySsub,
+                                                         MyNdsub, MyNt, MyNd, MyNsub)
 
 
                     Dim Kzy_min As Double = 1 - 0.05 * Ned / ((CmLT - 0.25) * Xz * NrK / GammaM1)
@@ -485,7 +491,7 @@ Partial Module MOD_SteelBeamCalculator
                 ' force.
                 MyB.Fa = AS4100_NS_Tension(MyS, MyI)
                 MyB.Pa = MyB.Fa * MyS.A
-                MyStr = MyStr & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & MyI.UnitF
+                MyStr = MyStr & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & MyI.UnitF & vbNewLine
                 MyCalc.Add_SimpleText("Ult. Tension Cap. f Pn= " & Math.Round(MyB.Pa, 2) & MyI.UnitF)
             End If
 
@@ -516,13 +522,13 @@ Partial Module MOD_SteelBeamCalculator
             If MyS.Type = 2 Or MyS.Type = 3 Then
                 MyCalc.Add_SimpleText("Adjustment factor for weak axis bending Channel, HS sections:")
 
-                Dim alpha_s = AS4100_alpha_s(MyS, MyB, MyI, MyB.MaX, MyCalc, MyB.Ky * MyB.Ly)
+                Dim alpha_s = AS4100_alpha_s(MyS, MyB, MyI, MyB.MaY, MyCalc, MyB.Ky * MyB.Ly)
 
                 MyCalc.Add_SimpleEqual(GREEK_ALPHA, "sy", Math.Round(alpha_s, 3), " Eq. 5.6.1.1 (2)")
 
-                MyB.MaX *= alpha_s
+                MyB.MaY *= alpha_s
 
-                MyCalc.Add_TwoParameterMultiply("M", "ny", GREEK_ALPHA, "sy", "M", "ny", Math.Round(MyB.MaX, 2) & MyI.UnitM, " adjusted moment capacity")
+                MyCalc.Add_TwoParameterMultiply("M", "ny", GREEK_ALPHA, "sy", "M", "ny", Math.Round(MyB.MaY, 2) & MyI.UnitM, " adjusted moment capacity")
 
             End If
 
@@ -544,7 +550,7 @@ Partial Module MOD_SteelBeamCalculator
             MyB.MaY *= 0.9
             MyB.MaX *= 0.9
             MyCalc.Add_TwoParameterMultiply(GREEK_PHI & "M", "nx", "0.9", "", "M", "nx", Math.Round(MyB.MaX, 2) & MyI.UnitM, "")
-            MyCalc.Add_TwoParameterMultiply(GREEK_PHI & "M", "ny", "0.9", "", "M", "nx", Math.Round(MyB.MaY, 2) & MyI.UnitM, "")
+            MyCalc.Add_TwoParameterMultiply(GREEK_PHI & "M", "ny", "0.9", "", "M", "ny", Math.Round(MyB.MaY, 2) & MyI.UnitM, "")
 
             MyStr = MyStr & "Combined Stress Check= " & MyB.StressCheck & " " & MyText3 & vbNewLine
             MyCalc.Add_SimpleText("Combined Stress Check= " & MyB.StressCheck)
