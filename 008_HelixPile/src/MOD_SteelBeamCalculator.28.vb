@@ -58,10 +58,10 @@ Partial Module MOD_SteelBeamCalculator
 
             End Try
 
-            ' This is a linear interaction sum that the report compares with 1. The terms keep the
-            ' signs of P, Mx and Myy, so actions of opposite sign offset each other. Example: 0.3
+            ' This is a linear interaction sum that the report compares with 1. Each term is taken
+            ' as a magnitude, so actions of opposite sign add rather than offset. Example: 0.3
             ' + 0.4 + 0.2 = 0.9.
-            Eq2 = sNa + sMx + sMy_
+            Eq2 = Math.Abs(sNa) + Math.Abs(sMx) + Math.Abs(sMy_)
 
             Dim DF(2) As String : Dim NF(0) As String : Dim UpF(0) As String : Dim DownF(0) As String : Dim UpLimitF(0) As String
             Dim NF2(0) As String : Dim UpF2(0) As String : Dim DownF2(0) As String : Dim UpLimitF2(0) As String
@@ -110,13 +110,19 @@ Partial Module MOD_SteelBeamCalculator
                     Or MyS.IsCustom Or MyS.Type = ENUM_SteelSectionType.T_Shape Then 'W,TS,T is almost the same as previous case
                 'CheckFlange Here Only for check AS compact. For 6.2.5 we donot
                 t_F = MyS.tf : t_W = MyS.tw : b_F = MyS.bf : d_W = MyS.D - 2 * t_F
+                Dim FlangeIsOutstand As Boolean = MyS.Type = ENUM_SteelSectionType.W_Shape Or MyS.Type = ENUM_SteelSectionType.T_Shape
+                If FlangeIsOutstand Then b_F = (MyS.bf - MyS.tw) / 2
                 Lamda_F = AS4100_Slenderness_Lamda(b_F, t_F, My_Fy, MyI, MyCalc, True)
-                ' True/False selects the hot-rolled/cold-formed limits: 30 and 45, or 30 and 40
-                ' when cold formed. Flange and web are both checked as elements supported on both
-                ' edges.
-                AS_Slenderness_Limits_Flat_Both_Edges_Sup_Uniform_Comp(MyS, True, False, Lamda_F_EP, Lamda_F_EY)
+                ' True/False selects the hot-rolled/cold-formed limits. An I or T flange is checked
+                ' as an outstand supported on one edge; other flanges and the web as elements
+                ' supported on both edges.
+                If FlangeIsOutstand Then
+                    AS_Slenderness_Limits_Flat_One_Edge_Sup_Uniform_Comp(MyS, True, False, Lamda_F_EP, Lamda_F_EY)
+                Else
+                    AS_Slenderness_Limits_Flat_Both_Edges_Sup_Uniform_Comp(MyS, True, False, Lamda_F_EP, Lamda_F_EY)
+                End If
 
-                ' Web and flange use the same limit function, so comparing Lamda/Lamda_EY picks
+                ' Lamda/Lamda_EY is each element's fraction of its own yield limit, so comparing them picks
                 ' the element nearer its yield limit. Example: flange 9/45 = 0.2 and web 36/45 =
                 ' 0.8, so the web governs.
                 Dim Section_Class_F As Double = Lamda_F / Lamda_F_EY
@@ -248,7 +254,7 @@ Partial Module MOD_SteelBeamCalculator
         'Finished
         ' If kf<=2
         ' AS4100 Table 5.2 - 5.3 Elastic Slenderness Limits for single edge connected Flat Elements Component 5 for sheet and strip members unstiffened elements and elements with stiffeners along one edge sup+ free FIG 3.2 case (a)
-        Public Sub AS_Slenderness_Limits_Flat_One_Edge_Sup_Uniform_Comp(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByVal Lamda_Ey As Double)
+        Public Sub AS_Slenderness_Limits_Flat_One_Edge_Sup_Uniform_Comp(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByRef Lamda_Ey As Double)
             Dim Lamda1 As Double = 1
             Dim Lamda2 As Double = 1
             If Check_HotRolled_ColdFormed Then
@@ -277,7 +283,7 @@ Partial Module MOD_SteelBeamCalculator
         End Sub
 
         'AS4100 Table 5.2 - 5.3 Elastic Slenderness Limits for single edge connected Flat Elements Component 5 for sheet and strip members unstiffened elements and elements with stiffeners along one edge sup+ free FIG 3.2 case (a)
-        Public Sub AS_Slenderness_Limits_Flat_One_Edge_Sup_Max_Comp_as_unsuported_edge(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByVal Lamda_Ey As Double)
+        Public Sub AS_Slenderness_Limits_Flat_One_Edge_Sup_Max_Comp_as_unsuported_edge(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByRef Lamda_Ey As Double)
             Dim Lamda1 As Double = 1
             Dim Lamda2 As Double = 1
             If Check_HotRolled_ColdFormed Then
@@ -333,7 +339,7 @@ Partial Module MOD_SteelBeamCalculator
         End Sub
 
         ' AS4100 Table 5.2 - 5.3 Elastic Slenderness Limits for Both edges connected Flat Elements Component 9b for Axial Compression and bending sup+ line (i) FIG 3.2 case (c)
-        Public Sub AS_Slenderness_Limits_Flat_Both_Edges_Sup_One_Edge_Comp_Other_Tension(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByVal Lamda_Ey As Double)
+        Public Sub AS_Slenderness_Limits_Flat_Both_Edges_Sup_One_Edge_Comp_Other_Tension(ByRef MyS As SteelBeam, ByRef Check_HotRolled_ColdFormed As Boolean, ByRef Check_Heavy_Light_Welded As Boolean, ByRef Lamda_Ep As Double, ByRef Lamda_Ey As Double)
             Dim Lamda1 As Double = 1
             Lamda1 = 82
             Dim Lamda2 As Double = 115
@@ -417,8 +423,8 @@ Partial Module MOD_SteelBeamCalculator
                 bf_ = Math.Min(bf_, MyS.bf)
                 D_W = MyS.D * (Lamda_Section_EY / Lamda_Section) '(99tf,eng - 2tf)+Dw,eng
                 D_W = Math.Min(D_W, MyS.D)
-                ' Two flanges and two webs are counted for these shapes.
-                Area = 2 * (bf_ * MyS.tf) + 2 * (D_W * MyS.tw)
+                ' One flange and one web are counted for a tee, two of each for a tube.
+                Area = If(MyS.Type = ENUM_SteelSectionType.T_Shape, 1, 2) * ((bf_ * MyS.tf) + (D_W * MyS.tw))
                 Area = Math.Min(Area, MyS.A)
             End If
             ' This check runs last, so a custom section overrides any shape result above. A type
@@ -448,9 +454,9 @@ Partial Module MOD_SteelBeamCalculator
             ' Example: P/Pe_x = 0.2 gives 1/0.8 = 1.25. A negative P gives a value below 1, which
             ' the Max lifts to 1. The larger of the two axis factors is returned.
             Dim Influence_X As Double = Beta_0m / (1 - (P / Pe_x))
-            Influence_X = Math.Max(Influence_X, 1)
+            Influence_X = If(P >= Pe_x, Double.PositiveInfinity, Math.Max(Influence_X, 1))
             Dim Influence_y As Double = Beta_0m / (1 - (P / Pe_y))
-            Influence_y = Math.Max(Influence_y, 1)
+            Influence_y = If(P >= Pe_y, Double.PositiveInfinity, Math.Max(Influence_y, 1))
             AS4100_Return_Moment_Amplification_Factor = Math.Max(Influence_X, Influence_y)
         End Function
 
@@ -475,10 +481,10 @@ Partial Module MOD_SteelBeamCalculator
             '6.3.3(1) without Euler check
             '''_________________________________________________________________________________________________________________________
 
-            Dim Nc_without_euler_X As Double = AS4100_Nc_Axis(Ns, MyB.Lx, MyS.rX, Fy, MyCalc, ".xx", MyI, MyS, Lamda_Section, Lamda_Section_SY)
-            ' These axis capacities use Lx and Ly without Kx and Ky, while the Euler loads below
-            ' use K × L.
-            Dim Nc_without_euler_Y As Double = AS4100_Nc_Axis(Ns, MyB.Ly, MyS.rY, Fy, MyCalc, ".yy", MyI, MyS, Lamda_Section, Lamda_Section_SY)
+            Dim Nc_without_euler_X As Double = AS4100_Nc_Axis(Ns, MyB.Kx * MyB.Lx, MyS.rX, Fy, MyCalc, ".xx", MyI, MyS, Lamda_Section, Lamda_Section_SY)
+            ' These axis capacities use K × L, as the Euler loads below
+            ' do.
+            Dim Nc_without_euler_Y As Double = AS4100_Nc_Axis(Ns, MyB.Ky * MyB.Ly, MyS.rY, Fy, MyCalc, ".yy", MyI, MyS, Lamda_Section, Lamda_Section_SY)
             '''_________________________________________________________________________________________________________________________
             Dim Nc_without_euler As Double = Math.Min(Nc_without_euler_X, Nc_without_euler_Y)
             MyCalc.Add_TwoParameterMinComma("N", "c", "N", "c.x", "N", "c.y", Math.Round(Nc_without_euler, MyI.RoundF) & MyI.UnitF, " without Euler checks")
