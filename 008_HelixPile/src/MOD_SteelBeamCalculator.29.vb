@@ -33,7 +33,7 @@ Partial Module MOD_SteelBeamCalculator
             ' The sqrt(Fy/250) term below needs Fy in MPa. Unit system 2 is taken as already in
             ' that unit, so it is not converted.
             If MyI.UnitSystem <> 2 Then
-                FF = FF * (ModMain.UnitConvert(1).fc / ModMain.UnitConvert(MyI.UnitSystem - 1).fc)
+                FF = FF * (ModMain.UnitConvert(MyI.UnitSystem - 1).fc / ModMain.UnitConvert(1).fc)
             End If
 
             '1. calculate aw (slender factor)
@@ -94,7 +94,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim ret As Double
             ' This is 40 mm written in inches (1.575). Unit systems above 1 use 0.04 scaled by
             ' ConvLD.
-            Dim LimitBf As Double = 40 / 25.4 ' flange width limit
+            Dim LimitBf As Double = 40 / 25.4 ' flange thickness limit
             If MyI.UnitSystem > 1 Then
                 LimitBf = MyI.ConvLD * 0.04
             End If
@@ -132,14 +132,14 @@ Partial Module MOD_SteelBeamCalculator
                             If FyMPA >= 700 Then
                                 ret = -0.5
                             Else
-                                If S.bf > LimitBf Then
+                                If S.tf > LimitBf Then
                                     ret = 1
                                 Else
                                     ret = 0.5
                                 End If
                             End If
                         Else
-                            If S.bf > LimitBf Then
+                            If S.tf > LimitBf Then
                                 ret = 1
                             Else
                                 ret = 0
@@ -172,7 +172,6 @@ Partial Module MOD_SteelBeamCalculator
                     Case 0
 
                         If S.IsWelded Then
-                            ' This branch compares flange thickness tf, not bf, against LimitBf.
                             If S.tf <= LimitBf Then
                                 ret = 0.5 '
                             Else
@@ -222,8 +221,8 @@ Partial Module MOD_SteelBeamCalculator
                 Le = Leff * MyI.ConvLD
             End If
 
-            G = s.E / 3.12
-            MyXML.Add_FractionSimple("G", "", "", "E", "", "", "", "2(1 + 2 v)", "", "", "", _
+            G = s.E / 2.6
+            MyXML.Add_FractionSimple("G", "", "", "E", "", "", "", "2(1 + v)", "", "", "", _
                                      Round(G, MyI.RoundF), MyI.UnitFy)
             ' G is scaled after the report line, so the report shows G unscaled.
             G = G * MyI.ConvFY
@@ -340,8 +339,8 @@ Partial Module MOD_SteelBeamCalculator
             Vcapx = BS5950_Shear_VplRD(Vax, FyMPA, C, MyI, MyCalc, "y")
             Vcapy = BS5950_Shear_VplRD(Vay, FyMPA, C, MyI, MyCalc, "z")
 
-            Vnegx = L.Vx / Vcapx
-            Vnegy = L.Vy / Vcapy
+            Vnegx = Abs(L.Vx) / Vcapx
+            Vnegy = Abs(L.Vy) / Vcapy
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vy", "V", "y.ed", "", "V", "yRD", "", CStr(Round(Vnegx, 3)), " ")
 
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vz", "V", "z.ed", "", "V", "zRD", "", CStr(Round(Vnegy, 3)), " ")
@@ -416,8 +415,6 @@ Partial Module MOD_SteelBeamCalculator
                     B.Pa = PT
                     B.MaX = PA1
                     B.MaY = PA2
-                    ' This exit skips the capacity and stress check lines added to MyResult below.
-                    Exit Sub
                 End If
             End If
 
