@@ -186,9 +186,9 @@ Partial Module MOD_SteelBeamCalculator
 
             MyS1 = "for flange kx * Lb/rx = " & Round(MyKLrx, 3)
             MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
-            MyS1 = "for strong x-x axis kx * Lx/rx = " & Round(MyKLry, 3)
+            MyS1 = "for strong x-x axis kx * Lx/rx = " & Round(MyKLrt, 3)
             MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
-            MyS1 = "for weak axis ky * Ly/ry = " & Round(MyKLrt, 3)
+            MyS1 = "for weak axis ky * Ly/ry = " & Round(MyKLry, 3)
             MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
 
             ' The largest of the three ratios governs both branches below.
@@ -247,6 +247,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
                     MyFa = Min(MyFa, MyFae)
                     MyS1 = "Fac= " & Round(MyFa, 3) & "ksi"
+                    MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
                     MyEQ = "WARNING EQ. ASD C-B5-1 IS APPROX."
                 End If
             End If
@@ -299,6 +300,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
                     MyFa = Min(MyFa, MyFae)
                     MyS1 = "Fa= " & Round(MyFa, 3) & "ksi"
+                    MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
                     MyEQ = "WARNING EQ. ASD C-B5-1 IS APPROX."
                 End If
             End If
@@ -398,7 +400,7 @@ Partial Module MOD_SteelBeamCalculator
 
                         MyEQ = "fa/Fa>=0.15 ASD H1-2"
                         If sa / (0.6 * MyS.Fy) + sby / MyB.Fby < 1.0 Then
-                            Mdes_XX = (1.0 - sa / (0.6 * MyS.Fy) + sby / MyB.Fby) * MyS.Sxx / 12
+                            Mdes_XX = (1.0 - sa / (0.6 * MyS.Fy) - sby / MyB.Fby) * MyB.Fbx * MyS.Sxx / 12
                         End If
                     Else
                         If MYRAT + R3 < 1.0# Then
@@ -432,16 +434,16 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
 
                     'MAKE THE FOLLOWING EQUATION =<1.0
-                    R1 = MYRAT + R2 + R3
+                    R1 = MYRAT + sbx / MyB.Fbx + sby / MyB.Fby
                     MyEQ = "fa/Fa<=0.15 ASD H1-3"
                     MyS1 = "RAT.H1-3= fa/Fa + fbx/Fbx + fby/Fby = " & Round(R1, 3)
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
 
-                    If MYRAT + R3 < 1.0# Then
-                        Mdes_XX = (1.0 - MYRAT - R3) * ((1.0# - sa / FeX) * MyB.Fbx) * MyS.Sxx / MyB.CmX / 12
+                    If MYRAT + sby / MyB.Fby < 1.0# Then
+                        Mdes_XX = (1.0 - MYRAT - sby / MyB.Fby) * MyB.Fbx * MyS.Sxx / 12
                     End If
                 Else
-                    R1 = MYRAT + sbx / MyB.Fbx + sby / MyB.Fbx
+                    R1 = MYRAT + sbx / MyB.Fbx + sby / MyB.Fby
                     MyEQ = "WARNING: AXIAL FORCE EXCEEDS MAX. ALLOWABLE"
                     MyS1 = MyEQ & Round(R1, 3)
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
@@ -455,7 +457,7 @@ Partial Module MOD_SteelBeamCalculator
             If sa < 0 Then
                 ' This is reached only with P < 0, where the compression branch did not run.
                 ' MyB.Fa must already hold the tension allowable here.
-                R1 = Abs(sa) / MyB.Fa + sbx / MyB.Fbx + sby / MyB.Fbx
+                R1 = Abs(sa) / MyB.Fa + sbx / MyB.Fbx + sby / MyB.Fby
                 MyEQ = "TENSION ASD H2-2"
             End If
             Return R1
@@ -540,7 +542,7 @@ Partial Module MOD_SteelBeamCalculator
             Output2 &= MyS.Section & vbCrLf
             Output &= Output2 & vbCrLf
 
-            Output2 = "Dead Load Moments: MxDL= " & Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Round(MyL.MyDL) & " k-ft"
+            Output2 = "Dead Load Moments: MxDL= " & Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Round(MyL.MyDL, 2) & " k-ft"
             Output &= Output2 & vbCrLf
 
             'Check KL/R condition
@@ -637,7 +639,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 'Always calculate MyB.Pa for capacity from axial load
                 MyB.Pa = MyB.Fa * MyS.A
-                Output &= "All. Tension Cap f Pn= " & Round(MyB.Pa, 2) & " k"
+                Output &= "All. Tension Cap f Pn= " & Round(MyB.Pa, 2) & " k" & vbCrLf
             End If
 
             'Set Mux
