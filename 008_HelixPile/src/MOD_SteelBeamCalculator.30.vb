@@ -54,7 +54,7 @@ Partial Module MOD_SteelBeamCalculator
             ' exceeds 1, so Min caps the result at Zyy.
             Zeffy = Min(S.Syy + (S.Zyy - S.Syy) * K1 / K2, S.Zyy)
 
-            Return Sbeff
+            Return Zeffy
 
         End Function
 
@@ -126,11 +126,11 @@ Partial Module MOD_SteelBeamCalculator
             ' The class branches here follow the same rule as the x axis, with 0 returned for
             ' class 4 and above.
             If MySectionClass <= 2 Then
-                Mcz = S.Zyy * MyFy * Epsilon
+                Mcz = S.Zyy * MyFy * Epsilon / GammaM0
 
                 MyCalc.Add_FractionTwoByOneExtended("M", subscr & ".y" & subcr2, "W", "pl.y", "", "p", "b", "", GREEK_GAMMA, "M0", "", Round(Mcz, MyI.RoundM), MyI.UnitM & " Eq. 6.13", Round(S.Zyy, MyI.RoundSX), 1, 1, Round(MyFy, MyI.RoundF), 1, Round(GammaM0, 3))
             ElseIf MySectionClass = 3 Then
-                Mcz = ZyEFF * MyFy * Epsilon
+                Mcz = ZyEFF * MyFy * Epsilon / GammaM0
                 MyCalc.Add_FractionTwoByOneExtended("M", subscr & ".y" & subcr2, "W", "el.y.eff", "", "p", "b", "", GREEK_GAMMA, "M0", "", Round(Mcz, MyI.RoundM), MyI.UnitM & " Eq. 6.13", Round(S.Syy, MyI.RoundSX), 1, 1, Round(MyFy, MyI.RoundF), 1, Round(GammaM0, 3))
             Else
                 Mcz = 0
@@ -206,7 +206,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add_TwoParameterFraction("HS section shear area A", "vy", "D x A", "st", "D + b", "f", Round(Avx, MyI.RoundA), "")
 
                 Case SteelSection.CHS 'pipe (3.5.5)
-                    Avx = 0.6 * S.A / (Math.PI)
+                    Avx = 0.6 * S.A
                     MyCalc.Add_TwoParameterMultiply("Pipe section shear area A", "vy", "0.6", "", "A", "st", Round(Avx, MyI.RoundA), "")
 
             End Select
