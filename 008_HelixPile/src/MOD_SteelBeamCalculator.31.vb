@@ -57,7 +57,7 @@ Partial Module MOD_SteelBeamCalculator
 
                     ' Both limits must hold to skip the strong axis reduction; exceeding either
                     ' one triggers Eq. 6.36.
-                    If ((Ned <= MyNccheck And Ned <= MyNccheck2)) Then
+                    If ((Abs(Ned) <= MyNccheck And Abs(Ned) <= MyNccheck2)) Then
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit1 and Nlimit2, no reduction required in strong axis:")
 
                         'strong axis
@@ -77,12 +77,12 @@ Partial Module MOD_SteelBeamCalculator
 
                         End If
                     End If
-                    MyNccheck = S.T * S.tw * S.Fy * MyI.ConvFY
+                    MyNccheck = S.T * S.tw * MyFy * MyI.ConvFY
 
                     MyCalc.Add_ThreeParameterMultiply("Weak axis Axial N", "LIM3", "T", "", "t", "w", "F", "y",
                         Math.Round(S.T, MyI.RoundDX), Math.Round(S.tw, MyI.RoundDX), Math.Round(MyFy, MyI.RoundF), Math.Round(MyNccheck, MyI.RoundF), MyI.UnitF)
 
-                    If Ned <= MyNccheck Then
+                    If Abs(Ned) <= MyNccheck Then
                         'weak axis
                         MnzRD = MplzRD
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit3 no reduction required in weak axis:")
@@ -132,7 +132,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyMcxL = Max(MyMcxL, 0)
                     ' Here the reduced moment comes from Fy times the reduced modulus with unit
                     ' conversions, not from MplyRD.
-                    MnyRD = S.Fy * MyMcxL * MyI.ConvFY * MyI.ConvDX
+                    MnyRD = MyFy * MyMcxL * MyI.ConvFY * MyI.ConvDX
 
                     Dim MyMcyL As Double
                     If (myRat <= MystringB) Then
@@ -141,7 +141,7 @@ Partial Module MOD_SteelBeamCalculator
                         MyMcyL = (S.A ^ 2) / (8 * S.tf) * (4 * S.bf * S.tf / S.A - 1 + myRat) * (1 - myRat)
                     End If
                     MyMcyL = Max(MyMcyL, 0)
-                    MnzRD = S.Fy * MyMcyL * MyI.ConvFY * MyI.ConvDX
+                    MnzRD = MyFy * MyMcyL * MyI.ConvFY * MyI.ConvDX
 
                     '****************************************************************
                 Case SteelBeam.SectionType.RectHS  'Rectangular hollow section
@@ -266,13 +266,13 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_GenericEquations("Biaxial bending stress check RAT", "bx", Myrisp, Math.Round(Mybx, 3), " exact method 4.8.2.3")
             ' Strong axis moment that brings the interaction ratio to exactly 1 with the applied
             ' weak axis moment. Example above: 100 * (1 - 0.16)^0.5 = 91.65.
-            MXdes = Mrx * (1 - (Math.Abs(MzEd) / Mry) ^ k) ^ (1 / p)
-            ' With p = 1 a weak axis moment above Mry makes the result negative, so it is floored
+            MXdes = Mrx * Max(1 - (Math.Abs(MzEd) / Mry) ^ k, 0) ^ (1 / p)
+            ' A weak axis moment above Mry makes the bracket negative, so it is floored
             ' at zero.
             MXdes = Max(MXdes, 0)
             MyCalc.Add_SimpleEqual("Strong axis bending capacity, M", "xCAP", Math.Round(MXdes, MyI.RoundM), MyI.UnitM & " exact method 4.8.2.3")
             ' Mirror of the strong axis capacity, with the exponents swapped for the weak axis.
-            MYdes = Mry * (1 - (Math.Abs(MyEd) / Mrx) ^ p) ^ (1 / k)
+            MYdes = Mry * Max(1 - (Math.Abs(MyEd) / Mrx) ^ p, 0) ^ (1 / k)
             MYdes = Max(MYdes, 0)
             MyCalc.Add_SimpleEqual("Weak axis bending capacity, M", "yCAP", Math.Round(MYdes, MyI.RoundM), MyI.UnitM & " exact method 4.8.2.3")
 
