@@ -324,7 +324,7 @@ Partial Module MOD_SteelBeamCalculator
             ' The coefficients take strength in the reference unit, so other unit systems are
             ' converted first. The result is returned without converting back.
             If MyU <> SI Then
-                FyV = FyV * UnitConvert(1).fc / UnitConvert(MyU - 1).fc
+                FyV = FyV * UnitConvert(MyU - 1).fc / UnitConvert(1).fc
             End If
             Dim ppFy As Double = FyV
             ' Fifth-order polynomial in strength, so the coefficients need their full precision.
@@ -344,7 +344,7 @@ Partial Module MOD_SteelBeamCalculator
             ' The table strengths and curve coefficients are in the reference stress unit, so Fy
             ' is converted into it before the lookup.
             If MyI.UnitSystem <> SI Then
-                FyV = FyV * UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
+                FyV = FyV * UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
             End If
             'ASSUME THIKNESS <=16 
             Dim FySTAR As Double
@@ -358,12 +358,12 @@ Partial Module MOD_SteelBeamCalculator
                 XT1 = 0
                 XT2 = 0
                 Y1 = BS5950_Return_Fy_from_Lamda(MyX(XT1), Lamda)
-                FySTAR = Fy * Y1 / FyV
+                FySTAR = Y1
             ElseIf FyV >= MyX(MyN) Then
                 XT1 = MyN
                 XT2 = MyN
                 Y1 = BS5950_Return_Fy_from_Lamda(MyX(XT1), Lamda)
-                FySTAR = Fy * Y1 / FyV
+                FySTAR = Y1
             Else
                 ' XT2 is XT1 + 1, so XT1 has to be the lower bracketing index. This branch runs
                 ' only when FyV lies strictly between MyX(0) and MyX(MyN).
@@ -377,7 +377,7 @@ Partial Module MOD_SteelBeamCalculator
             'Convert Fy*
             If MyI.UnitSystem <> SI Then
                 ' Converts the result back to the stress unit of the project.
-                FySTAR = FySTAR * UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
+                FySTAR = FySTAR * UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
             End If
             'Return value
             BS5950_Return_Buckling_Fy = FySTAR
