@@ -60,11 +60,11 @@ Partial Friend Module MOD_SteelBeamCalculator
 
             Fy_Max = Fy
             ' The curve fits are in MPa, and UnitSystem 2 is SI. For other systems Fy is rescaled
-            ' to MPa by the ratio of the SI entry (index 1) to the project's entry (index
-            ' UnitSystem - 1), so UnitConvert is indexed one below UnitSystem. Fy itself stays in
-            ' project units.
+            ' to MPa by the ratio of the project's entry (index UnitSystem - 1, MPa per project
+            ' unit) to the SI entry (index 1), so UnitConvert is indexed one below UnitSystem. Fy
+            ' itself stays in project units.
             If MyI.UnitSystem <> 2 Then ''chuẩn là SI: Mpa
-                Fy_Max *= ModMain.UnitConvert(1).fc / ModMain.UnitConvert(MyI.UnitSystem - 1).fc
+                Fy_Max *= ModMain.UnitConvert(MyI.UnitSystem - 1).fc / ModMain.UnitConvert(1).fc
             End If
 
             ' Must stay in ascending order with no repeats. The branches below take element 0 as
@@ -92,11 +92,10 @@ Partial Friend Module MOD_SteelBeamCalculator
                     Case 4
                         pc = BS5950_Return_pc_from_Lamda_Curve_D(GradeFy_CurveA(StartIdx), Lamda)
                 End Select
-                ' Fy is in project units and Fy_Max in MPa, so Fy / Fy_Max is 1 for an SI project
-                ' and the 235 MPa curve value passes through unchanged. With Fy = 0 this is 0 / 0
-                ' and the result is NaN. Below the lowest grade there is no interpolation; the 235
+                ' The curve value is in MPa and is converted to project units only by the block
+                ' below. Below the lowest grade there is no interpolation; the 235
                 ' MPa curve is used as it stands.
-                BS5950_Return_pc = Fy * pc / Fy_Max
+                BS5950_Return_pc = pc
             ElseIf Fy_Max >= GradeFy_CurveA(Idx_Max) Then
                 StartIdx = Idx_Max
                 EndIdx = Idx_Max
@@ -110,7 +109,7 @@ Partial Friend Module MOD_SteelBeamCalculator
                     Case 4
                         pc = BS5950_Return_pc_from_Lamda_Curve_D(GradeFy_CurveA(StartIdx), Lamda)
                 End Select
-                BS5950_Return_pc = Fy * pc / Fy_Max
+                BS5950_Return_pc = pc
             Else
                 ' The interpolation below needs GradeFy_CurveA(StartIdx) <= Fy_Max <=
                 ' GradeFy_CurveA(EndIdx). This branch is reached only with Fy_Max strictly between
@@ -147,7 +146,7 @@ Partial Friend Module MOD_SteelBeamCalculator
             ' Converts the MPa result back to project units with the inverse of the ratio applied
             ' to Fy above. It must run after every branch has set the return value.
             If MyI.UnitSystem <> 2 Then ''chuẩn là SI: Mpa
-                BS5950_Return_pc *= ModMain.UnitConvert(MyI.UnitSystem - 1).fc / ModMain.UnitConvert(1).fc
+                BS5950_Return_pc *= ModMain.UnitConvert(1).fc / ModMain.UnitConvert(MyI.UnitSystem - 1).fc
             End If
         End Function
         ''' <summary>
