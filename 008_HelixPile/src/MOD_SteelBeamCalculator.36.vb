@@ -315,6 +315,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' before this line.
                     arg = (MyS.D - 2 * MyS.tP) / MyS.tP
                     tmp = "Examine ratio " & GREEK_Lamda & "= (D-2 tp)/ tp = " & Round(MyS.D, 3) & "/(" & Round(MyS.tP, 3) & ")= " & Round(arg, 3)
+                    MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
 
                     Np = 2.42 * Sqrt(MyS.E / MyS.Fy)
                     NLS = 5.7 * Sqrt(MyS.E / MyS.Fy)
@@ -328,6 +329,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
                     arg = (MyS.D - 2 * MyS.tP) / MyS.tP
                     tmp = "Examine ratio " & GREEK_Lamda & "= (D-2 tp)/ tp = " & Round(MyS.D, 3) & "/(" & Round(MyS.tP, 3) & ")= " & Round(arg, 3)
+                    MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
 
                     Np = 3 * Sqrt(MyS.E / MyS.Fy)
                     NLS = 5.7 * Sqrt(MyS.E / MyS.Fy)
@@ -336,9 +338,9 @@ Partial Module MOD_SteelBeamCalculator
                     tmp = GREEK_Lamda & "r= 5.7 (E/Fy)^0.5 =  " & Round(NLS, 3)
                     MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
                 End If
-                ' The web compression class is judged against the web flexure λr of 5.7 sqrt(E/Fy)
-                ' set just above.
-                If arg <= NLS Then
+                ' A bare-steel web compression class is judged against λr of 1.4 sqrt(E/Fy), Table
+                ' B4.1a Item 6; a composite web against the flexure λr of 5.7 sqrt(E/Fy) set just above.
+                If arg <= If(MyS.IsComposite, NLS, 1.4 * Sqrt(MyS.E / MyS.Fy)) Then
                     WebIsCompact = 1
                     tmp = GREEK_Lamda & " smaller than " & GREEK_Lamda & "r web HSS in compression classified as nonslender, " & TableRef
                 Else
@@ -377,8 +379,10 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add("<row><c>" & tmp & "</c></row>")
             MyCalc.Add("<row><c><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='= 1.49'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='f'/><s v='y'/></d></f><c><x v=' = " & Round(Nr, 3) & ", webs in compression, Table B4.1 Item 10.'/></c></row>")
             If arg <= Nr Then
+                AISC_36_16_WebIsCompactCompression = 1
                 tmp = GREEK_Lamda & " smaller than " & GREEK_Lamda & "r webs in compression classified as nonslender."
             Else
+                AISC_36_16_WebIsCompactCompression = 2
                 tmp = GREEK_Lamda & " greater than " & GREEK_Lamda & "r webs in compression classified as slender."
             End If
             MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
@@ -413,6 +417,7 @@ Partial Module MOD_SteelBeamCalculator
                 AISC_36_16_WebIsCompactFlexure = 2
                 tmp = GREEK_Lamda & " greater than " & GREEK_Lamda & "r webs in compression classified as slender."
             End If
+            MyCalc.Add("<row><c><x v='" & tmp & "'/></c></row>")
 
 
         End Function
