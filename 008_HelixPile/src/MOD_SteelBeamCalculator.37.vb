@@ -57,7 +57,7 @@ Partial Module MOD_SteelBeamCalculator
             '********************************
             If MyS.WebIsCompact <= 1 And MyS.FlangeIsCompact <= 1 Then
                 'Enter in AISC eq. for Fcr, E3-2 or E3-3
-                MyXML.MyRow.Add("<row><c><x v='Compact or noncompact section, limit for flexural buckling kL/r= 4.71'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='F'/><s v='y'/></d></f><c><x v=' = " & Math.Round(klry, 2) & "'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='Compact or noncompact section, limit for flexural buckling kL/r= 4.71'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='F'/><s v='y'/></d></f><c><x v=' = " & Math.Round(4.71 * (MyS.E / MyS.Fy) ^ 0.5, 2) & "'/></c></row>")
                 ' For compact sections other than pipes, this is the final Fcr before Ra is
                 ' applied. Slender sections and pipes recompute it below.
                 Fcr = AISC_360_16_Fcr_E3_E4(FCritical, MyS, MyB, MyEQ, MyXML.MyRow, RLz, RLy, RLx)
@@ -280,29 +280,30 @@ Partial Module MOD_SteelBeamCalculator
                         'Flexural buckling about the y-axis
                         Dim FeY As Double = Math.PI ^ 2 * MyS.E / RLcy ^ 2
                         'torsional buckling
-                        Dim FeZ As Double = (Math.PI ^ 2 * MyS.E * MyS.Cw / RLcz ^ 2 + B_G * MyS.J) * 1 / (MyS.A * MyS.rT ^ 2)
+                        Dim FeZ As Double = (Math.PI ^ 2 * MyS.E * MyS.Cw / Lb ^ 2 + B_G * MyS.J) * 1 / (MyS.A * MyS.rT ^ 2)
 
                         Dim Hflex As Double = 1
-                        Fe2 = (FeY + FeZ) / Hflex * (1 - Math.Sqrt(1 - 4 * FeY * FeZ * Hflex / (FeX + FeZ) ^ 2))
+                        Fe2 = (FeY + FeZ) / (2 * Hflex) * (1 - Math.Sqrt(1 - 4 * FeY * FeZ * Hflex / (FeY + FeZ) ^ 2))
 
-                        Title = "Fe2= (Fey + Fez) / Hflex * (1 - Sqrt(1 - 4 * Fey * Fez * Hflex / (Fex + Fez) ^ 2))" & Math.Round(Fe2, 2) & " ksi, Eq. E4-3"
+                        Title = "Fe2= (Fey + Fez) / 2Hflex * (1 - Sqrt(1 - 4 * Fey * Fez * Hflex / (Fey + Fez) ^ 2))" & Math.Round(Fe2, 2) & " ksi, Eq. E4-3"
                         MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
 
                 End Select
                 Title = "Use Fe2 in equations E3-2 or E3-3"
-                ' Fe is replaced so that the same E3-2/E3-3 switch, still chosen by klr, applies
+                ' Fe is replaced so that the E3-2/E3-3 switch, chosen here by Fy/Fe, applies
                 ' to the torsional stress.
                 Fe = Fe2
+                Dim MyEQFlex As String = MyEQ
                 MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
 
-                If klr <= KLrLimit Then
-                    Title = "kL/r smaller than " & Math.Round(KLrLimit, 2) & ", Equation E3-2 applies."
+                If MyS.Fy / Fe <= 2.25 Then
+                    Title = "Fy/Fe smaller than or equal to 2.25, Equation E3-2 applies."
                     MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
                     FcrT = 0.658 ^ (MyS.Fy / Fe) * MyS.Fy
                     MyCalc.Add("<row><c><x v='F'/><s v='cr2T'/><x v='= 0.658'/><e v='(Fy/Fe)'/></c><x v='F'/><s v='y'/><c><x v=' = " & Math.Round(FcrT, 2) & "ksi, Eq. E3-2'/></c></row>")
                     MyEQ = "AISC 360-" & CodeString & ": E3-2"
                 Else
-                    Title = "kL/r greater than " & Math.Round(KLrLimit, 2) & ", Equation E3-3 applies."
+                    Title = "Fy/Fe greater than 2.25, Equation E3-3 applies."
                     MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
                     FcrT = 0.877 * Fe
                     Title = "Fcr2T= 0.877 Fe= " & Math.Round(FcrT, 2) & "ksi, Eq. E3-3."
@@ -311,12 +312,14 @@ Partial Module MOD_SteelBeamCalculator
                 End If
 
                 ' The lower of the flexural and torsional results governs. MyEQ was already
-                ' overwritten by the E4 branch, but that branch tests the same klr against the
-                ' same limit, so the label matches the flexural one.
+                ' overwritten by the E4 branch, so the flexural label is restored when the
+                ' flexural result governs.
                 If FcrT < Fcr Then
                     Fcr = FcrT
                     Title = "Fcr2T controls design."
                     MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
+                Else
+                    MyEQ = MyEQFlex
                 End If
             End If
             Return Fcr
@@ -334,7 +337,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim Aeff As Double
             ' At or below the limit the element counts at its full width. The returned value is a
             ' length, not an area.
-            If Lamda <= LamdaR Then
+            If Lamda <= LamdaR * Math.Sqrt(Fy / Fcr) Then
                 Aeff = bInit
                 MyXML.Add_TwoParameterMultiply(NameParam, "eff", "", "", NameParam, "init", Math.Round(Aeff, 3), " lamda smaller equal to LamdaR")
             Else
