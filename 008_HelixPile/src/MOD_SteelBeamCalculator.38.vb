@@ -171,7 +171,7 @@ Partial Module MOD_SteelBeamCalculator
 
                     End If
 
-                    X1 = 1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * L0 / (MyS.E * MyS.J * c0))
+                    X1 = 1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * L0 / (MyS.E * MyS.J * c0)) ^ 2
                     X1 = Math.Sqrt(1 + Math.Sqrt(X1))
                     Lr = 1.95 * ts * (MyS.E / (0.7 * MyS.Fy)) * Math.Sqrt(MyS.J * c0 / (MyS.Sxx * L0)) * X1 'inches
                     ' Lr is in inches until this line; from here on both limits are in feet.
@@ -221,11 +221,11 @@ Partial Module MOD_SteelBeamCalculator
                     'Mp, Mp >= Mn >= 0.7 My
                     Select Case FlangeNumber 'Equations according to table B4.1b Case 10
                         Case 1 ' non-compact flange
-                            Mn2 = MyB.Cb * (Mp - (Mp - 0.7 * MyS.Fy * MyS.Sxx) * ((lamdaF - lamdap) / (lamdar - lamdap)))
+                            Mn2 = (Mp - (Mp - 0.7 * MyS.Fy * MyS.Sxx) * ((lamdaF - lamdap) / (lamdar - lamdap)))
                             m = "Non-compact flange, EQ. F3-1 applies."
                             MyCalc.Add("<row><c><x v='" & m & "'/></c></row>")
-                            m = "Mn2=  Cb (Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "p/(" & GREEK_Lamda & "r - " & GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
-                            MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='p'/></n><d><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='- " & GREEK_Lamda & "'/><s v='p'/></d></f><c><x v=']= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1'/></c></row>")
+                            m = "Mn2=  (Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "p/(" & GREEK_Lamda & "r - " & GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
+                            MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='p'/></n><d><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='- " & GREEK_Lamda & "'/><s v='p'/></d></f><c><x v=']= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1'/></c></row>")
                             MyEQ = "AISC 360-16: F3-1"
                         Case 2 'compression flange with slender flanges
                             m = "Flange is slender, EQ. F3-2 applies."
@@ -593,7 +593,7 @@ Partial Module MOD_SteelBeamCalculator
                     If Mn > Mp Then
                         Mn = Math.Min(Mn, Mp)
                         m = "But smaller than Mp, Mn= " & Math.Round(Mn, 3) & "k-in"
-                        MyCalc.Add(" <row><c>< x v='" & m & "'/></c></row>")
+                        MyCalc.Add("<row><c><x v='" & m & "'/></c></row>")
                     End If
                 End If
             End If
@@ -639,11 +639,14 @@ Partial Module MOD_SteelBeamCalculator
                         beff = 1.92 * MyS.tf * Math.Sqrt(MyS.E / MyS.Fy) * (1 - (0.38 / ht) * Math.Sqrt(MyS.E / MyS.Fy)) 'Eq. F7-4
                         beff = Math.Min(beff, h) 'limit to h
 
-                        ' This sums two flange strips of width beff, each taken about mid-depth
-                        ' with the parallel-axis term. Ierr then divides by half the depth to give
-                        ' a section modulus.
-                        bof = 2 * (beff * MyS.tf ^ 3 / 12 + beff * MyS.tf * (0.5 * MyS.D - 0.5 * MyS.tf) ^ 2)
-                        Ierr = (MyS.Ixx - bof) / (0.5 * MyS.D) 'Eq. F7-5
+                        ' This takes the ineffective strip h - beff of the compression flange out
+                        ' with the parallel-axis term, and shifts the neutral axis away from it.
+                        ' Ierr then divides by the distance to the compression fibre to give a
+                        ' section modulus.
+                        Dim Ar As Double = (h - beff) * MyS.tf, yr As Double = 0.5 * MyS.D - 0.5 * MyS.tf
+                        Dim dy As Double = Ar * yr / (MyS.A - Ar)
+                        bof = Ar * MyS.tf ^ 2 / 12 + Ar * yr ^ 2 + (MyS.A - Ar) * dy ^ 2
+                        Ierr = (MyS.Ixx - bof) / (0.5 * MyS.D + dy) 'Eq. F7-5
                         Mn2 = MyS.Fy * Ierr
 
                         Mn2 = Math.Min(Mn2, My) 'limit to My
