@@ -119,7 +119,7 @@ Partial Public Class SteelBeamCalculator
             ' compact.
             Dim DopY As Integer
             Dim DopW As Integer
-            MnY = MyS.Fy * MyS.Zxx
+            MnY = MyS.Fy * MyS.Zyy
             MpY = MnY
             MyEQ = "AISC 360-16: EQ. F7-1"
             hcY = MyS.D - 2 * MyS.tf
@@ -155,9 +155,9 @@ Partial Public Class SteelBeamCalculator
                     bw = 1.92 * MyS.tw * Math.Sqrt(MyS.E / MyS.Fy) * Bw1
                     ' The effective web width cannot exceed the clear height hcY.
                     bw = Math.Min(bw, hcY)
-                    ' Each of the two effective strips adds its own inertia plus area times the
-                    ' square of its offset, 0.5D - 0.5tw.
-                    Dim IwY As Double = 2.0 * (bw * MyS.tw ^ 3.0 / 12.0 + bw * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2.0)
+                    ' Each of the two ineffective strips, hcY - bw wide, adds its own inertia plus
+                    ' area times the square of its offset, 0.5D - 0.5tw.
+                    Dim IwY As Double = 2.0 * ((hcY - bw) * MyS.tw ^ 3.0 / 12.0 + (hcY - bw) * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2.0)
                     ' Dividing by 0.5D turns the reduced inertia into a section modulus, so Fy
                     ' times it is a moment in k-in.
                     IeffY1 = (MyS.Iyy - IwY) / (0.5 * MyS.D)
