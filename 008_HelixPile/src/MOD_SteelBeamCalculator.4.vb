@@ -93,6 +93,9 @@ Partial Module MOD_SteelBeamCalculator
                 If b1 <= b2 Then
                     WebIsCompact = 0
                     FlangeIsCompact = 0
+                Else
+                    WebIsCompact = 2
+                    FlangeIsCompact = 2
                 End If
             End If
             ' This returns the worst of the web, flange and flange-in-flexure codes.
@@ -167,10 +170,11 @@ Partial Module MOD_SteelBeamCalculator
                 End If
                 If MyS.Type = 0 Or MyS.Type = 3 Or MyS.IsCustom = True Or MyS.Type = 10 Then
                     Dim Q1 As Double
-                    ' Q1 falls as lamdac grows and becomes negative once lamdac passes 5.7. The
-                    ' returned capacity then turns negative too.
+                    ' Q1 falls as lamdac grows and is held between 0 and 1. The returned capacity
+                    ' is therefore never raised above the unreduced value nor made negative.
                     Dim lamdac As Double = (MyS.D - 2 * MyS.k) / MyS.tw * Math.Sqrt(MyS.Fy / MyS.E)
                     Q1 = (1 - lamdac / 5.7) / 0.74
+                    Q1 = Math.Max(0, Math.Min(1, Q1))
                     Fe *= Q1
                     MyEQ += ", Slender section App. B5.1"
                 End If
@@ -210,7 +214,6 @@ Partial Module MOD_SteelBeamCalculator
                 Mrx = MyS.Zxx * MyS.Fy / 12
                 Mnxc_ = MyS.Sxx * (MyS.Fy - 10) / 12
 
-                ' Mnxc starts at 0 and stays 0 if no branch below assigns it.
                 If MyS.WebIsCompact = 0 And MyS.FlangeIsCompactB = 0 Then
                     If MyB.Lb <= Ltb Then 'Mnxc=Mp=MyS.Zxx * MyS.Fy / 12 ; Eq.2.3-1 ltb=0
                         Mnxc = Mrx 'With Mrx=Mp, see above
@@ -279,15 +282,20 @@ Partial Module MOD_SteelBeamCalculator
                             End If
                         ElseIf MyB.Lb > Lpt And MyB.Lb <= Lrc Then
                             'Local flange buckling, Non-compact
-                            Mnxc_c_1 = Mrx - (Mrx - Mnxc_) * (lamdaw - lamdap) / (lamdar - lamdap)
+                            Mnxc_c_1 = Mrx - (Mrx - Mnxc_) * (MyS.bf / (2 * MyS.tf) - 65 / MyS.Fy ^ 0.5) / (141 / (MyS.Fy - 10) ^ 0.5 - 65 / MyS.Fy ^ 0.5)
                             'Local web buckling, Non-compact
                             Mnxc_c = Mrx - (Mrx - Mnxc_) * (lamdaw - lamdap) / (lamdar - lamdap)
                             'A.3.2.2a Lp < Lb <=Lr Mn_=Mn-(Mn-Mr)*(Lb-Lp')/(Lr'-Lp')
                             Mn_c_1 = Mrx - (Mrx - Mnxc_) * (MyB.Lb - Ltb) / (Lrc - Ltb)
                             Mnxc_1 = Math.Min(Mnxc_c_1, Mnxc_c)
-                            Mnxc_1 = Math.Min(Mnxc_c_1, Mnxc_1)
+                            Mnxc_1 = Math.Min(Mn_c_1, Mnxc_1)
                             Mnxc = Math.Min(Mnxc_1, Mrx)
                             MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
+                        Else
+                            Mnxc__1 = Math.PI / (MyB.Lb * 12) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw *
+                                                                 (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5 / 12
+                            Mnxc = Math.Min(Mnxc__1, Math.Min(Math.Min(Mnxc_c_1, Mnxc_c), Mnxc_))
+                            MyEQ = "LRFD 2nd: Non-compact Lb > Lr= " & Math.Round(Lrc, 2) & " ft, Cb=1.0"
                         End If
                     End If
                 End If
@@ -307,9 +315,10 @@ Partial Module MOD_SteelBeamCalculator
                     'A.F2-2 Cb>1, Lb > Ltb, Ltb < Lm < Lrc
                     Lm0 = Ltb + ((MyB.Cb * Mrx - Mrx) * (Lrc - Ltb)) / (MyB.Cb * (Mrx - Mnxc_))
                     Lmc_ = (MyS.E * MyS.Iyy * 11200 * MyS.J / 2) ^ 0.5 'A.F2-7
-                    Lpc_ = (1 + (1 + 4 * MyS.Cw * Mrx * Mrx / (MyS.Iyy * MyB.Cb * MyB.Cb * 11200 * 11200 * rts * rts)) ^ 0.5) ^ 0.5
+                    rts = MyS.J
+                    Lpc_ = (1 + (1 + 4 * MyS.Cw * (12 * Mrx) ^ 2 / (MyS.Iyy * MyB.Cb * MyB.Cb * 11200 * 11200 * rts * rts)) ^ 0.5) ^ 0.5
                     'AF2-6 pg 3-55
-                    Lm = MyB.Cb * Math.PI / Mrx * Lmc_ * Lpc_
+                    Lm = MyB.Cb * Math.PI / (12 * Mrx) * Lmc_ * Lpc_ / 12
                     ' Despite its name, Mnxc__ holds a length in ft, the smaller of the two Lm
                     ' values.
                     Mnxc__ = Math.Min(Lm0, Lm)
@@ -334,7 +343,7 @@ Partial Module MOD_SteelBeamCalculator
                     'two last flg are for lateral buckling, 0=compact, 1=noncompact long lb=small ltb, 2=slender,not implemented for lrfd
                     'noncompact section, AISC lrfd 2nd pg. 3-70
                     If MyS.FlangeIsCompactB = 1 Or MyS.WebIsCompact = 1 Then
-                        Lmc_ = (Math.PI / MyB.Lb) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5
+                        Lmc_ = (Math.PI / (MyB.Lb * 12)) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5 / 12
                         Lmc_ = Math.Min(Lmc_, Mnxc_)
                         'with noncomp section, ltb kc=1, ksc-1.0,no ltb or fltb check just dont check.
                         Lm = Lpt + (MyB.Cb * Lmc_ - Lmc_) * (Lrc - Ltb) / (MyB.Cb * (Mrx - Mnxc_))
@@ -462,7 +471,7 @@ foundit:
                     End If
                 ElseIf MyB.Lb > Lpt And MyB.Lb <= Lr1 Then
                     'Local flange buckling, Non-compact
-                    Mn_0 = Mny_ - (Mny_ - Mrx) * (Lamdaw_F7_3 - Lamdap_F7_3) / (Lamdar_F7_5 - Lamdap_F7_3)
+                    Mn_0 = Mny_ - (Mny_ - Mrx) * (Lamdaw_F9_1 - Lamdaf_F9_2) / (Lamdar_F9_6 - Lamdaf_F9_2)
                     'Local web buckling, Non-compact
                     Mnycw = Mny_ - (Mny_ - Mrx) * (Lamdaw_F7_3 - Lamdap_F7_3) / (Lamdar_F7_5 - Lamdap_F7_3)
                     'A.3.2.2a Lp < Lb <=Lr Mn_=Mn-(Mn-Mr)*(Lb-Lp')/(Lr'-Lp')
@@ -471,6 +480,10 @@ foundit:
                     Mn_1 = Math.Min(Mn_0, Mn_1)
                     Mny = Mn_1
                     MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
+                    GoTo foundit
+                Else
+                    Mny = Math.Min(Mn_0, Mnycw)
+                    MyEQ = "LRFD 2nd: Non-compact Lb > Lr, Cb=1.0"
                     GoTo foundit
                 End If
                 GoTo foundit
@@ -494,7 +507,7 @@ Bypass_Compression_Flange:
                     Mny = MyS.Fy * MyS.Zyy / 12 '[3-35]
                     MyEQ = "LRFD 2nd: Mny Lamda<= LamdaP"
                 ElseIf lamda > lamdap2 And lamda <= lamdap1 Then
-                    Mny = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * (MyS.Sxx) / 12 '3-39
+                    Mny = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * (MyS.Syy) / 12 '3-39
                     MyEQ = "LRFD 2nd: Mny LamdaP < Lamda <= LamdaR"
                 ElseIf lamda > lamdap1 And lamda <= lamdar1 Then
                     Mny = 0.33 * MyS.E * MyS.Syy / (MyS.D / MyS.tP) / 12
@@ -638,7 +651,7 @@ foundit:
             Else
                 MyB.Fa = Fu_Tens_LRFD_3(MyS)
                 MyB.Pa = MyB.Fa * MyS.A
-                MyFinal &= "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k"
+                MyFinal &= "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k" & vbCrLf
             End If
             MyB.MaX = MuX_LRFD_3(MyS, MyB, MyC, MyEQ)
             MyFinal &= "Ult. Bending Cap. fMnx= " & Math.Round(MyB.MaX, 2) & " k-ft, Eq. " & MyEQ & vbCrLf
@@ -712,9 +725,9 @@ foundit:
                 'IN FLEXURE AND COMPRESSION
                 b1 = MyS.D / MyS.tP
                 b2 = 0.11 * MyS.E / MyS.Fy
-                If b1 <= b2 Then
-                    WebIsCompact = 1
-                    FlangeIsCompact = 1
+                If b1 > b2 Then
+                    WebIsCompact = 2
+                    FlangeIsCompact = 2
                 End If
                 ' With E/Fy = 580 these limits are 40.6 and 179.8. Because the upper test is
                 ' strict, a ratio equal to b3 is classed as slender.
