@@ -79,8 +79,8 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_TwoParameterMinComma("V", "z.RD", "V", "z.RD", "V", "zc.web", Math.Round(VyCapacity, MyI.RoundF), MyI.UnitF)
             End If
 
-            RATvx = L.Vx / VxCapacity
-            RATvy = L.Vy / VyCapacity
+            RATvx = Math.Abs(L.Vx) / VxCapacity
+            RATvy = Math.Abs(L.Vy) / VyCapacity
 
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vy", "V", "y.ed", "", "V", "yRD", "", Math.Round(RATvx, 3), " ")
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vz", "V", "z.ed", "", "V", "zRD", "", Math.Round(RATvy, 3), " ")
@@ -337,7 +337,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim bf_tf As Double = 0.5 * S.bf / S.tf
 
 
-            MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "", "0.5 b", "f", "", "t", "w", "", Math.Round(bf_tf, 3), " ", Math.Round(S.T, MyI.RoundDX), 1, 1, Math.Round(S.tw, MyI.RoundDX))
+            MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "", "0.5 b", "f", "", "t", "f", "", Math.Round(bf_tf, 3), " ", Math.Round(0.5 * S.bf, MyI.RoundDX), 1, 1, Math.Round(S.tf, MyI.RoundDX))
 
             ' As with the web, a ratio equal to a limit stays in the lower class.
             If bf_tf > c1_limit And bf_tf <= c2_limit Then
@@ -379,7 +379,7 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_TwoParameterMultiply("Channel class 3 combined limit, LIM", "3", "40", "", Greek_Epsilon, "", Math.Round(c_limit, 3), ", Table 7.1")
 
             'flange class check
-            Dim b_over_t = S.T / S.tw
+            Dim b_over_t = S.bf / S.tf
             MyCalc.Add_TwoParameterFractionExtended("b/t", "", "B", "f", "", "t", "f", "", Math.Round(b_over_t, 3), " ", Math.Round(S.bf, MyI.RoundDX), 1, 1, Math.Round(S.tf, MyI.RoundDX))
 
             Dim cw_over_tw = S.T / S.tw
@@ -389,9 +389,9 @@ Partial Module MOD_SteelBeamCalculator
             Dim b_t_bf_tw As Double = (S.T + S.bf) / S.tw
             MyCalc.Add_TwoParameterFractionExtended("(b+T)/tw", "", "T", "", "", "t", "w", "", Math.Round(b_t_bf_tw, 3), " ", Math.Round(S.T, MyI.RoundDX), 1, 1, Math.Round(S.tw, MyI.RoundDX))
 
-            ' Only b_over_t decides the class; the other two ratios are written to the report
+            ' Only cw_over_tw decides the class; the other two ratios are written to the report
             ' only.
-            If b_over_t > c_limit Then
+            If cw_over_tw > c_limit Then
                 ChannelClass = 4
                 MyCalc.Add_SimpleText("T/tw greater than Web class 3 limit. Web classified as Class 4")
             Else
