@@ -104,7 +104,7 @@ Partial Module MOD_SteelBeamCalculator
             ' Half of bf is used as the flange outstand b.
             RATIO_WEB = 0.5 * S.bf / S.tf 'b/T
             MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "",
-                                                    "0.5 b", "f", "", "t", "w", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.T, MyI.RoundDX), 1, 1, System.Math.Round(S.tw, MyI.RoundDX))
+                                                    "0.5 b", "f", "", "t", "f", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(0.5 * S.bf, MyI.RoundDX), 1, 1, System.Math.Round(S.tf, MyI.RoundDX))
 
             ' Linear interpolation for the flange. With epsilon = 1, welded outstand, b/T = 11:
             ' 13/11 - 1 = 0.182, divided by 13/9 - 1 = 0.444, gives a factor of 0.409.
@@ -167,7 +167,7 @@ Partial Module MOD_SteelBeamCalculator
 
             Dim RATIO_WEB As Double = 0.5 * S.bf / S.tf 'b/T
             MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "",
-                                                    "0.5 b", "f", "", "t", "w", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.T, MyI.RoundDX), 1, 1, System.Math.Round(S.tw, MyI.RoundDX))
+                                                    "0.5 b", "f", "", "t", "f", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(0.5 * S.bf, MyI.RoundDX), 1, 1, System.Math.Round(S.tf, MyI.RoundDX))
 
             LIM_Fl_Ratio = LIM_fl_3 / RATIO_WEB - 1
             ratio = LIM_fl_3 / LIM_fl_2 - 1
@@ -242,7 +242,7 @@ Partial Module MOD_SteelBeamCalculator
             ' The full bf/tf is used, without the halving applied to I-section outstands.
             RATIO_WEB = S.bf / S.tf 'b/T
             MyCalc.Add_TwoParameterFractionExtended("b/T = bf/tf", "",
-                                                    "b", "f", "", "t", "w", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.T, MyI.RoundDX), 1, 1, System.Math.Round(S.tw, MyI.RoundDX))
+                                                    "b", "f", "", "t", "f", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.bf, MyI.RoundDX), 1, 1, System.Math.Round(S.tf, MyI.RoundDX))
 
             LIM_Fl_Ratio = LIM_fl_3 / RATIO_WEB - 1
             ratio = LIM_fl_3 / LIM_fl_2 - 1
@@ -290,7 +290,7 @@ Partial Module MOD_SteelBeamCalculator
 
             Dim RATIO_WEB As Double = S.bf / S.tf 'b/T
             MyCalc.Add_TwoParameterFractionExtended("b/T = bf/tf", "",
-                                                    "b", "f", "", "t", "w", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.T, MyI.RoundDX), 1, 1, System.Math.Round(S.tw, MyI.RoundDX))
+                                                    "b", "f", "", "t", "f", "", System.Math.Round(RATIO_WEB, 3), " ", System.Math.Round(S.bf, MyI.RoundDX), 1, 1, System.Math.Round(S.tf, MyI.RoundDX))
 
             LIM_Fl_Ratio = LIM_fl_3 / RATIO_WEB - 1
             ratio = LIM_fl_3 / LIM_fl_2 - 1
