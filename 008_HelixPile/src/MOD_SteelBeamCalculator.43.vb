@@ -253,9 +253,9 @@ Partial Module MOD_SteelBeamCalculator
                           Math.Round(An, MyI.RoundA), "")
 
                 Case eSteelSectionType.Pipe
-                    ' Pipe shear area is 0.6 A / π in this direction. The other direction uses 2 A
+                    ' Pipe shear area is 0.6 A in this direction. The other direction uses 2 A
                     ' / π.
-                    An = 0.6 * S.A / Math.PI
+                    An = 0.6 * S.A
                     MyCalc.Add_TwoParameterMultiply("Pipe section shear area A", "vy", "0.6", "", "A", "st", Math.Round(An, MyI.RoundA), "")
 
             End Select
