@@ -328,6 +328,7 @@ Partial Module MOD_SteelBeamCalculator
             Else
                 myResult2 = "<=1.0 Section adequate."
             End If
+            MyResult = myResult2
 
         End Sub
 
