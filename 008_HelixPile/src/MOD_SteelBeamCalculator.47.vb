@@ -181,15 +181,15 @@ Partial Module MOD_SteelBeamCalculator
                     txt = GREEK_Lamda & " greater than " & GREEK_Lamda & "w3 webs in compression/bending classified as Class 4"
                     ' A negative lamdaC3Max means nothing has been recorded yet, so the caller
                     ' must seed it below zero. Otherwise the stored pair is replaced only when
-                    ' this web's limit-to-slenderness ratio is larger. lamdaC3Max never decreases
-                    ' because of Math.Max.
+                    ' this web's limit-to-slenderness ratio is larger, and then both values are
+                    ' replaced together.
                     If lamdaC3Max < 0 Then
                         lamdaCRIT = lamda
                         lamdaC3Max = Math.Max(lamdaC3Max, lamda3)
                     Else
                         If lamda3 / lamda > lamdaC3Max / lamdaCRIT Then
                             lamdaCRIT = lamda
-                            lamdaC3Max = Math.Max(lamdaC3Max, lamda3)
+                            lamdaC3Max = lamda3
                         End If
                     End If
                 End If
@@ -199,7 +199,6 @@ Partial Module MOD_SteelBeamCalculator
             ' 51.43 and 188.57.
             If MyS.Type = 1 Or MyS.Type = 9 Then
                 txt = "Classify section flange for compact/noncompact status, Table 2 for pipe Section"
-                MyCalc.Add_SimpleText(txt)
                 MyCalc.Add_SimpleText(txt)
                 lamda = MyS.D / MyS.tP
                 MyCalc.Add_TwoParameterFraction(GREEK_Lamda, "r", "b", "f", "t", "p", Math.Round(lamda, 3), "  slenderness ratio")
@@ -234,7 +233,6 @@ Partial Module MOD_SteelBeamCalculator
             If MyS.Type = 2 Then
                 txt = "Classify section flange for compact/noncompact status, Table 2 for Box Section"
                 MyCalc.Add_SimpleText(txt)
-                MyCalc.Add_SimpleText(txt)
                 lamda = MyS.bf / MyS.tf
                 MyCalc.Add_TwoParameterFraction(GREEK_Lamda, "f", "b", "f", "t", "f", Math.Round(lamda, 3), " channel flange slenderness ratio")
                 ' The Class 1 and Class 2 limits are equal, so Class 2 cannot occur for a box. At
@@ -264,7 +262,6 @@ Partial Module MOD_SteelBeamCalculator
                 End If
                 MyCalc.Add_SimpleText(txt)
                 txt = "Classify section web for compact/noncompact status, Table 2 for Box Section"
-                MyCalc.Add_SimpleText(txt)
                 MyCalc.Add_SimpleText(txt)
                 lamda = MyS.bf / MyS.tf
                 MyCalc.Add_TwoParameterFraction(GREEK_Lamda, "f", "b", "f", "t", "f", Math.Round(lamda, 3), " channel flange slenderness ratio")
