@@ -116,9 +116,9 @@ Partial Module MOD_SteelBeamCalculator
                 Case 0, 3
                     ' The equivalent-moment factor is fixed at 1 here, although the report prints
                     ' it as omega.
-                    Mu = 1 * Math.PI / Lx * Math.Sqrt(Es * MyS.Iyy * Gs * MyS.J + (Math.PI * Es / Lx) ^ 2 * MyS.Iyy * MyS.Cw)
+                    Mu = 1 * Math.PI / (MyB.Lb * MyI.ConvLD) * Math.Sqrt(Es * MyS.Iyy * Gs * MyS.J + (Math.PI * Es / (MyB.Lb * MyI.ConvLD)) ^ 2 * MyS.Iyy * MyS.Cw)
                     Mu *= MyI.ConvDX
-                    MyCalc.Add_SimpleEqual("M", "u", "(" & GREEK_omega & " " & GREEK_PI & "/Lx) [Es Iyy G J + (" & GREEK_PI & " Es/Lx)^ 2 Iyy Cw]^0.5 =", Math.Round(Mu, MyI.RoundM) & MyI.UnitM)
+                    MyCalc.Add_SimpleEqual("M", "u", "(" & GREEK_omega & " " & GREEK_PI & "/Lb) [Es Iyy G J + (" & GREEK_PI & " Es/Lb)^ 2 Iyy Cw]^0.5 =", Math.Round(Mu, MyI.RoundM) & MyI.UnitM)
                     Select Case IsClass
                         Case 1, 2
                             MyCalc.Add_SimpleText("Class 1-2 section")
@@ -142,8 +142,8 @@ Partial Module MOD_SteelBeamCalculator
                                 MyCalc.Add_SimpleText("Mu greater than 0.67 Myx")
                                 ' The threshold and the reduction term use Myx, and the result is
                                 ' capped at 0.9 Myx below.
-                                Mr = 1.035 * Mpx * (1 - 0.28 * Myx / Mu)
-                                MyCalc.Add_SimpleEqual("M", "rx", "0.9 1.15 Mpx (1 - 0.28 Myx/Mu) = ", Math.Round(Mr, MyI.RoundM) & MyI.UnitM)
+                                Mr = 1.035 * Myx * (1 - 0.28 * Myx / Mu)
+                                MyCalc.Add_SimpleEqual("M", "rx", "0.9 1.15 Myx (1 - 0.28 Myx/Mu) = ", Math.Round(Mr, MyI.RoundM) & MyI.UnitM)
                                 Mr = Math.Min(Mr, 0.9 * Myx)
                                 MyCalc.Add_TwoParameterMinComma("M", "rx", "M", "rx", "0.9 M", "yx", Math.Round(Mr, MyI.RoundM), MyI.UnitM)
                             Else
@@ -155,8 +155,8 @@ Partial Module MOD_SteelBeamCalculator
                             ' This Class 4 branch repeats the Class 3 calculation exactly.
                             If Mu > 0.67 * Myx Then
                                 MyCalc.Add_SimpleText("Mu greater than 0.67 Myx")
-                                Mr = 1.035 * Mpx * (1 - 0.28 * Myx / Mu)
-                                MyCalc.Add_SimpleEqual("M", "rx", "0.9 1.15 Mpx (1 - 0.28 Myx/Mu) = ", Math.Round(Mr, MyI.RoundM) & MyI.UnitM)
+                                Mr = 1.035 * Myx * (1 - 0.28 * Myx / Mu)
+                                MyCalc.Add_SimpleEqual("M", "rx", "0.9 1.15 Myx (1 - 0.28 Myx/Mu) = ", Math.Round(Mr, MyI.RoundM) & MyI.UnitM)
                                 Mr = Math.Min(Mr, 0.9 * Myx)
                                 MyCalc.Add_TwoParameterMinComma("M", "rx", "M", "rx", "0.9 M", "yx", Math.Round(Mr, MyI.RoundM), MyI.UnitM)
                             Else
