@@ -78,7 +78,7 @@ Partial Module MOD_SteelBeamCalculator
                     Dim Lambdaf As Double = (MyS.D - 2 * MyS.k) / MyS.tw * Math.Sqrt(MyS.Fy / MyS.E)
                     ' Ksc falls as web slenderness rises and reaches zero at Lambdaf=5.7. Beyond
                     ' that, the multiplied Fcr is zero or negative.
-                    Dim Ksc As Double = ((1 - (Lambdaf / 5.7)) / (0.74))
+                    Dim Ksc As Double = Math.Min(((1 - (Lambdaf / 5.7)) / (0.74)), 1)
                     FcrTYPO = FcrTYPO * Ksc
                     MyEQ = MyEQ + ", Slender section App. B5.1"
                 End If
@@ -162,6 +162,7 @@ Partial Module MOD_SteelBeamCalculator
                     E2 = Math.Sqrt(1 + E1 * FL ^ 2)
                     TrX1 = MyS.rY * Lr / FL * Math.Sqrt(1 + E2)
                     TrX1 = TrX1 / 12
+                    Mup_ltb = Lp
 
                 Else
 
@@ -180,10 +181,10 @@ Partial Module MOD_SteelBeamCalculator
                         E2 = Math.Sqrt(1 + E1 * (MuX / (MyB.Cb * MyS.Sxx)) ^ 2)
                         E3 = MyB.Cb * MyS.Sxx * MyS.rY * Lr / MuX * Math.Sqrt(1 + E2)
                     End If
+                    Mux_FLTB = MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf)
                     Mup_ltb = Lp + (TrX1 - Lp) * (MuX - Mux_FLTB) / (MuX - Mux_FL)
 
                     E2 = Mup_ltb + (TrX1 - Lp) * (Mux_FLTB * (MyB.Cb - 1) / (MyB.Cb * (MuX - Mux_FL)))
-                    Mux_FLTB = MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf)
 
                 End If
 
@@ -211,7 +212,7 @@ Partial Module MOD_SteelBeamCalculator
                         Fcr_ltb = Math.Min(E2, MuX)
 
                     End If
-                ElseIf MyS.WebIsCompactB = 1 Or MyS.FlangeIsCompactB = 1 Then
+                Else
 
                     If MyB.Lb <= TrX1 Then
                         E2 = MyB.Cb * (MuX - (MuX - Mux_FL) * (MyB.Lb - Mup_ltb) / (TrX1 - Mup_ltb))
@@ -265,7 +266,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 'Lp<L1<Lr use F1-2
                 If Lambda_pf < Lambda_bf And Lambda_bf <= Lambda_rf Then
-                    E2 = MyB.Cb * (MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf))
+                    E2 = (MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf))
                     If E2 < Fcr_ltb Then
                         MyEQ = "LRFD 3rd: Eq. MnX A-F1-2 Local Flange Buckling" 'This equation applies for flange Local buckling for Lp<L1<Lr
                         Fcr_ltb = E2
@@ -292,7 +293,7 @@ Partial Module MOD_SteelBeamCalculator
                 'Lp<L1<Lr use F1-2
 
                 If Lambda_pf < Lambda_bf And Lambda_bf <= Lambda_rf Then
-                    E2 = MyB.Cb * (MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf))
+                    E2 = (MuX - (MuX - Mux_FL) * (Lambda_bf - Lambda_pf) / (Lambda_rf - Lambda_pf))
                     If E2 < Fcr_ltb Then
                         MyEQ = "LRFD 3rd: Eq. MnX A-F1-2 Local Web Buckling" 'f Mnx subsequent slenderness limits are exceeded, Eq F4-7 does not apply,
                         Fcr_ltb = E2
@@ -371,7 +372,7 @@ Partial Module MOD_SteelBeamCalculator
                 ''Eq F1-3 , F1-4) Flange Local Buckling (pg. 6.1-21 AISC LRFD 3rd ed)
                 e = MyS.bf / (2 * MyS.tf)
                 If Lambda_pf < e And e <= Lambda_rf Then
-                    E1 = MyB.Cb * (MuY - (MuY - Mux_FL) * (e - Lambda_pf) / (Lambda_rf - Lambda_pf))
+                    E1 = (MuY - (MuY - Mux_FL) * (e - Lambda_pf) / (Lambda_rf - Lambda_pf))
                     If E1 < Fcr_ltb Then
                         MyEQ = "LRFD 3rd: Eq. Mny A-F1-2 Local Flange Buckling"
                         Fcr_ltb = E1
@@ -397,7 +398,7 @@ Partial Module MOD_SteelBeamCalculator
                     'Lp<L1<Lr use F1-2
 
                     If Lambda_pf < e And e <= Lambda_rf Then
-                        E1 = MyB.Cb * (MuY - (MuY - Mux_FL) * (e - Lambda_pf) / (Lambda_rf - Lambda_pf))
+                        E1 = (MuY - (MuY - Mux_FL) * (e - Lambda_pf) / (Lambda_rf - Lambda_pf))
                         If E1 < Fcr_ltb Then
                             MyEQ = "LRFD 3rd: Eq. MnX A-F1-2 Local Web Buckling" 'f Mnx subsequent slenderness limits are exceeded, Eq F4-7 does not apply,
                             Fcr_ltb = E1
