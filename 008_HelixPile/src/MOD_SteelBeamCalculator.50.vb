@@ -133,10 +133,10 @@ Partial Module MOD_SteelBeamCalculator
                                 If RAT_L_B > RAT_1 Then
                                     MX_Calc = ERx
                                 End If
-                                ' RAT_C is still zero on this path, so it takes RAT_L_B. RAT_1
-                                ' only decides which MX_Calc is kept.
-                                RAT_C = Math.Max(RAT_C, RAT_L_B)
-                                MyCalc.Add_TwoParameterMinComma("rat", "", "rat", "a", "rat", "", Math.Round(RAT_C, 3), "")
+                                ' RAT_C takes the larger of RAT_1 and RAT_L_B. RAT_1 also
+                                ' decides which MX_Calc is kept.
+                                RAT_C = Math.Max(RAT_1, RAT_L_B)
+                                MyCalc.Add_TwoParameterMinComma("rat", "", "rat", "a", "rat", "1", Math.Round(RAT_C, 3), "")
 
                             Case 3, 4
                                 MyCalc.Add_SimpleText("Class 3-4 section 13.8.2")
@@ -157,12 +157,12 @@ Partial Module MOD_SteelBeamCalculator
                                 If RAT_L > RAT_1 Then
                                     ' The 0.85 divisor undoes the factor applied to the combined
                                     ' moment.
-                                    MX_Calc = Math.Max(1.0 - Math.Abs(Cf / MyB.Pa), 0.0) * MyB.MaX / 0.85
+                                    MX_Calc = Math.Sqrt(Math.Max((Math.Max(1.0 - Math.Abs(Cf / MyB.Pa), 0.0) * MyB.MaX / 0.85) ^ 2 - MyED ^ 2, 0.0))
                                 End If
                                 MyCalc.Add_TwoFractionsAddSubtract("rat", "2", "", 0, "C", "f", "", "C", "r", "", "+", 0, "0.85 M", "comb", "", "M", "rx", "", Math.Round(RAT_L, 3), " ")
-                                ' RAT_C is still zero here, so this takes RAT_L.
-                                RAT_C = Math.Max(RAT_L, RAT_C)
-                                MyCalc.Add_TwoParameterMinComma("rat", "", "rat", "", "rat", "2", Math.Round(RAT_C, 3), "")
+                                ' RAT_C takes the larger of RAT_1 and RAT_L.
+                                RAT_C = Math.Max(RAT_L, RAT_1)
+                                MyCalc.Add_TwoParameterMinComma("rat", "", "rat", "1", "rat", "2", Math.Round(RAT_C, 3), "")
                             Case 3, 4
                                 MyCalc.Add_SimpleText("Class 3-4 pipe section")
                                 RAT_C = Math.Abs(Cf / MyB.Pa) + Math.Abs(MxED / MyB.MaX) + Math.Abs(MyED / MyB.MaY)
