@@ -36,7 +36,7 @@ Partial Module MOD_SteelBeamCalculator
 
             ' BeamClass receives the governing section class: the worse of web and flange, or the
             ' pipe class.
-            IS800_2007_Classify_Section(S, L, MyI, FlangeClass, BeamClass, WebClass, MyCalc)
+            IS800_2007_Classify_Section(S, L, MyI, WebClass, BeamClass, FlangeClass, MyCalc)
             MyResult = MyResult & "Steel section classified As Class " & BeamClass & vbNewLine
 
             ' Class 4 stops before any capacity is computed, so B keeps its incoming stress check
@@ -110,8 +110,8 @@ Partial Module MOD_SteelBeamCalculator
             '==========================================================================================
             '    Strong and weak axis moment capacities before 2nd order reductions
             '==========================================================================================
-            Mdz = IS800_Moment_Mdz(S, Fy_EL, Fy_red, C, MyI, BeamClass, WebClass, C.GammaM0, MyCalc, Np, Vx_RD, L.Vx, B)
-            Mdy = IS800_Moment_Mdy(S, Fy_EL, Fy_red, C, MyI, BeamClass, WebClass, C.GammaM0, MyCalc, Np, Vx_RD, L.Vx, B)
+            Mdz = IS800_Moment_Mdz(S, Fy_EL, Fy_red, C, MyI, BeamClass, FlangeClass, C.GammaM0, MyCalc, Np, Vx_RD, L.Vx, B)
+            Mdy = IS800_Moment_Mdy(S, Fy_EL, Fy_red, C, MyI, BeamClass, FlangeClass, C.GammaM0, MyCalc, Np, Vx_RD, L.Vx, B)
             '==========================================================================================
             'Add 2nd order strength reductions if combined with axial compression load.
             '==========================================================================================
@@ -180,6 +180,7 @@ Partial Module MOD_SteelBeamCalculator
                     B.MaX = Mx_T3
                     B.MaY = My_T3
                     B.Pa = N_T3
+                    Exit Sub
                 End If
             End If
 
@@ -222,6 +223,8 @@ Partial Module MOD_SteelBeamCalculator
                     B.Pa = Ntrd
                     B.MaX = Mx_Comb
                     B.MaY = My_Comb
+                Else
+                    B.StressCheck = 100.0
                 End If
             ElseIf BeamClass = 3 Then ' for compression and buckling use simplified check
                 MyCalc.Add_SimpleText("Semi-compact section examine simplified checks (also considers shear reductions if applicable)")
