@@ -163,13 +163,13 @@ Partial Module MOD_SteelBeamCalculator
             Else
                 MyCalc.Add_SimpleText(GREEK_ALPHA + " 0.5 or smaller thus classification limits:")
 
-                c_t_limit1 = 36.0# * epsilon / (13.0# * m_alpha - 1.0#)
-                c_t_limit2 = 41.5 * epsilon / (13.0# * m_alpha - 1.0#)
+                c_t_limit1 = 36.0# * epsilon / m_alpha
+                c_t_limit2 = 41.5 * epsilon / m_alpha
 
-                MyCalc.Add_FractionOneByTwoExtended("Limit Class 1: LIM", "1", "36 " + GREEK_Epsilon, "", "", "13 " + GREEK_ALPHA, "", "", "-1", "", "", Math.Round(c_t_limit1, 3), ", Class 1 webs bending/compression",
-                                    Math.Round(36.0# * epsilon, 4), 0.0#, 0.0#, Math.Round(13.0# * m_alpha, 4), 0.0#, -1.0#)
-                MyCalc.Add_FractionOneByTwoExtended("Limit Class 2: LIM", "2", "41.5 " + GREEK_Epsilon, "", "", "13 " + GREEK_ALPHA, "", "", "-1", "", "", Math.Round(c_t_limit2, 3), ", Class 2 webs bending/compression",
-                                    Math.Round(41.5 * epsilon, 4), 0.0#, 0.0#, Math.Round(13.0# * m_alpha, 4), 0.0#, -1.0#)
+                MyCalc.Add_FractionOneByTwoExtended("Limit Class 1: LIM", "1", "36 " + GREEK_Epsilon, "", "", GREEK_ALPHA, "", "", "", "", "", Math.Round(c_t_limit1, 3), ", Class 1 webs bending/compression",
+                                    Math.Round(36.0# * epsilon, 4), 0.0#, 0.0#, Math.Round(m_alpha, 4), 0.0#, 0.0#)
+                MyCalc.Add_FractionOneByTwoExtended("Limit Class 2: LIM", "2", "41.5 " + GREEK_Epsilon, "", "", GREEK_ALPHA, "", "", "", "", "", Math.Round(c_t_limit2, 3), ", Class 2 webs bending/compression",
+                                    Math.Round(41.5 * epsilon, 4), 0.0#, 0.0#, Math.Round(m_alpha, 4), 0.0#, 0.0#)
             End If
 
             ' np is never above zero, so psi is zero or negative. For example np = -125 and PhiY0
@@ -179,10 +179,9 @@ Partial Module MOD_SteelBeamCalculator
             'If limits need to be increased to identify class 3
             MyCalc.Add_TwoParameterFractionExtended(GREEK_PSI, "", GREEK_Sigma, "max.Tension", "", "f", "y", "", Math.Round(m_psi, 3), " ", Math.Round(np, 3), 0.0#, 0.0#, Math.Round(PhiY0, 3))
 
-            ' This uses the 42 epsilon form when the largest compression stays under PhiY0 or the
-            ' tension exceeds it. Otherwise it uses the 62 epsilon form. With epsilon = 1 and psi
-            ' = -1 the first form gives 42 / 0.34 = 123.5.
-            If sigmaMAX < PhiY0 Or np < -PhiY0 Then
+            ' This uses the 42 epsilon form while psi is above -1, and the 62 epsilon form for psi
+            ' of -1 or below. With epsilon = 1 and psi = -0.5 the first form gives 42 / 0.505 = 83.2.
+            If m_psi > -1.0# Then
                 c_t_limit3 = 42.0# * epsilon / (0.67 + 0.33 * m_psi)
                 MyCalc.Add_TwoParameterFraction("Limit Class 3: LIM", "3", "42 " + GREEK_Epsilon, "", "0.67 + 0.33 " + GREEK_PSI, "", Math.Round(c_t_limit3, 3), ", Class 3 webs/bending compression")
             Else
