@@ -103,7 +103,7 @@ Partial Module MOD_SteelBeamCalculator
             kc = EC7_Return_FlangeKc(S, N, Myy, Mxx, MyI, MyCalc)
             ' Example: epsilon 1.0 and a kc of 0.43 give 21 x 0.656 = 13.77.
             FlangeClassLimit3 = 21 * ClassEta * Math.Sqrt(kc)
-            MyCalc.Add_TwoParameterMultiplyLastParenthesesPower("Flange class limit 3 LIM", "3F", "0.21", "", GREEK_Epsilon, "", "", "", "K", GREEK_Sigma, "0.5", Math.Round(FlangeClassLimit3, 3), " ")
+            MyCalc.Add_TwoParameterMultiplyLastParenthesesPower("Flange class limit 3 LIM", "3F", "21", "", GREEK_Epsilon, "", "", "", "K", GREEK_Sigma, "0.5", Math.Round(FlangeClassLimit3, 3), " ")
 
 
             If S.Type = SteelType.Channel Then
