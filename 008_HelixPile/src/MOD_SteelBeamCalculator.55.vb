@@ -72,20 +72,24 @@ Partial Module MOD_SteelBeamCalculator
                         End If
                     Case MOD_SteelBeams.CrossSectionType.Rura 'Rura
                         MyCalc.Add_SimpleText("Pipe sections follow section 9.3.1.2-e")
-                        ' The 1.04 factor lets the result exceed Mdy at small n, for example 1.04
-                        ' Mdy at n = 0. n = 0.5 gives 1.04·(1 - 0.308), about 0.72 Mdy.
+                        ' The 1.04 factor lifts the formula above Mdy at small n, so the result is
+                        ' capped at Mdy. n = 0.5 gives 1.04·(1 - 0.308), about 0.72 Mdy.
                         V = 1.04 * Mdy * (1 - n ^ 1.7)
                         MyCalc.Add_ThreeParameterMerge("M", "ndy", "M", "dy", "", "", "(", "1", "", "", "-", "n", "", "1.7", ")", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
+                        V = Math.Min(V, Mdy)
+                        MyCalc.Add_TwoParameterMinComma("M", "ndy", "M", "ndy", "M", "dy", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
                     Case MOD_SteelBeams.CrossSectionType.Tenkostenny_Caisson
                         MyCalc.Add_SimpleText("Box sections follow section 9.3.1.2-d")
                         Dim Rf As Double = (S.A - 2 * S.D * S.tf) / S.A
                         MyCalc.Add_FractionTwoByOne(GREEK_ALPHA, "f", "A -", "", "", "H t", "f", "", "A", "", "", CStr(Math.Round(Rf, 3)), "")
                         Rf = Math.Min(Rf, 0.5) 'Unit n cannot be greater than 0.5.
                         MyCalc.Add_TwoParameterMinComma(GREEK_ALPHA, "f", GREEK_ALPHA, "", "0.5", "", CStr(Math.Round(Rf, 3)), "")
-                        ' For example, n = 0.4 and alpha = 0.5 give 0.6 / 0.75 = 0.8 Mdy. Nothing
-                        ' caps the result at Mdy, so n = 0 gives 1.33 Mdy.
+                        ' For example, n = 0.4 and alpha = 0.5 give 0.6 / 0.75 = 0.8 Mdy. The
+                        ' result is capped at Mdy, which n = 0 would otherwise exceed at 1.33 Mdy.
                         V = Mdy * (1 - n) / (1 - 0.5 * Rf)
                         MyCalc.Add_OneParameterMergeTwoParameterFraction("M", "ndy", "M", "dy", "", "1-n", "", "1-0.5 " & GREEK_ALPHA, "f", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
+                        V = Math.Min(V, Mdy)
+                        MyCalc.Add_TwoParameterMinComma("M", "ndy", "M", "ndy", "M", "dy", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
                     Case MOD_SteelBeams.CrossSectionType.U
                         MyCalc.Add_SimpleText("Channels treated as class 3")
                         ' Channels use the elastic modulus, and n does not enter the result.
@@ -130,8 +134,8 @@ Partial Module MOD_SteelBeamCalculator
                             MyCalc.Add_SimpleText("Welded I or H follow section 9.3.1.2-b")
                             Dim Rf As Double = (S.A - 2 * S.bf * S.tf) / S.A 'Rf is 0.5, but here I am calculating it according to 9.3.1.2-b
                             MyCalc.Add_FractionTwoByOne(GREEK_ALPHA, "", "A -", "", "", "b t", "f", "", "A", "", "", CStr(Math.Round(Rf, 3)), "")
-                            n = Math.Max(n, Rf) 'But n can be greater than 0.2
-                            MyCalc.Add_TwoParameterMaxComma("n", "", "n", "", GREEK_ALPHA, "", CStr(Math.Round(n, 3)), "")
+                            Rf = Math.Min(Rf, 0.5) 'Unit n cannot be greater than 0.5.
+                            MyCalc.Add_TwoParameterMinComma(GREEK_ALPHA, "", GREEK_ALPHA, "", "0.5", "", CStr(Math.Round(Rf, 3)), "")
                             ' For example, A = 100 and bf·tf = 30 give Rf = 0.4. Then n = 0.6
                             ' gives 0.4 / 0.8 = 0.5 Mdz.
                             V = Mdz * (1 - n) / (1 - 0.5 * Rf)
@@ -151,6 +155,8 @@ Partial Module MOD_SteelBeamCalculator
                         MyCalc.Add_SimpleText("Pipe sections follow section 9.3.1.2-e")
                         V = 1.04 * Mdz * (1 - n ^ 1.7)
                         MyCalc.Add_ThreeParameterMerge("M", "ndz", "M", "dz", "", "", "(", "1", "", "", "-", "n", "", "1.7", ")", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
+                        V = Math.Min(V, Mdz)
+                        MyCalc.Add_TwoParameterMinComma("M", "ndz", "M", "ndz", "M", "dz", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
                     Case MOD_SteelBeams.CrossSectionType.Tenkostenny_Caisson
                         MyCalc.Add_SimpleText("Box sections follow section 9.3.1.2-d")
                         Dim Rf As Double = (S.A - 2 * S.bf * S.tf) / S.A
@@ -159,6 +165,8 @@ Partial Module MOD_SteelBeamCalculator
                         MyCalc.Add_TwoParameterMinComma(GREEK_ALPHA, "f", GREEK_ALPHA, "", "0.5", "", CStr(Math.Round(Rf, 3)), "")
                         V = Mdz * (1 - n) / (1 - 0.5 * Rf)
                         MyCalc.Add_OneParameterMergeTwoParameterFraction("M", "ndz", "M", "dz", "", "1-n", "", "1-0.5 " & GREEK_ALPHA, "f", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
+                        V = Math.Min(V, Mdz)
+                        MyCalc.Add_TwoParameterMinComma("M", "ndz", "M", "ndz", "M", "dz", CStr(Math.Round(V, MyI.RoundM)), MyI.UnitM)
                     Case MOD_SteelBeams.CrossSectionType.U
                         MyCalc.Add_SimpleText("Channels treated as class 3")
                         V = S.Sxx * MyFyM * MyF9 / GammaM0
