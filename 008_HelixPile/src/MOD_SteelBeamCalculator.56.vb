@@ -241,16 +241,18 @@ Partial Module MOD_SteelBeamCalculator
                 ResultText = ResultText & "Nominal Compression Cap. Pn= " & Math.Round(MyB.Pa, 2) & " k, Eq. " & Eq_Reference & vbCrLf
                 MyXML.Add_TwoParameterMultiply("P", "r", Mod_Math.GREEK_PHI, "c", "P", "n", Math.Round(MyB.Pa, 3), "kips", MyAllow, Math.Round(MyPn, 3) & "k")
             Else
-                ResultText = ResultText & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k"
+                ResultText = ResultText & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k" & vbCrLf
             End If
             '   Bending Check
             '   Calculate Nominal Moments MaX and MaY
             Dim FbAllowX As Double = AREMA_2021_Fb1(MyS, MyB, MyI, MyXML, Fa_Calc, MyL.Myy)
             ' Converts inch-based moment to foot-based. Example: 30·60/12 = 150.
             MyB.MaX = FbAllowX * MyS.Sxx / 12
+            MrX = MyB.MaX
             ResultText = ResultText & "Nominal Bending Cap. Mnx= " & Math.Round(MyB.MaX, 2) & " k-ft, Eq. " & Eq_Reference & vbCrLf
             Dim FbAllowY As Double = AREMA_2021_Fb2(MyS, MyB, MyI, MyXML, Fa_Calc, MyL.Myy)
             MyB.MaY = FbAllowY * MyS.Syy / 12
+            MrY = MyB.MaY
             ResultText = ResultText & "Nominal Bending Cap. Mny= " & Math.Round(MyB.MaY, 2) & " k-ft, Eq. " & Eq_Reference & vbCrLf
             'Check for combined section
             MyXML.Add_TwoParameterMultiply("M", "rx", "F", "b1", "S", "xx", Math.Round(MyB.MaX, 3), "k-ft", fb, Math.Round(MrX, 3) & "k-ft")
