@@ -41,7 +41,7 @@ Partial Module MOD_SteelBeamCalculator
             res = res & MyS.Section & vbCrLf
             FinalResult = FinalResult & res & vbCrLf
 
-            res = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            res = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             MyXML.MyRow.Add("<row><c><x v='" & res & "'/></c></row>")
             FinalResult = FinalResult & res & vbCrLf
 
@@ -221,7 +221,7 @@ Partial Module MOD_SteelBeamCalculator
             ' If either element is slender (code 2), Fcr_E stays 0 here and is set in the branches
             ' below.
             If MyS.WebIsCompact <= 1 And MyS.FlangeIsCompact <= 1 Then 'flexural buckling possible
-                MyXML.MyRow.Add("<row><c><x v='Compact or noncompact section, limit for flexural buckling kL/r= 4.71'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='F'/><s v='y'/></d></f><c><x v=' = " & Math.Round(KLr_y, 2) & "'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='Compact or noncompact section, limit for flexural buckling kL/r= 4.71'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='F'/><s v='y'/></d></f><c><x v=' = " & Math.Round(4.71 * Math.Sqrt(MyS.E / MyS.Fy), 2) & "'/></c></row>")
                 Fcr_E = AISC_360_22_Fcr_E3_E4(KL_R_crit, MyS, MyB, MyEQ, MyXML, Klr_Flange, Klr_web, KL_r, "22") 'out ksi
             End If
 
@@ -268,8 +268,9 @@ Partial Module MOD_SteelBeamCalculator
                             ' The limit grows as Fcr drops. Example: Fy = 50 and Fcr = 25 multiply
                             ' Lamda_Pr by sqrt(2), about 1.414.
                             Dim LamdaLim_Web As Double = Lamda_Pr * Math.Sqrt(MyS.Fy / Fcr_E)
-                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.web", GREEK_Lamda, "r.web", "", "f", "y", "f", "cr", Math.Round(LamdaLim_Web, 3), "0.5", " Eq. E7-2")
-                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.flange", GREEK_Lamda, "r.flange", "", "f", "y", "f", "cr", Math.Round(LamdaLim_Web, 3), "0.5", " Eq. E7-2")
+                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.web", GREEK_Lamda, "r.web", "", "f", "y", "f", "cr", Math.Round(LamdaLim_Web, 3), " Eq. E7-2", "0.5")
+                            Dim LamdaLim_Flange As Double = lamda_Rr * Math.Sqrt(MyS.Fy / Fcr_E)
+                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.flange", GREEK_Lamda, "r.flange", "", "f", "y", "f", "cr", Math.Round(LamdaLim_Flange, 3), " Eq. E7-2", "0.5")
 
                             'Flange Yielding 
                             Dim Mu As Double
@@ -299,7 +300,7 @@ Partial Module MOD_SteelBeamCalculator
                             ' The web length is the clear depth MyS.D - AlphaF x tf. Example: D =
                             ' 12 in, tf = 0.5 in and AlphaF = 2 give 11 in.
                             Dim Mu_w As Double
-                            Mu_w = AISC_360_EQ_E7_3(D, Lamda_P, lamda_Rr, C1, C2, Fcr_E, MyS.Fy, MyXML, "D")
+                            Mu_w = AISC_360_EQ_E7_3(D, Lamda_P, Lamda_Pr, C1, C2, Fcr_E, MyS.Fy, MyXML, "D")
                             Dim A_eff As Double
                             ' The effective area is the effective web lengths times tw plus the
                             ' effective flange widths times tf.
