@@ -89,7 +89,7 @@ Partial Module MOD_SteelBeamCalculator
                 MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
                 ' Example: Fy = 50 and Fe = 28.6 give 0.658^1.748 = 0.481, so Fcr = 24.1 ksi.
                 Fcr = 0.658 ^ (MyS.Fy / Fe) * MyS.Fy
-                MyXML.MyRow.Add("<row><c><x v='F'/><s v='cr'/><x v='= 0.658'/><e v='(Fy/Fe)'/></c><x v='F'/><s v='y'/><c><x v=' = " & Math.Round(Fe, 2) & "ksi, Eq. E3-2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='F'/><s v='cr'/><x v='= 0.658'/><e v='(Fy/Fe)'/></c><x v='F'/><s v='y'/><c><x v=' = " & Math.Round(Fcr, 2) & "ksi, Eq. E3-2'/></c></row>")
                 MyEQ = "AISC 360-" & CodeString & ": E3-2"
             Else
                 EqText = "kL/r greater than " & Math.Round(Lamda_r, 2) & ", Equation E3-3 applies."
@@ -132,8 +132,8 @@ Partial Module MOD_SteelBeamCalculator
                         Hflex = 1
                         ' Hflex is held at 1. If the square root argument goes negative, Fe2
                         ' becomes NaN.
-                        Fe2 = ((Fey + Fez) / (2 * Hflex) * (1 - (System.Math.Sqrt(1 - ((4 * Fey * Fez * Hflex) / ((Fex + Fez) ^ 2))))))
-                        EqText = "Fe2= (Fey + Fez) / 2Hflex * (1 - Sqrt(1 - 4 * Fey * Fez * Hflex / (Fex + Fez) ^ 2))" & Math.Round(Fe2, 2) & " ksi, Eq. E4-3"
+                        Fe2 = ((Fey + Fez) / (2 * Hflex) * (1 - (System.Math.Sqrt(1 - ((4 * Fey * Fez * Hflex) / ((Fey + Fez) ^ 2))))))
+                        EqText = "Fe2= (Fey + Fez) / 2Hflex * (1 - Sqrt(1 - 4 * Fey * Fez * Hflex / (Fey + Fez) ^ 2))" & Math.Round(Fe2, 2) & " ksi, Eq. E4-3"
                         MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
                 End Select
 
@@ -141,18 +141,19 @@ Partial Module MOD_SteelBeamCalculator
                 ' Fe is overwritten here, so the E3 equations and the report lines below use the
                 ' torsional value.
                 Fe = Fe2
+                Dim MyEQFlex As String = MyEQ
                 MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
 
                 Dim Fcr2 As Double
-                ' The choice between E3-2 and E3-3 still rests on the flexural klr, not on Fe2.
-                If klr <= Lamda_r Then
-                    EqText = "kL/r smaller than " & Math.Round(Lamda_r, 2) & ", Equation E3-2 applies."
+                ' The choice between E3-2 and E3-3 rests on Fy/Fe2.
+                If MyS.Fy / Fe <= 2.25 Then
+                    EqText = "Fy/Fe2 not greater than 2.25, Equation E3-2 applies."
                     MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
                     Fcr2 = 0.658 ^ (MyS.Fy / Fe) * MyS.Fy
-                    MyXML.MyRow.Add("<row><c><x v='F'/><s v='cr2T'/><x v='= 0.658'/><e v='(Fy/Fe)'/></c><x v='F'/><s v='y'/><c><x v=' = " & Math.Round(Fe, 2) & "ksi, Eq. E3-2'/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='F'/><s v='cr2T'/><x v='= 0.658'/><e v='(Fy/Fe)'/></c><x v='F'/><s v='y'/><c><x v=' = " & Math.Round(Fcr2, 2) & "ksi, Eq. E3-2'/></c></row>")
                     MyEQ = "AISC 360-" & CodeString & ": E3-2"
                 Else
-                    EqText = "kL/r greater than " & Math.Round(Lamda_r, 2) & ", Equation E3-3 applies."
+                    EqText = "Fy/Fe2 greater than 2.25, Equation E3-3 applies."
                     MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
                     Fcr2 = 0.877 * Fe
                     EqText = "Fcr2T= 0.877 Fe= " & Math.Round(Fcr2, 2) & "ksi, Eq. E3-3."
@@ -161,11 +162,13 @@ Partial Module MOD_SteelBeamCalculator
                 End If
 
                 ' The lower of the flexural and torsional stresses governs. Fcr is replaced only
-                ' when Fcr2 is smaller.
+                ' when Fcr2 is smaller; otherwise the flexural label is restored.
                 If Fcr2 < Fcr Then
                     Fcr = Fcr2
                     EqText = "Fcr2T controls design."
                     MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
+                Else
+                    MyEQ = MyEQFlex
                 End If
             End If
 
