@@ -52,9 +52,9 @@ Partial Module MOD_SteelBeamCalculator
 					FlangeC = 1.0
 				End If
 				BFCorrectedY = (FlangeC * MyS.bf) / MyS.tf
-				' Welded or custom shapes use λr = 1.0√(E/Fy). Rolled shapes use the reduced
+				' Rolled shapes use λr = 1.0√(E/Fy). Welded or custom shapes use the reduced
 				' 0.95√(kc·E/Fy) limit.
-				If MyS.IsWelded = True Or MyS.IsCustom = True Then
+				If MyS.IsWelded = False And MyS.IsCustom = False Then
 					LamdaPF = 0.38 * ((MyS.E / MyS.Fy) ^ 0.5)
 					LamdaRF = 1.0 * ((MyS.E / MyS.Fy) ^ 0.5)
 					MyStr = GREEK_Lamda & "f= " & Math.Round(FlangeC, 3) & "bf/tf= " & Math.Round(BFCorrectedY, 2)
@@ -151,7 +151,7 @@ Partial Module MOD_SteelBeamCalculator
 						MyStr = "c= 1, Eq. F2-8A"
 						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 					End If
-					FlPb = 1 + 6.76 * ((0.7 * MyS.Fy * MyS.Sxx * ho) / (MyS.E * MyS.J * Co))
+					FlPb = 1 + 6.76 * ((0.7 * MyS.Fy * MyS.Sxx * ho) / (MyS.E * MyS.J * Co)) ^ 2
 					FlPb = Math.Sqrt(1 + Math.Sqrt(FlPb))
 					LrX = 1.95 * rts * (MyS.E / (0.7 * MyS.Fy)) * Math.Sqrt((MyS.J * Co) / (MyS.Sxx * ho)) * FlPb
 
@@ -191,18 +191,18 @@ Partial Module MOD_SteelBeamCalculator
 					MyStr = "Examine compression flange local buckling per section F3 for compact web and non-compact or slender flanges."
 
 					MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
-					LamdaF = MyS.bf / (2 * MyS.tf)
+					LamdaF = BFCorrectedY
 					MyStr = GREEK_Lamda & "= bf/(2 tf)= " & Math.Round(LamdaF, 2)
 					MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 					MyStr = "<x v='" & GREEK_Lamda & "= '/></c><f v='0'><n><x v='b'/><s v='f'/></n><d><x v='2 t'/><s v='f'/></d></f><c><x v=' = " & Math.Round(LamdaF, 3) & "'/>"
 					MyXML.MyRow.Add("<row><c>" & MyStr & "</c></row>")
 					Select Case BCaseF
 						Case 1
-							MnF = MyB.Cb * (MpXX - ((MpXX - 0.7 * MyS.Fy * MyS.Sxx) * ((LamdaF - LamdaPF) / (LamdaRF - LamdaPF))))
+							MnF = (MpXX - ((MpXX - 0.7 * MyS.Fy * MyS.Sxx) * ((LamdaF - LamdaPF) / (LamdaRF - LamdaPF))))
 							MyStr = "Non-compact flange, EQ. F3-1 applies."
 							MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
-							MyStr = "Mn2=  Cb (Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "pf/(" & GREEK_Lamda & "rf - " & GREEK_Lamda & "pf)= " & Math.Round(MnF, 2) & "k-in,  EQ. F3-1"
-							MyXML.MyRow.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='pf'/></n><d><x v='" & GREEK_Lamda & "'/><s v='rf'/><x v='- " & GREEK_Lamda & "'/><s v='pf'/></d></f><c><x v=']= " & Math.Round(MnF, 2) & "k-in, Eq. F3-1'/></c></row>")
+							MyStr = "Mn2=  Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "pf/(" & GREEK_Lamda & "rf - " & GREEK_Lamda & "pf)= " & Math.Round(MnF, 2) & "k-in,  EQ. F3-1"
+							MyXML.MyRow.Add("<row><c><x v='M'/><s v='n2'/><x v='= [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='pf'/></n><d><x v='" & GREEK_Lamda & "'/><s v='rf'/><x v='- " & GREEK_Lamda & "'/><s v='pf'/></d></f><c><x v=']= " & Math.Round(MnF, 2) & "k-in, Eq. F3-1'/></c></row>")
 							MyEQ = "AISC 360-22: F3-1"
 						Case 2
 							MyStr = "Flange is slender, EQ. F3-2 applies."
@@ -309,7 +309,7 @@ Partial Module MOD_SteelBeamCalculator
 						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						MnXX = MyB.Cb * (RPC * MyYY - ((RPC * MyYY - FLX * MyS.Sxx) * (MyB.Lb - LpX) / (LrX - LpX)))
 						MyStr = "Mn2= Cb (Rpc x Myc - (Rpc x Myc - FL x Sxx) x (Lb - Lp)/(Lr - Lp))= " & Math.Round(MnXX, 2) & "ksi, Eq. F4-2"
-						MyXML.MyRow.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [R'/><s v='pc'/><x v='M'/><s v='yc'/><x v=' - (R'/><s v='pc'/><x v=' M'/><s v='yc'/><x v=' - F'/><s v='L'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='L'/><s v='b'/><x v=' - L'/><s v='p'/></n><d><x v='L'/><s v='r'/><x v='- L'/><s v='p'/></d></f><c><x v=']= " & Math.Round(MuX_AISC_360_22, 2) & "k-in, Eq. F4-2'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [R'/><s v='pc'/><x v='M'/><s v='yc'/><x v=' - (R'/><s v='pc'/><x v=' M'/><s v='yc'/><x v=' - F'/><s v='L'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='L'/><s v='b'/><x v=' - L'/><s v='p'/></n><d><x v='L'/><s v='r'/><x v='- L'/><s v='p'/></d></f><c><x v=']= " & Math.Round(MnXX, 2) & "k-in, Eq. F4-2'/></c></row>")
 						' MyEQ changes only when this check governs. Otherwise the F4-1 label is
 						' kept.
 						If MnXX < MuX_AISC_360_22 Then
@@ -585,7 +585,7 @@ Partial Module MOD_SteelBeamCalculator
 					If MuX_AISC_360_22 > MpXX Then
 						MuX_AISC_360_22 = Math.Min(MuX_AISC_360_22, MpXX)
 						MyStr = "But smaller than Mp, Mn= " & Math.Round(MuX_AISC_360_22, 3) & "k-in"
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 					End If
 				End If
 			End If
@@ -615,7 +615,7 @@ Partial Module MOD_SteelBeamCalculator
 					Case 1
 						MnXX = MpXX - ((MpXX - MyS.Fy * MyS.Sxx) * (LamdaW - LamdaPF) / (LamdaRF - LamdaPF))
 						MyStr = "Mn2= Mp - (Mp - Fy Sxx) * (Lamda - LamdaP) / (LamdaR - LamdaP) = " & Math.Round(MnXX, 3) & " EQ. F7-2"
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						MnXX = Math.Min(MpXX, MnXX)
 						If MnXX < MuX_AISC_360_22 Then
 							MyEQ = "AISC 360-22: EQ. F7-2 controls"
@@ -626,19 +626,19 @@ Partial Module MOD_SteelBeamCalculator
 						' The effective width may not exceed the full flat width.
 						be = Math.Min(be, LamdaF)
 						MyStr = "be= 1.92 tf Sqrt(E/Fy)(1 - (0.38 / Lamda) Sqrt(E / MyS.Fy)) = " & Math.Round(be, 3) & " inch Eq. F7-4 not greater b Table 4.1"
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						' The ineffective flange strip (bf − be) is removed from Ixx using its
 						' offset squared, which is 0.5(D − 0.5tf). This gives an approximate
 						' effective section modulus.
 						Dim ImChange As Double = MyS.tf * (MyS.bf - be) * (0.5 * (MyS.D - 0.5 * MyS.tf)) ^ 2
 						MyStr = "reduction in compression flange Ixx.m = tf (bf - be)(0.5 * (D - 0.5tf)) ^ 2= " & Math.Round(ImChange, 3) & " in4"
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						Dim SeXX1 As Double = (MyS.Ixx - ImChange) / (0.5 * MyS.D)
 						MyStr = "Se.xx= (Ixx - Ixx.m)/0.5D = " & Math.Round(SeXX1, 3) & " in3 approximate"
 						MnXX = MyS.Fy * SeXX1
 						' A slender flange can never give more than the yield moment.
 						MnXX = Math.Min(MnXX, MyYY)
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						If MnXX < MuX_AISC_360_22 Then
 							MyEQ = "AISC 360-22: EQ. F7-3, F7-4"
 						End If
@@ -664,7 +664,7 @@ Partial Module MOD_SteelBeamCalculator
 					Case 1
 						MnW = MpXX - ((MpXX - MyYY) * (OMEGA_W - LamdaPW) / (LamdaRW - LamdaPW))
 						MyStr = "Mn3= Mp - (Mp - Fy Sxx) * (Lamdaw - LamdaPW) / (LamdaRW - LamdaPW) = " & Math.Round(MnW, 3) & " EQ. F7-3"
-						MyXML.MyRow.Add("<row><c>< x v='" & MyStr & "'/></c></row>")
+						MyXML.MyRow.Add("<row><c><x v='" & MyStr & "'/></c></row>")
 						' The web check applies only when it lowers the current strength.
 						MnW = Math.Min(MnW, MpXX)
 						If MnW < MuX_AISC_360_22 Then
@@ -693,7 +693,7 @@ Partial Module MOD_SteelBeamCalculator
 				' examine lateral torsional buckling
 
 				'L bar RHS SECTION
-				Dim MyLimit As Double = 0.13 * MyS.E * MyS.rY * Math.Sqrt(MyS.J * MyS.A / MpXX)
+				Dim MyLimit As Double = 0.13 * MyS.E * MyS.rY * Math.Sqrt(MyS.J * MyS.A) / MpXX
 				' Lb is in feet, while MyLimit and the length checks below work in inches, hence
 				' the factor of 12.
 				Dim L_Section As Double = MyB.Lb * 12 'in
@@ -701,7 +701,7 @@ Partial Module MOD_SteelBeamCalculator
 				' exceeds MyLimit. Otherwise the local-buckling result stands.
 				If L_Section > MyLimit Then
 					'the system may fail LTB other than FLB
-					MnXX = 2 * MyS.E * MyS.rY * Math.Sqrt(MyS.J * MyS.A / (0.7 * MyS.Fy * MyS.Sxx))
+					MnXX = 2 * MyS.E * MyS.rY * Math.Sqrt(MyS.J * MyS.A) / (0.7 * MyS.Fy * MyS.Sxx)
 					' MnXX is reused here as a limiting length in inches, not as a moment. It is
 					' compared with L_Section, and the interpolation below divides by (MnXX −
 					' MyLimit).
@@ -714,7 +714,7 @@ Partial Module MOD_SteelBeamCalculator
 						End If
 					Else
 						'Eq. F7-10
-						LTBFCR = MyB.Cb * (MpXX - (MpXX - 0.7 * MyYY)) * (L_Section - MyLimit) / (MnXX - MyLimit)
+						LTBFCR = MyB.Cb * (MpXX - (MpXX - 0.7 * MyYY) * (L_Section - MyLimit) / (MnXX - MyLimit))
 						' The interpolated value is capped at Mp and applies only when it is lower
 						' than the current strength.
 						LTBFCR = Math.Min(LTBFCR, MpXX)
