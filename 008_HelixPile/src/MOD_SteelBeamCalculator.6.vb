@@ -174,7 +174,12 @@ Partial Module MOD_SteelBeamCalculator
                     WebIsCompact = SteelMemberSection.NonCompact
                     FlangeIsCompact = SteelMemberSection.NonCompact
                     S = GREEK_Lamda & " smaller than " & GREEK_Lamda & "r pipe in compression classified as noncompact."
+                Else
+                    WebIsCompact = SteelMemberSection.Slender
+                    FlangeIsCompact = SteelMemberSection.Slender
+                    S = GREEK_Lamda & " greater than " & GREEK_Lamda & "r pipe in compression classified as slender."
                 End If
+                MyCalc.Add("<row><c><x v='" & S & "'/></c></row>")
 
 
                 S = "Classify pipe section for compact/noncompact status for flexure, Table B4.1"
@@ -402,10 +407,11 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add("<row><c><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='= 1.03'/></c><f v='1'><n><x v='E'/><s v='steel'/></n><d><x v='f'/><s v='y'/></d></f><c><x v=' = " & Round(lamdaR, 3) & "'/></c></row>")
 
                 If MyS.Type = SteelBeamType.W_Standard Or MyS.Type = SteelBeamType.W_Plate Or MyS.Type = SteelBeamType.C_Top Then
-                    ' Here the full bf/tf is used for every listed type, unlike the 0.5 factor
-                    ' used in classification. A type not listed in this chain leaves L at 0, which
+                    ' Here W_Standard uses half of bf/tf, as in classification; the other listed
+                    ' types use the full bf/tf. A type not listed in this chain leaves L at 0, which
                     ' gives Qs = 1.0.
                     L = MyS.bf / MyS.tf
+                    If MyS.Type = SteelBeamType.W_Standard Then L = 0.5 * L
                     S = GREEK_Lamda & "= bf/tf = " & Round(L, 2)
                     MyCalc.Add("<row><c><x v='" & GREEK_Lamda & "'/>><x v='='/></c><f v='0'><n><x v='b'/><s v='f'/></n><d><x v='t'/><s v='f'/></d></f><c><x v=' = " & Round(L, 2) & "'/></c></row>")
 
@@ -425,7 +431,10 @@ Partial Module MOD_SteelBeamCalculator
                 S = "Determine Qs for unstiffened elements"
                 MyCalc.Add("<row><c><x v='" & S & "'/></c></row>")
 
-                If L <= lamdaP Then
+                If MyS.Type = SteelBeamType.Pipe Then
+                    Qs = 0.038 * MyS.E / (MyS.Fy * L) + 2 / 3
+                    MyCalc.Add("<row><c><x v='Q= 0.038 E/(Fy D/t) + 2/3 = " & Round(Qs, 3) & ", round HSS, Section E7.2'/></c></row>")
+                ElseIf L <= lamdaP Then
                     Qs = 1.0
                     MyCalc.Add("<row><c><x v='Q'/><s v='s'/><x v='= 1.0 Eq. E7-4'/></c></row>")
 
