@@ -140,29 +140,29 @@ Partial Module MOD_SteelBeamCalculator
                     Case 1
                         Mn1 = Mpy - (Mpy - MyS.Fy * MyS.Syy) * (Lamdaf - LamdaPf) / (LamdaR - LamdaPf)
                         ResidualInfo = "Mn2= Mp - (Mp - Fy Syy) * (Lamda - LamdaP) / (LamdaR - LamdaP) = " & CStr(Round(Mn1, 3)) & " EQ. F7-2"
-                        MyXML.MyRow.Add("<row><c>< x v='" & ResidualInfo & "'/></c></row>")
+                        MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
                         Mn1 = Min(Mpy, Mn1)
                         If Mn1 < MuY_AISC_360_22 Then MyEQ = "AISC 360-22: EQ. F7-2 controls"
                         MuY_AISC_360_22 = Min(Mn1, MuY_AISC_360_22)
                     Case 2
                         Dim Se_xx As Double
                         ' Effective width is capped at the full width b, so the ineffective part
-                        ' bf - be used below is never based on a width larger than b.
+                        ' b - be used below is never based on a width larger than b.
                         Dim Be As Double = 1.92 * MyS.tw * Sqrt(MyS.E / MyS.Fy) * (1 - 0.38 / Lamdaf * Sqrt(MyS.E / MyS.Fy))
                         Be = Min(Be, Bf_2tf)
-                        ResidualInfo = "be= 1.92 tf Sqrt(E/Fy)(1 - (0.38 / Lamda) Sqrt(E / MyS.Fy)) = " & CStr(Round(Be, 3)) & " inch Eq. F7-4 not greater b Table 4.1"
-                        MyXML.MyRow.Add("<row><c>< x v='" & ResidualInfo & "'/></c></row>")
-                        ' The ineffective flange strip's inertia is removed from Ixx and the
-                        ' remainder divided by half the depth to get an approximate effective
+                        ResidualInfo = "be= 1.92 tw Sqrt(E/Fy)(1 - (0.38 / Lamda) Sqrt(E / MyS.Fy)) = " & CStr(Round(Be, 3)) & " inch Eq. F7-4 not greater b Table 4.1"
+                        MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
+                        ' The ineffective flange strip's inertia is removed from Iyy and the
+                        ' remainder divided by half the width bf to get an approximate effective
                         ' modulus.
-                        Dim Ixx_m As Double = MyS.tf * (MyS.bf - Be) * (0.5 * (MyS.D - 0.5 * MyS.tf)) ^ 2
-                        ResidualInfo = "reduction in compression flange Ixx.m = tf (bf - be)(0.5 * (D - 0.5tf)) ^ 2= " & CStr(Round(Ixx_m, 3)) & " in4"
-                        MyXML.MyRow.Add("<row><c>< x v='" & ResidualInfo & "'/></c></row>")
-                        Se_xx = (MyS.Ixx - Ixx_m) / (0.5 * MyS.D)
-                        ResidualInfo = "Se.xx= (Ixx - Ixx.m)/0.5D = " & CStr(Round(Se_xx, 3)) & " in3 approximate"
+                        Dim Ixx_m As Double = MyS.tf * (Bf_2tf - Be) * (0.5 * (MyS.bf - 0.5 * MyS.tf)) ^ 2
+                        ResidualInfo = "reduction in compression flange Iyy.m = tf (b - be)(0.5 * (bf - 0.5tf)) ^ 2= " & CStr(Round(Ixx_m, 3)) & " in4"
+                        MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
+                        Se_xx = MyS.Syy - Ixx_m / (0.5 * MyS.bf)
+                        ResidualInfo = "Se.yy= Syy - Iyy.m/0.5bf = " & CStr(Round(Se_xx, 3)) & " in3 approximate"
                         Mn1 = MyS.Fy * Se_xx
                         Mn1 = Min(Mn1, Limit_Check)
-                        MyXML.MyRow.Add("<row><c>< x v='" & ResidualInfo & "'/></c></row>")
+                        MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
                         If Mn1 < MuY_AISC_360_22 Then MyEQ = "AISC 360-22: EQ. F7-3, F7-4"
                         MuY_AISC_360_22 = Min(Mn1, MuY_AISC_360_22)
                     Case 0
@@ -186,14 +186,14 @@ Partial Module MOD_SteelBeamCalculator
                         Dim Mn3 As Double
                         Mn3 = Mpy - (Mpy - Limit_Check) * (Lamdaf - LamdaPf) / (LamdaR - LamdaPf)
                         ResidualInfo = "Mn3= Mp - (Mp - Fy Sxx) * (Lamdaw - LamdaPW) / (LamdaRW - LamdaPW) = " & CStr(Round(Mn3, 3)) & " EQ. F7-3"
-                        MyXML.MyRow.Add("<row><c>< x v='" & ResidualInfo & "'/></c></row>")
+                        MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
                         Mn3 = Min(Mn3, Mpy)
                         If Mn3 < MuY_AISC_360_22 Then
                             MyEQ = "AISC 360-22: F7-6 web local buckling controls"
                             MuY_AISC_360_22 = Mn3
                         End If
                     Case 2
-                        ' A slender web replaces the result outright with Rpg Fy Sxx instead of
+                        ' A slender web replaces the result outright with Rpg Fy Syy instead of
                         ' taking the minimum, so any lower flange or earlier value is overwritten
                         ' here.
                         MuY_AISC_360_22 = 0
@@ -204,15 +204,15 @@ Partial Module MOD_SteelBeamCalculator
                         Dim rpg = 1 - Hae / (1200 + 300 * Hae) * ((MyS.bf - 2 * MyS.tw) / MyS.tf - 5.7 * Sqrt(MyS.E / MyS.Fy))
                         ResidualInfo = "rpg= 1 - " & GREEK_ALPHA & "W/(1200 + 300 " & GREEK_ALPHA & "W) (T/tw - 5.7 (E/Fy)^0.5)= " & CStr(Round(rpg, 3)) & ",Eq. F5-6"
                         MyXML.MyRow.Add("<row><c><x v='" & ResidualInfo & "'/></c></row>")
-                        MuY_AISC_360_22 = rpg * MyS.Fy * MyS.Sxx
-                        ResidualInfo = "Mn = Rpg Fy Sxx = " & CStr(Round(MuY_AISC_360_22, 3)) & " k-in"
+                        MuY_AISC_360_22 = rpg * MyS.Fy * MyS.Syy
+                        ResidualInfo = "Mn = Rpg Fy Syy = " & CStr(Round(MuY_AISC_360_22, 3)) & " k-in"
                         MyEQ = "AISC 360-22: EQ F7-7"
                     Case 0
                     Case Else
                 End Select
                 Dim Lrb As Double
                 Dim Lvb As Double
-                Lrb = 0.13 * MyS.E * MyS.rX * Sqrt(MyS.J * MyS.A / Mpy)
+                Lrb = 0.13 * MyS.E * MyS.rX * Sqrt(MyS.J * MyS.A) / Mpy
                 ' Lb and Ly are multiplied by 12, so they are taken in feet; the shorter of the
                 ' two, in inches, is the unbraced length used below.
                 Lvb = min(MyB.Lb * 12, MyB.Ly * 12)
@@ -220,7 +220,7 @@ Partial Module MOD_SteelBeamCalculator
                 ' lengths keep the local-buckling result.
                 If Lvb > Lrb Then
                     Dim Lpb As Double
-                    Lpb = 2 * MyS.E * MyS.rX * Sqrt(MyS.J * MyS.A / (0.7 * MyS.Fy * MyS.Sxx))
+                    Lpb = 2 * MyS.E * MyS.rX * Sqrt(MyS.J * MyS.A) / (0.7 * MyS.Fy * MyS.Sxx)
                     ' Past Lpb the F7-11 expression is used; it replaces the result only when
                     ' lower.
                     If Lvb > Lpb Then
