@@ -285,7 +285,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyB.VcapYY = 2 * MyS.tf * MyS.bf * myRv * MyS.Fy
                 Case SteelSectionType.TubeRectSection
                     MyB.VcapXX = 2 * MyS.tP * (MyS.D - 2 * MyS.tf) * myRv * Fy
-                    MyB.VcapYY = 2 * MyS.tP * (MyS.D - 2 * MyS.tf) * myRv * Fy
+                    MyB.VcapYY = 2 * MyS.tP * (MyS.bf - 2 * MyS.tf) * myRv * Fy
                 Case SteelSectionType.ChannelSection
                     MyB.VcapXX = MyS.tw * (MyS.D - 2 * MyS.tf) * myRv * Fy 'xx is the weaker direction
                     MyB.VcapYY = 2 * MyS.tf * MyS.bf * myRv * MyS.Fy
