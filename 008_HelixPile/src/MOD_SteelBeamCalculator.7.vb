@@ -164,13 +164,13 @@ Partial Module MOD_SteelBeamCalculator
                         Call MyCalc.Add("<row><c><x v='" & myTxt & "'/></c></row>")
                     End If
 
-                    k2 = (1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * ho / (MyS.E * MyS.J * coc)))
+                    k2 = (1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * ho / (MyS.E * MyS.J * coc)) ^ 2)
                     k2 = Math.Sqrt(1 + Math.Sqrt(k2))
                     Lr = 1.95 * Ag * (MyS.E / (0.7 * MyS.Fy)) * Math.Sqrt(MyS.J * coc / (MyS.Sxx * ho)) * k2
                     ' Lr is converted from inches to feet like Lp, so the two can be compared with
                     ' Lb.
                     Lr *= 1 / 12
-                    Call MyCalc.Add("<row><c><x v='" & "L" & "'/><s v='" & "r" & "'/><x v='" & "= 1.95 r" & "'/><s v='" & "ts" & "'/></c><f v='0'><n><x v='" & "E" & "'/><s v='" & "steel" & "'/></n><d><x v='" & "0.7 F" & "'/><s v='" & "y" & "'/></d></f><f v='1'><n><x v='" & "        J c" & "'/></n><d><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & "h" & "'/><s v='" & "o" & "'/></d></f><c><x v='" & "[1+(1+6.76" & "'/></c><f v='0'><n><x v='" & "0.7 F" & "'/><s v='" & "y" & "'/><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & "h" & "'/><s v='" & "o" & "'/></n><d><x v='" & "E" & "'/><s v='" & "steel" & "'/><x v='" & "J c" & "'/></d></f><c><x v='" & ")" & "'/><e v='" & "0.5" & "'/></c><c><x v='" & "]" & "'/><e v='" & "0.5" & "'/></c><c><x v='" & " = " & Math.Round(Lr, 2) & "ft, Eq. F2-6" & "'/></c></row>")
+                    Call MyCalc.Add("<row><c><x v='" & "L" & "'/><s v='" & "r" & "'/><x v='" & "= 1.95 r" & "'/><s v='" & "ts" & "'/></c><f v='0'><n><x v='" & "E" & "'/><s v='" & "steel" & "'/></n><d><x v='" & "0.7 F" & "'/><s v='" & "y" & "'/></d></f><f v='1'><n><x v='" & "        J c" & "'/></n><d><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & "h" & "'/><s v='" & "o" & "'/></d></f><c><x v='" & "[1+(1+6.76" & "'/></c><f v='0'><n><x v='" & "0.7 F" & "'/><s v='" & "y" & "'/><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & "h" & "'/><s v='" & "o" & "'/></n><d><x v='" & "E" & "'/><s v='" & "steel" & "'/><x v='" & "J c" & "'/></d></f><c><e v='" & "2" & "'/><x v='" & ")" & "'/><e v='" & "0.5" & "'/></c><c><x v='" & "]" & "'/><e v='" & "0.5" & "'/></c><c><x v='" & " = " & Math.Round(Lr, 2) & "ft, Eq. F2-6" & "'/></c></row>")
 
                     If MyB.Lb > Lp And MyB.Lb <= Lr Then
                         myTxt = "Lb is greater than Lp and smaller than Lr, Eq. F2-1 applies."
@@ -200,9 +200,9 @@ Partial Module MOD_SteelBeamCalculator
 
                 If myWebStatus = 0 And myFlangeStatus >= 1 Then
                     Call MyCalc.Add("<row><c><x v='" & "Examine compression flange local buckling per section F3 for compact web and non-compact or slender flanges." & "'/></c></row>")
-                    ' This overwrites lamdaf with bf/(2 tf) for every section type, so it no
-                    ' longer holds the c_type ratio used to classify the flange.
-                    lamdaf = MyS.bf / (2 * MyS.tf)
+                    ' This sets lamdaf again with the same c_type ratio used to classify the
+                    ' flange.
+                    lamdaf = c_type * MyS.bf / MyS.tf
                     myTxt = Mod_Math.GREEK_Lamda & "= bf/(2 tf)= " & Math.Round(lamdaf, 2)
                     Call MyCalc.Add("<row><c><x v='" & myTxt & "'/></c></row>")
                     myTxt = "<x v='" & Mod_Math.GREEK_Lamda & "= '/></c><f v='0'><n><x v='" & "b" & "'/><s v='" & "f" & "'/></n><d><x v='" & "2 t" & "'/><s v='" & "f" & "'/></d></f><c><x v='" & " = " & Math.Round(lamdaf, 3) & "'/>"
@@ -211,10 +211,10 @@ Partial Module MOD_SteelBeamCalculator
                     Select Case myFlangeStatus
                         Case 1
                             'non-compact flange
-                            Mn2 = MyB.Cb * (Mp - (Mp - 0.7 * MyS.Fy * MyS.Sxx) * ((lamdaf - lamdapf1) / (lamdarf1 - lamdapf1)))
+                            Mn2 = (Mp - (Mp - 0.7 * MyS.Fy * MyS.Sxx) * ((lamdaf - lamdapf1) / (lamdarf1 - lamdapf1)))
                             Call MyCalc.Add("<row><c><x v='" & "Non-compact flange, EQ. F3-1 applies." & "'/></c></row>")
-                            myTxt = "Mn2=  Cb (Mpx - (Mpx - 0.7 Fy Sxx)  (" & Mod_Math.GREEK_Lamda & " - " & Mod_Math.GREEK_Lamda & "p/(" & Mod_Math.GREEK_Lamda & "r - " & Mod_Math.GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
-                            Call MyCalc.Add("<row><c><x v='" & "M" & "'/><s v='" & "n2" & "'/><x v='" & "= Cb [M" & "'/><s v='" & "p" & "'/><x v='" & " - (M" & "'/><s v='" & "p" & "'/><x v='" & " - 0.7 F" & "'/><s v='" & "y" & "'/><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & ")" & "'/></c><f v='0'><n><x v='" & Mod_Math.GREEK_Lamda & "'/><x v='" & " - " & Mod_Math.GREEK_Lamda & "'/><s v='" & "p" & "'/></n><d><x v='" & Mod_Math.GREEK_Lamda & "'/><s v='" & "r" & "'/><x v='" & "- " & Mod_Math.GREEK_Lamda & "'/><s v='" & "p" & "'/></d></f><c><x v='" & "]= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1" & "'/></c></row>")
+                            myTxt = "Mn2=  (Mpx - (Mpx - 0.7 Fy Sxx)  (" & Mod_Math.GREEK_Lamda & " - " & Mod_Math.GREEK_Lamda & "p/(" & Mod_Math.GREEK_Lamda & "r - " & Mod_Math.GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
+                            Call MyCalc.Add("<row><c><x v='" & "M" & "'/><s v='" & "n2" & "'/><x v='" & "= [M" & "'/><s v='" & "p" & "'/><x v='" & " - (M" & "'/><s v='" & "p" & "'/><x v='" & " - 0.7 F" & "'/><s v='" & "y" & "'/><x v='" & "S" & "'/><s v='" & "xx" & "'/><x v='" & ")" & "'/></c><f v='0'><n><x v='" & Mod_Math.GREEK_Lamda & "'/><x v='" & " - " & Mod_Math.GREEK_Lamda & "'/><s v='" & "p" & "'/></n><d><x v='" & Mod_Math.GREEK_Lamda & "'/><s v='" & "r" & "'/><x v='" & "- " & Mod_Math.GREEK_Lamda & "'/><s v='" & "p" & "'/></d></f><c><x v='" & "]= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1" & "'/></c></row>")
                             MyEQ = "LRFD 13th: F3-1"
                         Case 2
                             Call MyCalc.Add("<row><c><x v='" & "Flange is slender, EQ. F3-2 applies." & "'/></c></row>")
@@ -231,7 +231,7 @@ Partial Module MOD_SteelBeamCalculator
                             MyEQ = "LRFD 13th: F3-2"
                     End Select
 
-                    ' For a non-compact flange, Mn2 already includes Cb, and this minimum with the
+                    ' For a non-compact flange, Mn2 does not include Cb, and this minimum with the
                     ' F2 result sets the final value.
                     Mn = Math.Min(Mn, Mn2)
                     Call MyCalc.Add("<row><c><x v='" & "However M" & "'/><s v='" & "nx" & "'/><x v='" & " must be  smaller than M" & "'/><s v='" & "p" & "'/><x v='" & ", thus " & "'/><x v='" & " M" & "'/><s v='" & "nx" & "'/></c><c><x v='" & "= " & Math.Round(Mn, 2) & "k-in" & "'/></c></row>")
@@ -592,9 +592,9 @@ Partial Module MOD_SteelBeamCalculator
                         ' lamdaf.
                         bfe = 1.92 * MyS.tf * Math.Sqrt(MyS.E / MyS.Fy) * (1 - (0.38 / lamdaw) * Math.Sqrt(MyS.E / MyS.Fy)) 'effective flange width
                         bfe = Math.Min(bfe, lamdaf)
-                        ' Ie is the inertia about mid-depth of two strips of width bfe and
-                        ' thickness tf centred at the flange mid-thickness.
-                        Ie = 2 * (bfe * MyS.tf ^ 3 / 12 + bfe * MyS.tf * (0.5 * MyS.D - 0.5 * MyS.tf) ^ 2) 'Equivalent I used in Eq. F7-3
+                        ' Ie is the inertia about mid-depth of two strips of the ineffective width
+                        ' lamdaf - bfe and thickness tf centred at the flange mid-thickness.
+                        Ie = 2 * ((lamdaf - bfe) * MyS.tf ^ 3 / 12 + (lamdaf - bfe) * MyS.tf * (0.5 * MyS.D - 0.5 * MyS.tf) ^ 2) 'Equivalent I used in Eq. F7-3
                         Sc = (MyS.Ixx - Ie) / (MyS.D / 2)
                         'Eq. F7-3
                         Mn3 = MyS.Fy * Sc
