@@ -14,7 +14,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim MyrL As Double = 1 * MyS.Fy * MyS.Syy
             Const FR As Double = 10
             Dim MFL As Double = MyS.Fy - FR
-            Dim Ratio As Double = MyS.bf / MyS.tf
+            Dim Ratio As Double = If(MyS.Type = 0, MyS.bf / (2 * MyS.tf), MyS.bf / MyS.tf)
             Dim LamdaPF As Double = 0.38 * Math.Pow(MyS.E / MyS.Fy, 0.5)
             ' The flange limits use Fy - 10 ksi. For example, with Fy = 50 ksi and E = 29000 ksi:
             ' LamdaPF = 0.38 x 24.08 = 9.15 and LamdaRF = sqrt(725) = 26.9.
@@ -120,7 +120,7 @@ Partial Module MOD_SteelBeamCalculator
             ' slenderness from bf - 2tf. Each step can only lower MnY, apart from the slender-web
             ' case.
             If MyS.Type = 2 Then 'HSS rectangular
-                Dim MpY As Double = MyS.Fy * MyS.Zxx
+                Dim MpY As Double = MyS.Fy * MyS.Zyy
                 MnY = MpY : MuY_LRFD_13 = MpY
                 MyEQ = "LRFD 13th: EQ. F7-1"
                 Dim hP As Double = MyS.D - 2 * MyS.tf
@@ -152,7 +152,7 @@ Partial Module MOD_SteelBeamCalculator
                         ' so it can never exceed the flat width.
                         Dim be As Double = 1.92 * MyS.tw * Math.Sqrt(MyS.E / MyS.Fy) * (1 - 0.38 / Ratio * Math.Sqrt(MyS.E / MyS.Fy)) '16.1-169
                         be = Math.Min(be, hP)
-                        Myr = be * MyS.tw ^ 3 / 12 + be * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2  '16.1-168
+                        Myr = (hP - be) * MyS.tw ^ 3 / 12 + (hP - be) * MyS.tw * (0.5 * MyS.D - 0.5 * MyS.tw) ^ 2  '16.1-168
                         AlpS = 2 * (Myr)
                         ' The modulus is reduced by twice Myr, taken about half of D. Mn2 is then
                         ' capped at Fy Syy, so this case never gives more than first yield.
@@ -304,7 +304,7 @@ Partial Module MOD_SteelBeamCalculator
             If MyS.IsCustom Then RES &= "Section is custom" & vbCrLf
             MyCalc.Add("<row><c><x v='" & RES & "'/></c></row>")
             MyD &= RES & MyS.Section & vbCrLf & vbCrLf
-            RES = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            RES = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             MyCalc.Add("<row><c><x v='" & RES & "'/></c></row>")
             MyD &= RES & vbCrLf
 
@@ -372,7 +372,7 @@ Partial Module MOD_SteelBeamCalculator
             Else
                 MyB.Fa = Fu_Tens_AISC_360_10(MyS, MyCalc, MyC)
                 MyB.Pa = MyB.Fa * MyS.A
-                MyD &= "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k"
+                MyD &= "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k" & vbCrLf
             End If
 
             MyB.MaX = MuX_AISC_360_10(MyS, MyB, MyC, EQ, MyCalc)
