@@ -115,7 +115,12 @@ Partial Module MOD_SteelBeamCalculator
                     WebIsCompact = 1
                     FlangeIsCompact = 1
                     S1 = GREEK_Lamda & " smaller than " & GREEK_Lamda & "r pipe in compression classified as noncompact."
+                Else
+                    WebIsCompact = 2
+                    FlangeIsCompact = 2
+                    S1 = GREEK_Lamda & " greater than " & GREEK_Lamda & "r pipe in compression classified as slender."
                 End If
+                MyCalc.Add("<row><c><x v='" & S1 & "'/></c></row>")
                 S1 = "Classify pipe section for compact/noncompact status for flexure, Table B4.1"
                 lr = 0.07 * MyS.E / MyS.Fy
                 Dim l2 = 0.31 * MyS.E / MyS.Fy
@@ -264,6 +269,7 @@ Partial Module MOD_SteelBeamCalculator
                 ' Qs = 1.0.
                 If MyS.Type = 0 Or MyS.Type = 3 Or MyS.Type = 10 Then
                     LamA = MyS.bf / MyS.tf
+                    If MyS.Type <> 3 Then LamA = 0.5 * LamA
                     S1 = GREEK_Lamda & "= bf/tf = " & Math.Round(LamA, 2)
                     MyCalc.Add("<row><c><x v='" & GREEK_Lamda & "'/>><x v='='/></c><f v='0'><n><x v='b'/><s v='f'/></n><d><x v='t'/><s v='f'/></d></f><c><x v=' = " & Math.Round(LamA, 2) & "'/></c></row>")
                 ElseIf MyS.Type = 1 Then ' Pipe
@@ -280,7 +286,10 @@ Partial Module MOD_SteelBeamCalculator
 
                 ' Example: E 29000 and Fy 50 give limits of 13.49 and 24.81. A ratio of 16 gives
                 ' Qs = 1.415 - 0.74 x 16 x 0.0415 = 0.923.
-                If LamA <= KK Then
+                If MyS.Type = 1 Then
+                    kv = 0.038 * MyS.E / (MyS.Fy * LamA) + 2 / 3
+                    MyCalc.Add("<row><c><x v='Q= 0.038 E/(Fy D/t) + 2/3 = " & Math.Round(kv, 3) & ", round HSS, Section E7.2'/></c></row>")
+                ElseIf LamA <= KK Then
                     kv = 1.0
                     MyCalc.Add("<row><c><x v='Q'/><s v='s'/><x v='= 1.0 Eq. E7-4'/></c></row>")
                 ElseIf LamA > KK And LamA < L2 Then
