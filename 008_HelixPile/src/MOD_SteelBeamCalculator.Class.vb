@@ -153,7 +153,7 @@ Partial Module MOD_SteelBeamCalculator
 
                             My_Moment = Math.Min(My_Moment, My_Moment_2)
 
-                            MyCalc.Add_TwoParameterMinComma("M", "dz", "M", "dy", "1.2 M", "ely", Math.Round(My_Moment, MyI.RoundM), MyI.UnitM & " smaller than 1.2 elastic section capacity")
+                            MyCalc.Add_TwoParameterMinComma("M", "dy", "M", "dy", "1.2 M", "ely", Math.Round(My_Moment, MyI.RoundM), MyI.UnitM & " smaller than 1.2 elastic section capacity")
 
                         Else
 
