@@ -64,7 +64,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' moments to the units of rX and Sxx.
                     Dim FeX As Double = (118.4352528130723 * MyS.E) / (23 * Math.Pow((MyB.Kx * MyB.Lx * 12) / MyS.rX, 2))
                     Result2 = (1 - MyB.StressCheck) * MyB.Fbx * MyS.Sxx / 12 * (1 - AxTemp / FeX) / MyB.CmX
-                    shortMA = ((1 - AxTemp / (0.6 * MyS.Fy * MyS.A)) * MyB.Fbx * MyS.Sxx / 12)
+                    shortMA = ((1 - AxTemp / (0.6 * MyS.Fy)) * MyB.Fbx * MyS.Sxx / 12)
                     DirectStress = Min(shortMA, Result2)
                 End If
             Else
@@ -92,7 +92,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim AxTemp As Double = Abs(P / MyS.A)
             If MyB.StressCheck <= 1 Then
                 If P >= 0 Then
-                    If P / MyB.Pa >= 0.2 * MyB.Pa Then
+                    If P / MyB.Pa >= 0.2 Then
                         Result2 = (1 - MyB.StressCheck) * 9 * MyB.MaX / 8
                     Else
                         Result2 = (1 - MyB.StressCheck) * MyB.MaX
@@ -132,7 +132,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim AxTemp As Double = Abs(P / MyS.A)
             If MyB.StressCheck <= 1 Then
                 If P >= 0 Then
-                    If P / MyB.Pa >= 0.2 * MyB.Pa Then
+                    If P / MyB.Pa >= 0.2 Then
                         Result2 = (1 - MyB.StressCheck) * 9 * MyB.MaX / 8
                     Else
                         Result2 = (1 - MyB.StressCheck) * MyB.MaX
@@ -168,7 +168,7 @@ Partial Module MOD_SteelBeamCalculator
             If MyB.StressCheck < 1 Then
                 Dim FeX As Double = (118.4352528130723 * MyS.E) / (23 * Math.Pow((MyB.Kx * MyB.Lx * 12) / MyS.rX, 2))
                 Result2 = (1 - MyB.StressCheck) * MyB.Fbx * MyS.Sxx / 12 * (1 - AxTemp / FeX) / MyB.CmX
-                shortMA = ((1 - AxTemp / (0.472 * MyS.Fy * MyS.A)) * MyB.Fbx * MyS.Sxx / 12)
+                shortMA = ((1 - AxTemp / (0.472 * MyS.Fy)) * MyB.Fbx * MyS.Sxx / 12)
                 DirectStress = Min(shortMA, Result2)
             Else
                 DirectStress = 0
@@ -286,7 +286,7 @@ Partial Module MOD_SteelBeamCalculator
 
             If MyB.IncludeWeight Then
                 Dim DLtext As String = "Dead loads are: MxxDL= " & Round(MyL.MxDL, InputI.RoundM) & InputI.UnitM & _
-        ", MyyDL= " & Round(MyL.MyDL, InputI.RoundF) & InputI.UnitM
+        ", MyyDL= " & Round(MyL.MyDL, InputI.RoundM) & InputI.UnitM
                 MyXML.MyRow.Add("<row><c><x v='" & DLtext & "'/></c></row>")
             End If
             ' These dead-load moments are in the converted units. They are kept here because MyL
@@ -377,7 +377,7 @@ Partial Module MOD_SteelBeamCalculator
                 If MyS.Type = 2 Then 'doubler plates
 
                     MyB.VcapXX = 2 * MyS.tP * (MyS.D - 2 * MyS.tf) * MyC.Rv * MyS.Fy * InputI.ConvFY
-                    MyB.VcapYY = 2 * MyS.tP * (MyS.D - 2 * MyS.tf) * MyC.Rv * MyS.Fy * InputI.ConvFY
+                    MyB.VcapYY = 2 * MyS.tP * (MyS.bf - 2 * MyS.tf) * MyC.Rv * MyS.Fy * InputI.ConvFY
 
                 Else
                     If MyS.Type = 10 Then
