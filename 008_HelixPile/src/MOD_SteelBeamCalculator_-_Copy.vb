@@ -45,6 +45,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' reaches zero near n ≈ 0.94, where the quotient becomes infinite and the cap
                     ' below returns 6.
                     alfa = 1.66 / (1 - 1.13 * n ^ 2)
+                    If alfa < 0 Then alfa = 6
                     alfa = Math.Min(alfa, 6)
                     beta = alfa
                     MyCalc.Add_SimpleText("HS type sections, from Table 17:")
@@ -106,13 +107,13 @@ Partial Module MOD_SteelBeamCalculator
             ' This is the weak axis moment that brings the ratio to exactly 1 for the current
             ' MzEd. For example, with MnyRd 100, (MzEd/MnZRD)^alfa 0.16 and beta 1.25, this gives
             ' 100 * 0.84^0.8 ≈ 86.98.
-            MYdes = MnyRd * ((1 - ((Math.Abs(MzEd) / MnZRD) ^ alfa)) ^ (1 / beta))
+            MYdes = MnyRd * (Math.Max(1 - ((Math.Abs(MzEd) / MnZRD) ^ alfa), 0) ^ (1 / beta))
             MYdes = Math.Max(MYdes, 0)
             MyCalc.Add_SimpleEqual("Weak axis bending capacity, M", "yCAP", Math.Round(MYdes, MyI.RoundM), MyI.UnitM & " section 9.3.1.1")
 
             ' This mirrors the line above with the roles swapped: beta stays on the weak axis term
             ' and the root taken is 1/alfa.
-            MXdes = MnZRD * ((1 - ((Math.Abs(MyEd) / MnyRd) ^ beta)) ^ (1 / alfa))
+            MXdes = MnZRD * (Math.Max(1 - ((Math.Abs(MyEd) / MnyRd) ^ beta), 0) ^ (1 / alfa))
             MXdes = Math.Max(MXdes, 0)
             MyCalc.Add_SimpleEqual("Strong axis bending capacity, M", "zCAP", Math.Round(MXdes, MyI.RoundM), MyI.UnitM & " section 9.3.1.1")
 
