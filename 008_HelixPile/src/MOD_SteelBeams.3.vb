@@ -182,7 +182,7 @@ Partial Module MOD_SteelBeams
 86:             If mynewForm.MyVAL < 0 Then Return False
 87:             MyFoundIndex = GoodSections(mynewForm.MyVAL)
         Else
-            MyFoundIndex = 0
+            ' MyFoundIndex already holds the lightest passing section.
         End If
     End If
 89:     If MyFoundIndex >= 0 Then
@@ -254,11 +254,14 @@ Partial Module MOD_SteelBeams
             Ws(0) = Ws(EndingIndex)
             sxx(0) = sxx(EndingIndex)
             Standard(0) = Standard(EndingIndex)
+            BeamOrders(0) = BeamOrders(EndingIndex)
             Names.RemoveAt(EndingIndex)
             Ds.RemoveAt(EndingIndex)
             Ws.RemoveAt(EndingIndex)
             sxx.RemoveAt(EndingIndex)
             Standard.RemoveAt(EndingIndex)
+            BeamOrders.RemoveAt(EndingIndex)
+            EndingIndex = Names.Count - 1
 
         End If
         ' Same half-demand Sxx threshold as the database overload. Here failing rows are only
@@ -282,7 +285,7 @@ Partial Module MOD_SteelBeams
                 aIndex += 1
                 MyOrders(aIndex) = aIndex
                 Indexes(aIndex) = SteelMatIndex
-                TSs(aIndex) = MyBeams(i)
+                TSs(aIndex) = MyBeams(BeamOrders(i))
                 ' Area rebuilt from plates as 2*tf*bf + (D-2*tf)*tw. For example, bf=200, tf=10,
                 ' D=300 and tw=6 give 4000+1680=5680. It replaces A only when 0.8*5680=4544
                 ' exceeds the stored A. Type 3 sections keep their stored area.
@@ -290,7 +293,7 @@ Partial Module MOD_SteelBeams
                     Dim MyA As Double = 2.0# * TSs(aIndex).tf * TSs(aIndex).bf + (TSs(aIndex).D - 2 * TSs(aIndex).tf) * TSs(aIndex).tw
                     If MyA * 0.8 > TSs(aIndex).A Then TSs(aIndex).A = MyA
                 End If
-                DES(aIndex) = Names(aIndex)
+                DES(aIndex) = Names(i)
                 BeamLoads(aIndex).Mx = MyL.Mx : BeamLoads(aIndex).Myy = MyL.Myy : BeamLoads(aIndex).P = MyL.P : BeamLoads(aIndex).Vx = MyL.Vx : BeamLoads(aIndex).Vy = MyL.Vy : BeamLoads(aIndex).P = MyL.P
                 TBs(aIndex).Ltotal = MyB.Ltotal : TBs(aIndex).Ly = MyB.Ly : TBs(aIndex).Lx = MyB.Lx : TBs(aIndex).Lb = MyB.Lb
                 TBs(aIndex).Kx = MyB.Kx : TBs(aIndex).Ky = MyB.Ky
