@@ -77,7 +77,7 @@ Partial Module MOD_SteelBeams
                         Dim istr As Double = Sqrt(PipeI(fD, fT, SteelBeam_Type_DoubleH) / PipeA(fD, fT, SteelBeam_Type_DoubleH))
                         ' Slenderness KL/r uses the larger of Kx*Lx and Ky*Ly over r = sqrt(I/A).
                         ' ConvDX brings r into the units of the member lengths.
-                        If Max(MyB.Lx * MyB.Kx, MyB.Ly * MyB.Ky) / (istr * MyI.ConvDX) < KLR_MAX Then
+                        If Max(MyB.Lx * MyB.Kx, MyB.Ly * MyB.Ky) / (istr * MyI.ConvDX) <= KLR_MAX Then
                             indexer = indexer + 1
                         End If
                     End If
@@ -254,10 +254,9 @@ Partial Module MOD_SteelBeams
                     MyBeamCheck(K).CmX = MyB.CmX
                     MyBeamCheck(K).CmY = MyB.CmY
                     If MyB.IncludeWeight Then
-                        ' In this branch the self weight comes from the current section MyS, not
-                        ' from the candidate.
+                        ' In this branch the self weight also comes from the candidate.
                         DL_Moments(MyBeamCheck(K),
-                               MyS.W * MyI.ConvWLtoF * FS_DL,
+                               MySteelBeam(K).W * MyI.ConvWLtoF * FS_DL,
                                M_N(K).MxDL, M_N(K).MyDL)
                     End If
                     Try
@@ -328,7 +327,7 @@ Partial Module MOD_SteelBeams
                 mfsel1 = New FRM_OptimizeSlabsSelect(L_tStop, L_S3, _S, MyIndex, MyDescribe)
                 SelIndex = L_tStop(mfsel1.MyVAL)
             Else
-                SelIndex = 0
+                ' SelIndex already holds the lightest passing candidate.
             End If
             '
             '
