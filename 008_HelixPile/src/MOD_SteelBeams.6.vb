@@ -127,7 +127,7 @@ Partial Module MOD_SteelBeams
         Return Cw
     End Function
     Public Function RectZxx(ByRef b As Double, ByRef h As Double) As Double
-        Return b * (h ^ 2) / 2
+        Return b * (h ^ 2) / 4
     End Function
     Public Function RectSxx(ByRef b As Double, ByRef h As Double) As Double
         Return b * (h ^ 2) / 6
