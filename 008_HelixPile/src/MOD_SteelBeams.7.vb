@@ -174,11 +174,13 @@ Partial Module MOD_SteelBeams
             xPos = i
             yPos = MyHDY
             ev.Graphics.DrawRectangle(Pen1, xPos, yPos, Xa, Ya)
+            Fnt.Dispose()
             Fnt = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Text is centred by guessing about 2.5 units per character. For example, "Design" in
             ' the 80-wide column starts 40 - 15 = 25 from the column edge.
             WordW = xPos + Xa / 2 - MyData(ii, 0).Length * 2.5
             ev.Graphics.DrawString(MyData(ii, 0), Fnt, Brush1, WordW, MyHDY + 10)
+            Fnt.Dispose()
             Fnt = New Font("Times New Roman", 8, FontStyle.Regular)
             WordW = xPos + Xa / 2 - MyData(ii, 1).Length * 2.5
             ev.Graphics.DrawString(MyData(ii, 1), Fnt, Brush1, WordW, MyHDY + 25)
@@ -192,6 +194,10 @@ Partial Module MOD_SteelBeams
             Next
         Next
 
+        Fnt.Dispose()
+        Fnt14.Dispose()
+        Pen1.Dispose()
+        Brush1.Dispose()
         Return j
     End Function
     ''' <summary>
