@@ -16,22 +16,22 @@ Partial Module MOD_SteelBeams
         ' Removes the region beside the web, of combined width bf - tw and height T, from the bf
         ' by D envelope.
         s.Ixx = RectIxx(s.bf, s.D) - RectIxx(s.bf - s.tw, s.T)
-        s.Iyy = 2.0 * RectIxx(s.tf, s.D) + RectIxx(s.T, s.tw)
+        s.Iyy = 2.0 * RectIxx(s.tf, s.bf) + RectIxx(s.T, s.tw)
         ' Divides by the distance to the extreme fibre. D = 0 gives Infinity or NaN in Double
         ' arithmetic, not an exception.
         s.Sxx = s.Ixx / (0.5 * s.D)
         s.Syy = s.Iyy / (0.5 * s.bf)
         s.Zxx = RectZxx(s.bf, s.D) - RectZxx(s.bf - s.tw, s.T)
-        s.Zyy = 2.0 * RectZxx(s.tf, s.D) + RectZxx(s.T, s.tw)
+        s.Zyy = 2.0 * RectZxx(s.tf, s.bf) + RectZxx(s.T, s.tw)
 
         'Torsion constants
-        s.J = Math.Sqrt(s.Ixx ^ 2 + s.Iyy ^ 2)
+        s.J = (2.0 * s.bf * s.tf ^ 3 + s.T * s.tw ^ 3) / 3.0
         ' A of zero gives Infinity or NaN, and a negative ratio gives NaN, with no exception
         ' raised.
         s.rX = Math.Sqrt(s.Ixx / s.A)
         s.rY = Math.Sqrt(s.Iyy / s.A)
         s.rT = Math.Sqrt(s.J / s.A)
-        s.Cw = s.J * 6.0
+        s.Cw = s.Iyy * (s.D - s.tf) ^ 2 / 4.0
 
     End Sub
 
@@ -124,8 +124,6 @@ Partial Module MOD_SteelBeams
             ' For two webs and two flanges back to back
             Dim distance_from_axis As Double = (baseSection.bf - baseSection.tw / 2)
             Dim web_Iyy As Double = 2 * (baseSection.tw * baseSection.T ^ 3 / 12)
-
-            boxSection.Ixx += web_Iyy
 
             Dim Iy_Outer As Double = (d * w ^ 3) / 12
             Dim Iy_Inner As Double = (h * wt ^ 3) / 12
