@@ -15,6 +15,7 @@ Partial Module MOD_SteelBeams
     Public Const SteelBeam_Type_DoubleH As Integer = 10
 
     Public SteelBeamDBfileIsOpen As Boolean
+    Private ReadOnly SteelBeamDBfileLock As New Object
 
     ''' <summary>
     ''' Compares every stored property with exact equality, including the Double ones, so two
@@ -94,8 +95,8 @@ Partial Module MOD_SteelBeams
 
         End Try
 
+        Dim FILENO As Integer = FreeFile()
         Try
-            Dim FILENO As Integer = FreeFile()
             FileOpen(FILENO, myFilePath, OpenMode.Input)
 
             ' Skips the two header lines before the loop.
@@ -152,7 +153,7 @@ Partial Module MOD_SteelBeams
         Catch ex As Exception
             MsgBox("Steel Database file Databasev3_Comb.txt not found or other reading error." & myFilePath)
         Finally
-            FileClose(1)
+            FileClose(FILENO)
 
         End Try
 
@@ -190,10 +191,13 @@ Partial Module MOD_SteelBeams
             ' use until the flag is cleared after closing.
             Dim FILENO As Integer = 1
             'we will wait until any other thread has finished with filenumber 1
-            Do While SteelBeamDBfileIsOpen = True
-                wait(0.5)
+            SyncLock SteelBeamDBfileLock
+                Do While SteelBeamDBfileIsOpen = True
+                    wait(0.5)
 
-            Loop
+                Loop
+                SteelBeamDBfileIsOpen = True
+            End SyncLock
 
             Try
                 FileClose(FILENO)
@@ -202,8 +206,8 @@ Partial Module MOD_SteelBeams
             End Try
 
 
-            ' There is no retry limit. The loop only ends once FileOpen succeeds, retrying every
-            ' 0.5 s.
+            ' The loop ends once FileOpen succeeds, retrying every 0.5 s while the file exists and
+            ' the open fails with an IO error. Any other failure ends the read.
             Do
                 Try
 
@@ -211,6 +215,7 @@ Partial Module MOD_SteelBeams
                     FileOpen(FILENO, myFilePath, OpenMode.Input)
                     Exit Do
                 Catch ex As Exception
+                    If Not System.IO.File.Exists(myFilePath) OrElse Not TypeOf ex Is System.IO.IOException Then Throw
                     wait(0.5)
                 End Try
             Loop
@@ -272,6 +277,7 @@ Partial Module MOD_SteelBeams
 
                         '22 1339 1864 232 1.91 107.0 2.47[in ^2]  0.293 9.76  7.20 [in^4] 0.583 25.9 99.5 3.80 7.25 1.73 44.9 5.20  9.41  3.08 [in]
 
+                        ignore = False
                         If IncludeType = 1 AndAlso MySteel.Type = 0 Then ignore = True
                         If IncludeType = -1 AndAlso MySteel.Type = 3 Then ignore = True
                         If Standard <> 0 Then If MySteel.Standard <> Standard Then ignore = False
@@ -284,7 +290,7 @@ Partial Module MOD_SteelBeams
                                 Dim uc = DetermineUnitConvertor(UnitConvert(MySTD - 1), UnitConvert(MyU - 1))
                                 ModifyUnits_SteelBeam(MySteel, uc, False)
                             End If
-                            Dim addThis As Boolean
+                            Dim addThis As Boolean = False
                             If DiamSizeLimitsDx Is Nothing Then
                                 addThis = True
                             Else
@@ -379,9 +385,12 @@ Partial Module MOD_SteelBeams
 
             Dim FILENO As Integer = 1
             'we will wait until any other thread has finished with filenumber 1
-            Do While SteelBeamDBfileIsOpen = True
-                wait(0.5)
-            Loop
+            SyncLock SteelBeamDBfileLock
+                Do While SteelBeamDBfileIsOpen = True
+                    wait(0.5)
+                Loop
+                SteelBeamDBfileIsOpen = True
+            End SyncLock
 
             Try
                 FileClose(FILENO)
@@ -394,6 +403,7 @@ Partial Module MOD_SteelBeams
                     FileOpen(FILENO, myFilePath, OpenMode.Input)
                     Exit Do
                 Catch ex As Exception
+                    If Not System.IO.File.Exists(myFilePath) OrElse Not TypeOf ex Is System.IO.IOException Then Throw
                     wait(0.5)
                 End Try
             Loop
@@ -448,6 +458,7 @@ Partial Module MOD_SteelBeams
 
                         '22 1339 1864 232 1.91 107.0 2.47[in ^2]  0.293 9.76  7.20 [in^4] 0.583 25.9 99.5 3.80 7.25 1.73 44.9 5.20  9.41  3.08 [in]
 
+                        ignore = False
                         If IncludeType = 1 AndAlso MySteel.Type = 0 Then ignore = True
                         If IncludeType = -1 AndAlso MySteel.Type = 3 Then ignore = True
                         If Standard <> 0 Then If MySteel.Standard <> Standard Then ignore = False
@@ -476,7 +487,7 @@ Partial Module MOD_SteelBeams
                                 Dim uc = DetermineUnitConvertor(UnitConvert(MySTD - 1), UnitConvert(MyU - 1))
                                 ModifyUnits_SteelBeam(MySteel, uc, False)
                             End If
-                            Dim addThis As Boolean
+                            Dim addThis As Boolean = False
                             If DiamSizeLimitsDx Is Nothing Then
                                 addThis = True
                             Else
@@ -552,13 +563,13 @@ Partial Module MOD_SteelBeams
         Dim OutS As String
 
         Try
-            FILENO = 1
+            FILENO = FreeFile()
 
             myFilePath = ParentDirectory
             myFilePath = myFilePath & "TXTdata\PipeDatabase.txt"
 
             Try
-                ' On a failed open, file 1 is closed and the open is tried once more. A second
+                ' On a failed open, FILENO is closed and the open is tried once more. A second
                 ' failure goes to the outer Catch.
                 FileOpen(FILENO, myFilePath, OpenMode.Input)
             Catch ex As Exception
