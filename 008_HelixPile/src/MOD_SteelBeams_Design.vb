@@ -320,6 +320,7 @@ L0:
             DetWMax(k) = 50
         Next
 
+        MyHdFont.Dispose()
         MyHdFont = New Font("Times New Roman", 12, FontStyle.Underline)
 
         MyTit = "Table: Steel Design Code and Beam Factors"
@@ -340,11 +341,13 @@ L0:
 
             ev.Graphics.DrawRectangle(MyPen, dx, YY, hI, yd)
 
+            MyHdFont.Dispose()
             MyHdFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centering is approximate: about 2.5 units per character in the header and 3 in the
             ' body.
             bI = dx + hI / 2 - DTD(k, 0).Length * 2.5
             ev.Graphics.DrawString(DTD(k, 0), MyHdFont, myPenForSolids, bI, MyHDY + 10)
+            MyHdFont.Dispose()
             MyHdFont = New Font("Times New Roman", 8, FontStyle.Regular)
             bI = dx + hI / 2 - DTD(k, 1).Length * 2.5
             ev.Graphics.DrawString(DTD(k, 1), MyHdFont, myPenForSolids, bI, MyHDY + 25)
@@ -359,6 +362,9 @@ L0:
             Next
         Next
 
+        MyHdFont.Dispose()
+        MyPen.Dispose()
+        myPenForSolids.Dispose()
         Return CInt(YY)
     End Function
     ''' <summary>
@@ -439,11 +445,11 @@ L0:
                 DTD(18, 1) = "(MPa)"
         End Select
 
-        ' Every beam must be WBeam, Pipe or custom, because cells left empty fail at the Length
+        ' Every beam must be WBeam, WForm, Pipe or custom, because cells left empty fail at the Length
         ' call while drawing. A custom pipe passes both tests, and the Pipe block runs second, so
         ' it shows the pipe layout.
         For k = 2 To LastP + 2
-            If S(k - 2).Type = SteelBeamTypeEnum.WBeam Or S(k - 2).IsCustom = True Then
+            If S(k - 2).Type = SteelBeamTypeEnum.WBeam Or S(k - 2).Type = SteelBeamTypeEnum.WForm Or S(k - 2).IsCustom = True Then
                 DTD(1, k) = S(k - 2).Name
                 DTD(2, k) = S(k - 2).Section
                 DTD(3, k) = CStr(Math.Round(S(k - 2).W, 1))
@@ -504,6 +510,7 @@ L0:
         DetWMax(16) = 30
         DetWMax(18) = 30
 
+        MyHdFont.Dispose()
         MyHdFont = New Font("Times New Roman", 12, FontStyle.Underline)
 
         MyTit = MyTITL
@@ -523,9 +530,11 @@ L0:
 
             ev.Graphics.DrawRectangle(MyPen, dx, YY, hI, yd)
 
+            MyHdFont.Dispose()
             MyHdFont = New Font("Times New Roman", 8, FontStyle.Italic)
             bI = dx + hI / 2 - DTD(k, 0).Length * 2.5
             ev.Graphics.DrawString(DTD(k, 0), MyHdFont, myPenForSolids, bI, MyHDY + 10)
+            MyHdFont.Dispose()
             MyHdFont = New Font("Times New Roman", 8, FontStyle.Regular)
             bI = dx + hI / 2 - DTD(k, 1).Length * 2.5
             ev.Graphics.DrawString(DTD(k, 1), MyHdFont, myPenForSolids, bI, MyHDY + 25)
@@ -540,6 +549,9 @@ L0:
             Next
         Next
 
+        MyHdFont.Dispose()
+        MyPen.Dispose()
+        myPenForSolids.Dispose()
         Return CInt(YY)
     End Function
 
