@@ -111,7 +111,7 @@ Partial Module MOD_SteelConnectionCalculator
             If MyD1 > 14 Then Tplate = 1.1 * Tplate
             'O      Make a decision
             If Tplate <= MyT Then
-                C.BasePlate.OK = True
+                C.BasePlate.OK = C.BasePlate.OK AndAlso Tplate <= MyT
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3).ToString & " in >= Required Thickness= " & Math.Round(Tplate, 3).ToString & "in.")
             Else
                 C.BasePlate.OK = False
@@ -287,7 +287,7 @@ Partial Module MOD_SteelConnectionCalculator
                         '5-15-06 Added additional AISC Requirements
                         'O.    Yield governs
                         'O.      Following path line a-b-c' with half plate to find weakest link
-                        ShearCap1 = 0.6 * PHI_EP_SHear * MyPlateFy * (HB + HB) / (j * k)
+                        ShearCap1 = 0.6 * PHI_EP_SHear * MyPlateFy * (HA + HB) / (j * k)
                         ' O.    Fracture shear governs
                         'O.      Following path line a-b-c-d with half plate to find weakest link
                         ShearCap2 = 0.85 * 0.75 * MyPlateFu * (s2 + s1) / (j * k)
@@ -426,7 +426,7 @@ Partial Module MOD_SteelConnectionCalculator
                 Case 0, 3
                     MyXML.Add_SimpleText("Examine bolt with AISC 360-16 Allowable settings")
 
-                    Dim ForceV_per_As As Double '8/8/13 this does not get applied in Calculator
+                    Dim ForceV_per_As As Double '8/8/13 passed on as ShearStressASD below
                     ForceV_per_As = ForceV / MyBolt.Ast
                     Dim Fv As Double
                     Fv = MyBolt.Ast
@@ -435,8 +435,10 @@ Partial Module MOD_SteelConnectionCalculator
                     Dim FY As Double
                     ' The unit change runs on a clone, so the caller's bolt keeps its units.
                     Dim myCpoy As MOD_Bolts.Bolt = MyBolt.Clone
+                    ShearStressASD = ForceV_per_As
                     If MyI.UnitSystem > 1 Then
                         myCpoy.ModifyUnits(DetermineUnitConvertor(MyI.UnitSystem, 1), False)
+                        ShearStressASD = ForceV * ModMain.UnitConvert(MyI.UnitSystem - 1).F / ModMain.UnitConvert(0).F / myCpoy.Ast
                     End If
                     FY = MyBolt.FTensionBoltASD(myCpoy.ASTM_Type, ShearStressASD) * MyBolt.Ast
                     If MyI.UnitSystem > 1 Then
