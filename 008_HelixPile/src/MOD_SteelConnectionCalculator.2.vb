@@ -293,7 +293,7 @@ ProcessEqB:
                     dc = dc + C.BasePlate.T
                 End If
 
-                If C.ConsiderPanelDeformation = False Then
+                If C.ConsiderPanelDeformation = False Or dc = 0 Then
                     If PaBeam <= 0.3 * LimitLoad Then
                         Rnp = 0.4 * Fy * Db * tw
                         MyEQN = "K1-9"
@@ -307,7 +307,7 @@ ProcessEqB:
                     End If
                 End If
 
-                If C.ConsiderPanelDeformation = True Then
+                If C.ConsiderPanelDeformation = True And dc <> 0 Then
                     If PaBeam <= 0.5 * LimitLoad Then
                         Rnp = 0.4 * Fy * Db * tw * (1.0# + (3.0# * Bf * tf ^ 2.0#) / (dc * Db * tw))
                         MyEQN = "K1-11"
@@ -562,7 +562,7 @@ ProcessEqB:
 
 caseA:
             ' Unlike the ASD form, this uses tf / T².
-            R = Phi * C.Beam.tw ^ 3 * C.Beam.tf / (C.Beam.T ^ 2) * (1 + 0.4 * ((C.Beam.T / C.Beam.tw / (C.Lunbraced * 12 / C.Beam.bf)) ^ 3))
+            R = 0.85 * Phi * C.Beam.tw ^ 3 * C.Beam.tf / (C.Beam.T ^ 2) * (1 + 0.4 * ((C.Beam.T / C.Beam.tw / (C.Lunbraced * 12 / C.Beam.bf)) ^ 3))
             K6_7.ResistanceProvided = R
             If R < MX Then
                 K6_7.StiffenersRequired = 1
@@ -571,7 +571,7 @@ caseA:
             K7_7.StiffenersRequired = -1
             GoTo ProcessEqB
 caseB:
-            R = Phi * C.Beam.tw ^ 3 * C.Beam.tf / (C.Beam.T ^ 2) * (0.4 * ((C.Beam.T / C.Beam.tw / (C.Lunbraced * 12 / C.Beam.bf)) ^ 3))
+            R = 0.85 * Phi * C.Beam.tw ^ 3 * C.Beam.tf / (C.Beam.T ^ 2) * (0.4 * ((C.Beam.T / C.Beam.tw / (C.Lunbraced * 12 / C.Beam.bf)) ^ 3))
             K7_7.ResistanceProvided = R
             If R < MX Then
                 K7_7.StiffenersRequired = 1
