@@ -75,7 +75,7 @@ Partial Module MOD_SteelConnectionCalculator
                     d1 = d1 + C.BasePlate.T
                 End If
 
-                If Not C.ConsiderPanelDeformation Then
+                If Not C.ConsiderPanelDeformation Or d1 = 0 Then
                     ' The two branches meet at Use = 0.4 * Ra, where 1.4 - 0.4 = 1.0. For example,
                     ' Use/Ra = 0.6 cuts Rn to 0.8 of the K1-9 value.
                     If Use <= 0.4 * Ra Then
@@ -86,7 +86,7 @@ Partial Module MOD_SteelConnectionCalculator
                         DecribedEQ = "K1-10"
                     End If
                 End If
-                If C.ConsiderPanelDeformation Then
+                If C.ConsiderPanelDeformation And d1 <> 0 Then
                     ' K1-12 joins K1-11 at Use = 0.75 * Ra, since 1.9 - 1.2 * 0.75 = 1.0. Above
                     ' that ratio the factor drops below one.
                     If Use <= 0.75 * Ra Then
@@ -119,7 +119,7 @@ Partial Module MOD_SteelConnectionCalculator
             End Try
             ' Never negative. The same value is reported for tension and compression, because
             ' panel shear has no direction here.
-            result.StiffenerForceReqT = Math.Max(0, (V - Rn) / Math.Cos(myrad))
+            result.StiffenerForceReqT = Math.Max(0, (V - Rn * PHI) / Math.Cos(myrad))
             result.StiffenerForceReqC = result.StiffenerForceReqT
             Return result
         End Function
@@ -596,7 +596,7 @@ endSub:
                     dc = dc + C.BasePlate.T
                 End If
 
-                If Not C.ConsiderPanelDeformation Then
+                If Not C.ConsiderPanelDeformation Or dc = 0 Then
                     If Pr <= 0.4 * ctwF Then
                         Rn = 0.6 * Ag * D * tw ' J10-9
                         DesString = "J10-9"
@@ -605,7 +605,7 @@ endSub:
                         DesString = "J10-10"
                     End If
                 End If
-                If C.ConsiderPanelDeformation Then
+                If C.ConsiderPanelDeformation And dc <> 0 Then
                     If Pr <= 0.75 * ctwF Then
                         Rn = 0.6 * Ag * D * tw * (1 + (3 * bf * TF ^ 2) / (dc * D * tw)) ' J10-11
                         DesString = "J10-11"
@@ -632,7 +632,7 @@ endSub:
             Catch ex As Exception
                 myrad = Math.PI / 4
             End Try
-            result.StiffenerForceReqT = Math.Max(0, (Vn - Rn) / Math.Cos(myrad))
+            result.StiffenerForceReqT = Math.Max(0, (Vn - Rn * PHI) / Math.Cos(myrad))
             result.StiffenerForceReqC = result.StiffenerForceReqT
             Return result
         End Function
