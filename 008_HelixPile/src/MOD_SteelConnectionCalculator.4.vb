@@ -151,8 +151,8 @@ Partial Module MOD_SteelConnectionCalculator
                     LeFF = 25 * C.Beam.tw
                 Case 3 'DETERMINE STRUT POSITION ACCORDING TO CONNECTION GEOMETRY
                     BE = C.XstrutLocation
-                    If C.StrutAlignment = 1 Then BE -= 0.5 * C.Strut.bf / Cos(C.UseStrutAngleAA * C.StrutAngleAA * Math.PI / 180)
-                    If C.StrutAlignment = 2 Then BE -= 0.5 * C.Strut.D / Cos(C.UseStrutAngleBB * C.StrutAngleBB * Math.PI / 180)
+                    If C.StrutAlignment = 1 Then BE -= 0.5 * C.Strut.bf / Cos(C.UseStrutAngleBB * C.StrutAngleBB * Math.PI / 180)
+                    If C.StrutAlignment = 2 Then BE -= 0.5 * C.Strut.D / Cos(C.UseStrutAngleAA * C.StrutAngleAA * Math.PI / 180)
 
                     If Be < C.Beam.D Then
                         LeFF = 12 * C.Beam.tw
@@ -257,7 +257,7 @@ Partial Module MOD_SteelConnectionCalculator
                 RES.StiffenerRes.OK = False
                 RES.TextWarnings.Add("WARNING: Stiffener Welds are not adequate to resist compression loads. Solution increase weld size.")
             Else
-                If 2 * 2 * BE > ForceCstiff Then RES.StiffenerRes.OK = True
+                If 2 * 2 * BE > ForceCstiff And Not (2 * 2 * BE < ForceTstiff And ForceTstiff > 0) Then RES.StiffenerRes.OK = True
                 If RES.StiffSummary.OK And ForceCstiff > 0 Then
                     RES.StiffSummary.OK = True
                     RES.StiffenerRes.OK = True
@@ -364,6 +364,7 @@ Partial Module MOD_SteelConnectionCalculator
 
                 'TRY TO ITERATE A FEW TIMES TO FIND MINIMUM USABLE STIFFENER WELDS
                 RES.StiffenerRes.OK = False
+                Dim NWarn As Integer = RES.TextWarnings.Count
                 ' Tries welds from 0.375 to 0.75 in, in 1/16 in steps (7 tries). After each
                 ' failure the width grows by a quarter of the clear depth D - 2tf and is capped at
                 ' the clear depth.
@@ -371,6 +372,9 @@ Partial Module MOD_SteelConnectionCalculator
                     'STARTS WITH SMALLEST WELD, IF THAT FAILS, GO TO NEXT ITERATION, UP TO 3/4 INCH
                     Bmin = 0.375 + 0.0625 * I
                     C.Stiffener.Weld = Bmin
+                    Do While RES.TextWarnings.Count > NWarn
+                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                    Loop
 
                     'CHECK GLOBAL STIFFENER REQUIREMENTS BY FORCES
                     CheckStiffenerAISC_360_16(C, MyPcomp, MyPtension, RES, IsASD)
@@ -389,9 +393,13 @@ Partial Module MOD_SteelConnectionCalculator
                     ' to 0.25 in and capped at the flange outstand, and the thickness grows by 1/8
                     ' in.
                     For I = 0 To 10
+                        Do While RES.TextWarnings.Count > NWarn
+                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                        Loop
                         'CHECK GLOBAL STIFFENER REQUIREMENTS BY FORCES
                         CheckStiffenerAISC_360_16(C, MyPcomp, MyPtension, RES, IsASD)
                         If RES.StiffSummary.OK Then Exit For
+                        If I = 10 Then Exit For
                         If Not ForceFullHeightStiffeners Then
                             C.Stiffener.Height = C.Stiffener.Height + C.Beam.bf / 8
                             ' Math.Round rounds midpoints to even here. For example 3.85 gives
