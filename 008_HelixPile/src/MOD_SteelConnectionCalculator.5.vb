@@ -98,14 +98,17 @@ Partial Module MOD_SteelConnectionCalculator
 
                 'DETERMINE STIFFENER AND THEIR WELD CONDITIONS
                 RES.StiffenerRes().OK = False
+                Dim NWarn As Integer = RES.TextWarnings.Count
                 For i = 0 To 6
                     ' The welds tried are 0.375 to 0.75 in in 1/16 steps. After seven failures the
                     ' weld stays at 0.75 in, which is the size reported as the maximum examined.
                     Wtry = 0.375 + 0.0625 * i
                     'REM DEFINE WELD SIZES (1/2 FULLPENETRATION)
                     C.Stiffener.Weld = Wtry
-                    ' Each trial call appends its own warnings and notes to RES.TextWarnings, so
-                    ' every attempt leaves messages behind.
+                    ' The warnings of a discarded trial are taken out before the next one.
+                    Do While RES.TextWarnings.Count > NWarn
+                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                    Loop
                     CheckStiffenerLRFD(C, MyPcomp, MyPtension, RES)
                     If RES.StiffenerRes().OK = True Then
                         Exit For
@@ -119,8 +122,11 @@ Partial Module MOD_SteelConnectionCalculator
                 If RES.StiffenerRes().OK = True Then
                     'IF STIFFENER WELDS ARE OK , CHECK THE STIFFENERS AND INCREASE THICKNESS IF REQUIRED
                     For i = 0 To 10
+                        Do While RES.TextWarnings.Count > NWarn
+                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                        Loop
                         CheckStiffenerLRFD(C, MyPcomp, MyPtension, RES)
-                        If RES.StiffSummary.OK = True Then
+                        If RES.StiffSummary.OK = True Or i = 10 Then
                             Exit For
                         Else
                             ' Each failed check raises the height by bf/8 and the thickness by 1/8
@@ -279,8 +285,8 @@ Partial Module MOD_SteelConnectionCalculator
                     ' If it equals C.Beam.D exactly, neither branch assigns and Weld_DB stays
                     ' zero.
                     Hmin = C.XstrutLocation
-                    If C.StrutAlignment = 1 Then Hmin = Hmin - 0.5 * (C.Strut.bf) / (System.Math.Cos(-C.UseStrutAngleAA * C.StrutAngleAA * Math.PI / 180))
-                    If C.StrutAlignment = 2 Then Hmin = Hmin - 0.5 * (C.Strut.D) / (System.Math.Cos(-C.UseStrutAngleBB * C.StrutAngleBB * Math.PI / 180))
+                    If C.StrutAlignment = 1 Then Hmin = Hmin - 0.5 * (C.Strut.bf) / (System.Math.Cos(-C.UseStrutAngleBB * C.StrutAngleBB * Math.PI / 180))
+                    If C.StrutAlignment = 2 Then Hmin = Hmin - 0.5 * (C.Strut.D) / (System.Math.Cos(-C.UseStrutAngleAA * C.StrutAngleAA * Math.PI / 180))
                     If Hmin < C.Beam.D Then Weld_DB = 12 * C.Beam.tw
                     If Hmin > C.Beam.D Then Weld_DB = 25 * C.Beam.tw
             End Select
@@ -378,7 +384,7 @@ Partial Module MOD_SteelConnectionCalculator
                 RES.StiffenerRes().OK = False
                 RES.TextWarnings.Add("WARNING: Stiffener Welds are not adequate to resist compression loads. Solution increase weld size.")
             Else
-                If (4 * Cnstif) > StiffFPC Then
+                If (4 * Cnstif) > StiffFPC And (4 * Cnstif) >= StiffFPT Then
                     RES.StiffenerRes().OK = True
                 End If
                 If RES.StiffSummary.OK = True And StiffFPC > 0 Then
