@@ -97,6 +97,7 @@ Partial Module MOD_SteelConnectionCalculator
                 C.Stiffener.Width = WMin
                 RES.StiffenerRes.Wmin = WMin
                 RES.StiffenerRes.OK = False
+                Dim NWarn As Integer = RES.TextWarnings.Count
                 ' Weld trials run from 3/8 to 3/4 in. in 1/16 steps. After each failed trial
                 ' the depth grows by a quarter of the clear web depth, capped at D - 2tf. If
                 ' every trial fails, Weld is left at 3/4, which is the size the warning
@@ -105,6 +106,9 @@ Partial Module MOD_SteelConnectionCalculator
                     Dim MySize As Double
                     MySize = 0.375 + 0.0625 * i
                     C.Stiffener.Weld = MySize
+                    Do While RES.TextWarnings.Count > NWarn
+                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                    Loop
                     CheckStiffenerASD(C, MyNbear, MyPcomp, MyPtension, MyPFS, RES)
                     If RES.StiffenerRes.OK = True Then
                         Exit For
@@ -117,11 +121,14 @@ Partial Module MOD_SteelConnectionCalculator
                 Next
                 If RES.StiffenerRes.OK = True Then
                     For i As Integer = 0 To 10
+                        Do While RES.TextWarnings.Count > NWarn
+                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
+                        Loop
                         CheckStiffenerASD(C, MyNbear, MyPcomp, MyPtension, MyPFS, RES)
-                        If RES.StiffSummary.OK = True Then
+                        If RES.StiffSummary.OK = True Or i = 10 Then
                             ' Setting the loop variable to 10 ends the loop, because Next then
-                            ' takes it to 11. Each pass calls CheckStiffenerASD, and every
-                            ' call appends its own warnings and notes to RES.TextWarnings.
+                            ' takes it to 11. The warnings of a failed pass are taken out before
+                            ' the next one.
                             i = 10
                         Else
                             ' Each failed pass adds bf/8 to the height, rounds it to the
@@ -258,7 +265,7 @@ fx:
             Dim AstProvided As Double
             AstMin = 0
             ' Two stiffeners, one on each side of the web.
-            AstProvided = 2 * C.Stiffener.Width * C.Stiffener.T
+            AstProvided = 2 * C.Stiffener.Height * C.Stiffener.T
             Dim FC As Double = C.Beam.Fy
             If MyPcomp > 0 Then
                 ' Stiffener area needed beyond the web's own bearing, Fy*tw*(N + 5k). For
@@ -318,10 +325,10 @@ fx:
                             Dim MyDxstrut As Double
                             MyDxstrut = C.XstrutLocation
                             If C.StrutAlignment = 1 Then
-                                MyDxstrut = MyDxstrut - 0.5 * C.Strut.bf / Cos(-CInt(C.UseStrutAngleAA) * C.StrutAngleAA * PI / 180)
+                                MyDxstrut = MyDxstrut - 0.5 * C.Strut.bf / Cos(-CInt(C.UseStrutAngleBB) * C.StrutAngleBB * PI / 180)
                             End If
                             If C.StrutAlignment = 2 Then
-                                MyDxstrut = MyDxstrut - 0.5 * C.Strut.D / Cos(-CInt(C.UseStrutAngleBB) * C.StrutAngleBB * PI / 180)
+                                MyDxstrut = MyDxstrut - 0.5 * C.Strut.D / Cos(-CInt(C.UseStrutAngleAA) * C.StrutAngleAA * PI / 180)
                             End If
                             ' Web strip of 12tw when the strut face is within one beam depth
                             ' of the end, 25tw beyond it. A distance exactly equal to D leaves
@@ -423,7 +430,6 @@ fx:
                 RES.StiffenerRes.OK = False
                 RES.TextWarnings.Add("WARNING: Stiffener Welds are not adequate to resist compression loads. Solution increase weld size.")
             Else
-                RES.StiffenerRes.OK = True
                 If (RES.StiffSummary.OK = True) And (TmaxTen > 0) Then
                     RES.StiffSummary.OK = True
                 End If
