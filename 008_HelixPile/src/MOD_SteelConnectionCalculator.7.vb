@@ -55,7 +55,7 @@ Partial Module MOD_SteelConnectionCalculator
                             Case 1
                                 AutoDesignWeldedEndPlateLRFD(C, MyMxx, MyMyy, MyL.Vy, MyL.Vx, MyL.P, C.BasePlate.W, C.BasePlate.B, RES, IsASD)
                             Case 2
-                                CheckEndPlateWeldLRFD(C, MyMxx, MyMyy, MyL.Vy, MyL.Vx, MyL.P, C.BasePlate.W, C.BasePlate.B, C.BasePlate.T, C.BasePlate.WeldSize, RES, False)
+                                CheckEndPlateWeldLRFD(C, MyMxx, MyMyy, MyL.Vy, MyL.Vx, MyL.P, C.BasePlate.W, C.BasePlate.B, C.BasePlate.T, C.BasePlate.WeldSize, RES, IsASD)
                         End Select
                     End If
 
@@ -107,9 +107,9 @@ Partial Module MOD_SteelConnectionCalculator
             Dim X As Integer
             For X = 0 To 9
 
-                ' Weld sizes step 0.625 from 0.1875 (0.1875, 0.8125, 1.4375...). The plate is held
-                ' at least 1/16 thicker than the weld, so a 0.8125 weld needs 0.875.
-                MyTweld = 0.1875 + 0.625 * X
+                ' Weld sizes step 1/16 from 0.1875 (0.1875, 0.25, 0.3125...). The plate is held
+                ' at least 1/16 thicker than the weld, so a 0.5 weld needs 0.5625.
+                MyTweld = 0.1875 + 0.0625 * X
                 If MyMinPlateT < MyTweld + 0.0625 Then
                     MyMinPlateT = MyTweld + 0.0625
                 End If
@@ -117,6 +117,7 @@ Partial Module MOD_SteelConnectionCalculator
                 'Determine if welds are adequate within this thickness
                 CheckEndPlateWeldASD(C, MyMxx, MyMyy, MyVyy, MyVxx, MyP, MyW, MyB, MyMinPlateT, MyTweld, RES)
                 If C.BasePlate.WeldsOK = True Then
+                    C.BasePlate.WeldSize = MyTweld
                     T1 = "NOTE: AutoDesign End Plate Welds Adequate. Current End Plate Weld Size=" & Math.Round(C.BasePlate.WeldSize, 3) & " in."
                     T1 = T1 & vbNewLine
 
@@ -187,7 +188,7 @@ Partial Module MOD_SteelConnectionCalculator
             Dim X As Integer
             For X = 0 To 9
 
-                MyTweld = 0.1875 + 0.625 * X
+                MyTweld = 0.1875 + 0.0625 * X
                 If MyMinPlateT < MyTweld + 0.0625 Then
                     MyMinPlateT = MyTweld + 0.0625
                 End If
@@ -195,6 +196,7 @@ Partial Module MOD_SteelConnectionCalculator
                 'Determine if welds are adequate within this thickness
                 CheckEndPlateWeldLRFD(C, MyMxx, MyMyy, MyVyy, MyVxx, MyP, MyW, MyB, MyMinPlateT, MyTweld, RES, IsASD)
                 If C.BasePlate.WeldsOK = True Then
+                    C.BasePlate.WeldSize = MyTweld
                     T1 = "NOTE: AutoDesign End Plate Welds Adequate. Current End Plate Weld Size=" & Math.Round(C.BasePlate.WeldSize, 3) & " in."
 
                     X = 10
@@ -741,7 +743,7 @@ Partial Module MOD_SteelConnectionCalculator
             For x = 0 To 7
                 MyBoltD = 0.625 + x * 0.125
                 'Check for Adequacy
-                Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     T2 = "NOTE: Autodesign for Base Plate Bolts converged. Bolts " & BoltType & ",Diameter= " & MyBoltD & " in. "
                     T2 = T2 & vbNewLine
@@ -756,7 +758,7 @@ Partial Module MOD_SteelConnectionCalculator
 
             For x = 0 To 8
                 MyT = 0.5 + 0.25 * x
-                Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     T3 = "NOTE: Autodesign for Baseplate Thickness Converged. Plate Thickness=" & MyT & " in."
                     T3 = T3 & vbNewLine
@@ -794,7 +796,7 @@ Partial Module MOD_SteelConnectionCalculator
 
                     MyT = MyT + 0.25
 
-                    Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                    Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                     If C.BasePlate.ShearOK = True Then
                         T5 = ""
 
@@ -820,7 +822,7 @@ Partial Module MOD_SteelConnectionCalculator
             RES.TextWarnings.Add(Text)
             ' This rerun puts the final sizes into RES after the summary text is added. Nbear is
             ' the flange thickness plus the plate thickness.
-            Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+            Check4TensionBasePlateBoltsASD(C, MyBoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, MyT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
             RES.Nbear = MyTf1 + MyT
 
         End Sub
