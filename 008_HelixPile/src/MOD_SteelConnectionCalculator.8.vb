@@ -138,7 +138,7 @@ Partial Module MOD_SteelConnectionCalculator
             End If
 
             If Trequired <= MyT Then
-                C.BasePlate.OK = True
+                C.BasePlate.OK = C.BasePlate.OK And (Trequired <= MyT)
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3) & " in >= Required Thickness= " & Math.Round(Trequired, 3) & "in.")
 
 
@@ -159,7 +159,6 @@ Partial Module MOD_SteelConnectionCalculator
 
             End If
             RES.TweldsMin = Max(RES.TweldsMin, TrequireToMatchWebofTee)
-            RES.TweldsMin = TrequireToMatchWebofTee
 
             '------------------end plate shear--------------------
             'AISC 360-10 Table J3.2
@@ -201,7 +200,7 @@ Partial Module MOD_SteelConnectionCalculator
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Math.Round(bearLimit2, 2) & " k/ Bolt <= Allowable Bear = " & Math.Round(bearLimit1, 2) & " k/ Bolt.")
-                C.BasePlate.ShearOK = True
+                C.BasePlate.ShearOK = C.BasePlate.ShearOK And (bearLimit1 >= bearLimit2)
             End If
             '-------------------------------------------------------------
 
@@ -364,8 +363,8 @@ Partial Module MOD_SteelConnectionCalculator
                 For am = 1 To 2
                     area = MyT * MyPlateFu * (db * (aa(ak, am) - MyBoltD * ak + MyBoltD / 2 + DL) + DL * (bb(ak, am) - MyBoltD * am + MyBoltD / 2))
                     area = area / (ak * am)
+                    If area < RU Then RU = area
                 Next am
-                If area < RU Then RU = area
             Next ak
 
             'An =   2 x t l  major yield (2 planes of rupture) due to symmetrical bearing + 4 x t l minor yield (4 planes of rupture) due to asymmetrical bearing
@@ -459,7 +458,7 @@ Partial Module MOD_SteelConnectionCalculator
             ' held at 0.5 in. If nothing passes, Tbolt ends at 1.5 with the warning text.
             For i = 0 To 7
                 Tbolt = 0.625 + i * (0.125)
-                Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     TextTbolt = "NOTE: Autodesign for Base Plate Bolts converged. Bolts " & MyBoltNote & ",Diameter= " & Tbolt & " in. "
                     TextTbolt = TextTbolt & vbNewLine
@@ -475,7 +474,7 @@ Partial Module MOD_SteelConnectionCalculator
             ' found above. If nothing passes, T ends at 3.0.
             For i = 0 To 10
                 T = 0.5 + 0.25 * i
-                Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     TextTplate = "NOTE: Autodesign for Baseplate Thickness Converged. Plate Thickness=" & T & " in."
                     TextTplate = TextTplate & vbNewLine
@@ -505,7 +504,7 @@ Partial Module MOD_SteelConnectionCalculator
             If C.BasePlate.ShearOK = False Then
                 For i = 0 To 8
                     T = T + 0.25
-                    Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                    Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
 
                     If C.BasePlate.ShearOK = True Then
                         i = 9
@@ -513,8 +512,8 @@ Partial Module MOD_SteelConnectionCalculator
                 Next i
             End If
 
-            ' The bolt and plate notes are added as a single entry.
-            TextWarnings = TextWarnings & TextTbolt & TextTplate
+            ' The bolt, plate and weld notes are added as a single entry.
+            TextWarnings = TextWarnings & TextTbolt & TextTplate & TextTw
             RES.TextWarnings.Add(TextWarnings)
 
             'set the autodesign bolt and plate thickness
@@ -522,7 +521,7 @@ Partial Module MOD_SteelConnectionCalculator
             C.BasePlate.BoltD = Tbolt
 
             'use the autodesign bolt and plate thickness and run the warning messages
-            Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+            Check8TensionBasePlateBoltsASD(C, Tbolt, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, T, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
             ' This is the flange thickness plus the chosen plate thickness.
             RES.Nbear = MyTf1 + T
 
@@ -647,7 +646,7 @@ Partial Module MOD_SteelConnectionCalculator
             End If
 
             If Trequired <= MyT Then
-                C.BasePlate.OK = True
+                C.BasePlate.OK = C.BasePlate.OK And (Trequired <= MyT)
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3) & " in >= Required Thickness= " & Math.Round(Trequired, 3) & "in.")
 
             Else
@@ -702,7 +701,7 @@ Partial Module MOD_SteelConnectionCalculator
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Math.Round(bearLimit2, 2) & " k/ Bolt <= Allowable Bear = " & Math.Round(bearLimit1, 2) & " k/ Bolt.")
-                C.BasePlate.ShearOK = True
+                C.BasePlate.ShearOK = C.BasePlate.ShearOK And (bearLimit1 >= bearLimit2)
             End If
             '-------------------------------------------------------------
 
@@ -793,8 +792,8 @@ Partial Module MOD_SteelConnectionCalculator
                 For am = 1 To 2
                     area = MyT * MyPlateFu * (db * (aa(ak, am) - MyBoltD * ak + MyBoltD / 2 + DL) + DL * (bb(ak, am) - MyBoltD * am + MyBoltD / 2))
                     area = area / (ak * am)
+                    If area < RU Then RU = area
                 Next am
-                If area < RU Then RU = area
             Next ak
 
             'An =   2 x t l  major yield (2 planes of rupture) due to symmetrical bearing + 4 x t l minor yield (4 planes of rupture) due to asymmetrical bearing
