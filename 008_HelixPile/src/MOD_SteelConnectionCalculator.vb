@@ -103,13 +103,14 @@ Partial Module MOD_SteelConnectionCalculator
                         ' -1 in VB, so -CInt gives 1 and the angle applies. False gives Cos(0) =
                         ' 1.
                         RES.Ixwelds = RES.Ixwelds + 1 / 12 * C.Strut.tw * C.Strut.T ^ 3 / Cos(PI * C.StrutAngleAA * -CInt(C.UseStrutAngleAA) / 180)
-                        RES.Sxwelds = RES.Ixwelds / DW
+                        RES.Sxwelds = RES.Ixwelds / (DW / 2)
                         C.SetUseWelds(10, True)
                         ' Scales the web length by tw / tf, for example 10 × 0.5 / 1 = 5. The
                         ' added length is then equivalent to a weld of flange thickness, which
                         ' matches the tf passed to StressInWelds on the next line.
                         RES.WeldsLength = RES.WeldsLength + C.Strut.T / Cos(PI * C.StrutAngleAA * -CInt(C.UseStrutAngleAA) / 180) * C.Strut.tw / C.Strut.tf 'Keep it constant so as not to increase Rx by inner flange weld llength
                         FWeldsY = StressInWelds(C.Strut.tf, RES, MyL, C)
+                        If FWeldsY > fyweldsL Then GoTo WeldSizeInadequate
                     End If
 
                 Case 2 'User assigned Weld Size
@@ -185,11 +186,11 @@ FINISH:
                 Case 2
                     Lweld_flange = C.Strut.bf / Cos_T
                     Lweld_web = C.Strut.T / Cos_L
-                    ' Mode 2 caps each length by the result of an earlier call, with flange
-                    ' against web and web against flange. If those results are still 0, both
+                    ' Mode 2 caps each length by the matching result of an earlier call.
+                    ' If those results are still 0, both
                     ' lengths become 0.
-                    Lweld_flange = Min(Lweld_flange, RES.LweldWeb)
-                    Lweld_web = Min(Lweld_web, RES.LweldFlange)
+                    Lweld_flange = Min(Lweld_flange, RES.LweldFlange)
+                    Lweld_web = Min(Lweld_web, RES.LweldWeb)
             End Select
 
 
@@ -346,17 +347,17 @@ FINISH:
 
             Else
                 If DY(6) > dAWeb Or DY(5) > dAWeb Then
-                    If C.UseWelds(2) Or C.UseWelds(6) = 1 Or C.UseWelds(8) Or C.UseWelds(12) Then
+                    If C.UseWelds(2) Or C.UseWelds(6) Or C.UseWelds(8) Or C.UseWelds(12) Then
                         RES.TextWarnings.Add("NOTE: All Side Flange Welds are automatically deselected.")
                     End If
 
                     C.SetUseWelds(2, False)
-                    C.SetUseWelds(5, False)
-                    C.SetUseWelds(9, False)
-                    C.SetUseWelds(11, False)
+                    C.SetUseWelds(6, False)
+                    C.SetUseWelds(8, False)
+                    C.SetUseWelds(12, False)
                 End If
                 If DY(7) > dAWeb Then
-                    If C.UseWelds(7) = False Or C.UseWelds(1) = False Then
+                    If C.UseWelds(7) Or C.UseWelds(1) Then
                         RES.TextWarnings.Add("NOTE: Outer Flange Welds are automatically deselected.")
                     End If
 
@@ -366,8 +367,8 @@ FINISH:
             End If
 
             ' This is what WeldLengthMode 2 reads on a later call.
-            RES.LweldFlange = DX(7) * 2
-            RES.LweldWeb = DY(2) * 2
+            If DX(7) <= dAFlange Then RES.LweldFlange = DX(7) * 2
+            If DY(3) <= dAWeb Then RES.LweldWeb = DY(2) * 2
 
         End Sub
 
@@ -397,8 +398,8 @@ FINISH:
                 Case 2
                     Lweld_flange = (C.Strut.bf - 6 * C.Strut.tP) / Cos_T
                     Lweld_web = (C.Strut.D - 6 * C.Strut.tP) / Cos_L
-                    Lweld_flange = Min(Lweld_flange, RES.LweldWeb)
-                    Lweld_web = Min(Lweld_web, RES.LweldFlange)
+                    Lweld_flange = Min(Lweld_flange, RES.LweldFlange)
+                    Lweld_web = Min(Lweld_web, RES.LweldWeb)
             End Select
 
 
@@ -547,17 +548,17 @@ FINISH:
 
             Else
                 If DY(6) > dAWeb Or DY(5) > dAWeb Then
-                    If C.UseWelds(2) Or C.UseWelds(6) = 1 Or C.UseWelds(8) Or C.UseWelds(12) Then
+                    If C.UseWelds(2) Or C.UseWelds(6) Or C.UseWelds(8) Or C.UseWelds(12) Then
                         RES.TextWarnings.Add("NOTE: All Side Flange Welds are automatically deselected.")
                     End If
 
                     C.SetUseWelds(2, False)
-                    C.SetUseWelds(5, False)
-                    C.SetUseWelds(9, False)
-                    C.SetUseWelds(11, False)
+                    C.SetUseWelds(6, False)
+                    C.SetUseWelds(8, False)
+                    C.SetUseWelds(12, False)
                 End If
                 If DY(7) > dAWeb Then
-                    If C.UseWelds(7) = False Or C.UseWelds(1) = False Then
+                    If C.UseWelds(7) Or C.UseWelds(1) Then
                         RES.TextWarnings.Add("NOTE: Outer Flange Welds are automatically deselected.")
                     End If
 
@@ -567,8 +568,8 @@ FINISH:
             End If
 
             ' This is what WeldLengthMode 2 reads on a later call.
-            RES.LweldFlange = DX(7) * 2
-            RES.LweldWeb = DY(2) * 2
+            If DX(7) <= dAFlange Then RES.LweldFlange = DX(7) * 2
+            If DY(3) <= dAWeb Then RES.LweldWeb = DY(2) * 2
 
         End Sub
 
