@@ -91,7 +91,7 @@ Partial Module MOD_SteelConnectionCalculator
                     'X-coord
                     MyX(1) = 0
                     MyX(2) = -(C.Strut.bf / 2) / Cos(C.StrutAngleBB * pi / 180 * C.UseStrutAngleBB)
-                    MyX(3) = -(MyL(3) / 2) + C.Strut.tw / 2 / Cos(C.StrutAngleBB * pi / 180 * C.UseStrutAngleBB)
+                    MyX(3) = -(MyL(3) / 2) - C.Strut.tw / 2 / Cos(C.StrutAngleBB * pi / 180 * C.UseStrutAngleBB)
                     MyX(4) = -C.Strut.tw / 2 / Cos(C.StrutAngleBB * pi / 180 * C.UseStrutAngleBB)
                     MyX(5) = MyX(3)
                     MyX(6) = MyX(2)
@@ -285,7 +285,7 @@ Partial Module MOD_SteelConnectionCalculator
                         RES.Ixwelds = ThinPipeSymmetricalSectorIxx(MyAngle * 2, C.Strut.D / 2, C.tWelds)
                         RES.Iywelds = ThinPipeSymmetricalSectorIyy(MyAngle * 2, C.Strut.D / 2, C.tWelds)
                         RES.Sxwelds = RES.Ixwelds / (C.Strut.D / 2)
-                        RES.Sywelds = RES.Ixwelds / (bf / 2)
+                        RES.Sywelds = RES.Iywelds / (bf / 2)
 
 
 
