@@ -206,12 +206,12 @@ Module MOD_SteelConnectionData
             End If
         End Function
         ''' <summary>
-        ''' Returns 1 whenever a weld with this side index exists and 0 when none does; the weld's
-        ''' Use flag is not read.
+        ''' Returns 1 when a weld with this side index exists and is switched on, and 0 when none
+        ''' does or it is switched off.
         ''' </summary>
         Public Function UseWeldsInteger(ByRef iW As Integer) As Integer
             Dim A As Weld = ReturnMatchingWeld(iW)
-            If A Is Nothing Then
+            If A Is Nothing OrElse Not A.Use Then
                 Return 0
             Else
                 Return 1
@@ -471,7 +471,7 @@ Module MOD_SteelConnectionData
                 Case 2
                     Return "Bottom right flange"
                 Case 3
-                    Return "Bottom of right flange"
+                    Return "Inside bottom of right flange"
                 Case 4
                     Return "Bottom of web"
                 Case 5
@@ -483,11 +483,11 @@ Module MOD_SteelConnectionData
                 Case 8
                     Return "Top of left flange"
                 Case 9
-                    Return "Top of left flange"
+                    Return "Inside top of left flange"
                 Case 10
                     Return "Top of web"
                 Case 11
-                    Return "Top of right flange"
+                    Return "Inside top of right flange"
                 Case 12
                     Return "Top of right flange"
             End Select
@@ -508,11 +508,11 @@ Module MOD_SteelConnectionData
         End Sub
         Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
             fyWelds *= U.fc
-            ' Per-length values are a stress divided by a length, so they scale by fc / D, not by
+            ' Per-length values are a stress times a length, so they scale by fc * D, not by
             ' fc alone.
-            fyWeldsL *= U.fc / U.D
+            fyWeldsL *= U.fc * U.D
             faWelds *= U.fc
-            faWeldsL *= U.fc / U.D
+            faWeldsL *= U.fc * U.D
         End Sub
         Public Sub WriteToXML(ByRef w As Xml.XmlWriter, ByRef ID As String, Optional ByRef GENNAME As String = "WeldResults")
             w.WriteStartElement(GENNAME)
@@ -727,10 +727,12 @@ Module MOD_SteelConnectionData
 
         End Sub
         ''' <summary>
-        ''' RES and STIFFEQ entries are added to what the lists already hold, in file order. Every
+        ''' RES entries from the file replace what RES held, and STIFFEQ entries are added to what
+        ''' STIFFEQ already holds, in file order. Every
         ''' other element overwrites one field, and any field with no element keeps its value.
         ''' </summary>
         Public Sub readxml(ByRef wn As Xml.XmlNodeList)
+            Dim ResRead As Boolean = False
             For Each xn As Xml.XmlNode In wn
                 Select Case xn.LocalName
                     Case "F_Normal"
@@ -790,6 +792,8 @@ Module MOD_SteelConnectionData
                     Case "RES"
                         Dim S As New SteelStiffenerStageResuls
                         S.readxml(xn.ChildNodes)
+                        If Not ResRead Then RES.Clear()
+                        ResRead = True
                         RES.Add(S)
                     Case "STIFFEQ"
                         Dim S As New StiffenerEquationResult(0)
@@ -1289,7 +1293,7 @@ Module MOD_SteelConnectionData
         Public Sub ModifyUnits(ByRef U As UnitConversion, DoRound As Boolean)
             BoltShearStress *= U.fc
             BoltTensionStress *= U.fc
-            BoltBearing *= U.fc
+            BoltBearing *= U.F
             WeldStress *= U.fc
             BoltShearStressMax *= U.fc
             BoltTensionStressMax *= U.fc
