@@ -222,7 +222,8 @@ Module MOD_SteelConnectionDeep
         Public Shared Function OptimizeAllConnections(ByRef CL As List(Of MOD_SteelConnectionInstance.SteelConnectionInstance), ByRef P3 As Project3D_Deep) As List(Of String)
             Dim OutputText As New List(Of String)
             For Each CI In CL
-                OutputText.AddRange(OptimizeConnection(CI, P3))
+                Dim R As List(Of String) = OptimizeConnection(CI, P3)
+                If R IsNot Nothing Then OutputText.AddRange(R)
             Next
             Return OutputText
         End Function
@@ -595,14 +596,14 @@ Module MOD_SteelConnectionDeep
                     RK.nBeams = P3.WaleSections(W.WL_Index).nBeams
                     RK.ClearBetweenBeams = P3.WaleSections(W.WL_Index).Cclear
                 End If
-                RK.Strut = P3.Struts(S3.SP_Index).BM
+                RK.Strut = MyStrut.BM
                 Dim AddStubConnector As Boolean = False
                 Dim ConnectorSteel As Boolean = False
                 ' Round HSS struts never get a stub connector. Otherwise ConnectionBeamType
                 ' selects: 0 direct; 1 stub with the strut section; 2 connector beam with the stub
                 ' weld axial check; 3 connector beam without that check. Types 1 to 3 also get the
                 ' eccentric moment and the member strength check.
-                Select Case P3.Struts(S3.SP_Index).BM.Type
+                Select Case MyStrut.BM.Type
                     Case sbSECTION_TYPE.TS_ROUND_HSS
 
                     Case Else
@@ -824,7 +825,7 @@ Module MOD_SteelConnectionDeep
             RES.Stub_AxialShearStrengthCheck = Math.Abs(Paxial / RES.Stub_AxialShearStrength)
         End Sub
         Public Shared Function OptimizeStubConnectorWeld(ByRef CI As SteelConnectionInstance, ByRef MyI As ProjectInformation) As Double
-            Dim MINV As Double = MOD_SteelConnectionDeep.SteelConnectionDeepCalculator.MinStrutWeldSizeInches
+            Dim MINV As Double = MOD_SteelConnectionDeep.SteelConnectionDeepCalculator.MinConnectorWeldSizeInches
             Dim MAXV As Double = 0.75
             Dim STEPV As Double = 0.0625
             Dim t0 As Double = CI.ConnectorWeld
@@ -842,7 +843,7 @@ Module MOD_SteelConnectionDeep
                 ' The required size assumes weld resistance scales linearly with size: the current
                 ' size, in unit system 1, times the worst stress ratio over all stages.
                 require_t = t0 * StressCheck
-                ' Candidates run from MinStrutWeldSizeInches up to 0.75 in steps of 1/16, and the
+                ' Candidates run from MinConnectorWeldSizeInches up to 0.75 in steps of 1/16, and the
                 ' first one strictly greater than the requirement wins, so an exact match moves up
                 ' one step. Example: a current weld of 0.25 with a check of 1.3 needs 0.325 and
                 ' gets 0.375. A requirement of 0.75 or more leaves the loop and returns -1.
@@ -887,7 +888,7 @@ Module MOD_SteelConnectionDeep
             End If
             Dim Dpl As Double = CI.ConnectorBeam.D
             Dim Ky As Double = 1.2
-            Dim MyStrut As Strut = P3.Struts(S3.SP_Index)
+            Dim MyStrut As Strut = If(S3.StrutSectionType = Strut3DD.SectionType.HydraulicStrut, P3.HydraulicStruts(S3.SP_Index).MainStrutSection, P3.Struts(S3.SP_Index))
             Dim Dstrut As Double = MyStrut.BM.D
             ' Wide flange struts that are not flat use the flange width as depth. Box HSS and
             ' other types keep D.
@@ -917,10 +918,10 @@ Module MOD_SteelConnectionDeep
             Dim SBC As New MOD_SteelBeamCalculator.SteelBeamCalculator
             Dim ER As New MyXML_Result
             Dim BR As SteelBeam = MyStrut.BM
-            MyStrut.BM.tw = CI.ConnectorBeam.tw
-            MyStrut.BM.Fy = CI.ConnectorBeam.Fy
+            BR.tw = CI.ConnectorBeam.tw
+            BR.Fy = CI.ConnectorBeam.Fy
             BR.E = P3.Steel(0).E
-            CI.SetPlateBeamProperties(BR, Dpl, MyStrut.BM.tw)
+            CI.SetPlateBeamProperties(BR, Dpl, BR.tw)
             Return SBC.GussetPlatePu_AISC_360_16(BR, BC, CodeP, MyI, IsASD, ER)
         End Function
         Public Shared Function StubWbeamCompressiveStrength(ByRef CI As SteelConnectionInstance, ByRef S3 As Strut3DD, ByRef MyI As ProjectInformation, ByRef IsASD As Boolean, ByRef P3 As Project3D_Deep) As Double
@@ -933,7 +934,7 @@ Module MOD_SteelConnectionDeep
             Dim Btub As SteelBeam = CI.ConnectorBeam
 
             Dim Ky As Double = 1.2
-            Dim MyStrut As Strut = P3.Struts(S3.SP_Index)
+            Dim MyStrut As Strut = If(S3.StrutSectionType = Strut3DD.SectionType.HydraulicStrut, P3.HydraulicStruts(S3.SP_Index).MainStrutSection, P3.Struts(S3.SP_Index))
             Dim Dstrut As Double = MyStrut.BM.D
             Select Case MyStrut.BM.Type
                 Case sbSECTION_TYPE.BOX_HSS
