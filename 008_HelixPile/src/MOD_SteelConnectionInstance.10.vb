@@ -106,6 +106,7 @@ Partial Module MOD_SteelConnectionInstance
             ' beam (ConnectionBeamType 0). Everything else is left unchanged.
             If v.STRUT_TAG_TYPE <> 0 Then Exit Sub
             Dim S = Strut3DD.ReturnFromTag(P3.Struts3D, v.STRUT_TAG)
+            If S Is Nothing Then Exit Sub
 
             If S.GENERALTYPE <> 0 Then Exit Sub
             If v.ConnectionBeamType > 0 Then Exit Sub
@@ -203,6 +204,7 @@ Partial Module MOD_SteelConnectionInstance
 
             If v.STRUT_TAG_TYPE <> 0 Then Exit Sub
             Dim S = Strut3DD.ReturnFromTag(P3.Struts3D, v.STRUT_TAG)
+            If S Is Nothing Then Exit Sub
 
             Dim S2 = P3.Struts(S.SP_Index)
 
