@@ -577,7 +577,7 @@ foundit:
             MyInput &= MyS.Section & vbCrLf
             MyFinal &= MyInput & vbCrLf
             'GET DEAD LOAD MOMENTS
-            MyInput = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            MyInput = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             MyFinal &= MyInput & vbCrLf
             'l/r CALCULATIONS
             MyInput = Check_KLR(MyS, MyL, MyB)
