@@ -526,7 +526,7 @@ Partial Module MOD_SteelBeamCalculator
 
             MyTextI = MyTextI & MySecS & vbCrLf
 
-            MySecS = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            MySecS = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             MyCalc.Add("<row><c><x v='" & MySecS & "'/></c></row>")
 
             MyTextI = MyTextI & MySecS & vbCrLf
