@@ -410,7 +410,7 @@ Partial Module MOD_SteelBeamCalculator
             MyText = MyText & MyS.Section & vbNewLine
             MyCalc.Add_SimpleText(MyText)
             MyStr = MyStr & MyText & vbNewLine
-            MyText = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & MyI.UnitM & ", MyDL= " & Math.Round(MyL.MyDL) & " " & MyI.UnitM
+            MyText = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & MyI.UnitM & ", MyDL= " & Math.Round(MyL.MyDL, 2) & " " & MyI.UnitM
             MyStr = MyStr & MyText & vbNewLine
 
             Dim lamda_out As Double
