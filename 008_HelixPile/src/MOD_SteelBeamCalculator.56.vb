@@ -165,7 +165,7 @@ Partial Module MOD_SteelBeamCalculator
             MyXML.MyRow.Add("<row><c><x v='" & STR_CALC & "'/></c></row>")
             STR_CALC = STR_CALC & MyS.Section & vbCrLf
             ResultText = ResultText & STR_CALC & vbCrLf
-            STR_CALC = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & MyI.UnitM & " , MyDL= " & Math.Round(MyL.MyDL) & MyI.UnitM
+            STR_CALC = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & MyI.UnitM & " , MyDL= " & Math.Round(MyL.MyDL, 2) & MyI.UnitM
             MyXML.MyRow.Add("<row><c><x v='" & STR_CALC & "'/></c></row>")
             ResultText = ResultText & STR_CALC & vbCrLf
             STR_CALC = Check_KLR(MyS, MyL, MyB)
