@@ -64,7 +64,7 @@ Partial Module MOD_SteelBeamCalculator
             MyXML.MyRow.Add("<row><c><x v='" & ResultText & "'/></c></row>")
             ResultText = ResultText & MyS.Section & vbCrLf
             ResultSummary = ResultSummary & ResultText & vbCrLf
-            ResultText = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+            ResultText = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
             MyXML.MyRow.Add("<row><c><x v='" & ResultText & "'/></c></row>")
 
             ResultSummary = ResultSummary & ResultText & vbCrLf
