@@ -39,7 +39,7 @@ Partial Public Class SteelBeamCalculator
 
             'flange local buckling limit states
             'Using AISC 360-16 Table B4.1b
-            LamdaY = MyS.bf / MyS.tf
+            LamdaY = If(MyS.Type = 0, MyS.bf / (2 * MyS.tf), MyS.bf / MyS.tf)
             LamdaPY = 0.38 * (MyS.E / MyS.Fy) ^ 0.5
             LamdaRY = 1.0 * (MyS.E / FLy) ^ 0.5
             ' This is the F6-1 cap. For example, Zyy = 15, Syy = 10 and Fy = 50 give Mp = 750,
