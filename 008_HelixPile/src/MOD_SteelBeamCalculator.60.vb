@@ -36,7 +36,7 @@ Partial Module MOD_SteelBeamCalculator
                 MyXML.MyRow.Add("<row><c><x v='Residual stress F'/><s v='yr'/><x v='= '/></c><c><x v='" & CStr(Round(Limit_Condition_Tension, 2)) & "ksi'/></c></row>")
                 MyXML.MyRow.Add("<row><c><x v='F'/><s v='L'/><x v='= F'/><s v='y'/><x v='- F'/><s v='yr'/></c><c><x v='= " & CStr(Round(NP_Fl, 2)) & "ksi'/></c></row>")
                 'Check local buckling reduction
-                Lamdaf = MyS.bf / MyS.tf
+                Lamdaf = If(MyS.Type = 0, MyS.bf / (2 * MyS.tf), MyS.bf / MyS.tf)
                 LamdaPf = 0.38 * (MyS.E / MyS.Fy) ^ 0.5
                 LamdaR = 1 * (MyS.E / NP_Fl) ^ 0.5
                 ' Mpy is capped at 1.6 Fy Syy before any flange reduction, e.g. Zyy=15, Syy=9,
