@@ -240,4 +240,25 @@ Public Class DesignTests
         Assert.Equal(0.0, HelixPileTests.Settings.TimeDesign)
         Assert.Equal("0", t.Text)
     End Sub
+
+    <Fact>
+    Public Sub Aisc360_10WeakAxisMomentOfCompactWAndHollowSections()
+        ' Weak-axis plastic moment, Eq. F6-1 and F7-1, in k-ft: a W12X26 (bf/2tf = 8.54 under 0.38 (E/Fy)^0.5
+        ' = 9.15) and a compact HSS8X4X1/2 take Fy Zyy, for the W capped at 1.6 Fy Syy.
+        HelixPileTests.NewProject()
+        Dim C = MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AISC_360_10)
+        Dim Check = Function(S As MOD_SteelBeams.SteelBeam) As Double
+                        Dim B As New MOD_SteelBeams.Beam_Check With {.Lx = 5, .Ly = 5, .Lb = 5, .Kx = 1, .Ky = 1, .Cb = 1, .CmX = 1, .CmY = 1}
+                        Dim L As New MOD_Loads.BeamLoad With {.P = 10, .Mx = 5, .Myy = 5}
+                        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, L, B, "", C, 1, 0, False, New MOD_XmlResults.MyXML_Result, Project3D.DesignSections(0).ProjectInfo)
+                        Return B.MaY
+                    End Function
+        Dim W As New MOD_SteelBeams.SteelBeam
+        Assert.True(MOD_SteelBeams.GetSteelBeamFromDataBaseNew("W12X26", W, False, 1, False))
+        W.Fy = 50 : W.E = 29000
+        Assert.Equal(C.RbY * Math.Min(50 * 8.17, 1.6 * 50 * 5.34) / 12, Check(W), 6)
+        Dim H As New MOD_SteelBeams.SteelBeam With {.DES = "HSS8X4X1/2", .Section = "HSS8X4X1/2", .Type = 2, .D = 8, .bf = 4, .tf = 0.465, .tw = 0.465, .tP = 0.465,
+            .A = 9.74, .Ixx = 70.9, .Sxx = 17.7, .Zxx = 22.1, .rX = 2.7, .Iyy = 23.6, .Syy = 11.8, .Zyy = 13.4, .rY = 1.56, .rT = 1.56, .J = 62.1, .Fy = 50, .E = 29000}
+        Assert.Equal(C.RbY * 50 * 13.4 / 12, Check(H), 6)
+    End Sub
 End Class
