@@ -63,8 +63,8 @@ Partial Module MOD_SteelBeamCalculator
             'Examine shear stress
             Dim VplRdx As Double = EC7_Shear_VplRD(AvX, Fy, C, MyI, MyCalc, "y")
             Dim VplRdy As Double = EC7_Shear_VplRD(AvY, Fy, C, MyI, MyCalc, "z")
-            Dim ShearCheckx As Double = L.Vx / VplRdx
-            Dim ShearChecky As Double = L.Vy / VplRdy
+            Dim ShearCheckx As Double = Abs(L.Vx) / VplRdx
+            Dim ShearChecky As Double = Abs(L.Vy) / VplRdy
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vy", "V", "y.ed", "", "V", "yRD", "", Round(ShearCheckx, 3), " ")
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vz", "V", "z.ed", "", "V", "zRD", "", Round(ShearChecky, 3), " ")
             ' The shear ratio is governed by the worse of the two axes.
