@@ -65,8 +65,8 @@ Partial Module MOD_SteelBeamCalculator
             Vy_Rd = EC7_Shear_VplRD(Limy, Fy_EL, C, MyI, MyCalc, "y")
             ' These are double divisions, so a zero capacity yields Infinity or NaN instead of
             ' throwing.
-            RAT_Vz = L.Vx / Vx_RD
-            RAT_Vy = L.Vy / Vy_Rd
+            RAT_Vz = Math.Abs(L.Vx) / Vx_RD
+            RAT_Vy = Math.Abs(L.Vy) / Vy_Rd
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vy", "V", "y.ed", "", "V", "zRD", "", Math.Round(RAT_Vz, 3), " ")
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vz", "V", "z.ed", "", "V", "yRD", "", Math.Round(RAT_Vy, 3), " ")
             B.StressCheckV = Math.Max(RAT_Vz, RAT_Vy)
