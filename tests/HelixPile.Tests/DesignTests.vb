@@ -261,4 +261,31 @@ Public Class DesignTests
             .A = 9.74, .Ixx = 70.9, .Sxx = 17.7, .Zxx = 22.1, .rX = 2.7, .Iyy = 23.6, .Syy = 11.8, .Zyy = 13.4, .rY = 1.56, .rT = 1.56, .J = 62.1, .Fy = 50, .E = 29000}
         Assert.Equal(C.RbY * 50 * 13.4 / 12, Check(H), 6)
     End Sub
+
+    ' AS/NZS 4100 check of a UC 254x254x73 (metric units: cm, kN, MPa) under axial force P (kN,
+    ' tension negative) and moment Mx (kN-m), with effective length factor K over length L (m),
+    ' as a wall or strut design passes it to the steel beam calculator.
+    Private Shared Function AS4100Check(K As Double, L As Double, P As Double, Mx As Double) As MOD_SteelBeams.Beam_Check
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 0, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1,
+            .D = 25.4, .bf = 25.4, .tf = 1.42, .tw = 0.86, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6,
+            .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = K, .Ky = K, .Lx = L, .Ly = L, .Lb = L, .Cb = 1, .CmX = 1, .CmY = 1}
+        Dim Ld As New MOD_Loads.BeamLoad With {.P = P, .Mx = Mx}
+        Dim I As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(I, 2)
+        Dim text As String = ""
+        Dim calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
+        calc.Analyze_SteelBeamComb(S, Ld, B, text,
+            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AS4100), 2, 0, False, New MOD_XmlResults.MyXML_Result, I)
+        Return B
+    End Function
+
+    <Fact>
+    Public Sub AS4100MemberCapacityUsesTheEffectiveLength()
+        ' Only K times L sets the member's buckling capacity: K = 2 over 3 m is 6 m of K = 1.
+        Dim k2 = AS4100Check(2, 3, 10, 0).Pa, long6 = AS4100Check(1, 6, 10, 0).Pa, short3 = AS4100Check(1, 3, 10, 0).Pa
+        Assert.Equal(long6, k2, 1)
+        Assert.True(k2 < 0.8 * short3, k2 & " kN against " & short3 & " kN")
+    End Sub
 End Class
