@@ -288,4 +288,12 @@ Public Class DesignTests
         Assert.Equal(long6, k2, 1)
         Assert.True(k2 < 0.8 * short3, k2 & " kN against " & short3 & " kN")
     End Sub
+
+    <Fact>
+    Public Sub AS4100TensionAddsToTheBendingRatio()
+        ' 900 kN of tension with 220 kN-m: both ratios add up (AS 4100 8.3.4), and the member fails.
+        Dim B = AS4100Check(1, 3, -900, 220)
+        Assert.Equal(900 / B.Pa + 220 / B.MaX, B.StressCheck, 2)
+        Assert.True(B.StressCheck > 1, "stress check " & B.StressCheck)
+    End Sub
 End Class
