@@ -128,7 +128,7 @@ Partial Module MOD_SteelBeamCalculator
             Else
                 MyB.Pa = MyB.Fa * MyS.A * PhiC
                 MyXML.Add_TwoParameterMultiply("P", "r", GREEK_PHI, "t", "P", "n", Math.Round(MyB.Pa, 3), "kips", PhiB, Math.Round(PnNominal, 3) & "k")
-                ResultSummary = ResultSummary & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k"
+                ResultSummary = ResultSummary & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k" & vbCrLf
             End If
 
             'Mx and My are major and minor axis
