@@ -296,4 +296,28 @@ Public Class DesignTests
         Assert.Equal(900 / B.Pa + 220 / B.MaX, B.StressCheck, 2)
         Assert.True(B.StressCheck > 1, "stress check " & B.StressCheck)
     End Sub
+
+    <Fact>
+    Public Sub Lrfd2ndNoncompactHPileKeepsItsBendingCapacityPastLr()
+        ' LRFD 2nd, HP10X42 at Fy 50 ksi: bf/2tf = 12.02 makes the flange noncompact (65/sqrt(50) = 9.19).
+        ' Checked as the pile job sets its options: Cb, K and Cm 1, Lb = Lx = Ly. Strong axis, Lb 20 ft
+        ' (between Lp' 12.2 and Lr 25.6 ft): lateral buckling 163.28 < flange buckling 189.02 k-ft;
+        ' Lb 40 ft: elastic buckling 82.64 k-ft. Weak axis, no lateral buckling: flange 81.43 k-ft.
+        HelixPileTests.MainWindow()
+        Dim beam As New MOD_SteelBeams.SteelBeam
+        Assert.True(MOD_SteelBeams.GetSteelBeamFromDataBaseNew("HP10X42", beam, False, 1, False))
+        beam.Fy = 50 : beam.E = 29000
+        Dim check = Function(Lb As Double)
+                        Dim B As New MOD_SteelBeams.Beam_Check With {.Lb = Lb, .Lx = Lb, .Ly = Lb, .Ltotal = Lb, .Kx = 1, .Ky = 1, .Cb = 1, .CmX = 1, .CmY = 1}
+                        Dim text As String = ""
+                        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(beam, New MOD_Loads.BeamLoad, B, text,
+                            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_LRFD2ND), 1, 0, False, New MOD_XmlResults.MyXML_Result, Project3D.GeneralInfo)
+                        Return B
+                    End Function
+        Dim mid = check(20), far = check(40)
+        Assert.Equal(0.9 * 163.283, mid.MaX, 2)
+        Assert.Equal(0.9 * 82.645, far.MaX, 2)
+        Assert.Equal(0.9 * 81.432, mid.MaY, 2)
+        Assert.Equal(0.9 * 81.432, far.MaY, 2)
+    End Sub
 End Class
