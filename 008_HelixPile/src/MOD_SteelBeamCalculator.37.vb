@@ -105,8 +105,8 @@ Partial Module MOD_SteelBeamCalculator
                             'slenderness limits, Eq. E7-2
                             Dim LamdaLimWeb As Double = LamdaRWeb * Math.Sqrt(MyS.Fy / Fcr)
                             Dim LamdaLimFlange As Double = LamdaRFlange * Math.Sqrt(MyS.Fy / Fcr)
-                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.web", GREEK_Lamda, "r.web", "", "f", "y", "f", "cr", Math.Round(LamdaLimWeb, 3), "0.5", " Eq. E7-2")
-                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.flange", GREEK_Lamda, "r.flange", "", "f", "y", "f", "cr", Math.Round(LamdaLimFlange, 3), "0.5", " Eq. E7-2")
+                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.web", GREEK_Lamda, "r.web", "", "f", "y", "f", "cr", Math.Round(LamdaLimWeb, 3), " Eq. E7-2", "0.5")
+                            MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_Lamda, "lim.flange", GREEK_Lamda, "r.flange", "", "f", "y", "f", "cr", Math.Round(LamdaLimFlange, 3), " Eq. E7-2", "0.5")
 
                             'effective flange width
                             Dim BfEff As Double = AISC_360_EQ_E7_3(MyS.bf, LamdaFlange, LamdaRFlange, c1a, c2a, Fcr, MyS.Fy, MyXML, "B")
