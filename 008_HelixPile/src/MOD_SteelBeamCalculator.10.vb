@@ -167,7 +167,7 @@ Partial Module MOD_SteelBeamCalculator
                         txt = "c= 1, Eq. F2-8A"
                         MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
                     End If
-                    Z = 1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * ho / (MyS.E * MyS.J * Cc))
+                    Z = 1 + 6.76 * (0.7 * MyS.Fy * MyS.Sxx * ho / (MyS.E * MyS.J * Cc)) ^ 2
                     Z = Math.Sqrt(1 + Math.Sqrt(Z))
                     Lr = 1.95 * rts * (MyS.E / (0.7 * MyS.Fy)) * Math.Sqrt(MyS.J * Cc / (MyS.Sxx * ho)) * Z
                     'Generally (1 + sqrt(1 + 6.76 *(0.7*Fy*sx*ho/(E*J*c)^2)))^0.5
