@@ -208,7 +208,7 @@ Partial Module MOD_SteelBeamCalculator
                     'Flanges are non-compact or slender, but web is compact
                     txt = "Examine compression flange local buckling per section F3 for compact web and non-compact or slender flanges."
                     MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
-                    Lambda = MyS.bf / (2 * MyS.tf)
+                    Lambda = lambdaF
                     txt = GREEK_Lamda & "= bf/(2 tf)= " & Math.Round(Lambda, 2)
                     MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
                     txt = "<x v='" & GREEK_Lamda & "= '/></c><f v='0'><n><x v='b'/><s v='f'/></n><d><x v='2 t'/><s v='f'/></d></f><c><x v=' = " & Math.Round(Lambda, 3) & "'/>"
