@@ -216,11 +216,11 @@ Partial Module MOD_SteelBeamCalculator
 
                     Select Case FlangeCritical
                         Case 1 ' non compact flange
-                            Mn2 = MyB.Cb * (Mp_x - (Mp_x - 0.7 * MyS.Fy * MyS.Sxx) * ((Lambda - lambdaP) / (lambdaR - lambdaP)))
+                            Mn2 = Mp_x - (Mp_x - 0.7 * MyS.Fy * MyS.Sxx) * ((Lambda - lambdaP) / (lambdaR - lambdaP))
                             txt = "Non-compact flange, EQ. F3-1 applies."
                             MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
-                            txt = "Mn2=  Cb (Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "p/(" & GREEK_Lamda & "r - " & GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
-                            MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='p'/></n><d><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='- " & GREEK_Lamda & "'/><s v='p'/></d></f><c><x v=']= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1'/></c></row>")
+                            txt = "Mn2=  Mpx - (Mpx - 0.7 Fy Sxx)  (" & GREEK_Lamda & " - " & GREEK_Lamda & "p/(" & GREEK_Lamda & "r - " & GREEK_Lamda & "p)= " & Math.Round(Mn2, 2) & "k-in,  EQ. F3-1"
+                            MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= [M'/><s v='p'/><x v=' - (M'/><s v='p'/><x v=' - 0.7 F'/><s v='y'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='" & GREEK_Lamda & "'/><x v=' - " & GREEK_Lamda & "'/><s v='p'/></n><d><x v='" & GREEK_Lamda & "'/><s v='r'/><x v='- " & GREEK_Lamda & "'/><s v='p'/></d></f><c><x v=']= " & Math.Round(Mn2, 2) & "k-in, Eq. F3-1'/></c></row>")
                             MyEQ = "AISC 3601-10: F3-1"
                         Case 2
                             txt = "Flange is slender, EQ. F3-2 applies."
