@@ -309,7 +309,7 @@ Partial Module MOD_SteelBeamCalculator
                         ' This is a linear drop from Rpc My at Lp to FL Sxx at Lr, scaled by Cb.
                         Mn2 = MyB.Cb * (MrC * My_x - (MrC * My_x - FL * MyS.Sxx) * (MyB.Lb - Lp) / (Lr - Lp))
                         txt = "Mn2= Cb (Rpc x Myc - (Rpc x Myc - FL x Sxx) x (Lb - Lp)/(Lr - Lp))= " & Math.Round(Mn2, 2) & "ksi, Eq. F4-2"
-                        MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [R'/><s v='pc'/><x v='M'/><s v='yc'/><x v=' - (R'/><s v='pc'/><x v=' M'/><s v='yc'/><x v=' - F'/><s v='L'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='L'/><s v='b'/><x v=' - L'/><s v='p'/></n><d><x v='L'/><s v='r'/><x v='- L'/><s v='p'/></d></f><c><x v=']= " & Math.Round(myMnLTB, 2) & "k-in, Eq. F4-2'/></c></row>")
+                        MyCalc.Add("<row><c><x v='M'/><s v='n2'/><x v='= Cb [R'/><s v='pc'/><x v='M'/><s v='yc'/><x v=' - (R'/><s v='pc'/><x v=' M'/><s v='yc'/><x v=' - F'/><s v='L'/><x v='S'/><s v='xx'/><x v=')'/></c><f v='0'><n><x v='L'/><s v='b'/><x v=' - L'/><s v='p'/></n><d><x v='L'/><s v='r'/><x v='- L'/><s v='p'/></d></f><c><x v=']= " & Math.Round(Mn2, 2) & "k-in, Eq. F4-2'/></c></row>")
                         ' MyEQ is changed before the Min and only on a strict drop, so a tie keeps
                         ' the earlier equation label.
                         If Mn2 < myMnLTB Then MyEQ = "AISC 360-10: EQ. F4-2"
