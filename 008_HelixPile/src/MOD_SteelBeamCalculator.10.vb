@@ -551,7 +551,7 @@ Partial Module MOD_SteelBeamCalculator
                     If myMnLTB > Mp_x Then
                         myMnLTB = Math.Min(myMnLTB, Mp_x)
                         txt = "But smaller than Mp, Mn= " & Math.Round(myMnLTB, 3) & "k-in"
-                        MyCalc.Add("<row><c>< x v='" & txt & "'/></c></row>")
+                        MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
                     End If
                 ElseIf LambdaPipe > lambdaR And LambdaPipe <= LambdaMax Then
                     ' MyEQ is set twice in this branch, and only the second text remains.
@@ -564,7 +564,7 @@ Partial Module MOD_SteelBeamCalculator
                     If myMnLTB > Mp_x Then
                         myMnLTB = Math.Min(myMnLTB, Mp_x)
                         txt = "But smaller than Mp, Mn= " & Math.Round(myMnLTB, 3) & "k-in"
-                        MyCalc.Add("<row><c>< x v='" & txt & "'/></c></row>")
+                        MyCalc.Add("<row><c><x v='" & txt & "'/></c></row>")
                     End If
                 End If
             End If
