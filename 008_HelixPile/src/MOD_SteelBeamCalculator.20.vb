@@ -273,7 +273,7 @@ Partial Module MOD_SteelBeamCalculator
             ' A negative kσ makes this limit NaN. Every test against LIM3 is then false, so a C/T
             ' above LIM2 falls through to Class 1.
             Dim T3 As Double = 21 * pe * Math.Sqrt(KC)
-            MyCalc.Add_TwoParameterMultiplyLastParenthesesPower("Flange class limit 3 LIM", "3F", "0.21", "", GREEK_Epsilon, "", "", "", "K",
+            MyCalc.Add_TwoParameterMultiplyLastParenthesesPower("Flange class limit 3 LIM", "3F", "21", "", GREEK_Epsilon, "", "", "", "K",
                                                                 GREEK_Sigma, "0.5", T3.Round(3), " ")
 
             Dim T As Double
