@@ -320,4 +320,30 @@ Public Class DesignTests
         Assert.Equal(0.9 * 81.432, mid.MaY, 2)
         Assert.Equal(0.9 * 81.432, far.MaY, 2)
     End Sub
+
+    ' A steel member check as the pile's structural check runs it (Analyze_SteelBeamComb), US units:
+    ' 10 ft unbraced, K = 1, Cb = 1; returns the check with the capacities the program reports.
+    Private Shared Function SteelCheck(code As Integer, s As MOD_SteelBeams.SteelBeam, p As Double, mx As Double, my As Double) As MOD_SteelBeams.Beam_Check
+        HelixPileTests.NewProject()
+        Dim info As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(info, 1)
+        Dim b As New MOD_SteelBeams.Beam_Check With {.Lx = 10, .Ly = 10, .Lb = 10, .Ltotal = 10, .Kx = 1, .Ky = 1, .Cb = 1, .CmX = 1, .CmY = 1}
+        Dim l As New MOD_Loads.BeamLoad With {.P = p, .Mx = mx, .Myy = my}
+        Dim text As String = ""
+        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(s, l, b, text, MOD_SteelCodes.SteelCodes(code), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub CsaPipeUnderBiaxialMomentsIsAlsoCheckedForTheMomentsAlone()
+        ' CSA S16-19 13.8, class 1-2 pipe (a helical pile's shaft), 10.75 x 0.5 in, Fy 50 ksi:
+        ' Mr = 0.9 Z Fy = 0.9 * 64.15 * 50 / 12 = 240.56 k-ft. Cf 20 k, Mx = My = 100 k-ft: the
+        ' ratio is the larger of Mx/Mr + My/Mr = 0.831 and Cf/Cr + 0.85 (Mx^2 + My^2)^0.5 / Mr = 0.53,
+        ' and the usable Mx is what the moments-only check leaves: (1 - 100/240.56) 240.56 = 140.56.
+        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = 1, .DES = "PIPE 10 XS", .D = 10.75, .tP = 0.5, .A = 16.1, .Ixx = 212, .Iyy = 212,
+            .Sxx = 39.4, .Syy = 39.4, .Zxx = 64.15, .Zyy = 64.15, .rX = 3.63, .rY = 3.63, .J = 424, .Fy = 50, .E = 29000}
+        Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_CSA_16_2019, pipe, 20, 100, 100)
+        Assert.Equal(0.831, b.StressCheck, 3)
+        Assert.Equal(140.56, b.MaX, 2)
+    End Sub
 End Class
