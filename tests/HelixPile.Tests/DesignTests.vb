@@ -346,4 +346,18 @@ Public Class DesignTests
         Assert.Equal(0.831, b.StressCheck, 3)
         Assert.Equal(140.56, b.MaX, 2)
     End Sub
+
+    <Fact>
+    Public Sub SlenderWebOfABuiltUpColumnIsReducedWithTheWebLimit()
+        ' AISC 360-22 E7, welded W36x135 column, Fy 50 ksi, P 500 k: web h/tw = 32.5/0.6 = 54.2 is
+        ' slender (web lambda r = 1.49 (E/Fy)^0.5 = 35.9), the flange 7.6 is not (13.5). Fcr = 41.52 ksi
+        ' (E3-2, KL/r 50.4); E7-3 with the web's limit keeps 28.07 of its 34.02 in, Ae = 28.07 * 0.6 +
+        ' 2 * 12 * 0.79 = 35.80 in2, phi Pn = 0.9 * 41.52 * 35.80 = 1337.8 k (the flange's limit
+        ' would keep 12.6 in of web and give 991 k).
+        Dim w As New MOD_SteelBeams.SteelBeam With {.Type = 0, .IsCustom = True, .IsWelded = True, .DES = "W36X135", .D = 35.6, .bf = 12, .tf = 0.79,
+            .tw = 0.6, .T = 32.5, .k = 1.54, .A = 39.9, .Ixx = 7800, .Iyy = 225, .Sxx = 439, .Syy = 37.7, .Zxx = 509, .Zyy = 59.7,
+            .rX = 14, .rY = 2.38, .J = 7, .Cw = 68100, .Fy = 50, .E = 29000}
+        Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_22, w, 500, 0, 0)
+        Assert.Equal(1337.79, b.Pa, 2)
+    End Sub
 End Class
