@@ -194,10 +194,10 @@ Partial Module MOD_SteelConnectionCalculator
             TplateBoltOnFace = Max(TplateBoltOnFace, 0.5)
             ' Applied after the 0.5 in floor, so members deeper than 14 in need at least 0.55 in.
             If MyD1 > 14 Then TplateBoltOnFace = 1.1 * TplateBoltOnFace
-            ' This overwrites the bolt outcome set above, so after the call OK reflects plate
-            ' bending only and the bolt result survives only in the notes.
+            ' A thick enough plate keeps the bolt outcome set above, so OK stays False when the
+            ' bolts failed.
             If TplateBoltOnFace <= MyT Then
-                C.BasePlate.OK = True
+                C.BasePlate.OK = C.BasePlate.OK AndAlso TplateBoltOnFace <= MyT
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Round(MyT, 3) & " in >= Required Thickness= " & Round(TplateBoltOnFace, 3) & "in.")
             Else
                 C.BasePlate.OK = False
