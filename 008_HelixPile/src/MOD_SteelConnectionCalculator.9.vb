@@ -434,7 +434,7 @@ Partial Module MOD_SteelConnectionCalculator
                         Agv = MyT * Xd(J, K)
                         Ant = Agt - (MyBoltD * K - MyBoltD / 2)
                         Anv = Agv - (MyBoltD * J - MyBoltD / 2)
-                        Rblock = 0.75 * 0.6 * MyPlateFy * (Agv + Agv) / (J * K)
+                        Rblock = 0.75 * 0.6 * MyPlateFy * (Agt + Agv) / (J * K)
                         ' 0.6375 is 0.75 x 0.85.
                         Rnet = 0.6375 * MyPlateFu * (Anv + Ant) / (J * K)
                         Rblock = Min(Rblock, Rnet)
