@@ -360,4 +360,19 @@ Public Class DesignTests
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_22, w, 500, 0, 0)
         Assert.Equal(1337.79, b.Pa, 2)
     End Sub
+
+    <Fact>
+    Public Sub ImportedSteelHPileGetsTheSectionPropertiesOfItsPlates()
+        ' A driven steel H pile from Dingo (D 30 cm, bf 20 cm, tf = tw 1 cm) is built by the
+        ' program's I-section property routine: weak axis from the flange width, Z = b h^2/4,
+        ' J from the plates.
+        HelixPileTests.NewProject()
+        Dim p As New MOD_ImportDingo.DingoPile With {.Id = "H", .Material = "Steel", .InstallationMethod = "Driven", .Shape = "H", .Dimension = 0.3, .BaseDimension = 0.2, .ShaftArea = 0.0068, .WallThickness = 0.01, .GroundLevel = 0}
+        Dim made = CType(New MOD_ImportDingo.DingoImporter().ImportPileNonHelicalSection(p, New MOD_PileClass.Pile, Project3D.Borings(1), 0), List(Of Object))
+        Dim bm = CType(made(0), SteelVarSec).steelbeam
+        Assert.Equal(20.0 * 30 ^ 2 / 4 - 19.0 * 28 ^ 2 / 4, bm.Zxx, 6)          ' 776 cm3
+        Assert.Equal(2 * 20.0 ^ 3 / 12 + 28.0 / 12, bm.Iyy, 6)                  ' 1335.7 cm4
+        Assert.Equal(2 * 20.0 ^ 2 / 4 + 28.0 / 4, bm.Zyy, 6)                    ' 207 cm3
+        Assert.Equal((2 * 20.0 + 28.0) / 3, bm.J, 6)                            ' 22.7 cm4
+    End Sub
 End Class
