@@ -27,7 +27,7 @@ Partial Module MOD_SteelConnectionCalculator
             For I = 0 To 6 'Try Start with 3/4 in Diameter Bolts
 
                 BoltD = 0.75 + I * 0.125
-                Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     BoltOK = "NOTE: Autodesign for Base Plate Bolts converged. Bolts " & TweldOK & "," & "Diameter= " & BoltD & " in. "
                     BoltOK = BoltOK + vbCrLf
@@ -41,7 +41,7 @@ Partial Module MOD_SteelConnectionCalculator
             ' stays 2.5.
             For I = 0 To 8 'Try Start with 1/2 in End Plate Thickness
                 PlateT = 0.5 + 0.25 * I
-                Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                 If C.BasePlate.OK = True Then
                     TOK = "NOTE: Autodesign for Baseplate Thickness Converged. Plate Thickness=" & PlateT & " in."
                     TOK = TOK + vbCrLf
@@ -72,7 +72,7 @@ Partial Module MOD_SteelConnectionCalculator
             If Not C.BasePlate.ShearOK Then
                 For I = 0 To 8
                     PlateT += 0.25
-                    Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+                    Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
                     If C.BasePlate.ShearOK Then
                         PlateShearStr = ""
                         I = 9
@@ -89,7 +89,7 @@ Partial Module MOD_SteelConnectionCalculator
             RES.TextWarnings.Add(DesignCheckOK)
 
             ' Rerun so RES reflects the chosen sizes rather than the last trial.
-            Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
+            Check4TensionBasePlateBoltsASD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, RES)
             RES.Nbear = MyTf1 + PlateT
         End Sub
 
@@ -504,7 +504,7 @@ Partial Module MOD_SteelConnectionCalculator
             For I = 0 To 6 'Try Start with 3/4 in Diameter Bolts
 
                 BoltD = 0.75 + I * 0.125
-                Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
+                Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
                 If C.BasePlate.OK = True Then
                     BoltOK = "NOTE: Autodesign for Base Plate Bolts converged. Bolts " & TweldOK & "," & "Diameter= " & BoltD & " in. "
                     BoltOK = BoltOK + vbCrLf
@@ -517,7 +517,7 @@ Partial Module MOD_SteelConnectionCalculator
             ' Eleven trials, up to 3.0 in.
             For I = 0 To 10 'Try Start with 1/2 in End Plate Thickness
                 PlateT = 0.5 + 0.25 * I
-                Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
+                Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
                 If C.BasePlate.OK = True Then
                     TOK = "NOTE: Autodesign for Baseplate Thickness Converged. Plate Thickness=" & PlateT & " in."
                     TOK = TOK + vbCrLf
@@ -542,7 +542,7 @@ Partial Module MOD_SteelConnectionCalculator
             If Not C.BasePlate.ShearOK Then
                 For I = 0 To 8
                     PlateT += 0.25
-                    Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
+                    Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
                     If C.BasePlate.ShearOK Then
                         PlateShearStr = ""
                         I = 9
@@ -556,7 +556,7 @@ Partial Module MOD_SteelConnectionCalculator
             C.BasePlate.T = PlateT
             C.BasePlate.BoltD = BoltD
 
-            Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBf1, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
+            Check8TensionBasePlateBoltsLRFD(C, BoltD, MyBoltType, MyWBoff, MyBBoff, MyW, MyB, PlateT, MyPlateFy, MyBlimit, MyD1, MyTf1, MyBf1, MyTw1, MyTweld, MyMxx, MyMyy, MyVxx, MyVyy, MyP, MyStrutFy, RES)
             RES.Nbear = MyTf1 + PlateT
         End Sub
 
