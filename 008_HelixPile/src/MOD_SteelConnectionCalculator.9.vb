@@ -194,10 +194,7 @@ Partial Module MOD_SteelConnectionCalculator
             TplateBoltOnFace = Max(TplateBoltOnFace, 0.5)
             ' Applied after the 0.5 in floor, so members deeper than 14 in need at least 0.55 in.
             If MyD1 > 14 Then TplateBoltOnFace = 1.1 * TplateBoltOnFace
-            ' A thick enough plate keeps the bolt outcome set above, so OK stays False when the
-            ' bolts failed.
             If TplateBoltOnFace <= MyT Then
-                C.BasePlate.OK = C.BasePlate.OK AndAlso TplateBoltOnFace <= MyT
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Round(MyT, 3) & " in >= Required Thickness= " & Round(TplateBoltOnFace, 3) & "in.")
             Else
                 C.BasePlate.OK = False
@@ -246,14 +243,11 @@ Partial Module MOD_SteelConnectionCalculator
             RES.BasePlateRes.BoltBearing = Va
             RES.BasePlateRes.BoltBearingMax = BearingOnP
 
-            ' ShearOK is overwritten here as well, so after the call it reflects bolt bearing only
-            ' and not the plate shear result above.
             If BearingOnP < Va Then
                 RES.TextWarnings.Add("WARNING: End Plate Not Good. Extreme Bearing Force from Bolts= " & Round(Va, 2) & " k/ Bolt < Allowable Bear = " & Round(BearingOnP, 2) & " k/ Bolt.")
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Round(Va, 2) & " k/ Bolt >= Allowable Bear = " & Round(BearingOnP, 2) & " k/ Bolt.")
-                C.BasePlate.ShearOK = True
             End If
 
 
