@@ -401,8 +401,8 @@ Partial Module MOD_SteelConnectionCalculator
                         Else
                             Rblock = 0.75 * (0.6 * MyPlateFu * Anv + MyPlateFy * Agt) / (J * K)
                         End If
+                        If Rblock < Rmin Then Rmin = Rblock
                     Next K
-                    If Rblock < Rmin Then Rmin = Rblock
                 Next J
             End If
             If Rx = 0 And Ry > 0 Then
@@ -417,8 +417,8 @@ Partial Module MOD_SteelConnectionCalculator
                         Else
                             Rblock = 0.75 * (0.6 * MyPlateFu * Anv + MyPlateFy * Agt) / (J * K)
                         End If
+                        If Rblock < Rmin Then Rmin = Rblock
                     Next K
-                    If Rblock < Rmin Then Rmin = Rblock
                 Next J
             End If
             If Rx > 0 And Ry > 0 Then
@@ -432,8 +432,8 @@ Partial Module MOD_SteelConnectionCalculator
                         ' 0.6375 is 0.75 x 0.85.
                         Rnet = 0.6375 * MyPlateFu * (Anv + Ant) / (J * K)
                         Rblock = Min(Rblock, Rnet)
+                        If Rblock < Rmin Then Rmin = Rblock
                     Next K
-                    If Rblock < Rmin Then Rmin = Rblock
                 Next J
             End If
             If Rx > 0 And Ry = 0 Then
