@@ -256,8 +256,8 @@ Partial Module MOD_SteelConnectionCalculator
                         Else
                             ShearCap1 = 0.75 * (0.6 * MyPlateFu * s2 + MyPlateFy * HA) / (j * k)
                         End If
+                        If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                     Next k
-                    If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                 Next j
             End If
             If Rx = 0.0# And Ry > 0.0# Then
@@ -273,8 +273,8 @@ Partial Module MOD_SteelConnectionCalculator
                         Else
                             ShearCap1 = 0.75 * (0.6 * MyPlateFu * s2 + MyPlateFy * HA) / (j * k)
                         End If
+                        If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                     Next k
-                    If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                 Next j
             End If
             If Rx > 0.0# And Ry > 0.0# Then
@@ -293,8 +293,8 @@ Partial Module MOD_SteelConnectionCalculator
                         ShearCap2 = 0.85 * 0.75 * MyPlateFu * (s2 + s1) / (j * k)
                         'O.   Find which strength governs
                         ShearCap1 = Math.Min(ShearCap1, ShearCap2)
+                        If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                     Next k
-                    If ShearCap1 < RshearEndPlate8TBoltLRFD Then RshearEndPlate8TBoltLRFD = ShearCap1
                 Next j
             End If
             ' Caps the path result by gross bearing or plate shear strength per row. With both Rx
