@@ -154,14 +154,11 @@ Partial Module MOD_SteelConnectionCalculator
             DesignShear = (MyVxx ^ 2 + MyVyy ^ 2) ^ 0.5 / 16.0#
             RES.BasePlateRes.BoltBearing = DesignShear
             RES.BasePlateRes.BoltBearingMax = EndPlateBearing
-            ' ShearOK set by the end plate shear check is overwritten here, so the final flag
-            ' reflects bolt bearing only.
             If EndPlateBearing < DesignShear Then
                 RES.TextWarnings.Add("WARNING: End Plate Not Good. Extreme Bearing Force from Bolts= " & Math.Round(DesignShear, 2).ToString & " k/ Bolt < Allowable Bear = " & Math.Round(EndPlateBearing, 2).ToString & " k/ Bolt.")
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Math.Round(DesignShear, 2).ToString & " k/ Bolt >= Allowable Bear = " & Math.Round(EndPlateBearing, 2).ToString & " k/ Bolt.")
-                C.BasePlate.ShearOK = True
             End If
         End Sub
 
