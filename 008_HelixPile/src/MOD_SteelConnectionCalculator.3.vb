@@ -192,7 +192,7 @@ Partial Module MOD_SteelConnectionCalculator
             End If
 
 
-            LRFDEndPlateDesign(C, RES, MyL, True)
+            LRFDEndPlateDesign(C, RES, MyL, IsASD)
             If C.UseDoubleWebAngles Then Call DesignDoubleWebAngles(C)
             If Not C.UseDoubleWebAngles Then Call WeldCheck(C, RES, MyL)
             ' Results are added in equation-number order. The equation number stored in each
