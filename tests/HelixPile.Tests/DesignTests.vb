@@ -375,4 +375,19 @@ Public Class DesignTests
         Assert.Equal(2 * 20.0 ^ 2 / 4 + 28.0 / 4, bm.Zyy, 6)                    ' 207 cm3
         Assert.Equal((2 * 20.0 + 28.0) / 3, bm.J, 6)                            ' 22.7 cm4
     End Sub
+
+    <Fact>
+    Public Sub EndPlateWithOverstressedBoltsIsNotAdequateOnAThickPlate()
+        ' Four bolt lines of 3/4 in A325N bolts under 100 k-ft: about 59 ksi of bolt tension against
+        ' some 44 ksi allowed, on a 2 in end plate that needs about 1.3 in.
+        Dim calc As New MOD_SteelConnectionCalculator.SteelConnectionCalculator
+        Dim C As New MOD_SteelConnectionData.SteelConnection With {.tWelds = 0.375}
+        C.Strut.Fy = 50
+        C.BasePlate.Fu = 58
+        Dim RES As New MOD_SteelConnectionData.SteelConnectionResults
+        calc.Check4TensionBasePlateBoltsASD(C, 0.75, 3, 2, 4, 20, 10, 2, 36, 8, 12, 0.5, 8, 0.3, 0.25, 100, 0, 0, 0, 0, RES)
+        Assert.Contains(RES.TextWarnings, Function(t) t.StartsWith("WARNING: Base Plate Bolts NOT Adequate"))
+        Assert.Contains(RES.TextWarnings, Function(t) t.StartsWith("NOTE: End Plate Adequate"))
+        Assert.False(C.BasePlate.OK)
+    End Sub
 End Class
