@@ -390,4 +390,27 @@ Public Class DesignTests
         Assert.Contains(RES.TextWarnings, Function(t) t.StartsWith("NOTE: End Plate Adequate"))
         Assert.False(C.BasePlate.OK)
     End Sub
+
+    <Fact>
+    Public Sub StrutWeldsSwitchedOffDoNotCountInTheWeldGroup()
+        ' A W12 strut on a wide beam flange: switching off the four inner flange welds gives the
+        ' same weld group as leaving them out.
+        Dim calc As New MOD_SteelConnectionCalculator.SteelConnectionCalculator
+        Dim Group = Function(sides As Integer(), off As Integer())
+                        Dim C As New MOD_SteelConnectionData.SteelConnection With {.StrutAlignment = 1}
+                        C.Beam.bf = 12
+                        C.Strut.D = 12 : C.Strut.bf = 10 : C.Strut.tf = 0.5 : C.Strut.tw = 0.3 : C.Strut.T = 10
+                        For Each i In sides
+                            C.Welds.Add(New MOD_SteelConnectionData.Weld With {.SideIndex = i, .Use = Not off.Contains(i)})
+                        Next
+                        Dim RES As New MOD_SteelConnectionData.SteelConnectionResults
+                        calc.DetermineWeldProperties(C, 0.25, RES)
+                        Return RES
+                    End Function
+        Dim switchedOff = Group({1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12}, {3, 5, 9, 11})
+        Dim leftOut = Group({1, 2, 4, 6, 7, 8, 10, 12}, {})
+        Assert.Equal(leftOut.WeldsLength, switchedOff.WeldsLength, 9)
+        Assert.Equal(leftOut.Ixwelds, switchedOff.Ixwelds, 6)
+        Assert.Equal(leftOut.Iywelds, switchedOff.Iywelds, 6)
+    End Sub
 End Class
