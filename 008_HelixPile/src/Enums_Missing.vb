@@ -1638,8 +1638,8 @@ Public Enum steeljoistChordType
 End Enum
 Public Enum SteelMemberSection
     Compact = 0
-    Slender = 1
-    NonCompact = 2
+    NonCompact = 1
+    Slender = 2
 End Enum
 Public Enum steelProfileType
     plateI = 0
