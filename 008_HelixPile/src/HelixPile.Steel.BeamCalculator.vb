@@ -279,6 +279,7 @@ Partial Module MOD_SteelBeamCalculator
                     FlangeIsCompact = 1
                     Result = GREEK_Lamda & " greater than " & GREEK_Lamda & "r pipe in compression classified as slender."
                 End If
+                MyXML.Add_SimpleText(Result)
                 LamdaR_Flange = LamdaR
                 LamdaR_Web = LamdaR
                 FlangeIsCompactB = FlangeIsCompact
