@@ -413,4 +413,27 @@ Public Class DesignTests
         Assert.Equal(leftOut.Ixwelds, switchedOff.Ixwelds, 6)
         Assert.Equal(leftOut.Iywelds, switchedOff.Iywelds, 6)
     End Sub
+
+    <Fact>
+    Public Sub SlenderPipeColumnIsReducedByTheRoundHssFactor()
+        ' The pile's structural check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a pipe as
+        ' PassToSteelBeam builds it, in kips and inches: D/t = 100 > 0.11 E/Fy = 63.8 is slender, so
+        ' Fcr = Q 0.658^(Q Fy/Fe) Fy with Q = 0.038 E/(Fy D/t) + 2/3 = 0.887, and Fa = 0.9 Fcr.
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 1, .D = 20, .tP = 0.2, .E = 29000, .Fy = 50}
+        S.A = MOD_Struts.PipeA(20, 0.2, 10) : S.Ixx = MOD_Struts.PipeI(20, 0.2, 10) : S.Iyy = S.Ixx
+        S.Sxx = S.Ixx / 10 : S.Syy = S.Sxx : S.Zxx = MOD_Struts.PipeZ(20, 0.2, 10) : S.Zyy = S.Zxx
+        S.rX = Math.Sqrt(S.Ixx / S.A) : S.rY = S.rX : S.rT = S.rX : S.J = 2 * S.Ixx
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lb = 10, .Lx = 10, .Ly = 10, .Cb = 1, .CmX = 1}
+        Dim L As New MOD_Loads.BeamLoad With {.P = 100}
+        Dim info As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(info, 1)
+        Dim text As String = ""
+        Dim calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
+        calc.Analyze_SteelBeamComb(S, L, B, text, MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AISC_360_10), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
+        Dim Q As Double = 0.038 * 29000 / (50 * 100) + 2 / 3
+        Dim Fe As Double = Math.PI ^ 2 * 29000 / (120 / S.rX) ^ 2
+        Assert.Equal(0.9 * Q * 0.658 ^ (Q * 50 / Fe) * 50, B.Fa, 6)
+        Assert.Equal(B.Fa * S.A, B.Pa, 6)
+    End Sub
 End Class
