@@ -436,4 +436,24 @@ Public Class DesignTests
         Assert.Equal(0.9 * Q * 0.658 ^ (Q * 50 / Fe) * 50, B.Fa, 6)
         Assert.Equal(B.Fa * S.A, B.Pa, 6)
     End Sub
+
+    <Fact>
+    Public Sub RectangularTubeShearCapacityUsesEachDirectionsWalls()
+        ' A strut's check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a 12 x 4 x 1/4 in tube, in kips
+        ' and inches: V = 2 t h 0.6 Fy with h = D - 2t = 11.5 along the depth and bf - 2t = 3.5 across.
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 2, .D = 12, .bf = 4, .tP = 0.25, .tf = 0.25, .tw = 0.25, .E = 29000, .Fy = 50}
+        S.A = 7.75 : S.Ixx = 132.4 : S.Sxx = 22.07 : S.Zxx = 28.28 : S.rX = 4.13 : S.J = 62.6
+        S.Iyy = 22.9 : S.Syy = 11.46 : S.Zyy = 12.78 : S.rY = 1.72 : S.rT = 1.72
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lb = 10, .Lx = 10, .Ly = 10, .Cb = 1, .CmX = 1}
+        Dim L As New MOD_Loads.BeamLoad With {.P = 10, .Vx = 20, .Vy = 20}
+        Dim info As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(info, 1)
+        Dim text As String = ""
+        Dim calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
+        calc.Analyze_SteelBeamComb(S, L, B, text, MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AISC_360_10), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
+        Assert.Equal(2 * 0.25 * 11.5 * 0.6 * 50, B.VcapXX, 6)
+        Assert.Equal(2 * 0.25 * 3.5 * 0.6 * 50, B.VcapYY, 6)
+        Assert.Equal(20 / B.VcapYY, B.StressCheckV, 6)
+    End Sub
 End Class
