@@ -176,7 +176,7 @@ Partial Module MOD_SteelBeamCalculator
 
                     ' No reduction is made only when Ned is within both limits. Exceeding either
                     ' one triggers Eq. 6.36.
-                    If Ned <= Nlimit1 And Ned <= Nlimit2 Then
+                    If Math.Abs(Ned) <= Nlimit1 And Math.Abs(Ned) <= Nlimit2 Then
                         'Nothing to do with Nrd
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit1 and Nlimit2, no reduction required in strong axis:")
                         MnyRD = MplyRD
@@ -201,7 +201,7 @@ Partial Module MOD_SteelBeamCalculator
                     ' Nlimit3 is the full T tw fy web term, twice the web term of Nlimit2. Below
                     ' it the weak axis keeps its full plastic moment.
                     MyCalc.Add_ThreeParameterMultiply("Weak axis Axial N", "LIM3", "T", "", "t", "w", "F", "y", Math.Round(S.T, MyI.RoundDX), Math.Round(S.tw, MyI.RoundDX), Math.Round(MyFy, MyI.RoundF), Math.Round(Nlimit3, MyI.RoundF), MyI.UnitF)
-                    If Ned <= Nlimit3 Then
+                    If Math.Abs(Ned) <= Nlimit3 Then
                         'no reduction required in weak axis
                         MnzRD = MplzRD
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit3 no reduction required in weak axis:")
@@ -241,7 +241,7 @@ Partial Module MOD_SteelBeamCalculator
                         MyCalc.Add_SimpleEqual(GREEK_ALPHA, "w", "0.5", "")
                     End If
 
-                    If Ned <= Nlimit1 And Ned <= Nlimit2 Then
+                    If Math.Abs(Ned) <= Nlimit1 And Math.Abs(Ned) <= Nlimit2 Then
                         'Nothing to do with Nrd
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit1 and Nlimit2, no reduction required in strong axis:")
                         MnyRD = MplyRD
@@ -261,7 +261,7 @@ Partial Module MOD_SteelBeamCalculator
                     'Check weak axis 6.37 or 6.38
                     Dim Nlimit3 As Double = S.T * S.tw * MyFy * MyI.ConvFY
                     MyCalc.Add_ThreeParameterMultiply("Weak axis Axial N", "LIM3", "T", "", "t", "w", "F", "y", Math.Round(S.T, MyI.RoundDX), Math.Round(S.tw, MyI.RoundDX), Math.Round(MyFy, MyI.RoundF), Math.Round(Nlimit3, MyI.RoundF), MyI.UnitF)
-                    If Ned <= Nlimit3 Then
+                    If Math.Abs(Ned) <= Nlimit3 Then
                         'no reduction required in weak axis
                         MnzRD = MplzRD
                         MyCalc.Add_SimpleText("Design axial force Ned smaller than Nlimit3 no reduction required in weak axis:")
