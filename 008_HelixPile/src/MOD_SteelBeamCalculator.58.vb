@@ -126,7 +126,7 @@ Partial Module MOD_SteelBeamCalculator
                         Dim Fex As Double = (((Math.PI ^ 2) * MyS.E) / (RLcx ^ 2))
                         Dim Fey As Double = (((Math.PI ^ 2) * MyS.E) / (RLcy ^ 2))
                         ' MyS.A and MyS.rT must both be nonzero, or Fez divides by zero.
-                        Dim Fez As Double = ((((Math.PI ^ 2) * MyS.E * MyS.Cw) / (RLcz ^ 2)) + (G * MyS.J)) * (1) / (MyS.A * (MyS.rT ^ 2))
+                        Dim Fez As Double = ((((Math.PI ^ 2) * MyS.E * MyS.Cw) / (KxLx ^ 2)) + (G * MyS.J)) * (1) / (MyS.A * (MyS.rT ^ 2))
 
                         Dim Hflex As Double
                         Hflex = 1
