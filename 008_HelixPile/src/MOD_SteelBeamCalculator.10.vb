@@ -609,7 +609,7 @@ Partial Module MOD_SteelBeamCalculator
                         Dim beff As Double = 1.92 * MyS.tf * Math.Sqrt(MyS.E / MyS.Fy) * (1 - 0.38 / lambdaW * Math.Sqrt(MyS.E / MyS.Fy))
                         ' The effective width never exceeds the flat flange width hc.
                         beff = Math.Min(beff, hc)
-                        Dim I_ As Double = 2 * (beff * (MyS.tf ^ 3) / 12 + beff * MyS.tf * (0.5 * MyS.D - 0.5 * MyS.tf) ^ 2)
+                        Dim I_ As Double = 2 * ((hc - beff) * (MyS.tf ^ 3) / 12 + (hc - beff) * MyS.tf * (0.5 * MyS.D - 0.5 * MyS.tf) ^ 2)
                         Se = (MyS.Ixx - I_) / (0.5 * MyS.D)
                         Mn2 = MyS.Fy * Se
                         ' A slender flange result is limited to the yield moment.
