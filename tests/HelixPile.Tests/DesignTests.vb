@@ -456,4 +456,30 @@ Public Class DesignTests
         Assert.Equal(2 * 0.25 * 3.5 * 0.6 * 50, B.VcapYY, 6)
         Assert.Equal(20 / B.VcapYY, B.StressCheckV, 6)
     End Sub
+
+    <Fact>
+    Public Sub AsdCombinedCheckOfThePileSectionFollowsH13AndH12()
+        ' ASD 1989 on the pile's own section, as its structural check builds it, with 1 k-ft about x. Below
+        ' fa/Fa = 0.15, H1-3 is fa/Fa + fbx/Fbx (no amplification) and leaves (1 - fa/Fa) Fbx Sxx; a short member
+        ' with Cmx 0.85 is governed by H1-2, which leaves (1 - fa/0.6Fy) Fbx Sxx (k-in / 12 = k-ft).
+        Dim frm = HelixPileTests.MainWindow()
+        Dim DS = Project3D.DesignSections(0), SP = DS.PileSupports(0).MyPile, RES = HelixPileTests.Calculate(frm)
+        Dim S As New MOD_SteelBeams.SteelBeam, B As New MOD_SteelBeams.Beam_Check, fa As Double, fbx As Double
+        Dim run = Sub(P As Double, Lb As Double, Cm As Double)
+                      Dim pile As New PileAnalysisCalculator, L As New MOD_Loads.BeamLoad With {.P = P, .Mx = 1}
+                      pile.PassToSteelBeam(S, Project3D.HelicalAnchors(SP.Index), 0, RES, SP)
+                      pile.PassBeamCheckOptions(B, 0, DS, RES)
+                      B.Lb = Lb : B.Lx = Lb : B.Ly = Lb : B.CmX = Cm
+                      Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, L, B, "", MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_ASD), DS.ProjectInfo.UnitSystem, 0, False, New MOD_XmlResults.MyXML_Result, DS.ProjectInfo)
+                      fa = P / S.A : fbx = 12 / S.Sxx
+                  End Sub
+        run(1.5, 8, 1) ' kips, ft
+        Assert.True(fa / B.Fa < 0.15)
+        Assert.Equal(Math.Round(fa / B.Fa + fbx / B.Fbx, 3), B.StressCheck)
+        Assert.Equal((1 - fa / B.Fa) * B.Fbx * S.Sxx / 12, B.MaX, 6)
+        run(13, 0.5, 0.85)
+        Assert.True(fa / B.Fa >= 0.15)
+        Assert.Equal(Math.Round(fa / (0.6 * S.Fy) + fbx / B.Fbx, 3), B.StressCheck)
+        Assert.Equal((1 - fa / (0.6 * S.Fy)) * B.Fbx * S.Sxx / 12, B.MaX, 6)
+    End Sub
 End Class
