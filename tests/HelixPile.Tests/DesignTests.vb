@@ -482,4 +482,19 @@ Public Class DesignTests
         Assert.Equal(Math.Round(fa / (0.6 * S.Fy) + fbx / B.Fbx, 3), B.StressCheck)
         Assert.Equal((1 - fa / (0.6 * S.Fy)) * B.Fbx * S.Sxx / 12, B.MaX, 6)
     End Sub
+
+    <Fact>
+    Public Sub Bs5950DesignStrengthsOfAUsProjectAreTheMetricOnesInKsi()
+        ' BS 5950 compressive strength pc (Table 24) and buckling strength (Table 16) are worked in MPa; a US
+        ' project's Fy in ksi must give the metric result over the MPa per ksi factor, below, inside and above
+        ' the tabulated grades (235 to 460 MPa).
+        HelixPileTests.NewProject()
+        Dim US, SI As MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(US, 1) : MODprojectInfo.ResetProjectInfo(SI, 2)
+        Dim k As Double = ModMain.UnitConvert(0).fc, calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
+        For Each ksi As Double In {30.0, 50.0, 70.0}
+            Assert.Equal(calc.BS5950_Return_pc(80.0, ksi * k, 2, SI) / k, calc.BS5950_Return_pc(80.0, ksi, 2, US), 6)
+            Assert.Equal(calc.BS5950_Return_Buckling_Fy(120.0, ksi * k, SI) / k, calc.BS5950_Return_Buckling_Fy(120.0, ksi, US), 6)
+        Next
+    End Sub
 End Class
