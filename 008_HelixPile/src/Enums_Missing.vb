@@ -483,12 +483,13 @@ Public Enum enum_Max_Envelope
     Param = 1
     Global_Env = 2
 End Enum
+' AS 4100 compares these with SteelBeam.Type, so they carry its codes (SteelBeam_Type_*).
 Public Enum ENUM_SteelSectionType
-    TS_UniV_Shape = 0
-    W_Shape = 1
-    L_Shape = 2
-    T_Shape = 3
-    Pipe = 4
+    TS_UniV_Shape = 2 ' SteelBeam_Type_HS (TS, tube steel)
+    W_Shape = 0 ' SteelBeam_Type_Beam
+    L_Shape = 7 ' SteelBeam_Type_LBeam
+    T_Shape = 7 ' SteelBeam_Type_LBeam, the tee and angle code
+    Pipe = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum ENUM_UNIT_SYSTEM
     ENGLISH = 1
