@@ -1678,13 +1678,14 @@ Public Enum SteelSectionType
     ChannelSection = 10
     TubeRoundSection = 11
 End Enum
+' IS 800's combined check compares these with SteelBeam.Type; its cases name the codes (=0, =2, = 1 and 5, =3, =6).
 Public Enum SteelSectionTypes
-    DoubleT = 0
-    CompoundHSsection = 1
-    Circle = 2
-    RHS = 3
-    Channel = 4
-    Angle = 5
+    DoubleT = 0 ' SteelBeam_Type_Beam
+    CompoundHSsection = 2 ' SteelBeam_Type_HS
+    Circle = 1 ' SteelBeam_Type_Pipe
+    RHS = 5 ' SteelBeam_Type_SolidPipe
+    Channel = 3 ' SteelBeam_Type_Channel
+    Angle = 6 ' SteelBeam_Type_SolidRect
 End Enum
 Public Enum SteelType
     PIPE = 0
