@@ -1651,18 +1651,20 @@ Public Enum steelProfileType
     LarsenPILE = 5
     RectangularTube = 6
 End Enum
+' AISC 360-10 (SteelSection.Sections.X) and BS 5950's shear areas compare these with SteelBeam.Type, so they
+' carry its codes; Sections only qualifies the others.
 Public Enum SteelSection
     Sections = 0
-    RHS = 1
-    SHS = 2
-    WELDED_BOX = 3
-    HS = 4
-    CHS = 5
-    Channel = 6
-    Pipe = 7
-    HSS = 8
-    WT = 9
-    ISection = 10
+    RHS = 0 ' SteelBeam_Type_Beam: BS 5950 gives it the rolled I/H shear area, A - 2 bf tf + (tw + 2 r) tf
+    SHS = 10 ' SteelBeam_Type_DoubleH: BS 5950 takes four flanges and two webs off (4 bf tf, 2 T tw)
+    WELDED_BOX = 3 ' SteelBeam_Type_Channel: BS 5950 gives it the channel shear area, (tw + r) tf
+    HS = 2 ' SteelBeam_Type_HS
+    CHS = 1 ' SteelBeam_Type_Pipe
+    Channel = 3 ' SteelBeam_Type_Channel
+    Pipe = 1 ' SteelBeam_Type_Pipe
+    HSS = 2 ' SteelBeam_Type_HS
+    WT = 7 ' SteelBeam_Type_LBeam, the tee code
+    ISection = 0 ' SteelBeam_Type_Beam
 End Enum
 Public Enum SteelSectionType
     BS_CHS = 0
