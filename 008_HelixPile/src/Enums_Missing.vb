@@ -1666,19 +1666,21 @@ Public Enum SteelSection
     WT = 7 ' SteelBeam_Type_LBeam, the tee code
     ISection = 0 ' SteelBeam_Type_Beam
 End Enum
+' AISC 360-16, HK 2021, the general shear capacities and the FHWA import compare or set SteelBeam.Type
+' with these, so they carry its codes.
 Public Enum SteelSectionType
-    BS_CHS = 0
-    W_2U_S_C = 1
-    W_1U_T = 2
-    Pipe = 3
-    HSS = 4
-    HSection = 5
-    CSection = 6
-    LSection = 7
-    WorBeamSection = 8
-    TubeRectSection = 9
-    ChannelSection = 10
-    TubeRoundSection = 11
+    BS_CHS = 1 ' SteelBeam_Type_Pipe (circular hollow section)
+    W_2U_S_C = 0 ' SteelBeam_Type_Beam
+    W_1U_T = 3 ' SteelBeam_Type_Channel: the full bf/tf, as type 3 in AISC 360-10
+    Pipe = 1 ' SteelBeam_Type_Pipe
+    HSS = 2 ' SteelBeam_Type_HS
+    HSection = 0 ' SteelBeam_Type_Beam
+    CSection = 3 ' SteelBeam_Type_Channel
+    LSection = 7 ' SteelBeam_Type_LBeam
+    WorBeamSection = 0 ' SteelBeam_Type_Beam
+    TubeRectSection = 2 ' SteelBeam_Type_HS
+    ChannelSection = 3 ' SteelBeam_Type_Channel
+    TubeRoundSection = 1 ' SteelBeam_Type_Pipe
 End Enum
 ' IS 800's combined check compares these with SteelBeam.Type; its cases name the codes (=0, =2, = 1 and 5, =3, =6).
 Public Enum SteelSectionTypes
