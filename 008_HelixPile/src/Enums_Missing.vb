@@ -1691,9 +1691,10 @@ Public Enum SteelSectionTypes
     Channel = 3 ' SteelBeam_Type_Channel
     Angle = 6 ' SteelBeam_Type_SolidRect
 End Enum
+' IS 800's flange class and the FHWA pipe import compare or set SteelBeam.Type with these.
 Public Enum SteelType
-    PIPE = 0
-    Channel = 1
+    PIPE = 1 ' SteelBeam_Type_Pipe
+    Channel = 3 ' SteelBeam_Type_Channel
 End Enum
 Public Enum StoneDistributionType
     ConstantDiameter = 0
