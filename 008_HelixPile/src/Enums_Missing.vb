@@ -1326,23 +1326,25 @@ End Enum
 Public Enum SectionShapeTYPE
     ArbitraryPlanes = 0
 End Enum
+' The steel members are compared with SteelBeam.Type (the steel checks, the ductile iron pile); those whose
+' code the checks show carry it. The others are concrete, tunnel or lining kinds, or left as they were.
 Public Enum SectionType
-    Pipe = 0
+    Pipe = 1 ' SteelBeam_Type_Pipe (the ductile iron pile's pipe)
     Circular_Beam = 1
-    I_Section = 2
+    I_Section = 0 ' SteelBeam_Type_Beam
     Rectangular = 3
-    Square = 4
-    CircularHollow = 5
-    RightAngle = 6
+    Square = 2 ' SteelBeam_Type_HS: BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
+    CircularHollow = 2 ' SteelBeam_Type_HS: BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
+    RightAngle = 1 ' SteelBeam_Type_Pipe: BS 5950 gives it the CHS modulus (D/tP)
     Circular = 7
-    BSection = 8
+    BSection = 0 ' SteelBeam_Type_Beam: HK 2021 gives it the I-section modulus
     RectBox = 9
-    RectSolid = 10
-    RndSolid = 11
-    Rolled_I_H_Shape = 12
-    UNP_Channel_Section = 13
+    RectSolid = 2 ' SteelBeam_Type_HS: HK 2021 gives it the RHS modulus (Eq. 7.10 for RHS)
+    RndSolid = 1 ' SteelBeam_Type_Pipe: HK 2021 gives it the CHS modulus (Eq. 7.12, D/tP)
+    Rolled_I_H_Shape = 0 ' SteelBeam_Type_Beam
+    UNP_Channel_Section = 3 ' SteelBeam_Type_Channel
     Welded_consatnt_thinkness_Girder = 14
-    Welded_Box_Fabricated = 15
+    Welded_Box_Fabricated = 2 ' SteelBeam_Type_HS: IS 800 counts two webs for it
     HORSESHOE = 16
     OVAL = 17
     solidCustom = 18
