@@ -363,13 +363,14 @@ Partial Module MOD_SteelBeams
             Beam = 3
         End Enum
     End Structure
+    ' IS 800's reduced moments compare these with SteelBeam.Type, so they carry its codes.
     Public Enum CrossSectionType
-        Massiva_Plocha = 0
-        Deska = 1
-        IPE = 2
-        Rura = 3
-        Tenkostenny_Caisson = 4
-        U = 5
+        Massiva_Plocha = 6 ' SteelBeam_Type_SolidRect: IS 800 9.3.1.2(a), plates
+        Deska = 6 ' SteelBeam_Type_SolidRect (plate)
+        IPE = 0 ' SteelBeam_Type_Beam
+        Rura = 1 ' SteelBeam_Type_Pipe
+        Tenkostenny_Caisson = 2 ' SteelBeam_Type_HS: the box sections of 9.3.1.2(d)
+        U = 3 ' SteelBeam_Type_Channel
     End Enum
     Public Enum MySteelBeamType
         Solid = 0
