@@ -349,12 +349,13 @@ Partial Module MOD_SteelBeams
             PL = 3
             C = 4
         End Enum
+        ' BS 5950's combined checks compare these with SteelBeam.Type, so they carry its codes.
         Public Enum SectionType
-            Channel = 0
-            IorHorI_Section = 1
-            PlateSection = 2
-            RectHS = 3
-            Circ_Hollow_Sect = 4
+            Channel = 3 ' SteelBeam_Type_Channel
+            IorHorI_Section = 0 ' SteelBeam_Type_Beam
+            PlateSection = 6 ' SteelBeam_Type_SolidRect (a plate); the combined check gives it RectHS's 5/3
+            RectHS = 2 ' SteelBeam_Type_HS
+            Circ_Hollow_Sect = 1 ' SteelBeam_Type_Pipe
         End Enum
         Public Enum Types
             INPS = 0
