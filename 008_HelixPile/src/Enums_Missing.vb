@@ -1626,10 +1626,11 @@ Public Enum SteelBeamType
     twoWShape = 25
     PipeShape = 26
 End Enum
+' An old file's flags become SteelBeam.Type through these; SteelBeamToString writes them from types 0, 3 and 1.
 Public Enum SteelBeamTypeEnum
-    WBeam = 0
-    WForm = 1
-    Pipe = 2
+    WBeam = 0 ' SteelBeam_Type_Beam
+    WForm = 3 ' SteelBeam_Type_Channel
+    Pipe = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum steelbeamTypes
     steelplate = 0
