@@ -44,12 +44,13 @@ End Enum
 Public Enum BeamClassification
     HorizontalBeam = 0
 End Enum
+' AASHTO (all), the PILOT import and the wale checks compare or set SteelBeam.Type with these.
 Public Enum BeamType
-    Pipe = 0
-    W = 1
-    Channel = 2
-    HP = 3
-    Hollow = 4
+    Pipe = 1 ' SteelBeam_Type_Pipe
+    W = 0 ' SteelBeam_Type_Beam
+    Channel = 3 ' SteelBeam_Type_Channel
+    HP = 0 ' SteelBeam_Type_Beam (rolled H pile, with W and channels in AASHTO)
+    Hollow = 2 ' SteelBeam_Type_HS
     Tapered = 5
     ChannelSection = 6
     WT_Section = 7
