@@ -34,12 +34,13 @@ End Enum
 Public Enum Basis
     local_y = 0
 End Enum
+' EC3's weak-axis neutral axis and the 3D wall model compare SteelBeam.Type with these.
 Public Enum BEAM_TYPE
-    STEEL_IPE = 0
-    W_SHAPE = 1
-    TS_SHAPE = 2
-    channel = 3
-    [custom] = 4
+    STEEL_IPE = 0 ' SteelBeam_Type_Beam
+    W_SHAPE = 0 ' SteelBeam_Type_Beam
+    TS_SHAPE = 2 ' SteelBeam_Type_HS (tube)
+    channel = 3 ' SteelBeam_Type_Channel
+    [custom] = 8 ' SteelBeam_Type_Custom
 End Enum
 Public Enum BeamClassification
     HorizontalBeam = 0
