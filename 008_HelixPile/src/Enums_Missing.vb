@@ -361,12 +361,13 @@ Public Enum DsPosition
     AfterCL = 3
     LeftSide = 4
 End Enum
+' HK 2021 compares these with SteelBeam.Type, so they carry its codes.
 Public Enum E_BeamType
-    HE_HL = 0
-    IPE_L = 1
-    HS = 2
-    UNP_UNP = 3
-    Pipe = 4
+    HE_HL = 0 ' SteelBeam_Type_Beam
+    IPE_L = 0 ' SteelBeam_Type_Beam (IPE, with HE as the main standard beams)
+    HS = 2 ' SteelBeam_Type_HS
+    UNP_UNP = 3 ' SteelBeam_Type_Channel
+    Pipe = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum E_UnitSystem
     US = 1
