@@ -373,10 +373,11 @@ Partial Module MOD_SteelBeams
         Tenkostenny_Caisson = 2 ' SteelBeam_Type_HS: the box sections of 9.3.1.2(d)
         U = 3 ' SteelBeam_Type_Channel
     End Enum
+    ' IS 800's weak-axis moment compares these with SteelBeam.Type.
     Public Enum MySteelBeamType
         Solid = 0
-        UniformThickness = 1
-        I_symmetric = 2
+        UniformThickness = 2 ' SteelBeam_Type_HS: IS 800 counts two webs for it (box)
+        I_symmetric = 0 ' SteelBeam_Type_Beam
         Rectangular = 3
     End Enum
     Public Enum SecType
