@@ -1400,13 +1400,14 @@ End Enum
 Public Enum ShapeEnum
     Rectangular = 0
 End Enum
+' EC3's reduced plastic moments compare these with SteelBeam.Type, so they carry its codes.
 Public Enum ShapeType
-    Channel_ = 0
-    I = 1
-    W = 2
-    WLD = 3
-    SHS = 4
-    CHS = 5
+    Channel_ = 3 ' SteelBeam_Type_Channel
+    I = 0 ' SteelBeam_Type_Beam
+    W = 0 ' SteelBeam_Type_Beam
+    WLD = 2 ' SteelBeam_Type_HS: Eq. 6.39/6.40 with the wall thickness tP, as BS 5950's RectHS
+    SHS = 2 ' SteelBeam_Type_HS
+    CHS = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum ShapeTypeEnum
     CircularPile = 0
