@@ -1599,7 +1599,7 @@ Public Enum STEEL_SHAPE
     R = 1
 End Enum
 Public Enum SteelBeamSectionType
-    Rectangular_Rod = 0
+    Rectangular_Rod = 5 ' SteelBeam_Type_SolidPipe: AASHTO 9th's bar moment (types 5 and 6) names this branch solid round
 End Enum
 Public Enum SteelBeamType
     DoubleC = 0
