@@ -1601,34 +1601,36 @@ End Enum
 Public Enum SteelBeamSectionType
     Rectangular_Rod = 5 ' SteelBeam_Type_SolidPipe: AASHTO 9th's bar moment (types 5 and 6) names this branch solid round
 End Enum
+' The EC3 and LRFD 13th checks, the soldier pile shear, the strut welds and the section drawing compare
+' SteelBeam.Type with these; members whose code those checks show carry it.
 Public Enum SteelBeamType
     DoubleC = 0
     DoubleAngle = 1
-    SingleAngle = 2
+    SingleAngle = 7 ' SteelBeam_Type_LBeam
     C_Top = 3
-    W_Standard = 4
-    W_Plate = 5
-    Pipe = 6
-    HollowStructural = 7
-    I_Section = 8
-    H_Section = 9
-    HS_Section = 10
-    Pipe_Section = 11
-    SheetPile = 12
-    U_Section_RvalueUsed = 13
+    W_Standard = 0 ' SteelBeam_Type_Beam
+    W_Plate = 3 ' SteelBeam_Type_Channel: the full bf/tf, as type 3 in AISC 360-10
+    Pipe = 1 ' SteelBeam_Type_Pipe
+    HollowStructural = 2 ' SteelBeam_Type_HS
+    I_Section = 0 ' SteelBeam_Type_Beam
+    H_Section = 10 ' SteelBeam_Type_DoubleH: EC3 takes two webs off its shear area (A - 2 T tw)
+    HS_Section = 2 ' SteelBeam_Type_HS
+    Pipe_Section = 1 ' SteelBeam_Type_Pipe
+    SheetPile = 9 ' SteelBeam_Type_SheetPile
+    U_Section_RvalueUsed = 3 ' SteelBeam_Type_Channel
     IWELDED_SQUARE = 14
     IWELDED_IRREGULAR = 15
-    IROLLED = 16
-    UBeams = 17
+    IROLLED = 0 ' SteelBeam_Type_Beam
+    UBeams = 3 ' SteelBeam_Type_Channel
     AnyRolled = 18
     WT_Section = 19
     RolledBeams = 20
     T_Section = 21
     W_Section = 22
-    WShape = 23
-    HPShape = 24
-    twoWShape = 25
-    PipeShape = 26
+    WShape = 0 ' SteelBeam_Type_Beam
+    HPShape = 0 ' SteelBeam_Type_Beam
+    twoWShape = 10 ' SteelBeam_Type_DoubleH
+    PipeShape = 1 ' SteelBeam_Type_Pipe
 End Enum
 ' An old file's flags become SteelBeam.Type through these; SteelBeamToString writes them from types 0, 3 and 1.
 Public Enum SteelBeamTypeEnum
