@@ -631,11 +631,13 @@ Public Enum eSteelBoreTypes
     UserDefinedCircular = 1
     openEndPipe = 2
 End Enum
+' HK 2021's shear areas and high-shear moments compare these with SteelBeam.Type; the shear area each case
+' works out shows its code (as BS 5950's, SteelSection).
 Public Enum eSteelSectionType
-    I_Symm = 0
-    Pipe = 1
-    IB = 2
-    I_asymm = 3
+    I_Symm = 2 ' SteelBeam_Type_HS: HK 2021 gives it the HS shear area, A D/(D + b), and two webs
+    Pipe = 1 ' SteelBeam_Type_Pipe
+    IB = 0 ' SteelBeam_Type_Beam: the rolled I/H shear area
+    I_asymm = 3 ' SteelBeam_Type_Channel: the channel shear area, (tw + r) tf
     Box = 4
     Tubo = 5
 End Enum
