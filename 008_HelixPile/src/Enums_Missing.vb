@@ -537,17 +537,18 @@ End Enum
 Public Enum EnumRebarPosition
     A_ALL_Sides = 0
 End Enum
+' LRFD 13th's strong-axis moment compares the steel members with SteelBeam.Type; the others are concrete kinds.
 Public Enum enumSectionType
     ST_CIRCULAR = 0
     RCircle = 1
     RPipeOutside = 2
     RHS = 3
     Rectangular = 4
-    RectanglarTube = 5
-    IShape = 6
-    CShape = 7
-    CirclularTube = 8
-    TrangularHSS = 9
+    RectanglarTube = 10 ' SteelBeam_Type_DoubleH: the fourth of LRFD 13th's I-shaped group, as MuY_LRFD_13's (0, 3, custom, 10)
+    IShape = 0 ' SteelBeam_Type_Beam
+    CShape = 3 ' SteelBeam_Type_Channel
+    CirclularTube = 1 ' SteelBeam_Type_Pipe
+    TrangularHSS = 2 ' SteelBeam_Type_HS (F7, rectangular HSS)
 End Enum
 Public Enum enumShapeType
     CShape = 0
