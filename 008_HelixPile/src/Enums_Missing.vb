@@ -1021,10 +1021,11 @@ End Enum
 Public Enum mPiles
     Section_Type_Round = 1 ' a steel pipe (SteelBeam_Type_Pipe)
 End Enum
+' AREMA 2021's bending stress compares these with SteelBeam.Type, so they carry its codes.
 Public Enum mySectionType
-    Symmetrical_Doubly_Flexural = 0
-    Channel = 1
-    Symmetrical_Box_Flexural = 2
+    Symmetrical_Doubly_Flexural = 0 ' SteelBeam_Type_Beam (symmetrical I)
+    Channel = 3 ' SteelBeam_Type_Channel
+    Symmetrical_Box_Flexural = 2 ' SteelBeam_Type_HS (box)
 End Enum
 Public Enum NH_Materials
     steel__1 = 0
