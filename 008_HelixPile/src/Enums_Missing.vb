@@ -1320,10 +1320,11 @@ Public Enum SafetyCheckMethod
     Not_Calculated = 0
     Plane_Ground_Reinforcement = 1
 End Enum
+' The strut connections compare a strut's SteelBeam.Type with these, so they carry its codes.
 Public Enum sbSECTION_TYPE
-    TS_ROUND_HSS = 0
-    BOX_HSS = 1
-    WIDE_FLANGE = 2
+    TS_ROUND_HSS = 1 ' SteelBeam_Type_Pipe
+    BOX_HSS = 2 ' SteelBeam_Type_HS
+    WIDE_FLANGE = 0 ' SteelBeam_Type_Beam
 End Enum
 Public Enum SECTION_TYPE
     ROLLED_I = 0
