@@ -357,11 +357,12 @@ Partial Module MOD_SteelBeams
             RectHS = 2 ' SteelBeam_Type_HS
             Circ_Hollow_Sect = 1 ' SteelBeam_Type_Pipe
         End Enum
+        ' The p-y pile sections and the waler design compare SteelBeam.Type with these.
         Public Enum Types
-            INPS = 0
-            Tube = 1
-            HS = 2
-            Beam = 3
+            INPS = 0 ' SteelBeam_Type_Beam
+            Tube = 1 ' SteelBeam_Type_Pipe
+            HS = 2 ' SteelBeam_Type_HS
+            Beam = 0 ' SteelBeam_Type_Beam
         End Enum
     End Structure
     ' IS 800's reduced moments compare these with SteelBeam.Type, so they carry its codes.
