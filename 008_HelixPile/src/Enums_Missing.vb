@@ -67,10 +67,11 @@ Public Enum BeamType
     User_Section = 17
     Square_Tube = 18
 End Enum
+' The wall stiffness compares its beam's SteelBeam.Type with these, so they carry its codes.
 Public Enum BeamTypeEnum
-    L_Channel = 0
-    H = 1
-    CircularPipe = 2
+    L_Channel = 3 ' SteelBeam_Type_Channel (the wall's two channels)
+    H = 0 ' SteelBeam_Type_Beam (two H beams when doubled)
+    CircularPipe = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum BeamTypes
     Steel_WideFlange = 0
