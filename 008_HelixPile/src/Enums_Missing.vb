@@ -628,10 +628,11 @@ Public Enum eSteelBeamType
     W = 1
     CH = 2
 End Enum
+' Plugging compares a circular section's steel member (SteelBeam.Type) with these.
 Public Enum eSteelBoreTypes
-    ClosedEndPipe = 0
+    ClosedEndPipe = 1 ' SteelBeam_Type_Pipe
     UserDefinedCircular = 1
-    openEndPipe = 2
+    openEndPipe = 1 ' SteelBeam_Type_Pipe
 End Enum
 ' HK 2021's shear areas and high-shear moments compare these with SteelBeam.Type; the shear area each case
 ' works out shows its code (as BS 5950's, SteelSection).
