@@ -1648,10 +1648,11 @@ End Enum
 Public Enum steelbeamTypes
     steelplate = 0
 End Enum
+' The plug capacity compares the section's steel member (SteelBeam.Type) with these.
 Public Enum steeljoistChordType
-    HSS_sections = 0
-    Unequal_legs_Angle = 1
-    Circular_HSS = 2
+    HSS_sections = 2 ' SteelBeam_Type_HS
+    Unequal_legs_Angle = 10 ' SteelBeam_Type_DoubleH: an inner box bf x D, the other box shape (2, 10) of the plug factors
+    Circular_HSS = 1 ' SteelBeam_Type_Pipe
 End Enum
 Public Enum SteelMemberSection
     Compact = 0
