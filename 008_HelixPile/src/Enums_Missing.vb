@@ -821,10 +821,11 @@ Public Enum graph
     Displacement = 3
     SkinFriction = 4
 End Enum
+' A pipe strut's angle compares its SteelBeam.Type with these.
 Public Enum GT
-    I_Beam = 0
-    Circhular_Pipe = 1
-    Circhular_Rod = 2
+    I_Beam = 0 ' SteelBeam_Type_Beam
+    Circhular_Pipe = 1 ' SteelBeam_Type_Pipe
+    Circhular_Rod = 5 ' SteelBeam_Type_SolidPipe
 End Enum
 Public Enum HC
     WT_RetainingTieBackAnchorDeadMan = 0
