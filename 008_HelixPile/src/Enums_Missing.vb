@@ -623,10 +623,11 @@ End Enum
 Public Enum eSoilType
     Soft_Clay = 0
 End Enum
+' A support's flat W and channel angle compares its SteelBeam.Type with these.
 Public Enum eSteelBeamType
     CM = 0
-    W = 1
-    CH = 2
+    W = 0 ' SteelBeam_Type_Beam
+    CH = 3 ' SteelBeam_Type_Channel
 End Enum
 ' Plugging compares a circular section's steel member (SteelBeam.Type) with these.
 Public Enum eSteelBoreTypes
