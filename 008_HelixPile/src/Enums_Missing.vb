@@ -1603,9 +1603,10 @@ Public Enum Steel_Section_List
     Round_Bar_Solid_SLS = 1
     Round_Bar_Hollow_SLS = 2
 End Enum
+' The slab strips' pile outline compares the steel member's SteelBeam.Type with these.
 Public Enum STEEL_SHAPE
-    PIPE = 0
-    R = 1
+    PIPE = 1 ' SteelBeam_Type_Pipe
+    R = 5 ' SteelBeam_Type_SolidPipe (round)
 End Enum
 Public Enum SteelBeamSectionType
     Rectangular_Rod = 5 ' SteelBeam_Type_SolidPipe: AASHTO 9th's bar moment (types 5 and 6) names this branch solid round
