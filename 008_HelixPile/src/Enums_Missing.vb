@@ -1598,10 +1598,11 @@ Public Enum StandardMaterialCode
     cAASHTO_Concrete_Bridge_Design = 0
     cSteel_AISC = 1
 End Enum
+' The circular concrete section compares its steel members' SteelBeam.Type with these.
 Public Enum Steel_Section_List
     Generic_SLS = 0
-    Round_Bar_Solid_SLS = 1
-    Round_Bar_Hollow_SLS = 2
+    Round_Bar_Solid_SLS = 5 ' SteelBeam_Type_SolidPipe
+    Round_Bar_Hollow_SLS = 1 ' SteelBeam_Type_Pipe
 End Enum
 ' The slab strips' pile outline compares the steel member's SteelBeam.Type with these.
 Public Enum STEEL_SHAPE
