@@ -381,11 +381,12 @@ Partial Module MOD_SteelBeams
         I_symmetric = 0 ' SteelBeam_Type_Beam
         Rectangular = 3
     End Enum
+    ' The steel perimeter and the pipe builder compare or set SteelBeam.Type with these.
     Public Enum SecType
-        Pipe = 0
-        IWelded = 1
-        IRolled = 2
-        UPEst = 3
+        Pipe = 1 ' SteelBeam_Type_Pipe
+        IWelded = 0 ' SteelBeam_Type_Beam (welding is SteelBeam.IsWelded)
+        IRolled = 0 ' SteelBeam_Type_Beam
+        UPEst = 3 ' SteelBeam_Type_Channel
         UPE = 4
     End Enum
     Public Enum SteelShape
