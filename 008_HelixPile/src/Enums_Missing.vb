@@ -1649,8 +1649,9 @@ Public Enum SteelBeamTypeEnum
     WForm = 3 ' SteelBeam_Type_Channel
     Pipe = 1 ' SteelBeam_Type_Pipe
 End Enum
+' The steel plate lining sets its SteelBeam.Type with this.
 Public Enum steelbeamTypes
-    steelplate = 0
+    steelplate = 6 ' SteelBeam_Type_SolidRect: the lining plate, a tp by strip-width rectangle
 End Enum
 ' The plug capacity compares the section's steel member (SteelBeam.Type) with these.
 Public Enum steeljoistChordType
