@@ -406,8 +406,9 @@ Public Module MOD_TunnelSegment
     End Enum
 End Module
 Public Module MOD_VELRETRA
+    ' IS 800's flange class compares SteelBeam.Type with this (the channel C/T).
     Public Enum MyProfileType
-        UNP = 0
+        UNP = 3 ' SteelBeam_Type_Channel
     End Enum
 End Module
 Public Module MOD_Wall3D
