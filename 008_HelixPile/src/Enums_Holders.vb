@@ -443,8 +443,9 @@ Public Module MODsupportsQuickAccess
     End Enum
 End Module
 Public Module OptionsBMcrossSection
+    ' The retaining wall pier compares a strut's SteelBeam.Type with this.
     Public Enum TypeSection
-        RectTubular = 0
+        RectTubular = 2 ' SteelBeam_Type_HS
     End Enum
 End Module
 Public Module Pile_1
