@@ -147,12 +147,13 @@ Public Module Enumerations
     End Enum
 End Module
 Public Module Enums
+    ' The walls and the composite pile widths compare SteelBeam.Type with these; Pipe and Round carry its codes.
     Public Enum enumSteelProfileType
         UKB_Kilcote_pos = 0
         UKB_Lokalt_kilopos = 1
         Square_cut_pos = 2
-        Pipe = 3
-        Round = 4
+        Pipe = 1 ' SteelBeam_Type_Pipe
+        Round = 5 ' SteelBeam_Type_SolidPipe
     End Enum
     Public Enum enumWallSection
         LiningWall = 0
