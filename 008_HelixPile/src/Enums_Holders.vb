@@ -128,8 +128,9 @@ Public Module DeepException
     End Enum
 End Module
 Public Module DeepSoilBase
+    ' The helical wizard sets its pipe's SteelBeam.Type with this.
     Public Enum SectionType
-        PipeSection = 0
+        PipeSection = 1 ' SteelBeam_Type_Pipe
     End Enum
 End Module
 Public Module Definitions
