@@ -497,4 +497,23 @@ Public Class DesignTests
             Assert.Equal(calc.BS5950_Return_Buckling_Fy(120.0, ksi * k, SI) / k, calc.BS5950_Return_Buckling_Fy(120.0, ksi, US), 6)
         Next
     End Sub
+
+    <Fact>
+    Public Sub PipePileKeepsItsUltimateStructuralCapacityUnderAs4100()
+        ' AS 4100 (Code options) checks the helical pile's pipe (SteelBeam.Type 1) by its pipe branch;
+        ' with the pipe's code wrong there, the effective area and the ultimate capacity came out 0.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPL_CodeOptions")),
+            Sub(f)
+                Dim d = DirectCast(f, FRM_CodeOptions)
+                d.CBX_SteelCode.SelectedIndex = MOD_SteelCodes.STEELCODE_AS4100
+                HelixPileTests.ClickOn(d.BTN_OK)
+            End Sub)
+        Assert.Equal(MOD_SteelCodes.STEELCODE_AS4100, Project3D.DesignSections(0).SteelCodeIndex)
+        Dim RES = HelixPileTests.Calculate(frm)
+        ' The unloaded short compact pipe's capacity is phi Nc, just under 0.9 A fy (it was 0).
+        Dim H = Project3D.HelicalAnchors(Project3D.DesignSections(0).PileSupports(0).MyPile.Index)
+        Assert.InRange(RES.PultSTR(0), 0.99 * 0.9 * H.A * H.Fy, 0.9 * H.A * H.Fy)
+    End Sub
 End Class
