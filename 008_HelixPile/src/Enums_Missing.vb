@@ -694,7 +694,7 @@ Public Enum eUnitSystem
     BR700 = 7
     usBritish = 8
     US_Imperial = 9
-    uSI = 10
+    uSI = 1
     I = 11
     Metric2 = 12
 End Enum
@@ -1984,7 +1984,7 @@ Public Enum UnitType
     SI = 2
     Metric = 2
     Imperial = 1
-    N_MM = 0
+    N_MM = 2
 End Enum
 Public Enum UNITtypes
     METRIC = 2
