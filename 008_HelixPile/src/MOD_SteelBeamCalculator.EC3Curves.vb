@@ -27,9 +27,9 @@ Partial Module MOD_SteelBeamCalculator
             Return L1
         End Function
 
-        ''' <summary>Flexural buckling resistance of 6.3.1.1 (both axes); the IS 800 routine carries the same EN 1993-1-1 equations.</summary>
+        ''' <summary>Flexural buckling resistance of 6.3.1.1 (both axes); the IS 800 routine carries the same EN 1993-1-1 equations. Its outputs come in the order that EC3 and IS 800 read them: reduction factors X, resistances, slendernesses.</summary>
         Private Function EC7_FlexuralBuckling_NbRd(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef Ned As Double, ByRef MyFY As Double, ByRef MyI As ProjectInformation, ByRef GammaM1 As Double,
-                                                   ByRef NbRX As Double, ByRef NbRY As Double, ByRef LamdaYC As Double, ByRef LamdaZC As Double, ByRef XyC As Double, ByRef XzC As Double, ByRef MyCalc As MyXML_Result) As Double
+                                                   ByRef XyC As Double, ByRef XzC As Double, ByRef NbRX As Double, ByRef NbRY As Double, ByRef LamdaYC As Double, ByRef LamdaZC As Double, ByRef MyCalc As MyXML_Result) As Double
             Return IS800_Design_CompressionBuckling_NbRd(S, B, Ned, MyFY, MyI, GammaM1, NbRX, NbRY, LamdaYC, LamdaZC, XyC, XzC, MyCalc)
         End Function
     End Class
