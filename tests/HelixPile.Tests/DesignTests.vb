@@ -516,4 +516,15 @@ Public Class DesignTests
         Dim H = Project3D.HelicalAnchors(Project3D.DesignSections(0).PileSupports(0).MyPile.Index)
         Assert.InRange(RES.PultSTR(0), 0.99 * 0.9 * H.A * H.Fy, 0.9 * H.A * H.Fy)
     End Sub
+
+    <Fact>
+    Public Sub Is800PipeUnderCompressionAndBendingIsCheckedAgainstItsBucklingResistance()
+        ' IS 800 9.3.2.2 divides P by the design buckling strength (N_bRd = 632 k for this pipe
+        ' over 10 ft): 100 k and 40 k-ft are well within a 10.75 x 0.5 in pipe of Fy 50 ksi. With
+        ' a slenderness (0.44) in place of N_bRd the check came out at 275.
+        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = 1, .DES = "PIPE 10 XS", .D = 10.75, .bf = 10.75, .tP = 0.5, .tw = 0.5, .tf = 0.5, .A = 16.1,
+            .Ixx = 212, .Iyy = 212, .Sxx = 39.4, .Syy = 39.4, .Zxx = 51.6, .Zyy = 51.6, .rX = 3.63, .rY = 3.63, .J = 424, .Fy = 50, .E = 29000}
+        Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_IS800_2007, pipe, 100, 40, 0)
+        Assert.InRange(b.StressCheck, 0.3, 0.6)
+    End Sub
 End Class
