@@ -130,7 +130,7 @@ End Module
 Public Module DeepSoilBase
     ' The helical wizard sets its pipe's SteelBeam.Type with this.
     Public Enum SectionType
-        PipeSection = 1 ' SteelBeam_Type_Pipe
+        PipeSection = SteelBeam_Type_Pipe
     End Enum
 End Module
 Public Module Definitions
@@ -153,8 +153,8 @@ Public Module Enums
         UKB_Kilcote_pos = 0
         UKB_Lokalt_kilopos = 1
         Square_cut_pos = 2
-        Pipe = 1 ' SteelBeam_Type_Pipe
-        Round = 5 ' SteelBeam_Type_SolidPipe
+        Pipe = SteelBeam_Type_Pipe
+        Round = SteelBeam_Type_SolidPipe
     End Enum
     Public Enum enumWallSection
         LiningWall = 0
@@ -410,7 +410,7 @@ End Module
 Public Module MOD_VELRETRA
     ' IS 800's flange class compares SteelBeam.Type with this (the channel C/T).
     Public Enum MyProfileType
-        UNP = 3 ' SteelBeam_Type_Channel
+        UNP = SteelBeam_Type_Channel
     End Enum
 End Module
 Public Module MOD_Wall3D
@@ -447,7 +447,7 @@ End Module
 Public Module OptionsBMcrossSection
     ' The retaining wall pier compares a strut's SteelBeam.Type with this.
     Public Enum TypeSection
-        RectTubular = 2 ' SteelBeam_Type_HS
+        RectTubular = SteelBeam_Type_HS
     End Enum
 End Module
 Public Module Pile_1

@@ -36,22 +36,22 @@ Public Enum Basis
 End Enum
 ' EC3's weak-axis neutral axis and the 3D wall model compare SteelBeam.Type with these.
 Public Enum BEAM_TYPE
-    STEEL_IPE = 0 ' SteelBeam_Type_Beam
-    W_SHAPE = 0 ' SteelBeam_Type_Beam
-    TS_SHAPE = 2 ' SteelBeam_Type_HS (tube)
-    channel = 3 ' SteelBeam_Type_Channel
-    [custom] = 8 ' SteelBeam_Type_Custom
+    STEEL_IPE = SteelBeam_Type_Beam
+    W_SHAPE = SteelBeam_Type_Beam
+    TS_SHAPE = SteelBeam_Type_HS ' tube
+    channel = SteelBeam_Type_Channel
+    [custom] = SteelBeam_Type_Custom
 End Enum
 Public Enum BeamClassification
     HorizontalBeam = 0
 End Enum
 ' AASHTO (all), the PILOT import and the wale checks compare or set SteelBeam.Type with these.
 Public Enum BeamType
-    Pipe = 1 ' SteelBeam_Type_Pipe
-    W = 0 ' SteelBeam_Type_Beam
-    Channel = 3 ' SteelBeam_Type_Channel
-    HP = 0 ' SteelBeam_Type_Beam (rolled H pile, with W and channels in AASHTO)
-    Hollow = 2 ' SteelBeam_Type_HS
+    Pipe = SteelBeam_Type_Pipe
+    W = SteelBeam_Type_Beam
+    Channel = SteelBeam_Type_Channel
+    HP = SteelBeam_Type_Beam ' rolled H pile, with W and channels in AASHTO
+    Hollow = SteelBeam_Type_HS
     Tapered = 5
     ChannelSection = 6
     WT_Section = 7
@@ -69,9 +69,9 @@ Public Enum BeamType
 End Enum
 ' The wall stiffness compares its beam's SteelBeam.Type with these, so they carry its codes.
 Public Enum BeamTypeEnum
-    L_Channel = 3 ' SteelBeam_Type_Channel (the wall's two channels)
-    H = 0 ' SteelBeam_Type_Beam (two H beams when doubled)
-    CircularPipe = 1 ' SteelBeam_Type_Pipe
+    L_Channel = SteelBeam_Type_Channel ' the wall's two channels
+    H = SteelBeam_Type_Beam ' two H beams when doubled
+    CircularPipe = SteelBeam_Type_Pipe
 End Enum
 Public Enum BeamTypes
     Steel_WideFlange = 0
@@ -364,11 +364,11 @@ Public Enum DsPosition
 End Enum
 ' HK 2021 compares these with SteelBeam.Type, so they carry its codes.
 Public Enum E_BeamType
-    HE_HL = 0 ' SteelBeam_Type_Beam
-    IPE_L = 0 ' SteelBeam_Type_Beam (IPE, with HE as the main standard beams)
-    HS = 2 ' SteelBeam_Type_HS
-    UNP_UNP = 3 ' SteelBeam_Type_Channel
-    Pipe = 1 ' SteelBeam_Type_Pipe
+    HE_HL = SteelBeam_Type_Beam
+    IPE_L = SteelBeam_Type_Beam ' IPE, with HE as the main standard beams
+    HS = SteelBeam_Type_HS
+    UNP_UNP = SteelBeam_Type_Channel
+    Pipe = SteelBeam_Type_Pipe
 End Enum
 Public Enum E_UnitSystem
     US = 1
@@ -489,11 +489,11 @@ Public Enum enum_Max_Envelope
 End Enum
 ' AS 4100 compares these with SteelBeam.Type, so they carry its codes (SteelBeam_Type_*).
 Public Enum ENUM_SteelSectionType
-    TS_UniV_Shape = 2 ' SteelBeam_Type_HS (TS, tube steel)
-    W_Shape = 0 ' SteelBeam_Type_Beam
-    L_Shape = 7 ' SteelBeam_Type_LBeam
-    T_Shape = 7 ' SteelBeam_Type_LBeam, the tee and angle code
-    Pipe = 1 ' SteelBeam_Type_Pipe
+    TS_UniV_Shape = SteelBeam_Type_HS ' TS, tube steel
+    W_Shape = SteelBeam_Type_Beam
+    L_Shape = SteelBeam_Type_LBeam
+    T_Shape = SteelBeam_Type_LBeam ' the tee and angle code
+    Pipe = SteelBeam_Type_Pipe
 End Enum
 Public Enum ENUM_UNIT_SYSTEM
     ENGLISH = 1
@@ -545,11 +545,11 @@ Public Enum enumSectionType
     RPipeOutside = 2
     RHS = 3
     Rectangular = 4
-    RectanglarTube = 10 ' SteelBeam_Type_DoubleH: the fourth of LRFD 13th's I-shaped group, as MuY_LRFD_13's (0, 3, custom, 10)
-    IShape = 0 ' SteelBeam_Type_Beam
-    CShape = 3 ' SteelBeam_Type_Channel
-    CirclularTube = 1 ' SteelBeam_Type_Pipe
-    TrangularHSS = 2 ' SteelBeam_Type_HS (F7, rectangular HSS)
+    RectanglarTube = SteelBeam_Type_DoubleH ' the fourth of LRFD 13th's I-shaped group, as MuY_LRFD_13's (0, 3, custom, 10)
+    IShape = SteelBeam_Type_Beam
+    CShape = SteelBeam_Type_Channel
+    CirclularTube = SteelBeam_Type_Pipe
+    TrangularHSS = SteelBeam_Type_HS ' F7, rectangular HSS
 End Enum
 Public Enum enumShapeType
     CShape = 0
@@ -626,22 +626,22 @@ End Enum
 ' A support's flat W and channel angle compares its SteelBeam.Type with these.
 Public Enum eSteelBeamType
     CM = 0
-    W = 0 ' SteelBeam_Type_Beam
-    CH = 3 ' SteelBeam_Type_Channel
+    W = SteelBeam_Type_Beam
+    CH = SteelBeam_Type_Channel
 End Enum
 ' Plugging compares a circular section's steel member (SteelBeam.Type) with these.
 Public Enum eSteelBoreTypes
-    ClosedEndPipe = 1 ' SteelBeam_Type_Pipe
+    ClosedEndPipe = SteelBeam_Type_Pipe
     UserDefinedCircular = 1
-    openEndPipe = 1 ' SteelBeam_Type_Pipe
+    openEndPipe = SteelBeam_Type_Pipe
 End Enum
 ' HK 2021's shear areas and high-shear moments compare these with SteelBeam.Type; the shear area each case
 ' works out shows its code (as BS 5950's, SteelSection).
 Public Enum eSteelSectionType
-    I_Symm = 2 ' SteelBeam_Type_HS: HK 2021 gives it the HS shear area, A D/(D + b), and two webs
-    Pipe = 1 ' SteelBeam_Type_Pipe
-    IB = 0 ' SteelBeam_Type_Beam: the rolled I/H shear area
-    I_asymm = 3 ' SteelBeam_Type_Channel: the channel shear area, (tw + r) tf
+    I_Symm = SteelBeam_Type_HS ' HK 2021 gives it the HS shear area, A D/(D + b), and two webs
+    Pipe = SteelBeam_Type_Pipe
+    IB = SteelBeam_Type_Beam ' the rolled I/H shear area
+    I_asymm = SteelBeam_Type_Channel ' the channel shear area, (tw + r) tf
     Box = 4
     Tubo = 5
 End Enum
@@ -824,9 +824,9 @@ Public Enum graph
 End Enum
 ' A pipe strut's angle compares its SteelBeam.Type with these.
 Public Enum GT
-    I_Beam = 0 ' SteelBeam_Type_Beam
-    Circhular_Pipe = 1 ' SteelBeam_Type_Pipe
-    Circhular_Rod = 5 ' SteelBeam_Type_SolidPipe
+    I_Beam = SteelBeam_Type_Beam
+    Circhular_Pipe = SteelBeam_Type_Pipe
+    Circhular_Rod = SteelBeam_Type_SolidPipe
 End Enum
 Public Enum HC
     WT_RetainingTieBackAnchorDeadMan = 0
@@ -1027,9 +1027,9 @@ Public Enum mPiles
 End Enum
 ' AREMA 2021's bending stress compares these with SteelBeam.Type, so they carry its codes.
 Public Enum mySectionType
-    Symmetrical_Doubly_Flexural = 0 ' SteelBeam_Type_Beam (symmetrical I)
-    Channel = 3 ' SteelBeam_Type_Channel
-    Symmetrical_Box_Flexural = 2 ' SteelBeam_Type_HS (box)
+    Symmetrical_Doubly_Flexural = SteelBeam_Type_Beam ' symmetrical I
+    Channel = SteelBeam_Type_Channel
+    Symmetrical_Box_Flexural = SteelBeam_Type_HS ' box
 End Enum
 Public Enum NH_Materials
     steel__1 = 0
@@ -1326,9 +1326,9 @@ Public Enum SafetyCheckMethod
 End Enum
 ' The strut connections compare a strut's SteelBeam.Type with these, so they carry its codes.
 Public Enum sbSECTION_TYPE
-    TS_ROUND_HSS = 1 ' SteelBeam_Type_Pipe
-    BOX_HSS = 2 ' SteelBeam_Type_HS
-    WIDE_FLANGE = 0 ' SteelBeam_Type_Beam
+    TS_ROUND_HSS = SteelBeam_Type_Pipe
+    BOX_HSS = SteelBeam_Type_HS
+    WIDE_FLANGE = SteelBeam_Type_Beam
 End Enum
 Public Enum SECTION_TYPE
     ROLLED_I = 0
@@ -1341,22 +1341,22 @@ End Enum
 ' The steel members are compared with SteelBeam.Type (the steel checks, the ductile iron pile); those whose
 ' code the checks show carry it. The others are concrete, tunnel or lining kinds, or left as they were.
 Public Enum SectionType
-    Pipe = 1 ' SteelBeam_Type_Pipe (the ductile iron pile's pipe)
+    Pipe = SteelBeam_Type_Pipe ' the ductile iron pile's pipe
     Circular_Beam = 1
-    I_Section = 0 ' SteelBeam_Type_Beam
+    I_Section = SteelBeam_Type_Beam
     Rectangular = 3
-    Square = 2 ' SteelBeam_Type_HS: BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
-    CircularHollow = 2 ' SteelBeam_Type_HS: BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
-    RightAngle = 1 ' SteelBeam_Type_Pipe: BS 5950 gives it the CHS modulus (D/tP)
+    Square = SteelBeam_Type_HS ' BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
+    CircularHollow = SteelBeam_Type_HS ' BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
+    RightAngle = SteelBeam_Type_Pipe ' BS 5950 gives it the CHS modulus (D/tP)
     Circular = 7
-    BSection = 0 ' SteelBeam_Type_Beam: HK 2021 gives it the I-section modulus
+    BSection = SteelBeam_Type_Beam ' HK 2021 gives it the I-section modulus
     RectBox = 9
-    RectSolid = 2 ' SteelBeam_Type_HS: HK 2021 gives it the RHS modulus (Eq. 7.10 for RHS)
-    RndSolid = 1 ' SteelBeam_Type_Pipe: HK 2021 gives it the CHS modulus (Eq. 7.12, D/tP)
-    Rolled_I_H_Shape = 0 ' SteelBeam_Type_Beam
-    UNP_Channel_Section = 3 ' SteelBeam_Type_Channel
+    RectSolid = SteelBeam_Type_HS ' HK 2021 gives it the RHS modulus (Eq. 7.10 for RHS)
+    RndSolid = SteelBeam_Type_Pipe ' HK 2021 gives it the CHS modulus (Eq. 7.12, D/tP)
+    Rolled_I_H_Shape = SteelBeam_Type_Beam
+    UNP_Channel_Section = SteelBeam_Type_Channel
     Welded_consatnt_thinkness_Girder = 14
-    Welded_Box_Fabricated = 2 ' SteelBeam_Type_HS: IS 800 counts two webs for it
+    Welded_Box_Fabricated = SteelBeam_Type_HS ' IS 800 counts two webs for it
     HORSESHOE = 16
     OVAL = 17
     solidCustom = 18
@@ -1411,12 +1411,12 @@ Public Enum ShapeEnum
 End Enum
 ' EC3's reduced plastic moments compare these with SteelBeam.Type, so they carry its codes.
 Public Enum ShapeType
-    Channel_ = 3 ' SteelBeam_Type_Channel
-    I = 0 ' SteelBeam_Type_Beam
-    W = 0 ' SteelBeam_Type_Beam
-    WLD = 2 ' SteelBeam_Type_HS: Eq. 6.39/6.40 with the wall thickness tP, as BS 5950's RectHS
-    SHS = 2 ' SteelBeam_Type_HS
-    CHS = 1 ' SteelBeam_Type_Pipe
+    Channel_ = SteelBeam_Type_Channel
+    I = SteelBeam_Type_Beam
+    W = SteelBeam_Type_Beam
+    WLD = SteelBeam_Type_HS ' Eq. 6.39/6.40 with the wall thickness tP, as BS 5950's RectHS
+    SHS = SteelBeam_Type_HS
+    CHS = SteelBeam_Type_Pipe
 End Enum
 Public Enum ShapeTypeEnum
     CircularPile = 0
@@ -1601,63 +1601,63 @@ End Enum
 ' The circular concrete section compares its steel members' SteelBeam.Type with these.
 Public Enum Steel_Section_List
     Generic_SLS = 0
-    Round_Bar_Solid_SLS = 5 ' SteelBeam_Type_SolidPipe
-    Round_Bar_Hollow_SLS = 1 ' SteelBeam_Type_Pipe
+    Round_Bar_Solid_SLS = SteelBeam_Type_SolidPipe
+    Round_Bar_Hollow_SLS = SteelBeam_Type_Pipe
 End Enum
 ' The slab strips' pile outline compares the steel member's SteelBeam.Type with these.
 Public Enum STEEL_SHAPE
-    PIPE = 1 ' SteelBeam_Type_Pipe
-    R = 5 ' SteelBeam_Type_SolidPipe (round)
+    PIPE = SteelBeam_Type_Pipe
+    R = SteelBeam_Type_SolidPipe ' round
 End Enum
 Public Enum SteelBeamSectionType
-    Rectangular_Rod = 5 ' SteelBeam_Type_SolidPipe: AASHTO 9th's bar moment (types 5 and 6) names this branch solid round
+    Rectangular_Rod = SteelBeam_Type_SolidPipe ' AASHTO 9th's bar moment (types 5 and 6) names this branch solid round
 End Enum
 ' The EC3 and LRFD 13th checks, the soldier pile shear, the strut welds and the section drawing compare
 ' SteelBeam.Type with these; members whose code those checks show carry it.
 Public Enum SteelBeamType
     DoubleC = 0
     DoubleAngle = 1
-    SingleAngle = 7 ' SteelBeam_Type_LBeam
+    SingleAngle = SteelBeam_Type_LBeam
     C_Top = 3
-    W_Standard = 0 ' SteelBeam_Type_Beam
-    W_Plate = 3 ' SteelBeam_Type_Channel: the full bf/tf, as type 3 in AISC 360-10
-    Pipe = 1 ' SteelBeam_Type_Pipe
-    HollowStructural = 2 ' SteelBeam_Type_HS
-    I_Section = 0 ' SteelBeam_Type_Beam
-    H_Section = 10 ' SteelBeam_Type_DoubleH: EC3 takes two webs off its shear area (A - 2 T tw)
-    HS_Section = 2 ' SteelBeam_Type_HS
-    Pipe_Section = 1 ' SteelBeam_Type_Pipe
-    SheetPile = 9 ' SteelBeam_Type_SheetPile
-    U_Section_RvalueUsed = 3 ' SteelBeam_Type_Channel
+    W_Standard = SteelBeam_Type_Beam
+    W_Plate = SteelBeam_Type_Channel ' the full bf/tf, as type 3 in AISC 360-10
+    Pipe = SteelBeam_Type_Pipe
+    HollowStructural = SteelBeam_Type_HS
+    I_Section = SteelBeam_Type_Beam
+    H_Section = SteelBeam_Type_DoubleH ' EC3 takes two webs off its shear area (A - 2 T tw)
+    HS_Section = SteelBeam_Type_HS
+    Pipe_Section = SteelBeam_Type_Pipe
+    SheetPile = SteelBeam_Type_SheetPile
+    U_Section_RvalueUsed = SteelBeam_Type_Channel
     IWELDED_SQUARE = 14
     IWELDED_IRREGULAR = 15
-    IROLLED = 0 ' SteelBeam_Type_Beam
-    UBeams = 3 ' SteelBeam_Type_Channel
+    IROLLED = SteelBeam_Type_Beam
+    UBeams = SteelBeam_Type_Channel
     AnyRolled = 18
     WT_Section = 19
     RolledBeams = 20
     T_Section = 21
     W_Section = 22
-    WShape = 0 ' SteelBeam_Type_Beam
-    HPShape = 0 ' SteelBeam_Type_Beam
-    twoWShape = 10 ' SteelBeam_Type_DoubleH
-    PipeShape = 1 ' SteelBeam_Type_Pipe
+    WShape = SteelBeam_Type_Beam
+    HPShape = SteelBeam_Type_Beam
+    twoWShape = SteelBeam_Type_DoubleH
+    PipeShape = SteelBeam_Type_Pipe
 End Enum
 ' An old file's flags become SteelBeam.Type through these; SteelBeamToString writes them from types 0, 3 and 1.
 Public Enum SteelBeamTypeEnum
-    WBeam = 0 ' SteelBeam_Type_Beam
-    WForm = 3 ' SteelBeam_Type_Channel
-    Pipe = 1 ' SteelBeam_Type_Pipe
+    WBeam = SteelBeam_Type_Beam
+    WForm = SteelBeam_Type_Channel
+    Pipe = SteelBeam_Type_Pipe
 End Enum
 ' The steel plate lining sets its SteelBeam.Type with this.
 Public Enum steelbeamTypes
-    steelplate = 6 ' SteelBeam_Type_SolidRect: the lining plate, a tp by strip-width rectangle
+    steelplate = SteelBeam_Type_SolidRect ' the lining plate, a tp by strip-width rectangle
 End Enum
 ' The plug capacity compares the section's steel member (SteelBeam.Type) with these.
 Public Enum steeljoistChordType
-    HSS_sections = 2 ' SteelBeam_Type_HS
-    Unequal_legs_Angle = 10 ' SteelBeam_Type_DoubleH: an inner box bf x D, the other box shape (2, 10) of the plug factors
-    Circular_HSS = 1 ' SteelBeam_Type_Pipe
+    HSS_sections = SteelBeam_Type_HS
+    Unequal_legs_Angle = SteelBeam_Type_DoubleH ' an inner box bf x D, the other box shape (2, 10) of the plug factors
+    Circular_HSS = SteelBeam_Type_Pipe
 End Enum
 Public Enum SteelMemberSection
     Compact = 0
@@ -1677,46 +1677,46 @@ End Enum
 ' carry its codes; Sections only qualifies the others.
 Public Enum SteelSection
     Sections = 0
-    RHS = 0 ' SteelBeam_Type_Beam: BS 5950 gives it the rolled I/H shear area, A - 2 bf tf + (tw + 2 r) tf
-    SHS = 10 ' SteelBeam_Type_DoubleH: BS 5950 takes four flanges and two webs off (4 bf tf, 2 T tw)
-    WELDED_BOX = 3 ' SteelBeam_Type_Channel: BS 5950 gives it the channel shear area, (tw + r) tf
-    HS = 2 ' SteelBeam_Type_HS
-    CHS = 1 ' SteelBeam_Type_Pipe
-    Channel = 3 ' SteelBeam_Type_Channel
-    Pipe = 1 ' SteelBeam_Type_Pipe
-    HSS = 2 ' SteelBeam_Type_HS
-    WT = 7 ' SteelBeam_Type_LBeam, the tee code
-    ISection = 0 ' SteelBeam_Type_Beam
+    RHS = SteelBeam_Type_Beam ' BS 5950 gives it the rolled I/H shear area, A - 2 bf tf + (tw + 2 r) tf
+    SHS = SteelBeam_Type_DoubleH ' BS 5950 takes four flanges and two webs off (4 bf tf, 2 T tw)
+    WELDED_BOX = SteelBeam_Type_Channel ' BS 5950 gives it the channel shear area, (tw + r) tf
+    HS = SteelBeam_Type_HS
+    CHS = SteelBeam_Type_Pipe
+    Channel = SteelBeam_Type_Channel
+    Pipe = SteelBeam_Type_Pipe
+    HSS = SteelBeam_Type_HS
+    WT = SteelBeam_Type_LBeam ' the tee code
+    ISection = SteelBeam_Type_Beam
 End Enum
 ' AISC 360-16, HK 2021, the general shear capacities and the FHWA import compare or set SteelBeam.Type
 ' with these, so they carry its codes.
 Public Enum SteelSectionType
-    BS_CHS = 1 ' SteelBeam_Type_Pipe (circular hollow section)
-    W_2U_S_C = 0 ' SteelBeam_Type_Beam
-    W_1U_T = 3 ' SteelBeam_Type_Channel: the full bf/tf, as type 3 in AISC 360-10
-    Pipe = 1 ' SteelBeam_Type_Pipe
-    HSS = 2 ' SteelBeam_Type_HS
-    HSection = 0 ' SteelBeam_Type_Beam
-    CSection = 3 ' SteelBeam_Type_Channel
-    LSection = 7 ' SteelBeam_Type_LBeam
-    WorBeamSection = 0 ' SteelBeam_Type_Beam
-    TubeRectSection = 2 ' SteelBeam_Type_HS
-    ChannelSection = 3 ' SteelBeam_Type_Channel
-    TubeRoundSection = 1 ' SteelBeam_Type_Pipe
+    BS_CHS = SteelBeam_Type_Pipe ' circular hollow section
+    W_2U_S_C = SteelBeam_Type_Beam
+    W_1U_T = SteelBeam_Type_Channel ' the full bf/tf, as type 3 in AISC 360-10
+    Pipe = SteelBeam_Type_Pipe
+    HSS = SteelBeam_Type_HS
+    HSection = SteelBeam_Type_Beam
+    CSection = SteelBeam_Type_Channel
+    LSection = SteelBeam_Type_LBeam
+    WorBeamSection = SteelBeam_Type_Beam
+    TubeRectSection = SteelBeam_Type_HS
+    ChannelSection = SteelBeam_Type_Channel
+    TubeRoundSection = SteelBeam_Type_Pipe
 End Enum
 ' IS 800's combined check compares these with SteelBeam.Type; its cases name the codes (=0, =2, = 1 and 5, =3, =6).
 Public Enum SteelSectionTypes
-    DoubleT = 0 ' SteelBeam_Type_Beam
-    CompoundHSsection = 2 ' SteelBeam_Type_HS
-    Circle = 1 ' SteelBeam_Type_Pipe
-    RHS = 5 ' SteelBeam_Type_SolidPipe
-    Channel = 3 ' SteelBeam_Type_Channel
-    Angle = 6 ' SteelBeam_Type_SolidRect
+    DoubleT = SteelBeam_Type_Beam
+    CompoundHSsection = SteelBeam_Type_HS
+    Circle = SteelBeam_Type_Pipe
+    RHS = SteelBeam_Type_SolidPipe
+    Channel = SteelBeam_Type_Channel
+    Angle = SteelBeam_Type_SolidRect
 End Enum
 ' IS 800's flange class and the FHWA pipe import compare or set SteelBeam.Type with these.
 Public Enum SteelType
-    PIPE = 1 ' SteelBeam_Type_Pipe
-    Channel = 3 ' SteelBeam_Type_Channel
+    PIPE = SteelBeam_Type_Pipe
+    Channel = SteelBeam_Type_Channel
 End Enum
 Public Enum StoneDistributionType
     ConstantDiameter = 0

@@ -351,42 +351,42 @@ Partial Module MOD_SteelBeams
         End Enum
         ' BS 5950's combined checks compare these with SteelBeam.Type, so they carry its codes.
         Public Enum SectionType
-            Channel = 3 ' SteelBeam_Type_Channel
-            IorHorI_Section = 0 ' SteelBeam_Type_Beam
-            PlateSection = 6 ' SteelBeam_Type_SolidRect (a plate); the combined check gives it RectHS's 5/3
-            RectHS = 2 ' SteelBeam_Type_HS
-            Circ_Hollow_Sect = 1 ' SteelBeam_Type_Pipe
+            Channel = SteelBeam_Type_Channel
+            IorHorI_Section = SteelBeam_Type_Beam
+            PlateSection = SteelBeam_Type_SolidRect ' a plate; the combined check gives it RectHS's 5/3
+            RectHS = SteelBeam_Type_HS
+            Circ_Hollow_Sect = SteelBeam_Type_Pipe
         End Enum
         ' The p-y pile sections and the waler design compare SteelBeam.Type with these.
         Public Enum Types
-            INPS = 0 ' SteelBeam_Type_Beam
-            Tube = 1 ' SteelBeam_Type_Pipe
-            HS = 2 ' SteelBeam_Type_HS
-            Beam = 0 ' SteelBeam_Type_Beam
+            INPS = SteelBeam_Type_Beam
+            Tube = SteelBeam_Type_Pipe
+            HS = SteelBeam_Type_HS
+            Beam = SteelBeam_Type_Beam
         End Enum
     End Structure
     ' IS 800's reduced moments compare these with SteelBeam.Type, so they carry its codes.
     Public Enum CrossSectionType
-        Massiva_Plocha = 6 ' SteelBeam_Type_SolidRect: IS 800 9.3.1.2(a), plates
-        Deska = 6 ' SteelBeam_Type_SolidRect (plate)
-        IPE = 0 ' SteelBeam_Type_Beam
-        Rura = 1 ' SteelBeam_Type_Pipe
-        Tenkostenny_Caisson = 2 ' SteelBeam_Type_HS: the box sections of 9.3.1.2(d)
-        U = 3 ' SteelBeam_Type_Channel
+        Massiva_Plocha = SteelBeam_Type_SolidRect ' IS 800 9.3.1.2(a), plates
+        Deska = SteelBeam_Type_SolidRect ' plate
+        IPE = SteelBeam_Type_Beam
+        Rura = SteelBeam_Type_Pipe
+        Tenkostenny_Caisson = SteelBeam_Type_HS ' the box sections of 9.3.1.2(d)
+        U = SteelBeam_Type_Channel
     End Enum
     ' IS 800's weak-axis moment compares these with SteelBeam.Type.
     Public Enum MySteelBeamType
         Solid = 0
-        UniformThickness = 2 ' SteelBeam_Type_HS: IS 800 counts two webs for it (box)
-        I_symmetric = 0 ' SteelBeam_Type_Beam
+        UniformThickness = SteelBeam_Type_HS ' IS 800 counts two webs for it (box)
+        I_symmetric = SteelBeam_Type_Beam
         Rectangular = 3
     End Enum
     ' The steel perimeter and the pipe builder compare or set SteelBeam.Type with these.
     Public Enum SecType
-        Pipe = 1 ' SteelBeam_Type_Pipe
-        IWelded = 0 ' SteelBeam_Type_Beam (welding is SteelBeam.IsWelded)
-        IRolled = 0 ' SteelBeam_Type_Beam
-        UPEst = 3 ' SteelBeam_Type_Channel
+        Pipe = SteelBeam_Type_Pipe
+        IWelded = SteelBeam_Type_Beam ' welding is SteelBeam.IsWelded
+        IRolled = SteelBeam_Type_Beam
+        UPEst = SteelBeam_Type_Channel
         UPE = 4
     End Enum
     Public Enum SteelShape
