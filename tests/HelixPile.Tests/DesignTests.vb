@@ -322,13 +322,13 @@ Public Class DesignTests
     End Sub
 
     ' A steel member check as the pile's structural check runs it (Analyze_SteelBeamComb), US units:
-    ' 10 ft unbraced, K = 1, Cb = 1; returns the check with the capacities the program reports.
-    Private Shared Function SteelCheck(code As Integer, s As MOD_SteelBeams.SteelBeam, p As Double, mx As Double, my As Double) As MOD_SteelBeams.Beam_Check
+    ' 10 ft unbraced, K = 1, Cb = 1, shear v both ways; returns the check with the capacities the program reports.
+    Private Shared Function SteelCheck(code As Integer, s As MOD_SteelBeams.SteelBeam, p As Double, mx As Double, my As Double, Optional v As Double = 0) As MOD_SteelBeams.Beam_Check
         HelixPileTests.NewProject()
         Dim info As New MODprojectInfo.ProjectInformation
         MODprojectInfo.ResetProjectInfo(info, 1)
         Dim b As New MOD_SteelBeams.Beam_Check With {.Lx = 10, .Ly = 10, .Lb = 10, .Ltotal = 10, .Kx = 1, .Ky = 1, .Cb = 1, .CmX = 1, .CmY = 1}
-        Dim l As New MOD_Loads.BeamLoad With {.P = p, .Mx = mx, .Myy = my}
+        Dim l As New MOD_Loads.BeamLoad With {.P = p, .Mx = mx, .Myy = my, .Vx = v, .Vy = v}
         Dim text As String = ""
         Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(s, l, b, text, MOD_SteelCodes.SteelCodes(code), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
         Return b
@@ -419,18 +419,11 @@ Public Class DesignTests
         ' The pile's structural check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a pipe as
         ' PassToSteelBeam builds it, in kips and inches: D/t = 100 > 0.11 E/Fy = 63.8 is slender, so
         ' Fcr = Q 0.658^(Q Fy/Fe) Fy with Q = 0.038 E/(Fy D/t) + 2/3 = 0.887, and Fa = 0.9 Fcr.
-        HelixPileTests.NewProject()
         Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 1, .D = 20, .tP = 0.2, .E = 29000, .Fy = 50}
         S.A = MOD_Struts.PipeA(20, 0.2, 10) : S.Ixx = MOD_Struts.PipeI(20, 0.2, 10) : S.Iyy = S.Ixx
         S.Sxx = S.Ixx / 10 : S.Syy = S.Sxx : S.Zxx = MOD_Struts.PipeZ(20, 0.2, 10) : S.Zyy = S.Zxx
         S.rX = Math.Sqrt(S.Ixx / S.A) : S.rY = S.rX : S.rT = S.rX : S.J = 2 * S.Ixx
-        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lb = 10, .Lx = 10, .Ly = 10, .Cb = 1, .CmX = 1}
-        Dim L As New MOD_Loads.BeamLoad With {.P = 100}
-        Dim info As New MODprojectInfo.ProjectInformation
-        MODprojectInfo.ResetProjectInfo(info, 1)
-        Dim text As String = ""
-        Dim calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
-        calc.Analyze_SteelBeamComb(S, L, B, text, MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AISC_360_10), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
+        Dim B = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_10, S, 100, 0, 0)
         Dim Q As Double = 0.038 * 29000 / (50 * 100) + 2 / 3
         Dim Fe As Double = Math.PI ^ 2 * 29000 / (120 / S.rX) ^ 2
         Assert.Equal(0.9 * Q * 0.658 ^ (Q * 50 / Fe) * 50, B.Fa, 6)
@@ -441,17 +434,10 @@ Public Class DesignTests
     Public Sub RectangularTubeShearCapacityUsesEachDirectionsWalls()
         ' A strut's check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a 12 x 4 x 1/4 in tube, in kips
         ' and inches: V = 2 t h 0.6 Fy with h = D - 2t = 11.5 along the depth and bf - 2t = 3.5 across.
-        HelixPileTests.NewProject()
         Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 2, .D = 12, .bf = 4, .tP = 0.25, .tf = 0.25, .tw = 0.25, .E = 29000, .Fy = 50}
         S.A = 7.75 : S.Ixx = 132.4 : S.Sxx = 22.07 : S.Zxx = 28.28 : S.rX = 4.13 : S.J = 62.6
         S.Iyy = 22.9 : S.Syy = 11.46 : S.Zyy = 12.78 : S.rY = 1.72 : S.rT = 1.72
-        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lb = 10, .Lx = 10, .Ly = 10, .Cb = 1, .CmX = 1}
-        Dim L As New MOD_Loads.BeamLoad With {.P = 10, .Vx = 20, .Vy = 20}
-        Dim info As New MODprojectInfo.ProjectInformation
-        MODprojectInfo.ResetProjectInfo(info, 1)
-        Dim text As String = ""
-        Dim calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
-        calc.Analyze_SteelBeamComb(S, L, B, text, MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_AISC_360_10), 1, 0, False, New MOD_XmlResults.MyXML_Result, info)
+        Dim B = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_10, S, 10, 0, 0, 20)
         Assert.Equal(2 * 0.25 * 11.5 * 0.6 * 50, B.VcapXX, 6)
         Assert.Equal(2 * 0.25 * 3.5 * 0.6 * 50, B.VcapYY, 6)
         Assert.Equal(20 / B.VcapYY, B.StressCheckV, 6)
