@@ -372,9 +372,7 @@ Partial Module MOD_SteelConnectionCalculator
                     'STARTS WITH SMALLEST WELD, IF THAT FAILS, GO TO NEXT ITERATION, UP TO 3/4 INCH
                     Bmin = 0.375 + 0.0625 * I
                     C.Stiffener.Weld = Bmin
-                    Do While RES.TextWarnings.Count > NWarn
-                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                    Loop
+                    RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
 
                     'CHECK GLOBAL STIFFENER REQUIREMENTS BY FORCES
                     CheckStiffenerAISC_360_16(C, MyPcomp, MyPtension, RES, IsASD)
@@ -393,9 +391,7 @@ Partial Module MOD_SteelConnectionCalculator
                     ' to 0.25 in and capped at the flange outstand, and the thickness grows by 1/8
                     ' in.
                     For I = 0 To 10
-                        Do While RES.TextWarnings.Count > NWarn
-                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                        Loop
+                        RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
                         'CHECK GLOBAL STIFFENER REQUIREMENTS BY FORCES
                         CheckStiffenerAISC_360_16(C, MyPcomp, MyPtension, RES, IsASD)
                         If RES.StiffSummary.OK Then Exit For

@@ -106,9 +106,7 @@ Partial Module MOD_SteelConnectionCalculator
                     'REM DEFINE WELD SIZES (1/2 FULLPENETRATION)
                     C.Stiffener.Weld = Wtry
                     ' The warnings of a discarded trial are taken out before the next one.
-                    Do While RES.TextWarnings.Count > NWarn
-                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                    Loop
+                    RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
                     CheckStiffenerLRFD(C, MyPcomp, MyPtension, RES)
                     If RES.StiffenerRes().OK = True Then
                         Exit For
@@ -122,9 +120,7 @@ Partial Module MOD_SteelConnectionCalculator
                 If RES.StiffenerRes().OK = True Then
                     'IF STIFFENER WELDS ARE OK , CHECK THE STIFFENERS AND INCREASE THICKNESS IF REQUIRED
                     For i = 0 To 10
-                        Do While RES.TextWarnings.Count > NWarn
-                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                        Loop
+                        RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
                         CheckStiffenerLRFD(C, MyPcomp, MyPtension, RES)
                         If RES.StiffSummary.OK = True Or i = 10 Then
                             Exit For

@@ -106,9 +106,7 @@ Partial Module MOD_SteelConnectionCalculator
                     Dim MySize As Double
                     MySize = 0.375 + 0.0625 * i
                     C.Stiffener.Weld = MySize
-                    Do While RES.TextWarnings.Count > NWarn
-                        RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                    Loop
+                    RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
                     CheckStiffenerASD(C, MyNbear, MyPcomp, MyPtension, MyPFS, RES)
                     If RES.StiffenerRes.OK = True Then
                         Exit For
@@ -121,9 +119,7 @@ Partial Module MOD_SteelConnectionCalculator
                 Next
                 If RES.StiffenerRes.OK = True Then
                     For i As Integer = 0 To 10
-                        Do While RES.TextWarnings.Count > NWarn
-                            RES.TextWarnings.RemoveAt(RES.TextWarnings.Count - 1)
-                        Loop
+                        RES.TextWarnings.RemoveRange(NWarn, RES.TextWarnings.Count - NWarn)
                         CheckStiffenerASD(C, MyNbear, MyPcomp, MyPtension, MyPFS, RES)
                         If RES.StiffSummary.OK = True Or i = 10 Then
                             ' Setting the loop variable to 10 ends the loop, because Next then
