@@ -111,7 +111,6 @@ Partial Module MOD_SteelConnectionCalculator
             If MyD1 > 14 Then Tplate = 1.1 * Tplate
             'O      Make a decision
             If Tplate <= MyT Then
-                C.BasePlate.OK = C.BasePlate.OK AndAlso Tplate <= MyT
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3).ToString & " in >= Required Thickness= " & Math.Round(Tplate, 3).ToString & "in.")
             Else
                 C.BasePlate.OK = False

@@ -138,7 +138,6 @@ Partial Module MOD_SteelConnectionCalculator
             End If
 
             If Trequired <= MyT Then
-                C.BasePlate.OK = C.BasePlate.OK And (Trequired <= MyT)
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3) & " in >= Required Thickness= " & Math.Round(Trequired, 3) & "in.")
 
 
@@ -200,7 +199,6 @@ Partial Module MOD_SteelConnectionCalculator
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Math.Round(bearLimit2, 2) & " k/ Bolt <= Allowable Bear = " & Math.Round(bearLimit1, 2) & " k/ Bolt.")
-                C.BasePlate.ShearOK = C.BasePlate.ShearOK And (bearLimit1 >= bearLimit2)
             End If
             '-------------------------------------------------------------
 
@@ -646,7 +644,6 @@ Partial Module MOD_SteelConnectionCalculator
             End If
 
             If Trequired <= MyT Then
-                C.BasePlate.OK = C.BasePlate.OK And (Trequired <= MyT)
                 RES.TextWarnings.Add("NOTE: End Plate Adequate, Thickness= " & Math.Round(MyT, 3) & " in >= Required Thickness= " & Math.Round(Trequired, 3) & "in.")
 
             Else
@@ -701,7 +698,6 @@ Partial Module MOD_SteelConnectionCalculator
                 C.BasePlate.ShearOK = False
             Else
                 RES.TextWarnings.Add("NOTE: Extreme Bearing Force at End Plate from Bolts= " & Math.Round(bearLimit2, 2) & " k/ Bolt <= Allowable Bear = " & Math.Round(bearLimit1, 2) & " k/ Bolt.")
-                C.BasePlate.ShearOK = C.BasePlate.ShearOK And (bearLimit1 >= bearLimit2)
             End If
             '-------------------------------------------------------------
 
