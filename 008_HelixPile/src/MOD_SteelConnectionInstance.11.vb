@@ -223,6 +223,7 @@ Partial Module MOD_SteelConnectionInstance
                     ' For strut tag type 1, STRUT_TAG holds the tag of a second waler, not a
                     ' strut.
                     Dim WBL As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, CI.STRUT_TAG)
+                    If WBL Is Nothing Then Exit Sub
                     Dim AngleOfBeam1 As Double
                     Dim AngleOfBeam2 As Double
                     If WS.N2 = WBL.N1 Then
@@ -385,6 +386,7 @@ Partial Module MOD_SteelConnectionInstance
                 End If
             End If
 
+            If C.DetectPath.REG IsNot Nothing Then C.DetectPath.REG.Dispose()
             C.DetectPath.REG = New Region
 
 
@@ -431,6 +433,7 @@ Partial Module MOD_SteelConnectionInstance
             ' The region built from the closed path is what clicks are tested against.
             C.DetectPath.GRP.CloseAllFigures()
             Dim REG As New Region(C.DetectPath.GRP)
+            C.DetectPath.REG.Dispose()
             C.DetectPath.REG = REG
 
         End Sub
@@ -475,6 +478,8 @@ Partial Module MOD_SteelConnectionInstance
 
                 g.DrawPath(myPen, GRP)
             End If
+            myPen.Dispose()
+            myBrush.Dispose()
         End Sub
 
         ''' <summary>
@@ -491,7 +496,7 @@ Partial Module MOD_SteelConnectionInstance
             Dim OLDSEL(nA) As Boolean
             'OK, se si è verificato un doppio click in un punto:
             'detect object on top of the other
-            If OptShowAll Then
+            If OptShowAll AndAlso Not OptExamineVisible Then
                 'select all items
                 For k0 = 0 To nA
                     ' An empty DetectPath is created so the flag reads below never meet Nothing.
