@@ -43,6 +43,7 @@ Partial Module MOD_SteelConnectionInstance
                     DrawWeld(w, IsActive, g, MyG, Xo, Yo, GRP1, FillColor)
                     GRP.AddPath(GRP1, False)
                 End If
+                GRP1.Dispose()
             Next
 
         End Sub
@@ -74,6 +75,8 @@ Partial Module MOD_SteelConnectionInstance
                 End If
                 g.DrawPath(MyPen, GRP)
             End If
+            MyPen.Dispose()
+            MyBrush.Dispose()
 
         End Sub
 
@@ -125,6 +128,7 @@ Partial Module MOD_SteelConnectionInstance
                 MyPoints1(3).X = MyPoints1(0).X
                 ' The pennant closes back on the mast, one triangle height below the mast top.
                 MyPoints1(3).Y = MyPoints1(1).Y + 2 * mySlope * HSIZE * MyG.ScaleY
+                GraphPath.Dispose()
                 GraphPath = New Drawing2D.GraphicsPath
                 GraphPath.AddLines(MyPoints1)
                 GraphPath.CloseFigure()
@@ -154,6 +158,7 @@ Partial Module MOD_SteelConnectionInstance
                 MyPoints2(1).Y = MyPoints(nMax).Y
                 MyPoints2(2).X = MyPoints2(1).X
                 MyPoints2(2).Y = MyPoints(nMax).Y - mySlope * HSIZE * MyG.ScaleY
+                GraphPath.Dispose()
                 GraphPath = New Drawing2D.GraphicsPath
                 GraphPath.AddLines(MyPoints2)
                 GraphPath.CloseFigure()
@@ -178,6 +183,7 @@ Partial Module MOD_SteelConnectionInstance
                 MyPoints2(1).Y = MyPoints(nMax).Y
                 MyPoints2(2).X = MyPoints2(1).X
                 MyPoints2(2).Y = MyPoints(nMax).Y + mySlope * HSIZE * MyG.ScaleY
+                GraphPath.Dispose()
                 GraphPath = New Drawing2D.GraphicsPath
                 GraphPath.AddLines(MyPoints2)
                 GraphPath.CloseFigure()
@@ -195,6 +201,8 @@ Partial Module MOD_SteelConnectionInstance
                     g.DrawString(SIZE, MyFont, Brushes.Black, MyPoints2(0))
                 End If
             End If
+            MyFont.Dispose()
+            GraphPath.Dispose()
         End Sub
 
         Public Shared Function SetFromWeldAndPath(ByRef OffSetH As Double, ByRef OffsetV As Double, ByRef w As Weld, ByRef MyI As ProjectInformation, ByVal optLimitY As Boolean, ByVal LimitYmax As Double, ByVal LimitYmin As Double, ByVal IsDoubleSide As Boolean) As WeldNotation
