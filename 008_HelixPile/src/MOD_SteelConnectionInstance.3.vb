@@ -146,7 +146,11 @@ Partial Module MOD_SteelConnectionInstance
                         End If
                         Select Case JS.STRUT_TAG_TYPE
                             Case 0
-                                V(2, J) = Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                                Try
+                                    V(2, J) = Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                                Catch ex As Exception
+                                    V(2, J) = "Disconnected " & JS.STRUT_TAG
+                                End Try
                             Case 1
                                 Dim MyWS As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.STRUT_TAG)
                                 If MyWS IsNot Nothing Then
@@ -173,9 +177,15 @@ Partial Module MOD_SteelConnectionInstance
 
                         If JS.HasStubConnection(P3) = True Then
                             V(11, J) = JS.ReturnStubConnectorDescription(MyI)
-                            V(12, J) = Math.Round(JS.ConnectorWeld, MyI.RoundDX + 1)
-                            V(13, J) = Math.Round(JS.ConnectorWeldStressCheckMax, 3)
-                            V(14, J) = Math.Round(JS.ConnectorAxialShearStressCheckMax, 3)
+                            If JS.ConnectionBeamType = 3 Then
+                                V(12, J) = "N/A"
+                                V(13, J) = "N/A"
+                                V(14, J) = "N/A"
+                            Else
+                                V(12, J) = Math.Round(JS.ConnectorWeld, MyI.RoundDX + 1)
+                                V(13, J) = Math.Round(JS.ConnectorWeldStressCheckMax, 3)
+                                V(14, J) = Math.Round(JS.ConnectorAxialShearStressCheckMax, 3)
+                            End If
                             V(15, J) = Math.Round(JS.ConnectorAxialMemberStressCheckMax, 3)
                         Else
                             V(11, J) = "N/A"
@@ -253,7 +263,12 @@ Partial Module MOD_SteelConnectionInstance
                 For Each JS As SteelConnectionInstance In L
                     J += 1
                     V(0, J) = JS.NAME
-                    V(1, J) = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.WALER_TAG).Name
+                    Dim MyW As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.WALER_TAG)
+                    If MyW IsNot Nothing Then
+                        V(1, J) = MyW.Name
+                    Else
+                        V(1, J) = "N/A"
+                    End If
 
                     Select Case JS.STRUT_TAG_TYPE
                         Case 0
@@ -282,7 +297,12 @@ Partial Module MOD_SteelConnectionInstance
                     If VAL_IsWithinTolerance(JS.Z, z, 0.5) = True Then
                         J += 1
                         V(0, J) = JS.NAME
-                        V(1, J) = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.WALER_TAG).Name
+                        Dim MyW As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.WALER_TAG)
+                        If MyW IsNot Nothing Then
+                            V(1, J) = MyW.Name
+                        Else
+                            V(1, J) = "N/A"
+                        End If
 
                         Select Case JS.STRUT_TAG_TYPE
                             Case 0
@@ -415,6 +435,7 @@ Partial Module MOD_SteelConnectionInstance
             Select Case STRUT_TAG_TYPE
                 Case 0
                     Dim MyS As Strut3DD = Strut3DD.ReturnFromTag(P3.Struts3D, STRUT_TAG)
+                    If MyS Is Nothing Then Return False
                     Return HasStubConnection(MyS, P3)
                 Case 1
                     Return False
