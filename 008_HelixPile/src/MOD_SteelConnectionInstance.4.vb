@@ -152,8 +152,8 @@ LOOP_1:
                                     GoTo SkipToNext
                                 Else
                                     If CW.WalerSectionType = 0 Then
-                                        Select Case WLS(CW.WL_Index).WalerSectionType
-                                            Case 3, 1, 2
+                                        Select Case Project3D.WaleSections(CW.WL_Index).Type
+                                            Case 1
                                                 CL.RemoveAt(i)
                                                 GoTo SkipToNext
                                         End Select
@@ -172,8 +172,8 @@ LOOP_1:
                                     GoTo SkipToNext
                                 Else
                                     If CW.WalerSectionType = 0 Then
-                                        Select Case WLS(CW.WL_Index).WalerSectionType
-                                            Case 3, 1, 2
+                                        Select Case Project3D.WaleSections(CW.WL_Index).Type
+                                            Case 1
                                                 CL.RemoveAt(i)
                                                 GoTo SkipToNext
                                         End Select
