@@ -56,7 +56,7 @@ Partial Module MOD_SteelConnectionInstance
                     Case 3
                         result = (bms.bf / 2 - bms.k) / Math.Abs(Math.Cos(angDIF))
                     Case 4
-                        result = bms.D / Math.Abs(Math.Cos(angDIF))
+                        result = bms.T
                     Case 5
                         result = (bms.bf / 2 - bms.k) / Math.Abs(Math.Cos(angDIF))
                     Case 6
