@@ -51,7 +51,7 @@ Partial Module MOD_SteelConnectionInstance
                 ' For multiple beams the plate width is capped by the beam group, and WaleBF
                 ' becomes the full group width including gaps. For example, 2 beams with bf 12 and
                 ' Cclear 1 give 25.
-                PlateB = Math.Min(WL.nBeams * WL.BM.bf - Cclear * (WL.nBeams - 1), PlateB)
+                PlateB = Math.Min(WL.nBeams * WL.BM.bf + Cclear * (WL.nBeams - 1), PlateB)
 
                 WaleBF = WL.nBeams * WL.BM.bf + Cclear * (WL.nBeams - 1)
             End If
