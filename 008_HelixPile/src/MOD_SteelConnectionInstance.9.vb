@@ -293,8 +293,8 @@ Partial Module MOD_SteelConnectionInstance
                 STIF4.Width = HeightPos
                 STIF4.Height = WidthPos
                 ' Plates 0 and 2 use the first outline and plates 1 and 3 the shifted one.
-                ' LocationType is 1 for the first pair and 0 for the second. All four paths are
-                ' flattened to StiffenerBase.
+                ' LocationType is 1 for the first pair and 0 for the second. The first pair is
+                ' flattened to StiffenerBase and the second to StiffenerTop.
                 Select Case I
                     Case 0
                         STIF4.Path.AddRange(Node3D.CloneList(Nod3DH4))
@@ -308,12 +308,12 @@ Partial Module MOD_SteelConnectionInstance
 
                         STIF4.Path.AddRange(Node3D.CloneList(Nod3DH4))
                         STIF4.LocationType = 0
-                        Node3D.SetZ(STIF4.Path, StiffenerBase)
+                        Node3D.SetZ(STIF4.Path, StiffenerTop)
 
                     Case 3
                         STIF4.Path.AddRange(Node3D.CloneList(Nod3DW4))
                         STIF4.LocationType = 0
-                        Node3D.SetZ(STIF4.Path, StiffenerBase)
+                        Node3D.SetZ(STIF4.Path, StiffenerTop)
 
 
                 End Select
