@@ -63,10 +63,10 @@ Partial Module MOD_SteelConnectionInstance
         End Sub
         Public Sub New(ByRef MyI As ProjectInformation, Optional SetTAG As Boolean = False)
             ' For unit systems above 1, the default weld sizes become ConvLD * 0.01. For example,
-            ' a ConvLD of 10 sets each of these to 0.1. StiffenerWeld keeps its 0.375 default.
+            ' a ConvLD of 10 sets each of these to 0.1. StiffenerWeld is set the same way.
             If MyI.UnitSystem > 1 Then
                 Dim cnvL = MyI.ConvLD * 0.01
-                Me.StiffenerCheckMax = cnvL
+                Me.StiffenerWeld = cnvL
                 Me.BaseWeld = cnvL
                 Me.ConnectorWeld = cnvL
                 Me.BasePlateWeld = cnvL
@@ -182,6 +182,9 @@ Partial Module MOD_SteelConnectionInstance
                 item.ModifyUnits(U, True)
             Next
             For Each item In Me.StrutWelds
+                item.ModifyUnits(U, True)
+            Next
+            For Each item In Me.ConnectorWelds
                 item.ModifyUnits(U, True)
             Next
             For Each item In Me.Stiffeners
@@ -388,7 +391,7 @@ Partial Module MOD_SteelConnectionInstance
                     End Select
                 Next
                 For Each sl In NH
-                    If sl.TAG = "" Then GetNextTag()
+                    If sl.TAG = "" Then sl.TAG = GetNextTag()
                 Next
                 reader.Close()
             Catch ex As Exception
