@@ -424,7 +424,7 @@ Module MOD_SteelWorld
 
 
         ''' <summary>
-        ''' Collects the sections with StressCheck &lt;= 1, sorts them by steel area ascending and
+        ''' Collects the sections with 0 &lt; StressCheck &lt;= 1, sorts them by steel area ascending and
         ''' builds one label line per section. MyList, MyArea and tempString stay aligned
         ''' throughout. If no section qualifies, all three arrays are left as passed in.
         ''' </summary>
@@ -438,9 +438,9 @@ Module MOD_SteelWorld
 
             For i = 0 To MyBM.GetUpperBound(0)
                 GOOD = True
-                ' Only StressCheck above 1 excludes a section here; zero or negative values stay
-                ' in.
-                If MyCH(i).StressCheck > 1 Then GOOD = False
+                ' A section is kept only when 0 < StressCheck <= 1; zero or negative values are
+                ' treated as not analysed.
+                If MyCH(i).StressCheck > 1 Or MyCH(i).StressCheck <= 0 Then GOOD = False
                 If GOOD = True Then
                     N += 1
                     ReDim Preserve MyList(0 To N)
