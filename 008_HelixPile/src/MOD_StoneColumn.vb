@@ -65,6 +65,7 @@ Module MOD_StoneColumn
             N.J_MODE = Me.J_MODE
             N.J = Me.J
             N.GeosyntheticStrengthMode = Me.GeosyntheticStrengthMode
+            N.GEOTEXTILE_MODE = Me.GEOTEXTILE_MODE
 
             Return N
         End Function
@@ -246,6 +247,7 @@ Module MOD_StoneColumn
             L = L * U.L
             z = z * U.L
             D = D * U.L
+            S = S * U.L
             ' J is a force per length, so it scales by the force factor over the length factor.
             J = J * (U.F / U.L)
             If DoRound Then
@@ -253,6 +255,7 @@ Module MOD_StoneColumn
                 L = Math.Round(L, U.rL)
                 z = Math.Round(z, U.rL)
                 D = Math.Round(D, U.rL)
+                S = Math.Round(S, U.rL)
                 ' J keeps one more decimal than the force rounding.
                 J = Math.Round(J, U.rF + 1)
             End If
