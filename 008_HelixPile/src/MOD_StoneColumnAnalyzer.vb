@@ -229,7 +229,7 @@ Module MOD_StoneColumnAnalyzer
                 Dim DSettlement_S = Settlement_S(Step_end, EcEstar, SLtemp.v, DeltaSigHgeo, effDepth, ComprModS)
 
                 ' now estimate settlement due to deltaSVC as the preconsolidation pressure Pc, and pressure increase qc...
-                Dim ColAreaDeltaShc As Double = Math.PI * ((r0 + delta_shDIFF_recent) ^ 2 - r0 ^ 2) / effDepth
+                Dim ColAreaDeltaShc As Double = effDepth - (effDepth * (r0 ^ 2 / (r0 + delta_shDIFF_recent) ^ 2))
                 Dim PAvg As Double = STRP.SVeff(iP) + 0.5 * DeltaSigVc
 
                 Dim ComprMod_Stone = ReturnERef(MySc, PAvg, (0.5 * DeltaSigVc + STRP.SVeff(iP)) * Kos, MyI)
@@ -538,7 +538,7 @@ Module MOD_StoneColumnAnalyzer
         Public Sub FitThirdOrderPoly(ByRef x() As Double, ByRef y() As Double, ByRef a1 As Double, ByRef b1 As Double, ByRef c1 As Double)
             Dim x_matrix(2, 2) As Double
             Dim y_matrix(2) As Double
-            For i = 0 To 2
+            For i = 1 To 3
                 x_matrix(0, 0) += x(i) ^ 6
                 x_matrix(0, 1) += x(i) ^ 5
                 x_matrix(0, 2) += x(i) ^ 4
@@ -556,11 +556,26 @@ Module MOD_StoneColumnAnalyzer
                 y_matrix(2) += (x(i)) * y(i)
 
             Next
-            a1 = y_matrix(0) / x_matrix(0, 0)
-            b1 = y_matrix(1) / x_matrix(1, 1)
-            c1 = y_matrix(2) / x_matrix(2, 2)
+            Dim detX As Double = Det3(x_matrix)
+            a1 = Det3Col(x_matrix, y_matrix, 0) / detX
+            b1 = Det3Col(x_matrix, y_matrix, 1) / detX
+            c1 = Det3Col(x_matrix, y_matrix, 2) / detX
 
         End Sub
+
+        Private Function Det3(ByVal m(,) As Double) As Double
+            Return m(0, 0) * (m(1, 1) * m(2, 2) - m(1, 2) * m(2, 1)) _
+                 - m(0, 1) * (m(1, 0) * m(2, 2) - m(1, 2) * m(2, 0)) _
+                 + m(0, 2) * (m(1, 0) * m(2, 1) - m(1, 1) * m(2, 0))
+        End Function
+
+        Private Function Det3Col(ByVal m(,) As Double, ByVal v() As Double, ByVal col As Integer) As Double
+            Dim t(,) As Double = CType(m.Clone(), Double(,))
+            For r As Integer = 0 To 2
+                t(r, col) = v(r)
+            Next
+            Return Det3(t)
+        End Function
 
         ''' <summary>
         ''' Mode 1 falls back to c.J when the tag is not found, and to 1 if c.J is zero. Any other
