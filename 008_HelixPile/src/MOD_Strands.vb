@@ -153,7 +153,7 @@ Module MOD_Strands
             Dim ModX As Double
             'Set as USed, other units are not unstandardized:
             ModX = Dmm / 10
-            If Not MyI.UnitSystem = 1 Then
+            If Not MyI.UnitSystem = 2 Then
                 ModX = Dmm / 10 * ModMain.UnitConvert(1).Dx / ModMain.UnitConvert(MyI.UnitSystem - 1).Dx
             End If
             R.D = ModX
@@ -166,7 +166,7 @@ Module MOD_Strands
             Dim ModX As Double
             'Set as USed, other units are not unstandardized:
             ModX = Dmm / 10
-            If Not MyI.UnitSystem = 1 Then
+            If Not MyI.UnitSystem = 2 Then
                 ModX = Dmm / 10 * ModMain.UnitConvert(1).Dx / ModMain.UnitConvert(MyI.UnitSystem - 1).Dx
             End If
             R.D = ModX
