@@ -345,13 +345,13 @@ Module MOD_StripSurcharges
                     Q.Add(New SurchargeStageParameters)
                 Next i
             ElseIf Q.Count - 1 > nST Then
-                For i = Q.Count - 1 To nST Step -1
+                For i = Q.Count - 1 To nST + 1 Step -1
                     Q.RemoveAt(i)
                 Next i
             ElseIf Q.Count - 1 < nST Then
-                For i = Q.Count - 1 To nST
+                For i = Q.Count To nST
                     Q.Add(New SurchargeStageParameters)
-                    Q(Q.Count - 1).Copy(Q(i))
+                    Q(i - 1).Copy(Q(i))
                 Next i
             End If
         End Sub ' Resize or preserve number of stages
@@ -519,13 +519,14 @@ Module MOD_StripSurcharges
 
         With S1
 
+            SwapValues(.X1, .X2)
+
             For k = 0 To .Q.Count - 1
 
-                SwapValues(.x(0), .x(1))
-                SwapValues(.z(0, k), .z(1, k))
+                SwapValues(.Q(k).Z1, .Q(k).Z2)
 
-                SwapValues(.Qx(0, k), .Qx(1, k))
-                SwapValues(.Qz(0, k), .Qz(1, k))
+                SwapValues(.Q(k).qX1, .Q(k).qX2)
+                SwapValues(.Q(k).qZ1, .Q(k).qZ2)
 
             Next k
         End With
@@ -1002,7 +1003,7 @@ ExitSUB:
         ElseIf x <= xL Then
             Z2 = Zb - m * (x - xL)
             If Z <= Z2 Then
-                xt = xR + (xL - xR)
+                xt = xR + (xL - x)
                 xt = Min(xt, xLimR)
                 Return xt - x
             End If
@@ -1302,8 +1303,8 @@ FinishUP:
                             C1 = i1 + 1 : Exit For
                         End If
                     Next i1
-                    i2 = nEL : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) + (X1 - S1.x(0)) * Lseg
-                    i = C1 : Z = Za(i) + m * (x - S1.x(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
+                    i2 = nEL : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) * LF + (X1 - S1.x(0)) * Lseg
+                    i = C1 : Z = Za(i) + m * (x - xa(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
                     ' A negative index is treated as off the wall. A band is applied only when its
                     ' top node is above its bottom node.
                     i1 = Find_iAtEL(EL, Z)
@@ -1362,7 +1363,7 @@ FinishUP:
                     End If
                 Else
                     i = 1
-                    Z2 = Za(i) - m * (x - S1.x(i)) : i2 = Find_iAtEL(EL, Z2) : iSeg = 1 : q2 = S1.Qz(1, MyN)
+                    Z2 = Za(i) - m * (x - S1.x(i)) : i2 = Find_iAtEL(EL, Z2) : iSeg = 1 : q2 = S1.Qz(1, MyN) * LF
                     If i2 < 0 Then
                         Dim LineP As NODE : LineP.X = x : LineP.Y = EL(nEL) : LineP.Z = EL(nEL)
                         Dim Surface(xa.GetUpperBound(0)) As Dpoint
@@ -1379,7 +1380,7 @@ FinishUP:
                 End If
                 If iSeg > 0 Then
                     For i = iSeg To 1 Step -1
-                        C1 = i - 1 : Z = Za(C1) - m * (x - S1.x(C1)) : i1 = Find_iAtEL(EL, Z)
+                        C1 = i - 1 : Z = Za(C1) - m * (x - xa(C1)) : i1 = Find_iAtEL(EL, Z)
                         q1 = S1.Qz(0, MyN) * LF + (xa(C1) - S1.x(0)) * Lseg
                         If i1 >= 0 And i1 < i2 Then
                             ApplyToSV(i1, i2, SVI, SVJ, q1, q2, EL)
@@ -1434,7 +1435,7 @@ FinishUP:
             ' pushes it below the bottom, the band is moved down to keep its length Ltriang.
             ZsurfTop = Max(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y) : Ltriang = Z1 - Z2
             Z1 = Min(Z1, ZsurfTop)
-            If Z2 >= Z1 Then Z1 = Z2 - Ltriang
+            If Z2 >= Z1 Then Z2 = Z1 - Ltriang
             If Ltriang <= 0 Then GoTo FinishUp
             i1 = Find_iAtEL(MyW, Z1)
             If Z2 >= ST.WallBottomActive Then
@@ -1532,7 +1533,7 @@ FinishUp:
             deltaP.X = MyW.RES.x
         Else
             YL1 = S1.z(0, MyN) - Math.Tan(PI / 4 + sl.FR / 2) * (S1.x(0) - MyST.SurfaceR(0).X)
-            XL1 = MyW.RES.x
+            XL1 = MyST.SurfaceR(0).X
             XR1 = S1.x(1) + (S1.z(1, MyN) - YL1) / Math.Tan(PI / 4 + sr.FR / 2)
             YR1 = YL1
             jointA = False
@@ -1596,7 +1597,7 @@ FinishUp:
                 MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKoSV(MyW.SpLJ(i), MyN, SVL(i), MyWi)
 
                 MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVRI(i), MyWi)
-                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVR(i), MyWi)
+                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRJ(i), MyN, SVR(i), MyWi)
 
             Next i
         ElseIf MyST.Drive_PressureMethod = 8 Then ' case of Non-Limit
@@ -1605,7 +1606,7 @@ FinishUp:
                 MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.SpLJ(i), MyN, SVL(i), MyWi, MyST)
 
                 MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVRI(i), MyWi, MyST)
-                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVR(i), MyWi, MyST)
+                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRJ(i), MyN, SVR(i), MyWi, MyST)
 
             Next i
         Else  ' For Any other case
@@ -1614,7 +1615,7 @@ FinishUp:
                 MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaSV(MyW.SpLJ(i), MyN, SVL(i), MyWi)
 
                 MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVRI(i), MyWi)
-                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVR(i), MyWi)
+                MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRJ(i), MyN, SVR(i), MyWi)
 
             Next i
         End If
@@ -1649,7 +1650,7 @@ FinishUp:
             XLa = .x(1) : Za = .z(1, MyN) : Zb = .z(0, MyN) : QstripSide2 = .Qz(1, MyN) : QstripSide1 = .Qz(0, MyN)
             qa = .Qz(1, MyN) : Xrange = Abs(.x(1) - .x(0))
             ' for Loads on the left side
-            i1 = -1
+            i1 = -1 : DD = MyW.RES.x
             ' Loads left of the wall use their right end as the near end. Loads right of the wall
             ' switch to the left end, measure from the first right ground point, and swap the side
             ' pressures so QstripSide2 stays at the near end.
