@@ -233,8 +233,8 @@ Module MOD_StrutLengthPoint
 
             OO = size1 / 2
             ' The fill is drawn before the outline so the outline stays visible.
-            If IsFixedVertical() Then g.FillEllipse(Brushes.Yellow, XPVT - OO, YPVT - OO, OO, OO)
-            g.DrawEllipse(MyPEN, XPVT - OO, YPVT - OO, OO, OO)
+            If IsFixedVertical() Then g.FillEllipse(Brushes.Yellow, XPVT - OO, YPVT - OO, 2 * OO, 2 * OO)
+            g.DrawEllipse(MyPEN, XPVT - OO, YPVT - OO, 2 * OO, 2 * OO)
 
         End Sub
 
