@@ -72,6 +72,7 @@ Module MOD_Struts
             Clone = New Strut
             With Clone
                 .name = name
+                .IsDoubleMember = IsDoubleMember
                 .Lb = Lb
                 .Hspace = Hspace
                 .FlangeIsBraced = FlangeIsBraced
@@ -281,8 +282,8 @@ Module MOD_Struts
         'Assumed that the ground is moving
         'Compute the force in the strut based on previous location, gf and last brace move
         Try
-            DeltaULTMAXC = ConvLD * ConvE * MyST.BM.E * L * (FmaxC - Fo) / (MyST.BM.A * ConvAE)
-            DeltaULTMAXT = ConvLD * ConvE * MyST.BM.E * L * (FmaxT - Fo) / (MyST.BM.A * ConvAE)
+            DeltaULTMAXC = ConvLD * L * (FmaxC - Fo) / (ConvE * MyST.BM.E * MyST.BM.A * ConvAE)
+            DeltaULTMAXT = ConvLD * L * (FmaxT - Fo) / (ConvE * MyST.BM.E * MyST.BM.A * ConvAE)
             MyDelta = dx - dx0 - dPlastic
             ' Example with all conversion factors at 1: E = 200, A = 0.01, L = 10, Fo = 0 and Δ =
             ' 5 give Fo1 = 200·0.01·5/10 = 1.
@@ -319,9 +320,9 @@ Module MOD_Struts
         Dim ConvAE As Double = MyI.ConvAE
         Try
 
-            EPSmaxC = dPlastic + ConvLD * ConvE * MyST.BM.E * L * (FmaxC - Fo) / (MyST.BM.A * ConvAE)
-            EPSmaxT = dPlastic + ConvLD * ConvE * MyST.BM.E * L * (FmaxT - Fo) / (MyST.BM.A * ConvAE)
-            Strut_Dx = dPlastic + dx0 + Fo + ConvE * MyST.BM.E * L * ConvLD / (MyST.BM.A * ConvAE)
+            EPSmaxC = dPlastic + dx0 + ConvLD * L * (FmaxC - Fo) / (ConvE * MyST.BM.E * MyST.BM.A * ConvAE)
+            EPSmaxT = dPlastic + dx0 + ConvLD * L * (FmaxT - Fo) / (ConvE * MyST.BM.E * MyST.BM.A * ConvAE)
+            Strut_Dx = dPlastic + dx0 + (MyR - Fo) * L * ConvLD / (ConvE * MyST.BM.E * MyST.BM.A * ConvAE)
             ' The yield flags are only ever set to True here. A flag set by an earlier call stays
             ' True until the caller clears it.
             If Strut_Dx > EPSmaxC Then
@@ -979,6 +980,7 @@ Module MOD_Struts
         ColumnWidth(18) = 30
         'Write first line that contains the table number
 
+        ffont.Dispose()
         ffont = New System.Drawing.Font("Times New Roman", 12, Drawing.FontStyle.Underline)
         text = MyTITL
         ev.Graphics.DrawString(text, ffont, pbrush, MyHDX, MyHDY)
@@ -996,6 +998,7 @@ Module MOD_Struts
             CY = MyHDY
             ev.Graphics.DrawRectangle(ppen, CX, CY, TableWidth, MyRowHeight)
             'Write Title
+            ffont.Dispose()
             ffont = New System.Drawing.Font("Times New Roman", 8, Drawing.FontStyle.Italic)
             ' Text is centred by allowing about 5 units per character in the 8-point headers and 6
             ' in data cells. For example, "Ixx" in a 40-wide column starts 20 − 7.5 = 12.5 from
@@ -1004,6 +1007,7 @@ Module MOD_Struts
             ev.Graphics.DrawString(A(i, 0), ffont, pbrush, x, MyHDY + 10)
 
             'Write unit
+            ffont.Dispose()
             ffont = New System.Drawing.Font("Times New Roman", 8, Drawing.FontStyle.Regular)
             x = CX + (TableWidth / 2) - (A(i, 1).Length * 2.5)
             ev.Graphics.DrawString(A(i, 1), ffont, pbrush, x, MyHDY + 25)
@@ -1018,6 +1022,9 @@ Module MOD_Struts
                 CY = CY + MyRowHeight
             Next
         Next
+        ffont.Dispose()
+        ppen.Dispose()
+        pbrush.Dispose()
         j = CY
         Return j
     End Function
@@ -1134,7 +1141,7 @@ Module MOD_Struts
             S(i).BM.J = 1
             S(i).BM.rX = Sqrt(S(i).BM.Ixx / S(i).BM.A)
             S(i).BM.rY = S(i).BM.rX
-            S(i).BM.W = S(i).BM.A / MyI.ConvAE * MOD_3D_Project.Steel(i).g
+            S(i).BM.W = S(i).BM.A / MyI.ConvAE * MOD_3D_Project.Steel(0).g
             S(i).BM.Fy = MOD_3D_Project.Steel(0).Ft(0)
             ' Fmax is 0.9·Fy·A with unit conversion, and Fall is 66 % of Fmax.
             S(i).Fmax = 0.9 * S(i).BM.Fy * S(i).BM.A * MyI.ConvE * MyI.ConvAE
@@ -1211,7 +1218,7 @@ Module MOD_Struts
         Dim ig As Integer
         Dim MySRT As Support
         Dim MyWL As Double = 0
-        Dim iSP As Integer
+        Dim iSP As Integer = nSP
         Dim Optimized As Boolean
         Optimized = False
         Dim Ahere As New Beam_Check
@@ -1597,17 +1604,17 @@ Module MOD_Struts
                                                                                   DS(i), DS(i).Supports(j).MyXML(MyI), DS(i).Supports(j).IncludeSecondaryPY,
                                                                                   FS_ACC2)
 
-                                                            MyS.ResultsExist(MyI) = True
-                                                            MyS.Pult(MyI) = Ahere.Pa
-                                                            MyS.PultSTR(MyI) = Ahere.Pa
+                                                            DS(i).Supports(j).ResultsExist(MyI) = True
+                                                            DS(i).Supports(j).Pult(MyI) = Ahere.Pa
+                                                            DS(i).Supports(j).PultSTR(MyI) = Ahere.Pa
                                                             If DS(DS_Index).MySupportSteelCodeULT <> DS(DS_Index).MySupportSteelCodeALL Then
-                                                                Check_Steel_Strut(MyI, Ahere, Qhere, MyS,
-                                                                                      MySTRS(MyS.Index),
+                                                                Check_Steel_Strut(MyI, Ahere, Qhere, DS(i).Supports(j),
+                                                                                      MySTRS(DS(i).Supports(j).Index),
                                                                                       SteelCodes(DS(i).MySupportSteelCodeALL), True, True,
                                                                                       MyString, MyU, j, DS(i).ProjectInfo, True,
                                                                                       DS(i), DS(i).Supports(j).MyXML(MyI), DS(i).Supports(j).IncludeSecondaryPY,
                                                                                       1.0)
-                                                                MyS.ResultsExist(MyI) = True
+                                                                DS(i).Supports(j).ResultsExist(MyI) = True
                                                             End If
                                                             DS(i).Supports(j).Pall(MyI) = Ahere.Pa
                                                             DS(i).Supports(j).PallSTR(MyI) = Ahere.Pa
