@@ -176,7 +176,7 @@ but:
     Public Function ReturnDescription(ByRef P3 As Project3D_Deep) As String
         On Error GoTo but
         If Me.StrutSectionType <> 0 Then
-            Return P3.HydraulicStruts.Item(Me.SP_Index).Name
+            Return ReturnQuickDescription(P3)
         Else
             Dim AA = P3.Struts.Item(Me.SP_Index).name
             If P3.Struts.Item(Me.SP_Index).IsDoubleMember Then AA = "2x(" & AA & ")"
@@ -222,7 +222,7 @@ but:
     Public Shared Sub AutocompleteHydStruts(ByRef S3 As List(Of Strut3DD), ByRef P3 As Project3D_Deep)
         If S3 IsNot Nothing Then
             For I = 0 To S3.Count - 1
-                If S3(I).StrutSectionType <> 0 Then
+                If S3(I).StrutSectionType = 1 Then
                     ' Half of Lconnect is passed as the wale segment length. Any existing
                     ' HYDcomponents are replaced.
                     Dim HYDwaleSegmentlengths As Double = P3.HydraulicStruts(S3(I).SP_Index).Lconnect * 0.5
@@ -385,7 +385,7 @@ but:
     ''' Shares the remaining length equally among the hydraulic pieces, counting them at rangeMin,
     ''' and clamps each to [Lmin, Lmax]. Returns False when there are no hydraulics or any clamp was
     ''' applied. Example: total 10, fixed pieces 6, two hydraulics with rangeMin 0.5 leave 3, so
-    ''' each gets 1.5.
+    ''' each gets 1.5 plus its rangeMin, i.e. 2.
     ''' </summary>
     Public Function adjustHydraulics(ByVal totalLength As Double, ByRef segList As List(Of HYDstrutComponent), ByRef refStr As HydraulicStrut) As Boolean
         Dim totNhyd As Integer = getHydraulicsCount(segList)
@@ -400,7 +400,7 @@ but:
 
         For Each segment As HYDstrutComponent In segList
             If segment.Type = 1 Then
-                Dim a As Double = remainingLenDivNhyd
+                Dim a As Double = remainingLenDivNhyd + segment.rangeMin
                 If a >= Lmin Then
                     segment.Length = Math.Min(a, Lmax)
                     If a > Lmax Then
