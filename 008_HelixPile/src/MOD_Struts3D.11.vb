@@ -324,6 +324,8 @@ Partial Module MOD_Struts3D
                     Return
                 End If
             Next
+            o.MyN = MyN
+            StageProperties.Insert(0, o)
         End Sub
 
         ''' <summary>
