@@ -37,7 +37,7 @@ Partial Module MOD_Struts3D
 
                 Case 1 ' = Hydraulic Struts
                     A = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.A
-                    P3.HydraulicStruts(SP_Index).ReturnEquivalenArea(LL, P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E)
+                    A = P3.HydraulicStruts(SP_Index).ReturnEquivalenArea(LL, P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E)
 
                     E = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E
 
