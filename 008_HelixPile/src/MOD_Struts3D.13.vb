@@ -86,8 +86,8 @@ Partial Module MOD_Struts3D
         Public rangeMin As Double
         Public rangeMax As Double
 
-        Public Function clone() As HYDwaleComponent
-            Return New HYDwaleComponent() With {
+        Public Function clone() As HYDstrutComponent
+            Return New HYDstrutComponent() With {
                 .Type = Type,
                 .Length = Length,
                 .LengthOut = LengthOut,
