@@ -170,11 +170,11 @@ Partial Module MOD_Struts3D
                                 ' A plate pulls the strut tip back by its thickness PlateT1. ANGN
                                 ' is only used for that shift.
                                 If PlateT1 > 0 Then
-                                    ANGN = RAD(THETAS1 - 90)
+                                    ANGN = THETAS1 - Math.PI / 2
                                     TempNode1 = OffSetNodeObj(TempNode1, PlateT1, ANGN, 0)
                                 End If
                                 If PlateT2 > 0 Then
-                                    ANGN = RAD(THETAS2 - 90)
+                                    ANGN = THETAS2 - Math.PI / 2
                                     TempNode2 = OffSetNodeObj(TempNode2, PlateT2, ANGN, 0)
                                 End If
 
@@ -292,6 +292,7 @@ Partial Module MOD_Struts3D
                             If P3.Frame3DisCalculated And MyDrawResults(25) Then
                                 StrColor = Return_StressCheckColor(MyN, MyDrawResults, OptDrawBlackWhite, P3.Frame3DisCalculated, P3.HydraulicStruts)
                             End If
+                            StrBrush.Dispose()
                             StrBrush = New SolidBrush(StrColor)
                             BETA = 0
                             ' The timber section is passed as a steel beam outline of depth D and
@@ -307,6 +308,7 @@ Partial Module MOD_Struts3D
                             DrawPlan_ConcreteBeam(g, P3.Slabs(I), CInt(Xo), CInt(Yo), MyG, SCLP, SCL, TempNode1,
                              TempNode2, BETA, C_Off, AutoC_off, OS1, OS2, DetectPath.GRP, Brushes.LightGray)
                     End Select
+                    StrBrush.Dispose()
 
                     'STRESS RATIO LABEL
                     If P3.Frame3DisCalculated And Show_MinMax AndAlso MyDrawResults(25) Then
@@ -337,9 +339,9 @@ Partial Module MOD_Struts3D
                             YT = CInt(YT + -3 * TH * Math.Sin(ANGT))
                             ANGT *= 180 / Math.PI
                         Else
-                            ANGT *= 180 / Math.PI
                             XT = CInt(XT + -TW * Math.Cos(ANGT) * 0.5)
                             YT = CInt(YT + -TW * Math.Sin(ANGT) * 0.5)
+                            ANGT *= 180 / Math.PI
                         End If
                         RotateString(g, TXT, CInt(ANGT), XT, YT, MyFontLarge)
                     End If
@@ -350,6 +352,7 @@ Partial Module MOD_Struts3D
                             Dim ANGL As Double = FindAnglefromX(TempNode1, TempNode2)
                             Dim LPen As New Pen(Color.DarkGreen, 3)
                             LengthPTS(II).DrawPlan(g, SCLP, MyG, ANGL, LPen, 10, Xo, Yo)
+                            LPen.Dispose()
                         Next
                     End If
 
@@ -383,9 +386,9 @@ Partial Module MOD_Struts3D
                                 YN = CInt(YN + (-NW * Math.Sin(ANGN2) * 0.5 - NH * Math.Cos(ANGN2) * 0.5))
                                 ANGN2 *= 180 / Math.PI
                             Else
-                                ANGN2 *= 180 / Math.PI
                                 XN = CInt(XN + -NW * Math.Cos(ANGN2) * 0.5)
                                 YN = CInt(YN + -NW * Math.Sin(ANGN2) * 0.5)
+                                ANGN2 *= 180 / Math.PI
                             End If
                             ' The section description is appended after measuring, so centring
                             ' uses the bare name's width.
@@ -435,14 +438,14 @@ Partial Module MOD_Struts3D
                 Dim TempNode1, TempNode2 As New NODE(False)
                 Dim rS3 As New SteelBeam
                 Dim OS1, OS2 As Double
-                Dim THETAS As Double
+                Dim THETAS, THETAS2 As Double
                 TempNode1 = NN(Me.N1).Clone(False)
 
                 OS1 = 0
                 OS2 = 0
-                ' OS2 takes the second angle output, and the start node is set from wale data
+                ' THETAS2 takes the second angle output, and the start node is set from wale data
                 ' without connectors.
-                SetStartAndEndNodes(TempNode1, TempNode2, NN, THETAS, OS2, P3.WallPerimeters, WLS, False, P3, False, False)
+                SetStartAndEndNodes(TempNode1, TempNode2, NN, THETAS, THETAS2, P3.WallPerimeters, WLS, False, P3, False, False)
 
                 ' The preview end follows NN2 instead of a stored node.
                 Copy_Node3D(NN2, TempNode2)
