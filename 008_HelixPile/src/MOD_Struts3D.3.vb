@@ -77,6 +77,8 @@ Partial Module MOD_Struts3D
 
 
 end_err:
+            If MyPen IsNot Nothing Then MyPen.Dispose()
+            If MyBrush IsNot Nothing Then MyBrush.Dispose()
         End Sub
 
         ''' <summary>
