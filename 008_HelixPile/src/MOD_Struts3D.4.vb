@@ -127,6 +127,8 @@ Partial Module MOD_Struts3D
             End If
 
 
+            MPen.Dispose()
+
         End Sub
 
         Public Sub SetStartAndEndNodes(ByRef NN1 As NODE, ByRef NN2 As NODE,
