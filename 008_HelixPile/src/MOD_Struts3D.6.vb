@@ -313,6 +313,7 @@ Partial Module MOD_Struts3D
             S *= U.L
             OFFset1 *= U.L
             OFFset2 *= U.L
+            Luser *= U.L
             If DoRound Then
                 S = Math.Round(S, U.rL)
                 OFFset1 = Math.Round(OFFset1, U.rL)
