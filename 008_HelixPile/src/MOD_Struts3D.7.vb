@@ -656,7 +656,7 @@ Partial Module MOD_Struts3D
                 If Me.MySupport.StressCheck(I) > stMAX Then iStageMax = I
                 stMAX = Math.Max(Me.MySupport.StressCheck(I), stMAX)
                 stMAX_STR = Math.Max(Me.MySupport.StressCheckSTR(I), stMAX_STR)
-                stMAX_GEO = Math.Max(Me.MySupport.StressCheckSTR(I), stMAX_GEO)
+                stMAX_GEO = Math.Max(Me.MySupport.StressCheckGEO(I), stMAX_GEO)
             Next
 
             Me.MySupport.iSTmaxCHK = iStageMax
