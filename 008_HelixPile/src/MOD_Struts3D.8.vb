@@ -218,12 +218,12 @@ Partial Module MOD_Struts3D
                 ' P 10, a 2, L 8 gives 10·2·6/8 = 15.
                 MomentByLoads(i) += Nx(i) * L1 * L2 / MidL
 
-                For k = i To nMax - 1
+                For k = 1 To nMax - 1
                     If i <> k Then
                         If xx(k) <= xx(i) Then
-                            MomentByLoads(i) += Nx(i) * xx(k) * L2 / MidL
+                            MomentByLoads(i) += Nx(k) * xx(k) * L2 / MidL
                         Else
-                            MomentByLoads(i) += Nx(i) * (MidL - xx(k)) * L1 / MidL
+                            MomentByLoads(i) += Nx(k) * (MidL - xx(k)) * L1 / MidL
                         End If
                     End If
                 Next
@@ -274,8 +274,8 @@ Partial Module MOD_Struts3D
                     BC = SetBasicBeamCheck(Lfree:=xx(i) - xx(i - 1), Ltot:=MidL, P3:=P3)
 
                     ' The midspan check is inserted at the same index in bm and MyL so the two
-                    ' lists stay paired. Angijplus1 and sArrayOrder get a -1/0 entry at that index
-                    ' too.
+                    ' lists stay paired. xx, Apos, Angijplus1 and sArrayOrder get an entry at that
+                    ' index too.
                     bm.Insert(i, BC)
 
                     Dim MyBL As BeamLoad = Nothing
@@ -283,6 +283,8 @@ Partial Module MOD_Struts3D
                     MyBL.Mx = M
                     MyL.Insert(i, MyBL)
 
+                    xx.Insert(i, x0)
+                    Apos.Insert(i, False)
                     Angijplus1.Insert(i, 0)
                     sArrayOrder.Insert(i, -1)
                     Exit For
@@ -315,19 +317,19 @@ Partial Module MOD_Struts3D
                     Dim JstageStrut As Integer = Math.Min(jStage, S.IsActive.GetUpperBound(0))
                     ' The transverse component of the splay force is spread as Myy over the loads
                     ' between the neighbouring base points.
-                    Dim NSplayY As Double = S.MySupport.FxST(JstageStrut) * Math.Sin(Angijplus1(i))
+                    Dim NSplayY As Double = If(Apos(i), S.MySupport.FxST(JstageStrut), S.MySupport.FxEND(JstageStrut)) * Math.Sin(Angijplus1(i))
 
 
                     Dim L12 As Double = xx(J1) - xx(J0)
                     Dim L14 As Double = xx(i) - xx(J0)
-                    Dim L24 As Double = MidL - L14
+                    Dim L24 As Double = L12 - L14
 
                     For k = J0 + 1 To J1 - 1
                         Dim Mv As Double
                         If xx(k) - xx(J0) <= L14 Then
-                            Mv = NSplayY * xx(k) * L24 / L12
+                            Mv = NSplayY * (xx(k) - xx(J0)) * L24 / L12
                         Else
-                            Mv = NSplayY * (L12 - xx(k)) * L14 / L12
+                            Mv = NSplayY * (L12 - (xx(k) - xx(J0))) * L14 / L12
                         End If
 
                         ' VB passes the list element through a temporary and writes it back after
@@ -675,8 +677,8 @@ Partial Module MOD_Struts3D
                 i = 1
                 S(0, i) = "Number"
                 S(1, i) = "(" & MyI.UnitL & ")"
-                S(2, i) = "(" & MyI.UnitM & ")"
-                S(3, i) = "(" & MyI.UnitF & ")"
+                S(2, i) = "(" & MyI.UnitF & ")"
+                S(3, i) = "(" & MyI.UnitM & ")"
                 S(4, i) = "-"
 
             End If
