@@ -128,14 +128,19 @@ Partial Class Strut3DD
         For ITEM As Integer = 0 To N0
             Dim I As Integer = ITEM + 2
             S(0, I) = STR3D(ITEM).Name
-            If STR3D(ITEM).StrutSectionType <> 0 Then
+            If STR3D(ITEM).StrutSectionType = 2 Then
+                S(1, I) = "Timber"
+            ElseIf STR3D(ITEM).StrutSectionType <> 0 Then
                 ' JackType 0 is labelled Hydraulic and any other value Mechanical. Only types
-                ' other than 0 read P3.HydraulicStruts.
+                ' other than 0 and 2 read P3.HydraulicStruts.
                 If P3.HydraulicStruts(STR3D(ITEM).SP_Index).JackType = 0 Then S(1, I) = "Hydraulic" Else S(1, I) = "Mechanical"
             Else
                 S(1, I) = "Steel"
             End If
-            If STR3D(ITEM).StrutSectionType <> 0 Then
+            If STR3D(ITEM).StrutSectionType = 2 Then
+                S(2, I) = STR3D(ITEM).ReturnDescription(P3)
+                S(3, I) = Math.Round(STR3D(ITEM).MySupport.Lfree, 3)
+            ElseIf STR3D(ITEM).StrutSectionType <> 0 Then
                 S(2, I) = P3.HydraulicStruts(STR3D(ITEM).SP_Index).Name
                 S(3, I) = "L= " + CStr(Math.Round(STR3D(ITEM).MySupport.Lfree, 3)) + P3.GeneralInfo.UnitL
                 ' The per-component breakdown is appended only when the strut has more than one
@@ -185,7 +190,7 @@ Partial Class Strut3DD
             Do
                 For I = 0 To W.Count - 1
                     IsUnique(I) = W(I).IsUnique(W, I)
-                    If IsUnique(I) = False Then ExlodeSameStrutList(I, W, WS) : GoTo TAG_JumpHere
+                    If IsUnique(I) = False AndAlso W(I).StrutSectionType = 0 Then ExlodeSameStrutList(I, W, WS) : GoTo TAG_JumpHere
                 Next
                 Exit Do
 TAG_JumpHere:
@@ -197,7 +202,7 @@ TAG_JumpHere:
         IsUnique = True
         For J1 = 0 To W.Count - 1
             If J1 <> MyIndx Then
-                If W(J1).SP_Index = Me.SP_Index Then IsUnique = False : Exit For
+                If W(J1).SP_Index = Me.SP_Index AndAlso W(J1).StrutSectionType = Me.StrutSectionType Then IsUnique = False : Exit For
             End If
         Next J1
     End Function
@@ -368,7 +373,7 @@ TAG_JumpHere:
 
             Case 2 'TIMBER WOODEN
                 Dim DUMMY As Boolean = OptimizeStrut3DTimber(MyN, P3.TimberStrutSections(SP_Index), MyResult, TimberCodes(DS.TimberCodeIndex), MyFS, P3)
-                If DUMMY >= 0 Then RESULT = True
+                If DUMMY = True Then RESULT = True
 
         End Select
 
@@ -511,16 +516,16 @@ TAG_JumpHere:
 
         Dim StrutNAME As String = "Optimize strut " + Me.Name + " at El. " + CStr(Math.Round(Me.ReturnMyElevation(P3.NODES, P3.WaleSegments, P3.Struts3D), 3)) + P3.GeneralInfo.UnitL
         Dim Deadload As New TimberPileSTRdesign
-        MyNewTimberStrutSectionIndex = Deadload.Optimize(P3.TimberWalerSections, WLS, MyBL, MyS, P3.GeneralInfo,
+        MyNewTimberStrutSectionIndex = Deadload.Optimize(P3.TimberStrutSections, WLS, MyBL, MyS, P3.GeneralInfo,
                                                          MyC, MyFS, "Timber strut optimization from existing sections",
                                                          True, True, True, P3.Timber)
 
-        ' SP_Index changes only for a positive section index. Any other result leaves the current
+        ' SP_Index changes only for a non-negative section index. Any other result leaves the current
         ' timber section in place.
-        If MyNewTimberStrutSectionIndex > 0 Then
+        If MyNewTimberStrutSectionIndex >= 0 Then
             SP_Index = MyNewTimberStrutSectionIndex
         End If
-        Return MyNewTimberStrutSectionIndex <> 0
+        Return MyNewTimberStrutSectionIndex >= 0
     End Function
     'PROCEDURE
     'Calculates the active stage that produces the laregst axial load
