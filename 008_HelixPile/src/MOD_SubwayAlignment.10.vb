@@ -283,7 +283,7 @@ loops:
                                 networkRadious = distALBegin
                             End If
                         Next
-                        If minimumEnddist <= minimumEnddistance Then
+                        If minimumEnddist > minimumEnddistance Then
 
                             toUse_i.Add(False)
                         Else
@@ -378,7 +378,7 @@ loops:
                                 networkRadious = distALBegin
                             End If
                         Next
-                        If minimumEnddist <= minimumEnddistance Then
+                        If minimumEnddist > minimumEnddistance Then
 
                             toUse_i.Add(False)
                         Else
@@ -438,6 +438,7 @@ loops:
 
                 Dim newnode As Node3D
                 newnode = p3.SubwayOptimizer.StationOptions(i).ST(0).PointOfRef
+                If newnode Is Nothing Then Continue For
                 Dim newradiousBegin As Double = Math.Sqrt((nodeStart.X - newnode.X) ^ 2 + (nodeStart.Y - newnode.Y) ^ 2)
                 ' Strict <, so on ties the first option wins. SubNodeAsubwaynodeIndex_start holds
                 ' a station index here and is reused below as a point index.
@@ -466,12 +467,15 @@ loops:
                         networkRadious_end = distALEnd
                         SubNodeAsubwaynodeIndex_node = node_ii
                     End If
-                    Dim distALBegin As Double = Math.Sqrt((nodeStart.X - Point3D.X) ^ 2 + (nodeStart.Y - Point3D.Y) ^ 2)
-                    If networkRadious = -1 Or distALBegin < networkRadious Then
-                        SubNodeAsubwaynodeIndex_start = node_ii
-                        networkRadious = distALBegin
-                    End If
                 Next
+            Next
+            For node_ii = 0 To newSubwayOptionNodes(SubNodeAsubwaynodeIndex_end).Points.Count - 1
+                Dim Point3D = newSubwayOptionNodes(SubNodeAsubwaynodeIndex_end).Points(node_ii).Point
+                Dim distALBegin As Double = Math.Sqrt((nodeStart.X - Point3D.X) ^ 2 + (nodeStart.Y - Point3D.Y) ^ 2)
+                If networkRadious = -1 Or distALBegin < networkRadious Then
+                    SubNodeAsubwaynodeIndex_start = node_ii
+                    networkRadious = distALBegin
+                End If
             Next
 
             ' The line begins with whichever given node lies on the lower-index side: nodeStart
@@ -505,7 +509,7 @@ loops:
 
         ''' <summary>
         ''' Returns four points: A1 and B1 on either side of A, then C1 and D1 on either side of B,
-        ''' with A1 and C1 on the same side. Outside the horizontal case they lie on the
+        ''' with A1 and C1 on the same side. They lie on the
         ''' perpendiculars to AB through A and B.
         ''' </summary>
         Public Shared Function get_parallel_points(ByRef A As Node3D, ByRef B As Node3D, ByRef Distance As Double)
@@ -523,10 +527,10 @@ loops:
             ' A horizontal AB would make the perpendicular slope below divide by zero, so this
             ' case returns first.
             If (B.Y - A.Y) = 0 Then
-                A1.X += Distance
-                C1.X += Distance
-                B1.X -= Distance
-                D1.X -= Distance
+                A1.Y += Distance
+                C1.Y += Distance
+                B1.Y -= Distance
+                D1.Y -= Distance
                 d.Add(A1)
                 d.Add(B1)
                 d.Add(C1)
@@ -541,11 +545,11 @@ loops:
 
             'check if it is up to down or is left to right
             'it is directed up to down
-            If slope < 1 Then
+            If Math.Abs(slope) < 1 Then
                 'for the A
                 A1.X += +Distance
                 ' Steps Distance along X, so the true offset is Distance*Sqrt(1+slope^2). Example:
-                ' slope -1 and Distance 10 put A1 at (10,-10), about 14.14 from A.
+                ' slope 0.5 and Distance 10 put A1 at (10,5) from A, about 11.18 away.
                 A1.Y = A1.X * slope + c
 
                 B1.X -= +Distance
@@ -562,7 +566,7 @@ loops:
                 'for the A
 
                 A1.Y += Distance
-                ' Steps Distance along Y. Slope is at least 1 here, so the division is never by
+                ' Steps Distance along Y. Slope magnitude is at least 1 here, so the division is never by
                 ' zero, and the true offset is Distance*Sqrt(1+1/slope^2).
                 A1.X = (A1.Y - c) / slope
 
