@@ -182,7 +182,7 @@ Partial Module MOD_SubwayAlignment
                         ' With the default MindistanceFromAligment of 0, the endpoint tests pass
                         ' only when the station point coincides with b or c. Nearness then rests
                         ' on GetAligmentsNearAligment.
-                        If distdifff <= mindistanceFromAligment2 Or disddffy <= mindistanceFromAligment2 Or GetAligmentsNearAligment(p3, bpoint, cpoint, this_station_point, MindistanceFromAligment, mindistanceFromAligment2, 0) Then
+                        If distdifff <= mindistanceFromAligment2 Or disddffy <= mindistanceFromAligment2 Or GetAligmentsNearAligment(p3, bpoint, cpoint, this_station_point, MindistanceFromAligment, MaxdistanceFromAligment, 0) Then
                             candidatepointsavailable = True
 
                         Else
