@@ -343,7 +343,7 @@ Partial Module MOD_SubwayAlignment
             'ALL THE ALGORITHM FOR CREATING POSSIBLE LINES  ¶
             '![Main Looping]
 
-            While ((GetNodesInFirstNodeRange_List.Count > 0))
+            While ((GetNodesInFirstNodeRange_List.Count > 0) And (GetNodesInLastNodeRange_List.Count > 0))
 
                 ' Both candidate lists must be non-empty here, because neoscon and neoscon1 index
                 ' them directly. Both lists are sorted, so the closest start and end stations are
@@ -449,7 +449,7 @@ Partial Module MOD_SubwayAlignment
                                 End If
 
                             Next
-                            For k = 0 To removei_list.Count - 1
+                            For k = removei_list.Count - 1 To 0 Step -1
                                 If removei_list(k) Then
                                     p3.SubwayLines.Remove(p3.SubwayLines(k))
                                 End If
