@@ -291,7 +291,7 @@ Partial Module MOD_SubwayAlignment
                 MsgBox("The calculations can't proceed if you wont add the right options to your line")
                 Exit Sub
             End If
-            For j As Integer = 1 To subwayaligment.Stations.Count - 3
+            For j As Integer = 1 To subwayaligment.Stations.Count - 2
                 Dim LeftGoodStations As New List(Of List(Of Double))
                 Dim RightGoodStations As New List(Of List(Of Double))
                 Const consider As Integer = 1
@@ -547,7 +547,7 @@ Partial Module MOD_SubwayAlignment
                     allNodes.Add(twoa)
                 Next
             Next
-            subwayaligment.Points = allNodes
+            subwayaligment.Points = AddedOrderNodes
         End Sub
     End Class
 
