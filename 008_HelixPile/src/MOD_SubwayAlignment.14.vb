@@ -40,7 +40,7 @@ Partial Module MOD_SubwayAlignment
             Dim finishingIndex As Integer
             ' Runs a single search step, with 100-unit join and finish tolerances and major roads
             ' only.
-            getnextpoint(p3.CadMapperRoads.Roads, pointsout0, newpoint, pointIndexList, exceptionslist, carray, banned, finishingIndex, p3.SubwayLines(0), isRoadInitialized, BoolVar2, 100, 100, True)
+            getnextpoint(p3.CadMapperRoads.Roads, pointsout0, newpoint, pointIndexList, exceptionslist, carray, banned, finishingIndex, subwayaligment, isRoadInitialized, BoolVar2, 100, 100, True)
             Dim usedirection As New List(Of Boolean)
 
             ' usedirection starts all True. A point whose X and Y exactly equal an earlier point's
@@ -186,17 +186,17 @@ Partial Module MOD_SubwayAlignment
 
                     ElseIf roaddist1 > errordistance Then
                         If Roaddist3 <= errordistance Then
-                            If Node_Distance(endtofind, roads2pointstart) > roadPLUSdist Then
-                                If RoadDist2 < rint And roads(r).RoadPoints.Count > 1 Or rint = -1 Then
+                            If RoadDist2 > roadPLUSdist Then
+                                If roadPLUSdist < rint And roads(r).RoadPoints.Count > 1 Or rint = -1 Then
 
 
                                     If points.Count > 2 Then
                                         'finding the point angle between new line end at the point
                                         Dim angle1 As Double = FindAngle_From3Points(roads(r).RoadPoints(roads(r).RoadPoints.Count - 1), points(points.Count - 2).ToNode, roads(r).RoadPoints(roads(r).RoadPoints.Count - 2))
                                         If acceptible_angle(angle1, 0.6) Then
-                                            accepted = True : roadini = r : rint = RoadDist2
+                                            accepted = True : roadini = r : rint = roadPLUSdist
 
-                                            If RoadDist2 < EndingErrorDistance Then
+                                            If roadPLUSdist < EndingErrorDistance Then
 
 
                                                 bendAccepted = True : continueLoop = False : BannedIndexes.Add(r) : Return continueLoop
@@ -207,8 +207,8 @@ Partial Module MOD_SubwayAlignment
 
 
                                     Else
-                                        accepted = True : roadini = r : rint = RoadDist2
-                                        If RoadDist2 < EndingErrorDistance Then
+                                        accepted = True : roadini = r : rint = roadPLUSdist
+                                        If roadPLUSdist < EndingErrorDistance Then
 
                                             bendAccepted = True : continueLoop = False : BannedIndexes.Add(r) : Return continueLoop
 
@@ -257,7 +257,7 @@ Partial Module MOD_SubwayAlignment
                         Next
                         Dim ptnewlist As New List(Of Node3D)
                         ' Example: IndexList {3, 7, 12} gives newlist {3, 7}, so route points 0 to
-                        ' 7 are kept. IndexList itself is not shortened here.
+                        ' 7 are kept. IndexList is shortened to match.
                         For j As Integer = 0 To newlist(newlist.Count - 1)
                             If j <= points.Count - 1 Then
                                 ptnewlist.Add(points(j))
@@ -267,6 +267,7 @@ Partial Module MOD_SubwayAlignment
                         ' points is ByRef, so the caller's variable now refers to the truncated
                         ' list.
                         points = ptnewlist
+                        IndexList.RemoveAt(IndexList.Count - 1)
                         continueLoop = True
                     End If
                 End If
@@ -275,12 +276,14 @@ Partial Module MOD_SubwayAlignment
 
 
 
-                ' Starts at 1 because the road's first point already coincides with the route end.
-                ' Points are appended in stored road order with Z left unset.
+                ' Starts at 1 because the road's near end already coincides with the route end. A road
+                ' reached at its last point is appended in reverse order. Z is left unset.
+                Dim reversedRoad As Boolean = Node_Distance(points.Last.ToNode, roads(roadini).RoadPoints(0)) > errordistance
                 For i As Integer = 1 To roads(roadini).RoadPoints.Count - 1
                     Dim singlepoint As New Node3D
-                    singlepoint.X = roads(roadini).RoadPoints(i).X
-                    singlepoint.Y = roads(roadini).RoadPoints(i).Y
+                    Dim k As Integer = If(reversedRoad, roads(roadini).RoadPoints.Count - 1 - i, i)
+                    singlepoint.X = roads(roadini).RoadPoints(k).X
+                    singlepoint.Y = roads(roadini).RoadPoints(k).Y
                     points.Add(singlepoint)
                     continueLoop = False
                 Next
@@ -320,8 +323,8 @@ Partial Module MOD_SubwayAlignment
                 x = x + station.Points(h).Point.X
                 y = y + station.Points(h).Point.Y
             Next
-            x = x / (station.Points.Count - 1)
-            y = y / (station.Points.Count - 1)
+            x = x / station.Points.Count
+            y = y / station.Points.Count
 
             Dim node1 As New Node3D()
             node1.X = x
