@@ -149,7 +149,7 @@ Partial Module MOD_SubwayAlignment
                     foundleft = False
                     foundup = False
                     founddown = False
-                    founddown = False
+                    foundright = False
                     ' check if selected point is on the arc and if so move the station according to arc change
                     For p = 0 To selectedpoint
                         If Points(p).Shape = 1 Then
@@ -171,7 +171,7 @@ Partial Module MOD_SubwayAlignment
                     arclistofpoints = New List(Of Node3D)
                     Select Case selectedpointshape
                         Case 0
-                            If Points(selectedpoint).Shape = 0 Then
+                            If Points(selectedpoint).Shape = 0 AndAlso selectedpoint + 2 < Points.Count Then
                                 'be careful selected point shape =0 can be also the last node because I tested previously points(selectedpoint).shape<>1
 3072:
                                 arclistofpoints = ArcPoints(selectchangepoint, Points(selectedpoint + 2).Point, Points(selectedpoint + 1).Point, 1, Multiplier)
@@ -183,7 +183,7 @@ Partial Module MOD_SubwayAlignment
                         Case -1
                             arclistofpoints = ArcPoints(Points(selectedpoint - 1).Point, Points(selectedpoint + 1).Point, selectchangepoint, 1, Multiplier)
                         Case 1
-                            If Points(selectedpoint - 1).Shape = 1 And Points(selectedpoint).Shape = 0 And Points(selectedpoint + 1).Shape = 1 Then
+                            If selectedpoint >= Points.Count - 1 OrElse (Points(selectedpoint - 1).Shape = 1 And Points(selectedpoint).Shape = 0 And Points(selectedpoint + 1).Shape = 1) Then
                                 GoTo 3076
                             End If
                             arclistofpoints = ArcPoints(Points(selectedpoint - 1).Point, Points(selectedpoint + 1).Point, selectchangepoint, 1, Multiplier)
@@ -289,21 +289,25 @@ Partial Module MOD_SubwayAlignment
             If station.Points.Count > 1 Then
                 foundonmaybebutterfly1 = station.PointOfRef.X
                 foundonmaybebutterfly2 = foundonmaybebutterfly1 * slope + constant
-                ' The line's Y at the reference X must lie strictly between the endpoint Y values,
-                ' and the reference X strictly between the endpoint X values. Otherwise the
-                ' station is skipped.
-                If (foundonmaybebutterfly2 < point1.Y And foundonmaybebutterfly2 > point2.Y) Or (foundonmaybebutterfly2 > point1.Y And foundonmaybebutterfly2 < point2.Y) Then
+                If point1.X = point2.X Then
+                    foundonmaybebutterfly1 = point1.X
+                    foundonmaybebutterfly2 = station.PointOfRef.Y
+                End If
+                ' The line's Y at the reference X (the reference Y on a vertical segment) must lie
+                ' between the endpoint Y values, and that X between the endpoint X values, ends
+                ' included. Otherwise the station is skipped.
+                If (foundonmaybebutterfly2 <= point1.Y And foundonmaybebutterfly2 >= point2.Y) Or (foundonmaybebutterfly2 >= point1.Y And foundonmaybebutterfly2 <= point2.Y) Then
                 Else
                     GoTo LinePassesThroughStation321
                 End If
-                If (foundonmaybebutterfly1 < point1.X And foundonmaybebutterfly1 > point2.X) Or (foundonmaybebutterfly1 > point1.X And foundonmaybebutterfly1 < point2.X) Then
+                If (foundonmaybebutterfly1 <= point1.X And foundonmaybebutterfly1 >= point2.X) Or (foundonmaybebutterfly1 >= point1.X And foundonmaybebutterfly1 <= point2.X) Then
 
                 Else
                     GoTo LinePassesThroughStation321
                 End If
 
-                ' foundonmaybebutterfly1 equals the reference X, so the X difference is always 0
-                ' and only the vertical gap to the line is tested.
+                ' On a sloped segment foundonmaybebutterfly1 equals the reference X, so only the
+                ' vertical gap to the line is tested; on a vertical segment only the horizontal gap.
                 If Math.Abs(foundonmaybebutterfly2 - station.PointOfRef.Y) < 10 And Math.Abs(foundonmaybebutterfly1 - station.PointOfRef.X) < 10 Then
                     num = 0
                     For Each pt In station.Points
@@ -421,15 +425,15 @@ LinePassesThroughStation321:
                 ' position moves the station by exactly the drag, and its points keep their
                 ' original offsets from the reference. Example: drag start (100,100), reference
                 ' (110,90) and pointer (130,100) give a new reference of (140,90).
-                p2.X = selectedstationsWithPoint(i).PointOfRef.X - selectchangepoint.X
-                p2.Y = selectedstationsWithPoint(i).PointOfRef.Y - selectchangepoint.Y
+                Dim offsetX As Double = selectedstationsWithPoint(i).PointOfRef.X - selectchangepoint.X
+                Dim offsetY As Double = selectedstationsWithPoint(i).PointOfRef.Y - selectchangepoint.Y
 
                 For j = 0 To selectedstationsWithPoint(i).Points.Count - 1
-                    Stations(movingstationlistspoint(i)).Points(j).Point.X = p2.X + pointx + selectedstationsWithPoint(i).Points(j).Point.X - selectedstationsWithPoint(i).PointOfRef.X
-                    Stations(movingstationlistspoint(i)).Points(j).Point.Y = p2.Y + pointy + selectedstationsWithPoint(i).Points(j).Point.Y - selectedstationsWithPoint(i).PointOfRef.Y
+                    Stations(movingstationlistspoint(i)).Points(j).Point.X = offsetX + pointx + selectedstationsWithPoint(i).Points(j).Point.X - selectedstationsWithPoint(i).PointOfRef.X
+                    Stations(movingstationlistspoint(i)).Points(j).Point.Y = offsetY + pointy + selectedstationsWithPoint(i).Points(j).Point.Y - selectedstationsWithPoint(i).PointOfRef.Y
                 Next
-                Stations(movingstationlistspoint(i)).PointOfRef.X = p2.X + pointx
-                Stations(movingstationlistspoint(i)).PointOfRef.Y = p2.Y + pointy
+                Stations(movingstationlistspoint(i)).PointOfRef.X = offsetX + pointx
+                Stations(movingstationlistspoint(i)).PointOfRef.Y = offsetY + pointy
             Next
 
             For i = 0 To movingstationlists.Count - 1
@@ -485,8 +489,7 @@ LinePassesThroughStation321:
                 Dim selectedpointshape As Double
                 Dim arclistofpoints As List(Of Node3D)
 
-                ' Any failure here is swallowed and leaves that station where it was, for example
-                ' j at the last sample, where j + 1 is past the end.
+                ' Any failure here is swallowed and leaves that station where it was.
                 Try
 
                     selectedpointshape = 0
@@ -538,9 +541,14 @@ LinePassesThroughStation321:
                     Dim arcstationcenter As New System.Drawing.Point
                     Dim relativeofstaonarc As New System.Drawing.Point
                     If j > 0 Then
-                        ' This heading points from sample j+1 back to sample j, so the station is
+                        ' This heading points from sample j+1 back to sample j (on the last sample,
+                        ' from sample j toward sample j-1), so the station is
                         ' placed restdistance back from sample j toward the start of the arc.
-                        thetaline = ATan2(arclistofpoints(j).Y - arclistofpoints(j + 1).Y, arclistofpoints(j).X - arclistofpoints(j + 1).X)
+                        If j < arclistofpoints.Count - 1 Then
+                            thetaline = ATan2(arclistofpoints(j).Y - arclistofpoints(j + 1).Y, arclistofpoints(j).X - arclistofpoints(j + 1).X)
+                        Else
+                            thetaline = ATan2(arclistofpoints(j - 1).Y - arclistofpoints(j).Y, arclistofpoints(j - 1).X - arclistofpoints(j).X)
+                        End If
                         arcstationcenter.X = selectedstationsArc(i).PointOfRef.X - arclistofpoints(j).X
                         arcstationcenter.Y = selectedstationsArc(i).PointOfRef.Y - arclistofpoints(j).Y
                         Dim tempangle As Double = ATan2(arcstationcenter.Y, arcstationcenter.X)
@@ -553,6 +561,8 @@ LinePassesThroughStation321:
                         Dim tempangle As Double = ATan2(arcstationcenter.Y, arcstationcenter.X)
                         relativeofstaonarc.X = restdistance * Cos(thetaline) + arclistofpoints(j).X
                         relativeofstaonarc.Y = restdistance * Sin(thetaline) + arclistofpoints(j).Y
+                        ' The turn below uses the heading in the same direction as anglearc.
+                        thetaline = ATan2(arclistofpoints(j).Y - arclistofpoints(j + 1).Y, arclistofpoints(j).X - arclistofpoints(j + 1).X)
 
                     End If
 
