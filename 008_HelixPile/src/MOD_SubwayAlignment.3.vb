@@ -40,6 +40,7 @@ Partial Module MOD_SubwayAlignment
                         ' ArcPoints takes start, end and mid in that order, so Points(j + 1) is
                         ' the mid point of this arc, not its end.
                         Dim newpoints As List(Of MOD_RC_Slab.Node3D) = ArcPoints(Points(j - 1).Point, Points(j).Point, Points(j + 1).Point, Points(j).Shape, Multiplier)
+                        If newpoints Is Nothing Then newpoints = New List(Of MOD_RC_Slab.Node3D) From {Points(j).Point}
                         ' The arc list begins at its start node, which is normally already the
                         ' last path point. Comparing plan coordinates to 7 decimals drops that
                         ' duplicate.
@@ -52,6 +53,7 @@ Partial Module MOD_SubwayAlignment
                         ' An arc right after another arc starts two nodes back, at the previous
                         ' arc's end node.
                         Dim newpoints As List(Of MOD_RC_Slab.Node3D) = ArcPoints(Points(j - 2).Point, Points(j).Point, Points(j + 1).Point, Points(j).Shape, Multiplier)
+                        If newpoints Is Nothing Then newpoints = New List(Of MOD_RC_Slab.Node3D) From {Points(j).Point}
                         If Math.Round(newpoints(0).X, 7) = Math.Round(v(v.Count - 1).X, 7) AndAlso Math.Round(newpoints(0).Y, 7) = Math.Round(v(v.Count - 1).Y, 7) Then
                             newpoints.RemoveAt(0)
                         End If
@@ -101,13 +103,13 @@ L0:
                 Dim f As Double = x1 ^ 2 - x2 ^ 2 + y1 ^ 2 - y2 ^ 2
                 Dim g As Double = x1 ^ 2 - x3 ^ 2 + y1 ^ 2 - y3 ^ 2
                 ' Subtracting the circle equation at the start from those at the end and mid gives
-                ' a*X + b*Y = f and c*X + d*Y = g. This solves them by elimination for the centre.
-                ' Collinear points, or x1 = x3, give an infinite or NaN centre.
-                Dim ARC_Y As Double = ((f - a * g / c) / (b - a * d / c))
-                Dim ARC_X As Double = ((g - d * ARC_Y) / c)
+                ' a*X + b*Y = f and c*X + d*Y = g. This solves them by Cramer's rule for the centre.
+                ' Collinear points give an infinite or NaN centre.
+                Dim ARC_Y As Double = ((a * g - c * f) / (a * d - b * c))
+                Dim ARC_X As Double = ((f * d - b * g) / (a * d - b * c))
                 Dim ARC_R As Double = Math.Sqrt((x1 - ARC_X) ^ 2 + (y1 - ARC_Y) ^ 2)
-                ARC_Y = ((f - a * g / c) / (b - a * d / c))
-                ARC_X = ((g - d * ARC_Y) / c)
+                ARC_Y = ((a * g - c * f) / (a * d - b * c))
+                ARC_X = ((f * d - b * g) / (a * d - b * c))
                 'Return Nothing and select the middle point
                 If Double.IsNaN(ARC_R) Or Double.IsInfinity(ARC_R) Then
                     PLANE_X.Add(((x1 + x2) / 2))
