@@ -257,9 +257,9 @@ Partial Module MOD_SubwayAlignment
                 N.Point.Y = V.y
                 N.Point.Z = V.z
                 If V.bulge <> 0 Then
-                    N.Shape = AlignmentNode.SHAPE_LINE
-                Else
                     N.Shape = AlignmentNode.SHAPE_CURVE
+                Else
+                    N.Shape = AlignmentNode.SHAPE_LINE
                 End If
                 Points.Add(N)
             Next
