@@ -133,6 +133,7 @@ Partial Module MOD_SubwayAlignment
             ST.TYPE_SUPPORT = TYPE_SUPPORT
             ST.RelationToTunnelingWorks = RelationToTunnelingWorks
             ST.WallEmbedUserRock = WallEmbedUserRock
+            ST.WALL_EMBED_TYPE = WALL_EMBED_TYPE
             ST.SupportElMode = SupportElMode
             ' The clone's lists come from its own initializers, so later changes to either
             ' object's support lists do not reach the other.
@@ -346,6 +347,8 @@ Partial Module MOD_SubwayAlignment
             GRAPH_PATH.Widen(MyPen)
             MyDetect.GRP.AddPath(GRAPH_PATH, True)
 L0:
+            If GRAPH_PATH IsNot Nothing Then GRAPH_PATH.Dispose()
+            MyPen.Dispose()
         End Sub
 
         Public Function Shape(ByRef i As Integer) As Integer
