@@ -152,9 +152,9 @@ Partial Module MOD_SubwayAlignment
             ' Grows NodeDetect when it has fewer entries than MyLine.PT and trims entries past
             ' MyLine.PT.Count when it has more. The node loop below reads NodeDetect(0) to
             ' NodeDetect(nPT).
-            If Not NodeDetect.Count = MyLine.PT.Count - 1 Then
+            If Not NodeDetect.Count = MyLine.PT.Count Then
                     If NodeDetect.Count < MyLine.PT.Count Then
-                        For I = NodeDetect.Count - 1 To MyLine.PT.Count - 1
+                        For I = NodeDetect.Count To MyLine.PT.Count - 1
                             NodeDetect.Add(New DetectionPath)
                         Next
                     Else
@@ -194,17 +194,20 @@ Partial Module MOD_SubwayAlignment
                     g.FillPath(MyB, GrpTunnel)
                     g.DrawPath(MyPen, GrpTop)
                     g.DrawPath(MyPen, GrpBottom)
+                    GrpTunnel.Dispose()
                     ' Only Y is replaced, so the centreline keeps the Xpos chainages with MyLine's
                     ' elevations. The node circles below are centred on these points.
                     For I = 0 To nPT
                         MyPointTop(I).Y = Yo + (MyG.Ymax - MyLine.PT(I).Z) * MyG.ScaleY
                     Next
+                    GrpTop.Dispose()
                     GrpTop = New System.Drawing.Drawing2D.GraphicsPath
                     GrpTop.AddLines(MyPointTop)
 
                     Dim penV As New System.Drawing.Pen(System.Drawing.Color.Blue, 1.0)
                     penV.DashStyle = Drawing.Drawing2D.DashStyle.Dash
                     g.DrawPath(penV, GrpTop)
+                    penV.Dispose()
 
                     ' Hit areas are rebuilt on every draw from screen coordinates, so IsDetected
                     ' tests against the last drawn view.
@@ -256,6 +259,7 @@ Partial Module MOD_SubwayAlignment
                     ' inside.
                     GrpTunnel.Widen(PenSelected)
                     MyDetect.GRP.AddPath(GrpTunnel, True)
+                    GrpTunnel.Dispose()
 
                     If MyDetect.IsSelected Then
                         g.DrawPath(PenSelected, MyDetect.GRP)
@@ -263,16 +267,21 @@ Partial Module MOD_SubwayAlignment
                     For I = 0 To nPT
                             MyPointTop(I).Y = Yo + (MyG.Ymax - MyLine.PT(I).Z) * MyG.ScaleY
                         Next
+                        GrpTop.Dispose()
                         GrpTop = New System.Drawing.Drawing2D.GraphicsPath
                         GrpTop.AddLines(MyPointTop)
 
                         Dim penV As New System.Drawing.Pen(System.Drawing.Color.Blue, 1.0)
                         penV.DashStyle = Drawing.Drawing2D.DashStyle.Dash
                         g.DrawPath(penV, GrpTop)
+                        penV.Dispose()
 
                     End If
 
             End Select
+            PenSelected.Dispose()
+            GrpTop.Dispose()
+            GrpBottom.Dispose()
 
 
         End Sub
@@ -321,7 +330,7 @@ Partial Module MOD_SubwayAlignment
         ''' <summary>
         ''' Index2 is the item's position in L, and Index3 is its hit node or -1.
         ''' </summary>
-        Public Shared Function DetectedItemList(ByRef MyX As Integer, ByRef MyY As Integer, ByRef L As List(Of SubwayVerticalViewItem), ByVal SelectedChange As Boolean) As List(Of PairItemSelection)
+        Public Shared Function DetectedItemList(ByRef MyX As Integer, ByRef MyY As Integer, ByRef L As List(Of SubwayVerticalViewItem), ByRef SelectedChange As Boolean) As List(Of PairItemSelection)
             Dim Tрешение As New List(Of PairItemSelection)
             Dim iPT As Integer = -1
             For I = 0 To L.Count - 1
@@ -402,7 +411,7 @@ Partial Module MOD_SubwayAlignment
                 'SO imagine a triangle with Point A Start as Vertex
                 Dim Distanse As Double = Math.Sqrt((NodeAStart.X - NodeBEnd.X) ^ 2 + (NodeAStart.Y - NodeBEnd.Y) ^ 2)
                 If Distanse > minimumDistanse And Distanse < maximumdistance Then
-                    Dim AngleTriang = FindAnglefromX(NodeBEnd, NodeAEnd)
+                    Dim AngleTriang = FindAnglefromX(NodeAEnd, NodeBEnd)
                     Dim AngleTriangDif As Double = AngleX - AngleTriang
                     While AngleTriangDif >= Math.PI * 2 - 0.1 : AngleTriangDif -= Math.PI * 2 : End While
                     If Math.Abs(AngleTriangDif) < Math.Abs(TriangleAngle) And getifnodescantconnect(NodeAStart, NodeAEnd, NodeBStart, NodeBEnd) Then Outcome = 2
