@@ -167,9 +167,9 @@ Partial Module MOD_SubwayAlignment
             Return newMetroSection
         End Function
         ''' <summary>
-        ''' Keeps the first entry of each group sharing both candidate indices, both point indices
-        ''' and the node count. Node coordinates and ConnectionA/B are not compared, so two routes
-        ''' with equal counts collapse to whichever was added first. Order is kept, but list indices
+        ''' Keeps the first entry of each group sharing both candidate indices, both point indices,
+        ''' ConnectionA/B and the node count. Node coordinates are not compared, so two routes
+        ''' with equal counts and ends collapse to whichever was added first. Order is kept, but list indices
         ''' shift.
         ''' </summary>
         Public Shared Function SimplyfyData(ByRef SubwayOptionNodesInput As List(Of SubwayOptionNodes))
@@ -184,7 +184,9 @@ Partial Module MOD_SubwayAlignment
                         And SubwayOptionNodesInput(j).CandidateBIndex = SubwayOptionNodesInput(i).CandidateBIndex _
                         And SubwayOptionNodesInput(j).NodeList.Count = SubwayOptionNodesInput(i).NodeList.Count _
                         And SubwayOptionNodesInput(j).pointinCanA = SubwayOptionNodesInput(i).pointinCanA _
-                        And SubwayOptionNodesInput(j).pointinCanB = SubwayOptionNodesInput(i).pointinCanB Then
+                        And SubwayOptionNodesInput(j).pointinCanB = SubwayOptionNodesInput(i).pointinCanB _
+                        And SubwayOptionNodesInput(j).ConnectionA = SubwayOptionNodesInput(i).ConnectionA _
+                        And SubwayOptionNodesInput(j).ConnectionB = SubwayOptionNodesInput(i).ConnectionB Then
                         checkListquary(j) = False
                     End If
 
@@ -205,15 +207,23 @@ Partial Module MOD_SubwayAlignment
             ' Each station option index is tried as a starting station in turn.
             For i = 0 To p3.SubwayOptimizer.StationOptions.Count - 1
                 'one Station based
-                Dim connectionchekInnerLists As List(Of List(Of List(Of Integer))) = FindPosibleConnectionsAndGenerateAlignments(p3.SubwayOptionNodes, i)
-                Dim connectionchek = connectionchekInnerLists(0)
-                Dim StationTemplates = connectionchekInnerLists(1)
+                Dim connectionchek As List(Of List(Of Integer)) = FindPosibleConnectionsAndGenerateAlignments(p3.SubwayOptionNodes, i)
+                Dim StationTemplates As New List(Of List(Of Integer))
+                For Each chain In connectionchek
+                    Dim chainStations As New List(Of Integer)
+                    chainStations.Add(p3.SubwayOptionNodes(chain(0)).CandidateAIndex)
+                    For Each linkIndex In chain
+                        chainStations.Add(p3.SubwayOptionNodes(linkIndex).CandidateBIndex)
+                    Next
+                    StationTemplates.Add(chainStations)
+                Next
 
 
                 If connectionchek IsNot Nothing AndAlso connectionchek.Count > 0 Then
 
                     For Each connection In connectionchek
                         Dim SubwayAlignment As New SubwayAlignment
+                        Dim chainStations As List(Of Integer) = StationTemplates(connectionchek.IndexOf(connection))
                         For k = 0 To connection.Count - 1
                             ' All but the last two nodes of each link are copied here, and those
                             ' two are appended after the stations. For a 5-node link, nodes 0 to 2
@@ -226,17 +236,19 @@ Partial Module MOD_SubwayAlignment
                                 SubwayAlignment.Points.Add(node.Clone)
 
                             Next
-                            For l = 0 To StationTemplates.Count - 1
-                                Dim spt As New StationTemplate
-                                spt.Depth = depth
-                                ' Only the first template (ST(0)) of each station option is used
-                                ' for the outline.
-                                spt.PointOfRef = p3.SubwayOptimizer.StationOptions(StationTemplates(k)(l)).ST(0).PointOfRef
-                                spt.width = p3.SubwayOptimizer.StationOptions(StationTemplates(k)(l)).ST(0).width
-                                spt.Length = p3.SubwayOptimizer.StationOptions(StationTemplates(k)(l)).ST(0).Length
-                                spt.Points = p3.SubwayOptimizer.StationOptions(StationTemplates(k)(l)).ST(0).Points
-                                SubwayAlignment.Stations.Add(spt)
-                            Next
+                            If k = 0 Then
+                                For l = 0 To chainStations.Count - 1
+                                    Dim spt As New StationTemplate
+                                    spt.Depth = depth
+                                    ' Only the first template (ST(0)) of each station option is used
+                                    ' for the outline.
+                                    spt.PointOfRef = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).PointOfRef
+                                    spt.width = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).width
+                                    spt.Length = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Length
+                                    spt.Points = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Points
+                                    SubwayAlignment.Stations.Add(spt)
+                                Next
+                            End If
                             Dim node1 As New AlignmentNode
                             node1.Shape = 0
                             node1.Point = p3.SubwayOptionNodes(connection(k)).NodeList(p3.SubwayOptionNodes(connection(k)).NodeList.Count - 2).Clone()
@@ -285,7 +297,7 @@ Partial Module MOD_SubwayAlignment
             Next
 
 
-            Return subwayList
+            Return subwayListPostprocessed
         End Function
         ''' <summary>
         ''' Builds one alignment per link in each chain. connectedListB(i) holds the station option
