@@ -322,6 +322,7 @@ Partial Module MOD_SubwayAlignment
                     Dim xx As Integer = CInt((Me.Points(i).Point.X - MyG.Xmin) * MyG.ScaleX - 3 + Xo)
                     Dim yy As Integer = CInt((MyG.Ymax - Me.Points(i).Point.Y) * MyG.ScaleY - 3 + Yo)
                     g.DrawEllipse(MySelectedPen, xx, yy, 6, 6)
+                    MySelectedPen.Dispose()
 
                     ' ArcNumber is reset to 0 for every point drawn, so after any draw it is
                     ' always 0.
@@ -355,6 +356,7 @@ Partial Module MOD_SubwayAlignment
             ' The hit-test outline is widened by a pen two pixels wider than the drawn line, so
             ' clicks slightly off the visible line still hit the alignment.
             DrawPath.Widen(MySelectedPen2)
+            MySelectedPen2.Dispose()
             MyDetect.GRP.AddPath(DrawPath, False)
 
             For Each s In Me.Stations
@@ -391,6 +393,7 @@ L0:
                     ' because screen Y grows downward.
                     Dim yy As Integer = CInt((MyG.Ymax - Me.Points(i).Point.Z) * MyG.ScaleY - 3 + Yo)
                     g.DrawEllipse(MySelectedPen, xx, yy, 6, 6)
+                    MySelectedPen.Dispose()
 
                     Me.ArcNumber = 0
                 Else
@@ -418,6 +421,7 @@ L0:
 
             Dim MySelectedPen2 As New Pen(Color.Yellow, MyPen.Width + 2)
             DrawPath.Widen(MySelectedPen2)
+            MySelectedPen2.Dispose()
             MyDetect2d.GRP.AddPath(DrawPath, False)
 
             For Each s In Me.Stations
