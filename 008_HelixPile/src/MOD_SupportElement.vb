@@ -323,6 +323,8 @@ Module MOD_SupportElement
             ' 0, or 120 reversed with Xmax = 10.
             Ax = CInt(Xo + (xm - FieldX) * ReverseX * MyScaleX)
             Ay = CInt(Yo + (MySP.Z - FieldY) * ReverseY * MyScaleY)
+            Cx = Ax
+            Cy = Ay
 
             Bx = CInt(Xo + (xm - MySP.Lfree * Math.Cos(MySP.Angle * Math.PI / 180) - FieldX) * ReverseX * MyScaleX)
             By = CInt(Yo + (MySP.Z - MySP.Lfree * Math.Sin(MySP.Angle * Math.PI / 180) - FieldY) * ReverseY * MyScaleY)
@@ -448,6 +450,9 @@ Module MOD_SupportElement
             End Try
 
 
+            python.Dispose()
+            diconcrete.Dispose()
+            pali.Dispose()
         End Sub
 
         ''' <summary>
@@ -575,6 +580,8 @@ Module MOD_SupportElement
                     Next
                 End If
             End If
+            LIneaGriglia.Dispose()
+            TextBrush.Dispose()
         End Sub
 
 
@@ -863,7 +870,7 @@ Module MOD_SupportElement
                     ' LOff1 follows the same horizontal shift as the start node. Example: a start
                     ' moved from x = 4 to x = 6 adds 2.
                     Me.LOff1 += Me.x1 - OldX
-                    If IsConnected Then
+                    If Not IsConnected Then
                         Dim iSupport As Support = DS.TagManager.ReturnSupportFromTag(DS, Me.ConnectStartItemTag)
                         If Not iSupport Is Nothing Then
                             ' Signed offset: the sign follows the sign of cos(Angle). Example:
@@ -964,7 +971,7 @@ Module MOD_SupportElement
                                 ' nodes, and Angle is recomputed from them so MySupport stays
                                 ' aligned.
                                 Me.Lfree = Math.Sqrt((Me.x1 - Me.x2) ^ 2 + (Me.z1 - Me.z2) ^ 2)
-                                Me.LOff2 = Node_DistancePlan(Me.EndNode, pEnd)
+                                Me.LOff2 = Math.Sqrt((eSupport.x1 - Me.x2) ^ 2 + (eSupport.z1 - Me.z2) ^ 2)
                                 Me.Angle = FindAnglefromX(Me.StartNode, Me.EndNode)
                                 Me.MySupport.Angle = Me.Angle
                             Else
@@ -1298,7 +1305,7 @@ Module MOD_SupportElement
 
                         If Me.Type = SupportElement.Type_Strut Then
                             ' Example: start Z = 3, end Z = 0, Angle = 90 gives a length of 3.
-                            Dim value = Math.Round((StartNode.Z - EndNode.Z) * Math.Sin(RAD(MySupport.Angle)), 6)
+                            Dim value = Math.Round((StartNode.Z - EndNode.Z) / Math.Sin(RAD(MySupport.Angle)), 6)
                             MySupport.Lfree = value
                             If Math.Round(Math.Abs(RAD(MySupport.Angle)), 4) <> 1 Then
                                 EndNode.X = StartNode.X + value * Math.Cos(RAD(MySupport.Angle)) * Math.Cos(RAD(RotationFromX))
@@ -1319,7 +1326,7 @@ Module MOD_SupportElement
                 Case StageParameterConnectionTYPE.strut3D
                     Dim S3 = MOD_Struts3D.Strut3DD.ReturnFromTag(P.Struts3D, Me.ConnectEndItemTag)
                     If Not S3 Is Nothing Then
-                        Dim n3 = S3.GetNodeAlongAxis(Me.LOff1, P, True)
+                        Dim n3 = S3.GetNodeAlongAxis(Me.LOff2, P, True)
                         If Not n3 Is Nothing Then
                             Me.EndNode = n3.Clone(False)
                         End If
