@@ -729,7 +729,9 @@ Module MOD_SupportElementGroup
         Public Function GetMaxPileDZ(ByRef MyN As Integer) As Double
             GetMaxPileDZ = 0
             For Each SE In Items
-                GetMaxPileDZ = Math.Max(SE.MyRes.GetMaxDz(MyN), GetMaxPileDZ)
+                If SE.Type = 4 Then
+                    GetMaxPileDZ = Math.Max(SE.MyRes.GetMaxDz(MyN), GetMaxPileDZ)
+                End If
             Next
         End Function
 
