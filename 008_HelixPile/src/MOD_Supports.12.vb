@@ -214,7 +214,7 @@ Partial Module MOD_Supports
 
 
             MyXML.Add_SimpleEqual("L", "intersection", Math.Round(v.Linteresect, 3), " from face to max force (equivalent free length)")
-            MyXML.Add_SimpleEqual("L", "e", Math.Round(Lfix + Lfix - v.Linteresect, 3), " approximate effective length beyond intersection")
+            MyXML.Add_SimpleEqual("L", "e", Math.Round(Lfree + Lfix - v.Linteresect, 3), " approximate effective length beyond intersection")
 
 
             ' Walks from the far end toward the face. The first node within Linteresect of node 0
