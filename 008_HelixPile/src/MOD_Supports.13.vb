@@ -105,8 +105,8 @@ Partial Module MOD_Supports
                     'LONG TERM
                     If maxL = 0 Then maxL = Me.S
 
-                    MyXML.Add_SimpleText("Support uses geogrid" + P3.GeoGrids(Me.Index).Name)
-                    MyXML.Add_SimpleEqual("R", "LTS", Math.Round(P3.GeoGrids(Me.Index).ULS), DS.ProjectInfo.UnitWL + " ultimate longterm geotextile strength")
+                    MyXML.Add_SimpleText("Support uses geotextile" + P3.GeoTextiles(Me.Index).Name)
+                    MyXML.Add_SimpleEqual("R", "LTS", Math.Round(P3.GeoTextiles(Me.Index).LTS), DS.ProjectInfo.UnitWL + " ultimate longterm geotextile strength")
 
                     MyXML.Add_SimpleEqual("b", "width", Math.Round(maxL, 3), DS.ProjectInfo.UnitL + " reinforcement width")
                     pultimL = FS_Support * P3.GeoTextiles(Me.Index).LTS * maxL / (RCreep * RInstallation * RDur)
@@ -130,7 +130,7 @@ Partial Module MOD_Supports
             ' pultimSTR keeps that reduction.
             pultimSTR = pultimL / FS_Support
 
-            MyXML.Add_FractionSimple("P", "ult.STR", "", "P", "des.STR", "", "", GREEK_PHI, "des.sup", "", "", Math.Round(pultimL, DS.ProjectInfo.RoundF), DS.ProjectInfo.UnitF)
+            MyXML.Add_FractionSimple("P", "ult.STR", "", "P", "des.STR", "", "", GREEK_PHI, "des.sup", "", "", Math.Round(pultimSTR, DS.ProjectInfo.RoundF), DS.ProjectInfo.UnitF)
 
             Return pultimL
 
