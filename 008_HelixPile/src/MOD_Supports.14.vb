@@ -173,7 +173,7 @@ Partial Module MOD_Supports
                 ' gives a ratio of 1.2, which can only raise StressCheckSTR.
                 If eStrain >= MaxStrainSLSforStiffWall Then
                     R_eps = eStrain / MaxStrainSLSforStiffWall
-                    MyXML.Add_SimpleEqual("Strain exceeds 2.5% for stiff walls stress check adjusted " & GREEK_Epsilon, "strain.max.sls", Math.Round(eStrain, 2), "%")
+                    MyXML.Add_SimpleEqual("Strain exceeds 2.5% for stiff walls stress check adjusted " & GREEK_Epsilon, "strain.max.sls", Math.Round(eStrain * 100, 2), "%")
                     MyXML.Add_FractionSimple("rat", "e.sls", "", GREEK_Epsilon, "strain.max.sls", "", "", "2.5%", "", "", "", Math.Round(R_eps, 3), " ")
                     StressCheckSTR(MyN) = Math.Max(StressCheckSTR(MyN), R_eps)
                     MyXML.Add_TwoParameterMaxComma("RAT", "STR", "RAT", "STR", "rat", "e.sls", StressCheckSTR(MyN), " simplified check")
@@ -199,9 +199,9 @@ Partial Module MOD_Supports
                 End Select
                 SoilReinfResults(MyN).ConnectionStrengthDES = Linr
 
-                ' With a positive connection strength this reads FEMres(MyN), so FEMres must not
-                ' be Nothing here.
-                If Linr > 0 Then
+                ' With a positive connection strength this reads FEMres(MyN), so it is skipped
+                ' when FEMres is Nothing.
+                If Linr > 0 AndAlso Not (FEMres Is Nothing) Then
                     PoutCap_DES = Linr
                     ' FE axial forces are negative in tension, so they are negated. The larger of
                     ' the first two nodes is taken as the force at the face.
@@ -501,8 +501,8 @@ ErrOR_:
                                         ' segment, e.g. 12 over 0.5 gives 24.
                                         QYia = Zadd / Math.Abs(Zi - Zj)
                                         QYib = Zadd / Math.Abs(Zi - Zj)
-                                        RL.Qy(j) = QYia
-                                        RL.Qy(j) = QYib
+                                        RL.Qy(j) += QYia
+                                        RL.Qy(j + 1) += QYib
 
                                     End If
 
