@@ -393,7 +393,7 @@ Partial Module MOD_Supports
             SP.MxALL(iStage) = MultSTR
             ' For a negative moment, the top-face capacity becomes the ultimate moment used in
             ' RatioM. MxALL was set above and keeps the bottom value divided by FS_Envelope.
-            If M_STR < 0 Then SP.MxULT(iStage) = MultTop
+            If M_STR < 0 Then SP.MxULT(iStage) = SP.MxULTtop(iStage)
             Dim RatioP As Double
             Try
                 ' A non-negative P_STR is checked against the compression result, PultSTR. A
@@ -486,7 +486,14 @@ Partial Module MOD_Supports
                             PEnvMin = 0
                         End Try
                     Else
-                        MOD_ConcreteSections.DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, PEnvMin, MprevBOT, PEnvMax, MprevTOP, MySP.M(iST), MySP.Fx(iST), True)
+                        Try
+                            MOD_ConcreteSections.DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, PEnvMin, MprevBOT, PEnvMax, MprevTOP, MySP.M(iST), MySP.Fx(iST), True)
+                        Catch ex As Exception
+                            MprevTOP = 0
+                            MprevBOT = 0
+                            PEnvMax = 0
+                            PEnvMin = 0
+                        End Try
                     End If
 SKIPCOMB:
                     MySP.MxALL(iST) = MprevBOT
