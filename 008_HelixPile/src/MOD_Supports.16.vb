@@ -68,18 +68,23 @@ Partial Module MOD_Supports
 
                             Try
                                 ' Double division by zero does not throw in .NET. A zero capacity
-                                ' gives Infinity, or NaN for a zero load, and never reaches the
-                                ' Catch that sets 100.
-                                Dim STR1 As Double = Math.Abs(FX(i) / MresistGlobal)
-                                STR2 = Math.Abs(MX(i) / PresistGlobal)
+                                ' gives Infinity and never reaches the Catch that sets 100; a zero
+                                ' load gives 0, not NaN.
+                                Dim STR1 As Double = If(FX(i) = 0, 0, Math.Abs(FX(i) / MresistGlobal))
+                                STR2 = If(MX(i) = 0, 0, Math.Abs(MX(i) / PresistGlobal))
                                 STRatio = Math.Max(STR1, STR2)
                             Catch ex As Exception
                                 STRatio = 100
                             End Try
                         Else
-                            ' This call has no Try of its own. An exception here ends the whole
-                            ' loop through the outer Catch and leaves the remaining points unset.
-                            DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, MresistGlobal, PresistGlobal, PrestCompresTransRange, MrestTensZERORange, MX(i), FX(i), True)
+                            ' If this call fails, both capacities of this point are set to 0 and
+                            ' the loop goes on with the remaining points.
+                            Try
+                                DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, MresistGlobal, PresistGlobal, PrestCompresTransRange, MrestTensZERORange, MX(i), FX(i), True)
+                            Catch ex As Exception
+                                MresistGlobal = 0
+                                PresistGlobal = 0
+                            End Try
                             Try
                                 ' Method B compares the length of the load vector with the length
                                 ' of the capacity point on the envelope. For example, MX 30 and FX
@@ -192,8 +197,8 @@ Partial Module MOD_Supports
             End If
             ABM.IncludeWeight = True
             ABM.IsEQK = DS.IsSeismic(n)
-            ' The Catch swallows any failure. Values already written, such as ResultsExist and
-            ' Pult, can remain while the allowable values stay as they were.
+            ' The Catch swallows any failure and marks the stage as having no results. Values
+            ' already written, such as Pult, can remain while the allowable values stay as they were.
             Try
                 MySP.MyXML(n).Add_SimpleText("Examine ultimate structural capacity for steel strut at Elev. " & Math.Round(MySP.Z, 3) & DS.ProjectInfo.UnitL & " stage" & n)
                 Select Case MySP.StrutSectionType
@@ -241,8 +246,8 @@ Partial Module MOD_Supports
                         ABM.MaX /= FS_Use
                         MySP.MyXML(n).Add_TwoParameterFractionExtended("Design moment capacity in x M", "x.all", "M", "x.ult", "", "FS", "", "", Math.Round(ABM.MaX, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, VALASDCALC, 1, 1, FS_Use)
                         ABM.MaY /= FS_Use
-                        ABM.Pa /= FS_Use
                         VALASDCALC = ABM.Pa
+                        ABM.Pa /= FS_Use
                         MySP.MyXML(n).Add_TwoParameterFractionExtended("Design axial load capacity in x P", "all", "P", "ult", "", "FS", "", "", Math.Round(ABM.Pa, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, VALASDCALC, 1, 1, FS_Use)
                         ' The ratio of demand over allowable equals FS times the ratio of demand
                         ' over ultimate. For example, with FS 1.5, Pa 900 becomes 600 and a ratio
@@ -280,8 +285,8 @@ Partial Module MOD_Supports
                         ABM.MaX /= FS_Use
                         MySP.MyXML(n).Add_TwoParameterFractionExtended("Design moment capacity in x M", "x.all", "M", "x.ult", "", "FS", "", "", Math.Round(ABM.MaX, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, VALASDCALC, 1, 1, FS_Use)
                         ABM.MaY /= FS_Use
-                        ABM.Pa /= FS_Use
                         VALASDCALC = ABM.Pa
+                        ABM.Pa /= FS_Use
                         MySP.MyXML(n).Add_TwoParameterFractionExtended("Design axial load capacity in x P", "all", "P", "ult", "", "FS", "", "", Math.Round(ABM.Pa, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, VALASDCALC, 1, 1, FS_Use)
                         ABM.StressCheck *= FS_Use
                         MySP.MyXML(n).Add_TwoParameterMultiply("Stress check STR", "all", "STR", "ult", "FS", "", Math.Round(ABM.StressCheck, 3), " ")
@@ -304,7 +309,7 @@ Partial Module MOD_Supports
                 MySP.PallGEO(n) = 0
                 MySP.PultGEO(n) = 0
             Catch ex As Exception
-
+                MySP.ResultsExist(n) = False
             End Try
         End Sub
 
