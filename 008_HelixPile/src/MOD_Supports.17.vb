@@ -128,9 +128,9 @@ Partial Module MOD_Supports
                             B.MaY = B.MaY / FSstr
 
                             'ultimate axial compression
+                            dum0 = B.Pa
                             B.Pa = B.Pa / FSstr
 
-                            dum0 = B.Pa
                             MySP.MyXML(StageNow).Add_TwoParameterFractionExtended("Design axial load capacity in x P", "all", "P", "ult", "", "FS", "", "", Math.Round(B.Pa, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, dum0, 1.0, 1.0, FSstr)
                             ' The ratio is rescaled from ultimate to allowable. For example, 0.4
                             ' at FS = 2 becomes 0.8.
@@ -179,9 +179,9 @@ Partial Module MOD_Supports
                             B.MaY = B.MaY / FSstr
 
                             'ultimate axial compression
+                            dum0 = B.Pa
                             B.Pa = B.Pa / FSstr
 
-                            dum0 = B.Pa
                             MySP.MyXML(StageNow).Add_TwoParameterFractionExtended("Design axial load capacity in x P", "all", "P", "ult", "", "FS", "", "", Math.Round(B.Pa, DS.ProjectInfo.RoundM), DS.ProjectInfo.UnitM, dum0, 1.0, 1.0, FSstr)
                             B.StressCheck *= FSstr
 
@@ -217,6 +217,7 @@ Partial Module MOD_Supports
                         MySP.MyULT(StageNow) = Myl
                     End If
                 Catch ex As Exception
+                    MySP.MyXML(StageNow).Add_SimpleText("Check of strut segment " & p & " could not be completed: " & ex.Message)
                 End Try
             Next B
             ' This replaces the moment stored by the governing segment with the largest moment
