@@ -100,7 +100,7 @@ ByRef UseDA_FS_STR As Boolean, ByRef MyDesignApproachFSTR As Double, ByRef P3 As
                         ' A zero ratio on a strut with rated strength is rebuilt from axial force
                         ' over Pa. For example, Fx = 300 and Pa = 250 gives 1.2. A non-positive Pa
                         ' stores 100 instead of dividing.
-                        If MyBC.StressCheck = 0 And MySP.StrutSectionType <> 0 Then
+                        If MyBC.StressCheck = 0 And MySP.StrutSectionType = 1 Then
                             If P3.HydraulicStruts(MySP.Index).HasRatedStrength Then
                                 If MyBC.Pa > 0 Then
                                     MyBC.StressCheck = MySP.Fx(MyN) / MyBC.Pa
@@ -132,7 +132,7 @@ ByRef UseDA_FS_STR As Boolean, ByRef MyDesignApproachFSTR As Double, ByRef P3 As
                     MySP.StressCheck(MyN) = Round(MyBC.StressCheck, 3)
                     MySP.StressCheckSTR(MyN) = MySP.StressCheck(MyN)
                 Catch w As Exception
-
+                    MySP.ResultsExist(MyN) = False
                 End Try
             End If
         End Sub
