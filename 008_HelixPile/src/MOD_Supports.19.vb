@@ -608,6 +608,7 @@ Partial Module MOD_Supports
             Clone.TreatSlabAsPlug = TreatSlabAsPlug
             Clone.PaccidentH = PaccidentH
             Clone.PaccidentY = PaccidentY
+            Clone.wL = wL
         End Function
     End Class
 
