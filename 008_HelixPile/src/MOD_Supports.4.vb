@@ -30,6 +30,8 @@ Partial Module MOD_Supports
         ReDim Preserve MySP.RminDYNAMIC(N)
         ReDim Preserve MySP.FxST(N)
         ReDim Preserve MySP.FxEND(N)
+        ReDim Preserve MySP.M(N)
+        ReDim Preserve MySP.Flat(N)
 
         ReDim Preserve MySP.Pall(N)
         ReDim Preserve MySP.Pthermal(N)
@@ -68,6 +70,7 @@ Partial Module MOD_Supports
 
 
         ReDim Preserve MySP.CapGEOcalc(N)
+        ReDim Preserve MySP.CapSTRcalc(N)
 
         ReDim Preserve MySP.Rnormal(N)
         ReDim Preserve MySP.MyXML(N)
