@@ -38,7 +38,7 @@ Partial Module MOD_Supports
         ' The Boolean starts as False, so DitoSTR starts at 0. Only a nonzero value after the
         ' factor call switches the wale factor on.
         Dim DitoSTR As Double = DitoSTRboolean
-        Call SetDesignFactorsForSupport(DS, MyN, tempUserCode, Accidental_FS, Permanent_FS, Temporary_FS, UseAccidentalLoadFactors, SlabStrengthReductionFactor, SlabServiceReductionFactor, FS_STRESS, Unb_WaleLength, FS_STR_UNB, FS_GEO, FS_WALE, DitoSTR)
+        Call SetDesignFactorsForSupport(DS, MyN, tempUserCode, Accidental_FS, Temporary_FS, Permanent_FS, UseAccidentalLoadFactors, SlabStrengthReductionFactor, SlabServiceReductionFactor, FS_STRESS, Unb_WaleLength, FS_STR_UNB, FS_GEO, FS_WALE, DitoSTR)
         DitoSTRboolean = DitoSTR <> 0
 
         ' The report rows for this stage are rebuilt from scratch on every call.
@@ -75,7 +75,7 @@ Partial Module MOD_Supports
 
             ' The anchor factor stays 1 unless accidental load factors are in use.
             If UseAccidentalLoadFactors = True Then
-                If MySP.IsPermanent = False Then
+                If MySP.IsPermanent = True Then
                     FS_ANCH = Permanent_FS
                     FS_critical = "* Support is permanent, code specified factor M_Anch = " & Math.Round(FS_ANCH, 3)
                 Else
@@ -425,7 +425,7 @@ Partial Module MOD_Supports
                 If MyS.MinEccentricityY <> 0 Then
                     MyL.Myy = MyL.P * Math.Abs(MyS.MinEccentricityY * MyI.ConvDX)
                     MyXML.Add_SimpleEqual("User defined horizontal strut eccentricity " & GREEK_DELTA, "ecc.y", Math.Round(MyS.MinEccentricityY, MyI.RoundDX), MyI.UnitD)
-                    MyXML.Add_TwoParameterMultiply("Eccentricity M", "y.Dy", GREEK_DELTA, "ecc.y", "P", "axial", Math.Round(MdEcc, MyI.RoundM), MyI.UnitM & " user specified")
+                    MyXML.Add_TwoParameterMultiply("Eccentricity M", "y.Dy", GREEK_DELTA, "ecc.y", "P", "axial", Math.Round(MyL.Myy, MyI.RoundM), MyI.UnitM & " user specified")
                 End If
 
             End If
