@@ -160,7 +160,7 @@ Partial Module MOD_Supports
             If SP.MomentEffective = 0 Then
                 MLL = 0
                 MRR = 0
-                SP.VL(MyN) = (Wslab + SP.S * (SP.wL(MyN) - SP.uBottom(MyN)) * E) / 2
+                SP.VL(MyN) = (Wslab + SP.S * (SP.wL(MyN) - SP.uBottom(MyN))) * E / 2
                 SP.VR(MyN) = SP.VL(MyN)
                 VL = SP.VL(MyN) * FS_Factor
                 VR = VL
@@ -189,7 +189,7 @@ Partial Module MOD_Supports
             If SP.MomentEffective = 0 Then
                 MLL = 0
                 MRR = 0
-                SP.VL(MyN) = (Wslab + SP.S * (SP.wL(MyN) - SP.uBottom(MyN)) * E) / 2
+                SP.VL(MyN) = (Wslab + SP.S * (SP.wL(MyN) - SP.uBottom(MyN))) * E / 2
                 SP.VR(MyN) = SP.VL(MyN)
                 VL = SP.VL(MyN) * FS_Factor
                 VR = VL
