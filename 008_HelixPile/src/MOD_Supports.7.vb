@@ -252,9 +252,9 @@ Partial Module MOD_Supports
 
         SP2.Angle = SP1.Angle
         SP2.AnglePlane = SP1.AnglePlane
-        ' Arrays are reference types, so after this SP1 and SP2 share one AutoLength array. A
-        ' change made through either support shows in both.
-        SP2.AutoLength = SP1.AutoLength
+        ' SP2 gets its own copy of the AutoLength array, so a change made through either support
+        ' does not show in the other.
+        SP2.AutoLength = If(SP1.AutoLength Is Nothing, Nothing, CType(SP1.AutoLength.Clone(), Boolean()))
         SP2.AllowTension = SP1.AllowTension
 
         SP2.StrutSectionType = SP1.StrutSectionType
@@ -406,11 +406,15 @@ Partial Module MOD_Supports
             ReDim Preserve SP1.StressCheckGEO(n)
             ReDim Preserve SP1.StressCheckSTR(n)
             ReDim Preserve SP1.wL(n)
+            ReDim Preserve SP1.ThermalE(n)
+            ReDim Preserve SP1.Temperature(n)
+            ReDim Preserve SP1.PaccidentH(n)
+            ReDim Preserve SP1.PaccidentY(n)
+            ReDim Preserve SP1.TreatSlabAsPlug(n)
             If CopyStageStatus Then
                 Dim i As Integer
-                ' ThermalE, Temperature, PaccidentH, PaccidentY and TreatSlabAsPlug of SP1 are not
-                ' resized above. If one of them holds fewer than n + 1 entries, the exception ends
-                ' the loop and the outer Catch leaves the copy partly done.
+                ' ThermalE, Temperature, PaccidentH, PaccidentY and TreatSlabAsPlug of SP1 are
+                ' resized above as well, so every read in the loop stays in range.
                 For i = 0 To n
                     SP2.Flat(i) = SP1.Flat(i)
                     SP2.Fx(i) = SP1.Fx(i)
