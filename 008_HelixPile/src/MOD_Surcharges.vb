@@ -38,7 +38,7 @@ Module MOD_Surcharges
                     MyW.QpresI(I, MyN) = Math.Max(MyW.QpresI(I, MyN), SurchargeOnSpringFromKaSV(MyW.SpLI(I), MyN, MyMinSurcharge, MyWi))
                     MyW.QpresJ(I, MyN) = Math.Max(MyW.QpresJ(I, MyN), SurchargeOnSpringFromKaSV(MyW.SpLJ(I), MyN, MyMinSurcharge, MyWi))
                 Next
-                MyW.QpresI(MyExc_End, MyN) = Math.Max(MyW.QpresI(MyExc_End, MyN), SurchargeOnSpringFromKaSV(MyW.SpLJ(MyExc_End), MyN, MyMinSurcharge, MyWi))
+                MyW.QpresI(MyExc_End, MyN) = Math.Max(MyW.QpresI(MyExc_End, MyN), SurchargeOnSpringFromKaSV(MyW.SpLI(MyExc_End), MyN, MyMinSurcharge, MyWi))
             Else
                 ' Right-side pressures are negative, so Math.Min keeps the larger magnitude.
                 MyW.QpresJ(MyiSur, MyN) = Math.Min(MyW.QpresJ(MyiSur, MyN), -SurchargeOnSpringFromKaSV(MyW.SpRJ(MyiSur), MyN, MyMinSurcharge, MyWi))
