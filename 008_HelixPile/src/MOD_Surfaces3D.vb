@@ -983,6 +983,14 @@ Exit_Point:
             Array_Multiply(Me.Zuser, u.L)
 
             Me.ModifyUnitsTopoPoints(u.L)
+            If Not Me.SurfaceDtm Is Nothing Then
+                For i = 0 To Me.SurfaceDtm.vertexList.Count - 1
+                    Me.SurfaceDtm.vertexList(i).x *= u.L
+                    Me.SurfaceDtm.vertexList(i).y *= u.L
+                    Me.SurfaceDtm.vertexList(i).z *= u.L
+                Next
+                Me.dtmCache = Nothing
+            End If
             If Me.StageTopo Is Nothing Then Exit Sub
             For Each [sTop] In Me.StageTopo
                 If [sTop].TopoPoints Is Nothing Then Continue For
@@ -1025,6 +1033,7 @@ Exit_Point:
                     Me.SurfaceDtm.vertexList(i).y += dy
                     Me.SurfaceDtm.vertexList(i).z += dz
                 Next
+                Me.dtmCache = Nothing
             End If
 
         End Sub
@@ -1115,6 +1124,7 @@ Exit_Point:
                 If dist2 < DIST Then
                     ptF = New Node3D With {.X = pt.x, .Y = pt.y, .Z = pt.z}
                     DIST = dist2
+                    DISTFINAL = DIST
                 End If
             Next
             Return ptF
@@ -1401,6 +1411,7 @@ Exit_Point:
                 If dist2 < DIST Then
                     ptF = New Node3D With {.X = pt.x, .Y = pt.y, .Z = pt.z}
                     DIST = dist2
+                    DISTFINAL = DIST
                 End If
             Next
             Return ptF
