@@ -144,7 +144,7 @@ Module MOD_TexasDotPiles
                     End If
                 Case SoilProperties.enumSoilType.Silt
                     Kb = 16.3
-                    MyXML.Add_SimpleEqual("c", "tx.b", "16.6", " for silts")
+                    MyXML.Add_SimpleEqual("c", "tx.b", "16.3", " for silts")
                 Case Else
                     MyXML.Add_SimpleEqual("c", "tx.b", "18.6", " for other soils")
             End Select
@@ -308,14 +308,13 @@ Module MOD_TexasDotPiles
                     ' choice, so the report shows both even when only one is used.
                     Dim harshale As Double = PointBearingHighNvals_HardShale(InchesPer100BPF, conv, MyXML)
                     Dim weathered As Double = PointBearingHighNvals_WeatheredShale(conv, MyXML)
-                    ' The hard-shale tip applies from RQD 75 up. Below 75 the interpolation still
-                    ' spans 0 to 100, so RQD 74 lands 74% of the way from weathered to hard, and
-                    ' RQD 75 jumps to the full hard value.
+                    ' The hard-shale tip applies from RQD 75 up. Below 75 the interpolation
+                    ' spans 0 to 75, so it meets the full hard value at RQD 75.
                     If (MyRQD >= 75) Or (ForceHardShale = True) Then
                         Return harshale
                     Else
                         Dim RQDused As Double = Math.Max(MyRQD, 0.0)
-                        Dim MyReturn As Double = Find_VALinBetweenX(RQDused, 0, weathered, 100, harshale)
+                        Dim MyReturn As Double = Find_VALinBetweenX(RQDused, 0, weathered, 75, harshale)
                         MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(MyReturn, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS + " interpolated based on RQD")
                         Return MyReturn
                     End If
@@ -479,9 +478,9 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function Fs_RockSalman2024FromQu(ByRef s As Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result, DontLimitTCP As Boolean) As Double
-            ' Passing -1 as Nval makes the inches value 12 / -1 × 100 = -1200. Unless DontLimitTCP
-            ' is set, the 2-inch floor lifts that to 2, and only a negative inches value selects
-            ' the qu correlations in fs_Salman2024.
+            ' Passing -1 as Nval makes the inches value 12 / -1 × 100 = -1200. The 2-inch floor
+            ' leaves negative values alone, and only a negative inches value selects the qu
+            ' correlations in fs_Salman2024.
             Return Fs_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, MyXML, True, DontLimitTCP)
         End Function
 
@@ -502,8 +501,8 @@ Module MOD_TexasDotPiles
             End If
 
             Dim TCP_inchesPer100bpf As Double = 12 / Nval * 100
-            If DontLimitTCP = False Then
-                ' This floor also turns the -1200 coming from the qu entry point into 2. 600 blows
+            If DontLimitTCP = False AndAlso TCP_inchesPer100bpf >= 0 Then
+                ' The -1200 coming from the qu entry point is kept negative. 600 blows
                 ' gives exactly 2, and any higher count is held at 2.
                 TCP_inchesPer100bpf = Math.Max(TCP_inchesPer100bpf, 2.0)
             End If
@@ -571,9 +570,8 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function Fb_RockSalman2024FromQu(ByRef s As Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result, DontLimitTCP As Boolean) As Double
-            ' Nval -1 gives -1200 inches. The qu correlations in fb_Salman2024 are reached only
-            ' when DontLimitTCP keeps that value negative; otherwise the floor turns it into 2 and
-            ' the TCP correlation runs.
+            ' Nval -1 gives -1200 inches. The floor leaves that value negative, so the qu
+            ' correlations in fb_Salman2024 are reached.
             Return Fb_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, True, MyXML, DontLimitTCP)
         End Function
 
@@ -591,7 +589,7 @@ Module MOD_TexasDotPiles
             End If
 
             Dim TCP_inchesPer100bpf = 12 / Nval * 100
-            If DontLimitTCP = False Then
+            If DontLimitTCP = False AndAlso TCP_inchesPer100bpf >= 0 Then
                 TCP_inchesPer100bpf = Math.Max(TCP_inchesPer100bpf, 2.0)
             End If
             Dim MyROCKTYPE As Integer = s.RockExactType
