@@ -135,6 +135,7 @@ Partial Module MOD_Tiebacks
                 MyDW(J) = 50
             Next
 
+            myFONT.Dispose()
             myFONT = New Font("Times New Roman", 12, FontStyle.Underline)
 
             TITOLO = "Table: Tieback Data"
@@ -159,6 +160,7 @@ Partial Module MOD_Tiebacks
                 Yo = MY
                 ev.Graphics.DrawRectangle(myPEN, W, Yo, Xo, H)
 
+                myFONT.Dispose()
                 myFONT = New Font("Times New Roman", 8, FontStyle.Italic)
 
                 STlen = TBdata(J, 0).Length
@@ -168,6 +170,7 @@ Partial Module MOD_Tiebacks
 
                 ev.Graphics.DrawString(TBdata(J, 0), myFONT, MyBrush, MidText, MY + 10)
 
+                myFONT.Dispose()
                 myFONT = New Font("Times New Roman", 8, FontStyle.Regular)
                 STlen = TBdata(J, 1).Length
                 MidText = W + Xo / 2 - STlen * 2.5
@@ -190,6 +193,9 @@ Partial Module MOD_Tiebacks
 
             ' With n tiebacks this returns 40 + 20 * (n + 1), one row more than is drawn. The 25
             ' units taken by the title are not included.
+            myFONT.Dispose()
+            myPEN.Dispose()
+            MyBrush.Dispose()
             Return H + 20 * MyNumSupports
 
         End Function
@@ -346,11 +352,11 @@ Partial Module MOD_Tiebacks
             Try ' Redesigning Wall Pressures and Lmin Lmax Restrictions
 
                 ' Geotechnical redesign runs only for a support with a start wall and no end wall.
-                If SPS(RED_SP(nSP)).WallIndex >= 0 And SPS(RED_SP(nSP)).WallIndexEnd < 0 Then
+                If SPS(nSP).WallIndex >= 0 And SPS(nSP).WallIndexEnd < 0 Then
 
                     If Math.Abs(MaxFx2allSTR) > 0 Then
                         'Redesign Tieback LPRessure
-                        Tieback_GEO_Redesign(SPS(nSP), nSP, TB(SPS(nSP).Index), DS.Staging(SPS(RED_SP(nSP)).WallIndex).S, MyB, MyW, MyI, True, MySoils, tempUserCode, DS, UseCustomLineMode, DS.Staging(SPS(RED_SP(nSP)).WallIndex).Wres, P3)
+                        Tieback_GEO_Redesign(SPS(nSP), nSP, TB(SPS(nSP).Index), DS.Staging(SPS(nSP).WallIndex).S, MyB, MyW, MyI, True, MySoils, tempUserCode, DS, UseCustomLineMode, DS.Staging(SPS(nSP).WallIndex).Wres, P3)
                         '+++++++++++++++++++' restores capacity of the tieback which has already been recalculated in the Tieback_GEO_Redesign function.
                         For i = 0 To JJ
                             ' Every support sharing the record gets the resized structural
@@ -365,8 +371,10 @@ Partial Module MOD_Tiebacks
                     End If
                 Else
 
-                    SPS(RED_SP(nSP)).PallGEO(i) = TB(SPS(nSP).Index).Fall
-                    SPS(RED_SP(nSP)).PultGEO(i) = TB(SPS(nSP).Index).Fmax
+                    For i = 0 To JJ
+                        SPS(nSP).PallGEO(i) = TB(SPS(nSP).Index).Fall
+                        SPS(nSP).PultGEO(i) = TB(SPS(nSP).Index).Fmax
+                    Next
                 End If
             Catch ex As Exception
                 ' An error is only reported; the stress checks below still run.
