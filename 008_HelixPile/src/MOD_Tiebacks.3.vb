@@ -176,7 +176,7 @@ Partial Module MOD_Tiebacks
                 tempECHO = tempECHO & "Initial number of strands = " & lid & vbNewLine
                 ' Tieback is a class, so the entry passed here is the same object read below for
                 ' the new Afree and Nstrands.
-                Tieback_Amin(TB(DS(Max_STR_DS).Supports(Max_STR_SP).Index), Abs(MaxFGEO), True, MyI, True, True, doOPT, used_pass, DS(Max_STR_DS).SizeStandard, DS(nD).MySupportSteelCodeULT)
+                Tieback_Amin(TB(DS(Max_STR_DS).Supports(Max_STR_SP).Index), Abs(MaxFGEO), True, MyI, True, True, doOPT, used_pass, DS(Max_STR_DS).SizeStandard, DS(Max_STR_DS).MySupportSteelCodeULT)
                 tempECHO = tempECHO & "Optimized Asteel= " & Round(TB(TbIndex).Afree, 3) & P3.GeneralInfo.UnitA & vbNewLine
                 jd = TB(TbIndex).Nstrands
                 tempECHO = tempECHO & "Optimized number of strands= " & jd & vbNewLine
@@ -352,6 +352,7 @@ Partial Module MOD_Tiebacks
                 tempECHO = tempECHO & "Initial number of strands = " & lid & vbNewLine
                 ' OptTB refers to the same object as the TB entry, because Tieback is a class.
                 Dim OptTB As Tieback = TB(DS.Supports(Max_STR_SP).Index)
+                Dim iniAfree As Double = OptTB.Afree
                 Tieback_Amin(OptTB, Abs(MaxFGEO), True, MyI, True, True, doOPT, used_pass, DS.SizeStandard, DS.MySupportSteelCodeULT)
                 tempECHO = tempECHO & "Optimized Asteel= " & Round(OptTB.Afree, 3) & P3.GeneralInfo.UnitA & vbNewLine
                 jd = OptTB.Nstrands
@@ -365,7 +366,7 @@ Partial Module MOD_Tiebacks
                 End If
 
 
-                If OptTB.Afree <> TB(DS.Supports(Max_STR_SP).Index).Afree Then
+                If OptTB.Afree <> iniAfree Then
                     Dim jnew As Integer = ReturnTiebackMatchingIndex(OptTB, TB)
                     ' A negative index means no existing section matches, so the sized section is
                     ' stored at the old slot. Otherwise all supports of this group are re-pointed
@@ -590,11 +591,11 @@ next2_s:
             jopt = DS(lid).Supports(id).Fx(kd)
 
             ' If no stage has a positive GEO ratio, Lfix is not redesigned and lastMaxPP stays 0,
-            ' so the loop below writes Lfix = 0 to every collected support.
+            ' so the loop below keeps each collected support's own Lfix.
             If Math.Abs(maxpp_tb) > 0 Then
 
                 wid = DS(lid).Supports(id).WallIndex
-                If DS(nD).Staging(0).S(0).UseMultipleCodes = True Then
+                If DS(lid).Staging(0).S(0).UseMultipleCodes = True Then
 
                     ' The first enabled entry of the multi-code list supplies code_id; with none
                     ' enabled, it keeps its earlier value.
@@ -605,7 +606,7 @@ next2_s:
                         End If
                     Next
                 End If
-                DS(nD).Return_TempUserCode(kd, code_id, tempUserCode)
+                DS(lid).Return_TempUserCode(kd, code_id, tempUserCode)
 
                 Tieback_GEO_Redesign(DS(lid).Supports(id), kd, TB(DS(lid).Supports(id).Index), DS(lid).Staging(DS(lid).Supports(id).WallIndex).S, MyB, DS(lid).Staging(wid).MyWall, MyI, True, MySoils, tempUserCode, DS(lid), DS(lid).UseCustomLineMode, DS(lid).Staging(wid).Wres, P3)
                 ' Rounded to 3 decimals before being copied to the other supports.
@@ -627,9 +628,9 @@ next2_s:
                     Next
                 End If
 
-                ' Every collected support gets the same fixed length, taken from the governing
-                ' support, and then each of its active stages is re-run with it.
-                DS(nD).Supports(RED_SP(ii)).Lfix = lastMaxPP
+                ' When a governing support was found, every collected support gets the same fixed
+                ' length, taken from it, and then each of its active stages is re-run.
+                If Math.Abs(maxpp_tb) > 0 Then DS(nD).Supports(RED_SP(ii)).Lfix = lastMaxPP
                 ljd = RED_SP(ii)
                 For i = 0 To DS(nD).GetNumberOfStages
                     If DS(nD).Supports(ljd).IsActive(i) = True Then
