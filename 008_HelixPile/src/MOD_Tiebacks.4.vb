@@ -120,7 +120,7 @@ Partial Module MOD_Tiebacks
                     End If
                     ' All queued supports get the governing Lfix, then each of their active stages
                     ' is recomputed with that stage's code.
-                    DS.Supports(RED_SP(i)).Lfix = f3
+                    If Math.Abs(totREqUsed) > 0.0# Then DS.Supports(RED_SP(i)).Lfix = f3
                     m_SP = RED_SP(i)
                     For j = 0 To DS.GetNumberOfStages()
                         If DS.Supports(m_SP).IsActive(j) Then
@@ -130,11 +130,11 @@ Partial Module MOD_Tiebacks
 
                             Try
                                 Update_SupportDesign(j, DS.Supports, DS.Staging(SupWallIndex).MyWall, MyB, MyI.UnitSystem, MySoils, tempUserCode, DS, Sli_Real, DS.UseCustomLineMode, m_SP, FilePath, ErrSTR, P3)
+                                SupportRedesigned = True
                             Catch ex As Exception
                                 j = j
                             End Try
                             m_SP = RED_SP(i)
-                            SupportRedesigned = True
                         End If
                     Next
                 Next
@@ -234,7 +234,7 @@ Partial Module MOD_Tiebacks
                     SoilAt_XYZ(MyN, x(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False, P3)
                     codeLayIndex = LayerAt_XYZ(MyN, x(0), Y(0), MyST, MyB, DS, False)
                     If codeLayIndex >= 0 Then
-                        Fi(0) = tf_R(MyN, x(0), Y(0), BetaR, O(0), MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, P3)
+                        Fi(0) = tf_R(MyN, x(0), Y(0), MyTB.Angle, O(0), MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, P3)
                         ' HStar = E / (2(1+v)) per node. Nodes outside every layer get zero unit
                         ' resistance.
                         HStar(0) = MySoils(MyB.MyLayerIndex(codeLayIndex)).E / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(codeLayIndex)).v))
@@ -256,7 +256,7 @@ Partial Module MOD_Tiebacks
                         SoilAt_XYZ(MyN, x(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                         codeLayIndex = LayerAt_XYZ(MyN, x(i), Y(i), MyST, MyB, DS, False)
                         If codeLayIndex >= 0 Then
-                            Fi(i) = tf_R(MyN, x(i), Y(i), BetaR, P3.Tiebacks(MyTB.Index).Dfix, MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, Project3D)
+                            Fi(i) = tf_R(MyN, x(i), Y(i), MyTB.Angle, P3.Tiebacks(MyTB.Index).Dfix, MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, Project3D)
                             HStar(i) = MySoils(MyB.MyLayerIndex(codeLayIndex)).E / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(codeLayIndex)).v))
                             Rupt(i) = MySoils(MyB.MyLayerIndex(codeLayIndex)).m
                             hS(i) = 1.0# / (2 ^ Rupt(i))
@@ -313,7 +313,7 @@ FOR_I1:
                 ' shortening of the segment behind it. Nodes past the point where it reaches zero
                 ' keep their earlier values.
                 For i = 1 To nF
-                    Qi = dF(i - 1) * dz0 * 12.0 / S_x
+                    Qi = dF(i - 1) * dz0 * conv / S_x
                     Volumes(i) = Volumes(i - 1) - Qi
                     If Volumes(i) > 0.0 Then
                         Try
@@ -331,7 +331,7 @@ FOR_I1:
                         Try
                             ' When the displacement runs out inside a segment, the previous node's
                             ' load is scaled down instead.
-                            dF(i - 1) = dF(i - 1) * (Volumes(i - 1) - Math.Abs(Volumes(i)) / Volumes(i - 1))
+                            dF(i - 1) = dF(i - 1) * ((Volumes(i - 1) - Math.Abs(Volumes(i))) / Volumes(i - 1))
                         Catch ex As Exception
                             dF(i - 1) = dF(i - 1)
                         End Try
