@@ -103,7 +103,7 @@ Partial Module MOD_Tiebacks
 
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, MyX(i), DS, MyB, MySoils, P3)
 
-                    MyVeff(i) = SVE(MyN, MyX(i), MyZ(i), _H_W, _U_W, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
+                    MyVeff(i) = SVE(MyN, MyX(i), MyZ(i), _H_W, _U_W, MyST, MyB, True, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False)
 
                     MyD(i) = MyD(0)
 
