@@ -140,10 +140,10 @@ Partial Module MOD_Tiebacks
                         Xwi(0) = 0.0
                     End If
                     ' cASD is reset at each node and changes only for cohesive soil (c > 0) in
-                    ' Adhesion_Mode 1.
+                    ' any Adhesion_Mode other than 1 (mode 1 applies Cmult through Fr2).
                     cASD = 1
                     If LayerK.c > 0.0# Then
-                        If TBsection.Adhesion_Mode = 1 Then cASD = TBsection.TB_Adhesion(TBsection, LayerK.c / fU)
+                        If TBsection.Adhesion_Mode <> 1 Then cASD = TBsection.TB_Adhesion(TBsection, LayerK.c / fU)
                     End If
 
                     Xwi_Soil(i) = (Abs(sveX(i) * Cos(AngleRAD)) + Abs(Xwi(i) * Sin(AngleRAD)) + Abs(Xwi(i) * Sin(AngleRAD))) / 2
@@ -174,7 +174,7 @@ Partial Module MOD_Tiebacks
 
                         cASD = 1
                         If LayerK.c > 0.0# Then
-                            If TBsection.Adhesion_Mode = 1 Then cASD = TBsection.TB_Adhesion(TBsection, LayerK.c / fU)
+                            If TBsection.Adhesion_Mode <> 1 Then cASD = TBsection.TB_Adhesion(TBsection, LayerK.c / fU)
                         End If
                         Xwi_Soil(i) = (Abs(sveX(i) * Cos(AngleRAD)) + Abs(Xwi(i) * Sin(AngleRAD)) + Abs(Xwi(i) * Sin(AngleRAD))) / 2
 
@@ -214,6 +214,9 @@ Partial Module MOD_Tiebacks
                 kys = LayerAt_XYZ(MyN, Xi(i), Zi(i), MyST, MyBBpile, myW, DS, False, P3.Soils, P3)
                 If kys >= 0 Then
                     fi(i) = LayerK.Bond
+                    If TBsection.Type = 3 Or TBsection.Type = 4 Then
+                        fi(i) = LayerK.BondConcreteWalls
+                    End If
                 Else
                     fi(i) = 0.0
                 End If
