@@ -266,9 +266,9 @@ Partial Module MOD_Tiebacks
                     ' Each factor is clamped, aT1 to 0.5 to 1 and aT2 to 0.7 to 1, so the product
                     ' lies in 0.35 to 1. If sv or LbyD is not positive, alpha stays 1.
                     If sv > 0 And LbyD > 0 Then
-                        Dim Ta As Double = Log(0.5) * (Log(c / sv) - Log(0.35)) / (Log(0.8) - Log(0.5))
+                        Dim Ta As Double = Log10(0.5) * (Log(c / sv) - Log(0.35)) / (Log(0.8) - Log(0.35))
                         Dim aT1 As Double = Min(Max(10 ^ Ta, 0.5), 1)
-                        Dim Tb2 As Double = Log(0.7) * (Log(LbyD) - Log(50)) / (Log(120) - Log(50))
+                        Dim Tb2 As Double = Log10(0.7) * (Log(LbyD) - Log(50)) / (Log(120) - Log(50))
                         Dim aT2 As Double = Min(Max(10 ^ Tb2, 0.7), 1)
                         alpha = aT1 * aT2
                     End If
@@ -306,7 +306,7 @@ Partial Module MOD_Tiebacks
                             K = 0.4
                     End Select
                     If sv > 0 Then
-                        alpha = K * (c / sv) ^ (-55.45)
+                        alpha = K * (c / sv) ^ (-0.45)
 
                     Else
                         ' Returns directly, so no other alpha can replace this value.
@@ -314,7 +314,7 @@ Partial Module MOD_Tiebacks
                     End If
                 Case Adhesion_Mode_Oneil_Reise_Drilled_1987
                     Dim K1 As Double = 100            'KN/m^2
-                    If GeneralInfo.UnitSystem <> 1 Then K1 *= UnitConvert(1).S / UnitConvert(GeneralInfo.UnitSystem - 1).S
+                    If GeneralInfo.UnitSystem <> 2 Then K1 *= UnitConvert(1).S / UnitConvert(GeneralInfo.UnitSystem - 1).S
                     Dim ssu_square_ft As Double = c / K1
                     ' Works on the ratio c / K1: 0.55 up to 1.5, falling linearly to 0.45 at 2.5,
                     ' and 0.45 beyond. A ratio of 2 gives 0.5.
@@ -397,8 +397,8 @@ Partial Module MOD_Tiebacks
                             Dim sigman As Double = FHD.FHWA_IGM_sigmaNByPa(MySL.RockQu, Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150, MyDepth)
                             alpha = FHD.FHWA_IGM_Alpha(MySL.RockQu, Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigman)
                             alpha *= 2
-                        Else
                             IGM_MET_WITH_QU_BASED = True
+                        Else
                             alpha = TB_AdhesionTB(TB, c, sv, LbyD, PILEINSTALLMETHOD)
                         End If
                     Else
@@ -508,7 +508,10 @@ Partial Module MOD_Tiebacks
                 fX = CSng((X3 + X2) / 2 - MyString.Length * 5)
                 fy = CSng((Y3 + Y2) / 2 - 6)
                 g.DrawString(MyString, MyFont, LTfont, fX, fy)
+                MyFont.Dispose()
             End If
+            MyPen.Dispose()
+            LTfont.Dispose()
         End Sub
     End Class
 End Module
