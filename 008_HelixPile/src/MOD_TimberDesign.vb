@@ -171,11 +171,11 @@ Module MOD_TimberDesign
             MyXML.Add_SimpleText("Examine buckling controlled moment strength for axis " & subscript)
             MyXML.Add_SimpleEqual("d", "", Math.Round(d, MyI.RoundDX), MyI.UnitD & " for this equation check only:")
             MyXML.Add_SimpleEqual("b", "", Math.Round(b, MyI.RoundDX), MyI.UnitD & " for this equation check only:")
-            ' Worked example: Le*ConvLD = 120, d = 12, b = 4 gives sqrt(360) = 18.97. The result
+            ' Worked example: Le*ConvLD = 120, d = 12, b = 4 gives sqrt(90) = 9.487. The result
             ' is capped at 50.
-            Dim R As Double = Math.Min(Math.Sqrt(((LeFeetOrM * MyI.ConvLD) * d / b)), 50) '8.6.2-5
-            MyXML.Add_SimpleEqual("r", "b", "min([Le d/b]^0.5,50) = " & Math.Round(R, 3), " Eq. 8.6.2-5")
-            ' With Kbe = 0.76, E = 1600 and rb = 18.97: 1216/360 = 3.378.
+            Dim R As Double = Math.Min(Math.Sqrt(((LeFeetOrM * MyI.ConvLD) * d / b ^ 2)), 50) '8.6.2-5
+            MyXML.Add_SimpleEqual("r", "b", "min([Le d/b^2]^0.5,50) = " & Math.Round(R, 3), " Eq. 8.6.2-5")
+            ' With Kbe = 0.76, E = 1600 and rb = 9.487: 1216/90 = 13.51.
             Dim FbE As Double = Kbe * E / R ^ 2 '8.6.2-4
             MyXML.Add_FractionTwoByOne("F", "be", "K", "be", "", "E", "", "", "r", "b", "2", Math.Round(FbE, MyI.RoundF + 1), MyI.UnitFy & " Eq. 8.6.2-4")
             Dim A, C As Double
@@ -463,7 +463,7 @@ Module MOD_TimberDesign
                 Else
                     ' The length is floored at 0.1 so the division by Le^2 in AASHTO_FcE stays
                     ' finite.
-                    Dim Fce As Double = AASHTO_FcE(Kce, E, d, Math.Max(LeX, 0.1), MyI, MyXML, "", "d")
+                    Dim Fce As Double = AASHTO_FcE(Kce, E, d, Math.Max(Math.Max(LeX, LeY), 0.1), MyI, MyXML, "", "d")
                     Rat = AASHTO_STR_CHECK_COMP(MyL.P, Mu, Paacsx, Mnx, Fce, Asection, MyI, SLend, MyXML)
                 End If
                 Vu = Math.Sqrt((MyL.Vx ^ 2 + MyL.Vy ^ 2))
@@ -618,12 +618,12 @@ Module MOD_TimberDesign
 
             'SECOND EQUATION
             MyXML.Add_SimpleText("Equation 8.10.1-2 adapted for biaxial bending")
-            ' Pu enters with its sign here, not as |Pu|. The caller passes the signed axial load.
-            M2 = (Math.Abs(MuX) / MrrX + Math.Abs(MuY) / MrrY - MyI.ConvDX * Pu * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
+            ' Pu enters as |Pu| here. The caller passes the signed axial load.
+            M2 = (Math.Abs(MuX) / MrrX + Math.Abs(MuY) / MrrY - MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
             MyXML.Add_SimpleEqual("rat", "2", "|Mux|/Mrrx + |Muy|/Mrry - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b (|Sin(" & GREEK_THETA & ")|)/(6 Mrry))=" & Math.Round(M2, 3), " adapted from 8.10.1-2")
 
-            M2X = MrrX * (1 - Math.Abs(MuY) / MrrY - MyI.ConvDX * Pu * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
-            M2Y = MrrY * (1 - Math.Abs(MuX) / MrrX - MyI.ConvDX * Pu * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
+            M2X = MrrX * (1 - Math.Abs(MuY) / MrrY + MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
+            M2Y = MrrY * (1 - Math.Abs(MuX) / MrrX + MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
             MyXML.Add_SimpleEqual("M", "cap2.x", "Mrrx (1 - |Muy|/Mrry - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b |(Sin(" & GREEK_THETA & ")|)/(6 Mrry)) " & Math.Round(M2X, MyI.RoundM), MyI.UnitM)
             MyXML.Add_SimpleEqual("M", "cap2.y", "Mrry (1 - |Mux|/Mrrx - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b |(Sin(" & GREEK_THETA & ")|)/(6 Mrry)) " & Math.Round(M2Y, MyI.RoundM), MyI.UnitM)
 
