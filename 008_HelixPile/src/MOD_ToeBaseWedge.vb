@@ -91,7 +91,9 @@ Module MOD_ToeBaseWedge
         End Function
         Public Sub Draw(ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer)
             If SUR.PT Is Nothing OrElse FS = -1 Then Exit Sub
-            Dim p As New Pen(Brushes.Red, 1.0) : p.DashStyle = Drawing2D.DashStyle.Dash : SUR.Draw(g, Xo, Yo, MyG, p)
+            Using p As New Pen(Brushes.Red, 1.0)
+                p.DashStyle = Drawing2D.DashStyle.Dash : SUR.Draw(g, Xo, Yo, MyG, p)
+            End Using
         End Sub
     End Class
 End Module
