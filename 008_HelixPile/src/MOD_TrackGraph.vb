@@ -94,6 +94,7 @@ Module MOD_TrackGraph
             Catch ex As Exception
 
             End Try
+            MyGRP.Dispose()
         End Sub
         Public Sub SetFromGraph(ByRef VAL() As Double, ByRef DIV As Double, ByRef Yval As Double(), ByRef Xo As Integer, ByRef Yo As Integer, ByRef Xplot As Double, ByRef MyG As GraphSetting, ByRef MyGS As GraphSetting, ByRef SCLx As Double, ByRef SCLy As Double, ByRef SCLdraw As Double)
             Dim MyGRP = New GraphicsPath()
@@ -142,6 +143,7 @@ Module MOD_TrackGraph
             Catch ex As Exception
 
             End Try
+            MyGRP.Dispose()
         End Sub
         ''' <summary>
         ''' Interleaves the I-end and J-end values at each depth so the trace steps between them.
@@ -207,9 +209,9 @@ Module MOD_TrackGraph
             Try
                 Dim UB As Integer = VALI.GetUpperBound(0)
 
-                ' One slot more than the inputs: after the loop, the last slot holds the J-end
-                ' value of the last point.
-                Dim bMax As Integer = UB + 1
+                ' Two slots per input, the I-end then the J-end: after the loop, the last slot
+                ' holds the J-end value of the last point.
+                Dim bMax As Integer = 2 * UB + 1
                 ReDim TrackVal(bMax)
                 ReDim TrackY(bMax)
                 ReDim Ypixel(bMax)
@@ -235,6 +237,7 @@ Module MOD_TrackGraph
                     xj = Xo + (x1(i) - MyG.Xmin) * SCLX - (VALI(i) * SCLDraw) * Math.Cos(mAngle) - Offset * Math.Cos(mAngle) * SCLX - TwX
 
                     TrackVal(j) = VALI(i)
+                    TrackY(j) = z1(i)
                     Xpixel(j) = xj + TwX
                     Ypixel(j) = yj - TwY
                     grp.AddLine(XI, yI, xj, yj)
@@ -246,6 +249,7 @@ Module MOD_TrackGraph
                     TrackY(j) = z1(i)
                     Xpixel(j) = xtmp + TwX
                     Ypixel(j) = ytmp - TwY
+                    j += 1
                     XI = xtmp : yI = ytmp
                 Next i
                 ' Back to the zero-value line at the last point. The return pass uses the opposite
@@ -268,6 +272,7 @@ Module MOD_TrackGraph
                 i = UB
             Catch ex As Exception
             End Try
+            MyFont.Dispose()
         End Sub
         ''' <summary>
         ''' Single-value form: the arrays match the input length and the outline has no I-to-J
@@ -297,12 +302,14 @@ Module MOD_TrackGraph
                 XI = Xo + (x1(i) - MyG.Xmin) * SCLX - Offset * Math.Cos(mAngle) * SCLX - TwX
 
                 TrackVal(i) = VAL(i)
+                TrackY(i) = z1(i)
                 Xpixel(i) = XI + TwX
                 Ypixel(i) = yI - TwY
                 For i = 1 To bMax
                     yj = Yo + (MyG.Ymax - z1(i)) * SCLY + (VAL(i) * SCLDraw) * Math.Sin(mAngle) + Offset * Math.Sin(mAngle) * SCLY + TwY
                     xj = Xo + (x1(i) - MyG.Xmin) * SCLX - (VAL(i) * SCLDraw) * Math.Cos(mAngle) - Offset * Math.Cos(mAngle) * SCLX - TwX
                     TrackVal(i) = VAL(i)
+                    TrackY(i) = z1(i)
                     Xpixel(i) = xj + TwX
                     Ypixel(i) = yj - TwY
                     grp.AddLine(XI, yI, xj, yj)
