@@ -220,17 +220,21 @@ Module MOD_TrainLoadCalculator
 
                     ' Q11 spreads the factored track force evenly over the width between the two
                     ' surface points. Example: Pz = 100 with P1.X = -2 and P2.X = 2 gives Q11 = 25
-                    ' per unit length. The divisions here need P1.X ≠ P2.X and both ends strictly
-                    ' below TopCoor(Ix). A fallback end sits at the track point, so its drop is
-                    ' zero.
+                    ' per unit length. The division here needs P1.X ≠ P2.X. A fallback end sits at
+                    ' the track point, so its drop is zero and both ends then take Q11.
                     Dim Q11 As Double = L.Pz(MyN) / (P2.X - P1.X)
                     Dim Yavg As Double = 0.5 * (P2.Y + P1.Y)
                     ' Each end value is Q11 scaled by the mean drop over that end's own drop.
                     ' Example: track at 10, P1 = (-1, 9), P2 = (3, 7) gives Q11 = 25, Yavg = 8,
                     ' QzL = 25·2/1 = 50 and QzR = 25·2/3 ≈ 16.67. On level ground both ends equal
                     ' Q11 and the strip carries exactly Pz.
-                    QzL = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P1.Y)
-                    QzR = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P2.Y)
+                    If TopCoor(Ix) = P1.Y Or TopCoor(Ix) = P2.Y Then
+                        QzL = Q11
+                        QzR = Q11
+                    Else
+                        QzL = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P1.Y)
+                        QzR = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P2.Y)
+                    End If
 
 
                     Dim S As New Surcharge
@@ -1180,8 +1184,13 @@ Module MOD_TrainLoadCalculator
                     End If
                     Dim Q11 As Double = LD.Pz(MyN) / (P2.X - P1.X)
                     Yavg = 0.5 * (P2.Y + P1.Y)
-                    QzL = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P1.Y)
-                    QzR = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P2.Y)
+                    If TopCoor(Ix) = P1.Y Or TopCoor(Ix) = P2.Y Then
+                        QzL = Q11
+                        QzR = Q11
+                    Else
+                        QzL = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P1.Y)
+                        QzR = Q11 * (TopCoor(Ix) - Yavg) / (TopCoor(Ix) - P2.Y)
+                    End If
 
 
                     Dim SLoad1 As New Surcharge
