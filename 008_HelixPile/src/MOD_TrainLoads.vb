@@ -480,7 +480,7 @@ Module MOD_TrainLoads
                             PL.Y = Z
                         End If
                     Else
-                        If Not Find_Line_SurfaceIntersectionFromPoint(XLeft, Z, DHDZ, PL.X, PL.Y, SrfcX, Srfc, False, I1, [IN]) Then
+                        If Not Find_Line_SurfaceIntersectionFromPoint(XLeft, Z, -DHDZ, PL.X, PL.Y, SrfcX, Srfc, False, I1, [IN]) Then
                             PL.X = XLeft
                             PL.Y = Z
                         End If
@@ -708,11 +708,14 @@ Module MOD_TrainLoads
             '----------------------------------------
             Me.gammaBallast = GAMMA_BALLAST
             ''''LEFT TRACK
+            Me.HasEmbankment = OptSetEmbankment
             Dim TT1 As TrainTracks = TrainTracks.E80(MyI)
+            TT1.SetCTA_Crane(MyI)
             TT1.x = -TT1.w / 2 - TRACKSPACING / 2
             Trains.Add(TT1)
             '''RIGHT TRACK
             Dim TT2 As TrainTracks = TrainTracks.E80(MyI)
+            TT2.SetCTA_Normal(MyI)
             TT2.x = TT1.w / 2 + TRACKSPACING / 2
             Trains.Add(TT2)
 
@@ -1179,10 +1182,12 @@ Module MOD_TrainLoads
                 If T.IsActive(N) Then
                     Dim hb As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Weave, Color.LightGray)
                     g.FillPath(hb, grp)
+                    hb.Dispose()
                 End If
                 g.DrawPath(MyPen, grp)
                 T.DetectPath.GRP.AddPath(grp, False)
             End If
+            grp.Dispose()
             ' The pen used for the embankment is reused for the arrows. For an active load it
             ' turns red and 2 wide. Inactive arrows stay gray and dashed.
             If T.IsActive(N) Then
@@ -1190,7 +1195,11 @@ Module MOD_TrainLoads
                 MyPen.Width = 2
             End If
             'Draw Piramids-----------------------------------
-            If T.Trains.Count <= 0 Then Exit Sub
+            If T.Trains.Count <= 0 Then
+                MyPen.Dispose()
+                MyPendet.Dispose()
+                Exit Sub
+            End If
             Dim Xpv As Integer, Ypv As Integer
 
             ' With an embankment, every arrow starts at crest elevation EL. Without one, each
@@ -1242,6 +1251,8 @@ Module MOD_TrainLoads
 
                 Next
             End If
+            MyPen.Dispose()
+            MyPendet.Dispose()
 
         End Sub
         ''' <summary>
@@ -1293,6 +1304,9 @@ Module MOD_TrainLoads
                 If T.IsActive(N) Then
                     MyPen.Color = Color.Red
                     MyPen.Width = 2
+                Else
+                    MyPen.Color = Color.Gray
+                    MyPen.Width = 1
                 End If
                 Dim Ti As Double
                 Dim Xpv As Integer, Ypv As Integer
