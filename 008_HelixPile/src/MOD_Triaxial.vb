@@ -895,6 +895,7 @@ Module MOD_Triaxial
                     R.TestTime = Now
                     R.TestTime = CDate(strtemp)
                 Catch ex As Exception
+                    n = e.IndexOf(ControlChars.CrLf, n) + 2
                     Continue While
                 End Try
 
@@ -1297,6 +1298,7 @@ Module MOD_Triaxial
             strtemp = e.Substring(n, nL - n)
             Select Case nOrder(1)
                 Case 0
+                    T.EX_LoadCell = CDbl(strtemp)
                 Case 1
                     T.EX_DCDT = CDbl(strtemp)
                 Case 2
@@ -1342,6 +1344,7 @@ Module MOD_Triaxial
             strtemp = e.Substring(n, nL - n)
             Select Case nOrder(4)
                 Case 0
+                    T.EX_LoadCell = CDbl(strtemp)
                 Case 1
                     T.EX_DCDT = CDbl(strtemp)
                 Case 2
@@ -1623,6 +1626,7 @@ Module MOD_Triaxial
                     R.TestTime = CDate(strtemp)
                 Catch ex As Exception
                     cntr2 += 1
+                    n = e.IndexOf(ControlChars.CrLf, n) + 2
                     Continue Do
                 End Try
 
@@ -1751,6 +1755,7 @@ Module MOD_Triaxial
                     R.TestTime = CDate(strtemp)
                 Catch ex As Exception
                     cntr += 1
+                    n = e.IndexOf(ControlChars.CrLf, n) + 2
                     Continue While
                 End Try
 
@@ -2001,7 +2006,7 @@ Module MOD_Triaxial
                     ' the start reading first. The ToOADate difference is in days before it is
                     ' scaled and rounded to 3 decimals below.
                     dtemp = R.TestTime.ToOADate - Readings.Item(0).TestTime.ToOADate
-                    dtemp = System.Math.Round((dtemp * 1364.210524), 3) 'time in minutes
+                    dtemp = System.Math.Round((dtemp * 1440.0), 3) 'time in minutes
                     R.TestTimeMin = dtemp
 
                     ' Readings(0).DCDT was set earlier in the first pass of this loop, so the DCDT
@@ -2120,6 +2125,14 @@ Module MOD_Triaxial
                     Catch ex As Exception
 
                     End Try
+                Next
+            Else
+                y1 = Readings.Item(0).q
+                For cntr = 0 To FinalNum
+                    If Readings.Item(cntr).q > y1 Then
+                        n = cntr
+                        y1 = Readings.Item(cntr).q
+                    End If
                 Next
             End If
 
