@@ -24,7 +24,7 @@ Module MOD_TriaxialStrengthEstimation
             Dim BTries As New List(Of Integer)
             BTries = ReturnTriaxialTestIndexListBasedOnCriteria(s, g)
             ' The index list has no RawData check, so it is non-empty whenever the project has any
-            ' triaxial test at all. Here it only decides whether a result is produced.
+            ' triaxial test matching the settings. Here it only decides whether a result is produced.
             If BTries.Count = 0 Then Return Nothing
             'temp tests
             Dim BTests As New List(Of MOD_Triaxial.TriaxialTest)
@@ -49,10 +49,12 @@ Module MOD_TriaxialStrengthEstimation
                 'check settings
                 If s.BoringIndex > 0 Then
                     If gT.BoringIndex <> s.BoringIndex Then
+                        Continue For
                     End If
                 End If
                 If s.SoilIndex > 0 Then
                     If gT.SoilIndex <> s.SoilIndex Then
+                        Continue For
                     End If
                 End If
                 vRet.Add(TestIndex)
@@ -67,10 +69,12 @@ Module MOD_TriaxialStrengthEstimation
                 'check settings
                 If s.BoringIndex > 0 Then
                     If gT.BoringIndex <> s.BoringIndex Then
+                        Continue For
                     End If
                 End If
                 If s.SoilIndex > 0 Then
                     If gT.SoilIndex <> s.SoilIndex Then
+                        Continue For
                     End If
                 End If
                 ' RawData must have an element 0 holding a TriaxialTest, or the index or the CType
@@ -89,10 +93,12 @@ Module MOD_TriaxialStrengthEstimation
                 'check settings
                 If s.BoringIndex > 0 Then
                     If gT.BoringIndex <> s.BoringIndex Then
+                        Continue For
                     End If
                 End If
                 If s.SoilIndex > 0 Then
                     If gT.SoilIndex <> s.SoilIndex Then
+                        Continue For
                     End If
                 End If
                 If gT.RawData IsNot Nothing Then
@@ -236,6 +242,7 @@ Module MOD_TriaxialStrengthEstimation
                 SA.STD_pF = GetStandardDeviation(pf)
                 SA.STD_qF = GetStandardDeviation(qf)
             End If
+            vAR = SA.IsCalculated
             Return vAR
         End Function
         ''' <summary>
@@ -499,7 +506,7 @@ Module MOD_TriaxialStrengthEstimation
                             'KEEP THEM
                             CF_HIGHT(current_step) = AFI
                             CF_WEIGHT(current_step) = Cohesion
-                            CF_WEIGHT_STEP(current_step) = Abs(T(I).pf - T(J).pf)
+                            CF_WEIGHT_STEP(current_step) = Abs(T(J).pf)
                             'INCREMENT TOTAL WEIGHTS
                             total_weights += CF_WEIGHT_STEP(current_step)
                         End If
