@@ -444,12 +444,12 @@ Module MOD_TunnelCostEstimator
             'adds to normal the cost of excavation - based on the template stored in O and the layers in B (empty layers in OBC)
             'assume the unsupported is within soil??
             Dim MyCostClass As New MOD_COST3D.COST3D_Calculator
-            Dim perim As Double = o.ReturnPerimeterLength
+            Dim area As Double = o.ReturnArea
 
-            Dim Vsoil As Double = o.Depth
+            Dim Vsoil As Double = o.Depth * area
             Dim VTElim As Double = 0.0#
             VTElim = Math.Max(VTElim, 0)
-            Dim Vrock As Double = MyCostClass.VOL_RockUser(B, o.TopElevation, o.TopElevation - o.Depth, perim, P3)
+            Dim Vrock As Double = MyCostClass.VOL_RockUser(B, o.TopElevation, o.TopElevation - o.Depth, area, P3)
             'reduce rock by excavation method
             Vsoil = Vsoil - Vrock
             Vsoil = Math.Max(Vsoil, 0)
