@@ -252,7 +252,7 @@ Module MOD_TunnelSettlementCalcs
                 Dim tN2 As New NODE(False)
                 tN2.X = P(1).X - DX * 3
                 tN2.Y = 0
-                tN2.Z = P([iN]).Z
+                tN2.Z = P(1).Z
                 Me.DXPT.Insert(0, 0.0)
                 P.Insert(0, tN2)
 
