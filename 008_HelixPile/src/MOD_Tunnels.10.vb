@@ -78,6 +78,7 @@ Partial Module MOD_Tunnels
             out.Type = Type
             out.outer = outer.Clone
             out.LiningSectionIndex = LiningSectionIndex
+            out.MatIndex = MatIndex
             ' Each cut is cloned, so changes to the copy leave this section's cuts untouched.
             For Each co In Cuts
                 out.Cuts.Add(co.Clone)
@@ -524,6 +525,7 @@ Partial Module MOD_Tunnels
             For Each cut In Cuts
                 cut.PER.RotateInPlan(dALPHA, NodeREF)
             Next
+            If Not LiningCenterLine Is Nothing Then LiningCenterLine.RotateInPlan(dALPHA, NodeREF)
 
             ' Scales along x only, with z kept at 1. The call is skipped when the scale is exactly
             ' 1.
