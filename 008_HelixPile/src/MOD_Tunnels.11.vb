@@ -392,6 +392,7 @@ Partial Module MOD_Tunnels
             Dim LOAD As New TunnelInternalLoad
             LOAD.PositionLeft = PositionLeft
             MyL.Copy(LOAD.MyL, False)
+            LOAD.UseDistributionWidth = Me.UseDistributionWidth
             LOAD.DistributionWidth = Me.DistributionWidth
             LOAD.OffsetFromCenterEL = Me.OffsetFromCenterEL
             Return LOAD
