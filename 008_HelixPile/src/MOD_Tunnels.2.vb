@@ -283,7 +283,7 @@ Partial Module MOD_Tunnels
                     TunnelResults.McapL(i, MyN) = BCheck.MaX / Srib / MyElm
                     TunnelResults.McapR(i, MyN) = TunnelResults.McapL(i, MyN)
                     TunnelResults.Pcap(i, MyN) = BCheck.Pa / Srib / MyElm
-                    TunnelResults.VcapBOT(i, MyN) = BCheck.VcapXX / MyElm
+                    TunnelResults.VcapBOT(i, MyN) = BCheck.VcapXX / Srib / MyElm
                     TunnelResults.VcapTOP(i, MyN) = TunnelResults.VcapBOT(i, MyN)
 
                     If TunnelResults.VcapBOT(i, MyN) <> 0 Then
@@ -349,7 +349,7 @@ Partial Module MOD_Tunnels
         ' This loops over stations, the first dimension of the ratio arrays.
         For i1 As Integer = 0 To TunnelResults.StressCheckM.GetUpperBound(0)
             TunnelResults.StressCheckMaxMST(MyN) = Math.Max(TunnelResults.StressCheckMaxMST(MyN), TunnelResults.StressCheckM(i1, MyN))
-            TunnelResults.StressCheckMaxPST(MyN) = Math.Max(TunnelResults.StressCheckMaxMST(MyN), TunnelResults.StressCheckP(i1, MyN))
+            TunnelResults.StressCheckMaxPST(MyN) = Math.Max(TunnelResults.StressCheckMaxPST(MyN), TunnelResults.StressCheckP(i1, MyN))
             TunnelResults.StressCheckMaxV(MyN) = Math.Max(TunnelResults.StressCheckMaxV(MyN), TunnelResults.StressCheckV(i1, MyN))
             TunnelResults.StressCheckMax = Math.Max(TunnelResults.StressCheckMaxMST(MyN), TunnelResults.StressCheckMax)
             TunnelResults.StressCheckMax = Math.Max(TunnelResults.StressCheckMaxPST(MyN), TunnelResults.StressCheckMax)
