@@ -50,10 +50,6 @@ Partial Module MOD_Tunnels
                     If P3.DesignSections(jDS).IsCalculated = True Then
                         If P3.DesignSections(jDS).TunnelInstances.Count > 0 Then
                             For i = 0 To P3.DesignSections(jDS).TunnelInstances.Count - 1
-                                ' The same instance index is skipped in every other design section
-                                ' too, not only in nDES.
-                                If i = iTUNNEL Then Continue For
-
                                 For Each tr In P3.DesignSections(jDS).TunnelInstances(i).TunnelResults
                                     If ExceptSections.Contains(tr.sectionId) = False Then
                                         iDS.Add(jDS)
@@ -409,11 +405,10 @@ Partial Module MOD_Tunnels
                 actsegment.actualsegment.n.Add( _
                     New MeshNode(0, me_T.r * Math.Cos(Math.PI / 2), -me_T.r * Math.Sin(Math.PI / 2), 0))
 
-                ' The same actsegment instance is added in both places, so with HAS_INITIAL_PROP
-                ' the list holds it twice and each entry carries both linings.
+                ' With HAS_INITIAL_PROP the segment carries the initial lining and then the final
+                ' lining, and it is added to the list once.
                 If me_T.HAS_INITIAL_PROP = True Then
                     actsegment.linings.Add(New segmentLining("Initial lining", me_T.LiningId_Initial))
-                    ControlableSegments.Add(actsegment)
                 End If
 
                 actsegment.linings.Add(New segmentLining("Final lining", me_T.LiningId_final))
