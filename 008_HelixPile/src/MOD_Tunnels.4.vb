@@ -103,7 +103,7 @@ Partial Module MOD_Tunnels
                     Return Math.PI * ((Me.r) ^ 2 - ((Me.r - h) ^ 2)) * myrho
                 Case 1
                     Dim h = LSEC(Me.LiningId_wall).heq
-                    Dim myrho As Double = Wlining / h
+                    Dim myrho As Double = LSEC(Me.LiningId_wall).Weq / h
                     ' The frame area is b*H - (b - h)(H - h). For example, b = 4, H = 3 and h =
                     ' 0.5 give 12 - 8.75 = 3.25.
                     Return (Me.b * Me.H - ((Me.b - h) * (Me.H - h))) * myrho
@@ -416,6 +416,9 @@ Partial Module MOD_Tunnels
                 angInt = myAngles(curID)
                 Return myPoints(curID)
             End If
+            getSegmentOuterLineIntersection = New MODgraphs.Dpoint
+            getSegmentOuterLineIntersection.X = x1
+            getSegmentOuterLineIntersection.Y = y1
         End Function
 
         ''' <summary>
