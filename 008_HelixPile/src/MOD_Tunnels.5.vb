@@ -46,7 +46,7 @@ Partial Module MOD_Tunnels
                         ' The final lining sits inside the initial one and starts at r less the
                         ' initial thickness.
                         Ring2.SetPipe(S.r - Linings(S.LiningId_Initial).heq, Linings(S.LiningId_final).heq, x, z, 60, True)
-                        Ring2.LiningSectionIndex = S.LiningId_Initial
+                        Ring2.LiningSectionIndex = S.LiningId_final
 
                         Models.Add(Ring2)
 
@@ -141,7 +141,7 @@ Partial Module MOD_Tunnels
                     Xr = xright - Linings(S.LiningId_wall).heq / 2
                     Zb = ybot + Linings(S.LiningId_base).heq / 2
                     Zt = ytop - Linings(S.LiningId_roof).heq / 2
-                    Zc = S.H - Linings(S.LiningId_base).heq - Linings(S.LiningId_roof).heq / 2
+                    Zc = S.H - Linings(S.LiningId_base).heq / 2 - Linings(S.LiningId_roof).heq / 2
                     RC = S.r - Linings(S.LiningId_roof).heq + Linings(S.LiningId_wall).heq / 2
 
                     ExcavatedBox.CenterLine = New PerimeterLine
