@@ -533,10 +533,10 @@ Partial Module MOD_Tunnels
 
                 Next
                 ' With roundDigits = 3 the threshold is 0.001. If every converted flow is below
-                ' it, the values are written unconverted and the header's "min" becomes "day", so
-                ' the table does not round to all zeros.
+                ' it, the values are written per day (1440 minutes) and the header's "min" becomes
+                ' "day", so the table does not round to all zeros.
                 If myMaxFlow < (1 / 10 ^ roundDigits) Then
-                    MyConversion = 1
+                    MyConversion = MyConversion * 1440
                     MaxPerc(1, 0) = MaxPerc(1, 0).Replace("min", "day")
                 End If
                 For i = 0 To DS.GetNumberOfStages
