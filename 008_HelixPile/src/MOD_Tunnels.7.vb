@@ -523,7 +523,7 @@ Partial Module MOD_Tunnels
             Dim xarr(), yarr() As Double
             ' The cut line spans 10000 units either side of the instance x, so the lining must lie
             ' inside that range. If nothing intersects, X is left as it was.
-            If Path_Segment_Intersect_List(OL.Cuts(0).pt, Me.x - 10000, o.MyL.Z(0), Me.x + 10000, Me.z, xarr, yarr) Then
+            If Path_Segment_Intersect_List(OL.Cuts(0).pt, Me.x - 10000, o.MyL.Z(0), Me.x + 10000, o.MyL.Z(0), xarr, yarr) Then
                 'algebraic calcs
                 If o.PositionLeft Then
                     ' A left load sits on the left-most intersection and a right load on the
