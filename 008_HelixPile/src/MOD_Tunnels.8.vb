@@ -105,6 +105,7 @@ Partial Module MOD_Tunnels
             For Each p In Cuts
                 p.ModifyUnits(U, DoRound)
             Next
+            If Not CenterLine Is Nothing Then CenterLine.ModifyUnits(U, DoRound)
         End Sub
 
         ''' <summary>
@@ -285,6 +286,7 @@ Partial Module MOD_Tunnels
                 If Angle_l2 < 0 Then Angle_l2 += 2 * Math.PI
                 Dim Angle_r2 As Double = Math.Atan2(t2 - yo, d2 - xo)
                 If Angle_r2 < 0 Then Angle_r2 += 2 * Math.PI
+                If Angle_r - Angle_r2 > Math.PI Then Angle_r -= 2 * Math.PI
 
                 ' The left arc runs from the yc1 chord end to the yc2 chord end, then the right
                 ' arc runs back from yc2 to yc1, so the outline goes round the band between the
@@ -409,6 +411,7 @@ Partial Module MOD_Tunnels
 
             Dim p As New Pen(Color.Black)
             If Not IsActive(MyN) Then
+                p.Dispose()
                 p = New Pen(Color.DarkGray)
                 p.DashStyle = Drawing2D.DashStyle.Dash
             End If
@@ -437,8 +440,9 @@ Partial Module MOD_Tunnels
             For Each pathj As Drawing2D.GraphicsPath In gcp
                 g.DrawPath(p, pathj)
             Next
+            p.Dispose()
             ' DP.REG gets the outer-minus-cuts region whether or not it was filled.
-            DP.REG = New Region
+            If Not DP.REG Is Nothing Then DP.REG.Dispose()
             DP.REG = myreg
 
         End Sub
@@ -504,6 +508,7 @@ Partial Module MOD_Tunnels
             For Each p In Cuts
                 p.Move(DX, DZ)
             Next
+            If Not CenterLine Is Nothing Then CenterLine.Move(DX, DZ)
         End Sub
 
         ''' <summary>
