@@ -168,6 +168,8 @@ Partial Module MOD_Tunnels
             If PT.Count = 0 Then Exit Sub
             Dim ymin = PT(0).Z
             Dim ymax = PT(0).Z
+            iYMIN = 0
+            iYMAX = 0
             ' Uses Z, where the 2D height sits. An index moves only on a strictly higher or lower
             ' value, so ties keep the earlier point.
             For i = 0 To PT.Count - 1
