@@ -77,7 +77,7 @@ Partial Module MOD_Tunnels
     End Sub
     Friend Sub UpdateHorseSHoeAnalysisSection(ByRef o As TunnelSection)
         'the horseshoe section is a rectangular base of width b and height H closed by a circular arc with radius r at the top
-        If Not (o.b > 0 And o.H > 0) Then Exit Sub
+        If Not (o.b > 0 And o.H > 0 And o.r <> 0) Then Exit Sub
         Dim j As New List(Of controlSegment) : Dim cs As New controlSegment
         cs.actualsegment.n.Add(New MeshNode(0, -o.b / 2, 0, 0))
         cs.actualsegment.n.Add(New MeshNode(1, o.b / 2, 0, 0))
