@@ -531,6 +531,11 @@ Module MOD_UniformAreaSurcharge
                 tempS = Name & " q=" & Math.Round(qZ(NNN), 2) & " " & MyI.UnitS
                 g.DrawString(tempS, myFont, sbrushT, Xpoly(0) - 20, YPOLY(0))
             End If
+            DirectCast(BSUR, Brush).Dispose()
+            cpen.Dispose()
+            myFont.Dispose()
+            sbrushT.Dispose()
+            MYSUR.Dispose()
         End Sub
         ''' <summary>
         ''' Same drawing as above, but the outline is merged into REG. When REG is Nothing, a new
@@ -578,6 +583,11 @@ Module MOD_UniformAreaSurcharge
                 tempS = Name & " q=" & Math.Round(qZ(NNN), 2) & " " & MyI.UnitS
                 g.DrawString(tempS, myFont, sbrushT, Xpoly(0) - 20, YPOLY(0))
             End If
+            DirectCast(BSUR, Brush).Dispose()
+            cpen.Dispose()
+            myFont.Dispose()
+            sbrushT.Dispose()
+            MYSUR.Dispose()
         End Sub
         ''' <summary>
         ''' Same as the first overload, except that an active load is filled with MyColorUser
@@ -619,6 +629,11 @@ Module MOD_UniformAreaSurcharge
                 tempS = Name & " q=" & Math.Round(qZ(NNN), 2) & " " & MyI.UnitS
                 g.DrawString(tempS, myFont, sbrushT, Xpoly(0) - 20, YPOLY(0))
             End If
+            DirectCast(BSUR, Brush).Dispose()
+            cpen.Dispose()
+            myFont.Dispose()
+            sbrushT.Dispose()
+            MYSUR.Dispose()
 
         End Sub
         ''' <summary>
@@ -667,6 +682,11 @@ Module MOD_UniformAreaSurcharge
                 tempS = Name & " q=" & Math.Round(qZ(NNN), 2) & " " & MyI.UnitS
                 g.DrawString(tempS, myFont, sbrushT, Xpoly(0) - 20, YPOLY(0))
             End If
+            DirectCast(BSUR, Brush).Dispose()
+            cpen.Dispose()
+            myFont.Dispose()
+            sbrushT.Dispose()
+            MYSUR.Dispose()
 
         End Sub
 
@@ -1271,6 +1291,7 @@ Module MOD_UniformAreaSurcharge
         Dim sbrushT As New SolidBrush(Color.Black)
         NNN = Math.Min(MyN, S.IsActive.GetUpperBound(0))
         If Not S.IsActive(NNN) Then
+            BSUR.Dispose()
             BSUR = New Drawing.Drawing2D.HatchBrush(Drawing.Drawing2D.HatchStyle.DottedDiamond, Color.LightGray, Color.Empty) 'DottedDiamond
             sbrushT.Color = Color.Black
             cpen.Color = Color.LightGray
@@ -1290,6 +1311,11 @@ Module MOD_UniformAreaSurcharge
         Xs = CInt(0.5 * (Xpoly(0) + Xpoly(1)) - 40)
         tempS = S.Name & " q=" & Math.Round(S.qZ(NNN), 2) & " " & MyI.UnitS
         g.DrawString(tempS, myFont, sbrushT, Xpoly(0) - 20, YPOLY(0))
+        BSUR.Dispose()
+        cpen.Dispose()
+        myFont.Dispose()
+        sbrushT.Dispose()
+        MYSUR.Dispose()
     End Sub
     ''' <summary>
     ''' Section view. Returns False when the section line misses the polygon. Otherwise it returns
@@ -1687,7 +1713,6 @@ Module MOD_UniformAreaSurcharge
                     TransformCoordinatesXref(Xis, Yps, MyWi.X, MyWi.Y, THETAdeg, False)
                     Xint = Xis(0)
                 End If
-                If MyNp1 >= MyW.QpresI.GetUpperBound(0) Then Exit Sub
                 If Xint <= MyW.RES.x Then
                     MyNp1 = MyW.Find_iAtEL(ZH)
                     X1 = MyW.RES.x
@@ -1700,6 +1725,7 @@ Module MOD_UniformAreaSurcharge
                     e = 1
 
                 End If
+                If MyNp1 >= MyW.QpresI.GetUpperBound(0) Then Exit Sub
                 Dim THETArad As Double = RAD(THETAdeg)
 
 
