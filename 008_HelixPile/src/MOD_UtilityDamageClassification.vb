@@ -823,7 +823,7 @@ Module MOD_UtilityDamageClassification
         End Function
         Public Sub IncreasePercentOfOtherSet(ByRef o1 As UtilityDamageProfileSet, Optional ByRef m As Double = 0.5)
             TensileStrainLimits.ValMax += (o1.TensileStrainLimits.ValMax * m)
-            CompressiveStrainLimits.ValMax *= m
+            CompressiveStrainLimits.ValMax += (CompressiveStrainLimits.ValMax * m)
             PullOutLimits.ValMax += (PullOutLimits.ValMax * m)
             JointRotation.ValMax += (JointRotation.ValMax * m)
             SettlementLimits.ValMax += (SettlementLimits.ValMax * m)
