@@ -60,7 +60,9 @@ Module MOD_UtilityDamageDrawing
                                 ' arrow shorter than half a pixel gets length zero.
                                 curD = MyS * RES.RES(i).Dxy
                                 ' The arrow label is Dxy rounded to 3 decimals.
-                                Draw_Arrow_From(g, 5, Xn, Yn, curD, RES.RES(i).DIR, Math.Round(RES.RES(i).Dxy, 3), True, New Pen(MyC), MyFontSmall)
+                                Using MyPen As New Pen(MyC)
+                                    Draw_Arrow_From(g, 5, Xn, Yn, curD, RES.RES(i).DIR, Math.Round(RES.RES(i).Dxy, 3), True, MyPen, MyFontSmall)
+                                End Using
                                 Yp = Yn
                                 Xp = Xn
                             End If
@@ -77,7 +79,9 @@ Module MOD_UtilityDamageDrawing
                                 Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                                 MyC = interpolatedColor(RES.RES(i).Dxy / GlobalSettlementMaxMin.MaxDHshow)
                                 curD = MyS * RES.RES(i).Dxy
-                                Draw_Arrow_From(g, 5, Xn, Yn, curD, RES.RES(i).DIR, Math.Round(RES.RES(i).Dxy, 3), True, New Pen(MyC), MyFontSmall)
+                                Using MyPen As New Pen(MyC)
+                                    Draw_Arrow_From(g, 5, Xn, Yn, curD, RES.RES(i).DIR, Math.Round(RES.RES(i).Dxy, 3), True, MyPen, MyFontSmall)
+                                End Using
                                 Yp = Yn
                                 Xp = Xn
                             End If
@@ -135,7 +139,9 @@ Module MOD_UtilityDamageDrawing
                         ' Colour uses the same MaxDHshow scale as the arrows, so settlement and
                         ' horizontal movement share one colour range.
                         MyC = interpolatedColor(RES.RES(i).Displacement.Z / GlobalSettlementMaxMin.MaxDHshow)
-                        g.DrawLine(New Pen(MyC, 2), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, 2)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -151,7 +157,9 @@ Module MOD_UtilityDamageDrawing
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).Displacement.Z / GlobalSettlementMaxMin.MaxDHshow)
                         ' The label shows Z rounded to the project's RoundDX decimals.
-                        g.DrawString(Math.Round(RES.RES(i).Displacement.Z, Project3D.GeneralInfo.RoundDX), MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).Displacement.Z, Project3D.GeneralInfo.RoundDX), MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -160,7 +168,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).Displacement.Z / GlobalSettlementMaxMin.MaxDHshow)
-                        g.DrawString(Math.Round(RES.RES(i).Displacement.Z, Project3D.GeneralInfo.RoundDX), MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).Displacement.Z, Project3D.GeneralInfo.RoundDX), MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
