@@ -533,6 +533,7 @@ Module MOD_UtilityLines
                         B.Itms.AddRange(itmL)
                         '-----------------------------------------------------------------------------
                         A.Itms.Add(B)
+                        Exit For
                     Next
                     L.Add(A)
                 End If
@@ -1759,20 +1760,20 @@ Module MOD_UtilityLines
                     ' Bolt direction is a linear blend of the two boundary normals by the fraction
                     ' Lx / L1 along the line.
                     ITM.DIR = nV1 + ((nV2 * TR) - (nV1 * TR))
-                    If ITM.DIR.Z < 0 And Sin(Math.Round(RAD(angZdeg), 3) >= 0) Then
+                    If ITM.DIR.Z < 0 And Sin(Math.Round(RAD(angZdeg), 3)) >= 0 Then
                         ITM.DIR *= -1
                     End If
                     ITM.X_END = ITM.GetEndNodeFromDirectionVector(-1)
                     '-------------------------------------------------------generate the draw nodes
                     ITM.DrawNodes = New MOD_RC_Slab.Node3D(2) {}
-                    ITM.DrawNodes(0) = New MOD_RC_Slab.Node3D(ITM.X_START.X, ITM.X_START.Y, ITM.X_START.Y)
+                    ITM.DrawNodes(0) = New MOD_RC_Slab.Node3D(ITM.X_START.X, ITM.X_START.Y, ITM.X_START.Z)
                     ITM.AddStage(nST1)
                     ITM.SetActive(nACT, nST1)
                     '----------------------------------------------
                     ITM.angleZ = angZdeg
                     Dim PT As NODE = ITM.GetEndNodeFromDirectionVector(Lfree)
-                    ITM.DrawNodes(1) = New MOD_RC_Slab.Node3D(PT.X, PT.Y, PT.Y)
-                    ITM.DrawNodes(2) = New MOD_RC_Slab.Node3D(ITM.X_END.X, ITM.X_END.Y, ITM.X_END.Y)
+                    ITM.DrawNodes(1) = New MOD_RC_Slab.Node3D(PT.X, PT.Y, PT.Z)
+                    ITM.DrawNodes(2) = New MOD_RC_Slab.Node3D(ITM.X_END.X, ITM.X_END.Y, ITM.X_END.Z)
 
 
                     '-------------------------------
@@ -1822,7 +1823,7 @@ Module MOD_UtilityLines
                             Next
                         Next
                         '----------------------------------------------------------------------------------finish this one every thing
-                        If nSTART + LAST + 1 < nST Then
+                        If nSTART + LAST + 1 <= nST Then
                             ' Fills the stages after the template, up to nST, with the last
                             ' template state.
                             For STG As Int32 = nSTART + LAST + 1 To nST
@@ -2278,12 +2279,14 @@ Module MOD_UtilityLines
                         ' nSTART is set to one past its value on entry, whatever the template
                         ' calls did to it.
                         Dim NS As Int32 = nSTART
-                        For iSec As Int32 = 0 To Sections.Count - 1
-                            ' The template's regions are matched to Sections by index, so the
-                            ' template must have at least as many regions as this point has
-                            ' sections.
-                            Sections(iSec).AddStagesFromTunnelInstallTemplate(nSTART, TunInstallTemp, 1, TunInstallTemp.T.Models(iSec))
-                        Next
+                        If TunInstallTemp IsNot Nothing Then
+                            For iSec As Int32 = 0 To Sections.Count - 1
+                                ' The template's regions are matched to Sections by index, so the
+                                ' template must have at least as many regions as this point has
+                                ' sections.
+                                Sections(iSec).AddStagesFromTunnelInstallTemplate(nSTART, TunInstallTemp, 1, TunInstallTemp.T.Models(iSec))
+                            Next
+                        End If
                         '----------------------------------needs to be defined from a tunnel start 0
                         nSTART = NS + 1
                 End Select
@@ -2325,7 +2328,7 @@ Module MOD_UtilityLines
                     Return itmSec.outer.PER.ReturnAngleXY
                 End If
             Next
-            Return FindAnglefromX(DIR.x, DIR.z, 0, 0)
+            Return FindAnglefromX(DIR.x, DIR.y, 0, 0)
         End Function
         '----------------------------------------------------
         Sub RotateAndScaleToDirection(ByVal AngleRAD As Double, ByRef mSCALE As Double)
