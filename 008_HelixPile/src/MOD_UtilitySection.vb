@@ -26,7 +26,7 @@ Module MOD_UtilitySection
         End Function
 
         Public Function Clone(ByVal OptCopyTags As Boolean) As UtilitySection
-            Clone = New UtilitySection(OptCopyTags)
+            Clone = New UtilitySection(Not OptCopyTags)
             Clone.TYPE = Me.TYPE
             Clone.MATERIAL_NAME = Me.MATERIAL_NAME
             Clone.BM = Me.BM
