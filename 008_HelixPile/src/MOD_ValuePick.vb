@@ -83,12 +83,15 @@ Module MOD_ValuePick
                 Catch ex As Exception
                     ex.ToString()
                 End Try
+                gP.Dispose()
 
 
             Case Else
                 ' means no mark will be seen
 
         End Select
+        fPen.Dispose()
+        bColour.Dispose()
 
     End Sub
 
@@ -410,6 +413,8 @@ Module MOD_ValuePick
                                         YP(colcount).X = CInt(XTest)
                                         YP(colcount).Y = CInt(YTest)
                                         CP(colcount) = B.GetPixel(CInt(XTest), CInt(YTest))
+                                        nn = CInt(XTest)
+                                        PtOk = CInt(YTest)
                                         NewPtOk = False
 
                                     Else
@@ -580,10 +585,10 @@ CheckMax:
             End If
             Dim DEFR As Double = DistanceToPoint(YP(0))
             Dim DEFR1 As Double = DistanceToPoint(YP(lastpix))
-            ' Inside the first band the value scales linearly from zero. Example: first band at 40
+            ' Inside the first band the value scales linearly from ValCenter. Example: first band at 40
             ' px, distance 20, ValMin 0.1 and ValCenter 0 give 20 * 0.1 / 40 = 0.05.
             If DIsq <= DEFR Then ' prior to min value
-                ValComp = DIsq * (ValMin - ValCenter) / DEFR
+                ValComp = ValCenter + DIsq * (ValMin - ValCenter) / DEFR
                 ValL = 0
                 ValR = ValStep
                 DetermineValsFromPixels = True
@@ -762,15 +767,17 @@ L0:
             If XvalIsInX Then
                 gP.AddLine(Xcp, Ycp, XmaxP, Ycp)
                 gP.AddLine(XmaxP, Ycp, XmaxP, YmaxP)
-                gP.AddLine(XmaxP, Ycp, Xcp, Ycp)
+                gP.AddLine(XmaxP, YmaxP, Xcp, Ycp)
             Else
                 gP.AddLine(Xcp, Ycp, Xcp, YmaxP)
                 gP.AddLine(Xcp, YmaxP, XmaxP, YmaxP)
-                gP.AddLine(XmaxP, Ycp, Xcp, Ycp)
+                gP.AddLine(XmaxP, YmaxP, Xcp, Ycp)
             End If
             gP.CloseFigure()
             Dim C As Brush = New SolidBrush(MyC)
             g.FillPath(C, gP)
+            C.Dispose()
+            gP.Dispose()
         End Sub
     End Class
 
