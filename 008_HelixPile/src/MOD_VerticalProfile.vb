@@ -85,7 +85,7 @@ Module MOD_VerticalProfile
         Public Function GetNamePos() As String
             ' An empty profile gives an empty label.
             If Me.Segment.Count = 0 Then Return ""
-            Return "ST: " & Math.Round(Me.Segment.Item(0).PT1.STATION, 1) & " to " & Math.Round(Me.Segment.Item(Me.Segment.Count - 1).PT1.STATION, 1)
+            Return "ST: " & Math.Round(Me.Segment.Item(0).PT1.STATION, 1) & " to " & Math.Round(Me.Segment.Item(Me.Segment.Count - 1).PT2.STATION, 1)
         End Function
         Public Sub SetElevations()
             VerticalAlignmentLine.SetLineElevations(Me.Segment)
@@ -186,7 +186,7 @@ Module MOD_VerticalProfile
                 End If
                 ' Only segments given the next segment here can take their end elevation from its
                 ' start; the rest keep the slope-based end in SetElevationsEnd.
-                If i < L.Count - 1 And i > 0 Then
+                If i < L.Count - 1 Then
                     L(i).SetElevationsEnd(L(i + 1)) 'actual point end
                 Else
                     L(i).SetElevationsEnd() 'actual point end
@@ -223,7 +223,7 @@ Module MOD_VerticalProfile
                         Case Is = TYPE_ELEV
                             'do nothing
                         Case Is = TYPE_DEPTH
-                            Me.PT2.POS.Z = Me.PT2.GroundEL - Me.PT1.Depth
+                            Me.PT2.POS.Z = Me.PT2.GroundEL - Me.PT2.Depth
                     End Select
                 Case Is = END_PT_USE_SLOPE
                     ' Example: PT1 at station 100, elevation 10, slope 2 percent, PT2 at station
@@ -285,11 +285,11 @@ Module MOD_VerticalProfile
                             Else
                                 MyZ = oPTC.Z + Me.Radius * Math.Abs(Math.Cos(tdeltaZNEWPT))
                             End If
-                            Return MyZ
+                            If Not Double.IsNaN(MyZ) Then Return MyZ
                         End If
                     End If
-                    ' Falls back to a straight line when the radius is not positive or the station
-                    ' span exceeds the diameter.
+                    ' Falls back to a straight line when the radius is not positive, the station
+                    ' span exceeds the diameter, or the station lies beyond the circle's reach.
                     Return Find_VALinBetweenX(MyX, Me.PT1.STATION, Me.PT1.POS.Z, Me.PT2.STATION, Me.PT2.POS.Z)
             End Select
             ' An unknown TYPE_GENERAL gives elevation 0.
