@@ -138,7 +138,7 @@ Partial Module MOD_WaleBeams
                     End If
                     'Walls
                     If DS.Staging(0).S(MyN).DR_Side < 0 And DS.Staging(1).S(MyN).DR_Side > 0 Then
-                        tmpX = DS.Staging(1).MyWall.X + DS.Staging(0).S(MyN).SurfaceR(0).X
+                        tmpX = DS.Staging(1).MyWall.X - DS.Staging(0).S(MyN).SurfaceR(0).X
                         DetermineAutoWidthForBoxWaler = Abs(tmpX)
 
                     End If
@@ -348,7 +348,7 @@ Partial Module MOD_WaleBeams
                         Dim ecc As Double
                         Dim tempMMCX As Double
 
-                        angR = (Me.Lv * 0.5) / (2 * PI * MyR)
+                        angR = (Me.Lv * 0.5) / MyR
                         ' ecc is R(1 - cos angR), so Lv=0 gives no eccentric moment. Shears and
                         ' end moments stay 0 for this type.
                         ecc = (1 - Math.Cos(angR)) * MyR
