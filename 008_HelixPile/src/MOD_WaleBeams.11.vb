@@ -48,7 +48,7 @@ Partial Module MOD_WaleBeams
 
             ' FS_DL is ByRef, so forcing it to 1 for service codes also changes the caller's
             ' value.
-            If MyC.IsService Then
+            If MyC.IsService And Not MyC.UsesSteelWorld Then
                 FS_DL = 1.0
             End If
             For i = 0 To Nc
@@ -146,7 +146,7 @@ Partial Module MOD_WaleBeams
                 End If
             Next
             MySP.VultL(MyN) = BMLB(0).VcapXX * nBeams / MaXF
-            MySP.VultR(MyN) = BMLB(1).VcapYY * nBeams / MaXF
+            MySP.VultR(MyN) = BMLB(2).VcapXX * nBeams / MaXF
             MySP.StressCheck(MyN) = BMLB(MaXCheck_Ind).StressCheck
             MySP.StressCheckSTR(MyN) = MySP.StressCheck(MyN)
             ' Per-beam capacities are multiplied by nBeams to report the capacity of the whole
@@ -224,7 +224,7 @@ Partial Module MOD_WaleBeams
             Dim MyXMLN(Nc) As MyXML_Result
 
             ' Here FS_DL is set to 1 only when the service code does not use UsesSteelWorld.
-            ' CalculateSteelCap resets it for every service code.
+            ' CalculateSteelCap uses the same rule.
             If MyC.IsService And Not MyC.UsesSteelWorld Then
                 FS_DL = 1.0
             End If
@@ -313,7 +313,7 @@ Partial Module MOD_WaleBeams
                 End If
             Next
             MySP.VultL(MyN) = BMLB(0).VcapXX * nBeams / MaXF
-            MySP.VultR(MyN) = BMLB(1).VcapYY * nBeams / MaXF
+            MySP.VultR(MyN) = BMLB(2).VcapXX * nBeams / MaXF
             MySP.StressCheck(MyN) = BMLB(MaXCheck_Ind).StressCheck
             MySP.StressCheckSTR(MyN) = MySP.StressCheck(MyN)
             MySP.PallSTR(MyN) = BMLB(MaXCheck_Ind).Pa * (nBeams) / MaXF
@@ -401,7 +401,7 @@ Partial Module MOD_WaleBeams
             BMaL(i).P = -MySP.Rnormal(MyN) * FS_DL
             'Right side
             For i = 6 To 8
-                BMaL(i).Mx = FS_DL * MySP.ML(MyN)
+                BMaL(i).Mx = FS_DL * MySP.MR(MyN)
                 BMaL(i).Myy = FS_DL * MaX_DL
                 BMaL(i).Vx = Abs(MySP.VRfactored(MyN))
             Next
