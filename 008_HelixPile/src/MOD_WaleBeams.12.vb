@@ -34,6 +34,7 @@ Partial Module MOD_WaleBeams
             Dim WalerIndex = WaleSupports(DS(nDES).Supports(iSP).Index).SectionIndex
             ' False for OptAskToContinueB keeps the concrete branch from showing any message box.
             Call OptimizeSupport(DS(nDesCRIT).Supports(ispCRIT), iSP, P3.WaleSections(WalerIndex), DS(nDesCRIT), False, nDesCRIT, SteelCodes(DS(nDES).SteelCodeIndex), P3)
+            OptimizeWalerSupport = (Err.Number = 0)
 
         End Function
         Public Sub OptimizeSupport(ByRef SP As Support,
@@ -84,8 +85,9 @@ Partial Module MOD_WaleBeams
                                 MSG = "Optimize waler beam at El. " & Math.Round(SP.Z, 3) & DS.ProjectInfo.UnitL
                                 '#########################################
                                 BL.P *= fsCRIT
-                                ' Before this call only the axial load was scaled by fsCRIT; Mx is
-                                ' still the unfactored moment. On failure the sub exits without
+                                BL.Mx *= fsCRIT
+                                ' Before this call both the axial load and Mx are scaled by
+                                ' fsCRIT. On failure the sub exits without
                                 ' assigning WS.BM or WS.Name.
                                 If Optimize_Steel_Beam(SB, BL, BC, BeamName, MyC, DS.DEEP_RED.STR_KeepSame, DS.DEEP_RED.STR_KeepSame, DS.DEEP_RED.STR_Dplus,
                                                     DS.DEEP_RED.STR_Dminus, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS.SizeStandard, WS.SteelMatIndex, 1, 0, MSG, P3.Steel, Nothing, -1, False) = False Then
@@ -132,7 +134,7 @@ Partial Module MOD_WaleBeams
                             ' across the width, e.g. Bf = 1.2, Sv = 0.25 gives Int(4.8) = 4.
                             WS.SL.N_stirrup_legs = Math.Max(WS.SL.N_stirrup_legs, Int(WS.SL.Bf / WS.SL.Sv))
 
-                            Call Csolver.OptimizeConcreteSection(
+                            Ok = Csolver.OptimizeConcreteSection(
                                 WS.SL, False,
                                 ConcreteCodes(DS.ConcCodeIndex), DS.ConcCodeIndex, False,
                                 DS.ProjectInfo, L, False, F2, BL2,
