@@ -119,6 +119,7 @@ Partial Module MOD_WaleBeams
                         DS.Supports(iSUP).WaleBeamIndexEnd = iW
                     Else
                         DS.WaleBeams(iW).Wallindex = DS.Supports(iSUP).WallIndex
+                        DS.Supports(iSUP).WaleBeamIndex = iW
                     End If
                     ' Wall 0 takes the wall X of staging 0. Otherwise x is the first
                     ' right-surface point of staging 1 at stage iST.
@@ -479,7 +480,9 @@ Partial Module MOD_WaleBeams
                         W2.MyULT(i) = W1.MyULT(i)
                         W2.MyALL(i) = W1.MyALL(i)
                         W2.VxULT(i) = W1.VxULT(i)
+                        W2.VxALL(i) = W1.VxALL(i)
                         W2.VyULT(i) = W1.VyULT(i)
+                        W2.VyALL(i) = W1.VyALL(i)
 
 
                         W2.PULT(i) = W1.PULT(i)
