@@ -119,8 +119,8 @@ Partial Module MOD_WaleBeams
 
                     StressCheck(i) = SecChecks(Index).StressCheck
                     StressCheckV(i) = Math.Max(SecChecks(iSPAN).StressCheckVX, SecChecks(iSup).StressCheckVX)
-                    PULT(i) = SecChecks(Index).Pcap / FS_DL(i)
-                    MxULT(i) = SecChecks(Index).McapXbot / FS_DL(i)
+                    PULT(i) = SecChecks(Index).Pcap
+                    MxULT(i) = SecChecks(Index).McapXbot
                     MyULT(i) = SecChecks(Index).McapYbot / FS_DL(i)
                     ' A ratio of 100 stands for a zero capacity, so a level with no moment
                     ' capacity still reports a governing ratio far above 1.
@@ -129,8 +129,8 @@ Partial Module MOD_WaleBeams
                     If MxULT(i) <> 0 Then
                         ms = Math.Abs(Mxx(i) / MxULT(i))
                     End If
-                    If MxULT(i) <> 0 Then
-                        ms2 = Myy(i) / MxULT(i)
+                    If MyULT(i) <> 0 Then
+                        ms2 = Math.Abs(Myy(i) / MyULT(i))
                     End If
 
                     StressCheckM(i) = Math.Max(ms, ms2)
