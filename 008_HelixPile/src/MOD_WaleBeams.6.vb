@@ -29,7 +29,7 @@ Partial Module MOD_WaleBeams
                     tempnBeams = 1
                     If HydraulicWalers(Me.Index).UseMultipleBeams Then tempnBeams = HydraulicWalers(Me.Index).nBeams
                 Case 0
-                    tempnBeams = wls(Me.Index).nBeams
+                    tempnBeams = If(wls(Me.Index).UseMultipleBeams, wls(Me.Index).nBeams, 1)
                     WC = wls(Me.Index).Cclear
                     If wls(Me.Index).Type = 0 Then
                         WB = wls(Me.Index).BM.bf
@@ -389,7 +389,7 @@ Partial Module MOD_WaleBeams
             If DS.Staging(0).S(MyN).IsCalculated Then
                 If Show_MinMax = True And ShowStressCheckB Then
                     Dim XL As Integer, ZN As Integer
-                    If Math.Cos(alfa) > 0 Then
+                    If Math.Cos(alfa * Math.PI / 180) > 0 Then
                         XL = X1
                         ZN = Z1
                     Else
@@ -400,6 +400,7 @@ Partial Module MOD_WaleBeams
                     End If
                     Dim MySolidBrush As New SolidBrush(tempColor1)
                     g.DrawString("STR= " & Math.Round(tempSTR, 3), MyFontSmall, MySolidBrush, XL, ZN)
+                    MySolidBrush.Dispose()
                 End If
             End If
 Line:
@@ -474,8 +475,8 @@ Line:
                         ' The double section is complete, so the per-beam loop is skipped.
                         GoTo Line
                     End If
-                    ' Any other steel type is set to 0 on the passed section itself.
-                    WLS.BM.Type = 0
+                    ' Steel types other than 0 and 2 are set to 0 on the passed section itself.
+                    If WLS.BM.Type <> 0 And WLS.BM.Type <> 2 Then WLS.BM.Type = 0
                     For Jj = 0 To Ndraw - 1
                         X1 = Xo + (tempX(Jj) - MyG.Xmin) * SCL
                         Z1 = Zo + (MyG.Ymax - tempZ(Jj)) * MyG.ScaleY
