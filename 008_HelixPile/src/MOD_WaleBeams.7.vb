@@ -76,10 +76,9 @@ Partial Module MOD_WaleBeams
                     If IsActive(i) = True Then
                         StressCheckMmax = Math.Max(StressCheckMmax, StressCheckM(i))
                         StressCheckmax = Math.Max(StressCheckmax, StressCheck(i))
-                        ' This line replaces the value set on the line above with the larger of
-                        ' the running moment check and this stage's check, so StressCheckmax
-                        ' carries StressCheckMmax with it.
-                        StressCheckmax = Math.Max(StressCheckMmax, StressCheck(i))
+                        ' This line repeats the update above, so StressCheckmax keeps the largest
+                        ' combined check of the stages reached so far.
+                        StressCheckmax = Math.Max(StressCheckmax, StressCheck(i))
                         StressCheckVmax = Math.Max(StressCheckVmax, StressCheckV(i))
                         Smax = Math.Max(StressCheck(i), StressCheckM(i))
                         Smax = Math.Max(Smax, StressCheckV(i))
@@ -210,7 +209,7 @@ Partial Module MOD_WaleBeams
                                     ' every active row shows the same value.
                                     S(8, j) = CStr(Math.Round(LunbracedY, 3))
                                     S(9, j) = CStr(Math.Round(StressCheck(i), 3))
-                                    S(10, j) = CStr(Math.Round(PULT(i), MyI.RoundM))
+                                    S(10, j) = CStr(Math.Round(PULT(i), MyI.RoundF))
                                     S(11, j) = CStr(Math.Round(MxULT(i), MyI.RoundM))
                                     S(12, j) = CStr(Math.Round(MxULT(i), MyI.RoundM))
                                 Else
