@@ -479,6 +479,7 @@ Partial Module MOD_WaleBeams
                     End If
                     Dim brush As New SolidBrush(TextColor)
                     g.DrawString("STR= " & Math.Round(tmpLoadfact, 3), MyFontSmall, brush, tempX, tempZ)
+                    brush.Dispose()
                 End If
             End If
 err_:
