@@ -281,7 +281,6 @@ Partial Module MOD_Wales3D
         Public Sub AnalyzeWalerAllStages(ByRef DS() As DesignSection, ByRef MyIndex As Integer, ByRef P3 As Project3D_Deep)
 
             Try
-                ResetResults()
                 Dim OptConsiderWalerExt As Boolean = False
                 ' Extension nodes are used only when one end is extended and the beam is not tied
                 ' to a bracing line.
@@ -289,6 +288,7 @@ Partial Module MOD_Wales3D
                 If Me.ConnectToBracingLine Then OptConsiderWalerExt = False
 
                 ResetNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.GeneralInfo, P3.WaleSegments, OptConsiderWalerExt)
+                ResetResults()
                 PassCoordinatesToPoints(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.WaleSegments, OptConsiderWalerExt)
                 RefineCoordinatesForSupports(P3.Struts3D, P3.Anchors3D, MyIndex, P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.HydraulicWalers, P3.WaleSegments, OptConsiderWalerExt, P3)
                 RefineCoordinatesSingleWallItems(P3.WallPerimeters, P3, OptConsiderWalerExt)
@@ -320,12 +320,12 @@ NextStage:
         ''' analysis.
         ''' </summary>
         Public Sub ResetForFEM(ByRef P3 As Project3D_Deep, ByRef MyIndex As Integer)
-            ResetResults()
             Dim OptConsiderWalerExt As Boolean = False
             If Me.ExtendWalerEndType > 0 Or Me.ExtendWalerStartType > 0 Then OptConsiderWalerExt = True
             If Me.ConnectToBracingLine Then OptConsiderWalerExt = False
 
             ResetNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.GeneralInfo, P3.WaleSegments, OptConsiderWalerExt)
+            ResetResults()
             PassCoordinatesToPoints(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.WaleSegments, OptConsiderWalerExt)
             RefineCoordinatesForSupports(P3.Struts3D, P3.Anchors3D, MyIndex, P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.HydraulicWalers, P3.WaleSegments, OptConsiderWalerExt, P3)
             RefineCoordinatesSingleWallItems(P3.WallPerimeters, P3, OptConsiderWalerExt)
