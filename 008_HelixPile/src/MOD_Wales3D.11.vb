@@ -141,7 +141,7 @@ Partial Module MOD_Wales3D
             Else
                 'GET TRUE STARTING WALER INDEXES IN ORDER TO LOAD PILE FORCES ON POLYLINE GEOMETRY PROPERLY
                 MX_HYD = GetStartWalerIndex(P3.WaleSegments, True)
-                MY_HYD = GetStartWalerIndex(P3.WaleSegments, True)
+                MY_HYD = GetEndWalerIndex(P3.WaleSegments, True)
                 ' The free-end rule applies only when the true starting index equals this
                 ' segment's own start index. Otherwise the end stays as set.
                 If MX_HYD = Me.StartWalerIndex Then
