@@ -495,8 +495,8 @@ Partial Module MOD_SteelConnectionInstance
                     MyS.Width = StiffenerHeight
                     MyS.Height = StiffenerWidth
                     ' Stiffeners 0 and 2 share the NODES outline and 1 and 3 share NODES2.
-                    ' LocationType 1 marks 0 and 1 and LocationType 0 marks 2 and 3. All four get
-                    ' the same Z.
+                    ' LocationType 1 marks 0 and 1, set at the web bottom, and LocationType 0 marks
+                    ' 2 and 3, set at the waler top.
                     Select Case i2
 
                         Case 0
@@ -510,12 +510,12 @@ Partial Module MOD_SteelConnectionInstance
                         Case 2
                             MyS.Path.AddRange(Node3D.CloneList(NODES))
                             MyS.LocationType = 0
-                            Node3D.SetZ(MyS.Path, WALE2webBotZ)
+                            Node3D.SetZ(MyS.Path, walerTopZ)
                         Case 3
                             MyS.Path.AddRange(Node3D.CloneList(NODES2))
                             MyS.LocationType = 0
 
-                            Node3D.SetZ(MyS.Path, WALE2webBotZ)
+                            Node3D.SetZ(MyS.Path, walerTopZ)
 
                     End Select
                 Next
