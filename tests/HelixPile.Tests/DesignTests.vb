@@ -513,4 +513,28 @@ Public Class DesignTests
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_IS800_2007, pipe, 100, 40, 0)
         Assert.InRange(b.StressCheck, 0.3, 0.6)
     End Sub
+
+    <Fact>
+    Public Sub MetricStrandsOfAnInchProjectAreSizedInInches()
+        ' The new project works in inches (unit system 1); its 15.2 mm strand is 0.6 in across, not
+        ' 1.524 (its size in cm taken as inches), and its area follows.
+        HelixPileTests.NewProject()
+        Assert.Equal(1, Project3D.GeneralInfo.UnitSystem)
+        Dim st = Project3D.SteelStrands.Find(Function(x) x.R.Name = "15.2 mm")
+        Assert.Equal(0.6, st.R.D, 3)
+        Assert.Equal(Math.PI / 4 * 0.6 ^ 2 * 0.76748, st.R.Ast, 3)
+    End Sub
+
+    <Fact>
+    Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
+        ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
+        ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
+        ' and (0.2, 280).
+        Dim an As New MOD_StoneColumnAnalyzer.StoneColumnAnalyzer
+        Dim a, b, c As Double
+        an.SetGeotextileTypicalPolyTypical(1000.0, a, b, c)
+        Assert.Equal(62.5, CDbl(Mod_Math.PolyThirdOrderValue(0.05, a, b, c, 0.0)), 6)
+        Assert.Equal(100.0, CDbl(Mod_Math.PolyThirdOrderValue(0.1, a, b, c, 0.0)), 6)
+        Assert.Equal(280.0, CDbl(Mod_Math.PolyThirdOrderValue(0.2, a, b, c, 0.0)), 6)
+    End Sub
 End Class
