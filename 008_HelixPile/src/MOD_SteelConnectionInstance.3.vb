@@ -274,9 +274,18 @@ Partial Module MOD_SteelConnectionInstance
                         Case 0
                             ' The "S: " and "W: " prefixes match the legend in the second header
                             ' row.
-                            V(2, J) = "S: " & Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                            Try
+                                V(2, J) = "S: " & Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                            Catch ex As Exception
+                                V(2, J) = "Disconnected " & JS.STRUT_TAG
+                            End Try
                         Case 1
-                            V(2, J) = "W: " & WaleSegment.ReturnFromTag(P3.WaleSegments, JS.STRUT_TAG).Name
+                            Dim MyWS As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.STRUT_TAG)
+                            If MyWS IsNot Nothing Then
+                                V(2, J) = "W: " & MyWS.Name
+                            Else
+                                V(2, J) = "N/A"
+                            End If
 
 
                     End Select
@@ -306,9 +315,18 @@ Partial Module MOD_SteelConnectionInstance
 
                         Select Case JS.STRUT_TAG_TYPE
                             Case 0
-                                V(2, J) = Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                                Try
+                                    V(2, J) = Strut3DD.ReturnFromTag(P3.Struts3D, JS.STRUT_TAG).Name
+                                Catch ex As Exception
+                                    V(2, J) = "Disconnected " & JS.STRUT_TAG
+                                End Try
                             Case 1
-                                V(2, J) = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.STRUT_TAG).Name
+                                Dim MyWS As WaleSegment = WaleSegment.ReturnFromTag(P3.WaleSegments, JS.STRUT_TAG)
+                                If MyWS IsNot Nothing Then
+                                    V(2, J) = MyWS.Name
+                                Else
+                                    V(2, J) = "N/A"
+                                End If
 
 
                         End Select
