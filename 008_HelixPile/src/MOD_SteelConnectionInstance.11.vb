@@ -72,6 +72,7 @@ Partial Module MOD_SteelConnectionInstance
                     'draw the main strut with the start-end angles
 
                     Dim S3 As Strut3DD = Strut3DD.ReturnFromTag(P3.Struts3D, CI.STRUT_TAG)
+                    If S3 Is Nothing Then Exit Sub
                     Dim wBs As Double = S3.PlanWidth(P3)
 
                     Dim WBP1 As New NODE(False)
