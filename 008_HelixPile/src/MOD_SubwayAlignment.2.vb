@@ -217,12 +217,12 @@ Partial Module MOD_SubwayAlignment
                             Dim kk22 = Math.Sqrt((arclistofpoints(0).X - Stations(i).PointOfRef.X) ^ 2 + (arclistofpoints(0).Y - Stations(i).PointOfRef.Y) ^ 2)
                             If k < arclistofpoints.Count - 1 Then
                                 ' Heading of the chord at sample k, pointing from sample k+1 back
-                                ' to sample k. On the last sample the previous sample is used
-                                ' instead. MoveStation turns the station by the change between
+                                ' to sample k. On the last sample it points from sample k back to
+                                ' sample k-1 instead. MoveStation turns the station by the change between
                                 ' this heading and the new one.
                                 anglearc.Add(ATan2(arclistofpoints(k).Y - arclistofpoints(k + 1).Y, arclistofpoints(k).X - arclistofpoints(k + 1).X))
                             Else
-                                anglearc.Add(ATan2(arclistofpoints(k).Y - arclistofpoints(k - 1).Y, arclistofpoints(k).X - arclistofpoints(k - 1).X))
+                                anglearc.Add(ATan2(arclistofpoints(k - 1).Y - arclistofpoints(k).Y, arclistofpoints(k - 1).X - arclistofpoints(k).X))
                             End If
 
                             ' movingstationlistsArc, selectedstationsArc, arcdistance and anglearc
