@@ -414,9 +414,7 @@ LinePassesThroughStation321:
         Public Sub MoveStation(ByRef pointx As Double, ByRef pointy As Double, ByRef selectedpoint As Integer)
 
 
-            ' System.Drawing.Point holds Integers, so every coordinate and offset stored in p1 to
-            ' p4 is rounded to whole units.
-            Dim p1, p2, p3, p4, refpoint As New System.Drawing.Point
+            Dim p1, p2, p3, p4, refpoint As New Node3D
             For i = 0 To movingstationlistspoint.Count - 1
 
                 p1.X = pointx
@@ -454,7 +452,7 @@ LinePassesThroughStation321:
                     Dim thetap2 As Double = ATan2(p2.Y, p2.X)
                     Dim thetap3 = ATan2(p3.Y, p3.X)
                     Dim finaltheta = thetap3 - thetap2
-                    Dim newp2 As New System.Drawing.Point
+                    Dim newp2 As New Node3D
                     newp2.X = selectedstations(i).PointOfRef.X - p1.X
                     newp2.Y = selectedstations(i).PointOfRef.Y - p1.Y
                     Dim theta As Double = ATan2(newp2.Y, newp2.X)
@@ -538,8 +536,8 @@ LinePassesThroughStation321:
                     Next
                     Dim restdistance = Math.Abs(arclength - runninglength)
                     Dim thetaline As Double = 0
-                    Dim arcstationcenter As New System.Drawing.Point
-                    Dim relativeofstaonarc As New System.Drawing.Point
+                    Dim arcstationcenter As New Node3D
+                    Dim relativeofstaonarc As New Node3D
                     If j > 0 Then
                         ' This heading points from sample j+1 back to sample j (on the last sample,
                         ' from sample j toward sample j-1), so the station is
