@@ -681,7 +681,7 @@ LinePassesThroughStation321:
                             Dim MiddleArcPoint As Node3D = Points(i - 1).Point.Clone
                             Dim templistofpoints As List(Of Node3D)
                             templistofpoints = ArcPoints(BeforeArcPoint, AfterArcPoint, MiddleArcPoint, Points(i).Shape, Multiplier)
-                            AddLimitedArchPoints(ListOfNode3D, templistofpoints, Points(i - 1).Point)
+                            If templistofpoints IsNot Nothing Then AddLimitedArchPoints(ListOfNode3D, templistofpoints, Points(i - 1).Point)
                             'last aaded point is added to the end the arc points
                             la = ListOfNode3D.Count - 1
                             If NodesMatchPlan(ListOfNode3D(la), Points(i).Point) = True Then
