@@ -358,6 +358,8 @@ Partial Module MOD_SubwayAlignment
             DrawPath.Widen(MySelectedPen2)
             MySelectedPen2.Dispose()
             MyDetect.GRP.AddPath(DrawPath, False)
+            DrawPath.Dispose()
+            MyPath.Dispose()
 
             For Each s In Me.Stations
                 s.Draw(g, MyG, Color.BlueViolet)
@@ -423,6 +425,8 @@ L0:
             DrawPath.Widen(MySelectedPen2)
             MySelectedPen2.Dispose()
             MyDetect2d.GRP.AddPath(DrawPath, False)
+            DrawPath.Dispose()
+            MyPath.Dispose()
 
             For Each s In Me.Stations
                 s.Draw(g, MyG, Color.BlueViolet)
