@@ -640,17 +640,13 @@ next2_s:
                         wid = DS(nD).Supports(ljd).WallIndex
                         Try
                             Update_SupportDesign(i, DS(nD).Supports, DS(nD).Staging(wid).MyWall, MyB, MyI.UnitSystem, MySoils, tempUserCode, DS(nD), nD, DS(nD).UseCustomLineMode, ljd, ref1, ref2, P3)
-
+                            ref3 = True
                         Catch ex As Exception
 
                         End Try
                         ' ljd is restored after the call so the next stage still addresses this
                         ' support.
                         ljd = RED_SP(ii)
-
-                        ' Set after the Try block, so a stage whose update throws still counts
-                        ' toward the True result.
-                        ref3 = True
                     End If
                 Next
 
