@@ -288,4 +288,38 @@ Public Class AnalysisTests
         Assert.IsType(Of FRM_3DVIEW)(tab.Controls(0))
         Assert.Same(tab, frm.TabControlDesignSection.SelectedTab)
     End Sub
+
+    <Fact>
+    Public Sub SladenAdhesionFollowsTheStrengthRatio()
+        ' The analysis settings' adhesion by Sladen (1992): c/sv 0.5 gives 0.4 x 0.5^-0.45 = 0.546.
+        HelixPileTests.NewProject()
+        Dim tb = HelixPileTests.Settings.MyTB
+        tb.Adhesion_Mode = MOD_Tiebacks.Tieback.Adhesion_Mode_Sladen_1992
+        Dim c As Double = 1, sv As Double = 2, lbyd As Double = 30, method As Integer = 0
+        Assert.Equal(0.546, MOD_Tiebacks.Tieback.TB_AdhesionTB(tb, c, sv, lbyd, method), 3)
+    End Sub
+
+    <Fact>
+    Public Sub ONeillReeseAdhesionUsesAtmosphericPressureInKsf()
+        ' O'Neill-Reese (1987) in US units: c = 4.18 ksf is twice pa (100 kPa = 2.09 ksf), which gives 0.5.
+        HelixPileTests.NewProject()
+        Assert.Equal(1, GeneralInfo().UnitSystem)
+        Dim tb = HelixPileTests.Settings.MyTB
+        tb.Adhesion_Mode = MOD_Tiebacks.Tieback.Adhesion_Mode_Oneil_Reise_Drilled_1987
+        Dim c As Double = 4.18, sv As Double = 2, lbyd As Double = 30, method As Integer = 0
+        Assert.Equal(0.5, MOD_Tiebacks.Tieback.TB_AdhesionTB(tb, c, sv, lbyd, method), 2)
+    End Sub
+
+    <Fact>
+    Public Sub Salman2024TipInRockUsesTheSoilQuWhenAsked()
+        ' Texas cone 2024 tip in sandstone with "use rock qu" and the 2-inch TCP limit on (the
+        ' defaults): the qu correlation gives 2.5 qu = 2.5 x 200 = 500 ksf.
+        HelixPileTests.NewProject()
+        Dim rock As New MODsoils.Soil(False)
+        rock.SoilType = 5 : rock.RockExactType = MOD_ImportDingo.SoilProperties.enumRockType.sandstone
+        rock.RockQu = 200 : rock.RQD = 80 : rock.REC = 90 : rock.MC = 5 : rock.gd = 0.14
+        Dim n As Double = 150, conv As Double = 1, rqd As Double = 80, rec As Double = 90
+        Dim q = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman2024(rock, n, conv, New MOD_XmlResults.MyXML_Result, rqd, rec, True, GeneralInfo(), False)
+        Assert.Equal(500, q, 3)
+    End Sub
 End Class
