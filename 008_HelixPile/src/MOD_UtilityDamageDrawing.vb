@@ -214,7 +214,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).StrainAxial / MyS)
-                        g.DrawLine(New Pen(MyC, 2), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, 2)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -227,7 +229,9 @@ Module MOD_UtilityDamageDrawing
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).StrainAxial / MyS)
                         ' Strain is labelled as a percentage rounded to 3 decimals.
-                        g.DrawString(Math.Round(RES.RES(i).StrainAxial * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).StrainAxial * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -236,7 +240,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).StrainAxial / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).StrainAxial * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).StrainAxial * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
@@ -278,7 +284,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainZ / MyS)
-                        g.DrawLine(New Pen(MyC, 2), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, 2)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -290,7 +298,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainZ / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainZ * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainZ * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -299,7 +309,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainZ / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainZ * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainZ * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
@@ -342,7 +354,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainH / MyS)
-                        g.DrawLine(New Pen(MyC, 2), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, 2)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -354,7 +368,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainH / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainH * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainH * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -363,7 +379,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainH / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainH * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainH * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
@@ -405,7 +423,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainCOMB / MyS)
-                        g.DrawLine(New Pen(MyC, 2), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, 2)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -417,7 +437,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainCOMB / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainCOMB * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainCOMB * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -426,7 +448,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).ShearStrainCOMB / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).ShearStrainCOMB * 100, 3) & "%", MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).ShearStrainCOMB * 100, 3) & "%", MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
@@ -480,7 +504,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).CategoryScore / MyS)
-                        g.DrawLine(New Pen(MyC, CurD), Xp, Yp, Xn, Yn)
+                        Using MyPen As New Pen(MyC, CurD)
+                            g.DrawLine(MyPen, Xp, Yp, Xn, Yn)
+                        End Using
                         Yp = Yn
                         Xp = Xn
                     End If
@@ -493,7 +519,9 @@ Module MOD_UtilityDamageDrawing
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).CategoryScore / MyS)
                         ' The score is labelled to one decimal.
-                        g.DrawString(Math.Round(RES.RES(i).CategoryScore, 1), MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).CategoryScore, 1), MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             Else
@@ -502,7 +530,9 @@ Module MOD_UtilityDamageDrawing
                         Xn = MyXo + (RES.RES(i).POS.X - MyG.Xmin) * MyG.ScaleX + 3
                         Yn = MyYo + (MyG.Ymax - RES.RES(i).POS.Y) * MyG.ScaleY
                         MyC = interpolatedColor(RES.RES(i).CategoryScore / MyS)
-                        g.DrawString(Math.Round(RES.RES(i).CategoryScore, 1), MyFontSmall, New SolidBrush(MyC), Xn, Yn)
+                        Using MyBrush As New SolidBrush(MyC)
+                            g.DrawString(Math.Round(RES.RES(i).CategoryScore, 1), MyFontSmall, MyBrush, Xn, Yn)
+                        End Using
                     Next
                 End If
             End If
