@@ -579,6 +579,7 @@ Module MOD_UtilityLines
                         B.Itms.AddRange(itmL)
                         '-----------------------------------------------------------------------------
                         A.Itms.Add(B)
+                        Exit For
                     Next
                     L.Add(A)
                 End If
