@@ -405,7 +405,7 @@ Partial Module MOD_Wales3D
                 WSE_ORIG = WSE
             Else
                 WSI_ORIG = GetStartWalerIndex(P3.WaleSegments, True)
-                WSE_ORIG = GetStartWalerIndex(P3.WaleSegments, True)
+                WSE_ORIG = GetEndWalerIndex(P3.WaleSegments, True)
                 If WSI_ORIG = Me.StartWalerIndex Then
                     If Me.StartConnectionIsLoadedFromPreviousWaler = True Then
                         WSI = -3
