@@ -585,7 +585,7 @@ Partial Module MOD_Wales3D
             Else
 
                 WalerExtStartIndex = GetStartWalerIndex(P3.WaleSegments, True) 'IS BASED ON OVERLAP
-                WalerExtEndIndex = GetStartWalerIndex(P3.WaleSegments, True)  'IS BASED ON OVERLAP
+                WalerExtEndIndex = GetEndWalerIndex(P3.WaleSegments, True)  'IS BASED ON OVERLAP
 
                 ' With extensions, the end support is dropped only when the overlap-based index
                 ' equals the stored connection index.
