@@ -1290,6 +1290,7 @@ Module MOD_TrainLoads
             Next
             Xpv = Xo + (Xref - MyG.Xmin) * MyG.ScaleX - G.MeasureString(DES, MyFontSmall).Width / 2
             G.DrawString(DES, MyFontSmall, Brushes.Black, Xpv, YPVTOP)
+            GRP.Dispose()
         End Sub
 
         Public Shared Sub Draw2D_TrainStageHolder(ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyN1 As Integer, ByRef MyI As ProjectInformation, ByRef TL As List(Of TrainStageHolder), ByRef SCLLOAD As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef TrainSections As List(Of TrainSection))
@@ -1326,6 +1327,8 @@ Module MOD_TrainLoads
                 Next
 
             Next
+            MyPen.Dispose()
+            MyPendet.Dispose()
         End Sub
 
     End Class
