@@ -1354,7 +1354,7 @@ FinishUP:
                         End If
                     Next i1
                     i2 = C1 : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) * LF + (X1 - S1.x(0)) * Lseg
-                    i = C1 - 1 : Z = Za(i) - m * (x - S1.x(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
+                    i = C1 - 1 : Z = Za(i) - m * (x - xa(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
                     i1 = Find_iAtEL(EL, Z)
                     If i1 >= 0 And i1 < i2 Then
                         ApplyToSV(i1, i2, SVI, SVJ, q1, q2, EL)
@@ -1363,7 +1363,7 @@ FinishUP:
                     End If
                 Else
                     i = 1
-                    Z2 = Za(i) - m * (x - S1.x(i)) : i2 = Find_iAtEL(EL, Z2) : iSeg = 1 : q2 = S1.Qz(1, MyN) * LF
+                    Z2 = Za(i) - m * (x - xa(i)) : i2 = Find_iAtEL(EL, Z2) : iSeg = 1 : q2 = S1.Qz(1, MyN) * LF
                     If i2 < 0 Then
                         Dim LineP As NODE : LineP.X = x : LineP.Y = EL(nEL) : LineP.Z = EL(nEL)
                         Dim Surface(xa.GetUpperBound(0)) As Dpoint
