@@ -69,10 +69,10 @@ Partial Module MOD_DeepCalculator
 
                     iEL = nEL
                     ELj = EL(nEL)
-                    Qsv = S1.Qz(0, MyN) + (L1 - S1.x(0)) * d
+                    Qsv = S1.Qz(0, MyN) * LF + (L1 - S1.x(0)) * d
 
                     i = NullOrNegative
-                    L3 = ZZ(i) + AlphaAngle * (x - S1.x(i))
+                    L3 = ZZ(i) + AlphaAngle * (x - XX(i))
                     L = S1.Qz(0, MyN) * LF + (XX(i) - S1.x(0)) * d
                     ' Find_iAtEL gives a negative Un when no index is found. Un < iEL takes only
                     ' bands that lie above the last one, because EL indexes grow downward to the
@@ -140,7 +140,7 @@ Partial Module MOD_DeepCalculator
                     Qsv = S1.Qz(0, MyN) * LF + (L1 - S1.x(0)) * d
 
                     i = NullOrNegative - 1
-                    L3 = ZZ(i) - AlphaAngle * (x - S1.x(i))
+                    L3 = ZZ(i) - AlphaAngle * (x - XX(i))
                     L = S1.Qz(0, MyN) * LF + (XX(i) - S1.x(0)) * d
                     Un = Find_iAtEL(EL, L3) 'un is an index of the first array value after the surcharge
                     If Un >= 0 And Un < iEL Then
@@ -149,10 +149,10 @@ Partial Module MOD_DeepCalculator
                     End If
                 Else
                     i = 1
-                    ELj = ZZ(i) - AlphaAngle * (x - S1.x(i))
+                    ELj = ZZ(i) - AlphaAngle * (x - XX(i))
                     iEL = Find_iAtEL(EL, ELj)
                     j = 1
-                    Qsv = S1.Qz(1, MyN)
+                    Qsv = S1.Qz(1, MyN) * LF
                     If iEL < 0 Then
                         Dim POINTX As NODE
                         Dim SurfacePointArray() As Dpoint
@@ -178,7 +178,7 @@ Partial Module MOD_DeepCalculator
                 If j > 0 Then
                     For iSeg As Integer = j To 1 Step -1
                         i = iSeg - 1
-                        L3 = ZZ(i) - AlphaAngle * (x - S1.x(i))
+                        L3 = ZZ(i) - AlphaAngle * (x - XX(i))
                         Un = Find_iAtEL(EL, L3) 'un is an index of the first array value after the surcharge
                         L = S1.Qz(0, MyN) * LF + (XX(i) - S1.x(0)) * d
                         If Un >= 0 And Un < iEL Then
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
                     MyW.QpresI(i, MyN) += SurchargeOnSpringFromKoSV(MyW.SpLI(i), MyN, SVLI(i), MyW) 'Left-side 
                     MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKoSV(MyW.SpLJ(i), MyN, SVL(i), MyW) 'Left-side 
                     MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVRI(i), MyW) 'Right-side 
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI(i), MyN, SVR(i), MyW) 'Right-side 
+                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRJ(i), MyN, SVR(i), MyW) 'Right-side 
                 Next
 
             ElseIf MyST.Drive_PressureMethod = EarthPressure_Method.Spring_Ka_Ko Then
@@ -403,14 +403,14 @@ Partial Module MOD_DeepCalculator
                     MyW.QpresI(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.SpLI(i), MyN, SVLI(i), MyW, MyST) 'Left-side 
                     MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaKoSV(MyW.SpLJ(i), MyN, SVL(i), MyW, MyST) 'Left-side 
                     MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVRI(i), MyW, MyST) 'Right-side 
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI(i), MyN, SVR(i), MyW, MyST) 'Right-side 
+                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRJ(i), MyN, SVR(i), MyW, MyST) 'Right-side 
                 Next
             Else
                 For i = iST To n
                     MyW.QpresI(i, MyN) += SurchargeOnSpringFromKaSV(MyW.SpLI(i), MyN, SVLI(i), MyST) 'Left-side 
                     MyW.QpresJ(i, MyN) += SurchargeOnSpringFromKaSV(MyW.SpLJ(i), MyN, SVL(i), MyST) 'Left-side 
                     MyW.QpresI(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVRI(i), MyST) 'Right-side 
-                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI(i), MyN, SVR(i), MyST) 'Right-side 
+                    MyW.QpresJ(i, MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRJ(i), MyN, SVR(i), MyST) 'Right-side 
                 Next
             End If
         End Sub
