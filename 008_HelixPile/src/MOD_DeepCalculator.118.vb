@@ -246,7 +246,7 @@ Partial Module MOD_DeepCalculator
                     If Z > zSvpL Then
                     Else
                         'UI2DP: Find xR at |theta#| from "xR"
-                        zSvpR = xR + (xL - xR)
+                        zSvpR = xR + (xL - x)
                         zSvpR = Min(zSvpR, xLimR)
                         res = zSvpR - x
                     End If
