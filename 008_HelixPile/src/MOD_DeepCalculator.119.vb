@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
 
                     ' The top of the band is capped at the ground surface at the wall.
                     PNI = Math.Min(PNI, EL2x)
-                    If PNF >= PNI Then PNI = PNF - LL
+                    If PNF >= PNI Then PNF = PNI - LL
 
                     If LL > 0 Then
 
