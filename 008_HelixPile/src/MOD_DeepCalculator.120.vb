@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
             Dim L As Double = Math.Abs(x2 - x3)
 
             Dim excside As Integer = -1
-            Dim temp1 As Double
+            Dim temp1 As Double = MyW.RES.x
 
             ' The boring is taken at the wall position, not at the load.
             Dim MyBoring As Boring = DS.BoringAtX(MyW.x, MyN, MySoils)
