@@ -582,20 +582,9 @@ Partial Public Class DeepCommandCenters
             For j = 0 To ORG_Elev_SP_Index.Count - 2
                 For k = j + 1 To ORG_Elev_SP_Index.Count - 1
                     If ORG_Elev_SP_Index(k).EL > ORG_Elev_SP_Index(j).EL Then
-                        Dim el1 As Double = ORG_Elev_SP_Index(k).EL
-                        Dim el2 As Double = ORG_Elev_SP_Index(j).EL
-                        SwapValues(el1, el2)
-                        Dim i1 As Integer = ORG_Elev_SP_Index(k).iSP
-                        Dim i2 As Integer = ORG_Elev_SP_Index(j).iSP
-                        SwapValues(i1, i2)
-                        Dim swK As Support_EL_Index
-                        swK.EL = el1
-                        swK.iSP = i1
-                        Dim swJ As Support_EL_Index
-                        swJ.EL = el2
-                        swJ.iSP = i2
-                        ORG_Elev_SP_Index(k) = swK
-                        ORG_Elev_SP_Index(j) = swJ
+                        Dim swK As Support_EL_Index = ORG_Elev_SP_Index(k)
+                        ORG_Elev_SP_Index(k) = ORG_Elev_SP_Index(j)
+                        ORG_Elev_SP_Index(j) = swK
 
                     End If
                 Next
