@@ -421,10 +421,9 @@ Partial Public Class RCsolver
 
         MyStep = 0.1
 
+        d = Return_D(MyCE, 0)
         'If ACI code then limit central section to Ln/2 (d at each end section)
         If MyCode.IsACI = True Then
-            d = Return_D(MyCE, 0)
-
             MyXML.Add_SimpleText("Determine where minimum shear reinforcement can be placed (at beam center)")
             ACI_ShearBeam_ReturnCriticalCenterLengths(MyCE, Lcrit_start, Lcrit_end, MyXML, MyI)
             Ln_notcrit = Lcrit_end - Lcrit_start
@@ -453,7 +452,6 @@ Partial Public Class RCsolver
             End If
         Else
             MyCE.Sections(1).Shear_Spacing = Math.Min(MyCE.Sections(0).Shear_Spacing, MyCE.Sections(2).Shear_Spacing)
-            d = Return_D(MyCE, 0)
             Ln_notcrit = Le - 2 * d
         End If
         ' The centre zone has no critical spacing of its own.
