@@ -238,10 +238,7 @@ Public Class AbutmentDeckConnection
         Next
     End Sub
     Public Sub exportFragilityFilesOpen(analysisID As Object, abutid As Object)
-        For i As Integer = 0 To TopNodes.Count - 1
-            Dim filename As Object = "AnalysisResults/eq" & analysisID & "AbutBearingNode" & TopNodes(i).id & ".out"
-            PrintLine(1, "set fileAn" & analysisID & "AbutBearingNode" & TopNodes(i).id & "  [ open " & filename & " w+]")
-        Next
+        exportPerformanceFileOpen(analysisID)
     End Sub
     Public Sub exportFragilityFiles(analysisID As Object, abutid As Object)
         For i As Integer = 0 To TopNodes.Count - 1
