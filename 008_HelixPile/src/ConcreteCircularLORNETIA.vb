@@ -792,12 +792,10 @@ Public Class ConcreteCircularLORNETIA
     Function WireSideIndices(ByVal vertexId)
         Dim ind((2 * 32) - 1) As Short
         Dim VertexPerSection = 33
-        For i = 1 To 31
+        For i = 1 To 32
             ind(2 * (i - 1)) = vertexId + (i - 1)
             ind(2 * (i - 1) + 1) = vertexId + (i - 1) - VertexPerSection
         Next
-        ind(2 * 31) = vertexId + 31
-        ind(2 * 31 + 1) = vertexId + 31 - VertexPerSection
 
         Return ind
     End Function
