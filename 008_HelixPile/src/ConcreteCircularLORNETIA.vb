@@ -299,10 +299,9 @@ Public Class ConcreteCircularLORNETIA
     Public Sub ImportPerformanceRecorders(ByVal url, ByVal analysisID, ByVal pierid, ByVal eleId, ByVal timestep, ByRef strainDistribution)
         Dim filename As String
         filename = url + "/AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
-        Dim reader As StreamReader = New StreamReader(filename)
+        Using reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
-        Try
         Dim i As Integer = 0
         ' The first line is a header and is skipped; a file with no lines makes ReadLine return
         ' Nothing and the Split call throws.
@@ -319,9 +318,7 @@ Public Class ConcreteCircularLORNETIA
                 Exit Do
             End If
         Loop
-        Finally
-            reader.Close()
-        End Try
+        End Using
 
 
     End Sub
@@ -340,10 +337,9 @@ Public Class ConcreteCircularLORNETIA
         Dim MinStrain As Double = 1000
         Dim filename As String
         filename = url + "/AnalysisResults/eq" & analysisID & "Pier" & pierid & "EleId" & eleId & ".out"
-        Dim reader As StreamReader = New StreamReader(filename)
+        Using reader As StreamReader = New StreamReader(filename)
         Dim words As String() 'saves each line in words
 
-        Try
         Dim i As Integer
         words = reader.ReadLine.Split(New String() {" ", ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)  'read header and discard
 
@@ -365,9 +361,7 @@ Public Class ConcreteCircularLORNETIA
 
         Loop
 
-        Finally
-            reader.Close()
-        End Try
+        End Using
         ' Element 0 is the most compressive concrete strain over all steps, element 1 the largest
         ' bar strain.
         Dim ret(1) As Double
