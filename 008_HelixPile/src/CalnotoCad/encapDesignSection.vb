@@ -1623,19 +1623,15 @@ Friend Class encapDesignSection
 
           If cSup.thisSupport.Type = 1 Or cSup.thisSupport.Type = 3 Then
 
-            If prj.settings.flagProfileRenderLeftWall And prj.settings.flagProfileRenderRightWall Then
-              wallRef = 2
-            ElseIf prj.settings.flagProfileRenderLeftWall Then
-              wallRef = 0
-              ' dimWalloffX is the gap between the support end and the drawn wall face. It is
-              ' taken off the cut-off so the cut is measured from the wall.
-              dimWalloffX = cSup.thisSupport.X - LwallX
-            ElseIf prj.settings.flagProfileRenderRightWall Then
-              wallRef = 1
-              dimWalloffX = RwallX - cSup.thisSupport.Lfree - cSup.thisSupport.X
-            End If
-
             If wallRef <> 2 Then
+              If prj.settings.flagProfileRenderLeftWall Then
+                ' dimWalloffX is the gap between the support end and the drawn wall face. It is
+                ' taken off the cut-off so the cut is measured from the wall.
+                dimWalloffX = cSup.thisSupport.X - LwallX
+              ElseIf prj.settings.flagProfileRenderRightWall Then
+                dimWalloffX = RwallX - cSup.thisSupport.Lfree - cSup.thisSupport.X
+              End If
+
               ' renderSSPD marks a strut spanning both walls whose start is on the wall not being
               ' drawn.
               If cSup.thisSupport.WallIndex <> wallRef And cSup.thisSupport.WallIndex + cSup.thisSupport.WallIndexEnd = 1 Then
