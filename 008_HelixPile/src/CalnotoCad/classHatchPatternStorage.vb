@@ -183,19 +183,16 @@ Public Class HatchPatternStorage
     ''' </summary>
     Public Function GetTextureBrushFromPattern(ByRef patternName As String, ByRef foreColor As Color, _
                                                ByRef backColor As Color, scale As String) As TextureBrush
-        ' Width is in pattern units: under the ×30 transform, 0.01 draws about 0.3 pixels.
-        Dim myPen As New Pen(foreColor, 0.01)
         Dim pattern = Me.GetPattern(patternName)
         If pattern Is Nothing Then
-            myPen.Dispose()
             Dim patternBit As New Bitmap(30, 30)
             Using GR = Graphics.FromImage(patternBit)
                 GR.Clear(foreColor)
             End Using
             Return New TextureBrush(patternBit)
         Else
-            Using patternBmp = GenerateTextureFromPattern(pattern, myPen, backColor, scale)
-                myPen.Dispose()
+            ' Width is in pattern units: under the ×30 transform, 0.01 draws about 0.3 pixels.
+            Using myPen As New Pen(foreColor, 0.01), patternBmp = GenerateTextureFromPattern(pattern, myPen, backColor, scale)
                 Return New TextureBrush(patternBmp)
             End Using
         End If
