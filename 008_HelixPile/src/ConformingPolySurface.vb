@@ -177,12 +177,11 @@ Public Class ConformingPolySurface
         ''''avoid counting when ray passes through an edge of a triangle!
         Dim oe_n1 As New List(Of surfacePoint)
         Dim oe_n2 As New List(Of surfacePoint)
-        Dim sol As Double() = New Double(2) {}
         For i = 0 To meshTriangles.Count - 1
             ' sol comes back as (t, u, v). t runs along the segment from the origin (0) to the
             ' point (1), and u, v are barycentric on the triangle. sol is written only when the
             ' system is non-singular.
-            sol = New Double(2) {}
+            Dim sol As Double() = New Double(2) {}
             IntersectSurface(i, xdir, xc, sol)
 
             ' u, v and u+v within tolerance of the triangle means the hit is inside it or on an
