@@ -235,10 +235,8 @@ err_:
             SettlementPY_ReturnYmax = 4 'default
             If RES.PYcriteria IsNot Nothing AndAlso RES.PYcriteria(MyN).PY IsNot Nothing Then
                 For i = 0 To RES.PYcriteria(MyN).PY.GetUpperBound(0)
-                    If RES.PYcriteria(MyN).PY IsNot Nothing Then
-                        SettlementPY_ReturnYmax = Math.Max( _
-                        SettlementPY_ReturnYmax, RES.PYcriteria(MyN).PY(i).y(1))
-                    End If
+                    SettlementPY_ReturnYmax = Math.Max( _
+                    SettlementPY_ReturnYmax, RES.PYcriteria(MyN).PY(i).y(1))
                 Next i
             End If
 
