@@ -453,16 +453,13 @@ Public Class FEM_Plotter
         If ShowFrame Then
             g.DrawPath(MyPen, GPTriangle)
             If ELEIDS_VISIBLE Then
-                Dim Mybrush As Brush = New System.Drawing.SolidBrush(Color.SlateGray)
                 Dim drawFont As New System.Drawing.Font("Arial", 8)
                 Dim drawBrush As New System.Drawing.SolidBrush(Color.SlateGray)
                 g.DrawString(T.triangleid, drawFont, drawBrush, TrianCC.X, TrianCC.Y - 5)
                 drawFont.Dispose()
                 drawBrush.Dispose()
-                Mybrush.Dispose()
             End If
             If NODEIDS_VISIBLE Then
-                Dim Mybrush As Brush = New System.Drawing.SolidBrush(Color.DarkGreen)
                 Dim drawFont As New System.Drawing.Font("Arial", 8)
                 Dim drawBrush As New System.Drawing.SolidBrush(Color.DarkGreen)
                 g.DrawString(T.Nodei.ID, drawFont, drawBrush, TrianC(0).X, TrianC(0).Y + 5)
@@ -474,7 +471,6 @@ Public Class FEM_Plotter
                 g.DrawString(T.idn, drawFont, drawBrush, (TrianC(0).X + TrianC(2).X) / 2, (TrianC(2).Y + TrianC(0).Y) / 2 + 5)
                 drawFont.Dispose()
                 drawBrush.Dispose()
-                Mybrush.Dispose()
             End If
         End If
 
