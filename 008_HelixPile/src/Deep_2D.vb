@@ -51,7 +51,6 @@ Partial Public Class DrawDeepEX2D
                   )
 
 
-        Dim VARg As New SolidBrush(Color.Black)
         Dim p As New SolidBrush(Color.Black)
         Dim MyPEN5 As New Pen(Color.DarkGreen)
         Dim MyPENQ As New Pen(Color.DarkBlue)
@@ -268,7 +267,6 @@ Partial Public Class DrawDeepEX2D
             End If
 
         End If
-        VARg.Dispose()
         p.Dispose()
         MyPEN5.Dispose()
         MyPENQ.Dispose()
