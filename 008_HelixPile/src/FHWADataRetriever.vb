@@ -394,18 +394,6 @@ WHERE lng_KeyProject = ? AND txt_KeyExplorationName = ?"
             End Try
         End Function
 
-        Private Function SafeGetInt32Nullable(reader As IDataReader, columnName As String) As Integer?
-            Try
-                Dim ordinal = reader.GetOrdinal(columnName)
-                If reader.IsDBNull(ordinal) Then
-                    Return Nothing
-                End If
-                Return reader.GetInt32(ordinal)
-            Catch
-                Return Nothing
-            End Try
-        End Function
-
         ''' <summary>
         ''' The default is itself nullable, so without an explicit default a null column yields
         ''' Nothing rather than 0.
