@@ -96,8 +96,9 @@ Public Class FEsurfaces
                 ' The new vertex takes the mean of the segment's end heights, not the height at
                 ' xo, and gets no step. Example: yR(i)=2 and yL(i+1)=4 give 3 for any xo inside
                 ' the segment.
-                Me.yL.Insert(i + 1, (yR(i) + yL(i + 1)) / 2)
-                Me.yR.Insert(i + 1, yL(i + 1))
+                Dim yMean As Double = (yR(i) + yL(i + 1)) / 2
+                Me.yL.Insert(i + 1, yMean)
+                Me.yR.Insert(i + 1, yMean)
 
                 Exit For
             End If
