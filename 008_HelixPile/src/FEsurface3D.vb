@@ -479,7 +479,6 @@ Public Class FEsurface3D
 
         ' Check for intersection surfaces
         For i = 0 To Me.meshTriangles.Count - 1
-            x = {Double.NaN, Double.NaN, Double.NaN}
             Call IntersectSurface(i, la, n1, x)
 
             '  is in range v1+v2<1 and v1>0, v2>0
@@ -544,7 +543,6 @@ Public Class FEsurface3D
 
         ' Check for intersection surfaces
         For i = 0 To Me.meshTriangles.Count - 1
-            x = {Double.NaN, Double.NaN, Double.NaN}
             Call IntersectSurface(i, la, n1, x)
 
             '  is in range v1+v2<1 and v1>0, v2>0
@@ -667,7 +665,8 @@ Public Class FEsurface3D
     ''' <summary>
     ''' Solves n1 + t*dir = p1 + v1*(p2-p1) + v2*(p3-p1) for the triangle at index id, where lab is
     ''' the ray direction and la the ray start. x receives (t, v1, v2). When the determinant is
-    ''' zero, meaning the ray is parallel to the triangle's plane, x is left as passed in.
+    ''' zero, meaning the ray is parallel to the triangle's plane, x receives NaNs, which fail every
+    ''' range test, so a previous triangle's hit is not counted again.
     ''' </summary>
     Public Sub IntersectSurface(ByRef id As Integer, ByRef lab() As Double, ByRef la() As Double, ByRef x() As Double)
         Dim A(2, 2) As Double
@@ -692,6 +691,8 @@ Public Class FEsurface3D
 
             x = LinearAlgebra3D.solve3x3(A, b)
 
+        Else
+            x = {Double.NaN, Double.NaN, Double.NaN}
         End If
 
     End Sub

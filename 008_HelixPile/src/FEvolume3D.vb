@@ -107,7 +107,6 @@ Public Class FEvolume3D
         ' Counts crossings on the segment from La0 to the query point; an odd count means the
         ' point is inside.
         For I = 0 To meshTriangles.Count - 1
-            x = {Double.NaN, Double.NaN, Double.NaN}
             IntersectSurface(I, Lab, La0, x)
             ' The hit must lie in the triangle (u >= 0, v >= 0, u + v <= 1), each limit widened by
             ' tol_RayCast so that hits on edges still count.
@@ -158,7 +157,6 @@ Public Class FEvolume3D
         Dim x(2) As Double
 
         For I = 0 To meshTriangles.Count - 1
-            x = {Double.NaN, Double.NaN, Double.NaN}
             IntersectSurface(I, Lab, La0, x)
 
             If (x(1) >= 0 - tol_RayCast And x(1) <= 1 + tol_RayCast) AndAlso (x(2) >= 0 - tol_RayCast And x(2) <= 1 + tol_RayCast) AndAlso
@@ -236,9 +234,9 @@ Public Class FEvolume3D
     End Function
     ''' <summary>
     ''' Solves la + t*lab = p1 + u*(p2-p1) + v*(p3-p1) for x = (t, u, v). t = 0 at the ray origin
-    ''' and t = 1 at the query point, and u, v place the hit within the triangle. x is written only
-    ''' when the determinant is nonzero, so a segment parallel to the triangle's plane leaves x as
-    ''' it was.
+    ''' and t = 1 at the query point, and u, v place the hit within the triangle. A segment parallel
+    ''' to the triangle's plane (zero determinant) sets x to NaNs, which fail every range test, so a
+    ''' previous triangle's hit is not counted again.
     ''' </summary>
     Public Sub IntersectSurface(ByRef id As Integer, ByRef lab() As Double, ByRef la() As Double, ByRef x() As Double)
         Dim A(2, 2) As Double
@@ -250,6 +248,8 @@ Public Class FEvolume3D
             Dim b(2) As Double
             b(0) = la(0) - meshTriangles(id).p1.x : b(1) = la(1) - meshTriangles(id).p1.y : b(2) = la(2) - meshTriangles(id).p1.z
             x = solve3x3(A, b)
+        Else
+            x = {Double.NaN, Double.NaN, Double.NaN}
         End If
     End Sub
     Public Overridable Sub getTopBottomForXY(ByRef x As Double, ByRef y As Double, ByRef ztop As Double, ByRef zbot As Double)
