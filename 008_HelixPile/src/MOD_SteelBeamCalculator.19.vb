@@ -45,7 +45,6 @@ Partial Module MOD_SteelBeamCalculator
             Dim sigy1 As Double
             Dim sigy2 As Double
             Dim sigy As Double
-            Dim mcRatio1 As Double
 
             'Classsification Limits Table 5.2
 
@@ -136,9 +135,6 @@ Partial Module MOD_SteelBeamCalculator
                 .Add_ThreeFractionsAddSubtract(GREEK_Sigma, "top.left", "+", 0, "N", "ed", "", "A", "st", "", "-", "0", "M", "y", "", "W", "el.y",
                                                "", "-", "0", "M", "z", "", "W", "el.z ", "", Math.Round(sigy, 3), MyI.UnitF & "/" & MyI.UnitD & "2")
             End With
-
-            ' This is the largest corner stress, floored at 0.
-            mcRatio1 = Max(Max(Max(sigy1, sigx), Max(sigy, sigy2)), 0)
 
             ' This is the smallest corner stress, capped at 0, so it is never positive.
             Mc_yy = Min(Min(Min(sigy1, sigx), Min(sigy, sigy2)), 0)

@@ -88,9 +88,7 @@ Partial Module MOD_SteelBeamCalculator
                                                  "M", "y", "", "W", "el.y", "", "-", "0", "M", "z", "", "W", "el.z ", "", sK7_2_4.Round(3), MyI.UnitF & "/" & MyI.UnitD & "2")
 
 
-            ' The max is floored at 0 and the min is capped at 0, so if all four corners share one
-            ' sign, the other extreme reads as 0.
-            Dim sigmax As Double = Math.Max(Math.Max(Math.Max(sK7_2_1, sK7_2_2), Math.Max(sK7_2_3, sK7_2_4)), 0)
+            ' The min is capped at 0, so if all four corners are positive it reads as 0.
             Dim sigmin As Double = Math.Min(Math.Min(Math.Min(sK7_2_1, sK7_2_2), Math.Min(sK7_2_3, sK7_2_4)), 0)
 
             Dim T2 As Double
