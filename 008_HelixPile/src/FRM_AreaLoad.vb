@@ -41,7 +41,6 @@ Public Class FRM_AreaLoad
         L.Type = Me.CBX_Type.SelectedIndex
         L.IsSameAllStages = Me.CHK_ApplySameAllStages.Checked
         If L.IsSameAllStages Then
-            If IsNumeric(Me.TXT_q.Text) Then L.Load.Item(0).q = CDbl(Me.TXT_q.Text)
             ' Clamped to the last stage entry so a current stage past the list still sets the
             ' active state of an existing entry.
             Dim j As Int32 = Math.Min(MyN, L.Load.Count - 1)
