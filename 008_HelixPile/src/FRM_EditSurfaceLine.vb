@@ -308,10 +308,8 @@ Public Class FRM_EditSurfaceLine
     ''' </summary>
     Private Sub DGR_L_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles DGR_L.CellValidating
 
-        Dim i, jc, jr As Int32
+        Dim i As Int32
         Dim j As Double
-        jc = DGR_L.CurrentCell.ColumnIndex
-        jr = DGR_L.CurrentCell.RowIndex
         i = DGR_L.Rows.Count - 1
         Try
             If e.FormattedValue IsNot Nothing AndAlso e.FormattedValue.ToString <> "" Then j = CDbl(e.FormattedValue)
