@@ -422,11 +422,9 @@ Partial Module MOD_SteelBeamCalculator
 
                     'Calculate Fx Euler Buckling Stress
                     FeX = 12 * PI ^ 2 * MyS.E / (23 * (MyB.Kx * MyB.Lx * 12 / MyS.rX) ^ 2)
-                    R2 = MyB.CmX * sbx / ((1 - sa / FeX) * MyB.Fbx)
 
                     'Calculate Fy Euler Buckling Stress
                     FeY = 12 * PI ^ 2 * MyS.E / (23 * (MyB.Ky * MyB.Ly * 12 / MyS.rY) ^ 2)
-                    R3 = MyB.CmY * sby / ((1 - sa / FeY) * MyB.Fby)
 
                     MyS1 = "Fex= 12 " & GREEK_PI & "^2 E/[23 (Kx Lx/rx)^2]= " & Round(FeX, 2) & "ksi"
                     MyCalc.Add("<row><c><x v='" & MyS1 & "'/></c></row>")
