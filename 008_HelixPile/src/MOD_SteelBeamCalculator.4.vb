@@ -281,10 +281,8 @@ Partial Module MOD_SteelBeamCalculator
                                 MyEQ = "LRFD 2nd: Local web buckling, Non-compact Lb<=Lp', Cb=1.0"
                             End If
                         ElseIf MyB.Lb > Lpt And MyB.Lb <= Lrc Then
-                            'Local flange buckling, Non-compact
-                            Mnxc_c_1 = Mrx - (Mrx - Mnxc_) * (MyS.bf / (2 * MyS.tf) - 65 / MyS.Fy ^ 0.5) / (141 / (MyS.Fy - 10) ^ 0.5 - 65 / MyS.Fy ^ 0.5)
-                            'Local web buckling, Non-compact
-                            Mnxc_c = Mrx - (Mrx - Mnxc_) * (lamdaw - lamdap) / (lamdar - lamdap)
+                            ' The flange (Mnxc_c_1) and web (Mnxc_c) local buckling moments set above
+                            ' are used as they stand.
                             'A.3.2.2a Lp < Lb <=Lr Mn_=Mn-(Mn-Mr)*(Lb-Lp')/(Lr'-Lp')
                             Mn_c_1 = Mrx - (Mrx - Mnxc_) * (MyB.Lb - Ltb) / (Lrc - Ltb)
                             Mnxc_1 = Math.Min(Mnxc_c_1, Mnxc_c)
