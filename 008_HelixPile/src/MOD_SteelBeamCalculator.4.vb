@@ -234,10 +234,8 @@ Partial Module MOD_SteelBeamCalculator
                     If MyB.Lb >= Lrc Then
                         MyEQ = "LRFD 2nd: Cb=1 Lb >= Lr= " & Math.Round(Lrc, 2) & " ft"
                         Mnxc_ = MyS.Sxx * (MyS.Fy - 10) / 12 'Mr=(MyS.Fy-ksc)*MyS.Sxx / 12 ; F2-1 ref p-3-45 w lncr,Cb not included
-                        ' Lb is in ft, so it is multiplied by 12 to get inches. The elastic moment
-                        ' is divided by 12 to give kip-ft and is capped at Mnxc_.
-                        Mnxc__1 = Math.PI / (MyB.Lb * 12) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw *
-                                                             (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5 / 12
+                        ' The elastic moment in kip-ft is capped at Mnxc_.
+                        Mnxc__1 = LRFD_2_ElasticLtbMoment(MyS, MyB.Lb)
                         Mnxc = Math.Min(Mnxc__1, Mnxc_)
                     End If
                 End If
@@ -290,8 +288,7 @@ Partial Module MOD_SteelBeamCalculator
                             Mnxc = Math.Min(Mnxc_1, Mrx)
                             MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
                         Else
-                            Mnxc__1 = Math.PI / (MyB.Lb * 12) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw *
-                                                                 (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5 / 12
+                            Mnxc__1 = LRFD_2_ElasticLtbMoment(MyS, MyB.Lb)
                             Mnxc = Math.Min(Mnxc__1, Math.Min(Math.Min(Mnxc_c_1, Mnxc_c), Mnxc_))
                             MyEQ = "LRFD 2nd: Non-compact Lb > Lr= " & Math.Round(Lrc, 2) & " ft, Cb=1.0"
                         End If
@@ -341,7 +338,7 @@ Partial Module MOD_SteelBeamCalculator
                     'two last flg are for lateral buckling, 0=compact, 1=noncompact long lb=small ltb, 2=slender,not implemented for lrfd
                     'noncompact section, AISC lrfd 2nd pg. 3-70
                     If MyS.FlangeIsCompactB = 1 Or MyS.WebIsCompact = 1 Then
-                        Lmc_ = (Math.PI / (MyB.Lb * 12)) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5 / 12
+                        Lmc_ = LRFD_2_ElasticLtbMoment(MyS, MyB.Lb)
                         Lmc_ = Math.Min(Lmc_, Mnxc_)
                         'with noncomp section, ltb kc=1, ksc-1.0,no ltb or fltb check just dont check.
                         Lm = Lpt + (MyB.Cb * Lmc_ - Lmc_) * (Lrc - Ltb) / (MyB.Cb * (Mrx - Mnxc_))
@@ -405,6 +402,14 @@ Bypass_Section_Ltb:
 foundit:
             ' The moment is in kip-ft, scaled by MyC.RbX.
             Mux_LRFD_2 = MyC.RbX * Mnxc
+        End Function
+        ''' <summary>
+        ''' Elastic lateral torsional buckling moment in kip-ft for an unbraced length Lb in ft.
+        ''' Lb is multiplied by 12 to get inches, and the moment is divided by 12 to give kip-ft.
+        ''' </summary>
+        Private Function LRFD_2_ElasticLtbMoment(ByRef MyS As SteelBeam, ByVal Lb As Double) As Double
+            Return Math.PI / (Lb * 12) * (MyS.E * MyS.Iyy * 11200 * MyS.J + MyS.Iyy * MyS.Cw *
+                                          (Math.PI * MyS.E / (Lb * 12)) ^ 2) ^ 0.5 / 12
         End Function
         ''' <summary>
         ''' This uses the flags passed in, not the ones stored on MyS. Here Mrx means Syy*(Fy-10)
