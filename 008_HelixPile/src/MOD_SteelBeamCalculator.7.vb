@@ -200,9 +200,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 If myWebStatus = 0 And myFlangeStatus >= 1 Then
                     Call MyCalc.Add("<row><c><x v='" & "Examine compression flange local buckling per section F3 for compact web and non-compact or slender flanges." & "'/></c></row>")
-                    ' This sets lamdaf again with the same c_type ratio used to classify the
-                    ' flange.
-                    lamdaf = c_type * MyS.bf / MyS.tf
+                    ' lamdaf still holds the c_type ratio used to classify the flange.
                     myTxt = Mod_Math.GREEK_Lamda & "= bf/(2 tf)= " & Math.Round(lamdaf, 2)
                     Call MyCalc.Add("<row><c><x v='" & myTxt & "'/></c></row>")
                     myTxt = "<x v='" & Mod_Math.GREEK_Lamda & "= '/></c><f v='0'><n><x v='" & "b" & "'/><s v='" & "f" & "'/></n><d><x v='" & "2 t" & "'/><s v='" & "f" & "'/></d></f><c><x v='" & " = " & Math.Round(lamdaf, 3) & "'/>"
