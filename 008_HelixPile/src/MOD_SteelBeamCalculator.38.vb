@@ -212,7 +212,7 @@ Partial Module MOD_SteelBeamCalculator
                     'Compression flange local buckling, slender, compact, non-compact
                     m = "Examine compression flange local buckling per section F3 for compact web and non-compact or slender flanges."
                     MyCalc.Add("<row><c><x v='" & m & "'/></c></row>")
-                    lamdaF = lambdafFactor * MyS.bf / MyS.tf
+                    ' lamdaF still holds the lambdafFactor ratio used to classify the flange.
                     m = GREEK_Lamda & "= bf/(2 tf)= " & Math.Round(lamdaF, 2)
                     MyCalc.Add("<row><c><x v='" & m & "'/></c></row>")
                     m = "<x v='" & GREEK_Lamda & "= '/></c><f v='0'><n><x v='b'/><s v='f'/></n><d><x v='2 t'/><s v='f'/></d></f><c><x v=' = " & Math.Round(lamdaF, 3) & "'/>"
