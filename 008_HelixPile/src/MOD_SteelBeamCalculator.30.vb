@@ -17,7 +17,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' <remarks></remarks>
         Private Function BS5950_ZyEff_RSSsection_Class3(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation) As Double
 
-            Dim lamdaef, lamdab, lamda1, lamda2, lamdap, K1, K2, Sbeff, Zeffy As Double
+            Dim lamda1, lamda2, lamdap, K1, K2, Zeffy As Double
             Dim Epsilon As Double = 275
 
             ' The report shows 275 as 275 MPa. For unit systems other than 2 it is rescaled by the
@@ -30,9 +30,6 @@ Partial Module MOD_SteelBeamCalculator
 
             MyCalc.Add_TwoParameterFractionExtendedWithRoot(GREEK_Epsilon, "", "275 MPa", "", "", "F", "y", "", Round(EpsilonRatio, 3), " ", Round(Epsilon, 3), 0, 0, Round(Fy, 3), 1)
             MyCalc.Add_SimpleText("Notations: S = Elastic moduli, Z= plastic in software")
-            K1 = lamdab / lamdap - 1
-            K2 = lamdab / lamdaef - 1
-            Sbeff = S.Sxx + (S.Zxx - S.Sxx) * K1 / K2
 
             '32 x epsi
             lamda1 = 32 * EpsilonRatio
