@@ -80,7 +80,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim epsilon As Double
             Dim c_t_limit1 As Double, c_t_limit2 As Double, c_t_limit3 As Double
             Dim c_t As Double, m_alpha As Double, m_psi As Double, np As Double
-            Dim sigmaT As Double, sigmaC As Double, sigmaX1 As Double, sigmaX2 As Double, sigmaMAX As Double
+            Dim sigmaT As Double, sigmaC As Double, sigmaX1 As Double, sigmaX2 As Double
 
             ' This is 235 rather than 250 because this method follows the EC3 limits, unlike the
             ' other two methods.
@@ -127,8 +127,7 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_SimpleText("Calculate elastic stresses at section edges:")
 
             ' These are the four corner stresses from axial force plus bending about both axes.
-            ' The largest, floored at zero, is treated as compression. The smallest, capped at
-            ' zero, is treated as tension.
+            ' The smallest, capped at zero, is treated as tension.
             sigmaT = (Ned / S.A + L.Mx * LjD / S.Sxx + L.Myy * LjD / S.Syy)
             MyCalc.Add_ThreeFractionsAddSubtract(GREEK_Sigma, "bot.right", "+", 0, "N", "ed", "", "A", "st", "", "+", "0", "M", "y", "", "W", "el.y", "", "+", "0", "M", "z", "", "W", "el.z ", "", Math.Round(sigmaT, 3), MyI.UnitF + "/" + MyI.UnitD + "2")
 
@@ -140,9 +139,6 @@ Partial Module MOD_SteelBeamCalculator
 
             sigmaX2 = (Ned / S.A - L.Mx * LjD / S.Sxx - L.Myy * LjD / S.Syy)
             MyCalc.Add_ThreeFractionsAddSubtract(GREEK_Sigma, "top.left", "+", 0, "N", "ed", "", "A", "st", "", "-", "0", "M", "y", "", "W", "el.y", "", "-", "0", "M", "z", "", "W", "el.z ", "", Math.Round(sigmaX2, 3), MyI.UnitF + "/" + MyI.UnitD + "2")
-
-            ' find maximum compression
-            sigmaMAX = Math.Max(Math.Max(Math.Max(sigmaC, sigmaT), Math.Max(sigmaX2, sigmaX1)), 0.0#)
 
             ' calculate stress ratio
             np = Math.Min(Math.Min(Math.Min(sigmaC, sigmaT), Math.Min(sigmaX2, sigmaX1)), 0.0#)
