@@ -275,8 +275,6 @@ Partial Module MOD_SteelBeamCalculator
                         MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
 
                     Case 3
-                        'Flexural buckling about the x-axis
-                        Dim FeX As Double = Math.PI ^ 2 * MyS.E / RLcx ^ 2
                         'Flexural buckling about the y-axis
                         Dim FeY As Double = Math.PI ^ 2 * MyS.E / RLcy ^ 2
                         'torsional buckling
