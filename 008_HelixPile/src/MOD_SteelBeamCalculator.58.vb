@@ -71,7 +71,7 @@ Partial Module MOD_SteelBeamCalculator
 
         ''' <summary>
         ''' MyEQ is overwritten with the label of the equation used last, and CodeString goes into
-        ''' that label. RLcx, RLcy and RLcz are only read for Type 3.
+        ''' that label. RLcy is only read for Type 3; RLcx and RLcz are not read.
         ''' </summary>
         Public Function AISC_360_22_Fcr_E3_E4(ByRef klr As Double, ByRef MyS As SteelBeam, ByRef MyB As Beam_Check, ByRef MyEQ As String, ByRef MyXML As MyXML_Result, ByRef RLcx As Double, ByRef RLcy As Double, ByRef RLcz As Double, Optional CodeString As String = "22") As Double
             Dim Fcr As Double
@@ -123,7 +123,6 @@ Partial Module MOD_SteelBeamCalculator
                         EqText = "Fe2= (" & GREEK_PI & "^2 E Cw/ Lt^2 + G J) /(Ixx+Iyy)" & Math.Round(Fe2, 2) & " ksi Eq. E4-2"
                         MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
                     Case 3
-                        Dim Fex As Double = (((Math.PI ^ 2) * MyS.E) / (RLcx ^ 2))
                         Dim Fey As Double = (((Math.PI ^ 2) * MyS.E) / (RLcy ^ 2))
                         ' MyS.A and MyS.rT must both be nonzero, or Fez divides by zero.
                         Dim Fez As Double = ((((Math.PI ^ 2) * MyS.E * MyS.Cw) / (KxLx ^ 2)) + (G * MyS.J)) * (1) / (MyS.A * (MyS.rT ^ 2))
