@@ -220,8 +220,6 @@ Partial Module MOD_SteelBeams
                 End Try
             Loop
 
-            SteelBeamDBfileIsOpen = True
-
             Dim MyString As String
 
             Do While EOF(FILENO) = False
@@ -407,8 +405,6 @@ Partial Module MOD_SteelBeams
                     wait(0.5)
                 End Try
             Loop
-
-            SteelBeamDBfileIsOpen = True
 
             Dim MyString As String
 
