@@ -348,12 +348,12 @@ Partial Module MOD_Struts3D
 
                     'LENGTH POINTS
                     If LengthPTS.Count > 0 Then
+                        Dim LPen As New Pen(Color.DarkGreen, 3)
                         For II As Integer = 0 To LengthPTS.Count - 1
                             Dim ANGL As Double = FindAnglefromX(TempNode1, TempNode2)
-                            Dim LPen As New Pen(Color.DarkGreen, 3)
                             LengthPTS(II).DrawPlan(g, SCLP, MyG, ANGL, LPen, 10, Xo, Yo)
-                            LPen.Dispose()
                         Next
+                        LPen.Dispose()
                     End If
 
                     'STRUT NAME
