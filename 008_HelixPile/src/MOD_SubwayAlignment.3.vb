@@ -108,8 +108,6 @@ L0:
                 Dim ARC_Y As Double = ((a * g - c * f) / (a * d - b * c))
                 Dim ARC_X As Double = ((f * d - b * g) / (a * d - b * c))
                 Dim ARC_R As Double = Math.Sqrt((x1 - ARC_X) ^ 2 + (y1 - ARC_Y) ^ 2)
-                ARC_Y = ((a * g - c * f) / (a * d - b * c))
-                ARC_X = ((f * d - b * g) / (a * d - b * c))
                 'Return Nothing and select the middle point
                 If Double.IsNaN(ARC_R) Or Double.IsInfinity(ARC_R) Then
                     PLANE_X.Add(((x1 + x2) / 2))
