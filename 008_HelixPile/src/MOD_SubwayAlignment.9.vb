@@ -208,22 +208,30 @@ Partial Module MOD_SubwayAlignment
             For i = 0 To p3.SubwayOptimizer.StationOptions.Count - 1
                 'one Station based
                 Dim connectionchek As List(Of List(Of Integer)) = FindPosibleConnectionsAndGenerateAlignments(p3.SubwayOptionNodes, i)
-                Dim StationTemplates As New List(Of List(Of Integer))
-                For Each chain In connectionchek
-                    Dim chainStations As New List(Of Integer)
-                    chainStations.Add(p3.SubwayOptionNodes(chain(0)).CandidateAIndex)
-                    For Each linkIndex In chain
-                        chainStations.Add(p3.SubwayOptionNodes(linkIndex).CandidateBIndex)
-                    Next
-                    StationTemplates.Add(chainStations)
-                Next
 
 
                 If connectionchek IsNot Nothing AndAlso connectionchek.Count > 0 Then
 
                     For Each connection In connectionchek
                         Dim SubwayAlignment As New SubwayAlignment
-                        Dim chainStations As List(Of Integer) = StationTemplates(connectionchek.IndexOf(connection))
+                        ' The chain's stations: the first link's A station, then every link's B
+                        ' station.
+                        Dim chainStations As New List(Of Integer)
+                        chainStations.Add(p3.SubwayOptionNodes(connection(0)).CandidateAIndex)
+                        For Each linkIndex In connection
+                            chainStations.Add(p3.SubwayOptionNodes(linkIndex).CandidateBIndex)
+                        Next
+                        For l = 0 To chainStations.Count - 1
+                            Dim spt As New StationTemplate
+                            spt.Depth = depth
+                            ' Only the first template (ST(0)) of each station option is used
+                            ' for the outline.
+                            spt.PointOfRef = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).PointOfRef
+                            spt.width = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).width
+                            spt.Length = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Length
+                            spt.Points = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Points
+                            SubwayAlignment.Stations.Add(spt)
+                        Next
                         For k = 0 To connection.Count - 1
                             ' All but the last two nodes of each link are copied here, and those
                             ' two are appended after the stations. For a 5-node link, nodes 0 to 2
@@ -236,19 +244,6 @@ Partial Module MOD_SubwayAlignment
                                 SubwayAlignment.Points.Add(node.Clone)
 
                             Next
-                            If k = 0 Then
-                                For l = 0 To chainStations.Count - 1
-                                    Dim spt As New StationTemplate
-                                    spt.Depth = depth
-                                    ' Only the first template (ST(0)) of each station option is used
-                                    ' for the outline.
-                                    spt.PointOfRef = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).PointOfRef
-                                    spt.width = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).width
-                                    spt.Length = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Length
-                                    spt.Points = p3.SubwayOptimizer.StationOptions(chainStations(l)).ST(0).Points
-                                    SubwayAlignment.Stations.Add(spt)
-                                Next
-                            End If
                             Dim node1 As New AlignmentNode
                             node1.Shape = 0
                             node1.Point = p3.SubwayOptionNodes(connection(k)).NodeList(p3.SubwayOptionNodes(connection(k)).NodeList.Count - 2).Clone()
