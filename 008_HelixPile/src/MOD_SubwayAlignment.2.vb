@@ -215,15 +215,10 @@ Partial Module MOD_SubwayAlignment
                             arcdistance.Add(Math.Abs(lengtharc - Math.Sqrt((arclistofpoints(k).X - Stations(i).PointOfRef.X) ^ 2 + (arclistofpoints(k).Y - Stations(i).PointOfRef.Y) ^ 2)))
                             Dim kk = lengtharc
                             Dim kk22 = Math.Sqrt((arclistofpoints(0).X - Stations(i).PointOfRef.X) ^ 2 + (arclistofpoints(0).Y - Stations(i).PointOfRef.Y) ^ 2)
-                            If k < arclistofpoints.Count - 1 Then
-                                ' Heading of the chord at sample k, pointing from sample k+1 back
-                                ' to sample k. On the last sample it points from sample k back to
-                                ' sample k-1 instead. MoveStation turns the station by the change between
-                                ' this heading and the new one.
-                                anglearc.Add(ATan2(arclistofpoints(k).Y - arclistofpoints(k + 1).Y, arclistofpoints(k).X - arclistofpoints(k + 1).X))
-                            Else
-                                anglearc.Add(ATan2(arclistofpoints(k - 1).Y - arclistofpoints(k).Y, arclistofpoints(k - 1).X - arclistofpoints(k).X))
-                            End If
+                            ' Heading of the chord at sample k, pointing back toward the start
+                            ' of the arc. MoveStation turns the station by the change between
+                            ' this heading and the new one.
+                            anglearc.Add(ArcHeadingBack(arclistofpoints, k))
 
                             ' movingstationlistsArc, selectedstationsArc, arcdistance and anglearc
                             ' are appended together, so index i refers to the same station in
@@ -542,11 +537,7 @@ LinePassesThroughStation321:
                         ' This heading points from sample j+1 back to sample j (on the last sample,
                         ' from sample j toward sample j-1), so the station is
                         ' placed restdistance back from sample j toward the start of the arc.
-                        If j < arclistofpoints.Count - 1 Then
-                            thetaline = ATan2(arclistofpoints(j).Y - arclistofpoints(j + 1).Y, arclistofpoints(j).X - arclistofpoints(j + 1).X)
-                        Else
-                            thetaline = ATan2(arclistofpoints(j - 1).Y - arclistofpoints(j).Y, arclistofpoints(j - 1).X - arclistofpoints(j).X)
-                        End If
+                        thetaline = ArcHeadingBack(arclistofpoints, j)
                         arcstationcenter.X = selectedstationsArc(i).PointOfRef.X - arclistofpoints(j).X
                         arcstationcenter.Y = selectedstationsArc(i).PointOfRef.Y - arclistofpoints(j).Y
                         Dim tempangle As Double = ATan2(arcstationcenter.Y, arcstationcenter.X)
@@ -560,7 +551,7 @@ LinePassesThroughStation321:
                         relativeofstaonarc.X = restdistance * Cos(thetaline) + arclistofpoints(j).X
                         relativeofstaonarc.Y = restdistance * Sin(thetaline) + arclistofpoints(j).Y
                         ' The turn below uses the heading in the same direction as anglearc.
-                        thetaline = ATan2(arclistofpoints(j).Y - arclistofpoints(j + 1).Y, arclistofpoints(j).X - arclistofpoints(j + 1).X)
+                        thetaline = ArcHeadingBack(arclistofpoints, j)
 
                     End If
 
@@ -586,6 +577,17 @@ LinePassesThroughStation321:
 
 
         End Sub
+        ''' <summary>
+        ''' Heading of the arc at sample k, pointing back toward the start of the arc: from sample
+        ''' k+1 to sample k, or on the last sample from sample k to sample k-1. selectstation and
+        ''' MoveStation both use it, so their headings share one direction convention.
+        ''' </summary>
+        Private Shared Function ArcHeadingBack(ByVal arclistofpoints As List(Of Node3D), ByVal k As Integer) As Double
+            If k < arclistofpoints.Count - 1 Then
+                Return ATan2(arclistofpoints(k).Y - arclistofpoints(k + 1).Y, arclistofpoints(k).X - arclistofpoints(k + 1).X)
+            End If
+            Return ATan2(arclistofpoints(k - 1).Y - arclistofpoints(k).Y, arclistofpoints(k - 1).X - arclistofpoints(k).X)
+        End Function
         ''' <summary>
         ''' Plan distance between the two nodes. Z is ignored.
         ''' </summary>
