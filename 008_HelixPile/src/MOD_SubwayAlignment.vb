@@ -304,7 +304,6 @@ Partial Module MOD_SubwayAlignment
             ' frame.
             On Error GoTo L0
 
-            Dim MyPath As New Drawing2D.GraphicsPath
             ' The plan hit-test path is replaced on every draw, so it only reflects the last drawn
             ' view, scale and offset.
             MyDetect.GRP = New Drawing2D.GraphicsPath
@@ -359,7 +358,6 @@ Partial Module MOD_SubwayAlignment
             MySelectedPen2.Dispose()
             MyDetect.GRP.AddPath(DrawPath, False)
             DrawPath.Dispose()
-            MyPath.Dispose()
 
             For Each s In Me.Stations
                 s.Draw(g, MyG, Color.BlueViolet)
@@ -375,7 +373,6 @@ L0:
             ' MyDetect2d with an empty path.
             On Error GoTo L0
 
-            Dim MyPath As New Drawing2D.GraphicsPath
             MyDetect2d.GRP = New Drawing2D.GraphicsPath
             Dim dd As Double = 10
             ' Unit systems above 1 sample the elevation path more densely, at a step of 2.5
@@ -426,7 +423,6 @@ L0:
             MySelectedPen2.Dispose()
             MyDetect2d.GRP.AddPath(DrawPath, False)
             DrawPath.Dispose()
-            MyPath.Dispose()
 
             For Each s In Me.Stations
                 s.Draw(g, MyG, Color.BlueViolet)
