@@ -535,18 +535,6 @@ Partial Module MOD_SubwayAlignment
                 Next
                 If thereisanothersame = True Then AddedOrderNodes.Add(AddedNodes(i3))
             Next
-            Dim onestationgetsnode As New List(Of Integer)
-            Dim allNodes As New List(Of AlignmentNode)
-            Dim deletedstationgetsnode As New List(Of List(Of Integer))
-            For i = 1 To subwayaligment.Stations.Count - 1
-                Dim alonenodes As New List(Of MOD_RC_Slab.Node3D)
-                For j = 0 To alonenodes.Count - 1
-                    Dim twoa As New AlignmentNode
-                    twoa.Point.X = alonenodes(j).X
-                    twoa.Point.Y = alonenodes(j).Y
-                    allNodes.Add(twoa)
-                Next
-            Next
             subwayaligment.Points = AddedOrderNodes
         End Sub
     End Class
