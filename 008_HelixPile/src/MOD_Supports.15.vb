@@ -383,7 +383,6 @@ Partial Module MOD_Supports
                 PultSTR *= 1 / FS_Envelope
                 PallSTR *= 1 / FS_Envelope
                 MultSTR *= 1 / FS_Envelope
-                MultTop *= 1 / FS_Envelope
                 PultComb *= 1 / FS_Envelope
                 MultComb *= 1 / FS_Envelope
             End If
