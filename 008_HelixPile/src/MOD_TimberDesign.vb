@@ -618,12 +618,14 @@ Module MOD_TimberDesign
 
             'SECOND EQUATION
             MyXML.Add_SimpleText("Equation 8.10.1-2 adapted for biaxial bending")
-            ' Pu enters as |Pu| here. The caller passes the signed axial load.
-            M2 = (Math.Abs(MuX) / MrrX + Math.Abs(MuY) / MrrY - MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
+            ' Pu enters as |Pu| here. The caller passes the signed axial load. The same tension
+            ' relief term lowers the ratio and raises both capacities below.
+            Dim PuRelief As Double = MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY))
+            M2 = (Math.Abs(MuX) / MrrX + Math.Abs(MuY) / MrrY - PuRelief)
             MyXML.Add_SimpleEqual("rat", "2", "|Mux|/Mrrx + |Muy|/Mrry - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b (|Sin(" & GREEK_THETA & ")|)/(6 Mrry))=" & Math.Round(M2, 3), " adapted from 8.10.1-2")
 
-            M2X = MrrX * (1 - Math.Abs(MuY) / MrrY + MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
-            M2Y = MrrY * (1 - Math.Abs(MuX) / MrrX + MyI.ConvDX * Math.Abs(Pu) * (d * Math.Abs(Math.Cos(T)) / (6 * MrrX) + b * Math.Abs(Math.Sin(T)) / (6 * MrrY)))
+            M2X = MrrX * (1 - Math.Abs(MuY) / MrrY + PuRelief)
+            M2Y = MrrY * (1 - Math.Abs(MuX) / MrrX + PuRelief)
             MyXML.Add_SimpleEqual("M", "cap2.x", "Mrrx (1 - |Muy|/Mrry - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b |(Sin(" & GREEK_THETA & ")|)/(6 Mrry)) " & Math.Round(M2X, MyI.RoundM), MyI.UnitM)
             MyXML.Add_SimpleEqual("M", "cap2.y", "Mrry (1 - |Mux|/Mrrx - Pu (d |Cos(" & GREEK_THETA & ")|)/(6 Mrrx) + b |(Sin(" & GREEK_THETA & ")|)/(6 Mrry)) " & Math.Round(M2Y, MyI.RoundM), MyI.UnitM)
 
