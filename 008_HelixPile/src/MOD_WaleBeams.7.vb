@@ -76,9 +76,6 @@ Partial Module MOD_WaleBeams
                     If IsActive(i) = True Then
                         StressCheckMmax = Math.Max(StressCheckMmax, StressCheckM(i))
                         StressCheckmax = Math.Max(StressCheckmax, StressCheck(i))
-                        ' This line repeats the update above, so StressCheckmax keeps the largest
-                        ' combined check of the stages reached so far.
-                        StressCheckmax = Math.Max(StressCheckmax, StressCheck(i))
                         StressCheckVmax = Math.Max(StressCheckVmax, StressCheckV(i))
                         Smax = Math.Max(StressCheck(i), StressCheckM(i))
                         Smax = Math.Max(Smax, StressCheckV(i))
