@@ -526,15 +526,12 @@ Module MOD_UtilityLines
                     If itmLine.GeoSectionTag <> "" Then
                         A.GeoSectionTag = itmLine.GeoSectionTag
                     End If
-                    For Each Intersection As NODE In nL
-                        Dim B As New UtilityItemSegInter
-                        B.ItemIndex = itmCounter
-                        B.N.AddRange(nL)
-                        B.Itms.AddRange(itmL)
-                        '-----------------------------------------------------------------------------
-                        A.Itms.Add(B)
-                        Exit For
-                    Next
+                    Dim B As New UtilityItemSegInter
+                    B.ItemIndex = itmCounter
+                    B.N.AddRange(nL)
+                    B.Itms.AddRange(itmL)
+                    '-----------------------------------------------------------------------------
+                    A.Itms.Add(B)
                     L.Add(A)
                 End If
             Next
@@ -572,15 +569,12 @@ Module MOD_UtilityLines
                     If itmLine.GeoSectionTag <> "" Then
                         A.GeoSectionTag = itmLine.GeoSectionTag
                     End If
-                    For Each Intersection As NODE In nL
-                        Dim B As New UtilityItemSegInter
-                        B.ItemIndex = itmCounter
-                        B.N.AddRange(nL)
-                        B.Itms.AddRange(itmL)
-                        '-----------------------------------------------------------------------------
-                        A.Itms.Add(B)
-                        Exit For
-                    Next
+                    Dim B As New UtilityItemSegInter
+                    B.ItemIndex = itmCounter
+                    B.N.AddRange(nL)
+                    B.Itms.AddRange(itmL)
+                    '-----------------------------------------------------------------------------
+                    A.Itms.Add(B)
                     L.Add(A)
                 End If
             Next
