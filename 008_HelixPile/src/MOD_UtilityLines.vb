@@ -1818,19 +1818,17 @@ Module MOD_UtilityLines
                             Next
                         Next
                         '----------------------------------------------------------------------------------finish this one every thing
-                        If nSTART + LAST + 1 <= nST Then
-                            ' Fills the stages after the template, up to nST, with the last
-                            ' template state.
-                            For STG As Int32 = nSTART + LAST + 1 To nST
-                                For J As Integer = 0 To newL.Count - 1
-                                    If LASTACT Then
-                                        newL(J).SetActive(STG, STG)
-                                    Else
-                                        newL(J).SetInActive(STG, STG)
-                                    End If
-                                Next
+                        ' Fills the stages after the template, up to nST, with the last
+                        ' template state.
+                        For STG As Int32 = nSTART + LAST + 1 To nST
+                            For J As Integer = 0 To newL.Count - 1
+                                If LASTACT Then
+                                    newL(J).SetActive(STG, STG)
+                                Else
+                                    newL(J).SetInActive(STG, STG)
+                                End If
                             Next
-                        End If
+                        Next
                         ANC.AddRange(newL)
 
 
