@@ -36,6 +36,7 @@ Partial Module MOD_Wales3D
                 For i = 0 To ls_add.Count - 1
                     ls.Add(ls_add(i))
                 Next
+                ls.Sort()
                 ls_add.Sort()
             End If
 
@@ -209,7 +210,7 @@ Partial Module MOD_Wales3D
                     If MyWaler.l(iFEM) >= lsfull(jjFEM - 1) And MyWaler.l(iFEM + 1) <= lsfull(jjFEM) Then
                         myCN.elementlist(jjFEM - 1).inputDistributedLoad(MyWaler.l(iFEM) - lsfull(jjFEM - 1), MyWaler.l(iFEM + 1) - lsfull(jjFEM - 1), -MyWaler.RES(MyN).wi(iFEM), -MyWaler.RES(MyN).wj(iFEM + 1))
                         Exit For
-                    ElseIf MyWaler.l(iFEM) > lsfull(jjFEM - 1) And MyWaler.l(iFEM) * 1.0001 < lsfull(jjFEM) And MyWaler.l(iFEM + 1) > lsfull(jjFEM) Then
+                    ElseIf MyWaler.l(iFEM) >= lsfull(jjFEM - 1) And MyWaler.l(iFEM) * 1.0001 < lsfull(jjFEM) And MyWaler.l(iFEM + 1) > lsfull(jjFEM) Then
                         ' Linear interpolation at the node. For example, wi = 10 at l = 2 and wj =
                         ' 20 at l = 6, with a node at 4, gives wi_op = 15.
                         Dim wi_op As Double = MyWaler.RES(MyN).wi(iFEM) + (MyWaler.RES(MyN).wj(iFEM + 1) - MyWaler.RES(MyN).wi(iFEM)) * (lsfull(jjFEM) - MyWaler.l(iFEM)) / (MyWaler.l(iFEM + 1) - MyWaler.l(iFEM))
