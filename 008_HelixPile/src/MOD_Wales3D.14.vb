@@ -177,11 +177,13 @@ Start:
                 ReDim DDy(j, NMax)
                 ReDim direction(j, NMax)
                 ReDim ID(j, NMax)
+                Dim FirstXpos(j) As Double
 
                 For i = 0 To j
                     ii = 0
                     For iii = 0 To ExtensionEnd
                         If DistinctSupportsXpostions(i) = DistinctSupportsX(iii) Then
+                            If ii = 0 Then FirstXpos(i) = STRUTORANCHORXpositions(iii)
                             DDy(i, ii) = STRUTORANCHORID(iii)
                             direction(i, ii) = STRUTORANCHORdirection(iii)
                             ID(i, ii) = STRUTORANCHORindex(iii)
@@ -195,8 +197,10 @@ Start:
                 ReDim STRUTORANCHORID(j)
                 ReDim STRUTORANCHORdirection(j)
                 ReDim STRUTORANCHORindex(j)
+                ReDim STRUTORANCHORXpositions(j)
                 For i = 0 To j
                     DistinctSupportsX(i) = DistinctSupportsXpostions(i)
+                    STRUTORANCHORXpositions(i) = FirstXpos(i)
                     STRUTORANCHORID(i) = CInt(DDy(i, 0))
                     STRUTORANCHORdirection(i) = direction(i, 0)
                     STRUTORANCHORindex(i) = ID(i, 0)
@@ -300,7 +304,7 @@ Start:
                     If Round(MyWaler.l(i), 5) >= Round(xfat(ii - 1), 5) And Round(MyWaler.l(i + 1), 5) <= Round(xfat(ii), 5) Then
                         FEManalysisHOW.elementlist(ii - 1).inputDistributedLoad(MyWaler.l(i) - xfat(ii - 1), MyWaler.l(i + 1) - xfat(ii - 1), -RES_MyN.wi(i), -RES_MyN.wj(i + 1))
                         Exit For
-                    ElseIf Round(MyWaler.l(i), 5) > Round(xfat(ii - 1), 5) And Round(MyWaler.l(i), 5) < Round(xfat(ii), 5) And
+                    ElseIf Round(MyWaler.l(i), 5) >= Round(xfat(ii - 1), 5) And Round(MyWaler.l(i), 5) < Round(xfat(ii), 5) And
                             Round(MyWaler.l(i + 1), 5) > Round(xfat(ii), 5) Then
                         Dim wiTemp As Double = RES_MyN.wi(i) + (RES_MyN.wj(i + 1) - RES_MyN.wi(i)) * (xfat(ii) - MyWaler.l(i)) /
                                 (MyWaler.l(i + 1) - MyWaler.l(i))
