@@ -15,7 +15,7 @@ Private Sub FEM_SolutionFreeEndsNewTest(ByVal MyN As Integer, ByRef OptRecordXML
                 MyXML.Add_SimpleText("Pin reactions assumed at each horizontal support along waler beam.")
             End If
 
-            MyWaleFixitySets = SetWalerBeamFixitySetsFreeEnds(MyN, False, MyXML, MyIndex, startindex, endindex, P3, OptConsiderWalerExtensions, WalerExtStartIndex, WalerExtStartIndex, LoffsetNode0, Istart1, Iend2, AddToExistingLoads)
+            MyWaleFixitySets = SetWalerBeamFixitySetsFreeEnds(MyN, False, MyXML, MyIndex, startindex, endindex, P3, OptConsiderWalerExtensions, WalerExtStartIndex, WalerExtEndIndex, LoffsetNode0, Istart1, Iend2, AddToExistingLoads)
 
             MidSpanLength = MyWaler.l(MyWaler.l.GetUpperBound(0))
             Dim startIsAdded As Boolean = False, endIsAdded As Boolean = False
