@@ -218,10 +218,12 @@ L0:
                 ReDim varstart_walerIndex2(n, ns)
 
                 Dim k As Int32
+                Dim ProjDist(n) As Double
                 For i = 0 To n
                     k = 0
                     For j = 0 To Lmax_
                         If ProjR(i) = Proj(j) Then
+                            ProjDist(i) = vardist_NaAnchAstrut(j)
                             ProjX(i, k) = Varstart_NaAnchAstrut(j)
                             vartipo_NaAnchAstrut2(i, k) = vartipo_NaAnchAstrut(j)
                             varstart_walerIndex2(i, k) = varstart_walerIndex(j)
@@ -234,19 +236,21 @@ L0:
                 ReDim Varstart_NaAnchAstrut(n)
                 ReDim vartipo_NaAnchAstrut(n)
                 ReDim varstart_walerIndex(n)
+                ReDim vardist_NaAnchAstrut(n)
 
                 ' The 1D arrays keep only the first support of each element (column 0). The others
                 ' remain in ProjX and the 2D tables for PassLoadToSupports.
                 For i = 0 To n
                     Proj(i) = ProjR(i)
+                    vardist_NaAnchAstrut(i) = ProjDist(i)
                     Varstart_NaAnchAstrut(i) = CInt(ProjX(i, 0))
                     vartipo_NaAnchAstrut(i) = vartipo_NaAnchAstrut2(i, 0)
                     varstart_walerIndex(i) = varstart_walerIndex2(i, 0)
                 Next i
 
 
-                ' From here on, Lmax_ counts merged supports, while vardist_NaAnchAstrut keeps its
-                ' unmerged length.
+                ' From here on, Lmax_ and vardist_NaAnchAstrut count merged supports. Each element
+                ' keeps its farthest distance, so the wale end stays last.
                 Lmax_ = n
             End If
 
@@ -289,9 +293,8 @@ L0:
                 varFlagWcolldisp.Add(False) 'this node is not an h-collinear displ node
             Next j
 
-            ' Lmax_ is the last index after merging. Without merging, it points to the last sorted
-            ' distance.
-            listadist.Add(vardist_NaAnchAstrut(Lmax_))
+            ' The last sorted distance closes the list, whether or not supports were merged.
+            listadist.Add(vardist_NaAnchAstrut(vardist_NaAnchAstrut.GetUpperBound(0)))
             varFlagVcolldisp.Add(True)  'the reaction on this node is vertical collinear displacement
             varFlagWcolldisp.Add(False) 'this node is not an h-collinear displ node
 
@@ -367,7 +370,7 @@ L0:
                         ' reversing.
                         FEanalisi.elementlist(j - 1).inputDistributedLoad(MyWaler.l(i) - listadistmodificata(j - 1), MyWaler.l(i + 1) - listadistmodificata(j - 1), -MyWaler.RES(MyN).wi(i), -MyWaler.RES(MyN).wj(i + 1))
                         Exit For
-                    ElseIf Math.Round(MyWaler.l(i), 5) > Math.Round(listadistmodificata(j - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(listadistmodificata(j), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(listadistmodificata(j), 5) Then
+                    ElseIf Math.Round(MyWaler.l(i), 5) >= Math.Round(listadistmodificata(j - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(listadistmodificata(j), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(listadistmodificata(j), 5) Then
                         Dim wtemp As Double = MyWaler.RES(MyN).wi(i) + (MyWaler.RES(MyN).wj(i + 1) - MyWaler.RES(MyN).wi(i)) * (listadistmodificata(j) - MyWaler.l(i)) / (MyWaler.l(i + 1) - MyWaler.l(i))
                         FEanalisi.elementlist(j - 1).inputDistributedLoad(MyWaler.l(i) - listadistmodificata(j - 1), listadistmodificata(j) - listadistmodificata(j - 1), -MyWaler.RES(MyN).wi(i), -wtemp)
                         ' Past the last node, elementlist(j) does not exist, and the empty Catch
@@ -381,7 +384,7 @@ L0:
                 Next j
             Next i
 
-            For i = 0 To MyWaler.l.GetUpperBound(0) - 1
+            For i = 0 To MyWaler.l.GetUpperBound(0)
                 For j = 1 To listadistmodificata.Count - 1
                     ' These comparisons are not rounded. A point load exactly on a node goes to
                     ' the element on its left, at its far end, and zero loads are skipped.
