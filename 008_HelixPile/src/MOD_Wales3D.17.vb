@@ -139,7 +139,7 @@ Partial Module MOD_Wales3D
                 Next N
             Next i
 
-            For i = 0 To Me.MyWaler.l.GetUpperBound(0) - 1
+            For i = 0 To Me.MyWaler.l.GetUpperBound(0)
                 For N = 1 To L3.Count - 1
 
                     ' A point load lies on the first element whose closed range contains it. Exit
@@ -198,8 +198,8 @@ Partial Module MOD_Wales3D
                 Dim Res As Single(,)
                 Res = fem.ReturnReactions()
                 For i = 0 To N_Reduced
-                    ' The stride of 2 skips the midpoint node that follows each support in L3.
-                    ' Support i sits at L3 index 2*i only while no corner pin has been inserted.
+                    ' Reaction rows run per fixed Ux, Uy in node order, so row 2*i+2 is the Uy of
+                    ' the i-th restrained node in L3, whether or not a corner pin was inserted.
                     MyPassLoad(i) = Res(2 * i + 2, 1)
                 Next i
                 Me.AdjustReactionsToHorizontal(MyPassLoad, p3.DesignSections, p3.WallPerimeters, p3.WaleSections)
@@ -285,9 +285,9 @@ Partial Module MOD_Wales3D
                 Dim DF As Double
                 Ldistance = Me.MyWaler.l(i + 1) - Me.MyWaler.l(iSP)
                 Ltrapez = Me.MyWaler.l(i + 1) - Me.MyWaler.l(i)
-                DF = Ltrapez * wj(i) * (Ldistance - Ltrapez / 2) + 0.5 * (wi(i + 1) - wj(i)) * Ltrapez * (Ldistance - 2 * Ltrapez / 3)
+                DF = Ltrapez * wj(i) * (Ldistance - Ltrapez / 2) + 0.5 * (wi(i + 1) - wj(i)) * Ltrapez * (Ldistance - Ltrapez / 3)
                 Mbot_about_i = Mbot_about_i + DF
-                Mbot_about_i = Mbot_about_i + QL(i) * Ldistance
+                Mbot_about_i = Mbot_about_i + QL(i) * (Ldistance - Ltrapez)
             Next i
         End Function
 
@@ -563,7 +563,7 @@ Partial Module MOD_Wales3D
             ' MoffB is taken after the first shift, so the order of the two loops matters. The
             ' linear term leaves M1(iST) unchanged and makes M1(iFN) equal FEMbot.
             MoffB = FEMbot - M1(iFN)
-            For i = iFN To Math.Max(iST - 1, 0) Step -1
+            For i = iFN To iST Step -1
                 ' Stations iST and iFN must lie at different positions, or this divides by zero.
                 M1(i) = M1(i) + MoffB * (MyWaler.l(iST) - MyWaler.l(i)) / (MyWaler.l(iST) - MyWaler.l(iFN))
             Next i
