@@ -17,6 +17,10 @@ Partial Module MOD_Wales3D
                 ' entries as FXtotal.
                 For i = 0 To FXtotal.GetUpperBound(0)
                     Dim obj = fixPT(i)
+                    Dim A_SPclear_list As New List(Of Integer)
+                    A_SPclear_list.Add(obj.N_SP)
+                    A_SPclear_list.AddRange(obj.n_SP_common)
+                    For Each jclear In A_SPclear_list
 
                     Select Case obj.typ3
 
@@ -24,11 +28,11 @@ Partial Module MOD_Wales3D
                             Select Case fixPT(i).MySD
                                 Case 0 'At start
 
-                                    S3(fixPT(i).N_SP).MySupport.FxST(MyN) = 0
+                                    S3(jclear).MySupport.FxST(MyN) = 0
 
                                 Case 1 'at end
 
-                                    S3(fixPT(i).N_SP).MySupport.FxEND(MyN) = 0
+                                    S3(jclear).MySupport.FxEND(MyN) = 0
 
                             End Select
                         Case 1 'Anchor
@@ -36,13 +40,14 @@ Partial Module MOD_Wales3D
                             ' is neither cleared nor loaded.
                             Select Case fixPT(i).MySD
                                 Case 0 'At start
-                                    A3(fixPT(i).N_SP).MySupport.FxST(MyN) = 0
+                                    A3(jclear).MySupport.FxST(MyN) = 0
 
                             End Select
                         Case 2
                             Continue For
 
                     End Select
+                    Next
                 Next
             End If
             For i As Integer = 0 To FXtotal.GetUpperBound(0)
@@ -129,7 +134,7 @@ Partial Module MOD_Wales3D
                         ' force.
                         iiAt = System.Math.Min(MyN, S3(sAlphaNumber(i)).IsActive.GetUpperBound(0))
                         S3Fx = S3(sAlphaNumber(i)).MySupport.Fx(iiAt)
-                        S3Fx *= Math.Abs(Math.Cos(AzAngleWale - mySupAngle))
+                        S3Fx *= Math.Abs(Math.Cos(RAD(AzAngleWale) - mySupAngle))
                         If FrictionReductionMode = 1 Then
                             ' In mode 1 only the friction part is kept, for example deltaInterface
                             ' = 20 scales by tan 20° ≈ 0.364.
@@ -184,7 +189,7 @@ Partial Module MOD_Wales3D
                         j = System.Math.Min(MyN, S3(sAlphaNumber(i)).IsActive.GetUpperBound(0))
                         ' Anchor angleZ is in degrees, hence RAD, while the strut routine takes
                         ' MyAngleZ as returned.
-                        F1 = S3(sAlphaNumber(i)).MySupport.Fx(j) * Math.Abs(Math.Cos(AzAngleWale - RAD(S3(sAlphaNumber(i)).angleZ)))
+                        F1 = S3(sAlphaNumber(i)).MySupport.Fx(j) * Math.Abs(Math.Cos(RAD(AzAngleWale) - RAD(S3(sAlphaNumber(i)).angleZ)))
                         If FrictionReductionMode = 1 Then
                             F1 *= Math.Tan(deltaInterface * Math.PI / 180)
                         End If
@@ -251,7 +256,7 @@ Partial Module MOD_Wales3D
                     Dim xPitLocationN As Double = W3(i).ReturnCornerPointPinDistanceEndFromStart(W3(i).EndFixPointType, W3(i), P3, False)
                     Dim ifirst As Integer = W3(i).Find_iAtX(xPitLocationN)
                     Dim isecond As Integer = ifirst + 1
-                    F1 = W3(i).MyWaler.RES(iAt).VJ(isecond) - W3(i).MyWaler.RES(iAt).VI(ifirst)
+                    F1 = W3(i).MyWaler.RES(iAt).VI(isecond) - W3(i).MyWaler.RES(iAt).VJ(ifirst)
                 End If
 
                 Dim ff = Math.Abs(F1 * Math.Cos(AngleWaleMyDirection - AngleEnd))
