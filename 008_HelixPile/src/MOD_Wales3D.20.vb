@@ -72,10 +72,12 @@ Partial Module MOD_Wales3D
                 If VectorLineSegmentIntersect(myNodes(0), myANG2, MyOPPneighbouringNodes(0), MyOPPneighbouringNodes(1), MineToConnectedFirstNODE, True) Then
                     If NodesMatchPlan(myNodes(0), MineToConnectedFirstNODE, True) Then
                         Dim Dist1 As Double = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
+                        iOFF1 = Find_iAtX(Dist1)
                         MineToConnectedclosestNODE = myNodes(0)
                     Else
                         If NodesMatchPlan(myNodes(1), MineToConnectedFirstNODE, True) Then
                             Dim Dist1 As Double = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
+                            iOFF1 = Find_iAtX(Dist1)
 
                             MineToConnectedclosestNODE = myNodes(0)
                         Else
@@ -84,6 +86,7 @@ Partial Module MOD_Wales3D
                             ' becomes the reference.
                             VectorLineSegmentIntersect(myNodes(0), myANG2, MyOPPneighbouringNodesDELTAShear(0), MyOPPneighbouringNodesDELTAShear(1), MineToConnectedFirstNODE, True)
                             Dim Dist1 As Double = Node_DistancePlan(myNodes(0), MineToConnectedFirstNODE)
+                            iOFF1 = Find_iAtX(Node_DistancePlan(MyOPPneighbouringNodesDELTAShear(0), MineToConnectedFirstNODE))
                             MineToConnectedclosestNODE = myNodesDeltaShear(0)
                         End If
                     End If
@@ -174,7 +177,6 @@ Partial Module MOD_Wales3D
                         Else
                             tempF = Wconnected.MyWaler.RES(MyToN).VJ(iA)
                         End If
-                        tempF = Wconnected.MyWaler.RES(MyToN).VJ(iA)
                         AxialSet = True
                     End If
                 End If
@@ -325,7 +327,7 @@ Partial Module MOD_Wales3D
                 End If
 
                 ' Only the magnitude passes on, so the sign of the connected shear is dropped.
-                tempDIrect = Math.Abs(tempF * Math.Sin(WalerAngle - OppositeAngle))
+                tempDIrect = Math.Abs(tempF * Math.Cos(WalerAngle - OppositeAngle))
                 AddForceToAxialFromJnode(MyN, 0, tempDIrect)
             End If
             If EndWalerIndex >= 0 And Not EndWalerIndex = MyIndex Then
