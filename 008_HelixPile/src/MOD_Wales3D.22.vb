@@ -76,6 +76,7 @@ Partial Module MOD_Wales3D
                 Bcheck.Lb = Lb1(i)
                 Bcheck.Lx = m2(i)
                 Bcheck.Ly = m1(i)
+                Bcheck.IncludeWeight = True
 
                 MyWaler.RES(MyN).Lux(i) = m2(i)
                 MyWaler.RES(MyN).Luy(i) = Bcheck.Ly
@@ -90,8 +91,8 @@ Partial Module MOD_Wales3D
 
                 Dim myVmax As Double = Math.Max(Math.Abs(MyWaler.RES(MyN).VI(i)),
                                                  Math.Abs(MyWaler.RES(MyN).VJ(i)))
-                myVmax = Math.Max(Math.Abs(MyWaler.RES(MyN).VYI(i)),
-                                                 Math.Abs(MyWaler.RES(MyN).VYJ(i)))
+                myVmax = Math.Max(myVmax, Math.Max(Math.Abs(MyWaler.RES(MyN).VYI(i)),
+                                                 Math.Abs(MyWaler.RES(MyN).VYJ(i))))
                 Dim myl = MyWaler.l(i)
                 Dim mySEGtype As Integer = getSegmentTypeAt(myl, HYDsegs)
                 'Go through structural checks ------------------------------------
@@ -250,7 +251,7 @@ Partial Module MOD_Wales3D
                             End If
                             MyWaler.RES(MyN).MyXML(i).Add_TwoParameterFractionExtended("M", "c.JOINT" & out, "M", "c.Joint.ULT", "", "FS", "STR", "", Math.Round(RAT, DS.ProjectInfo.RoundM),
                                                                                     "design moment capacity",
-                                                                                    Math.Round(WLS.JointCapMULT, DS.ProjectInfo.RoundF), 0, 0,
+                                                                                    Math.Round(If(out = ".out", WLS.JointCapMout_ULT, WLS.JointCapMULT), DS.ProjectInfo.RoundF), 0, 0,
                                                                                     Math.Round(FSstructural, 3))
                         End If
 
