@@ -60,6 +60,10 @@ Partial Module MOD_Wales3D
             End Try
 
             If ShowMyMinMax Then Me.PlotValuesLocalMaximaMin(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
+            MyPathV.Dispose()
+            myBrush1.Dispose()
+            myBrush2.Dispose()
+            MyFont.Dispose()
         End Sub
         Public Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef W As WalerBeamResults, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByVal MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
             Dim Xs As Double = MyG.ScaleX
@@ -347,9 +351,11 @@ Partial Module MOD_Wales3D
                                 S(9, Row) = Math.Round(W.Item(iWale).TotalWeight(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.WaleSections, P3.Timber, P3.HydraulicWalers, P3.TimberWalerSections, P3.GeneralInfo, P3.WaleSegments) * P3.GeneralInfo.ConvWLtoF, P3.GeneralInfo.RoundF + 2)
 
                                 ' This column takes the bare section name rather than
-                                ' GetSectionDescription. Any non-zero type is looked up in
-                                ' HydraulicWalers and type 0 in WaleSections.
-                                If W.Item(iWale).WalerSectionType <> 0 Then
+                                ' GetSectionDescription. Type 2 is looked up in TimberWalerSections,
+                                ' any other non-zero type in HydraulicWalers and type 0 in WaleSections.
+                                If W.Item(iWale).WalerSectionType = 2 Then
+                                    S(10, Row) = P3.TimberWalerSections.Item(W.Item(iWale).WL_Index).Name
+                                ElseIf W.Item(iWale).WalerSectionType <> 0 Then
                                     S(10, Row) = P3.HydraulicWalers.Item(W.Item(iWale).WL_Index).Name
                                 Else
                                     S(10, Row) = P3.WaleSections.Item(W.Item(iWale).WL_Index).Name
@@ -444,14 +450,14 @@ TEST_AGAIN:
             End If
         End Sub
         ''' <summary>
-        ''' Returns True when no other segment in W uses this segment's WL_Index. It compares
+        ''' Returns True when no other segment in W of the same section type uses this segment's WL_Index. It compares
         ''' against Me, so it must be called on W(MyIndx).
         ''' </summary>
         Private Function IsUnique(ByRef W As List(Of WaleSegment), ByRef MyIndx As Integer) As Boolean
             IsUnique = True
             For i = 0 To W.Count - 1
                 If i <> MyIndx Then
-                    If W.Item(i).WL_Index = Me.WL_Index Then
+                    If W.Item(i).WL_Index = Me.WL_Index And W.Item(i).WalerSectionType = Me.WalerSectionType Then
                         IsUnique = False
                         Exit Function  '###QUIT
                     End If
@@ -557,11 +563,11 @@ TEST_AGAIN:
                             Next
                         Else
                             Call ReturnSameWalerIndexes(W(LST(0)).WL_Index, W, LST2, 0)
-                            ' Only counts are compared here. If the number of type-0 segments
-                            ' using the first segment's section equals the group size, that
+                            ' If the type-0 segments using the first segment's section are
+                            ' exactly the group members, that
                             ' section is reused for the group. Otherwise the group gets a new
                             ' clone, so segments at other elevations keep the original.
-                            If LST2.GetUpperBound(0) = Tstop Then
+                            If LST2 IsNot Nothing AndAlso LST2.GetUpperBound(0) = Tstop AndAlso Array.TrueForAll(LST2, Function(k) Array.IndexOf(LST, k) >= 0) Then
                                 For jj = 0 To Tstop
                                     W(LST(jj)).WL_Index = W(LST(0)).WL_Index
                                 Next
