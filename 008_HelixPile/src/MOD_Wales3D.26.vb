@@ -153,7 +153,7 @@ Partial Module MOD_Wales3D
             End If
             If MyDrawResults(10) Then
                 MyV = DrawScale_Displacement(P3.WaleSegments, MyI, MyG, MyW)
-                Draw_Waler_Displacements(g, 0, MyWale, MyG, MyV, Xo, Yo, DrawResultsSettings(8).MyFillBrush, MyY2, P3.GeneralInfo, ReethaForce)
+                Draw_Waler_Displacements(g, 0, MyWale, MyG, MyV, Xo, Yo, DrawResultsSettings(10).MyFillBrush, MyY2, P3.GeneralInfo, ReethaForce)
                 DrawAxisNoteVertical(g, Xo, Yo, 0, -MyY2, MyG, "Displacement DY", Brushes.Black, MyFontLarge)
                 MyY2 += MyY3
             End If
@@ -289,7 +289,7 @@ Partial Module MOD_Wales3D
                                 S = S & " (Section: " & WSEC.Name & ")"
                             End If
                         Case WaleSectionType.RC
-                            S = S & WSEC.SL.Bf & WSEC.SL.H
+                            S = S & WSEC.SL.Bf & "x" & WSEC.SL.H
                             If optFull Then
                                 S = S & "/Fc= " & Math.Round(P3.Concrete(WSEC.ConcMatIndex).Fb, 3) & P3.GeneralInfo.UnitFy
                                 S = S & "/Fy= " & Math.Round(P3.RebarSteel(WSEC.RebarMatIndex).Fb, 3) & P3.GeneralInfo.UnitFy
@@ -377,7 +377,7 @@ err_:
                                 STruc = A3(IDstruts(M4)).Name
                                 Select Case OO(M4)
                                     Case 0
-                                        MyALP = A3(IDstruts(M4)).MySupport.FxST(i) * Math.Abs(Math.Cos(A3(IDstruts(M4)).angleZ * 180 / Math.PI))
+                                        MyALP = A3(IDstruts(M4)).MySupport.FxST(i) * Math.Abs(Math.Cos(RAD(A3(IDstruts(M4)).angleZ)))
                                     Case 1
                                 End Select
                                 ' For anchors, Rmax is the same value as R.
