@@ -206,7 +206,7 @@ fine:
                     NSEG2.L1 = Lx
                     'inserisco e tolgo
                     H.Insert(ind, NSEG1)
-                    copyHYDwaleSeg(NSEG2, H.Item(ind))
+                    copyHYDwaleSeg(NSEG2, H.Item(ind + 1))
 
 
                 End If
@@ -257,6 +257,7 @@ fine:
                 If wasAbleToModify = False Then
                     WS.AutoGenerateHYDwale(P3)
                     Call WS.adjustPinOffsets(P3)
+                    WSnewTotalLength = Mod_Math.Node_DistancePlan(P3.NODES.Item(WS.N1), P3.NODES.Item(WS.N2)) - WS.LpinOffsetStart - WS.LpinOffsetEnd
                     Call WS.adjustHydraulics(WSnewTotalLength, WS.HYDcomponents, P3.HydraulicWalers.Item(WS.WL_Index)) 'adjust a second time
                 End If
                 WS.HYDsegs = WS.generateHydWaleSegList(P3)
@@ -288,8 +289,8 @@ fine:
             Dim I As Integer
             Dim MyposAbs As Double = Mod_Math.Node_DistancePlan(GetStartEndNodes(NN, NV, wp, WLS, OptConsiderWalerEXT)(0), HYDsegs(0).NN1)
             For I = 0 To HYDcomponents.Count - 1
+                MyposAbs += HYDcomponents(I).Length
                 If HYDcomponents.Item(I).JointEnd_Free = True Or HYDcomponents.Item(I).JointStart_Free = True Then
-                    MyposAbs += HYDcomponents(I).Length
                     Dim Ingoe As Boolean = False
                     Dim k As Integer
                     For k = 0 To LJM.Count - 1
@@ -438,13 +439,13 @@ fine:
                 LrifMax += refWale.Ltrans
             End If
             ' The free length is shared equally among all rams. Example: totalLength 10, one pipe
-            ' 6, one ram with rangeMin 1.5 gives 2.5, which becomes the ram length if it lies
-            ' within the limits.
+            ' 6, one ram with rangeMin 1.5 gives 2.5 beyond rangeMin, so the ram length 4 is used
+            ' if it lies within the limits.
             Dim HydSpla As Double = getRemainingLength(totalLength, segList, True) / numerOfHydInSeg
             For Each SGx In segList
                 If SGx.Type = HYDwaleComponent.WALECOMP_HY Then
 
-                    Dim newHydL As Double = HydSpla
+                    Dim newHydL As Double = SGx.rangeMin + HydSpla
                     If newHydL >= Lrifmin Then
                         SGx.Length = Math.Min(newHydL, LrifMax)
                         If newHydL > LrifMax Then
