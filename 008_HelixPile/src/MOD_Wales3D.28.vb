@@ -363,6 +363,7 @@ Partial Module MOD_Wales3D
                             surf.FillPath(tmpBrush, HybridG1)
                             surf.DrawPath(Pens.Black, HybridG1) 'la sagoma amarilo
                             surf.DrawPath(Pens.Black, HybridG2) 'la sagoma gialla
+                            HybridG2.Dispose()
 
                             ' The outline above is drawn open, from A1 round to A2. Closing the
                             ' figure only after drawing adds the A2 to A1 edge to the returned
