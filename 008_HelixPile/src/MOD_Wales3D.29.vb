@@ -60,7 +60,7 @@ Partial Module MOD_Wales3D
             ' PinRadius is already scaled to screen and is added straight to screen
             ' coordinates below. D, tf and the joint lengths stay in model units until
             ' getDeepScreenCoord.
-            Dim PinRadius As Double = sc * curJoint.Dpin * MyI.ConvDX
+            Dim PinRadius As Double = sc * curJoint.Dpin / 2 * MyI.ConvDX
 
             Dim D = myBeam.D * MyI.ConvDX
             Dim tf = myBeam.tf * MyI.ConvDX
@@ -167,6 +167,7 @@ Partial Module MOD_Wales3D
                     surf.FillPath(myBrush, shape1)
                     surf.DrawPath(Pens.Black, shape1)
                     surf.DrawPath(Pens.Black, shape2)
+                    shape2.Dispose()
                     shape1.CloseFigure()
 
                     paths.Add(shape1)
@@ -544,7 +545,7 @@ Partial Module MOD_Wales3D
             End If
 
             ' modified 26.05.10 much better result with automatic offset!
-            If Me.OffsetFromWallType > 0 And Me.OffsetFromWall > 0 Then
+            If Me.OffsetFromWallType > 0 And Me.OffsetFromWall > 0 And myRes.Count = 2 Then
                 ' Both ends shift by OffsetFromWall at right angles to the start-to-end
                 ' direction, rotated by -π/2, so reversing the segment flips the side. This
                 ' runs after the intersections above, which use the connected walers' lines
