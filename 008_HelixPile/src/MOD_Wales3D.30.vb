@@ -568,9 +568,9 @@ Partial Module MOD_Wales3D
                 listINT2 = P.GenerateListOfConnectedWallSegments(nodeEND1)
                 If listINT2.Count <= 0 Then Continue For
                 For k As Integer = 0 To listINT2.Count - 1
-                    ' Segments whose index equals WS_Index are skipped, so the wale's own segment
-                    ' adds no load.
-                    If listINT2(k) <> Me.WS_Index Then
+                    ' The segment at WS_Index on the wale's own perimeter is skipped, so the
+                    ' wale's own segment adds no load.
+                    If w <> Me.WP_Index OrElse listINT2(k) <> Me.WS_Index Then
                         Me.CalculateLineLoadDueToAdjWallSegment(MyN1, nodeEND1, WP, P.SEGS(listINT2(k)), NN, NV, Istart1, Iend2)
                     End If
                 Next
