@@ -437,7 +437,7 @@ Partial Module MOD_Wales3D
 
             Dim myK, myI, myN As Integer
             ' The solve uses the stage clamped to RES, and its result is then added into
-            ' RES(MyN1).
+            ' RES of that same clamped stage.
             myK = Math.Min(MyN1, Me.MyWaler.RES.GetUpperBound(0))
             myN = Me.MyWaler.RES(myK).MI.GetUpperBound(0)
             Dim myOFFSETSTR As Double
@@ -456,7 +456,7 @@ Partial Module MOD_Wales3D
             'run ordinary instance of 0
             FEM_SolutionFreeEndsNewTest(myK, False, Result2, MyIndex, WSI, WSE, MyWLStageRES, P3, OptConsiderWalerExtensions, WSI_ORIG, WSE_ORIG, myOFFSETSTR, mySTARTNODEID, myENDNODEID)
 
-            AddWalerStageResultsToR1(Me.MyWaler.RES(MyN1), MyWLStageRES)
+            AddWalerStageResultsToR1(Me.MyWaler.RES(myK), MyWLStageRES)
 
         End Sub
 
