@@ -442,7 +442,7 @@ Partial Module MOD_Wales3D
                 ' silently and the rest are still processed.
                 Try
                     Dim Indr As Integer = Math.Min(MyN, STR(I).IsActive.GetUpperBound(0)) 'sometimes we can have less phases
-                    If VAL_IsWithinTolerance(STR(I).Z, TheLOW, 0.5) Then
+                    If (Not STR(I).UserActive OrElse STR(I).IsActive(Indr)) AndAlso VAL_IsWithinTolerance(STR(I).Z, TheLOW, 0.5) Then
                         STR(I).MoveElevation(NewElev)
                     End If
 
