@@ -472,8 +472,8 @@ Partial Module MOD_Wales3D
             p.x = pX
             p.y = pY
 
-            Dim foundtriangles As List(Of CalnotoCad.sDtmTriangleL)
-            dtm.FindTriangleContainingPointInRange(p, True, dtm.VertexSearchRange)
+            Dim foundtriangles As List(Of ValriLix.Dtm.sDtmTriangleL)
+            foundtriangles = dtm.FindTriangleContainingPointInRange(p, True, dtm.VertexSearchRange)
             If foundtriangles.Count > 0 Then
                 ' Only the first triangle found is used for the elevation.
                 Dim ZcontactLoad As Double = dtm.InterpolatePointElevationInTriangle(pX, pY, foundtriangles(0).id)
