@@ -259,8 +259,8 @@ Partial Module MOD_Wales3D
                                 '-----------------end--------------------------------------------------------------------------
                                 THETA_RAD_START = (THETA_RADstart)
                                 THETA_RAD_END = (THETA_RADEND)
-                                ' This is the only place the trimmed end points are written back
-                                ' to the caller's nodes.
+                                ' This is where the trimmed end points are written back to the
+                                ' caller's nodes for steel wales.
                                 If OptPassDrawBackToN1N2 Then
                                     NN1 = N1A.Clone(False)
                                     NN2 = N2A.Clone(False)
@@ -427,13 +427,21 @@ Partial Module MOD_Wales3D
                                 ThePlanWidth2 = Me.Return_MyPlanWidthNoCapEffect(WSG, P3.HydraulicWalers, Waler.WL_Index, P3)
                                 'get cap beam diameterv
                                 Try
-                                    ' Unlike the start side, NR here is always read from the
-                                    ' design section. A failure keeps the value NR had from the
-                                    ' start join.
-                                    Dim DSI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DSindex
-                                    Dim WI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallIndex
+                                    ' Same lookup as the start side. A failure keeps the value NR
+                                    ' had from the start join.
+                                    If P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DoNotLinkToDesignSection Then
+                                        Dim WL As MOD_Walls.Wall = P3.WallSections(P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallSectionIndex)
+                                        NR = WL.W
 
-                                    NR = P3.DesignSections(DSI).Staging(WI).MyWall.W()
+                                        If WL.WallTypeClassIndex = HelixPile.WallCat.DiaphragmWallSection Then
+                                            NR = (WL.Diaphragm(0).Tf * MyI.ConvDX)
+                                        End If
+                                    Else
+                                        Dim DSI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DSindex
+                                        Dim WI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallIndex
+
+                                        NR = P3.DesignSections(DSI).Staging(WI).MyWall.W()
+                                    End If
                                 Catch ex As Exception
 
                                 End Try
@@ -474,6 +482,9 @@ Partial Module MOD_Wales3D
                                             LINEEndX2 = False
 
                                             'shift outwards
+                                            If Waler.IsCapBeam Then
+                                                ThePlanWidth = (ThePlanWidth - NR) / 2.0R
+                                            End If
                                             INTERSECTNODE = OffSetNodeObj(WaleStartWithW(1), ThePlanWidth, ThetaALIGNER2 - (Math.PI / 2.0R), 0.0R)
 
                                             If WaleStartWithW(0).X = WaleStartWithW(1).X Then LINEEndX2 = True
@@ -517,6 +528,10 @@ Partial Module MOD_Wales3D
                         ' and 3 affect only the working end points.
                         THETA_RAD_START = (THETA_RADstart)
                         THETA_RAD_END = (THETA_RADEND)
+                        If OptPassDrawBackToN1N2 Then
+                            NN1 = N1A.Clone(False)
+                            NN2 = N2A.Clone(False)
+                        End If
 
                         Exit Select
                         '--------------------------------------------end end---------------------------------------------------
