@@ -47,20 +47,26 @@ Partial Module MOD_Wales3D
                                 Case 0
                                     Dim myBrush = New SolidBrush(P3.HydraulicWalers(I).MyColor)
                                     MOD_Draw2DPlan.DrawPlan_Beam(g, HWSG(I).MainSection, Xo, Yo, MyG, SCLP, SCL, sg.NN1, sg.NN2, BETA, C_Off, AutoC_off, 0, 0, grPath, myBrush, True)
+                                    myBrush.Dispose()
                                 Case 1
                                     Dim myBrush = New SolidBrush(Color.Red)
                                     MOD_Draw2DPlan.DrawPlan_Beam(g, HWSG(I).HYDout, Xo, Yo, MyG, SCLP, SCL, sg.NN1, sg.NN2, BETA, C_Off, AutoC_off, 0, 0, grPath, myBrush, True)
+                                    myBrush.Dispose()
                                 Case 2
                                     Dim myBrush = New SolidBrush(Color.Yellow)
                                     MOD_Draw2DPlan.DrawPlan_Beam(g, HWSG(I).HYDinn, Xo, Yo, MyG, SCLP, SCL, sg.NN1, sg.NN2, BETA, C_Off, AutoC_off, 0, 0, grPath, myBrush, True)
+                                    myBrush.Dispose()
                                 Case 3
                                     Dim myBrush = New SolidBrush(Color.Orange)
                                     MOD_Draw2DPlan.DrawPlan_Beam(g, HWSG(I).TRANS, Xo, Yo, MyG, SCLP, SCL, sg.NN1, sg.NN2, BETA, C_Off, AutoC_off, 0, 0, grPath, myBrush, True)
+                                    myBrush.Dispose()
                                 Case Else
                                     Dim myBrush = New SolidBrush(Color.Gray)
                                     MOD_Draw2DPlan.DrawPlan_Beam(g, HWSG(I).MainSection, Xo, Yo, MyG, SCLP, SCL, sg.NN1, sg.NN2, BETA, C_Off, AutoC_off, 0, 0, grPath, myBrush, True)
+                                    myBrush.Dispose()
                             End Select
                             Me.DetectPath.GRP.AddPath(grPath, True)
+                            grPath.Dispose()
                         Next
                         ' Joint outlines are added to the hit-test path as well, so clicking a
                         ' joint selects this waler.
@@ -411,12 +417,18 @@ Partial Module MOD_Wales3D
                                     Dim ln As Double = w.Return_MyPlanWidthNoCapEffect(WSG, P3.HydraulicWalers, w.WL_Index, P3)
                                     Dim lnE As Double = Return_MyPlanWidthNoCapEffect(WSG, P3.HydraulicWalers, w.WL_Index, P3)
 
-                                    ' On this side Thk is read only through the design section. If
-                                    ' that throws, it keeps the value set on the start side, or 0.
+                                    ' Thk is read as on the start side. If that throws, it keeps the
+                                    ' value set on the start side, or 0.
                                     Try
-                                        Dim myDsIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DSindex
-                                        Dim myWallIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallIndex
-                                        Thk = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W
+                                        If P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DoNotLinkToDesignSection Then
+                                            Dim mywall = P3.WallSections(P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallSectionIndex)   'Library wall section
+                                            Thk = mywall.W
+                                            If mywall.WallTypeClassIndex = MOD_ENUMS.WallTypeClasses.TimberWall Then Thk = (mywall.Diaphragm(0).Tf) * MyI.ConvDX
+                                        Else
+                                            Dim myDsIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DSindex
+                                            Dim myWallIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallIndex
+                                            Thk = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W
+                                        End If
                                     Catch ex As Exception
 
                                     End Try
