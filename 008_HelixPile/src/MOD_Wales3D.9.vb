@@ -35,7 +35,7 @@ Partial Module MOD_Wales3D
                 ' Each joint line starts MC_L(i) along the segment from NN1. For example, NN1
                 ' (10,5), Beta 0, MC_L 2 and Offset1·MyWidth 0.5 give a line from (12,5) to
                 ' (12,5.5).
-                X2_BASE = NN1.X + MC_L(i) * System.Math.Cos(Beta) + Offset1 * MyWidth * System.Math.Sin(Beta)
+                X2_BASE = NN1.X + MC_L(i) * System.Math.Cos(Beta) - Offset1 * MyWidth * System.Math.Sin(Beta)
 
 
                 Y1_BASE = NN1.Y + MC_L(i) * System.Math.Sin(Beta)
@@ -52,6 +52,7 @@ Partial Module MOD_Wales3D
                 g.DrawLine(MyPen, X1, Y1, X2, Y2)
 
             Next
+            MyPen.Dispose()
 
         End Sub
 
@@ -479,6 +480,7 @@ jump:
 
 
             DrawStressGradient(g, MyN, Me.MyWaler, WSEC, Xo, Yo, X1_BASE, X2_BASE, MyG, TYP, HWSEC, wli, P3)
+            SLD.Dispose()
 
 
         End Sub
@@ -567,6 +569,8 @@ jump:
                 y1 = y3
                 y2 = y4
             Next 'NEXT I
+            tempPath.Dispose()
+            SLD.Dispose()
 
             'WALER MAX STRESS
             If Show_MinMax = True Then
