@@ -310,7 +310,7 @@ label20:
             WSEC.SL.Fc = MCONC(WSEC.ConcMatIndex).Fc
             WSEC.SL.Fy = MREB(WSEC.RebarMatIndex).Fb
             WSEC.SL.Fcd = WSEC.SL.Fc
-            WSEC.SL.Fyd = WSEC.SL.Fyd
+            WSEC.SL.Fyd = WSEC.SL.Fy
             WSEC.SL.RebarMatIndex = WSEC.RebarMatIndex
             WSEC.SL.Copy(MR)
             ' GFRP sections are checked with a safety factor of 1.0, whatever FSinit is.
@@ -427,7 +427,7 @@ label20:
             Iprev = R.x.GetUpperBound(0)
             icurr = 0
 
-            R1 = FindAnglefromX(R.x(icurr), R.y(icurr), R.x(0), R.y(0))
+            R1 = FindAnglefromX(R.x(Iprev), R.y(Iprev), R.x(0), R.y(0))
 
             If MyG.ReverseY = True Then
 
@@ -461,6 +461,10 @@ label20:
 
                 End If
             End If
+            RedPen.Dispose()
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            MyBrush2.Dispose()
         End Sub
 
         Public Sub Draw_Waler_Displacements(ByRef g As Graphics, ByVal MyN As Integer, ByRef W As WalerBeamResults, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As System.Drawing.SolidBrush, ByRef Offset As Double, ByRef MyI As ProjectInformation, ByRef ShowMyMinMax As Boolean)
@@ -511,6 +515,9 @@ label20:
             Catch ex As Exception
 
             End Try
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            P1.Dispose()
         End Sub
 
     End Class
