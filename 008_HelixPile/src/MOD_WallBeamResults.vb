@@ -589,7 +589,7 @@ Module MOD_WallBeamResults
                         Catch ex As Exception
                             ' Errors are shown while iFirstTime is set, and the scan goes on with
                             ' the next node.
-                            If iFirstTime Then MsgBox(ex.ToString(), , lstr(5279))
+                            If iFirstTime Then MsgBox(ex.ToString(), , lstr(5279)) : iFirstTime = False
                         End Try
                     End If
                     ' PRESSURES
@@ -609,7 +609,7 @@ Module MOD_WallBeamResults
                         If ServiceStressesExistB Then FICmaxST(ist) = Math.Max(FICmaxST(ist), FIC(i, ist))
                         If ServiceStressesExistB Then FISmaxST(ist) = Math.Max(FISmaxST(ist), FIS(i, ist))
                     Catch ex As Exception
-                        If iFirstTime Then MsgBox(ex.ToString(), , lstr(5279))
+                        If iFirstTime Then MsgBox(ex.ToString(), , lstr(5279)) : iFirstTime = False
                     End Try
                 Next
                 Pmax = Math.Max(Pmax, PmaxST(ist))
@@ -754,14 +754,15 @@ Module MOD_WallBeamResults
                     ' shear is caught here and treated as zero demand.
                     If Double.IsNaN(VL) Then
                         VL = 0
-                        Me.VI(i, ist) = 0
+                        If Double.IsNaN(Me.VI(i, ist)) Then Me.VI(i, ist) = 0
                     End If
                     If Double.IsNaN(VR) Then
                         VR = 0
-                        Me.VI(i, ist) = 0
+                        If Double.IsNaN(Me.VJ(i, ist)) Then Me.VJ(i, ist) = 0
                     End If
                     VIleft = VultL(i, ist)                                                          '  left  shear cap
                     VIright = VultR(i, ist)                                                         '  right shear cap
+                    RatVIL = 0
                     If VL <> 0 Then
                         If VIleft <> 0 Then
                             ' Abs makes the ratio independent of the sign of shear and capacity.
@@ -778,6 +779,7 @@ Module MOD_WallBeamResults
                         VIL = i
                         iSTVIL = ist
                     End If
+                    RatVIR = 0
                     If VR <> 0 Then
                         If VIright <> 0 Then
                             RatVIR = Math.Abs(VR / VIright)
@@ -815,8 +817,8 @@ Module MOD_WallBeamResults
                 iST_STRmaxV = iSTVIR                           ' Find the stage at which the max value occurs
                 i_STRmaxV = VIR
             End If
-            If RatVIR = 0 Then VcritR = VIright                    'Recalculate the critcial cap for zero shear
-            If RatVIL = 0 Then VcritL = VIleft
+            If RatVmaxR = 0 Then VcritR = VIright                    'Recalculate the critcial cap for zero shear
+            If RatVmaxL = 0 Then VcritL = VIleft
             VcapCritL = VcritL                    'Assign the critical capcity right & left 
             VcapCritR = VcritR
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        Wall Shear Capacity Left: VcritL= " & VcapCritL)
@@ -841,10 +843,10 @@ Module MOD_WallBeamResults
                             ' MOMENT
                             If MmaxST_YY(ist) < MYY(i, ist) Then MmaxST_YY(ist) = MYY(i, ist)
                             If MminST_YY(ist) > MYY(i, ist) Then MminST_YY(ist) = MYY(i, ist)
-                            VmaxST_YY(ist) = Math.Max(Me.VI(i, ist), VmaxST_YY(ist))
-                            VmaxST_YY(ist) = Math.Max(Me.VJ(i, ist), VmaxST_YY(ist))
-                            VminST_YY(ist) = Math.Min(Me.VI(i, ist), VminST_YY(ist))
-                            VminST_YY(ist) = Math.Min(Me.VJ(i, ist), VminST_YY(ist))
+                            VmaxST_YY(ist) = Math.Max(Me.VYI(i, ist), VmaxST_YY(ist))
+                            VmaxST_YY(ist) = Math.Max(Me.VYJ(i, ist), VmaxST_YY(ist))
+                            VminST_YY(ist) = Math.Min(Me.VYI(i, ist), VminST_YY(ist))
+                            VminST_YY(ist) = Math.Min(Me.VYJ(i, ist), VminST_YY(ist))
                         Next
                     Next
                 End If
