@@ -109,11 +109,12 @@ Partial Module MOD_WallElements
             Dim iWLref As Integer
             iWLref = -1
             For IST = 0 To IsActive.GetUpperBound(0)
-                If IsActive(IST) = True Then iWLref = -1 : GoTo L100
+                If IsActive(IST) = True Then iWLref = IST : Exit For
             Next
             Do
-                If iWLref < 0 Then Continue Do
+                If iWLref < 0 Then Return False
                 If WLS(WallProperty(iWLref)).WallType <> Wall.enumWallType.WT_WATER Then Exit Do
+                iWLref = Array.IndexOf(IsActive, True, iWLref + 1)
             Loop
 
             Select Case WallIndex
