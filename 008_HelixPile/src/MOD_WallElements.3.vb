@@ -157,7 +157,7 @@ Partial Module MOD_WallElements
 
                     Try
                         MyW.PmaxST(iST) = Math.Max(MyW.P(i, iST), MyW.PmaxST(iST))
-                        MyW.PminST(iST) = Math.Max(MyW.P(i, iST), MyW.PminST(iST))
+                        MyW.PminST(iST) = Math.Min(MyW.P(i, iST), MyW.PminST(iST))
                         ' Safety factors are enveloped only for stages flagged as having service
                         ' stresses. Other stages leave FICmaxST and FISmaxST at 0.
                         If (MyW.ServiceStressesExistB(iST) = True) Then
@@ -181,7 +181,7 @@ Partial Module MOD_WallElements
 
 NEXTStageJump:
                 MyW.Pmax = Math.Max(MyW.Pmax, MyW.PmaxST(iST))
-                MyW.Pmin = Math.Max(MyW.Pmin, MyW.PminST(iST))
+                MyW.Pmin = Math.Min(MyW.Pmin, MyW.PminST(iST))
                 If (MyW.ServiceStressesExistB(iST) = True) Then
                     MyW.FICmaxENV = Math.Max(MyW.FICmaxST(iST), MyW.FICmaxENV)
                     MyW.FISmaxENV = Math.Max(MyW.FISmaxST(iST), MyW.FISmaxENV)
@@ -390,8 +390,8 @@ NEXTStageJump:
                 MyW.iST_STRmaxV = iSTRV
                 MyW.i_STRmaxV = miVR
             End If
-            If (VultRatioR = 0) Then VcapR = VultR
-            If (VultRatioL = 0) Then VcapL = VultL
+            If (VultRatLR = 0) Then VcapR = VultR
+            If (VultRatLL = 0) Then VcapL = VultL
             MyW.VcapCritL = VcapL
             MyW.VcapCritR = VcapR
             ' DS.STRmax is only ever raised here and never reset, so the caller must clear it
