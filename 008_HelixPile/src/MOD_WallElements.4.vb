@@ -24,6 +24,7 @@ Partial Module MOD_WallElements
 
                 ' Inactive elements are outlined with a dashed dark-grey pen. The width is then
                 ' reset to 1 for both cases.
+                MyPen.Dispose()
                 MyPen = New System.Drawing.Pen(Drawing.Color.DarkGray, 1)
                 MyPen.DashStyle = Drawing2D.DashStyle.Dash
             End If
@@ -130,6 +131,10 @@ Partial Module MOD_WallElements
                     ' Inclined walls return here as a filled, rotated outline only. They get no
                     ' second pile section, no rebars, no beam, no sheeting and no slave-wall
                     ' marker.
+                    myPath.Dispose()
+                    MyPen.Dispose()
+                    MyBrush.Dispose()
+                    MyBrushLight.Dispose()
                     Exit Sub
 
                 End If
@@ -232,6 +237,10 @@ Partial Module MOD_WallElements
                     If MyL = 1 And DrawVSection Then
                         X1 = MyJYtop
                         x0 = MyWW(p1).PileOffset
+                        SecW = Math.Max(5, CInt(MyWW(p1).W * Sx))
+                        MyBrush.Color = Color.LightGray
+                        If ShowTransparentB Then MyBrush.Color = Color.FromArgb(CInt(TransLevAct), MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
+                        MyPen.Width = 1
                         If Not pl Then
                             If IsActive(MyN) Then g.FillRectangle(MyBrush, MyJYtop, y1, SecW, SecL)
                             g.DrawRectangle(MyPen, MyJYtop, y1, SecW, SecL)
@@ -439,12 +448,12 @@ Partial Module MOD_WallElements
 
                                         Else 'Spiral railbars
 
-                                            ' Exit For leaves the rebar-group loop, so a spiral
-                                            ' group with no pitch or a sub-half-pixel bar also
-                                            ' skips every group below it in this pass.
-                                            If MyWW(p1).Diaphragm(i).Sv <= 0 Then Exit For
+                                            ' Continue For moves on to the next rebar group, so a
+                                            ' spiral group with no pitch or a sub-half-pixel bar
+                                            ' draws no spiral of its own.
+                                            If MyWW(p1).Diaphragm(i).Sv <= 0 Then Continue For
                                             SecD = MyWW(p1).Diaphragm(i).Rv.D * Sy / UMM
-                                            If SecD < 0.5 Then Exit For
+                                            If SecD < 0.5 Then Continue For
 
                                             S1 = Me.X + x0 + (MyWW(p1).Diaphragm(i).RStop(0).C - MyWW(p1).Diaphragm(i).RStop(0).R.D) / UMM
                                             S2 = Me.X + x0 + MyWW(p1).W - (MyWW(p1).Diaphragm(i).RSbot(0).C - MyWW(p1).Diaphragm(i).RSbot(0).R.D) / UMM
@@ -658,6 +667,10 @@ Partial Module MOD_WallElements
                 End If
 
             End If
+
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrushLight.Dispose()
 
         End Sub
 
