@@ -112,7 +112,7 @@ Partial Module MOD_WallElements
                         Y2 = Yo + ((MyG.Ymax - EL(K)) * sy)
                         Dim H As Integer
                         ' The height is at least 3 pixels, so very short segments stay visible.
-                        H = Math.Max(Y1 - Y2, 3)
+                        H = Math.Max(Y2 - Y1, 3)
 
                         Try
                             ' A moment of zero or less is compared with the right capacity and a
@@ -283,8 +283,12 @@ Partial Module MOD_WallElements
 
                 End If
 
-
+                MyPath.Dispose()
             End If
+            MyResultC_Pen.Dispose()
+            MyTextBrush.Dispose()
+            RedBrush.Dispose()
+            BlueBrush.Dispose()
         End Sub
         Public Sub Draw_MomentEnvelope(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double,
                                        ByVal Xo As Double, ByVal Yo As Double, ByVal doFILL As Boolean, ByRef MyGS As GraphSetting, ByRef MyFont As Font, ByRef WSEC() As Wall, ByRef MyI As ProjectInformation)
@@ -442,6 +446,13 @@ Partial Module MOD_WallElements
 
             End Try
 
+            MyStress_PenN.Dispose()
+            MyResultC_Pen.Dispose()
+            GreenBrush.Dispose()
+            TRANS_GREEN.Dispose()
+            RedBrush.Dispose()
+            myPath.Dispose()
+            myPromaxPath.Dispose()
         End Sub
         Public Sub Draw_MomentEnvelopeGlobal(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double,
                                        ByVal Xo As Double, ByVal Yo As Double, ByVal doFILL As Boolean, ByRef MyGS As GraphSetting, ByRef MyFont As Font, ByRef WSEC() As Wall, ByRef MyI As ProjectInformation)
@@ -652,6 +663,9 @@ Partial Module MOD_WallElements
                 End If
             End If
 
+            MyResultV_Pen.Dispose()
+            MyTextBrush.Dispose()
+            RedBrush.Dispose()
         End Sub
         Public Sub Draw_ShearEnvelope(ByRef g As Graphics, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyGS As GraphSetting,
         ByRef MyFont As Font, ByRef ShowMaxMinB As Boolean, ByRef MyST As Stage, ByRef WSEC() As Wall, ByRef MyN As Integer, ByRef DS As DesignSection)
@@ -738,6 +752,9 @@ Partial Module MOD_WallElements
             ' This restores the shared setting changed above, including after a caught exception.
             DrawResultsSettings(9).UseLine = UseLineBAckup
 
+            MyStress_PenP.Dispose()
+            BlueBrush.Dispose()
+            RedBrush.Dispose()
         End Sub
 
 
