@@ -69,6 +69,10 @@ Partial Module MOD_WallElements
             ' Setting 9 therefore always returns to its saved UseLine value.
             DrawResultsSettings(9).UseLine = TMP_UseLine
 
+            MyPen.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+
         End Sub
         Sub Draw_AxialForce(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef ShowStressC As Boolean, ByRef MyGS As GraphSetting, ByRef MyFont As Font, ByRef WallSections() As Wall, ByRef MyI As ProjectInformation)
 
@@ -129,6 +133,13 @@ Partial Module MOD_WallElements
                 Call Draw_NewSinglePointGraph(g, 0, LMPOS, MyWW.EL, S, MyG, DrawResultsSettings(28), SCLDraw, MyWW.X, Xo, Yo, ModMain.Show_MinMax, myUN, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, LineSpace, MyFont)
 
             End If
+
+            MyPen.Dispose()
+            MyErrorPen.Dispose()
+            GNpath.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush2.Dispose()
 
         End Sub
         Sub Draw_Hoop(ByRef g As Graphics, ByVal MyN As Integer, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyGS As GraphSetting, ByRef MyFont As Font, ByRef MyST As Stage, ByRef WallSections() As Wall, ByRef MyI As ProjectInformation)
@@ -215,6 +226,10 @@ Partial Module MOD_WallElements
                 End If
 
             End If
+
+            MyPen.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrush2.Dispose()
 
         End Sub
         Sub Draw_MomentRatio(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFont As Font, ByRef WallSections() As Wall)
@@ -340,7 +355,13 @@ Partial Module MOD_WallElements
                 End If
 
 
+                GP.Dispose()
             End If
+
+            MyPen.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush3.Dispose()
 
         End Sub
         Sub Draw_CombinedRatio(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFont As Font, ByRef WallSections() As Wall)
@@ -432,8 +453,13 @@ Partial Module MOD_WallElements
                 End If
 
 
+                GP.Dispose()
             End If
 
+            MyPen.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush3.Dispose()
 
         End Sub
         Sub Draw_ShearRatio(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFont As Font, ByRef WallSections() As Wall)
@@ -526,7 +552,13 @@ Partial Module MOD_WallElements
                 End If
 
 
+                GP.Dispose()
             End If
+
+            MyPen.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush3.Dispose()
 
         End Sub
         Sub Draw_WallCombinedRatioDiagram(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef ShowStressC As Boolean, ByRef MyGS As GraphSetting, ByRef MyFont As Font)
