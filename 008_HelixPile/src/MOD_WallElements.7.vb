@@ -234,6 +234,7 @@ Partial Module MOD_WallElements
                 STmax = DS.GetNumberOfStages()
                 For iST = 0 To STmax
                     UseWallFS = False
+                    S_tempForFs = 1
                     If DS.Staging(0).S(iST).UseWallFS Then
                         UseWallFS = True
                         S_tempForFs = DS.Staging(0).S(iST).FS_STR_Wall
