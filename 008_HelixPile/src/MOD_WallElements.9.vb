@@ -373,6 +373,7 @@ Partial Module MOD_WallElements
                 End If
                 dxI = dxI + 1
             Next
+            MyBrush.Dispose()
 
         End Sub
         ''' <summary>
@@ -428,12 +429,12 @@ Partial Module MOD_WallElements
             Dim VarMaxS As Double = -1
             Dim VarCTR As Integer = -1, VarCTR2 As Integer
             Dim I As Integer, J As Integer
+            ' Columns 0 to 10 of row iX are reset to "N/A" once before the stages, so S
+            ' needs a second upper bound of at least 10. Any cell skipped below keeps "N/A".
+            For J = 0 To 10
+                S(iX, J) = "N/A"
+            Next
             For I = 0 To MyW.IsActive.GetUpperBound(0)
-                ' Columns 0 to 10 of row iX are reset to "N/A" at the start of each stage, so S
-                ' needs a second upper bound of at least 10. Any cell skipped below keeps "N/A".
-                For J = 0 To 10
-                    S(iX, J) = "N/A"
-                Next
                 'fill in table
                 If MyW.IsActive(I) Then
                     If MyW.Shear_ReinforcementIsChecked(I) Then
@@ -452,7 +453,7 @@ Partial Module MOD_WallElements
                         ' VarCTR starts at -1 and IsOK is never reset. Spacing details therefore
                         ' fill columns 2 to 5 for the first stage that meets spacing and for every
                         ' stage from the first failure on. A later passing stage with no earlier
-                        ' failure skips them, and its cells keep "N/A".
+                        ' failure skips them, and the cells keep the earlier stage's values.
                         If VarCTR <= 0 Or IsOK = False Then
                             StrO = Math.Round(WSEC(MyW.WallProperty(I)).Diaphragm(0).Sv, 3)
                             Str1 = Math.Round(MyW.Shear_MaxSpaceV(I), 3)
@@ -510,7 +511,7 @@ Partial Module MOD_WallElements
                         If MyW.Shear_MinSize(I) >= 0 Then
                             If MyW.Shear_MeetsMinSize(I) Then
                                 Str1 = "OK: Meets min size req."
-                                If VarCTR2 <= 0 Then
+                                If VarCTR2 <= 0 Or IsOKsize = False Then
                                     Str3 = Math.Round(WSEC(MyW.WallProperty(I)).Diaphragm(0).Rv.D, 5) & "/ " & Math.Round(MyW.Shear_MinSize(I), 5)
                                 End If
                             Else
@@ -518,13 +519,12 @@ Partial Module MOD_WallElements
                                 IsOKsize = False
                                 Str3 = Math.Round(WSEC(MyW.WallProperty(I)).Diaphragm(0).Rv.D, 5) & "/ " & Math.Round(MyW.Shear_MinSize(I), 5)
                             End If
-                            VarCTR2 = VarCTR2 + 1
                         Else
                             Str1 = "Check not required or N/A"
                             Str3 = "Check not required or N/A"
                         End If
 
-                        ' VarCTR2 starts at 0 and has already been incremented for this stage.
+                        ' VarCTR2 starts at 0 and is incremented for this stage after the write.
                         ' Columns 9 and 10 are written only while no stage has run the size check,
                         ' or after a stage has failed it.
                         If VarCTR2 <= 0 Or IsOKsize = False Then
@@ -532,6 +532,9 @@ Partial Module MOD_WallElements
                             S(iX, J) = Str1
                             J = J + 1
                             S(iX, J) = Str3
+                        End If
+                        If MyW.Shear_MinSize(I) >= 0 Then
+                            VarCTR2 = VarCTR2 + 1
                         End If
 
                     End If
