@@ -321,7 +321,9 @@ ByRef NN As List(Of NODE), ByRef NV As List(Of NODE_VAR), ByRef WP As List(Of Wa
 
                 ' This chains the two halves: the end of iW continues into the start of iW2.
                 WL3(iW).EndWalerIndex = iW2
+                WL3(iW).EndWalerTag = WL3(iW2).Tag
                 WL3(iW2).StartWalerIndex = iW
+                WL3(iW2).StartWalerTag = WL3(iW).Tag
 
                 '***THEN APPEND THEM TO THE MULTISEGMENT DATA
                 'THERE NOW EXISTS THREE SEGMENTS OF DATA COVERING THE ORIGINAL FROM WS1 TO WS2
@@ -463,7 +465,7 @@ ByRef NN As List(Of NODE), ByRef NV As List(Of NODE_VAR), ByRef WP As List(Of Wa
                         A3(I).WS_Index1 += 1
                     End If
                 End If
-                If A3(I).UseWale1 = True Then
+                If A3(I).UseWale2 = True Then
                     If A3(I).WS_Index2 > iWale Then
                         A3(I).WS_Index2 += 1
                     End If
