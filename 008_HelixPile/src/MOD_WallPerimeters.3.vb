@@ -227,8 +227,8 @@ Partial Module MOD_WallPerimeters
             If SEGS Is Nothing = False Then
                 For i As Integer = 0 To SEGS.Count - 1
                     If SEGS(i).UseCustomDS Then
-                        ReturnMinActivationStageForWall(DS(SEGS(i).DSindex).Staging(SEGS(i).WallIndex))
-                        ReturnStartActivationStage = Math.Min(ReturnStartActivationStage, 0)
+                        ReturnStartActivationStage = Math.Min(ReturnStartActivationStage,
+                                                              ReturnMinActivationStageForWall(DS(SEGS(i).DSindex).Staging(SEGS(i).WallIndex)))
                     End If
                 Next
             End If
@@ -358,14 +358,15 @@ Partial Module MOD_WallPerimeters
             S.ResetItemsFromDSwall(P3.WallSections(iWS), NN, NV, MyI, Set1st, SetLast, iWS)
         End Sub
         ''' <summary>
-        ''' The segment's own WallSectionIndex is returned unless the segment is linked and uses a
-        ''' custom design section.
+        ''' The segment's own WallSectionIndex is returned only when the segment is not linked to
+        ''' the design section.
         ''' </summary>
         Public Function ReturnWallSegmentWallSectionIndex(ByRef W1 As WallSegment, ByRef DS() As DesignSection) As Integer
 
             ReturnWallSegmentWallSectionIndex = W1.WallSectionIndex
             If W1.DoNotLinkToDesignSection = False Then
                 Dim L0 As Integer = DS(DS_Index).MyWallIndex(W_Index)
+                ReturnWallSegmentWallSectionIndex = L0
                 If W1.UseCustomDS Then
                     ReturnWallSegmentWallSectionIndex = DS(W1.DSindex).MyWallIndex(W1.WallIndex)
                 End If
