@@ -97,7 +97,7 @@ Partial Module MOD_WallPerimeters
                 DivN = e.IndexOf("#ENDWALLSEGDX" & vbCrLf, n)
                 txt = e.Substring(n, DivN - n)
                 UpdateSegmentDxFromXMLstring(txt, False, P3)
-                n = DivN + 14
+                n = DivN + 15
             End If
 
         End Sub
