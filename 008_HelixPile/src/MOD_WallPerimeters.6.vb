@@ -62,6 +62,7 @@ Partial Module MOD_WallPerimeters
                 myPen = New Pen(Color.DarkGray)
                 myPen.DashStyle = Drawing2D.DashStyle.DashDot
                 g.DrawPath(myPen, MyDetect.GRP)
+                myPen.Dispose()
 
 
 
@@ -257,6 +258,7 @@ Partial Module MOD_WallPerimeters
 
 
             'define GRP
+            If MyDetect.GRP IsNot Nothing Then MyDetect.GRP.Dispose()
             MyDetect.GRP = New System.Drawing.Drawing2D.GraphicsPath 'polygon coordinates
             ' The path runs a→b→d→c and closes back to a, a quadrilateral with the segment as one
             ' edge. GRP is replaced on every call, so it always matches the last drawn position
@@ -317,7 +319,7 @@ Partial Module MOD_WallPerimeters
             Else
                 X2 = NV(N2).X
                 Y2 = NV(N2).Y
-                Z2 = NV(N1).Z(0)
+                Z2 = NV(N2).Z(0)
             End If
 
             If X1 = X2 And Y1 = Y2 Then
