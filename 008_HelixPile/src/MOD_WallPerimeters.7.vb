@@ -76,6 +76,7 @@ Partial Module MOD_WallPerimeters
 
          ' REFERENCE POINTS DOEST NOT CONSIDER NODES - 
          ' Before continuing I have IS IS BETTER IF P3.DxLinkWrap.GetSegmentReferencePoints RETURN THE ALIGNED NODES
+         If refPTS Is Nothing OrElse refPTS.Count = 0 Then Return New List(Of NODE)
          Dim StartIsPilePosition As Boolean = False
          ' Reference points measure distance from the start node, so a first chainage of exactly 0
          ' means an item sits on the start node and n1 is not inserted later.
@@ -96,11 +97,13 @@ Partial Module MOD_WallPerimeters
 
          ' To obtain accurate orientation of the wall withonly two nodes (or nodes VRR)
          ' you have to follow the vertex (taking into account their angle of orientation
-         For Each ve In refPTS
-            ' Reference z values are shifted by the segment transform z before the item heights
-            ' are subtracted below.
-            ve.z += MyWsegm.Transform.Position.z
-         Next
+         If MyWsegm IsNot Nothing Then
+            For Each ve In refPTS
+               ' Reference z values are shifted by the segment transform z before the item heights
+               ' are subtracted below.
+               ve.z += MyWsegm.Transform.Position.z
+            Next
+         End If
          ' TrialLenght is the fallback item height. It is the first item of Items if there is one,
          ' otherwise the first item of the segment Dx, otherwise L1. A negative height also falls
          ' back to L1.
