@@ -251,7 +251,7 @@ Partial Module MOD_WallPerimeters
 
             nw.UseMainWallSection = True
 
-            If ActivationStage >= 0 Then StageManager.ActivateFromStage(ActivationStage)
+            If ActivationStage >= 0 Then nw.StageManager.ActivateFromStage(ActivationStage)
 
             nw.Name = "WTOP" & CStr(SEGS.Count + 1)
 
@@ -296,7 +296,7 @@ Partial Module MOD_WallPerimeters
             End If
 
             nw.UseMainWallSection = True
-            If ActivationStage >= 0 Then StageManager.ActivateFromStage(ActivationStage)
+            If ActivationStage >= 0 Then nw.StageManager.ActivateFromStage(ActivationStage)
             nw.Name = "WBOT" & CStr(SEGS.Count + 1)
 
             If SEGS.Count > 0 Then
@@ -551,15 +551,15 @@ Partial Module MOD_WallPerimeters
 
         End Function
         ''' <summary>
-        ''' Gives the plan direction of the segment with Z fixed at 0. Start and end must differ, or
-        ''' the division by L gives NaN.
+        ''' Gives the plan direction of the segment with Z fixed at 0. Start and end must differ in
+        ''' plan, or the division by L gives NaN.
         ''' </summary>
         Public Function Get_v1_v2_FEM() As Double()
             Dim nstart As NODE = GetStartVertexDX(Project3D.NODES, Project3D.NODES_VAR, True, Project3D)
             Dim nend As NODE = GetEndVertexDX(Project3D.NODES, Project3D.NODES_VAR, True)
 
             Dim v As Double() = {}
-            Dim L As Double = Math.Sqrt((nend.X - nstart.X) ^ 2 + (nend.Y - nstart.Y) ^ 2 + (nend.Z - nstart.Z) ^ 2)
+            Dim L As Double = Math.Sqrt((nend.X - nstart.X) ^ 2 + (nend.Y - nstart.Y) ^ 2)
             v = {(nend.X - nstart.X) / L, (nend.Y - nstart.Y) / L, 0}
             Return v
         End Function
