@@ -62,8 +62,11 @@ Partial Module MOD_WallPerimeters
             CutRegion.Intersect(input)
             ' The result is rebuilt from region scan rectangles, so it is a stair-stepped set of
             ' rectangles, not the original outline.
-            R.AddRectangles(CutRegion.GetRegionScans(New Matrix))
+            Using ScanMatrix As New Matrix
+                R.AddRectangles(CutRegion.GetRegionScans(ScanMatrix))
+            End Using
             R.CloseAllFigures()
+            CutRegion.Dispose()
         End If
         Return R
     End Function
@@ -234,6 +237,7 @@ Partial Module MOD_WallPerimeters
                 WL = -MyW.W / 2
                 If SEGS(i).UseCustomDS Then
                     '&&&&&&&&&&&&&&&&&&&&&&&&&&&
+                    P.Dispose()
                     P = New GraphicsPath
                     i_DesignSection = SEGS(i).WallIndex
 
@@ -255,6 +259,7 @@ Partial Module MOD_WallPerimeters
 
                 Else
                     '&&&&&&&&&&&&&&&&&&&&&&&&&&&
+                    P.Dispose()
                     P = New GraphicsPath
                     If SEGS(i).DoNotLinkToDesignSection Then
                         iWallSection = SEGS(i).WallSectionIndex
@@ -373,6 +378,10 @@ inactiveSEGMENT:
                 '---------------------------------------------------------------------
 NextI:
             Next
+            P.Dispose()
+            PCUT.Dispose()
+            mrPen.Dispose()
+            mrBrush.Dispose()
         End Sub
         Sub StringToWallPerimeter(ByRef e As String, ByRef n As Integer, ByRef DIVS As String, ByRef MyVER As Double, ByRef P3 As Project3D_Deep)
             ' If DIVS is not found, IndexOf returns -1 and Substring throws. The same holds for
