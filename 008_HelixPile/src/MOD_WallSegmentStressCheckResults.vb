@@ -302,7 +302,7 @@ Module MOD_WallSegmentStressCheckResults
                                 For x = 0 To totallength Step S0
                                     Dim singleItem As New WallBeamResults
                                     Dim MiddleNode As New NODE(False)
-                                    Find_NodeBetweenNodes(StartPosition, EndPosition, totallength, MiddleNode, False)
+                                    Find_NodeBetweenNodes(StartPosition, EndPosition, x, MiddleNode, False)
                                     singleItem.x = MiddleNode.X
                                     singleItem.y = MiddleNode.Y
                                     ' Top and length are interpolated linearly along the plan
@@ -433,6 +433,7 @@ Module MOD_WallSegmentStressCheckResults
                                     CalculateCapacitiesForWallSegmentResults(Zseg, P3, wpr.WallPerimeterIndex, nST)
                                 Catch ex As Exception
                                     LOGlist.Add(ex.ToString)
+                                    Throw
                                 End Try
                             End If
                         Next
