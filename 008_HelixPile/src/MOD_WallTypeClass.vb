@@ -385,7 +385,7 @@ Module MOD_WallTypeClass
                         W.Describe = "Soldier pile wall with soil mix piles"
                     End If
                     ' Soil mix sets both IsReinforcedConcrete and IsPlainConcrete True. The wall
-                    ' receives only IsPlainConcrete and UsesRebarMAT, and UsesRebarMAT is False.
+                    ' receives IsReinforcedConcrete and IsPlainConcrete, so both reach it True.
                     W.UsesUnreinforcedPileConcrete = True
                     W.WallType = Wall_TYPE_MP
                     W.PileType = Pile_TYPE_SoilMix
@@ -1506,10 +1506,10 @@ Module MOD_WallTypeClass
         Public Sub PassSettingsToWall(ByRef W As MOD_Walls.Wall, ByRef MyI As MODprojectInfo.ProjectInformation)
             W.WallType = Me.WallType
             W.PileType = Me.PileType
-            ' UseReinforcement comes from UsesRebarMAT, not from IsReinforcedConcrete. The soil
+            ' UseReinforcement comes from IsReinforcedConcrete, not from UsesRebarMAT. The soil
             ' mix types set IsReinforcedConcrete but not UsesRebarMAT, so they reach the wall with
-            ' UseReinforcement False and UsePlainConcrete True.
-            W.UseReinforcement = Me.UsesRebarMAT
+            ' UseReinforcement True and UsePlainConcrete True.
+            W.UseReinforcement = Me.IsReinforcedConcrete
             W.UsePlainConcrete = Me.IsPlainConcrete
             W.HasReinforcedSecondaryPile = Me.HasSecondaryPile
             ' The flag is cleared first so that NoSteelBeam, and any SteelBeamType without a Case,
@@ -1703,7 +1703,7 @@ Module MOD_WallTypeClass
         End Function
 
         Public Function IsSteelBeam() As Boolean
-            If Me.SteelBeamType = WallTypeClass.IsSteelBeamType Or Me.SteelBeamType = WallTypeClass.IsDoubleChannelType Then
+            If Me.SteelBeamType = WallTypeClass.IsSteelBeamType Or Me.SteelBeamType = WallTypeClass.IsDoubleHType Then
                 IsSteelBeam = True
             Else
                 IsSteelBeam = False
