@@ -415,6 +415,7 @@ Partial Module MOD_Walls
         pXl.P = MyWres.RES.P(iCritR, nCritR)
         Dim tSh_R As Double = MyW.Sheet.Tf
         Dim Mr_R As Double = 0
+        Transfer_Sheet_To_Beam(MySheet, MyBeam, MyW.Esteel, MyW.FySteel, MyU, MyW.S)
         ' Mr_R stays 0 when corrosion is not examined for this stage.
         If DS.Staging(0).S(nCritR).SheetPileCorrosionSettings.ExamineCorrosion Then
             tSh_R = DS.Staging(0).S(nCritR).SheetPileCorrosionSettings.AdjustSheetBeamProperties(
