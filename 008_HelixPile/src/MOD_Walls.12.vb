@@ -64,7 +64,7 @@ Partial Module MOD_Walls
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
 
-        SIZENO = SIZENO - 1
+        SIZENO = SIZE.Count - 1
         ' "N/A" forces the search over all manufacturers even when KeepSameMan is True.
         If KeepSameMan = False Or MyManufacturer = "N/A" Then
             For index = 0 To SIZENO
@@ -169,6 +169,10 @@ CheckNxtSHT2:
             ' After the loop, MyB and MyResult hold the last candidate analysed. Re-running the
             ' analysis here makes them describe the chosen pile.
             Call Transfer_Sheet_To_Beam(tempSheetPile, tempbeam, MyW.Esteel, MyW.FySteel, MyU, MyW.S)
+            If TlossCalc > 0 Then
+                Dim MyCorrosion As New SheetPileCorrosion
+                Call MyCorrosion.AdjustBeamProperties(tempbeam, tempSheetPile.Tf - TlossCalc, tempSheetPile.Tf, TR, MyI)
+            End If
             Call SLC.Analyze_SteelBeamComb(tempbeam, MyL, MyB, MyResult, MyC, MyU, MyW.SteelMatIndex, False, TR, MyI)
 
             ' Assign sheet thickness
@@ -230,7 +234,7 @@ CheckNxtSHT2:
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
 
-        SIZENO = SIZENO - 1
+        SIZENO = SIZE.Count - 1
         ' "N/A" forces the search over all manufacturers even when KeepSameMan is True.
         If KeepSameMan = False Or MyManufacturer = "N/A" Then
             For index = 0 To SIZENO
@@ -327,6 +331,10 @@ CheckNxtSHT2:
             Dim tempSheetPile As SheetPile = SHEETS(indexCritic)
 
             Call Transfer_Sheet_To_Beam(tempSheetPile, tempbeam, MyW.Esteel, MyW.FySteel, MyU, MyW.S)
+            If TlossCalc > 0 Then
+                Dim MyCorrosion As New SheetPileCorrosion
+                Call MyCorrosion.AdjustBeamProperties(tempbeam, tempSheetPile.Tf - TlossCalc, tempSheetPile.Tf, TR, MyI)
+            End If
             Call SLC.Analyze_SteelBeamComb(tempbeam, MyL, MyB, MyResult, MyC, MyU, MyW.SteelMatIndex, False, TR, MyI)
 
             ' Assign sheet thickness
@@ -373,7 +381,7 @@ CheckNxtSHT2:
         UpdateSheetPileListFromDatabase_ARRAY(SIZE, Man, DD, AA, LF, MyI.UnitSystem, OverrideFileNumber)
         SIZENO = SIZE.Count - 1
         ReDim STRCH(SIZENO)
-        SIZENO = SIZENO - 1
+        SIZENO = SIZE.Count - 1
 
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
@@ -455,13 +463,13 @@ CheckNxtSHT2:
 
         'We will have to remove the first member from the list
         If SIZEA(0) = "" Then
-            ' The empty first entry is overwritten by the last one and the arrays are shortened by
-            ' one. No elements shift, but the former last entry now sits at index 0.
-            SIZEA(0) = SIZEA(SIZENO)
-            DD(0) = DD(SIZENO)
-            LF(0) = LF(SIZENO)
-            AA(0) = AA(SIZENO)
-            TypeIds(0) = TypeIds(SIZENO)
+            ' The empty first entry is removed by shifting every later entry down one place, and
+            ' the arrays are shortened by one.
+            Array.Copy(SIZEA, 1, SIZEA, 0, SIZENO)
+            Array.Copy(DD, 1, DD, 0, SIZENO)
+            Array.Copy(LF, 1, LF, 0, SIZENO)
+            Array.Copy(AA, 1, AA, 0, SIZENO)
+            Array.Copy(TypeIds, 1, TypeIds, 0, SIZENO)
             SIZENO = SIZENO - 1
             ReDim Preserve SIZEA(SIZENO)
             ReDim Preserve DD(SIZENO)
@@ -474,6 +482,8 @@ CheckNxtSHT2:
         ' The bound is re-read so the loops cover the arrays as they are now.
         SIZENO = SIZEA.GetUpperBound(0)
         ReDim STRCH(SIZENO)
+        dmin = MyS.D - Dminus
+        DMAX = MyS.D + Dplus
 
         If KeepSameBeamDepth = False Then
             If KeepWithinLimits = False Then
@@ -691,7 +701,7 @@ CheckNxtSHT2:
                 ' DIAM0 stores the DiamtList index, so a row chosen later maps back to a diameter.
                 DIAM0(IU_Index) = Index
                 DIAMS(IU_Index) = DiamtList(Index) * DS.ProjectInfo.ConvLD
-                DNAMES(IU_Index) = CStr(DiamtList(Index)) + CStr(DS.ProjectInfo.ConvLD) + ", Stress check= " + CStr(Math.Round(UtilityList(Index), 3))
+                DNAMES(IU_Index) = CStr(DiamtList(Index) * DS.ProjectInfo.ConvLD) + ", Stress check= " + CStr(Math.Round(UtilityList(Index), 3))
                 Try
                     If DiamIX <= DiamtWidth Then
                         DiamtWidth = DiamIX
