@@ -98,7 +98,7 @@ Partial Module MOD_Walls
         'set the soil code for Eurocodes
         'get the soil code
         Dim MySCode2 As New General_SoilCode
-        DS.Return_TempUserCode(nCritL, UserSoilCodeIndex1, MySCode2)
+        DS.Return_TempUserCode(nCritR, UserSoilCodeIndex1, MySCode2)
 
         'copy the overstress info to the beam check info
         DS.SetBeamCheckOverstress(MySCode2.S(0), QBeam2)
