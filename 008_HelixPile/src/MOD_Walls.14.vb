@@ -11,11 +11,13 @@ Partial Module MOD_Walls
         Dim myWallTypeIndex = W.WallTypeClassIndex
         Dim mySheet = W.Sheet
         ' Files older than 10.004 store wall type 8 as type 1 with class index 7, with the
-        ' combined sheet written in the sheet-pile slot. myWalltype and myWallTypeIndex were
-        ' read before this change.
+        ' combined sheet written in the sheet-pile slot. myWalltype and myWallTypeIndex are
+        ' set to the same values.
         If W.WallType = 8 And MyVER < 10.004 Then
             W.WallType = 1
             W.WallTypeClassIndex = 7
+            myWalltype = 1
+            myWallTypeIndex = 7
             mySheet = W.CombinedSheet
         End If
         e = e + W.Name + vbCrLf
@@ -32,11 +34,11 @@ Partial Module MOD_Walls
         Dim B As Integer
         Dim ii As Integer
 
-        ' Versions up to 8.136 hold a single slab section. ReDim without Preserve drops any
-        ' existing sections, and that one section's length is set to 10.
+        ' Versions up to 8.136 hold a single slab section. ReDim Preserve keeps the first
+        ' section and drops the rest, and that one section's length is set to 10.
         If MyVER <= 8.136 Then
             Try
-                ReDim W.Diaphragm(0)
+                ReDim Preserve W.Diaphragm(0)
                 ReDim W.Lslabsection(0)
                 W.Lslabsection(0) = 10
                 If W.Diaphragm(0).Name = "" Then W.Diaphragm(0).Name = " "
@@ -67,7 +69,7 @@ Partial Module MOD_Walls
                     If W.Diaphragm(L).Name = "" Then W.Diaphragm(L).Name = " "
                     SlabToString(e, W.Diaphragm(L), DIVS, MyVER)
                 Catch ex As Exception
-                    ReDim Preserve W.Diaphragm(0)
+                    ReDim Preserve W.Diaphragm(B)
                     W.Diaphragm(L).Name = " "
                     W.Diaphragm(L).E = W.Econc
                     W.Diaphragm(L).Fy = W.FyRebar
