@@ -226,6 +226,10 @@ Partial Module MOD_Walls
         ' Hoop checks apply only to circular sections with springs. Every other section has its
         ' results reset in the Else branch.
         If DS.ShapeType = CONSTS_SECTIONSHAPE.CIRCULAR_SHAPE And DS.UseSprings Then
+            DS.Staging(0).Wres.RES.HoopMaxALL = 0
+            DS.Staging(0).Wres.RES.HoopMinAll = 0
+            DS.Staging(0).Wres.RES.HoopMaxSigmaALL = 0
+            DS.Staging(0).Wres.RES.HoopMinSigmaAll = 0
             For N = 0 To DS.GetNumberOfStages
                 DS.Staging(0).S(N).HasFS_Buckling_Hoop = False
                 DS.Staging(0).Wres.RES.HoopMinSigma(N) = 0
@@ -233,10 +237,6 @@ Partial Module MOD_Walls
                 ' 100 is the "no governing buckling" value. The flags record whether a real factor
                 ' was found.
                 DS.Staging(0).S(N).FS_BucklingHoop = 100
-                DS.Staging(0).Wres.RES.HoopMaxALL = 0
-                DS.Staging(0).Wres.RES.HoopMinAll = 0
-                DS.Staging(0).Wres.RES.HoopMaxSigmaALL = 0
-                DS.Staging(0).Wres.RES.HoopMinSigmaAll = 0
 
                 '[Base Wall]
                 If DS.Staging(0).S(N).SpringIsCalculated Then
