@@ -55,7 +55,7 @@ Partial Module MOD_Walls
                 W.RES.MyXML(v1, MyN).Add_SimpleEqual("Equivalent wall hoop thickness T", "hoop", Math.Round(T, 3), MyI.UnitL)
                 If C.UsesGamma Then
                     W.RES.MyXML(v1, MyN).Add_FractionOneByTwoExtended("Fc", "des.hoop.Comp", "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(Fc, 3), MyI.UnitS, Math.Round(Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
-                    W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Tension", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
+                    W.RES.MyXML(v1, MyN).Add_FractionOneByTwoExtended("Fc", "des.hoop.Tension", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
                 Else
                     W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Comp", GREEK_PHI, "c.plain", "", "f", "ck", "", "FS", "", "", Math.Round(Fc, 3), MyI.UnitS, Math.Round(C.Fc_Plain, 3), 1, 1, Math.Round(Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3))
                     W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Tension", GREEK_PHI, "c.tension", "", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(C.Fa, 3), 1, 1, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3))
@@ -105,7 +105,7 @@ Partial Module MOD_Walls
                 W.RES.MyXML(v1, MyN).Add_SimpleEqual("Equivalent wall hoop thickness T", "hoop", Math.Round(T, 3), MyI.UnitL)
                 If C.UsesGamma Then
                     W.RES.MyXML(v1, MyN).Add_FractionOneByTwoExtended("Fc", "des.hoop.Comp", "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(Fc, 3), MyI.UnitS, Math.Round(Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
-                    W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Tension", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
+                    W.RES.MyXML(v1, MyN).Add_FractionOneByTwoExtended("Fc", "des.hoop.Tension", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", GREEK_GAMMA, "c", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3), Math.Round(C.gConc, 3), 1, 1)
                 Else
                     W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Comp", GREEK_PHI, "c.plain", "", "f", "ck", "", "FS", "", "", Math.Round(Fc, 3), MyI.UnitS, Math.Round(C.Fc_Plain, 3), 1, 1, Math.Round(Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3))
                     W.RES.MyXML(v1, MyN).Add_FractionTwoByOneExtended("Fc", "des.hoop.Tension", GREEK_PHI, "c.tension", "", Math.Round(Wsec.FcTP / 100, 3) & "f", "ck", "", "FS", "", "", Math.Round(FcT, 3), MyI.UnitS, Math.Round(C.Fa, 3), 1, 1, Math.Round(Wsec.FcTP / 100 * Wsec.Fc * Dim1F, 3), 1, Math.Round(FS, 3))
