@@ -568,7 +568,7 @@ Partial Module MOD_Walls
 
             'Calculating the inertia about the neutral axis:
             If Root1 >= 0.0# Then
-                Ay = Ixx + Ast * (D / 2 - Root1)
+                Ay = Ixx + Ast * (D / 2 - Root1) ^ 2
                 Iy = Beff * Root1 ^ 3 / 3
                 ICrack_SecantWall = Ay + Iy
             Else
