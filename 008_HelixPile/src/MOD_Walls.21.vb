@@ -241,24 +241,6 @@ gotGFRP:
                     End Try
                     MyW.StressCheck(i, MyN) = Max(MyW.StressCheckM(i, MyN), dblSumB)
                 End If
-                ' MultL and MultR still hold the values stored before the update at the end of
-                ' this block. The demand must exceed the smaller of the GFRP minimum and the
-                ' stored capacity.
-                If Abs(MyW.M(i, MyN)) > Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultL(i, MyN) / FS) Then
-                    Dim dblSCM As Double = Abs(MyW.M(i, MyN)) / Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultL(i, MyN) / FS)
-                    ' Math.Max returns NaN if either argument is NaN, so NaN is replaced before it
-                    ' can reach StressCheck.
-                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
-                    MyW.StressCheck(i, MyN) = Max(MyW.StressCheck(i, MyN), dblSCM)
-                    MyW.StressCheckM(i, MyN) = dblSCM
-                End If
-
-                If Abs(MyW.M(i, MyN)) > Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultR(i, MyN) / FS) Then
-                    Dim dblSCM As Double = Abs(MyW.M(i, MyN)) / Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultR(i, MyN) / FS)
-                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
-                    MyW.StressCheck(i, MyN) = Max(MyW.StressCheck(i, MyN), dblSCM)
-                    MyW.StressCheckM(i, MyN) = dblSCM
-                End If
                 'CONDITION FOR USER DEFINED REBAR RATIOS
                 'Mcapacity here
                 If Conc_left(MyW.SlabIndex(i)).UseUserRebars Then
@@ -267,6 +249,24 @@ gotGFRP:
                 Else
                     MyW.MultR(i, MyN) = dblRL / Fss 'S_MID top here
                     MyW.MultL(i, MyN) = dblRL / Fss 'S_MID  top here
+                End If
+                ' MultL and MultR now hold the capacities of this point. The demand must exceed
+                ' the smaller of the GFRP minimum and the
+                ' stored capacity.
+                If Abs(MyW.M(i, MyN)) > Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultL(i, MyN)) Then
+                    Dim dblSCM As Double = Abs(MyW.M(i, MyN)) / Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultL(i, MyN))
+                    ' Math.Max returns NaN if either argument is NaN, so NaN is replaced before it
+                    ' can reach StressCheck.
+                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
+                    MyW.StressCheck(i, MyN) = Max(MyW.StressCheck(i, MyN), dblSCM)
+                    MyW.StressCheckM(i, MyN) = dblSCM
+                End If
+
+                If Abs(MyW.M(i, MyN)) > Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultR(i, MyN)) Then
+                    Dim dblSCM As Double = Abs(MyW.M(i, MyN)) / Min(GFRP_MIN(MyW.SlabIndex(i)), MyW.MultR(i, MyN))
+                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
+                    MyW.StressCheck(i, MyN) = Max(MyW.StressCheck(i, MyN), dblSCM)
+                    MyW.StressCheckM(i, MyN) = dblSCM
                 End If
             End If
         Next i
@@ -406,24 +406,24 @@ gotGFRP:
 
                     MyWres.StressCheck(i, MyN) = Max(MyWres.StressCheckM(i, MyN), dblSumB)
                 End If
-                ' As in the pile routine, MultL and MultR here still hold the values from before
-                ' the update below.
-                If Abs(MyWres.M(i, MyN)) > Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultL(i, MyN) / FS) Then
-                    Dim dblSCM As Double = Abs(MyWres.M(i, MyN)) / Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultL(i, MyN) / FS)
-                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
-                    MyWres.StressCheck(i, MyN) = Max(MyWres.StressCheck(i, MyN), dblSCM)
-                    MyWres.StressCheckM(i, MyN) = dblSCM
-                End If
-
-                If Abs(MyWres.M(i, MyN)) > Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultR(i, MyN) / FS) Then
-                    Dim dblSCM As Double = Abs(MyWres.M(i, MyN)) / Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultR(i, MyN) / FS)
-                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
-                    MyWres.StressCheck(i, MyN) = Max(MyWres.StressCheck(i, MyN), dblSCM)
-                    MyWres.StressCheckM(i, MyN) = dblSCM
-                End If
-
                 MyWres.MultL(i, MyN) = dblR / FS 'S_MID top here
                 MyWres.MultR(i, MyN) = dblL / FS 'S_MID  top here
+                ' As in the pile routine, MultL and MultR here already hold the capacities of
+                ' this point.
+                If Abs(MyWres.M(i, MyN)) > Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultL(i, MyN)) Then
+                    Dim dblSCM As Double = Abs(MyWres.M(i, MyN)) / Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultL(i, MyN))
+                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
+                    MyWres.StressCheck(i, MyN) = Max(MyWres.StressCheck(i, MyN), dblSCM)
+                    MyWres.StressCheckM(i, MyN) = dblSCM
+                End If
+
+                If Abs(MyWres.M(i, MyN)) > Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultR(i, MyN)) Then
+                    Dim dblSCM As Double = Abs(MyWres.M(i, MyN)) / Min(GFRP_MIN(MyWres.SlabIndex(i)), MyWres.MultR(i, MyN))
+                    If Double.IsNaN(dblSCM) Then dblSCM = 100.0
+                    MyWres.StressCheck(i, MyN) = Max(MyWres.StressCheck(i, MyN), dblSCM)
+                    MyWres.StressCheckM(i, MyN) = dblSCM
+                End If
+
             End If
         Next i
 
