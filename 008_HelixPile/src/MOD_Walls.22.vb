@@ -116,6 +116,9 @@ Partial Module MOD_Walls
         Next i2
 
 
+        i2 = SL.UserRebars.Count - 1
+
+
         '-----------------
 
 
@@ -471,6 +474,9 @@ Partial Module MOD_Walls
         Next i2
 
 
+        i2 = SL.UserRebars.Count - 1
+
+
         '-----------------
 
 
@@ -674,7 +680,7 @@ Partial Module MOD_Walls
         End If
 
 
-        If SL.Tsection_UseWeb2ndLayer = True And nLS = 0 Then
+        If SL.Tsection_UseWeb2ndLayer = True And nLT = 0 Then
 
 
             i2 = i2 + 1
@@ -964,7 +970,7 @@ Partial Module MOD_Walls
         MyW.FcTP = P3.Concrete(0).FcTP
 
 
-        MyW.FyRebar = P3.RebarSteel(0).E
+        MyW.FyRebar = P3.RebarSteel(0).Ft(0)
 
 
         MyW.FySteel = P3.Steel(0).Ft(0)
