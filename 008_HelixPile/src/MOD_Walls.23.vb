@@ -538,7 +538,7 @@ Partial Module MOD_Walls
 
                     SR += tM * Nempty
                     SL += tP * Nempty
-                    Dim tR As Double = WALL_STR_CHECK(MyW.M(IndexWallStr, MyN), SR, SR, FS)
+                    Dim tR As Double = WALL_STR_CHECK(MyW.M(IndexWallStr, MyN), SR, If(SectDiaph(MyW.SlabIndex(IndexWallStr)).UseUserRebars, SL, SR), FS)
                     MyW.StressCheckM(IndexWallStr, MyN) = tR
 
                     SectDiaph(MyWsec.Diaphragm.GetUpperBound(0)).DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(SectDiaph(MyW.SlabIndex(IndexWallStr)), MwCap, PwCap, MwAux, PwAux, MultL * MyW.M(IndexWallStr, MyN), MultL * MyP(IndexWallStr), False)
