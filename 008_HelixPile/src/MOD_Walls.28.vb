@@ -186,7 +186,7 @@ Partial Module MOD_Walls
             ' Worked values: imperial types 0 and 1 give 9, type 2 gives 90, and types 4 and 5
             ' return 900000 undivided. Metric scales each by 0.7, giving 6.3, 63 and 630000.
             Dim KrRHS As Double = 900000.0   '(kip per square inch per inch)
-            If MyI.UnitSystem = 1 Then
+            If MyI.UnitSystem > 1 Then
                 KrRHS *= 0.7 'kN/mm2/m
             End If
             Select Case Me.WallType
