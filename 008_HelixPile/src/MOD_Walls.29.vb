@@ -56,8 +56,8 @@ Partial Module MOD_Walls
                             End Select
                             'Pile Data 
                             MySheet_Mod.Designation = DES
-                            MySheet_Mod.Shape = pp(33)
-                            MySheet_Mod.Country = pp(32)
+                            MySheet_Mod.Shape = DES
+                            MySheet_Mod.Country = pp(37)
                             MySheet_Data.SystemWidth = CDbl(pp(5))
                             MySheet_Data.v = CDbl(pp(6))
                             MySheet_Data.v1 = CDbl(pp(7))
@@ -494,7 +494,7 @@ err1:
                             MySheet_Mod.h = myBeam.D
                             MySheet_Mod.b = MySheet.b
 
-                            W.UseDoubleChannel = True
+                            W.UseDoubleChannel = False
                             W.Sheet = MySheet
                             W.CombinedSheet = MySheet_Mod
                             W.CombinedSheetData = MySheet_Data
@@ -620,7 +620,8 @@ err1:
 
                         If TypeOK = True Then
                             _dx = ((2 * Ib.bf + Me.ChannelOffset) ^ 2.0 + Ib.D ^ 2.0) ^ 0.5 * MyI.ConvDX
-                            CustomOffsetXDistance = (2 * Ib.bf + Me.ChannelOffset) / 2
+                            CustomOffsetXDistance = (2 * Ib.bf + Me.ChannelOffset) * MyI.ConvDX / 2
+                            CustomOffsetYDistance = Ib.D * MyI.ConvDX
                         Else
                             Select Case Ib.Type
                                 Case 1, 5
