@@ -110,7 +110,7 @@ Partial Module MOD_Walls
 
         ' Nothing is added unless at least one segment lies below i1 inside P. This also keeps i1
         ' + 1 a valid index for EL and P.
-        If i1 + 1 >= P.GetUpperBound(0) Then Exit Sub
+        If i1 + 1 > P.GetUpperBound(0) Then Exit Sub
 
         Lin_Wt = MOD_Seismic.SeismicWallResultCalculator.Calculate_WallLinearWeight(MyW, MyI, MSTL, MCONC, MREB, MTIMB)
         ' Weight per unit length times the spacing gives the weight per unit height of wall
@@ -249,9 +249,9 @@ Partial Module MOD_Walls
                                 SecantPile_2ndReinf_Mcapacity(MyN, MyW, MyP, MCONC, MREB, DS, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), mytemp, MyWsec, MIN, P3)
                             Else
                                 If MyW.Is3D = False Then
-                                    Concrete_Pile_Mcapacity(MyN, MyW, MyP, MCONC, MREB, DS, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), FS_STR_Wall, MyWsec, MIN, GFRP_OK, DS.ProjectInfo)
+                                    Concrete_Pile_Mcapacity(MyN, MyW, MyP, MCONC, MREB, DS, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), mytemp, MyWsec, MIN, GFRP_OK, DS.ProjectInfo)
                                 Else
-                                    Concrete_Pile_Mcapacity3D(MyN, MyW, MyP, MCONC, MREB, DS, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), FS_STR_Wall, MyWsec, MIN, GFRP_OK, DS.ProjectInfo)
+                                    Concrete_Pile_Mcapacity3D(MyN, MyW, MyP, MCONC, MREB, DS, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), mytemp, MyWsec, MIN, GFRP_OK, DS.ProjectInfo)
                                 End If
                             End If
                         Else
