@@ -274,7 +274,7 @@ Partial Module MOD_Walls
                         '' below WaleIndex
                         Lux(i) = tempLu : Lb(i) = LbBelowExcavation
                     Else ' unterhalb
-                        Lux(i) = 1 : Lb(i) = LbAboveExcavation
+                        Lux(i) = 1 : Lb(i) = LbBelowExcavation
                     End If
                 Next
                 Exit Sub
