@@ -196,9 +196,9 @@ Partial Module MOD_Walls
             ' A sheet Zxx of zero or less means none was given, so it is computed from the sheet
             ' geometry.
             If MySheet.Zxx <= 0 Then
-                MySteelBeam.Zxx = SheetPilePlasticSectionModulus(MySheet, MyI) ' add plastic modulus
+                MySteelBeam.Zxx = SheetPilePlasticSectionModulus(MySheet, MyI) * MySpacing ' add plastic modulus
             Else
-                MySteelBeam.Zxx = MySheet.Zxx
+                MySteelBeam.Zxx = MySheet.Zxx * MySpacing
             End If
 
 
@@ -226,7 +226,7 @@ Partial Module MOD_Walls
         MySteelBeam.rT = MySteelBeam.rX
         MySteelBeam.Sxx = MySheet.Sxx * MySpacing
         MySteelBeam.Syy = MySheet.Sxx * MySpacing
-        MySteelBeam.tf = MySheet.Tf
+        MySteelBeam.tf = MySteelBeam.tP
         MySteelBeam.tw = MySheet.Tw
         If MySteelBeam.tw = 0 Then
             MySteelBeam.tw = MySheet.A / (1.5 * MyI.ConvLD)
