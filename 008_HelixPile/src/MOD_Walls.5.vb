@@ -71,7 +71,7 @@ Partial Module MOD_Walls
             Text = Text & "    x3 = + s1/2 = " & Math.Round(x3, 3) & DS.ProjectInfo.UnitL & ", y3= - Beam.D/2 = " & Math.Round(y3, 3) & DS.ProjectInfo.UnitL
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG(Text)
         Else
-            y2 = -MyW.W * 0.5 * Math.Sin(TH1) * DS.ProjectInfo.ConvDX
+            y2 = -MyW.W * 0.5 * Math.Sin(TH1)
             y1 = y2 : y3 = y2 : y2 = y2 / 2
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    Determine point locations: x1, y1 left inside flange, x2,y2 at center of arch inside radius, x3, y3, right inside flange")
             Text = "    x1 = - s1/2 = " & Math.Round(x1, 3) & DS.ProjectInfo.UnitL & ", y1= - radius sin(alpha) = " & Math.Round(y1, 3) & DS.ProjectInfo.UnitL & vbCrLf
