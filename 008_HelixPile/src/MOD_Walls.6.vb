@@ -470,12 +470,12 @@ DoneAlready:
                     End If
                     ' The added subgrade length goes only on the segment that ends at the
                     ' excavation node, and only when at least one real support lies above it.
-                    If ifor >= MySupIndex(MyIcol) And MyIcol > 0 Then
-                        If ifor < MySupIndex(MyIcol - 1) Then BaseWallH = MyW.RES.EL(MySupIndex(MyIcol - 1)) - MyW.RES.EL(MySupIndex(MyIcol)) + BantoFound0
+                    If MyIcol > 0 AndAlso ifor >= MySupIndex(MyIcol - 1) Then
+                        If ifor < MySupIndex(MyIcol) Then BaseWallH = MyW.RES.EL(MySupIndex(MyIcol - 1)) - MyW.RES.EL(MySupIndex(MyIcol)) + BantoFound0
                     End If
                 Else
-                    LuX(MyNd) = 1
-                    Lb(MyNd) = 1
+                    LuX(ifor) = 1
+                    Lb(ifor) = 1
                 End If
             Next
         Catch ex As Exception
