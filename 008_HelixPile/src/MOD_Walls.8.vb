@@ -385,7 +385,7 @@ Partial Module MOD_Walls
         Mp = 1
         UC1 = 1 'unit conversion
         VP = CC.Fv
-        MyWsec.Diaphragm(0).Copy(_S)
+        MyWsec.Diaphragm(MyW.RES.SlabIndex(0)).Copy(_S)
 
         ' For unit systems 2 and up, section values are converted to project units. MyMX = 1 / F
         ' turns the computed capacity back, while UC1 and Mp convert shear, axial load and moment
