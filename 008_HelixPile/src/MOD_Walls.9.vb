@@ -66,7 +66,7 @@ Partial Module MOD_Walls
             msg = "Design steel plate shear capacity V" : s1 = "ult" : s2 = Math.Round(A, DS.ProjectInfo.RoundA) & DS.ProjectInfo.UnitA : s3 = "" : s4 = Math.Round(SteelFV, DS.ProjectInfo.RoundF + 1) : s5 = "" : s6 = Math.Round(Vcap, P3.GeneralInfo.RoundF)
             MyW.MyXML(i, MyN).Add_TwoParameterMultiply(msg, s1, s2, s3, s4, s5, s6, P3.GeneralInfo.UnitF)
 
-            msg = "Design shear capacity smaller than current value V" : s1 = "cap.des" : s2 = Math.Round(Vcap, P3.GeneralInfo.RoundF) : s3 = "" : s4 = Math.Round(Vcap, P3.GeneralInfo.RoundF) : s5 = "" : s6 = Math.Round(Math.Min(Vcap, MyW.VultL(i, MyN)), P3.GeneralInfo.RoundF)
+            msg = "Design shear capacity smaller than current value V" : s1 = "cap.des" : s2 = Math.Round(Vcap, P3.GeneralInfo.RoundF) : s3 = "" : s4 = Math.Round(MyW.VultL(i, MyN), P3.GeneralInfo.RoundF) : s5 = "" : s6 = Math.Round(Math.Min(Vcap, MyW.VultL(i, MyN)), P3.GeneralInfo.RoundF)
             MyW.MyXML(i, MyN).Add_TwoParameterMinComma(msg, s1, s2, s3, s4, s5, s6, P3.GeneralInfo.UnitF)
 
             ' assign
@@ -377,9 +377,9 @@ Partial Module MOD_Walls
         MyXML.Add_SimpleEqual(GREEK_PHI & "f", "cv", Math.Round(PHI, 3) & " " & GREEK_Lamda & " 2 (fc.ksi)^0.5 = " & Math.Round(Vc, MyI.RoundF + 2), MyI.UnitF & "/" & MyI.UnitD & "2")
 
         A = MyW.Diaphragm(0).A
-        ' Diameters up to half the spacing, and non-interlaced walls, use half the stress over the
+        ' Diameters up to the spacing, and non-interlaced walls, use half the stress over the
         ' defined wall area.
-        If D <= 0.5 * s Or MyW.WallType = pilewallTypeCode.NotInterlacedPileWall Then
+        If D <= s Or MyW.WallType = pilewallTypeCode.NotInterlacedPileWall Then
 
             'non-intersecting wall
             Vu = A * Vc / 2
@@ -389,10 +389,10 @@ Partial Module MOD_Walls
 
 
             Dim angle, Aint As Double
-            ' The branch condition keeps 0.5 s / D below 1, so Acos is defined. Example: s = 24, D
-            ' = 30 gives acos(0.4) = 66.4 deg.
-            angle = Math.Acos(s * 0.5 / D)
-            MyXML.Add_SimpleEqual(GREEK_ALPHA, "int", "acos(0.5 S/diam)= " & Math.Round(DEG(angle), 1), " deg. (half intersection angle)")
+            ' The branch condition keeps 0.5 s / R below 1, so Acos is defined. Example: s = 24, D
+            ' = 30 gives acos(0.8) = 36.9 deg.
+            angle = Math.Acos(s * 0.5 / R)
+            MyXML.Add_SimpleEqual(GREEK_ALPHA, "int", "acos(0.5 S/R)= " & Math.Round(DEG(angle), 1), " deg. (half intersection angle)")
             Aint = R * Math.Sin(angle) * 2
             MyXML.Add_TwoParameterMultiply("D", "vc", "2 R", "", "sin(" & GREEK_ALPHA & ".int)", "", Math.Round(Aint, MyI.RoundDX), MyI.UnitD & " pile overlap")
 
