@@ -100,10 +100,10 @@ Partial Module MOD_Walls
             MyWres.RES.EL(i) = tp - dif2 * i / MyWall.Nd
         Next
 
-        If MyWall.UseRT_Wall = MOD_RT_WALL.RT_WallType.Cantilever_Pile Then
+        If MyWall.UseRT_Wall AndAlso P3.RT_WallSections(MyWall.MyRT_WallIndex).Type = MOD_RT_WALL.RT_WallType.Cantilever_Pile Then
             Dim temp3 As Double
             '| Set pile Stem Index
-            temp3 = DS.Staging(Windex).RT_Wal.y(0) + Math.Min(DS.Staging(Windex).RT_Wal.Th, DS.Staging(0).RT_Wal.Tt)
+            temp3 = DS.Staging(Windex).RT_Wal.y(0) + Math.Min(DS.Staging(Windex).RT_Wal.Th, DS.Staging(Windex).RT_Wal.Tt)
             If DS.Staging(Windex).RT_Wal.Type = MOD_RT_WALL.RT_WallType.Insitu_H Then
                 temp3 = DS.Staging(Windex).RT_Wal.y(0) + 0.1
             End If
@@ -219,6 +219,7 @@ Partial Module MOD_Walls
         End If
 
         ' Add layer boundaries
+        i = 1
         For j = 0 To MyWall.Nd - 1
             ' Layers are matched in order from the top down, which assumes their ELs descend. The
             ' check j + 1 < Nd keeps the bottom node from being moved by a boundary.
@@ -382,7 +383,7 @@ Partial Module MOD_Walls
         Dim i As Integer, Nsteps As Integer
         Nsteps = DS.GetNumberOfStages()
         For i = 0 To DS.GetNumberOfWalls()
-            SetUpWallElevationsNew(DS.Supports, DS.Staging(0), P3.Borings(DS.BoringIndex), DS, 0, True, P3)
+            SetUpWallElevationsNew(DS.Supports, DS.Staging(i), P3.Borings(DS.BoringIndex), DS, i, True, P3)
             Try
                 RedimensionWallParameters(DS.Staging(i).Wres, Nsteps, DS, True, DS.Staging(i).MyWall.MyRT_WallIndex, i, DS.Staging(i).MyWall, P3)
             Catch ex As Exception
