@@ -122,7 +122,7 @@ Partial Module MOD_Warnings
             If STW(I).CompareToValue(STW(I), v) Then
                 STW(I).AddFromStandardWarning(W, STW(I), DS_Index, -1, -1, SoilIndex, InsertString, v, InsertString)
             End If
-            v = S.Su : I = 33 : LargerData = False
+            v = S.Su : I = 34 : LargerData = False
             If STW(I).CompareToValue(STW(I), v) Then
                 STW(I).AddFromStandardWarning(W, STW(I), DS_Index, -1, -1, SoilIndex, InsertString, v, InsertString)
 
