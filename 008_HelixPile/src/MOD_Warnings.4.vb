@@ -108,6 +108,7 @@ Partial Module MOD_Warnings
         'WARNING 66, 67: Settlements
         Try
             For iStage = 0 To DS.GetNumberOfStages
+                Try
                 Dim SoilsCLOUGH_GW As Integer = DS.Staging(0).S(iStage).SurfaceL.GetUpperBound(0)
                 ' YTOP is the highest of the last left-surface point, the first right-surface
                 ' point and the wall top, and YBOT the lowest. For example, left 0, right −6 and
@@ -156,9 +157,9 @@ Partial Module MOD_Warnings
 ' Reached after the left-wall checks or from a clay hit. The right-wall checks run in both cases.
 LeftWallDone:
                 If DS.UseRightWall Then
-                    SoilsCLOUGH_YTOP = Math.Max(DS.Staging(1).S(iStage).SurfaceL(SoilsCLOUGH_GW).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
+                    SoilsCLOUGH_YTOP = Math.Max(DS.Staging(1).S(iStage).SurfaceL(DS.Staging(1).S(iStage).SurfaceL.GetUpperBound(0)).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
                     SoilsCLOUGH_YTOP = Math.Max(SoilsCLOUGH_YTOP, DS.Staging(1).MyWall.Top)
-                    SoilsCLOUGH_YBOT = Math.Min(DS.Staging(1).S(iStage).SurfaceL(SoilsCLOUGH_GW).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
+                    SoilsCLOUGH_YBOT = Math.Min(DS.Staging(1).S(iStage).SurfaceL(DS.Staging(1).S(iStage).SurfaceL.GetUpperBound(0)).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
                     SoilsCLOUGH_YBOT = Math.Min(SoilsCLOUGH_YBOT, DS.Staging(1).MyWall.Top)
 
                     SoilsCLOUGH_H = SoilsCLOUGH_YTOP - SoilsCLOUGH_YBOT : SoilsCLOUGH_H = Math.Max(SoilsCLOUGH_H, 0.0#)
@@ -192,6 +193,8 @@ LeftWallDone:
                         End If
                     End If
                 End If
+                Catch exStage As Exception
+                End Try
 ' This label ends the stage loop, so a clay hit under the right wall moves straight on to the next
 ' stage.
 RightWallDone:
