@@ -267,7 +267,7 @@ Partial Module MOD_Warnings
 
                             'Positive Vertical shear
                             Try
-                                If MyW.RES.VI(j, i) > 0 Then
+                                If MyW.RES.VI(j, i) < 0 Then
                                     If MyW.RES.VultR(j, i) > 0 Then
 
                                         Load_length = Math.Abs(MyW.RES.VI(j, i) / MyW.RES.VultR(j, i))
@@ -285,7 +285,7 @@ Partial Module MOD_Warnings
                                 ElseIf MyW.RES.VI(j, i) > 0 Then
                                     If MyW.RES.VultL(j, i) > 0 Then
 
-                                        Load_length = Math.Abs(MyW.RES.VI(j, i) / MyW.RES.VultR(j, i))
+                                        Load_length = Math.Abs(MyW.RES.VI(j, i) / MyW.RES.VultL(j, i))
                                     Else
                                         'greater than allowed
                                         Load_length = 1000
@@ -303,7 +303,7 @@ Partial Module MOD_Warnings
                             'Negative Vertical shear
                             Load_length = 0
                             Try
-                                If MyW.RES.VJ(j, i) > 0 Then
+                                If MyW.RES.VJ(j, i) < 0 Then
                                     If MyW.RES.VultR(j, i) > 0 Then
 
                                         Load_length = Math.Abs(MyW.RES.VJ(j, i) / MyW.RES.VultR(j, i))
@@ -321,7 +321,7 @@ Partial Module MOD_Warnings
                                 ElseIf MyW.RES.VJ(j, i) > 0 Then
                                     If MyW.RES.VultL(j, i) > 0 Then
 
-                                        Load_length = Math.Abs(MyW.RES.VJ(j, i) / MyW.RES.VultR(j, i))
+                                        Load_length = Math.Abs(MyW.RES.VJ(j, i) / MyW.RES.VultL(j, i))
                                     Else
                                         'greater than allowed
                                         Load_length = 1000
