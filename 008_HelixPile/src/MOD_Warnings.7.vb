@@ -47,6 +47,7 @@ Partial Module MOD_Warnings
                                 End If
 
                                 If MI_L < Warnval Then
+                                    MI_LEFT = iT
                                     MI_L = Math.Max(MI_L, Warnval)
                                     ' This keeps the moment of the governing ratio, which need not
                                     ' be the largest moment.
@@ -91,6 +92,7 @@ Partial Module MOD_Warnings
                                     End If
 
                                     If MI_R < Warnval Then
+                                        MI_Right = iT
                                         MI_R = Math.Max(MI_R, Warnval)
                                         vi = Math.Abs(MyW.MJ(index, iT))
                                     End If
@@ -145,6 +147,7 @@ Partial Module MOD_Warnings
 
 
                                 If V_R < Warnval Then
+                                    VI_Right = iT
                                     V_R = Math.Max(V_R, Warnval)
                                     VJ_R = Math.Abs(MyW.VJ(index, iT))
                                 End If
@@ -156,6 +159,7 @@ Partial Module MOD_Warnings
                                 End If
 
                                 If V_L < Warnval Then
+                                    VI_LEFT = iT
                                     V_L = Math.Max(V_L, Warnval)
                                     VJ_L = Math.Abs(MyW.VJ(index, iT))
                                 End If
