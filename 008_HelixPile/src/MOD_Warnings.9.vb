@@ -128,6 +128,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm045_3a = New SoilData(W.DSindex, W.Index, True)
                         Frm045_3a.ShowDialog()
+                        Frm045_3a.Dispose()
                     End If
                     W.IsResolved = True
                 Case 27              '      2-119
@@ -135,12 +136,14 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm047_5a = New SoilData(W.DSindex, W.Index, True)
                         Frm047_5a.ShowDialog()
+                        Frm047_5a.Dispose()
                     End If
                     W.IsResolved = True
                 Case 28
                     If LaunchFormB Then
                         Dim Frm048_4 = New SoilData(W.DSindex, W.Index, True)
                         Frm048_4.ShowDialog()
+                        Frm048_4.Dispose()
                     End If
                     W.IsResolved = True
                 Case 29
@@ -148,6 +151,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm049_4 = New SoilData(W.DSindex, W.Index, True)
                         Frm049_4.ShowDialog()
+                        Frm049_4.Dispose()
                     End If
                     W.IsResolved = True
                 Case 30
@@ -157,6 +161,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm055_1 = New SoilData(W.DSindex, W.Index, True)
                         Frm055_1.ShowDialog()
+                        Frm055_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 31
@@ -166,6 +171,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm058_3 = New SoilData(W.DSindex, W.Index, True)
                         Frm058_3.ShowDialog()
+                        Frm058_3.Dispose()
                     End If
                     W.IsResolved = True
 
@@ -174,6 +180,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm060_2 = New SoilData(W.DSindex, W.Index, True)
                         Frm060_2.ShowDialog()
+                        Frm060_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 33
@@ -181,6 +188,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm064_3 = New SoilData(W.DSindex, W.Index, True)
                         Frm064_3.ShowDialog()
+                        Frm064_3.Dispose()
                     End If
                     W.IsResolved = True
                 Case 34
@@ -188,24 +196,31 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm067_4 = New SoilData(W.DSindex, W.Index, True)
                         Frm067_4.ShowDialog()
+                        Frm067_4.Dispose()
                     End If
                     W.IsResolved = True
                 Case 35
                     SL(W.Index).gt = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm062_2 = New SoilData(W.DSindex, W.Index, True)
+                        Frm062_2.ShowDialog()
+                        Frm062_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 36
                     SL(W.Index).gd = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm062_1 = New SoilData(W.DSindex, W.Index, True)
+                        Frm062_1.ShowDialog()
+                        Frm062_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 37
                     SL(W.Index).gt = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm062_2 = New SoilData(W.DSindex, W.Index, True)
+                        Frm062_2.ShowDialog()
+                        Frm062_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 38
@@ -213,12 +228,15 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm063_1 = New SoilData(W.DSindex, W.Index, True)
                         Frm063_1.ShowDialog()
+                        Frm063_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 39
                     SL(W.Index).gt = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm063_2 = New SoilData(W.DSindex, W.Index, True)
+                        Frm063_2.ShowDialog()
+                        Frm063_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 40
@@ -226,6 +244,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm063_3 = New SoilData(W.DSindex, W.Index, True)
                         Frm063_3.ShowDialog()
+                        Frm063_3.Dispose()
                     End If
                     W.IsResolved = True
                 Case 41
@@ -233,6 +252,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm063_4 = New SoilData(W.DSindex, W.Index, True)
                         Frm063_4.ShowDialog()
+                        Frm063_4.Dispose()
                     End If
                     W.IsResolved = True
                 Case 42                       '2-146
@@ -240,6 +260,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm066_3 = New SoilData(W.DSindex, W.Index, True)
                         Frm066_3.ShowDialog()
+                        Frm066_3.Dispose()
                     End If
                     W.IsResolved = True
                 Case 43
@@ -247,12 +268,15 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm066_2 = New SoilData(W.DSindex, W.Index, True)
                         Frm066_2.ShowDialog()
+                        Frm066_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 44
                     SL(W.Index).gd = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm066_1 = New SoilData(W.DSindex, W.Index, True)
+                        Frm066_1.ShowDialog()
+                        Frm066_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 45
@@ -260,6 +284,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm065_3 = New SoilData(W.DSindex, W.Index, True)
                         Frm065_3.ShowDialog()
+                        Frm065_3.Dispose()
                     End If
                     W.IsResolved = True
                 Case 46                         '2-161
@@ -267,12 +292,15 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm065_2 = New SoilData(W.DSindex, W.Index, True)
                         Frm065_2.ShowDialog()
+                        Frm065_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 47
                     SL(W.Index).gt = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm065_1 = New SoilData(W.DSindex, W.Index, True)
+                        Frm065_1.ShowDialog()
+                        Frm065_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 48                       '2-164
@@ -280,6 +308,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm068_2 = New SoilData(W.DSindex, W.Index, True)
                         Frm068_2.ShowDialog()
+                        Frm068_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 49
@@ -287,6 +316,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm068_1 = New SoilData(W.DSindex, W.Index, True)
                         Frm068_1.ShowDialog()
+                        Frm068_1.Dispose()
                     End If
                     W.IsResolved = True
                 Case 50
@@ -294,6 +324,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm069_4 = New SoilData(W.DSindex, W.Index, True)
                         Frm069_4.ShowDialog()
+                        Frm069_4.Dispose()
                     End If
                     W.IsResolved = True
                 Case 51
@@ -301,6 +332,7 @@ Partial Module MOD_Warnings
                     If LaunchFormB Then
                         Dim Frm070_2 = New SoilData(W.DSindex, W.Index, True)
                         Frm070_2.ShowDialog()
+                        Frm070_2.Dispose()
                     End If
                     W.IsResolved = True
                 Case 53
@@ -513,6 +545,7 @@ Partial Module MOD_Warnings
                     TB(W.Index).Dfix = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 79   ' û  9676
@@ -520,30 +553,35 @@ Partial Module MOD_Warnings
                     TB(W.Index).Dfix = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 80   ' û  9677
                     TB(W.Index).FSgeo = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 81   ' û  9678
                     TB(W.Index).FSgeo = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 82   ' û  9679
                     TB(W.Index).AllSTR = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 83   ' û  9680 
                     TB(W.Index).AllSTR = W.ValueRec
                     If LaunchFormB Then
                         Dim Ten = New FRM_Tiebacks(0, W.DSindex, W.Index)
+                        Ten.Dispose()
                     End If
                     W.IsResolved = True
                 Case 84   ' û  9889
@@ -551,6 +589,7 @@ Partial Module MOD_Warnings
                     DS(W.DSindex).Supports(W.Index).Lfree = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm016_4e = New FRM_ModSupport(W.Index, W.StageNo, W.DSindex, tempBwallEdited)
+                        Frm016_4e.Dispose()
                     End If
                     W.IsResolved = True
                 Case 88 To 92 ' û  9336
