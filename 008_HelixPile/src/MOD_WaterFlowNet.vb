@@ -18,6 +18,9 @@ Module MOD_WaterFlowNet
         ''' </summary>
         Private Shared consecutiveNoWTMove As Integer = 0
 
+        ' Defined-head flags saved at the start of an attempt, restored with the heads.
+        Private Shared DefinedHead_prev(,) As Boolean = Nothing
+
 
         ''' <summary>
         ''' Builds the flow grid Pw(nx, ny), with column 0 at the left surface limit and row 0 at
@@ -50,7 +53,7 @@ Module MOD_WaterFlowNet
             End If
 
             Dely = Math.Min(Dely, DS.Staging(0).MyWall.L / 10)
-            Dely = Math.Min(Dely, DS.Staging(1).MyWall.L / 20)
+            If DS.GetNumberOfWalls > 0 Then Dely = Math.Min(Dely, DS.Staging(1).MyWall.L / 20)
 
             '****************************
             Delx = Dely
@@ -116,12 +119,12 @@ Module MOD_WaterFlowNet
             ' Whole cells in the margin left of wall 0.
             nxW(0) = Int((DS.Staging(0).MyWall.X - GRF.Xmin) / Delx)
             dx(0) = (DS.Staging(0).MyWall.X - GRF.Xmin) / nxW(0)
+            MarginNodes = Int((GRF.Xmax - DS.Staging(N_Walls).MyWall.X - DS.GetWallSection(N_Walls, P3).GetSectionWidth) / Delx)
             If N_Walls > 0 Then
                 For Nw = 1 To N_Walls
                     nxW(Nw) = Int((DS.Staging(Nw).MyWall.X - DS.Staging(Nw - 1).MyWall.X - DS.GetWallSection(Nw - 1, P3).GetSectionWidth) / Delx)
                     dx(Nw) = (DS.Staging(Nw).MyWall.X - DS.Staging(Nw - 1).MyWall.X - DS.GetWallSection(Nw - 1, P3).GetSectionWidth) / nxW(Nw)
                 Next
-                MarginNodes = Int((GRF.Xmax - DS.Staging(N_Walls).MyWall.X - DS.GetWallSection(N_Walls, P3).GetSectionWidth) / Delx)
                 tempDelx = (GRF.Xmax - DS.Staging(1).MyWall.X - DS.Staging(1).MyWall.W) / MarginNodes
             End If
             nx = 0
@@ -180,7 +183,7 @@ Module MOD_WaterFlowNet
             Pw(0, 0).Y = TopElev
             For i = 0 To nxW(0)
                 x_temp = Pw(0, 0).X + (DS.Staging(0).MyWall.X - GRF.Xmin) * i / nxW(0)
-                h1 = TopElev - DS.Staging(0).MyWall.Top + DS.Staging(0).MyWall.L
+                h1 = TopElev - ZwallTipAtWall(0)
                 For j = 0 To nyW(0)
                     Pw(i, j).X = x_temp
                     Pw(i, j).Y = TopElev - h1 * j / nyW(0)
@@ -640,6 +643,10 @@ Module MOD_WaterFlowNet
             For Nw = 0 To NumWalls
                 Dim STG As MOD_StageClass.Stage = DS.Staging(Nw).S(MyN)
                 XwallL = DS.GetWallSection(Nw, P3).GetSectionWidth
+                X_to_idx = 0
+                Y_to_idx = 0
+                TopCDZ = 0
+                IndexRow2Add = 0
                 If STG.AnyWallIsActive Then
                     Dim ZwallL As Double = STG.WallTopActive
                     Dim ZwallLbase As Double = STG.WallBottomActive
@@ -787,7 +794,7 @@ Module MOD_WaterFlowNet
                     End If
                 Next
                 ' now adjust the right side if project is in the phreatic zone
-                If HR > STG.SurfaceR(0).Y Then ' project is in partial phreatic zone to the right
+                If STG.AnyWallIsActive AndAlso HR > STG.SurfaceR(0).Y Then ' project is in partial phreatic zone to the right
                     Ybase = HR
                     For i = 0 To DS.Staging(Nw).Wres.Nd
                         If DS.Staging(Nw).Wres.RES.EL(i) < STG.SurfaceR(0).Y Then
@@ -1075,7 +1082,7 @@ Module MOD_WaterFlowNet
                 ' 23 give 16.5 → 16.
                 Dim Index As Integer = CInt((nxW(Nw) + nxW(Nw - 1)) / 2)
                 HR = Pw(nx, Ny_A(nx)).Ho
-                HRAvg = Pw(Index, Ny_A(nx)).Ho
+                HRAvg = Pw(Index, Ny_A(Index)).Ho
 
                 If MyW.UseCustomSurface = False Then
                     If HRAvg < HR And HRAvg < HL Then
@@ -1085,11 +1092,11 @@ Module MOD_WaterFlowNet
                         For i As Integer = nxW(Nw) + 1 To nx - 1
                             If Ny_A(i) >= 0 Then Pw(i, Ny_A(i)).FreeToMove = True
                         Next
-                    ElseIf (HR < HRAvg) < HL Then 'HR lower than HRAvg
+                    ElseIf HR < HRAvg AndAlso HRAvg < HL Then 'HR lower than HRAvg
                         For i As Integer = 1 To nxW(Nw - 1)
                             If Ny_A(i) >= 0 Then Pw(i, Ny_A(i)).FreeToMove = True
                         Next
-                    ElseIf (HL > HRAvg) > HL Then ' HL lower than HRAvg
+                    ElseIf HL < HRAvg AndAlso HRAvg < HR Then ' HL lower than HRAvg
                         For i As Integer = nx - 1 To nxW(1) + 1 Step -1
                             If Ny_A(i) >= 0 Then Pw(i, Ny_A(i)).FreeToMove = True
                         Next
@@ -1154,7 +1161,7 @@ Module MOD_WaterFlowNet
                                     'Find the current inital head and waterTable at Xentry
                                     Pw(i, j).u = Water_UatXYZ(MyN, DS, Pw(i, j).X, Pw(i, j).Y, Zw, DS.ProjectInfo)
                                     Pw(i, j).H = Pw(i, j).u / gw + Pw(i, j).Y
-                                    Pw(i, j).Ho = Pw(i, j).Ho
+                                    Pw(i, j).Ho = Pw(i, j).H
                                 End If
                             Next
                         Next
@@ -1170,7 +1177,7 @@ Module MOD_WaterFlowNet
                                     'Find the current inital head and waterTable at Xentry
                                     Pw(i, j).u = Water_UatXYZ(MyN, DS, Pw(i, j).X, Pw(i, j).Y, Zw, DS.ProjectInfo)
                                     Pw(i, j).H = Pw(i, j).u / gw + Pw(i, j).Y
-                                    Pw(i, j).Ho = Pw(i, j).Ho
+                                    Pw(i, j).Ho = Pw(i, j).H
                                 End If
                             Next
                         Next
@@ -2499,7 +2506,7 @@ Module MOD_WaterFlowNet
                         Dim kLeft As Double = If(Pw(i - 1, j).IsActive, Pw(i - 1, j).ky, kCenter)
                         Dim kRight As Double = If(Pw(i + 1, j).IsActive, Pw(i + 1, j).ky, kCenter)
 
-                        Dim maxContrast As Double = Math.Max(kLeft, kRight) / Math.Min(Math.Max(kLeft, kRight), 0.000001)
+                        Dim maxContrast As Double = Math.Max(kLeft, kRight) / Math.Max(Math.Min(kLeft, kRight), 0.000001)
 
                         If maxContrast >= 10.0 Then  ' Severe k contrast
 
@@ -2662,6 +2669,8 @@ Module MOD_WaterFlowNet
                 For j As Integer = 0 To ny
                     Pw(i, j).H = Pw(i, j).H_prev
                     Pw(i, j).H_new = Pw(i, j).H_prev
+                    Pw(i, j).IsActive = Pw(i, j).IsActive_prev
+                    Pw(i, j).DefinedHead = DefinedHead_prev(i, j)
                     Pw(i, j).dHdt = 0.0
                     Pw(i, j).Residual = 0.0
                     Pw(i, j).IterationCount = 0
@@ -2892,11 +2901,13 @@ Module MOD_WaterFlowNet
         ''' </summary>
         Private Shared Sub StoreCurrentStateAsPrevious(ByRef Pw(,) As MODwater.GroundWaterPoint)
             Dim nx As Integer = Pw.GetUpperBound(0), ny As Integer = Pw.GetUpperBound(1)
+            ReDim DefinedHead_prev(nx, ny)
 
             For i As Integer = 0 To nx
                 For j As Integer = 0 To ny
                     Pw(i, j).H_prev = Pw(i, j).H
                     Pw(i, j).IsActive_prev = Pw(i, j).IsActive
+                    DefinedHead_prev(i, j) = Pw(i, j).DefinedHead
                 Next
             Next
         End Sub
