@@ -205,10 +205,10 @@ Partial Module MOD_WavePressures
                             .Add_FractionTwoByTwo("v", "2", "h", "s.water", "", "d", "f", "", "H", "mo", "", "L", "", "", Math.Round(v_2, 3), " ")
 
                             ' Here v_2 uses both depths. Example: SURF = 2, h_f = 1.8, Hmo = 1.5,
-                            ' L = 4 gives 3.6 / 6 = 0.6, which is below 0.65, so Eq. 6-50 is used.
-                            If v_2 < 0.65 Then
+                            ' L = 4 gives 3.6 / 6 = 0.6, which is below 0.65, so Eq. 6-53 or 6-54 is used, decided by rat.
+                            If v_2 >= 0.65 Then
                                 EQUAT = 3
-                                .Add_SimpleText("v2 is smaller than 0.65, use Eq. 6-50.")
+                                .Add_SimpleText("v2= 0.65 or greater, use Eq. 6-50.")
 
                             Else
                                 If rat < 1.35 Then
@@ -444,9 +444,9 @@ Partial Module MOD_WavePressures
                             v_2 = SURF * h_f / (Hmo * L)
                             .Add_FractionTwoByTwo("v", "2", "h", "s.water", "", "d", "f", "", "H", "mo", "", "L", "", "", Math.Round(v_2, 3), " ")
 
-                            If v_2 < 0.65 Then
+                            If v_2 >= 0.65 Then
                                 EQUAT = 3
-                                .Add_SimpleText("v2 is smaller than 0.65, use Eq. 6-50.")
+                                .Add_SimpleText("v2= 0.65 or greater, use Eq. 6-50.")
 
                             Else
                                 If rat < 1.35 Then
