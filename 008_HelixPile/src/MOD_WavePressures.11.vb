@@ -330,10 +330,10 @@ Partial Module MOD_WavePressures
                     End If
                 End If
 
-                ' Segments with a run over rise below 15, steeper than 1:15, are skipped, so only
-                ' flatter segments add to the length; vertical segments get 0 above and are always
-                ' skipped.
-                If slopeDeg < 15 Then
+                ' Segments with a run over rise of 15 or more, 1:15 or flatter, are skipped, so only
+                ' steeper segments add to the length; vertical segments get 0 above and add no
+                ' horizontal length.
+                If slopeDeg >= 15 Then
                     Continue For
                 End If
 
@@ -462,7 +462,7 @@ Partial Module MOD_WavePressures
                 kh = 0.5 - 0.5 * Math.Cos(Math.PI * ratio)
                 If MyXML IsNot Nothing Then
                     MyXML.Add_SimpleEqual("DZ", "rel.berm", Math.Round(zrel_safe, 3), MyI.UnitL)
-                    MyXML.Add_FractionSimple("rat", "h", "DZ", "", "R", "u2%smooth", Math.Round(kh, 3), " ")
+                    MyXML.Add_FractionSimple("rat", "h", "DZ", "", "R", "u2%smooth", Math.Round(ratio, 3), " ")
                     MyXML.Add_SimpleEqual("K", "h", "0.5 - 0.5 cos(" & GREEK_PI & " rat1) = " & Math.Round(kh, 3), " Eq. 5.18 Rock manual")
                 End If
             Else
@@ -473,7 +473,7 @@ Partial Module MOD_WavePressures
                 ' z_rel of 0 gives kh 0.
                 kh = 0.5 - 0.5 * Math.Cos(Math.PI * ratio)
                 If MyXML IsNot Nothing Then
-                    MyXML.Add_FractionSimple("rat", "h", "DZ", "", "2 H", "mo", Math.Round(kh, 3), " ")
+                    MyXML.Add_FractionSimple("rat", "h", "DZ", "", "2 H", "mo", Math.Round(ratio, 3), " ")
                     MyXML.Add_SimpleEqual("K", "h", "0.5 - 0.5 cos(" & GREEK_PI & " rat1) = " & Math.Round(kh, 3), " Eq. 5.18 Rock manual")
                 End If
             End If
