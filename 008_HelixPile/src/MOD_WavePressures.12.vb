@@ -208,6 +208,12 @@ ByRef MyI As MODprojectInfo.ProjectInformation
             Return 1.0 / Math.Abs(m) ' S = 1/|tanθ|
         End Function
         Private Shared Function LocalSlopeAroundX(surf() As Dpoint, x0 As Double, Optional windowX As Double = 0.0) As Double
+            If windowX > 0 Then
+                Dim xa As Double = x0 - 0.5 * windowX
+                Dim xb As Double = x0 + 0.5 * windowX
+                Dim ya As Double, yb As Double
+                If SurfaceYAtX(surf, xa, ya) AndAlso SurfaceYAtX(surf, xb, yb) Then Return (yb - ya) / (xb - xa)
+            End If
             ' Pendiente (dY/dX) del segmento que contiene a x0
             For i As Integer = 0 To surf.Length - 2
                 ' At a shared vertex the earlier segment wins. Returns 0 when x0 lies outside the
@@ -222,6 +228,21 @@ ByRef MyI As MODprojectInfo.ProjectInformation
             Return 0.0
         End Function
 
+
+        Private Shared Function SurfaceYAtX(surf() As Dpoint, x As Double, ByRef y As Double) As Boolean
+            For i As Integer = 0 To surf.Length - 2
+                If (surf(i).X <= x AndAlso surf(i + 1).X >= x) OrElse (surf(i).X >= x AndAlso surf(i + 1).X <= x) Then
+                    Dim dx = surf(i + 1).X - surf(i).X
+                    If Math.Abs(dx) < 1.0E-12 Then
+                        y = surf(i).Y
+                    Else
+                        y = surf(i).Y + (x - surf(i).X) / dx * (surf(i + 1).Y - surf(i).Y)
+                    End If
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
 
         ' --- 4) Ventana X para anchura horizontal total (fracción de L o 1·Hs) ---
         Private Shared Function EstimateWindowX(Hmo As Double, surf() As Dpoint) As Double
@@ -279,10 +300,8 @@ ByRef MyI As MODprojectInfo.ProjectInformation
                     weightedLen += lenContrib
                 End If
 
-                ' The walk stops at the first segment that reaches ELW. On the right side, any
-                ' segment that passed the band test already has yMinSeg <= ELW, so only the first
-                ' in-band segment is averaged.
-                If (waveDirection < 0 AndAlso yMaxSeg >= ELW) OrElse (waveDirection >= 0 AndAlso yMinSeg <= ELW) Then Exit For
+                ' The walk stops at the first segment that reaches ELW, on either side.
+                If (waveDirection < 0 AndAlso yMaxSeg >= ELW) OrElse (waveDirection >= 0 AndAlso yMaxSeg >= ELW) Then Exit For
             Next
 
             If weightedLen > 0.000001 Then
