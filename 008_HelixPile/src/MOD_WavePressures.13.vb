@@ -56,9 +56,9 @@ Partial Module MOD_WavePressures
                     Case 6, 7 'Goda, modified Goda
                         Select Case MyDesignMethod
                             Case 6
-                                MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
+                                If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
                             Case 7
-                                MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
+                                If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
                         End Select
 
                         Dim Hinc As Double = Return_Hinc(MyXML, DS.ProjectInfo)
@@ -66,15 +66,15 @@ Partial Module MOD_WavePressures
                         Dim lamda2 As Double = Goda_l2
                         Dim lamda3 As Double = Goda_l3
 
-                        MyXML.Add_SimpleText("Set initial Goda lamda values.")
-                        MyXML.Add_SimpleEqual(GREEK_Lamda, "1", lamda1, " ")
-                        MyXML.Add_SimpleEqual(GREEK_Lamda, "2", lamda2, " ")
-                        MyXML.Add_SimpleEqual(GREEK_Lamda, "3", lamda3, " ")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Set initial Goda lamda values.")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "1", lamda1, " ")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "2", lamda2, " ")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "3", lamda3, " ")
                         Dim nStar_Goda As Double = Goda_nStar(Beta_rad, lamda1, Hinc, MyXML)
 
                         ' farDist is a multiple of the wave length, and nearDist is a multiple of
-                        ' Hs taken beyond x_far. Example for SIDE -1: wall X 100, wave length 40
-                        ' and Hs 2 give x_far 0 and x_near -10.
+                        ' Hs taken from the wall side. Example for SIDE -1: wall X 100, wave length 40
+                        ' and Hs 2 give x_far 0 and x_near 90.
                         Dim farDist As Double = 2.5
                         Dim nearDist As Double = 5
                         Dim x_far As Double
@@ -88,20 +88,20 @@ Partial Module MOD_WavePressures
                             x_near = x_far
                             x_far = x_far - farDist * WaveLength
                             x_far = Math.Max(x_far, .SurfaceL(0).X)
-                            x_near = x_far - nearDist * Hs
+                            x_near = x_near - nearDist * Hs
 
                         Else
                             x_far = .SurfaceR(0).X
                             x_near = x_far
                             x_far = x_far + farDist * WaveLength
                             x_far = Math.Min(x_far, .GetRightXLimit)
-                            x_near = x_far + nearDist * Hs
+                            x_near = x_near + nearDist * Hs
                         End If
-                        MyXML.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
-                        MyXML.Add_SimpleEqual("x", "front", Math.Round(x_near, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("x", "front", Math.Round(x_near, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
 
                         Dim EL_G_far As Double = Y_SurfaceGeneral(MyN, x_far, DS, P3)
-                        MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_G_far, 3), DS.ProjectInfo.UnitL & " at xfar")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_G_far, 3), DS.ProjectInfo.UnitL & " at xfar")
                         Dim h3 As Double = dWater
                         ' h3 is the depth over the far ground, not at the wall. Example: ELW 2 and
                         ' ground -6 give 8.
@@ -110,20 +110,20 @@ Partial Module MOD_WavePressures
                         ' Yo is the water depth at x_near. alpha1 and alpha3 use it instead of the
                         ' depth at the wall.
                         Dim Yo As Double = ELW - Yo_far
-                        MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", Math.Round(h3, 3), DS.ProjectInfo.UnitL & " at xfar")
+                        If MyXML IsNot Nothing Then MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", Math.Round(h3, 3), DS.ProjectInfo.UnitL & " at xfar")
 
 
                         '21.07.19
                         If EL_SUR > ELW And ELW > EL_G_far Then
                             Select Case RubbleMoundReductions
                                 Case = 1
-                                    MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
+                                    If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
                                     lamda1 = RoubleMount_Lamda1_Takahashi(Hinc, h3, MyXML)
                                     lamda3 = Goda_l1
                                     lamda2 = RoubleMount_Lamda2_Takahashi()
-                                    MyXML.Add_SimpleEqual(GREEK_Lamda, "1", lamda1, " ")
-                                    MyXML.Add_SimpleEqual(GREEK_Lamda, "2", lamda2, " set to zero for method")
-                                    MyXML.Add_SimpleEqual(GREEK_Lamda, "3", lamda3, " set to initial lamda 1")
+                                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "1", lamda1, " ")
+                                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "2", lamda2, " set to zero for method")
+                                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual(GREEK_Lamda, "3", lamda3, " set to initial lamda 1")
 
                             End Select
                         End If
@@ -191,7 +191,7 @@ Partial Module MOD_WavePressures
                         ' an exception.
                         If SIDE <= 0 Then slope = Math.Abs(.surfaceL(1).Y - .surfaceL(0).Y) / (.surfaceL(1).X - .surfaceL(0).X)
                         If SIDE > 0 Then slope = Math.Abs(.surfaceR(.surfaceR.GetUpperBound(0)).Y - .surfaceR(.surfaceR.GetUpperBound(0) - 1).Y) / (.GetRightXLimit - .surfaceR(.surfaceR.GetUpperBound(0) - 1).X)
-                        MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(slope, 3), " (i.e. Delta EL/Delta X ratio)")
+                        If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(slope, 3), " (i.e. Delta EL/Delta X ratio)")
                         Dim Qwh_Money As Double = Qwh_Allsop(slope, g, Hsi, dWater, MyXML)
                         Dim Hinc As Double = Return_Hinc(MyXML, DS.ProjectInfo)
                         Dim nStar_Money As Double = Goda_nStar(Beta_rad, Goda_l1, Hinc, MyXML)
@@ -352,7 +352,7 @@ Partial Module MOD_WavePressures
 
                     Case Else
                         If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
-                        Call SetSainFlouValues(g, CurStage, DS, MyN, Windex, WaveLength, ELW, dWater, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod, p2_seaward, P3)
+                        Call SetSainFlouValues(g, CurStage, DS, MyN, Windex, WaveLength, ELW, dWater, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, useSeaward, p2_seaward, P3)
                         pu_base = p2_bot
                         pu_base_seaward = p2_seaward
                         If MyXML IsNot Nothing Then
@@ -377,7 +377,7 @@ Partial Module MOD_WavePressures
                     ' The factor multiplies whatever seaward uplift is current. Example: 20 with a
                     ' factor of 0.5 gives 10.
                     pu_base_seaward = pu_base_seaward * lowWaveAdjust
-                    MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure for seaward adjusted times user factor.")
+                    If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure for seaward adjusted times user factor.")
                 End If
 
             End With
