@@ -63,7 +63,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleEqual("h", "b", Math.Round(HbX, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hsi, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")
             MyXML.Add_SimpleEqual("b", "mtop", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " base berm width")
+            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(YHb, 3), DS.ProjectInfo.UnitL & " base berm width")
             MyXML.Add_FractionTwoByOne("b", "eq", "b", "mtop", "", "+ b", "mbase", "", "2", "", "", Math.Round(HbX2, 3), DS.ProjectInfo.UnitL & " average berm width")
             ' Hb is the relative berm height h_b*. For example, a berm height of 2.0 in a water
             ' depth of 5.0 gives 0.4, which falls in the low mound band of 0.3 to 0.6.
@@ -161,7 +161,7 @@ Partial Module MOD_WavePressures
                             MyXML.Add_SimpleText("b* Is greater than  0.4, classify waves as broken.")
                             PROVERBS_METHOD = MyRes3
                         End If
-                    ElseIf HtX > 0.6 Then
+                    ElseIf HtX >= 0.6 Then
                         MyXML.Add_SimpleText("Hs* Is greater than  0.6, classify waves as broken.")
                         PROVERBS_METHOD = MyRes3
                     End If
