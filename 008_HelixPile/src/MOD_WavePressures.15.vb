@@ -353,9 +353,9 @@ Partial Module MOD_WavePressures
 
                         Call MyXML.Add_FractionTwoByTwo("v", "2", "h", "s.water", "", "d", "f", "", "H", "mo", "", "L", "", "", Round(v2, 3), " ")
 
-                        If v2 < 0.65 Then       'usually folrowing a composite wall it is at minimum 1 to 1 so the slope shuld be 0.65 and not the 0.23 of vertical wall
+                        If v2 >= 0.65 Then       'usually folrowing a composite wall it is at minimum 1 to 1 so the slope shuld be 0.65 and not the 0.23 of vertical wall
                             EQ = 3
-                            Call MyXML.Add_SimpleText("v2 is smaller than 0.65, use Eq. 6-50.")
+                            Call MyXML.Add_SimpleText("v2= 0.65 or greater, no possible breaking use Eq. 6-50.")
                         Else
                             If rat < 1.35 Then
                                 EQ = 6
