@@ -448,7 +448,7 @@ Partial Module MOD_WavePressures
         End Function
 
         Public Shared Function ShieldsParameter_PSIcritical_Chezy(ByVal uCrit As Double, ByRef Boyant_densityStones As Double, ByVal Dstones As Double, ByRef g As Double, ByRef Cchezy As Double) As Double
-            Return uCrit / ((Cchezy ^ 2) * Boyant_densityStones * Dstones / g)
+            Return (uCrit ^ 2) / ((Cchezy ^ 2) * Boyant_densityStones * Dstones / g)
         End Function
 
     End Class
