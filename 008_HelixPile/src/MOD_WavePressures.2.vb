@@ -166,14 +166,13 @@ Partial Module MOD_WavePressures
                 Case 5
                     ' Miche uses Hwave, not Hinc, so the caller must supply Hwave for Method 5.
                     Dim v1 As Double = PI * Hwave ^ 2 / (4 * Lwave)
-                    ' As coded, 3 is divided by the whole difference 4 sinh² − 1/(4 cosh²),
-                    ' matching the report line below.
-                    Dim v2 As Double = 1 + 3 / (4 * sinh((2 * PI * d_water / Lwave)) ^ 2 - 1 / (4 * Cosh(2 * PI * d_water / Lwave) ^ 2))
+                    ' As coded, 3/(4 sinh²) is added and 1/(4 cosh²) is subtracted.
+                    Dim v2 As Double = 1 + 3 / (4 * sinh((2 * PI * d_water / Lwave)) ^ 2) - 1 / (4 * Cosh(2 * PI * d_water / Lwave) ^ 2)
                     Dim v3 As Double = Coth(2 * PI * d_water / Lwave)
                     Return_ho = v1 * v2 * v3
                     If Not myxml Is Nothing Then myxml.Add_SimpleText("Miche method:")
                     If Not myxml Is Nothing Then myxml.Add_FractionTwoByOneExtended("v", "1", GREEK_PI, "", "", "H", "wave", "2", "4 L", "wave", "", Round(v1, 3) & MyI.UnitL, "", Math.Round(PI, 4), 1, 2, Round(Hwave, 3), 1, Round(4 * Lwave, 3))
-                    If Not myxml Is Nothing Then myxml.Add_SimpleEqual("v", "2", "1 + 3/(4 (sinh(2 PI dwater/Lwave))^2 - 1/(4(Cosh(2 PI dwater/Lwave))^2))= " & Round(v2, 3), " ")
+                    If Not myxml Is Nothing Then myxml.Add_SimpleEqual("v", "2", "1 + 3/(4 (sinh(2 PI dwater/Lwave))^2) - 1/(4(Cosh(2 PI dwater/Lwave))^2)= " & Round(v2, 3), " ")
                     If Not myxml Is Nothing Then myxml.Add_SimpleEqual("v", "3", "coth(2 " & GREEK_PI & " dwater/Lwave )=" & Round(v3, 3), "")
                     If Not myxml Is Nothing Then myxml.Add_ThreeParameterMultiply("h", "o", "v", "1", "v", "2", "v", "3", Round(Return_ho, 3), MyI.UnitL)
                 Case Else
