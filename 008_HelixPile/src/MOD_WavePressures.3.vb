@@ -567,6 +567,10 @@ Partial Module MOD_WavePressures
                         LIM_Non_Favorable *= (1 / StandardFactor)
                     End If
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("LF", "wave.pressures", CStr(Math.Round(LIM, 3)), " multiplier for waver pressures")
+                    Wres.P1max *= LIM
+                    Wres.P2base *= LIM
+                    Wres.pu_wave_baseL *= LIM_Non_Favorable
+                    Wres.pu_wave_baseR *= LIM_Non_Favorable
 
                 End If
 
