@@ -180,6 +180,10 @@ Jump_AfterRight:
                     LF_Overall *= 1 / StandardFactor
                 End If
                 If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("LF", "wave.pressures", Math.Round(LF, 3), " multiplier for waver pressures")
+                Wres.P1max *= LF
+                Wres.P2base *= LF
+                Wres.pu_wave_baseL *= LF_Overall
+                Wres.pu_wave_baseR *= LF_Overall
             End If
 
         End Sub
@@ -396,7 +400,7 @@ Jump_AfterLeft:
                     'RETREATING WAVE - TAKE LEFT AND RIGHT SIDES AS WATER ON BOTH SIDES AND BALANCE THE WAVE PRESSURES.
 
                     'Change direction of wave pressures and base.
-                    ApplyWavePressuresRight(MyN, Wres, ELL, PRMAX, ELBOT, -P1ret, -P3wave)
+                    ApplyWavePressuresRight(MyN, Wres, ELR, PRMAX, ELBOT, -P1ret, -P3wave)
 
                     'Balance out wave pressures.
                     If LowWaveBaseAssumeUplift = False Then pu_wave_baseR_ret *= -1
