@@ -86,9 +86,9 @@ Partial Module MOD_WavePressures
                 Case WaveDesignMethods.GODA_METHOD, WaveDesignMethods.GODA_METHOD_MODIFIED
                     Select Case MyDesignMethod
                         Case WaveDesignMethods.GODA_METHOD
-                            MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
+                            If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
                         Case WaveDesignMethods.GODA_METHOD_MODIFIED
-                            MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
+                            If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
                     End Select
 
                     'Goda Lamda values from method, 1, 2, 3, beta1, beta2, dmax
@@ -98,10 +98,12 @@ Partial Module MOD_WavePressures
                     Lamda2_new = Goda_l1
                     EL_W_CFS = Goda_l2
                     Goda_a2_location = Goda_l3
-                    MyXML.Add_SimpleText("Set initial Goda lamda values.")
-                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "1", Lamda2_new, " ")
-                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "2", EL_W_CFS, " ")
-                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "3", Goda_a2_location, " ")
+                    If MyXML IsNot Nothing Then
+                        MyXML.Add_SimpleText("Set initial Goda lamda values.")
+                        MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "1", Lamda2_new, " ")
+                        MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "2", EL_W_CFS, " ")
+                        MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "3", Goda_a2_location, " ")
+                    End If
 
                     nstar = Goda_nStar(BETA_wave_rad, Lamda2_new, F_large, MyXML)
                     ' AL multiplies the wave length to place the far point. FA multiplies Hs to
@@ -124,40 +126,42 @@ Partial Module MOD_WavePressures
                             F_large_X = X_farX
                             X_farX -= AL * L_wave
                             X_farX = Math.Max(X_farX, STG.SurfaceL(0).X)
-                            F_large_X = X_farX - FA * Hs
+                            F_large_X = F_large_X - FA * Hs
                         Case Else
                             X_farX = df_PTS(1).X
                             F_large_X = X_farX
                             X_farX += AL * L_wave
                             X_farX = Math.Min(X_farX, STG.SurfaceL(NK).X)
-                            F_large_X = X_farX + FA * Hs
+                            F_large_X = F_large_X + FA * Hs
                     End Select
-                    MyXML.Add_SimpleEqual("x", "far", Math.Round(X_farX, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
-                    MyXML.Add_SimpleEqual("x", "front", Math.Round(F_large_X, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("x", "far", Math.Round(X_farX, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("x", "front", Math.Round(F_large_X, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
                     EL_far_Slope = MOD_SVE.Y_Surface(MyN, X_farX, DS)
-                    MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_far_Slope, 3), DS.ProjectInfo.UnitL & " at xfar")
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_far_Slope, 3), DS.ProjectInfo.UnitL & " at xfar")
                     bfar = DF_waveXForm
                     ' Depth at the far point (h_b). ELfr below is the depth at the front point.
                     bfar = ELW - EL_far_Slope
                     wfar = MOD_SVE.Y_Surface(MyN, F_large_X, DS)
                     ELfr = ELW - wfar
-                    MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", Math.Round(bfar, 3), DS.ProjectInfo.UnitL & " at xfar")
+                    If MyXML IsNot Nothing Then MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", Math.Round(bfar, 3), DS.ProjectInfo.UnitL & " at xfar")
 
                     ' The rubble mound reduction applies only when EL_SUR is above the water and
                     ' the water is above the far ground. Only option 1 changes anything.
                     If EL_SUR > ELW And ELW > EL_far_Slope Then
                         Select Case RubbleMoundReductions
                             Case 1
-                                MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
+                                If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
                                 Lamda2_new = Me.RoubleMount_Lamda1_Takahashi(F_large, bfar, MyXML)
                                 ' This reads Me.Goda_l1, not Lamda2_new, so lambda 3 gets the
                                 ' initial lambda 1 even though lambda 1 was replaced on the line
                                 ' above.
                                 Goda_a2_location = Me.Goda_l1
                                 EL_W_CFS = RoubleMount_Lamda2_Takahashi()
-                                MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "1", Lamda2_new, " ")
-                                MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "2", EL_W_CFS, " set to zero for method")
-                                MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "3", Goda_a2_location, " set to initial lamda 1")
+                                If MyXML IsNot Nothing Then
+                                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "1", Lamda2_new, " ")
+                                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "2", EL_W_CFS, " set to zero for method")
+                                    MyXML.Add_SimpleEqual(MOD_Math.GREEK_Lamda, "3", Goda_a2_location, " set to initial lamda 1")
+                                End If
                         End Select
                     End If
 
@@ -235,7 +239,7 @@ Partial Module MOD_WavePressures
                             Dim nn As Integer = STG.SurfaceL.GetUpperBound(0)
                             SLOPE = Math.Abs(STG.SurfaceL(nn).Y - STG.SurfaceL(nn - 1).Y) / (STG.SurfaceL(nn).X - STG.SurfaceL(nn - 1).X)
                     End Select
-                    MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(SLOPE, 3), " (i.e. Delta EL/Delta X ratio)")
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(SLOPE, 3), " (i.e. Delta EL/Delta X ratio)")
 
                     'p1.max
                     Dim Qwh_Allsop As Double = Me.Qwh_Allsop(SLOPE, GAMMA_W, Me.Hsi, DF_waveXForm, MyXML)
@@ -427,7 +431,7 @@ Partial Module MOD_WavePressures
 
             If UseLowWaveAdjustment Then 'Adjust per user input
                 pu_base_seaward = pu_base_seaward * lowWaveAdjust
-                MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure for seaward adjusted times user factor.")
+                If MyXML IsNot Nothing Then MyXML.Add_TwoParameterMultiply("p", "u.base.seaward", Math.Round(lowWaveAdjust, 3), "", "p", "u.base.seaward", Math.Round(pu_base_seaward, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure for seaward adjusted times user factor.")
             End If
 
         End Sub
