@@ -62,9 +62,9 @@ Partial Module MOD_WavePressures
                 Case 6, 7
                     Select Case MyDesignMethod
                         Case 6
-                            MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
+                            MyXML?.Add_SimpleText("Calculate wave pressures with Goda method:")
                         Case 7
-                            MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
+                            MyXML?.Add_SimpleText("Calculate wave pressures with modified Goda method:")
                     End Select
 
                     'ONE HALF WAVE HEIGHT
@@ -74,10 +74,10 @@ Partial Module MOD_WavePressures
                     Dim MyLamda1 As Double = Goda_l1
                     Dim MyLamda2 As Double = Goda_l2
                     Dim MyLamda3 As Double = Goda_l3
-                    MyXML.Add_SimpleText("Set initial Goda lamda values.")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "1", MyLamda1, " ")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "2", MyLamda2, " ")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "3", MyLamda3, " ")
+                    MyXML?.Add_SimpleText("Set initial Goda lamda values.")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", MyLamda1, " ")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "2", MyLamda2, " ")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "3", MyLamda3, " ")
 
                     'SLOPE ANGLE ON NEAR SIDE THAT IS USED TO DETERMINE STILL WATER LEVEL INCREASE
                     Dim MyNstar As Double = Goda_nStar(MyBeta, MyLamda1, Hs2, MyXML)
@@ -116,12 +116,12 @@ Partial Module MOD_WavePressures
                         'check point -- within a short distance
                         xShort = xWT + mShort * Hs
                     End If
-                    MyXML.Add_SimpleEqual("x", "far", Math.Round(xWT, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
-                    MyXML.Add_SimpleEqual("x", "front", Math.Round(xShort, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
+                    MyXML?.Add_SimpleEqual("x", "far", Math.Round(xWT, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
+                    MyXML?.Add_SimpleEqual("x", "front", Math.Round(xShort, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
 
                     'GROUND AND WATER ELEVATION AT AREA OF ZERO PRESSURES
                     Dim EL_groundWT As Double = Y_Surface(MyN, xWT, DS)
-                    MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_groundWT, 3), DS.ProjectInfo.UnitL & " at xfar")
+                    MyXML?.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_groundWT, 3), DS.ProjectInfo.UnitL & " at xfar")
 
                     'WATER HEIGHT AT AREA OF ZERO PRESSURES
                     Dim obDistance As Double = d
@@ -131,20 +131,20 @@ Partial Module MOD_WavePressures
                     Dim EL_groundSHORT As Double = Y_Surface(MyN, xShort, DS)
                     Dim EL_waterSHORT As Double = ELW - EL_groundSHORT
 
-                    MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far",
+                    MyXML?.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far",
                                                Math.Round(obDistance, 3), DS.ProjectInfo.UnitL & " at xfar")
 
                     'ADJUST LAMDA FOR RUBBLE MOUND WITH TAKAHASHI IF APPLICABLE
                     If EL_SUR > ELW And ELW > EL_groundWT Then
                         Select Case RubbleMoundReductions
                             Case 1
-                                MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
+                                MyXML?.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
                                 MyLamda1 = RoubleMount_Lamda1_Takahashi(Hs2, obDistance, MyXML)
                                 MyLamda3 = Goda_l1
                                 MyLamda2 = RoubleMount_Lamda2_Takahashi()
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "1", MyLamda1, " ")
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "2", MyLamda2, " set to zero for method")
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "3", MyLamda3, " set to initial lamda 1")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", MyLamda1, " ")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "2", MyLamda2, " set to zero for method")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "3", MyLamda3, " set to initial lamda 1")
                         End Select
                     End If
 
@@ -209,7 +209,7 @@ Partial Module MOD_WavePressures
                         MyXML.Add_SimpleEqual("p", "1.max", Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " max pressure")
                         MyXML.Add_TwoParameterAdd("EL", "wave.top", "EL", "water", "n", "*", Math.Round(EL_TOP, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "h", "o", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
-                        MyXML.Add_ThreeParameterMerge("EL", "3", "EL", "water", "", "-", "", "h", "d", "", "+", "h", "o", "", "", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
+                        MyXML.Add_ThreeParameterMerge("EL", "3", "EL", "water", "", "-", "", "h", "d", "", "+", "h", "o", "", "", Math.Round(EL_3, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_ThreeParameterMerge("p", "u.base",
                                                       "0.5 cos(" & GREEK_BETA & ") " & GREEK_Lamda, "3", "", "", "", GREEK_ALPHA & "1 " & GREEK_ALPHA & "3 pg", "water", "", "", "H", "d", "", "", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
 
@@ -239,7 +239,7 @@ Partial Module MOD_WavePressures
                         Dim ii As Integer = MyStage.SurfaceL.GetUpperBound(0)
                         Slope = Math.Abs(MyStage.SurfaceL(ii).Y - MyStage.SurfaceL(ii - 1).Y) / (MyStage.SurfaceL(ii).X - MyStage.SurfaceL(ii - 1).X)
                     End If
-                    MyXML.Add_SimpleEqual("Slope", "surface", Math.Round(Slope, 3), " (i.e. Delta EL/Delta X ratio)")
+                    MyXML?.Add_SimpleEqual("Slope", "surface", Math.Round(Slope, 3), " (i.e. Delta EL/Delta X ratio)")
 
                     Dim qwh As Double = Qwh_Allsop(Slope, Yw, Hsi, d, MyXML)
                     Dim Hsa As Double = Return_Hinc(MyXML, DS.ProjectInfo)
@@ -416,7 +416,7 @@ Partial Module MOD_WavePressures
                         MyXML.Add_TwoParameterAdd("EL", "wave.top", "EL", "water", "n", "*", Math.Round(EL_TOP, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "0.2 H", "mo", Math.Round(EL_MAX, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("C", "p", Math.Round(Cprisk, 3), " According to ASCE 7-16 Risk category")
-                        MyXML.Add_SimpleEqual("L", "wave", Math.Round(MyL, 3), DS.ProjectInfo.UnitL)
+                        MyXML.Add_SimpleEqual("L", "wave", Math.Round(L_asce7_22, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("p", "1.max", "(0.6 + 0.5 ((4 " & GREEK_PI & "  d.water/Lwave) / (sinh(4 " & GREEK_PI & " d.water/Lwave)))^2 + a*) Hs  gwater =" & Math.Round(p1_max, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-9")
                         MyXML.Add_FractionOneByTwo("p", "2.bot", "p", "1.max", "", "cosh(2 " & GREEK_PI & " d", "water", "", "/Lwave)", "", "", Math.Round(p2_bot, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " EQ. 5.4-11")
                         MyXML.Add_TwoParameterMultiply("p", "u.base", " ", "", "p", "2.bot", Math.Round(pu_base, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS & " base pressure")
