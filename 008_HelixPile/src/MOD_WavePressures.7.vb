@@ -39,7 +39,7 @@ Partial Module MOD_WavePressures
             Else
                 x_far = PTFT(Last_index).X
                 x_far = x_far + dXO * Lwave
-                x_far = Math.Min(x_far, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X) 'added min
+                x_far = Math.Min(x_far, ST.GetRightXLimit()) 'added min
             End If
 
             'find surface at far distance
@@ -207,9 +207,9 @@ Partial Module MOD_WavePressures
         Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Windex As Integer, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer, ByRef p2_bot_seaward As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             'Set Sainflou wave pressures per the Sain Flou methodology
 
-            ST.MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
+            MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
 
-            Dim Hinc As Double = Me.Return_Hinc(ST.MyXML, DS.ProjectInfo)
+            Dim Hinc As Double = Me.Return_Hinc(MyXML, DS.ProjectInfo)
 
             Dim H As Double = Me.H
 
