@@ -91,7 +91,7 @@ Partial Module MOD_WavePressures
                     For i = 1 To ST.SurfaceR.GetUpperBound(0)
 
                         If ST.SurfaceR(i).Y < ELtoe Then
-                            MyReturn = ST.SurfaceR(i + 1).X - ST.SurfaceR(0).X
+                            MyReturn = ST.SurfaceR(i - 1).X - ST.SurfaceR(0).X
                             Exit For
                         End If
 
@@ -135,7 +135,7 @@ Partial Module MOD_WavePressures
                 Else
 
                     Width = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - Xtoe
-                    Return ELftSurface - ST.SurfaceL(0).Y - ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
+                    Return ELftSurface - ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y
                 End If
             Else
 
@@ -144,7 +144,7 @@ Partial Module MOD_WavePressures
                 If MySide <= 0 Then
                     Width = xFT - Xtoe
                 Else
-                    Width = xFT - Xtoe
+                    Width = Xtoe - xFT
                 End If
 
                 ' The height is clamped at 0 when the toe lies above the ground at the wall.
@@ -237,6 +237,7 @@ Partial Module MOD_WavePressures
 
             Else
                 MyEL = ST.GetRightLimitEL
+                MyReturn = ST.GetRightXLimit()
                 For i = ST.SurfaceR.GetUpperBound(0) - 1 To 0 Step -1
                     If ST.SurfaceR(i).Y <= MyEL + dih Then MyReturn = ST.SurfaceR(i).X : MyEL = ST.SurfaceR(i).Y
                 Next
@@ -282,6 +283,7 @@ Partial Module MOD_WavePressures
 
             Else
                 MyEL = MyList(MyBound).Y
+                MyReturn = MyList(MyBound).X
                 For i = MyBound - 1 To 0 Step -1
                     If MyList(i).Y <= MyEL + dih Then MyReturn = MyList(i).X : MyEL = MyList(i).Y
                 Next
