@@ -70,11 +70,10 @@ Partial Module MOD_WavePressures
 
                     Select Case MyDesignMethod
                         Case 6
-                            ' Methods 6 and 7 write to MyXML without a check, so these paths need
-                            ' a report object.
-                            MyXML.Add_SimpleText("Calculate wave pressures with Goda method:")
+                            ' Methods 6 and 7 write to MyXML only when a report object is given.
+                            MyXML?.Add_SimpleText("Calculate wave pressures with Goda method:")
                         Case 7
-                            MyXML.Add_SimpleText("Calculate wave pressures with modified Goda method:")
+                            MyXML?.Add_SimpleText("Calculate wave pressures with modified Goda method:")
                     End Select
 
                     Dim Hinc As Double = Return_Hinc(MyXML, DS.ProjectInfo)
@@ -83,10 +82,10 @@ Partial Module MOD_WavePressures
                     Dim Goda_l2_local As Double = Goda_l2
                     Dim Goda_l3_local As Double = Goda_l3
 
-                    MyXML.Add_SimpleText("Set initial Goda lamda values.")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "1", Goda_l1_local, " ")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "2", Goda_l2_local, " ")
-                    MyXML.Add_SimpleEqual(GREEK_Lamda, "3", Goda_l3_local, " ")
+                    MyXML?.Add_SimpleText("Set initial Goda lamda values.")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", Goda_l1_local, " ")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "2", Goda_l2_local, " ")
+                    MyXML?.Add_SimpleEqual(GREEK_Lamda, "3", Goda_l3_local, " ")
 
                     ' n* is taken before the rubble-mound block changes the lambdas, so EL_TOP
                     ' always uses the initial lambda 1.
@@ -94,10 +93,9 @@ Partial Module MOD_WavePressures
                     Dim xfar As Double 'far distance from wall
                     Dim xnear As Double 'distance from wall
 
-                    ' xnear is measured on from xfar, not from the wall, and by 5 Hs rather than a
-                    ' wave length. Only xfar is clamped to the surface ends. Example: x 20 and
-                    ' WaveLen 40 give xfar -80, clamped to a left end at -50; with Hs 2, xnear is
-                    ' -60.
+                    ' xnear is measured from the wall by 5 Hs rather than a wave length. Both
+                    ' points are clamped to the surface ends. Example: x 20 and WaveLen 40 give
+                    ' xfar -80, clamped to a left end at -50; with Hs 2, xnear is 10.
                     Dim far As Double = 2.5        '*Proverbs per documentation in 2019.1 manual
                     Dim near As Double = 5.0          '*laganarum per updated documentation in 2019.1 
                     Dim facL As Double
@@ -116,21 +114,21 @@ Partial Module MOD_WavePressures
                         xfar = xfar - far * WaveLen
                         xfar = Max(xfar, S.SurfaceL(0).X)
 
-                        xnear = xfar - near * Hs
+                        xnear = Max(xnear - near * Hs, S.SurfaceL(0).X)
                     Else
                         xfar = Wres.RES.x
                         xnear = xfar
                         xfar = xfar + far * WaveLen 'updated to 2019.1 Version from Proverbs of Closed Method Free Eng Software version
                         xfar = Min(xfar, S.GetRightXLimit())
 
-                        xnear = xfar + near * Hs
+                        xnear = Min(xnear + near * Hs, S.GetRightXLimit())
                     End If
-                    MyXML.Add_SimpleEqual("x", "far", CStr(Round(xfar, 3)), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
-                    MyXML.Add_SimpleEqual("x", "front", CStr(Round(xnear, 3)), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
+                    MyXML?.Add_SimpleEqual("x", "far", CStr(Round(xfar, 3)), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
+                    MyXML?.Add_SimpleEqual("x", "front", CStr(Round(xnear, 3)), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
 
                     Dim ELBOTfar As Double
                     ELBOTfar = Y_SurfaceNoWalls(xfar, S)
-                    MyXML.Add_SimpleEqual("EL", "ground.far", CStr(Round(ELBOTfar, 3)), DS.ProjectInfo.UnitL & " at xfar")
+                    MyXML?.Add_SimpleEqual("EL", "ground.far", CStr(Round(ELBOTfar, 3)), DS.ProjectInfo.UnitL & " at xfar")
 
                     Depth_far = dy
                     Depth_far = ELW - ELBOTfar
@@ -140,22 +138,22 @@ Partial Module MOD_WavePressures
                     Dim Depth_near_us As Double
                     Depth_near_us = ELW - ELBOTnear
 
-                    MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", CStr(Round(Depth_far, 3)), DS.ProjectInfo.UnitL & " at xfar")
+                    MyXML?.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", CStr(Round(Depth_far, 3)), DS.ProjectInfo.UnitL & " at xfar")
 
                     ' Only RubbleMoundReductions = 1 alters the lambdas; other settings keep the
                     ' initial ones.
                     If EL_SUR > ELW And ELW > ELBOTfar Then 'Rubble mound condition
                         Select Case RubbleMoundReductions
                             Case 1
-                                MyXML.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
+                                MyXML?.Add_SimpleText("Modify Goda lamda values for Rubble mount according to Takasashi 1990:")
                                 Goda_l1_local = RoubleMount_Lamda1_Takahashi(Hinc, Depth_far, MyXML)
                                 ' Lambda 3 takes the class-level initial lambda 1, not the
                                 ' Takahashi value just computed.
                                 Goda_l3_local = Goda_l1
                                 Goda_l2_local = RoubleMount_Lamda2_Takahashi()
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "1", Goda_l1_local, " ")
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "2", Goda_l2_local, " set to zero for method")
-                                MyXML.Add_SimpleEqual(GREEK_Lamda, "3", Goda_l3_local, " set to initial lamda 1")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", Goda_l1_local, " ")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "2", Goda_l2_local, " set to zero for method")
+                                MyXML?.Add_SimpleEqual(GREEK_Lamda, "3", Goda_l3_local, " set to initial lamda 1")
 
                         End Select
                     End If
@@ -248,7 +246,7 @@ Partial Module MOD_WavePressures
                         slope = Abs(S.SurfaceL(S.SurfaceL.GetUpperBound(0)).Y - S.SurfaceL(S.SurfaceL.GetUpperBound(0) - 1).Y) / (S.GetRightXLimit() - S.SurfaceL(S.SurfaceL.GetUpperBound(0) - 1).X)
                     End If
 
-                    MyXML.Add_SimpleEqual("Slope", "surface", CStr(Round(slope, 3)), " (i.e. Delta EL/Delta X ratio)")
+                    If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("Slope", "surface", CStr(Round(slope, 3)), " (i.e. Delta EL/Delta X ratio)")
 
                     ' The Allsop force uses the class field Hsi.
                     Dim Qwh As Double = Qwh_Allsop(slope, g, Hsi, dy, MyXML)
