@@ -9,7 +9,6 @@ Module MOD_XML
     ''' This loads into the module-level document shared with XmlSave, and a later load replaces it.
     ''' </summary>
     Public Sub XmlLoad(path As String)
-        MessageBox.Show("Tjrs Vu")
         xmldoc.Load(path)
     End Sub
 
@@ -434,6 +433,7 @@ Module MOD_XML
                     ReDim s(size)
                 Case "Point"
                     n = n + 1
+                    s(n) = New MOD_NodeClass.NODE(False)
                     For Each l As System.Xml.XmlNode In wl.ChildNodes
                         Select Case l.LocalName
                             Case "NAME"
