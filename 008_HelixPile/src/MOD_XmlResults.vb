@@ -968,7 +968,7 @@ Module MOD_XmlResults
             If SubDENUM3 <> "" Then S = S & "<s v='" & SubDENUM3 & "'/>"
             If exp3 <> "" Then S = S & "<e v='" & exp3 & "'/>"
             S = S & "</d></f>"
-            S = S & "<c><x v='= " & SIGN & " " & PARAMEND & "'/>"
+            S = S & "<c><x v='" & SIGN & " " & PARAMEND & "'/>"
             If SUBSCRIPT_END <> "" Then S = S & "<s v='" & SUBSCRIPT_END & "'/>"
             S = S & "</c>"
 
