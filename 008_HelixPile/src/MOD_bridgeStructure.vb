@@ -8,9 +8,10 @@ Module MOD_bridgeStructure
 
     Sub loadBridgeGeoOnForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
         form.lengthdeck.Text = model.Deck.DeckPlanGeometry.Length
-        ' Curvature is shown as 1/radius; the small offset keeps a zero radius from dividing by
-        ' zero, and the next check then shows it as 0. Radius 500 gives 0.002.
-        form.deckcurvature.Text = Math.Round(1 / (model.Deck.DeckPlanGeometry.RadiusCurv + 0.0000001), 5)
+        ' Curvature is shown as 1/radius less the 1e-7 that loadBridgeGeoOnModel adds back, so a
+        ' saved radius reloads unchanged and the 1e7 radius of a straight deck shows 0. A zero
+        ' radius gives Infinity here, and the next check then shows it as 0.
+        form.deckcurvature.Text = (1 / model.Deck.DeckPlanGeometry.RadiusCurv - 0.0000001).ToString("G15")
         If model.Deck.DeckPlanGeometry.RadiusCurv = 0 Then
             form.deckcurvature.Text = 0
         End If
