@@ -118,6 +118,7 @@ Partial Module MODgraphs
                         ' GraphPath now refers to the same object as GrPath, so the closing lines
                         ' below are added to GrPath too. The curve itself is not stroked in this
                         ' mode.
+                        GraphPath.Dispose()
                         GraphPath = GrPath
                         ' The area is closed along the baseline. It runs from the last curve point
                         ' across to X, then along X to the first depth, and CloseFigure returns to
@@ -204,6 +205,7 @@ Partial Module MODgraphs
 
                             g.FillPath(MyFillBrushColT, Gpath)
                         Next a
+                        MyFillBrushColT.Dispose()
 
                 End Select
 
@@ -214,7 +216,7 @@ Partial Module MODgraphs
                     ' span of 10 at scale 60 gives l 600 and k 20, and with n 100 the step becomes
                     ' 5. Both clamps keep the step at least 1, because a Step of 0 would never end
                     ' the loop.
-                    l = Math.Abs((Yval(0) - Yval(n)) * Xsc)
+                    l = Math.Abs((Yval(0) - Yval(n)) * Ysc)
                     k = l / 30
                     If k < 1 Then k = 1
                     k = n / k
@@ -244,7 +246,7 @@ Partial Module MODgraphs
 
                 If MyDS.MarkStyle > 0 Then
                     For a = 0 To n
-                        n2 = X - VAL(a, MyN) / DIV * SCLDraw
+                        n2 = X + VAL(a, MyN) / DIV * SCLDraw
                         n3 = Yo + (MyG.Ymax - Yval(a)) * Ysc
                         DrawMarkGR(g, MyDS.MarkSize, MyDS.MarkSize, n2, n3, MyDS)
                     Next a
@@ -336,6 +338,14 @@ Partial Module MODgraphs
             End Try
         End If
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
+        Pen1.Dispose()
+        GrPath.Dispose()
+        GraphPath.Dispose()
+        Gpath.Dispose()
+
     End Sub
 
     ''' <summary>
@@ -367,7 +377,7 @@ Partial Module MODgraphs
             n = Yval.GetUpperBound(0)
 
             ' Min and max are searched over both VAL1 and VAL2, starting from 0, so each index may
-            ' come from either series. The labels below show VAL1 at those rows.
+            ' come from either series. The labels below show those extreme values.
             If Show_MinMaxB = True Then
                 MaxV = 0.0#
                 MinV = 0.0#
@@ -450,6 +460,7 @@ Partial Module MODgraphs
                         g.DrawLine(Pen1, x1, y1, n2, Y2)
                         g.DrawPath(MyDS.MyPen, GrPath)
                     Case 1 'true fill
+                        GraphPath.Dispose()
                         GraphPath = GrPath
                         a = n
                         Y2 = Yo + (MyG.Ymax - Yval(a)) * Ysc
@@ -487,7 +498,7 @@ Partial Module MODgraphs
                 If (MyDS.ShowArrows = True) Then
 
                     ' Arrows, marks and jump labels follow VAL1 only.
-                    l = Math.Abs((Yval(0) - Yval(n)) * Xsc)
+                    l = Math.Abs((Yval(0) - Yval(n)) * Ysc)
                     k = l / 30
                     If k < 1 Then k = 1
                     k = n / k
@@ -516,7 +527,7 @@ Partial Module MODgraphs
 
                 If MyDS.MarkStyle > 0 Then
                     For a = 0 To n
-                        n2 = X - VAL1(a, MyN) / DIV * SCLDraw
+                        n2 = X + VAL1(a, MyN) / DIV * SCLDraw
                         n3 = Yo + (MyG.Ymax - Yval(a)) * Ysc
                         DrawMarkGR(g, MyDS.MarkSize, MyDS.MarkSize, n2, n3, MyDS)
                     Next a
@@ -527,16 +538,16 @@ Partial Module MODgraphs
                     myst = UnitS
 
                     Y = Yo + (MyG.Ymax - Yval(cmin)) * Ysc
-                    n2 = X + VAL1(cmin, MyN) / DIV * SCLDraw
-                    If VAL1(cmin, MyN) < 0 Then
-                        ST = (Math.Round((VAL1(cmin, MyN) / DIV), iRound) & " " & myst)
+                    n2 = X + MinV * SCLDraw
+                    If MinV < 0 Then
+                        ST = (Math.Round(MinV, iRound) & " " & myst)
                         ' A label at row 0 is lifted a further 7 px, which places it above the
                         ' first depth.
                         If cmin = 0 Then
                             Y = Y - 7
                         End If
                         If TurnValuesToPositive = True Then
-                            ST = (Math.Abs(Math.Round((VAL1(cmin, MyN) / DIV), iRound)) & " " & myst)
+                            ST = (Math.Abs(Math.Round(MinV, iRound)) & " " & myst)
                         End If
 
                         l = g.MeasureString(ST, MyFont).Width
@@ -545,15 +556,15 @@ Partial Module MODgraphs
                     End If
 
                     Y = Yo + (MyG.Ymax - Yval(cmax)) * Ysc
-                    n2 = X + VAL1(cmax, MyN) / DIV * SCLDraw
-                    If VAL1(cmax, MyN) > 0 Then
+                    n2 = X + MaxV * SCLDraw
+                    If MaxV > 0 Then
                         If cmax = 0 Then
                             Y = Y - 7
                         End If
                         If SCLDraw >= 0 Then
-                            g.DrawString((Math.Round((VAL1(cmax, MyN) / DIV), iRound) & " " & myst), MyFont, MyBrush2, n2 + 10, Y - 7)
+                            g.DrawString((Math.Round(MaxV, iRound) & " " & myst), MyFont, MyBrush2, n2 + 10, Y - 7)
                         Else
-                            ST = (Math.Round((VAL1(cmax, MyN) / DIV), iRound) & " " & myst)
+                            ST = (Math.Round(MaxV, iRound) & " " & myst)
 
                             l = g.MeasureString(ST, MyFont).Width
 
@@ -601,6 +612,14 @@ Partial Module MODgraphs
             Catch ex As Exception
             End Try
         End If
+
+        MyPen.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
+        Pen1.Dispose()
+        GrPath.Dispose()
+        GraphPath.Dispose()
+        Gpath.Dispose()
 
     End Sub
 
