@@ -123,6 +123,7 @@ Partial Module MODgraphs
                         ' This assigns the reference, not a copy. The closing segments are
                         ' therefore appended to MyPath itself, which is why this case draws only
                         ' the fill and the baseline, not the outline.
+                        MyPath2.Dispose()
                         MyPath2 = MyPath
                         yy = Ny
                         Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
@@ -196,29 +197,29 @@ Partial Module MODgraphs
                             MyColorBrush.Color = ModMain.interpolatedColor(BB)
                             g.FillPath(MyColorBrush, MyPATH3)
                         Next yy
+                        MyColorBrush.Dispose()
                     Case Else
                 End Select
 
                 If (MyDS.ShowArrows = True) Then
                     ' lookX is reused from here on. It now holds the pixel length of the whole
-                    ' depth span, measured with ScaleX, and no longer the scale.
-                    lookX = Math.Abs((Yval(0) - Yval(Ny)) * lookX)
-                    Skip = lookX / 30
+                    ' depth span, measured with ScaleY, and no longer the scale.
+                    lookX = Math.Abs((Yval(0) - Yval(Ny)) * lookY)
+                    Skip = Math.Max(lookX / 30, 1)
 
                     ' Skip ends up as the point step for arrows spaced about 30 pixels apart. For
                     ' example, a 600 pixel span gives 20, and with Ny = 100 every fifth point gets
-                    ' an arrow. A span of 15 pixels or less makes the previous Skip 0, and this
-                    ' division then overflows the Integer, so the outer Catch drops the markers
-                    ' and labels too.
+                    ' an arrow. A span under 45 pixels leaves the previous Skip at 1, so the
+                    ' step becomes Ny.
                     Skip = (Ny / Skip)
                     Skip = Math.Max(Skip, 1)
                     If MyDS.ArrowsPointOut = False Then
                         ' Inward arrows run from the curve to the baseline and are stepped upward
                         ' from the last depth. Outward arrows run the other way from depth 0.
                         For yy = Ny To 0 Step 0 - Skip
-                            ' The threshold uses VAL times SCLDraw without DIV, and arrows with 10
+                            ' The threshold uses VAL / DIV times SCLDraw, and arrows with 10
                             ' pixel heads are skipped at or below 12.
-                            If (Math.Abs(VAL(yy, MyN) * SCLDraw) > 12) Then
+                            If (Math.Abs((VAL(yy, MyN) / DIV) * SCLDraw) > 12) Then
                                 Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
                                 X2 = sx1 + (VAL(yy, MyN) / DIV) * SCLDraw
                                 If DoNotInclude(yy, MyN) = False Then
@@ -228,7 +229,7 @@ Partial Module MODgraphs
                         Next yy
                     Else
                         For yy = 0 To Ny Step Skip
-                            If (Math.Abs(VAL(yy, MyN) * SCLDraw) > 12) Then
+                            If (Math.Abs((VAL(yy, MyN) / DIV) * SCLDraw) > 12) Then
                                 Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
                                 X2 = sx1 + (VAL(yy, MyN) / DIV) * SCLDraw
                                 If DoNotInclude(yy, MyN) = False Then
@@ -320,6 +321,13 @@ Partial Module MODgraphs
             Catch ex As Exception
             End Try
         End If
+        MyPEN1.Dispose()
+        SolidBrush1.Dispose()
+        SolidBrush2.Dispose()
+        MyPEN.Dispose()
+        MyPath.Dispose()
+        MyPath2.Dispose()
+        MyPATH3.Dispose()
     End Sub
 
     ''' <summary>
@@ -418,8 +426,10 @@ Partial Module MODgraphs
                         yy = 0
                         y1 = Yo + (MyG.Ymax - Yval(yy)) * lookY
                         X1 = sx1
+                        g.DrawLine(MyPEN, X2, Y2, X1, y1)
                         g.DrawPath(MyDS.MyPen, MyPath)
                     Case 1
+                        MyPath2.Dispose()
                         MyPath2 = MyPath
                         yy = Ny
                         Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
@@ -454,7 +464,7 @@ Partial Module MODgraphs
 
                 If (MyDS.ShowArrows = True) Then
                     lookX = Math.Abs((Yval(0) - Yval(Ny)) * lookX)
-                    Skip = lookX / 30
+                    Skip = Math.Max(lookX / 30, 1)
 
                     Skip = (Ny / Skip)
                     Skip = Math.Max(Skip, 1)
@@ -543,6 +553,13 @@ Partial Module MODgraphs
             Catch ex As Exception
             End Try
         End If
+        MyPEN1.Dispose()
+        SolidBrush1.Dispose()
+        SolidBrush2.Dispose()
+        MyPEN.Dispose()
+        MyPath.Dispose()
+        MyPath2.Dispose()
+        MyPATH3.Dispose()
     End Sub
 
 
