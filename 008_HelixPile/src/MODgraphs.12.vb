@@ -28,6 +28,7 @@ Partial Module MODgraphs
         ScaleX = MyG.ScaleX
         ScaleY = MyG.ScaleY
         myBrush = New SolidBrush(Color.Black)
+        ' Released at the end of this routine.
 
         If MyG.UseAutoScaleX Then
             ' Pixels per decade. Example: width 640, Xo 60, 40 px right margin and Xmin 1, Xmax
@@ -263,15 +264,15 @@ Partial Module MODgraphs
                 If MyG.UseMinorTickX And Not xi <= MyG.Xmin Then
                     ' vykreslovat tickm medzi stupňami iba ak to stupen nie je nasledny vacsi
                     ' kreslim male tickm
-                    For dy = xi + xi To 10 ^ (s - 1) - xi Step xi
-                        xPos = CInt(Xo + (Math.Log10(dy) - Math.Log10(MyG.Xmin)) * ScaleX)
-                        If dy <= MyG.Xmax Then g.DrawLine(a, xPos, y1, xPos, yMinor)
+                    For dy = 2 * 10 ^ (s - 1) To xi - 10 ^ (s - 1) Step 10 ^ (s - 1)
+                        xPos = CInt(Xo + (Math.Log10(MyG.Xmax) - Math.Log10(dy)) * ScaleX)
+                        If dy >= MyG.Xmin Then g.DrawLine(a, xPos, y1, xPos, yMinor)
                     Next
                 End If
                 If MyG.UseMinorGridX And Not xi >= MyG.Xmax Then
                     ' kreslim male grid
                     For dy = xi + xi To 10 ^ (s + 1) - xi Step xi
-                        xPos = CInt(Xo + (Math.Log10(dy) - Math.Log10(MyG.Xmin)) * ScaleX)
+                        xPos = CInt(Xo + (Math.Log10(MyG.Xmax) - Math.Log10(dy)) * ScaleX)
                         If dy <= MyG.Xmax Then g.DrawLine(c, xPos, y1, xPos, y)
                     Next
                 End If
@@ -313,7 +314,7 @@ Partial Module MODgraphs
             g.DrawLine(a, x1, y1, x2, y2)
 
             ' kresli Grid
-            xLine = CInt(Xo + (MyG.Xmax - MyG.Xmin) * ScaleX)
+            xLine = xAxisEnd
             If MyG.UseMajorGridY Then
                 g.DrawLine(a, xLine, y1, xLine, y2)
             End If
@@ -381,7 +382,7 @@ Partial Module MODgraphs
             g.DrawLine(a, x1, y1, x2, y2)
 
             ' kresli Grid
-            xLine = CInt(Xo + (MyG.Xmax - MyG.Xmin) * ScaleX)
+            xLine = xAxisEnd
             If MyG.UseMajorGridY Then
                 g.DrawLine(a, xLine, y1, xLine, y2)
             End If
@@ -432,6 +433,8 @@ Partial Module MODgraphs
             Next
 
         End If
+
+        myBrush.Dispose()
 
     End Sub
 
