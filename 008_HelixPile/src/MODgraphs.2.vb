@@ -17,6 +17,8 @@ Partial Module MODgraphs
         Dim SolidBrush1 As New SolidBrush(Drawing.Color.Black)
         Dim XminLog As Double
         Dim MyPen As Pen    'the pen used for the curve and marks
+        Dim PenColor0 As Color
+        Dim PenChanged As Boolean
         nData = nData1
         ' A negative nData1 means draw through the last element of PT. Otherwise nData1 is the
         ' last index drawn, not a count.
@@ -51,9 +53,11 @@ Partial Module MODgraphs
             End If
             MyPen = MyD.MyPen ' color of the curve
             If UseTransparentB = True Then
-                ' MyPen refers to the same Pen object as MyD.MyPen, so this alpha stays on the
-                ' series pen for every later draw. Transparent1 must be 0 to 255; anything else
+                ' MyPen refers to the same Pen object as MyD.MyPen, so its original color is put
+                ' back after drawing. Transparent1 must be 0 to 255; anything else
                 ' makes FromArgb throw, and the catch below ends the call with nothing drawn.
+                PenColor0 = MyPen.Color
+                PenChanged = True
                 MyPen.Color = Color.FromArgb(Transparent1, MyPen.Color.R, MyPen.Color.G, MyPen.Color.B)
             End If
 
@@ -184,6 +188,10 @@ Partial Module MODgraphs
         Catch ex As Exception
 
         End Try
+        If PenChanged Then
+            MyPen.Color = PenColor0
+        End If
+        SolidBrush1.Dispose()
 
     End Sub
 
@@ -218,14 +226,15 @@ Partial Module MODgraphs
         MyPen = MyG.XaxisPen
         MyPenMajor = MyG.MajorGridPenX
         MyPenMinor = MyG.MinorGridPenX
+        XminorMajor = CInt(Xo + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
         If Not MyG.ReverseX Then
             'draw the xaxes
             X1 = CInt(Xo)
             Y1 = Yo
             X2 = CInt(X1 + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
             Y2 = Yo
-            ' Far end of the vertical gridlines. XminorMajor is set only in this branch and is the
-            ' right end of the horizontal y gridlines drawn later; with ReverseX it stays 0.
+            ' Far end of the vertical gridlines. XminorMajor is the
+            ' right end of the horizontal y gridlines drawn later.
             YminorMajor = CInt(Yo + (Math.Abs(MyG.Ymax - MyG.Ymin) * m))
             XminorMajor = CInt(X1 + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
             g.DrawLine(MyPen, X1, Y1, X2, Y2)
@@ -243,7 +252,7 @@ Partial Module MODgraphs
             'major or minor tick
             If MyG.ReverseY Then
                 Y2 = Yo + MyG.TickSizeX
-                Yminor = CInt(Yo + (MyG.TickSizeX / 2))
+                Yminor = CInt(Yo + MyG.TickSizeXmin)
             Else
                 Y2 = Yo - MyG.TickSizeX
                 Yminor = Yo - MyG.TickSizeXmin
@@ -411,20 +420,25 @@ Partial Module MODgraphs
                 End If
                 If MyG.UseMinorTickY And k1 > MyG.Ymin Then
                     For k2 As Double = k1 - MyG.MinorGridY To k1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
-                        j = CInt((Y1 + ((k2 - MyG.Ymin) * m)))
+                        If k2 > MyG.Ymin Then
+                            j = CInt((Y1 + ((k2 - MyG.Ymin) * m)))
 
-                        g.DrawLine(MyPen, X1, j, Xminor, j)
+                            g.DrawLine(MyPen, X1, j, Xminor, j)
+                        End If
                     Next k2
                 End If
                 If MyG.UseMinorGridY And k1 > MyG.Ymin Then
                     For k2 As Double = k1 - MyG.MinorGridY To k1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
-                        j = CInt((Y1 + ((k2 - MyG.Ymin) * m)))
+                        If k2 > MyG.Ymin Then
+                            j = CInt((Y1 + ((k2 - MyG.Ymin) * m)))
 
-                        g.DrawLine(MyPenMinor, X1, j, XminorMajor, j)
+                            g.DrawLine(MyPenMinor, X1, j, XminorMajor, j)
+                        End If
                     Next k2
                 End If
             Next k1
         End If
+        SolidBrush1.Dispose()
     End Sub
 
 
