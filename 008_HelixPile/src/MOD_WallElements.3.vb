@@ -327,11 +327,11 @@ NEXTStageJump:
                     ' clamps above do not remove it. It has to be caught here.
                     If Double.IsNaN(SL) Then
                         SL = 0
-                        MyW.VI(i, iST) = 0
+                        If Double.IsNaN(MyW.VI(i, iST)) Then MyW.VI(i, iST) = 0
                     End If
                     If Double.IsNaN(SR) Then
                         SR = 0
-                        MyW.VI(i, iST) = 0
+                        If Double.IsNaN(MyW.VJ(i, iST)) Then MyW.VJ(i, iST) = 0
                     End If
                     VultL = MyW.VultL(i, iST)
                     VultR = MyW.VultR(i, iST)
