@@ -239,7 +239,7 @@ Partial Module MOD_DeepCalculator
                         'stage HOOP STRESS MAX PRESSURE
                         MyW.RES.PmaxST(iST) = Math.Max(MyW.RES.P(j, iST), MyW.RES.PmaxST(iST))
                         'stage HOOP STRESS MIN PRESSURE
-                        MyW.RES.PminST(iST) = Math.Max(MyW.RES.P(j, iST), MyW.RES.PminST(iST))
+                        MyW.RES.PminST(iST) = Math.Min(MyW.RES.P(j, iST), MyW.RES.PminST(iST))
 
                         'stage HOOP STRESS MAX stress
                         MyW.RES.HoopMax(iST) = Math.Max(MyW.RES.HoopI(j, iST), MyW.RES.HoopMax(iST))
@@ -271,7 +271,7 @@ NextStage:
                 ' Pmax and Pmin are running values across stages. The stage line logs the envelope
                 ' so far, not that stage's own value.
                 MyW.RES.Pmax = Math.Max(MyW.RES.Pmax, MyW.RES.PmaxST(iST))
-                MyW.RES.Pmin = Math.Max(MyW.RES.Pmin, MyW.RES.PminST(iST))
+                MyW.RES.Pmin = Math.Min(MyW.RES.Pmin, MyW.RES.PminST(iST))
                 If MyScratch IsNot Nothing Then _
                 MyScratch.WriteMSG("        Stage " & iST & " : Pmax = " & MyW.RES.Pmax)
                 If MyScratch IsNot Nothing Then _
