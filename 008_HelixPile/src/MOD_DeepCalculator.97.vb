@@ -486,8 +486,8 @@ NextStage:
                                 ' Math.Min and Math.Max return NaN when either input is NaN. This
                                 ' guard stops a NaN shear from reaching the ratio and the
                                 ' envelopes.
-                                If Double.IsNaN(VL) Then VL = 0.0# : MyW.RES.VI(j, iST) = 0.0#
-                                If Double.IsNaN(VR) Then VR = 0.0# : MyW.RES.VI(j, iST) = 0.0#
+                                If Double.IsNaN(VL) Then VL = 0.0# : If Double.IsNaN(MyW.RES.VI(j, iST)) Then MyW.RES.VI(j, iST) = 0.0#
+                                If Double.IsNaN(VR) Then VR = 0.0# : If Double.IsNaN(MyW.RES.VJ(j, iST)) Then MyW.RES.VJ(j, iST) = 0.0#
 
                                 VultL = MyW.RES.VultL(j, iST)
                                 VultR = MyW.RES.VultR(j, iST)
