@@ -492,6 +492,7 @@ NextStage:
                                 VultL = MyW.RES.VultL(j, iST)
                                 VultR = MyW.RES.VultR(j, iST)
 
+                                RATVm = 0.0#
                                 'shear stress check
                                 If VL <> 0.0# Then
 
@@ -513,6 +514,7 @@ NextStage:
                                     iST_VL = iST
                                 End If
 
+                                RATVmR = 0.0#
                                 'shear stress check
                                 If VR <> 0.0# Then
 
