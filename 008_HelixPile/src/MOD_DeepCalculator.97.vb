@@ -636,8 +636,8 @@ NextStage:
             End If
 
             ' A capacity of zero or less marks the node with a ratio of 100 instead of dividing.
-            If RATVmR = 0.0# Then VcapVR = VultR
-            If RATVm = 0.0# Then VcapVL = VultL
+            If RATVR = 0.0# Then VcapVR = VultR
+            If RATVL = 0.0# Then VcapVL = VultL
             MyW.RES.VcapCritL = VcapVL
             MyW.RES.VcapCritR = VcapVR
 
