@@ -618,10 +618,10 @@ NextStage:
                         If MyW.RES.MminST_YY(iST) > MyW.RES.MYY(j, iST) Then
                             MyW.RES.MminST_YY(iST) = MyW.RES.MYY(j, iST)
                         End If
-                        MyW.RES.VmaxST_YY(iST) = Math.Max(MyW.RES.VI(j, iST), MyW.RES.VmaxST_YY(iST))
-                        MyW.RES.VmaxST_YY(iST) = Math.Max(MyW.RES.VJ(j, iST), MyW.RES.VmaxST_YY(iST))
-                        MyW.RES.VminST_YY(iST) = Math.Min(MyW.RES.VI(j, iST), MyW.RES.VminST_YY(iST))
-                        MyW.RES.VminST_YY(iST) = Math.Min(MyW.RES.VJ(j, iST), MyW.RES.VminST_YY(iST))
+                        MyW.RES.VmaxST_YY(iST) = Math.Max(MyW.RES.VYI(j, iST), MyW.RES.VmaxST_YY(iST))
+                        MyW.RES.VmaxST_YY(iST) = Math.Max(MyW.RES.VYJ(j, iST), MyW.RES.VmaxST_YY(iST))
+                        MyW.RES.VminST_YY(iST) = Math.Min(MyW.RES.VYI(j, iST), MyW.RES.VminST_YY(iST))
+                        MyW.RES.VminST_YY(iST) = Math.Min(MyW.RES.VYJ(j, iST), MyW.RES.VminST_YY(iST))
                     Next j
                 Next iST
             End If
