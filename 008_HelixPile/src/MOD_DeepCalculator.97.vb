@@ -19,8 +19,8 @@ Partial Module MOD_DeepCalculator
                                      ByRef Wsec As Wall,
                                      ByRef MyScratch As ScratchWriter, ByRef Windex As Integer, ByRef P3 As Project3D_Deep)
 
-            ' iz is never changed in this method, so only IgnoreCalcMessages decides whether a
-            ' caught exception shows a message box.
+            ' iz is cleared after the first message box, so caught exceptions show at most one,
+            ' and none when IgnoreCalcMessages is set.
             Dim iz As Boolean = True
 
             Dim j, iST, Nst As Integer
@@ -214,6 +214,7 @@ Partial Module MOD_DeepCalculator
                             If Not IgnoreCalcMessages Then
                                 If iz Then
                                     MsgBox(ex.ToString, , lstr(5279))
+                                    iz = False
                                 End If
                             End If
                         End Try
@@ -260,7 +261,7 @@ Partial Module MOD_DeepCalculator
 
                     Catch ex As Exception
                         If Not IgnoreCalcMessages Then
-                            If iz Then MsgBox(ex.ToString, , lstr(5279))
+                            If iz Then MsgBox(ex.ToString, , lstr(5279)) : iz = False
                         End If
                     End Try
 
