@@ -39,6 +39,7 @@ Partial Module MOD_Wales3D
                 For zi = 0 To X_joint2.Count - 1
                     X_Joint.Add(X_joint2(zi))
                 Next
+                X_Joint.Sort()
                 X_joint2.Sort()
             End If
 
