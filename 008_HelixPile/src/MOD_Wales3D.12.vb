@@ -381,7 +381,7 @@ Partial Module MOD_Wales3D
                         ' element.
                         FEManalysis1.elementlist(n2 - 1).inputDistributedLoad(MyWaler.l(zi) - LnB(n2 - 1), MyWaler.l(zi + 1) - LnB(n2 - 1), -MyWaler.RES(MyN).wi(zi), -MyWaler.RES(MyN).wj(zi + 1))
                         Exit For
-                    ElseIf MyWaler.l(zi) > LnB(n2 - 1) And MyWaler.l(zi) * 1.0001 < LnB(n2) And MyWaler.l(zi + 1) > LnB(n2) Then
+                    ElseIf MyWaler.l(zi) >= LnB(n2 - 1) And MyWaler.l(zi) * 1.0001 < LnB(n2) And MyWaler.l(zi + 1) > LnB(n2) Then
                         Dim wx As Double = MyWaler.RES(MyN).wi(zi) + (MyWaler.RES(MyN).wj(zi + 1) - MyWaler.RES(MyN).wi(zi)) * (LnB(n2) - MyWaler.l(zi)) / (MyWaler.l(zi + 1) - MyWaler.l(zi))
                         FEManalysis1.elementlist(n2 - 1).inputDistributedLoad(MyWaler.l(zi) - LnB(n2 - 1), LnB(n2) - LnB(n2 - 1), -MyWaler.RES(MyN).wi(zi), -wx)
                         FEManalysis1.elementlist(n2).inputDistributedLoad(0.0001, MyWaler.l(zi + 1) - LnB(n2), -wx, -MyWaler.RES(MyN).wj(zi + 1))
