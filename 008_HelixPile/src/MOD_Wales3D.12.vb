@@ -391,7 +391,7 @@ Partial Module MOD_Wales3D
             Next
 
             'Insert Point Loads
-            For zi = 0 To MyWaler.l.GetUpperBound(0) - 1
+            For zi = 0 To MyWaler.l.GetUpperBound(0)
                 For n2 = 1 To LnB.Count - 1
                     ' A point load on a node goes to the element ending there, at its full length.
                     ' Zero loads are skipped.
