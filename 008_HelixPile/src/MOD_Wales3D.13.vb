@@ -223,7 +223,7 @@ Partial Module MOD_Wales3D
 
             Next
 
-            For iFEM = 0 To MyWaler.l.GetUpperBound(0) - 1
+            For iFEM = 0 To MyWaler.l.GetUpperBound(0)
 
                 For jjFEM = 1 To lsfull.Count - 1
                     ' Both ends are inclusive. A point load exactly on a node therefore goes to
