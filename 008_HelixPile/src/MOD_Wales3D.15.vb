@@ -99,7 +99,7 @@ Private Sub FEM_SolutionFreeEndsNewTest(ByVal MyN As Integer, ByRef OptRecordXML
                         testFEsolve.elementlist(j - 1).inputDistributedLoad(MyWaler.l(i) - WaleNodes(j - 1), MyWaler.l(i + 1) - WaleNodes(j - 1), -RES_MyN.wi(i), -RES_MyN.wj(i + 1))
                         Exit For
                     End If
-                    If Math.Round(MyWaler.l(i), 5) > Math.Round(WaleNodes(j - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(WaleNodes(j), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(WaleNodes(j), 5) Then
+                    If Math.Round(MyWaler.l(i), 5) >= Math.Round(WaleNodes(j - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(WaleNodes(j), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(WaleNodes(j), 5) Then
                         'element must be split
                         Dim PonIntermediate As Double
                         ' This is linear interpolation at the node. For example, wi=10 and wj=20
