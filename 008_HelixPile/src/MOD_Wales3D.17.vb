@@ -124,7 +124,7 @@ Partial Module MOD_Wales3D
                         ' pressures. Offsets are local to the element start.
                         fem.elementlist(N - 1).inputDistributedLoad(MyWaler.l(i) - L3(N - 1), MyWaler.l(i + 1) - L3(N - 1), -Me.MyWaler.RES(MyN).wi(i), -Me.MyWaler.RES(MyN).wj(i + 1))
                         Exit For
-                    ElseIf Math.Round(MyWaler.l(i), 5) > Math.Round(L3(N - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(L3(N), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(L3(N), 5) Then
+                    ElseIf Math.Round(MyWaler.l(i), 5) >= Math.Round(L3(N - 1), 5) And Math.Round(MyWaler.l(i), 5) < Math.Round(L3(N), 5) And Math.Round(MyWaler.l(i + 1), 5) > Math.Round(L3(N), 5) Then
                         ' This is the load at node L3(N), found by linear interpolation along the
                         ' interval. For example, l(i) = 3, l(i + 1) = 5, L3(N) = 4 and loads of 10
                         ' and 20 give wx = 15.
