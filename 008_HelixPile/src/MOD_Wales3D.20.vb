@@ -270,7 +270,7 @@ Partial Module MOD_Wales3D
                     Dim XPOSITION As Double = Wconnected.ReturnCornerPointPinDistanceEndFromStart(Wconnected.EndFixPointType, Wconnected, P3, False)
                     Dim i_at_PT As Integer = Wconnected.Find_iAtX(XPOSITION)
                     Dim iK As Integer = i_at_PT + 1
-                    tempF = (Wconnected.MyWaler.RES(MyToN).VJ(iK) - Wconnected.MyWaler.RES(MyToN).VI(i_at_PT))
+                    tempF = (Wconnected.MyWaler.RES(MyToN).VI(iK) - Wconnected.MyWaler.RES(MyToN).VJ(i_at_PT))
 
                 End If
             End If
