@@ -547,7 +547,7 @@ DoLoop:
                 MyWaler.RES(MyN).MyXML(i).Add_SimpleText("Point at y= " & Math.Round(MyWaler.y(i), 3) & P3.GeneralInfo.UnitL)
 
                 PJ = Math.Max(Math.Abs(MyWaler.RES(MyN).VI(i)), Math.Abs(MyWaler.RES(MyN).VJ(i)))
-                PJ = Math.Max(Math.Abs(MyWaler.RES(MyN).VYI(i)), Math.Abs(MyWaler.RES(MyN).VYJ(i)))
+                PJ = Math.Max(PJ, Math.Max(Math.Abs(MyWaler.RES(MyN).VYI(i)), Math.Abs(MyWaler.RES(MyN).VYJ(i))))
 
                 MbX = BC.Mall_SteelBeam(WLS.BM, SteelCodes(DS.MySteelCode),
                                         BM, tBetas * MyWaler.RES(MyN).PJ(i), DS.ProjectInfo.UnitSystem, tBetas * MyWaler.RES(MyN).MI(i), VcapYY(i),
