@@ -190,9 +190,9 @@ Partial Module MOD_Wales3D
                 Dim Lf As Double = JD.LbaseFlange 'Lyf/Math.Sin(Al)= LbaseFlange
                 Dim Lo As Double = JD.Louter
 
-                ' Pin size in screen units. It is used as the half width of the pin circle, so the
-                ' circle is 2 * PD across.
-                Dim PD As Double = scal * JD.Dpin * MyI.ConvDX 'OK
+                ' Pin radius in screen units. It is used as the half width of the pin circle, so the
+                ' circle is 2 * PD = Dpin across.
+                Dim PD As Double = scal * JD.Dpin / 2 * MyI.ConvDX 'OK
 
                 ' j = -1 draws the side towards the start of the wale and j = 1 the side towards
                 ' the end; multiplying lengths by j mirrors the same shape about the joint. A side
