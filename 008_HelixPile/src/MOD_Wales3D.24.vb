@@ -404,7 +404,13 @@ Partial Module MOD_Wales3D
                         Row = 2 + iWale
                         S(0, Row) = W.Item(iWale).Name
                         S(1, Row) = Math.Round(W.Item(iWale).Z, 3)
-                        S(2, Row) = P3.WaleSections.Item(W.Item(iWale).WL_Index).Name
+                        If W.Item(iWale).WalerSectionType = 2 Then
+                            S(2, Row) = P3.TimberWalerSections.Item(W.Item(iWale).WL_Index).Name
+                        ElseIf W.Item(iWale).WalerSectionType <> 0 Then
+                            S(2, Row) = P3.HydraulicWalers.Item(W.Item(iWale).WL_Index).Name
+                        Else
+                            S(2, Row) = P3.WaleSections.Item(W.Item(iWale).WL_Index).Name
+                        End If
                         S(3, Row) = P3.NODES.Item(W.Item(iWale).N1()).Name
                         S(4, Row) = P3.NODES.Item(W.Item(iWale).N2()).Name
                         S(5, Row) = P3.WallPerimeters.Item(W.Item(iWale).WP_Index).Name
