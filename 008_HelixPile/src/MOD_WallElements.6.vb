@@ -613,6 +613,13 @@ Partial Module MOD_WallElements
 
             End If
 
+            MyPen.Dispose()
+            MyErrorPen.Dispose()
+            GNpath.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush2.Dispose()
+
         End Sub
         Sub Draw_WallShearRatioDiagram(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As WallElement, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef ShowStressC As Boolean, ByRef MyGS As GraphSetting, ByRef MyFont As Font)
 
@@ -661,6 +668,13 @@ Partial Module MOD_WallElements
                 Call Draw_NewSinglePointGraph(g, 0, LMPOS, MyWW.EL, 1.0#, MyG, DrawResultsSettings(32), SCLDraw, MyWW.X, Xo, Yo, ModMain.Show_MinMax, myUN, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, LineSpace, MyFont)
 
             End If
+
+            MyPen.Dispose()
+            MyErrorPen.Dispose()
+            GNpath.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush2.Dispose()
 
         End Sub
 
@@ -711,6 +725,13 @@ Partial Module MOD_WallElements
                 Call Draw_NewSinglePointGraph(g, 0, LMPOS, MyWW.EL, 1.0#, MyG, DrawResultsSettings(31), SCLDraw, MyWW.X, Xo, Yo, ModMain.Show_MinMax, myUN, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, LineSpace, MyFont)
 
             End If
+
+            MyPen.Dispose()
+            MyErrorPen.Dispose()
+            GNpath.Dispose()
+            MySolidBrush.Dispose()
+            MySolidBrushNeg.Dispose()
+            MySolidBrush2.Dispose()
 
         End Sub
 
