@@ -2216,6 +2216,9 @@ Module MOD_DrawWallResults
 
             ModMain.DrawResultsSettings(9).UseLine = UseLine
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
 
         End Sub
 
@@ -3081,6 +3084,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyPath.Dispose()
+            MyBrushI.Dispose()
 
         End Sub
 
@@ -3155,6 +3163,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyPath.Dispose()
+            MyBrushI.Dispose()
 
         End Sub
 
@@ -3229,6 +3242,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyPath.Dispose()
+            MyBrushI.Dispose()
 
         End Sub
 
@@ -3278,6 +3296,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
 
             End If
+
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyBrushI.Dispose()
 
         End Sub
 
@@ -3389,6 +3412,10 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
                 End If
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrushH.Dispose()
+
         End Sub
 
 
@@ -3482,6 +3509,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyBrushI.Dispose()
+
         End Sub
 
 
@@ -3524,6 +3556,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
 
             End If
 
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyBrushI.Dispose()
+
         End Sub
 
 
@@ -3565,6 +3602,11 @@ L0:         ModMain.DrawResultsSettings(10).UseLine = isUseLine
                 Draw_NewSinglePointGraph(g, 0, SArrayY, MyWW.RES.EL, 1.0#, MyG, DrawResultsSettings(31), SCLDraw, MyWW.RES.x, Xo, Yo, Show_MinMax, yF, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, autoX, MyFont)
 
             End If
+
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrush1.Dispose()
+            MyBrushI.Dispose()
 
         End Sub
 
