@@ -83,7 +83,7 @@ Partial Module MOD_DeepCalculator
 
             End If
 
-            If nSTG >= 1 Then
+            If nSTG >= 0 Then
                 ' Every wall from 1 up receives stage 0's code list from wall 0, for stages 0 to
                 ' nSTG inclusive. The other stages of wall 0 are not touched here.
                 For J As Integer = 1 To DS.GetNumberOfWalls
