@@ -767,6 +767,7 @@ Partial Module MOD_WallPerimeters
                 BaseRefPts = P3.DxLinkWrap.GetSegmentReferencePoints(Me.Tag, Nothing, False, sEL, False)
 
             End If
+            If BaseRefPts Is Nothing OrElse BaseRefPts.Count = 0 Then Return New List(Of NODE)
 
             If OffsetForPileCenter = True AndAlso Not BaseRefPts Is Nothing Then
                 'modify the x pointLocation
@@ -812,9 +813,8 @@ Partial Module MOD_WallPerimeters
             Dim LastItemAtEnd As Boolean = False
             Dim SegmentLength = Node_DistancePlan(StartPT, EndPT)
 
-            ' BaseRefPts must be non-empty: Nothing already throws in the loop above, and an empty
-            ' list throws here. Both checks see x after the pile-center offset. The first uses an
-            ' exact compare with 0; the last is rounded to 3 decimals against the plan length.
+            ' Both checks see x after the pile-center offset. The first uses an exact compare with
+            ' 0; the last is rounded to 3 decimals against the plan length.
             If BaseRefPts(0).x = 0 Then
                 firstItemAtStart = True
             End If
