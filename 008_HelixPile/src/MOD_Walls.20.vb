@@ -299,26 +299,6 @@ Partial Module MOD_Walls
                         MyW.StressCheck(K, MyN) = Max(MyW.StressCheckM(K, MyN), CHECK3)
                     End If
 
-                    ' MultL and MultR still hold the values stored before this pass, because they
-                    ' are overwritten only further down. The demand is checked against the smaller
-                    ' of the GFRP cracking limit and that capacity over FS. For example, M = 60,
-                    ' GFRPmcr = 40 and MultL/FS = 50 give 60/40 = 1.5.
-                    If Math.Abs(MyW.M(K, MyN)) > Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultL(K, MyN) / FS) Then
-                        Dim CHECK = System.Math.Abs(MyW.M(K, MyN)) / Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultL(K, MyN) / FS)
-                        ' A NaN ratio is set to 100 so the node reads as failing.
-                        If Double.IsNaN(CHECK) Then CHECK = 100
-                        MyW.StressCheck(K, MyN) = Math.Max(MyW.StressCheck(K, MyN), CHECK)
-                        ' This replaces StressCheckM rather than taking the larger value, and the
-                        ' right-side check below can replace it again.
-                        MyW.StressCheckM(K, MyN) = CHECK
-                    End If
-                    If Math.Abs(MyW.M(K, MyN)) > Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultR(K, MyN) / FS) Then
-                        Dim CHECK = System.Math.Abs(MyW.M(K, MyN)) / Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultR(K, MyN) / FS)
-
-                        If Double.IsNaN(CHECK) Then CHECK = 100
-                        MyW.StressCheck(K, MyN) = Math.Max(MyW.StressCheck(K, MyN), CHECK)
-                        MyW.StressCheckM(K, MyN) = CHECK
-                    End If
                     If ConcreteSec1(MyW.SlabIndex(K)).UseUserRebars = True Then
                         MyW.MultR(K, MyN) = md / MyFS
                         MyW.MultL(K, MyN) = ma / MyFS
@@ -326,6 +306,25 @@ Partial Module MOD_Walls
                         MyW.MultR(K, MyN) = md / MyFS
                         MyW.MultL(K, MyN) = md / MyFS
 
+                    End If
+                    ' MultL and MultR now hold this pass's capacities over FS. The demand is checked
+                    ' against the smaller of the GFRP cracking limit and that capacity. For example,
+                    ' M = 60, GFRPmcr = 40 and MultL = 50 give 60/40 = 1.5.
+                    If Math.Abs(MyW.M(K, MyN)) > Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultL(K, MyN)) Then
+                        Dim CHECK = System.Math.Abs(MyW.M(K, MyN)) / Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultL(K, MyN))
+                        ' A NaN ratio is set to 100 so the node reads as failing.
+                        If Double.IsNaN(CHECK) Then CHECK = 100
+                        MyW.StressCheck(K, MyN) = Math.Max(MyW.StressCheck(K, MyN), CHECK)
+                        ' This replaces StressCheckM rather than taking the larger value, and the
+                        ' right-side check below can replace it again.
+                        MyW.StressCheckM(K, MyN) = CHECK
+                    End If
+                    If Math.Abs(MyW.M(K, MyN)) > Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultR(K, MyN)) Then
+                        Dim CHECK = System.Math.Abs(MyW.M(K, MyN)) / Math.Min(GFRPmcr(MyW.SlabIndex(K)), MyW.MultR(K, MyN))
+
+                        If Double.IsNaN(CHECK) Then CHECK = 100
+                        MyW.StressCheck(K, MyN) = Math.Max(MyW.StressCheck(K, MyN), CHECK)
+                        MyW.StressCheckM(K, MyN) = CHECK
                     End If
 
                 End If
