@@ -223,7 +223,7 @@ Partial Module MOD_Walls
                     If MyP(K) <> 0 Then
                         ConcreteSec1(MyW.SlabIndex(K)).DetermineAllowableMomentsFromEnvelope(md, ma, MyP(K), True)
                         If MyW.M(K, MyN) <> 0 Then
-                            Dim mCHECK As Double = WALL_STR_CHECK(MyW.M(K, MyN), md, md, FS)
+                            Dim mCHECK As Double = WALL_STR_CHECK(MyW.M(K, MyN), md, If(ConcreteSec1(MyW.SlabIndex(K)).UseUserRebars, ma, md), FS)
                             MyW.StressCheckM(K, MyN) = mCHECK
 
                             ConcreteSec1(NoOfNodes).DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(ConcreteSec1(MyW.SlabIndex(K)), PAn, PAp, PFn, PFp, MyW.M(K, MyN), MyP(K), False)
@@ -284,7 +284,7 @@ Partial Module MOD_Walls
                     If MyP(K) <> 0 Then
                         ConcreteSec1(MyW.SlabIndex(K)).DetermineAllowableMomentsFromEnvelope(md, ma, MyP(K), True)
 
-                        Dim mCHECK As Double = WALL_STR_CHECK(MyW.M(K, MyN), md, md, MyFS)
+                        Dim mCHECK As Double = WALL_STR_CHECK(MyW.M(K, MyN), md, If(ConcreteSec1(MyW.SlabIndex(K)).UseUserRebars, ma, md), MyFS)
                         MyW.StressCheckM(K, MyN) = mCHECK
 
                         ConcreteSec1(NoOfNodes).DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(ConcreteSec1(MyW.SlabIndex(K)), PAn, PAp, PFn, PFp, MyW.M(K, MyN), MyP(K), False)
