@@ -228,7 +228,7 @@ gotGFRP:
 
                     DetermineAllowableMomentsFromEnvelope(Conc_left(MyW.SlabIndex(i)), dblRL, dblLL, MyP(i), True) 'CheckGENV, use envelope
 
-                    MyW.StressCheckM(i, MyN) = WALL_STR_CHECK(MyW.M(i, MyN), dblRL, dblRL, Fss)
+                    MyW.StressCheckM(i, MyN) = WALL_STR_CHECK(MyW.M(i, MyN), dblRL, If(Conc_left(MyW.SlabIndex(i)).UseUserRebars, dblLL, dblRL), Fss)
                     Conc_left(nop).DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(Conc_left(MyW.SlabIndex(i)),
                                                                                     AxialCap, VertCap, AxialGenCap, VertGenCap,
                                                                                     MyW.M(i, MyN), MyP(i), False)
