@@ -320,8 +320,8 @@ Partial Module MOD_Walls
                         BaseWallH = MyW.RES.EL(MySupIndex(jFor - 1)) - MyW.RES.EL(MySupIndex(jFor))
                     End If
                 Else
-                    MyuX(MyNd) = 1
-                    Mylb(MyNd) = 1
+                    MyuX(ifor) = 1
+                    Mylb(ifor) = 1
                 End If
             Next
         Catch ex As Exception
