@@ -236,7 +236,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleEqual("h", "b", Math.Round(HbX, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hsi, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")
             MyXML.Add_SimpleEqual("b", "mtop", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " base berm width")
+            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(YHb, 3), DS.ProjectInfo.UnitL & " base berm width")
             MyXML.Add_FractionTwoByOne("b", "eq", "b", "mtop", "", "+ b", "mbase", "", "2", "", "", Math.Round(HbX2, 3), DS.ProjectInfo.UnitL & " average berm width")
             Hb = HbX / YP
             HtX = Hsi / YP
@@ -382,7 +382,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleEqual("h", "b", Math.Round(HbX, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hsi, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")
             MyXML.Add_SimpleEqual("b", "mtop", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " top berm width")
-            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(Bb, 3), DS.ProjectInfo.UnitL & " base berm width")
+            MyXML.Add_SimpleEqual("b", "mbase", Math.Round(YHb, 3), DS.ProjectInfo.UnitL & " base berm width")
             MyXML.Add_FractionTwoByOne("b", "eq", "b", "mtop", "", "+ b", "mbase", "", "2", "", "", Math.Round(HbX2, 3), DS.ProjectInfo.UnitL & " average berm width")
             Hb = HbX / YP
             HtX = Hsi / YP
