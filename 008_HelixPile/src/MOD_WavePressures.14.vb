@@ -314,7 +314,7 @@ Partial Module MOD_WavePressures
                             PROVERBS_METHOD = MyRes3
 
                         End If
-                    ElseIf HtX > 0.6 Then
+                    ElseIf HtX >= 0.6 Then
                         MyXML.Add_SimpleText("Hs* Is greater than  0.6, classify waves as broken.")
                         PROVERBS_METHOD = MyRes3
 
@@ -464,7 +464,7 @@ Partial Module MOD_WavePressures
                             PROVERBS_METHOD = MyRes3
 
                         End If
-                    ElseIf HtX > 0.6 Then
+                    ElseIf HtX >= 0.6 Then
                         MyXML.Add_SimpleText("Hs* Is greater than  0.6, classify waves as broken.")
                         PROVERBS_METHOD = MyRes3
 
