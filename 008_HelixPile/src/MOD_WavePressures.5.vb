@@ -410,10 +410,8 @@ Partial Module MOD_WavePressures
 
                 Case Else
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
-                    ' The design method itself is passed as the seaward method here, not
-                    ' tempDesign_seaward.
                     SetSainFlouValues(GAMMA_W, STG, DS, MyN, FT, L_wave, ELW, DF_waveXForm, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave,
-                                      EL_3, MyXML, MyDesignMethod, p2_seaward, df_PTS)
+                                      EL_3, MyXML, tempDesign_seaward, p2_seaward, df_PTS)
                     pu_base = p2_bot
                     pu_base_seaward = p2_seaward
                     If MyXML IsNot Nothing Then
