@@ -429,9 +429,7 @@ Partial Module MOD_WavePressures
                     If MyXML IsNot Nothing Then
                         MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
                     End If
-                    ' Unlike the other branches, the resolved method code itself is passed in the
-                    ' seaward method argument.
-                    Call SetSainFlouValues(Yw, MyStage, DS, MyN, Nothing, MyL, ELW, d, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod, p2_seaward, Nodes)
+                    Call SetSainFlouValues(Yw, MyStage, DS, MyN, Nothing, MyL, ELW, d, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod_Seaward, p2_seaward, Nodes)
 
                     'u.base  may change if max pressure pressure method is used
                     pu_base = p2_bot
