@@ -51,8 +51,7 @@ Partial Module MOD_WavePressures
                 MyDesignMethod = PROVERBS_METHOD(MyN, DS, Wres, ELW, EL_SUR, MyXML, SIDE, P3)
                 DesignMethod_Seaside = 1 'For proverbs method also assume seaside presents
 
-                ' After the warning the calculation goes on. A negative code falls to Case Else
-                ' and is passed to SainFlou as its seaward method.
+                ' After the warning the calculation goes on. A negative code falls to Case Else.
                 If MyDesignMethod < 0 Then
                     MsgBox("Wave methods/conditions not applicable", MsgBoxStyle.OkOnly, ModMain.MyProgName & ":  Warning")
                 End If
@@ -468,8 +467,7 @@ Partial Module MOD_WavePressures
                         MyXML.Add_SimpleText("Calculate wave pressures with SainFlou approach:")
                     End If
 
-                    ' This passes MyDesignMethod, not DesignMethod_Seaside, as the seaward method.
-                    SetSainFlouValues(g, S, DS, MyN, Wres, WaveLen, ELW, dy, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, MyDesignMethod, p2_seaward, P3)
+                    SetSainFlouValues(g, S, DS, MyN, Wres, WaveLen, ELW, dy, EL_TOP, EL_MAX, ELBOT, p1_max, p2_bot, p3_lowWave, EL_3, MyXML, DesignMethod_Seaside, p2_seaward, P3)
 
                     pu_base = p2_bot
                     pu_base_seaward = p2_seaward
