@@ -266,4 +266,35 @@ Public Class PropertiesTests
         Assert.False(Material_fromSteelWDatabase("S999", file, m, 2))
         Assert.Equal("S355", m.Name)
     End Sub
+
+    <Fact>
+    Public Sub MicheWaveSetUpPlacesTheCrestOfTheWaveLoadOnAPileStandingInWater()
+        ' A pile standing in 10 of still water (ground at -10, water at 0, top at +10), waves by the
+        ' Miche method (design method 5) from the wave settings: the calculation loads the pile from
+        ' the crest EL water + Hinc + ho down, ho the Miche set-up
+        ' pi H^2/(4 L) (1 + 3/(4 sinh^2 kd) - 1/(4 cosh^2 kd)) coth kd, Hinc 2.2 Hs (Leidraad).
+        Dim frm = Window()
+        Dim DS = Project3D.DesignSections(0)
+        Dim ST = DS.Stages(0)
+        With DS.PileSupports(0).MyPile
+            .GeneralType = 1 : .Index = 0 : .Z = 10
+        End With
+        For i = 0 To ST.SurfaceL.GetUpperBound(0)
+            ST.SurfaceL(i).Y = -10
+        Next
+        ST.Water.Z = 0
+        Dim w = ST.WaveSettings
+        w.DesignMethod = MOD_WavePressures.WaveAnalysisSettings.DesignMethod_Miche
+        w.Hdesign_Option = MOD_WavePressures.WaveAnalysisSettings.Hdesign_Leidraad
+        w.WaveLengthMethod = MOD_WavePressures.WaveAnalysisSettings.WaveLengthMethod_User
+        w.Hs = 3 : w.H = 3 : w.L = 100
+        Dim kd As Double = 2 * Math.PI * 10 / 100
+        Dim ho As Double = Math.PI * 3 ^ 2 / (4 * 100) * (1 + 3 / (4 * Math.Sinh(kd) ^ 2) - 1 / (4 * Math.Cosh(kd) ^ 2)) / Math.Tanh(kd)
+        With HelixPileTests.Calculate(frm).StressPoints(0)
+            ' The two highest loaded points lie above the peak, on the line falling to zero at the crest.
+            Dim k As Integer = Array.FindIndex(.uWaveX, Function(u) u > 0)
+            Dim crest As Double = .Z(k) + .uWaveX(k) * (.Z(k) - .Z(k + 1)) / (.uWaveX(k + 1) - .uWaveX(k))
+            Assert.Equal(0 + 2.2 * 3 + ho, crest, 3)
+        End With
+    End Sub
 End Class
