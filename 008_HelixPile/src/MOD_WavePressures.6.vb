@@ -105,7 +105,7 @@ Partial Module MOD_WavePressures
                         xWT = Math.Max(xWT, MyStage.SurfaceL(0).X)
 
                         'check point -- within a short distance
-                        xShort = xWT - mShort * Hs
+                        xShort = Math.Max(xShort - mShort * Hs, MyStage.SurfaceL(0).X)
                     Else
                         'check point -- far out in water
                         xWT = Nodes(0).X
@@ -114,7 +114,7 @@ Partial Module MOD_WavePressures
                         xWT = Math.Min(xWT, MyStage.SurfaceL(iMaxNode).X)
 
                         'check point -- within a short distance
-                        xShort = xWT + mShort * Hs
+                        xShort = Math.Min(xShort + mShort * Hs, MyStage.SurfaceL(iMaxNode).X)
                     End If
                     MyXML?.Add_SimpleEqual("x", "far", Math.Round(xWT, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
                     MyXML?.Add_SimpleEqual("x", "front", Math.Round(xShort, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
