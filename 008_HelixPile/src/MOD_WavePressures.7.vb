@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
 
             'Set Sainflou wave pressures per the Sain Flou methodology
 
-            MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
+            MyXML?.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
 
             Dim Hinc As Double = Me.Return_Hinc(MyXML, DS.ProjectInfo)
 
@@ -50,14 +50,14 @@ Partial Module MOD_WavePressures
             ' undisturbed seabed. This is negative when the ground there is above ELW.
             d_water_far = ELW - ySurface_far
 
-            MyXML.Add_SimpleText("Examine water And surface levels away from wall:")
-            MyXML.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL)
-            MyXML.Add_SimpleEqual("EL", "gr.far", Math.Round(ySurface_far, 3), DS.ProjectInfo.UnitL & " ground elevation")
-            MyXML.Add_SimpleEqual("d", "wat.far", Math.Round(d_water_far, 3), DS.ProjectInfo.UnitL & " water depth far")
+            MyXML?.Add_SimpleText("Examine water And surface levels away from wall:")
+            MyXML?.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL)
+            MyXML?.Add_SimpleEqual("EL", "gr.far", Math.Round(ySurface_far, 3), DS.ProjectInfo.UnitL & " ground elevation")
+            MyXML?.Add_SimpleEqual("d", "wat.far", Math.Round(d_water_far, 3), DS.ProjectInfo.UnitL & " water depth far")
 
             ' Half the incident height, for example Hinc 4 gives 1.5... a of 2.
             Dim a As Double = Hinc / 2
-            MyXML.Add_TwoParameterMultiply("a", "loc", "0.5", "", "H", "inc", Math.Round(a, 3), DS.ProjectInfo.UnitL)
+            MyXML?.Add_TwoParameterMultiply("a", "loc", "0.5", "", "H", "inc", Math.Round(a, 3), DS.ProjectInfo.UnitL)
 
             Dim ho As Double = Me.Return_ho(Me.DesignMethod, Hinc, d_water_far, H, Lwave, MyXML, d_water, DS.ProjectInfo)
 
@@ -70,13 +70,13 @@ Partial Module MOD_WavePressures
                     ' Leidraad takes p1 as hydrostatic over ho plus Hinc, for example pg_water 10,
                     ' ho 0.5 and Hinc 4 give 45.
                     p1 = pg_water * (ho + Hinc)
-                    MyXML.Add_SimpleText("Follow Leidraad-Kustwerken 2003 for wave pressure p1:")
-                    MyXML.Add_ThreeParameterMerge("p", "1", "pg", "water", "", "", "(", "h", "o", "", "+", "H", "inc", "", ")", Math.Round(p1, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
+                    MyXML?.Add_SimpleText("Follow Leidraad-Kustwerken 2003 for wave pressure p1:")
+                    MyXML?.Add_ThreeParameterMerge("p", "1", "pg", "water", "", "", "(", "h", "o", "", "+", "H", "inc", "", ")", Math.Round(p1, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
                 Case 3
-                    MyXML.Add_SimpleText("Follow CEM 2002 for wave pressure p1:")
+                    MyXML?.Add_SimpleText("Follow CEM 2002 for wave pressure p1:")
                     p1 = Me.SainFlou_p1_Alt(pg_water, Hinc, ho, d_water, po, MyXML, DS.ProjectInfo)
                 Case Else
-                    MyXML.Add_SimpleText("Follow Sainflou original approach for wave pressure p1:")
+                    MyXML?.Add_SimpleText("Follow Sainflou original approach for wave pressure p1:")
                     p1 = Me.SainFlou_p1_Alt(pg_water, Hinc, ho, d_water, po, MyXML, DS.ProjectInfo)
             End Select
 
@@ -88,7 +88,7 @@ Partial Module MOD_WavePressures
                 Case 1 'use Sainflou Mcconnell approach for far distance
                     ho_sea = Me.Return_ho_Sainflou_McConnell(Hinc, Lwave, d_water, MyXML, DS.ProjectInfo)
                 Case Else 'continue with existing water ho
-                    MyXML.Add_SimpleEqual("h", "o.low.wave", Math.Round(ho_sea, 3), DS.ProjectInfo.UnitL & " equal to ho")
+                    MyXML?.Add_SimpleEqual("h", "o.low.wave", Math.Round(ho_sea, 3), DS.ProjectInfo.UnitL & " equal to ho")
             End Select
             'calculate pressure at low water level, used with Leidrad method since it considers low waterlevel
             p3_lowWave = Me.SainFlou_p3(pg_water, ho_sea, Hinc, Method_Seaward, MyXML, DS.ProjectInfo, "o.low.wave")
@@ -119,7 +119,7 @@ Partial Module MOD_WavePressures
         Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer, ByRef p2_bot_seaward As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             'Set Sainflou wave pressures per the Sain Flou methodology
 
-            MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
+            MyXML?.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
 
             Dim Hinc As Double = Me.Return_Hinc(MyXML, DS.ProjectInfo)
 
@@ -146,13 +146,13 @@ Partial Module MOD_WavePressures
             Dim d_water_far As Double = d_water
             d_water_far = ELW - ySurface_far
 
-            MyXML.Add_SimpleText("Examine water And surface levels away from wall:")
-            MyXML.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL)
-            MyXML.Add_SimpleEqual("EL", "gr.far", Math.Round(ySurface_far, 3), DS.ProjectInfo.UnitL & " ground elevation")
-            MyXML.Add_SimpleEqual("d", "wat.far", Math.Round(d_water_far, 3), DS.ProjectInfo.UnitL & " water depth far")
+            MyXML?.Add_SimpleText("Examine water And surface levels away from wall:")
+            MyXML?.Add_SimpleEqual("x", "far", Math.Round(x_far, 3), DS.ProjectInfo.UnitL)
+            MyXML?.Add_SimpleEqual("EL", "gr.far", Math.Round(ySurface_far, 3), DS.ProjectInfo.UnitL & " ground elevation")
+            MyXML?.Add_SimpleEqual("d", "wat.far", Math.Round(d_water_far, 3), DS.ProjectInfo.UnitL & " water depth far")
 
             Dim a As Double = Hinc / 2
-            MyXML.Add_TwoParameterMultiply("a", "loc", "0.5", "", "H", "inc", Math.Round(a, 3), DS.ProjectInfo.UnitL)
+            MyXML?.Add_TwoParameterMultiply("a", "loc", "0.5", "", "H", "inc", Math.Round(a, 3), DS.ProjectInfo.UnitL)
 
             Dim ho As Double = Me.Return_ho(Me.DesignMethod, Hinc, d_water_far, H, Lwave, MyXML, d_water, DS.ProjectInfo)
 
@@ -162,13 +162,13 @@ Partial Module MOD_WavePressures
             Select Case Me.DesignMethod
                 Case 2 'from Leidrad
                     p1 = pg_water * (ho + Hinc)
-                    MyXML.Add_SimpleText("Follow Leidraad-Kustwerken 2003 for wave pressure p1:")
-                    MyXML.Add_ThreeParameterMerge("p", "1", "pg", "water", "", "", "(", "h", "o", "", "+", "H", "inc", "", ")", Math.Round(p1, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
+                    MyXML?.Add_SimpleText("Follow Leidraad-Kustwerken 2003 for wave pressure p1:")
+                    MyXML?.Add_ThreeParameterMerge("p", "1", "pg", "water", "", "", "(", "h", "o", "", "+", "H", "inc", "", ")", Math.Round(p1, DS.ProjectInfo.RoundF + 1), DS.ProjectInfo.UnitS)
                 Case 3
-                    MyXML.Add_SimpleText("Follow CEM 2002 for wave pressure p1:")
+                    MyXML?.Add_SimpleText("Follow CEM 2002 for wave pressure p1:")
                     p1 = Me.SainFlou_p1_Alt(pg_water, Hinc, ho, d_water, po, MyXML, DS.ProjectInfo)
                 Case Else
-                    MyXML.Add_SimpleText("Follow Sainflou original approach for wave pressure p1:")
+                    MyXML?.Add_SimpleText("Follow Sainflou original approach for wave pressure p1:")
                     p1 = Me.SainFlou_p1_Alt(pg_water, Hinc, ho, d_water, po, MyXML, DS.ProjectInfo)
             End Select
 
@@ -178,7 +178,7 @@ Partial Module MOD_WavePressures
                 Case 1 'use Sainflou Mcconnell approach for far distance
                     ho_sea = Me.Return_ho_Sainflou_McConnell(Hinc, Lwave, d_water, MyXML, DS.ProjectInfo)
                 Case Else 'continue with existing water ho
-                    MyXML.Add_SimpleEqual("h", "o.low.wave", Math.Round(ho_sea, 3), DS.ProjectInfo.UnitL & " equal to ho")
+                    MyXML?.Add_SimpleEqual("h", "o.low.wave", Math.Round(ho_sea, 3), DS.ProjectInfo.UnitL & " equal to ho")
             End Select
             'calculate pressure at low water level, used with Leidrad method since it considers low waterlevel
             p3_lowWave = Me.SainFlou_p3(pg_water, ho_sea, Hinc, Method_Seaward, MyXML, DS.ProjectInfo, "o.low.wave")
