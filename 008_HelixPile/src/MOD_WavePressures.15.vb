@@ -84,19 +84,19 @@ Partial Module MOD_WavePressures
             ' two tests and fall to the 0.8 branch.
             Dim m As Double = Hdes / hwaterFar
 
-            Call MyXML.Add_FractionSimple("m", "", "", "H", "des", "", "", "h", "water.far", "", "", Round(m, 3), " ratio")
+            Call MyXML?.Add_FractionSimple("m", "", "", "H", "des", "", "", "h", "water.far", "", "", Round(m, 3), " ratio")
 
             ' The three branches nearly join up. At m = 0.3 the middle formula gives 0.999, and at
             ' m = 0.6 it gives 0.798, against the fixed 1 and 0.8.
             If m <= 0.3 Then
-                Call MyXML.Add_SimpleEqual(GREEK_Lamda, "1", "1", " because m Is 0.3 Or smaller")
+                Call MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", "1", " because m Is 0.3 Or smaller")
                 RoubleMount_Lamda1_Takahashi = 1
             ElseIf m > 0.3 And m <= 0.6 Then
                 Dim temp As Double = 1.2 - 0.67 * m
-                Call MyXML.Add_SimpleEqual(GREEK_Lamda, "1", "1 - 0.67m = " & Round(temp, 3), " because m greater than 0.3 And smaller equal to 0.6")
+                Call MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", "1 - 0.67m = " & Round(temp, 3), " because m greater than 0.3 And smaller equal to 0.6")
                 RoubleMount_Lamda1_Takahashi = temp
             Else
-                Call MyXML.Add_SimpleEqual(GREEK_Lamda, "1", "0.8", " because m greater than 0.6")
+                Call MyXML?.Add_SimpleEqual(GREEK_Lamda, "1", "0.8", " because m greater than 0.6")
                 RoubleMount_Lamda1_Takahashi = 0.8
             End If
 
