@@ -454,7 +454,7 @@ Partial Module MOD_WavePressures
                         MyXML.Add_TwoParameterAdd("EL", "wave.top", "EL", "water", "n", "*", CStr(Round(EL_TOP, 3)), DS.ProjectInfo.UnitL)
                         MyXML.Add_TwoParameterAdd("EL", "wave.p.max", "EL", "water", "0.2 H", "mo", CStr(Round(EL_MAX, 3)), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("C", "p", CStr(Round(cp, 3)), " According to ASCE 7-16 Risk category")
-                        MyXML.Add_SimpleEqual("L", "wave", CStr(Round(WaveLen, 3)), DS.ProjectInfo.UnitL)
+                        MyXML.Add_SimpleEqual("L", "wave", CStr(Round(Lwave, 3)), DS.ProjectInfo.UnitL)
                         MyXML.Add_SimpleEqual("p", "1.max", "(0.6 + 0.5 ((4 " & GREEK_PI & "  d.water/Lwave) / (sinh(4 " & GREEK_PI & " d.water/Lwave)))^2 + a*) Hs  gwater =" & CStr(Round(p1_max, DS.ProjectInfo.RoundF + 1)), DS.ProjectInfo.UnitS & " EQ. 5.4-9")
                         MyXML.Add_FractionOneByTwo("p", "2.bot", "p", "1.max", "", "cosh(2 " & GREEK_PI & " d", "water", "", "/Lwave)", "", "", CStr(Round(p2_bot, DS.ProjectInfo.RoundF + 1)), DS.ProjectInfo.UnitS & " EQ. 5.4-11")
 
