@@ -283,4 +283,23 @@ Public Class PileCapViewTests
         Assert.False(S.IsActive(2))
     End Sub
 
+    <Fact>
+    Public Sub GodaWavePressureOnThePileTakesTheDepthFiveWaveHeightsOffThePile()
+        ' Stage 0 with water at 3 over the pile's flat ground (0), the ground falling to -6 at the
+        ' section's left end, Goda waves (Hs 1, L 100) from the left and the pile top at 2: the
+        ' front point is 5 Hs = 5 off the pile (-5, depth 3), so alpha1 = 1.077 and
+        ' p1.max = (1.077 + alpha2 0.12) * 0.0624 * Hinc 2.2 = 0.164 ksf in the stage's report.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim st = ds.Stages(0)
+        ds.PileSupports(0).MyPile.Z = 2
+        st.SurfaceL(0).Y = -6
+        st.Water.Z = 3
+        st.WaveSettings.DesignMethod = 6
+        st.WaveSettings.Hs = 1
+        Dim rows = HelixPileTests.Calculate(frm).MyXML(0).MyRow
+        Assert.Contains(rows, Function(w) w.Contains("<s v='front'/><x v='= -5 ft"))
+        Assert.Contains(rows, Function(w) w.Contains("<s v='1.max'/><x v='= 0.164 ksf"))
+    End Sub
+
 End Class
