@@ -12,9 +12,9 @@ Friend Class Form_BridgeDeck
         mainModelRef = model
         tempBridgeModel = model.copyMe
         lengthdeck.Text = model.Deck.DeckPlanGeometry.Length
-        ' 1e-7 is added so that a zero radius does not divide by zero. The result is rounded to 5
-        ' places, so a radius of 200 shows 0.005.
-        deckcurvature.Text = Math.Round(1 / (model.Deck.DeckPlanGeometry.RadiusCurv + (10 ^ (-7))), 5)   'avoiding division over 0
+        ' 1/radius less the 1e-7 that OK adds back, so a saved radius reloads unchanged and the
+        ' 1e7 radius of a straight deck shows 0. A zero radius gives Infinity, replaced below.
+        deckcurvature.Text = (1 / model.Deck.DeckPlanGeometry.RadiusCurv - 10 ^ (-7)).ToString("G15")
         ' A zero radius would otherwise show 1/1e-7 = 10000000, so 0 is shown instead.
         If model.Deck.DeckPlanGeometry.RadiusCurv = 0 Then deckcurvature.Text = 0
         deckelevation.Text = model.Deck.DeckVerticalGeometry.inclination
