@@ -224,10 +224,10 @@ Partial Module MODgraphs
 
                     ' Inward arrows run from the curve to the baseline, starting at the last row.
                     ' Outward arrows run from the baseline to the curve, starting at row 0. Points
-                    ' where |VAL * SCLDraw| is 12 or less get no arrow.
+                    ' where |VAL / DIV * SCLDraw| is 12 or less get no arrow.
                     If MyDS.ArrowsPointOut = False Then
                         For a = n To 0 Step -k
-                            If System.Math.Abs(VAL(a, MyN) * SCLDraw) > 12 Then
+                            If System.Math.Abs(VAL(a, MyN) / DIV * SCLDraw) > 12 Then
                                 Y = Yo + (MyG.Ymax - Yval(a)) * Ysc
                                 n2 = X + VAL(a, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, n2, Y, X, Y, "", False, MyDS.MyPen.Color, MyFont)
@@ -235,7 +235,7 @@ Partial Module MODgraphs
                         Next a
                     Else
                         For a = 0 To n Step k
-                            If System.Math.Abs(VAL(a, MyN) * SCLDraw) > 12 Then
+                            If System.Math.Abs(VAL(a, MyN) / DIV * SCLDraw) > 12 Then
                                 Y = Yo + (MyG.Ymax - Yval(a)) * Ysc
                                 n2 = X + VAL(a, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, X, Y, n2, Y, "", False, MyDS.MyPen.Color, MyFont)
@@ -506,7 +506,7 @@ Partial Module MODgraphs
 
                     If MyDS.ArrowsPointOut = False Then
                         For a = n To 0 Step -k
-                            If System.Math.Abs(VAL1(a, MyN) * SCLDraw) > 12 Then
+                            If System.Math.Abs(VAL1(a, MyN) / DIV * SCLDraw) > 12 Then
                                 Y = Yo + (MyG.Ymax - Yval(a)) * Ysc
                                 n2 = X + VAL1(a, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, n2, Y, X, Y, "", False, MyDS.MyPen.Color, MyFont)
@@ -514,7 +514,7 @@ Partial Module MODgraphs
                         Next a
                     Else
                         For a = 0 To n Step k
-                            If System.Math.Abs(VAL1(a, MyN) * SCLDraw) > 12 Then
+                            If System.Math.Abs(VAL1(a, MyN) / DIV * SCLDraw) > 12 Then
                                 Y = Yo + (MyG.Ymax - Yval(a)) * Ysc
                                 n2 = X + VAL1(a, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, X, Y, n2, Y, "", False, MyDS.MyPen.Color, MyFont)
