@@ -463,14 +463,14 @@ Partial Module MODgraphs
                 End Select
 
                 If (MyDS.ShowArrows = True) Then
-                    lookX = Math.Abs((Yval(0) - Yval(Ny)) * lookX)
+                    lookX = Math.Abs((Yval(0) - Yval(Ny)) * lookY)
                     Skip = Math.Max(lookX / 30, 1)
 
                     Skip = (Ny / Skip)
                     Skip = Math.Max(Skip, 1)
                     If MyDS.ArrowsPointOut = False Then
                         For yy = Ny To 0 Step 0 - Skip
-                            If (Math.Abs(VAL(yy) * SCLDraw) > 12) Then
+                            If (Math.Abs((VAL(yy) / DIV) * SCLDraw) > 12) Then
                                 Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
                                 X2 = sx1 + (VAL(yy) / DIV) * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, X2, Y2, sx1, Y2, "", False, MyDS.MyPen.Color, MyFont)
@@ -478,7 +478,7 @@ Partial Module MODgraphs
                         Next yy
                     Else
                         For yy = 0 To Ny Step Skip
-                            If (Math.Abs(VAL(yy) * SCLDraw) > 12) Then
+                            If (Math.Abs((VAL(yy) / DIV) * SCLDraw) > 12) Then
                                 Y2 = Yo + (MyG.Ymax - Yval(yy)) * lookY
                                 X2 = sx1 + (VAL(yy) / DIV) * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, sx1, Y2, X2, Y2, "", False, MyDS.MyPen.Color, MyFont)
