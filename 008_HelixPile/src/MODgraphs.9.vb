@@ -330,18 +330,18 @@ Partial Module MODgraphs
                 If MyDS.ShowArrows Then
                     ' The depth span in pixels sets the arrow count, one per 30 px, and vQa
                     ' becomes the index step, e.g. a 300 px span gives 10 arrows and 100 intervals
-                    ' give a step of 10. A span of 15 px or less rounds to 0 here, and the next
-                    ' division then overflows the Integer, which ends the drawing in the Catch.
-                    MyLen = Math.Abs((Yval(0) - Yval(LimMinY)) * scalX)
-                    vQa = MyLen / 30
+                    ' give a step of 10. A span under 45 px keeps vQa at 1, so the step becomes
+                    ' LimMinY.
+                    MyLen = Math.Abs((Yval(0) - Yval(LimMinY)) * scalY)
+                    vQa = Math.Max(MyLen / 30, 1)
                     vQa = LimMinY / vQa
                     If vQa < 1 Then vQa = 1
                     If Not MyDS.ArrowsPointOut Then
                         ' Inward arrows run from the curve to the zero line, taken from the last
                         ' point upward; outward arrows below run from the zero line to the curve.
                         For i = LimMinY To 0 Step -vQa
-                            ' Arrows are left out where |VAL * SCLDraw| is 12 or less.
-                            If Math.Abs(VAL(i, MyN) * SCLDraw) > 12 Then
+                            ' Arrows are left out where |VAL / DIV * SCLDraw| is 12 or less.
+                            If Math.Abs(VAL(i, MyN) / DIV * SCLDraw) > 12 Then
                                 vQ4 = Yo + (MyG.Ymax - Yval(i)) * scalY
                                 vQ3 = X0 + VAL(i, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, vQ3, vQ4, X0, vQ4, "", False, MyDS.MyPen.Color, MyFont)
@@ -349,7 +349,7 @@ Partial Module MODgraphs
                         Next
                     Else
                         For i = 0 To LimMinY Step vQa
-                            If Math.Abs(VAL(i, MyN) * SCLDraw) > 12 Then
+                            If Math.Abs(VAL(i, MyN) / DIV * SCLDraw) > 12 Then
                                 vQ4 = Yo + (MyG.Ymax - Yval(i)) * scalY
                                 vQ3 = X0 + VAL(i, MyN) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, X0, vQ4, vQ3, vQ4, "", False, MyDS.MyPen.Color, MyFont)
@@ -359,7 +359,7 @@ Partial Module MODgraphs
                 End If
                 If MyDS.MarkStyle > 0 Then
                     For i = 0 To LimMinY
-                        vQ1 = X0 - VAL(i, MyN) / DIV * SCLDraw
+                        vQ1 = X0 + VAL(i, MyN) / DIV * SCLDraw
                         vQ2 = Yo + (MyG.Ymax - Yval(i)) * scalY
                         DrawMarkGR(g, MyDS.MarkSize, MyDS.MarkSize, vQ1, vQ2, MyDS)
                     Next
