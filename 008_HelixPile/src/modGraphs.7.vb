@@ -345,8 +345,8 @@ Partial Module MODgraphs
                 End Select
 
                 If MyDS.ShowArrows Then
-                    SpanY = Abs((Yval(0) - Yval(MyNP)) * B)
-                    l = CInt(SpanY / 30)
+                    SpanY = Abs((Yval(0) - Yval(MyNP)) * SCL)
+                    l = Max(CInt(SpanY / 30), 1)
                     ' k is the sampling step that gives about one arrow per 30 pixels. It is at
                     ' least 1.
                     k = CInt(MyNP / l)
@@ -357,9 +357,9 @@ Partial Module MODgraphs
                         ' last point so that the last point always gets an arrow. Outward arrows
                         ' below start at point 0.
                         For i = MyNP To 0 Step -k
-                            ' Points where VAL*SCLDraw is 12 or less in size get no arrow, which
+                            ' Points where VAL/DIV*SCLDraw is 12 or less in size get no arrow, which
                             ' keeps the 10-pixel heads off very short bars.
-                            If Abs(VAL(i, MyN) * SCLDraw) > 12.0 Then
+                            If Abs(VAL(i, MyN) / DIV * SCLDraw) > 12.0 Then
                                 Y2 = CInt(Yo + (MyG.Ymax - Yval(i)) * SCL)
                                 X2 = CInt(Idy + VAL(i, MyN) / DIV * SCLDraw)
 
@@ -370,7 +370,7 @@ Partial Module MODgraphs
                         Next
                     Else
                         For i = 0 To MyNP Step k
-                            If Abs(VAL(i, MyN) * SCLDraw) > 12.0 Then
+                            If Abs(VAL(i, MyN) / DIV * SCLDraw) > 12.0 Then
                                 Y2 = CInt(Yo + (MyG.Ymax - Yval(i)) * SCL)
                                 X2 = CInt(Idy + VAL(i, MyN) / DIV * SCLDraw)
 
