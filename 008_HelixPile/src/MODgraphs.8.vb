@@ -168,8 +168,8 @@ Partial Module MODgraphs
                     ' Aims for roughly one arrow per 30 px of depth span. Example: span 300 px
                     ' gives 10 arrows; with ib=50 every 5th point gets one. The step is never
                     ' below 1.
-                    Dim D0 As Double = Math.Abs((Yval(0) - Yval(ib)) * SXo)
-                    iskip = CInt(D0 / 30)
+                    Dim D0 As Double = Math.Abs((Yval(0) - Yval(ib)) * SYo)
+                    iskip = Math.Max(CInt(D0 / 30), 1)
                     iskip = CInt(ib / CDbl(iskip))
                     iskip = Math.Max(iskip, 1)
 
@@ -178,7 +178,7 @@ Partial Module MODgraphs
                     ' or less are skipped because they are too short for a 10 px head.
                     If MyDS.ArrowsPointOut = False Then
                         For i = ib To 0 Step -iskip
-                            If Math.Abs(VAL(i) * SCLDraw) > 12 Then
+                            If Math.Abs(VAL(i) / DIV * SCLDraw) > 12 Then
                                 yp1 = Yo + (MyG.Ymax - Yval(i)) * SYo
                                 xp1 = Xbase + VAL(i) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, xp1, yp1, Xbase, yp1, "", False, MyDS.MyPen.Color, MyFont)
@@ -186,7 +186,7 @@ Partial Module MODgraphs
                         Next
                     Else
                         For i = 0 To ib Step iskip
-                            If Math.Abs(VAL(i) * SCLDraw) > 12 Then
+                            If Math.Abs(VAL(i) / DIV * SCLDraw) > 12 Then
                                 yp1 = Yo + (MyG.Ymax - Yval(i)) * SYo
                                 xp1 = Xbase + VAL(i) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, Xbase, yp1, xp1, yp1, "", False, MyDS.MyPen.Color, MyFont)
@@ -379,14 +379,14 @@ Partial Module MODgraphs
                 If MyDS.ShowArrows = True Then
                     ' Aims for roughly one arrow per 30 px of span. The step in point indices is
                     ' at least 1.
-                    Dim D0 As Double = Math.Abs((Yval(0) - Yval(ib)) * SXo)
-                    iskip = CInt(D0 / 30)
+                    Dim D0 As Double = Math.Abs((Yval(0) - Yval(ib)) * SYo)
+                    iskip = Math.Max(CInt(D0 / 30), 1)
                     iskip = CInt(ib / CDbl(iskip))
                     iskip = Math.Max(iskip, 1)
 
                     If MyDS.ArrowsPointOut = False Then
                         For i = ib To 0 Step -iskip
-                            If Math.Abs(VAL(i) * SCLDraw) > 12 Then
+                            If Math.Abs(VAL(i) / DIV * SCLDraw) > 12 Then
                                 yp1 = Yo + (Yval(i) - MyG.Ymin) * SYo
                                 xp1 = Xbase + VAL(i) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, xp1, yp1, Xbase, yp1, "", False, MyDS.MyPen.Color, MyFont)
@@ -394,7 +394,7 @@ Partial Module MODgraphs
                         Next
                     Else
                         For i = 0 To ib Step iskip
-                            If Math.Abs(VAL(i) * SCLDraw) > 12 Then
+                            If Math.Abs(VAL(i) / DIV * SCLDraw) > 12 Then
                                 yp1 = Yo + (Yval(i) - MyG.Ymin) * SYo
                                 xp1 = Xbase + VAL(i) / DIV * SCLDraw
                                 Draw_Arrow_FromToGR(g, 10, 10, Xbase, yp1, xp1, yp1, "", False, MyDS.MyPen.Color, MyFont)
