@@ -344,6 +344,7 @@ Partial Module MODgraphs
 
 
         ' The X axis is drawn only when ReverseX is False, and its scale here is always linear.
+        X1 = Xo + Math.Abs(MyG.Xmax - MyG.Xmin) * ScaleX
         If MyG.ReverseX = False Then
             xS = Xo
             Ys = Yo
@@ -552,7 +553,7 @@ Partial Module MODgraphs
 
                     For y As Double = y1 - MyG.MinorGridY To y1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ym = Yo + (y - MyG.Ymin) * ScaleY
-                        g.DrawLine(MyP, xS, ym, xM1, ym)
+                        If y > MyG.Ymin Then g.DrawLine(MyP, xS, ym, xM1, ym)
                     Next
                 End If
 
@@ -560,7 +561,7 @@ Partial Module MODgraphs
 
                     For y As Double = y1 - MyG.MinorGridY To y1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ym = Yo + (y - MyG.Ymin) * ScaleY
-                        g.DrawLine(MyPminX, xS, ym, X1, ym)
+                        If y > MyG.Ymin Then g.DrawLine(MyPminX, xS, ym, X1, ym)
                     Next
                 End If
 
