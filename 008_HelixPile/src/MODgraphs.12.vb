@@ -418,7 +418,7 @@ Partial Module MODgraphs
                     ' kreslim male tickm
                     For dy = yi - MyG.MinorGridY To yi - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ypos = CInt(y1 + (dy - MyG.Ymin) * ScaleY)
-                        g.DrawLine(a, x1, ypos, xLine, ypos)
+                        If dy > MyG.Ymin Then g.DrawLine(a, x1, ypos, xLine, ypos)
                     Next
                 End If
 
@@ -426,7 +426,7 @@ Partial Module MODgraphs
                     ' kreslim male grid
                     For dy = yi - MyG.MinorGridY To yi - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ypos = CInt(y1 + (dy - MyG.Ymin) * ScaleY)
-                        g.DrawLine(c, x1, ypos, xAxisEnd, ypos)
+                        If dy > MyG.Ymin Then g.DrawLine(c, x1, ypos, xAxisEnd, ypos)
                     Next
                 End If
 
