@@ -2157,14 +2157,14 @@ Public Enum WaveDesignMethod
     PrantlTable = 1
 End Enum
 Public Enum WaveDesignMethods
-    PROVERBS_METHOD = 0
+    PROVERBS_METHOD = 9
     SainFlou = 1
-    GODA_METHOD = 2
-    GODA_METHOD_MODIFIED = 3
-    ALLSOP = 4
-    CUOMO_IMPACT = 5
-    ASCE7 = 6
-    ASCE7_22_Addendum = 7
+    GODA_METHOD = 6
+    GODA_METHOD_MODIFIED = 7
+    ALLSOP = 8
+    CUOMO_IMPACT = 10
+    ASCE7 = 11
+    ASCE7_22_Addendum = 12
 End Enum
 Public Enum WeldTypes
     e70xx = 0
