@@ -36,7 +36,6 @@ Partial Module MOD_DeepCalculator
                 z1 = S.z(0, MyN)
                 z2 = S.z(1, MyN)
                 QoEx = S.Qz(0, MyN)
-                temp1 = MyW.RES.x
                 excside = 1
                 Qo2 = S.Qz(1, MyN)
                 Qo1 = S.Qz(0, MyN)
