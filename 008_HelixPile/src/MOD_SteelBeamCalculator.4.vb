@@ -189,7 +189,7 @@ Partial Module MOD_SteelBeamCalculator
                             ByRef MyEQ As String) As Double
             Dim Mrx As Double, Lrc As Double, Lm As Double, Lm0 As Double
             Dim Mnxc As Double, t As Double, Jc As Double, Fbx As Double
-            Dim fcr As Double, Lpt As Double, rts As Double, Ltb As Double
+            Dim fcr As Double, Lpt As Double, Ltb As Double
             Dim Mnxc_ As Double, Lmc_ As Double, Lpc_ As Double, Mnxc__ As Double, Mnxc__1 As Double
             Dim Mnxc_1 As Double, Mnxc_c As Double, Mnxc_c_1 As Double, Mn_c_1 As Double
             Dim lamdaw As Double, lamdap As Double, lamdar As Double
@@ -310,8 +310,7 @@ Partial Module MOD_SteelBeamCalculator
                     'A.F2-2 Cb>1, Lb > Ltb, Ltb < Lm < Lrc
                     Lm0 = Ltb + ((MyB.Cb * Mrx - Mrx) * (Lrc - Ltb)) / (MyB.Cb * (Mrx - Mnxc_))
                     Lmc_ = (MyS.E * MyS.Iyy * 11200 * MyS.J / 2) ^ 0.5 'A.F2-7
-                    rts = MyS.J
-                    Lpc_ = (1 + (1 + 4 * MyS.Cw * (12 * Mrx) ^ 2 / (MyS.Iyy * MyB.Cb * MyB.Cb * 11200 * 11200 * rts * rts)) ^ 0.5) ^ 0.5
+                    Lpc_ = (1 + (1 + 4 * MyS.Cw * (12 * Mrx) ^ 2 / (MyS.Iyy * MyB.Cb * MyB.Cb * 11200 * 11200 * MyS.J * MyS.J)) ^ 0.5) ^ 0.5
                     'AF2-6 pg 3-55
                     Lm = MyB.Cb * Math.PI / (12 * Mrx) * Lmc_ * Lpc_ / 12
                     ' Despite its name, Mnxc__ holds a length in ft, the smaller of the two Lm
