@@ -123,15 +123,15 @@ Partial Module MOD_SteelBeamCalculator
                     Rh_Web = 1
                     MyXML.Add_SimpleEqual("R", "h", System.Math.Round(Rh_Web, 3), " hybrid factor=1, 6.10.1.10.1 for symmetrical sections")
 
-                    ' m is 1 minus the product of (1 - Rh Myce/Mpe), the val1 shown in the report,
-                    ' and val2. Example: lamdaW = 90 with the limits above gives val2 =
-                    ' 15.34/36.14 = 0.424.
-                    Prime_lamda = 1 - (1 - Rh_Web * Mp / Myfcth) * (lamdaW - lamdaPW1) / (lamdaPW2 - lamdaPW1)
                     Val1 = 1 - Rh_Web * Mp / Myfcth
                     MyXML.Add_OneParameterMergeTwoParameterFraction("val", "1", "1", "", "-", "Rf M", "yce", "M", "pe", System.Math.Round(Val1, 3), " intermediate parameter")
                     bu = (lamdaW - lamdaPW1) / (lamdaPW2 - lamdaPW1)
                     MyXML.Add_FractionTwoByTwo("val", "2", Mod_Math.GREEK_Lamda, "w", "", "-" & Mod_Math.GREEK_Lamda, "pw", "", Mod_Math.GREEK_Lamda, "rw", "", "-" & Mod_Math.GREEK_Lamda, "pw", "", System.Math.Round(bu, 3), " interim parameter")
 
+                    ' m is 1 minus the product of (1 - Rh Myce/Mpe), the val1 shown in the report,
+                    ' and val2. Example: lamdaW = 90 with the limits above gives val2 =
+                    ' 15.34/36.14 = 0.424.
+                    Prime_lamda = 1 - Val1 * bu
                     MyXML.Add_TwoParameterMultiply("m", "", "1 - val", "1", " val", "2", System.Math.Round(Prime_lamda, 3), " from Eq. 6.12.2.2.c-7")
                     ' m is capped at 1 before it scales Rpc.
                     Prime_lamda = System.Math.Min(Prime_lamda, 1)
