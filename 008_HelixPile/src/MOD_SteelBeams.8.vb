@@ -123,7 +123,6 @@ Partial Module MOD_SteelBeams
             ' For Iy, calculate the moment of inertia about the y-axis
             ' For two webs and two flanges back to back
             Dim distance_from_axis As Double = (baseSection.bf - baseSection.tw / 2)
-            Dim web_Iyy As Double = 2 * (baseSection.tw * baseSection.T ^ 3 / 12)
 
             Dim Iy_Outer As Double = (d * w ^ 3) / 12
             Dim Iy_Inner As Double = (h * wt ^ 3) / 12
