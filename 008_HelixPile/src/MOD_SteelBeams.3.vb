@@ -275,7 +275,6 @@ Partial Module MOD_SteelBeams
 
 
         End If
-        EndingIndex = Names.Count - 1
 
         Dim DES(EndingIndex) As String, TSs(EndingIndex) As SteelBeam, TBs(EndingIndex) As Beam_Check, Fs(EndingIndex) As Double, MBs(EndingIndex) As Boolean, BeamLoads(EndingIndex) As BeamLoad, Indexes(EndingIndex) As Integer, MyOrders(EndingIndex) As Integer
         Dim aIndex As Integer = -1
