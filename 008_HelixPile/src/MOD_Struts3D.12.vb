@@ -36,7 +36,6 @@ Partial Module MOD_Struts3D
                     End Select
 
                 Case 1 ' = Hydraulic Struts
-                    A = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.A
                     A = P3.HydraulicStruts(SP_Index).ReturnEquivalenArea(LL, P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E)
 
                     E = P3.HydraulicStruts(SP_Index).MainStrutSection.BM.E
