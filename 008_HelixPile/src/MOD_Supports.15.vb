@@ -392,7 +392,7 @@ Partial Module MOD_Supports
             SP.MxALL(iStage) = MultSTR
             ' For a negative moment, the top-face capacity becomes the ultimate moment used in
             ' RatioM. MxALL was set above and keeps the bottom value divided by FS_Envelope.
-            If M_STR < 0 Then SP.MxULT(iStage) = SP.MxULTtop(iStage)
+            If M_STR < 0 Then SP.MxULT(iStage) = MultTop
             Dim RatioP As Double
             Try
                 ' A non-negative P_STR is checked against the compression result, PultSTR. A
