@@ -64,7 +64,6 @@ Partial Module MOD_Walls
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
 
-        SIZENO = SIZE.Count - 1
         ' "N/A" forces the search over all manufacturers even when KeepSameMan is True.
         If KeepSameMan = False Or MyManufacturer = "N/A" Then
             For index = 0 To SIZENO
@@ -234,7 +233,6 @@ CheckNxtSHT2:
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
 
-        SIZENO = SIZE.Count - 1
         ' "N/A" forces the search over all manufacturers even when KeepSameMan is True.
         If KeepSameMan = False Or MyManufacturer = "N/A" Then
             For index = 0 To SIZENO
@@ -381,7 +379,6 @@ CheckNxtSHT2:
         UpdateSheetPileListFromDatabase_ARRAY(SIZE, Man, DD, AA, LF, MyI.UnitSystem, OverrideFileNumber)
         SIZENO = SIZE.Count - 1
         ReDim STRCH(SIZENO)
-        SIZENO = SIZE.Count - 1
 
         ' Here we must differentiate between the standard optimization routine and one that only analyzes the same manufacturer. In our optimization routine, we only want to analyze the same manufacturer
         ' as defined in MySH.Manufacturer 
