@@ -698,7 +698,7 @@ CheckNxtSHT2:
                 ' DIAM0 stores the DiamtList index, so a row chosen later maps back to a diameter.
                 DIAM0(IU_Index) = Index
                 DIAMS(IU_Index) = DiamtList(Index) * DS.ProjectInfo.ConvLD
-                DNAMES(IU_Index) = CStr(DiamtList(Index) * DS.ProjectInfo.ConvLD) + ", Stress check= " + CStr(Math.Round(UtilityList(Index), 3))
+                DNAMES(IU_Index) = CStr(DIAMS(IU_Index)) + ", Stress check= " + CStr(Math.Round(UtilityList(Index), 3))
                 Try
                     If DiamIX <= DiamtWidth Then
                         DiamtWidth = DiamIX
