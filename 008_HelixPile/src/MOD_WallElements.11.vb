@@ -102,15 +102,11 @@ Partial Module MOD_WallElements
         End Sub
         Public Function IsSecondaryElement(ByRef DS As DesignSection, ByRef WLS() As Wall) As Boolean
 
-            Dim iST As Integer
             Dim DRS As Integer
             Dim WALLtop As Double
             Dim WallELbot As Double
             Dim iWLref As Integer
-            iWLref = -1
-            For IST = 0 To IsActive.GetUpperBound(0)
-                If IsActive(IST) = True Then iWLref = IST : Exit For
-            Next
+            iWLref = Array.IndexOf(IsActive, True)
             Do
                 If iWLref < 0 Then Return False
                 If WLS(WallProperty(iWLref)).WallType <> Wall.enumWallType.WT_WATER Then Exit Do
@@ -170,7 +166,6 @@ Partial Module MOD_WallElements
                 End Select
             End If
 
-L100:
         End Function
         Public Sub ComputeHoopStresses(ByRef MyN As Integer, ByRef myW() As Wall, ByRef S As ScratchWriter, ByRef ST As Stage, ByRef Wi As WallInstance, ByRef P3 As Project3D_Deep, ByRef Wres As WallResults)
 
