@@ -165,6 +165,16 @@ Partial Module MOD_Wales3D
             End Select
         End Function
 
+        ''' <summary>
+        ''' Bare name of this segment's section. Type 2 is looked up in TimberWalerSections, any
+        ''' other non-zero type in HydraulicWalers and type 0 in WaleSections.
+        ''' </summary>
+        Public Function GetSectionName(ByRef P3 As Project3D_Deep) As String
+            If WalerSectionType = 2 Then Return P3.TimberWalerSections.Item(WL_Index).Name
+            If WalerSectionType <> 0 Then Return P3.HydraulicWalers.Item(WL_Index).Name
+            Return P3.WaleSections.Item(WL_Index).Name
+        End Function
+
         Public Function GetSectionDescription(ByRef Wsec As WaleSection, ByRef MyI As ProjectInformation) As String
             GetSectionDescription = ""
             Select Case Wsec.Type
@@ -351,15 +361,8 @@ Partial Module MOD_Wales3D
                                 S(9, Row) = Math.Round(W.Item(iWale).TotalWeight(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.WaleSections, P3.Timber, P3.HydraulicWalers, P3.TimberWalerSections, P3.GeneralInfo, P3.WaleSegments) * P3.GeneralInfo.ConvWLtoF, P3.GeneralInfo.RoundF + 2)
 
                                 ' This column takes the bare section name rather than
-                                ' GetSectionDescription. Type 2 is looked up in TimberWalerSections,
-                                ' any other non-zero type in HydraulicWalers and type 0 in WaleSections.
-                                If W.Item(iWale).WalerSectionType = 2 Then
-                                    S(10, Row) = P3.TimberWalerSections.Item(W.Item(iWale).WL_Index).Name
-                                ElseIf W.Item(iWale).WalerSectionType <> 0 Then
-                                    S(10, Row) = P3.HydraulicWalers.Item(W.Item(iWale).WL_Index).Name
-                                Else
-                                    S(10, Row) = P3.WaleSections.Item(W.Item(iWale).WL_Index).Name
-                                End If
+                                ' GetSectionDescription.
+                                S(10, Row) = W.Item(iWale).GetSectionName(P3)
                             End If
                         Next iWale
                     End If
@@ -404,13 +407,7 @@ Partial Module MOD_Wales3D
                         Row = 2 + iWale
                         S(0, Row) = W.Item(iWale).Name
                         S(1, Row) = Math.Round(W.Item(iWale).Z, 3)
-                        If W.Item(iWale).WalerSectionType = 2 Then
-                            S(2, Row) = P3.TimberWalerSections.Item(W.Item(iWale).WL_Index).Name
-                        ElseIf W.Item(iWale).WalerSectionType <> 0 Then
-                            S(2, Row) = P3.HydraulicWalers.Item(W.Item(iWale).WL_Index).Name
-                        Else
-                            S(2, Row) = P3.WaleSections.Item(W.Item(iWale).WL_Index).Name
-                        End If
+                        S(2, Row) = W.Item(iWale).GetSectionName(P3)
                         S(3, Row) = P3.NODES.Item(W.Item(iWale).N1()).Name
                         S(4, Row) = P3.NODES.Item(W.Item(iWale).N2()).Name
                         S(5, Row) = P3.WallPerimeters.Item(W.Item(iWale).WP_Index).Name
