@@ -252,12 +252,12 @@ fine:
         Public Sub ReadjustHYDwalersAtNodeIndex(ByRef WL3 As List(Of WaleSegment), ByRef NDindex As Integer, ByRef P3 As Project3D_Deep)
             For Each WS In WL3
                 Call WS.adjustPinOffsets(P3)
-                Dim WSnewTotalLength = Mod_Math.Node_DistancePlan(P3.NODES.Item(WS.N1), P3.NODES.Item(WS.N2)) - WS.LpinOffsetStart - WS.LpinOffsetEnd
+                Dim WSnewTotalLength = WS.HYDwaleSegmentLength(P3)
                 Dim wasAbleToModify As Boolean = WS.adjustHydraulics(WSnewTotalLength, WS.HYDcomponents, P3.HydraulicWalers.Item(WS.WL_Index))
                 If wasAbleToModify = False Then
                     WS.AutoGenerateHYDwale(P3)
                     Call WS.adjustPinOffsets(P3)
-                    WSnewTotalLength = Mod_Math.Node_DistancePlan(P3.NODES.Item(WS.N1), P3.NODES.Item(WS.N2)) - WS.LpinOffsetStart - WS.LpinOffsetEnd
+                    WSnewTotalLength = WS.HYDwaleSegmentLength(P3)
                     Call WS.adjustHydraulics(WSnewTotalLength, WS.HYDcomponents, P3.HydraulicWalers.Item(WS.WL_Index)) 'adjust a second time
                 End If
                 WS.HYDsegs = WS.generateHydWaleSegList(P3)
