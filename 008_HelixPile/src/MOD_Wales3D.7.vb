@@ -14,6 +14,27 @@ Partial Module MOD_Wales3D
     Partial Public Class WaleSegment
 
         ''' <summary>
+        ''' Sets T to the width of the wall under this segment: the library section's W when the
+        ''' segment is not linked to the design section (the first diaphragm's Tf times ConvDX
+        ''' for a section of class ThinClass), otherwise the linked design-section wall's W. If a
+        ''' lookup throws, T keeps the value it held at that point.
+        ''' </summary>
+        Private Sub ReadWallWidth(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal ThinClass As Integer, ByRef T As Double)
+            Try
+                If P3.WallPerimeters(WP_Index).SEGS(WS_Index).DoNotLinkToDesignSection Then
+                    Dim WL As MOD_Walls.Wall = P3.WallSections(P3.WallPerimeters(WP_Index).SEGS(WS_Index).WallSectionIndex)
+                    T = WL.W
+                    If WL.WallTypeClassIndex = ThinClass Then T = WL.Diaphragm(0).Tf * MyI.ConvDX
+                Else
+                    Dim DSI As Integer = P3.WallPerimeters(WP_Index).SEGS(WS_Index).DSindex
+                    Dim WI As Integer = P3.WallPerimeters(WP_Index).SEGS(WS_Index).WallIndex
+                    T = P3.DesignSections(DSI).Staging(WI).MyWall.W()
+                End If
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Works out the end cut angles (radians) for this segment where it meets the start and end
         ''' neighbours. It can also move NN1/NN2 to the trimmed or extended end points. The angles
         ''' are always reset to zero first, so an end without a neighbour or connection reports a
@@ -325,24 +346,7 @@ Partial Module MOD_Wales3D
                                 End If
 
                                 'get cap beam diameterv
-                                Try
-                                    If P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DoNotLinkToDesignSection Then
-                                        Dim WL As MOD_Walls.Wall = P3.WallSections(P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallSectionIndex)
-                                        NR = WL.W
-
-                                        If WL.WallTypeClassIndex = HelixPile.WallCat.DiaphragmWallSection Then
-                                            NR = (WL.Diaphragm(0).Tf * MyI.ConvDX)
-                                        End If
-                                    Else
-                                        Dim DSI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DSindex
-                                        Dim WI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallIndex
-
-                                        NR = P3.DesignSections(DSI).Staging(WI).MyWall.W()
-
-                                    End If
-                                Catch ex As Exception
-
-                                End Try
+                                Waler.ReadWallWidth(P3, MyI, HelixPile.WallCat.DiaphragmWallSection, NR)
 
                                 Select Case ConnectionTypeToStartWaler
 
@@ -426,25 +430,9 @@ Partial Module MOD_Wales3D
                                 ThePlanWidth = Waler.Return_MyPlanWidthNoCapEffect(WSG, P3.HydraulicWalers, Waler.WL_Index, P3)
                                 ThePlanWidth2 = Me.Return_MyPlanWidthNoCapEffect(WSG, P3.HydraulicWalers, Waler.WL_Index, P3)
                                 'get cap beam diameterv
-                                Try
-                                    ' Same lookup as the start side. A failure keeps the value NR
-                                    ' had from the start join.
-                                    If P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DoNotLinkToDesignSection Then
-                                        Dim WL As MOD_Walls.Wall = P3.WallSections(P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallSectionIndex)
-                                        NR = WL.W
-
-                                        If WL.WallTypeClassIndex = HelixPile.WallCat.DiaphragmWallSection Then
-                                            NR = (WL.Diaphragm(0).Tf * MyI.ConvDX)
-                                        End If
-                                    Else
-                                        Dim DSI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).DSindex
-                                        Dim WI As Integer = P3.WallPerimeters(Waler.WP_Index).SEGS(Waler.WS_Index).WallIndex
-
-                                        NR = P3.DesignSections(DSI).Staging(WI).MyWall.W()
-                                    End If
-                                Catch ex As Exception
-
-                                End Try
+                                ' Same lookup as the start side. A failure keeps the value NR had
+                                ' from the start join.
+                                Waler.ReadWallWidth(P3, MyI, HelixPile.WallCat.DiaphragmWallSection, NR)
 
 
                                 'check with end walers

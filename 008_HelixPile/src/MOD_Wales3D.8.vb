@@ -316,19 +316,7 @@ Partial Module MOD_Wales3D
                                     ' Wall thickness of the adjoining waler. If the lookup throws,
                                     ' Thk keeps its previous value, which is 0 if it was never
                                     ' set.
-                                    Try
-                                        If P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DoNotLinkToDesignSection Then
-                                            Dim mywall = P3.WallSections(P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallSectionIndex)   'Library wall section
-                                            Thk = mywall.W
-                                            If mywall.WallTypeClassIndex = MOD_ENUMS.WallTypeClasses.TimberWall Then Thk = (mywall.Diaphragm(0).Tf) * MyI.ConvDX
-                                        Else
-                                            Dim myDsIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DSindex
-                                            Dim myWallIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallIndex
-                                            Thk = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W
-                                        End If
-                                    Catch ex As Exception
-
-                                    End Try
+                                    w.ReadWallWidth(P3, MyI, MOD_ENUMS.WallTypeClasses.TimberWall, Thk)
                                     Select Case Me.ConnectionTypeToStartWaler
                                         Case 1              'ABUTTING
                                             Dim tmpStartNode As New MOD_NodeClass.NODE(False)
@@ -419,19 +407,7 @@ Partial Module MOD_Wales3D
 
                                     ' Thk is read as on the start side. If that throws, it keeps the
                                     ' value set on the start side, or 0.
-                                    Try
-                                        If P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DoNotLinkToDesignSection Then
-                                            Dim mywall = P3.WallSections(P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallSectionIndex)   'Library wall section
-                                            Thk = mywall.W
-                                            If mywall.WallTypeClassIndex = MOD_ENUMS.WallTypeClasses.TimberWall Then Thk = (mywall.Diaphragm(0).Tf) * MyI.ConvDX
-                                        Else
-                                            Dim myDsIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).DSindex
-                                            Dim myWallIndex As Integer = P3.WallPerimeters(w.WP_Index).SEGS(w.WS_Index).WallIndex
-                                            Thk = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W
-                                        End If
-                                    Catch ex As Exception
-
-                                    End Try
+                                    w.ReadWallWidth(P3, MyI, MOD_ENUMS.WallTypeClasses.TimberWall, Thk)
                                     Dim ignoreEndWaleConnection As Boolean = False
                                     If Math.Round(NN2.X, 3) = Math.Round(strtEndNodes(0).X, 3) And Math.Round(NN2.Y, 3) = Math.Round(strtEndNodes(0).Y, 3) Then ignoreEndWaleConnection = True
                                     Select Case Me.ConnectionTypeToEndWaler
