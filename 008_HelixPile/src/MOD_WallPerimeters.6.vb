@@ -769,7 +769,7 @@ Partial Module MOD_WallPerimeters
             End If
             If BaseRefPts Is Nothing OrElse BaseRefPts.Count = 0 Then Return New List(Of NODE)
 
-            If OffsetForPileCenter = True AndAlso Not BaseRefPts Is Nothing Then
+            If OffsetForPileCenter = True Then
                 'modify the x pointLocation
 
                 Dim MyItemList = Me.GetSegmentDx(P3).GetItemList
