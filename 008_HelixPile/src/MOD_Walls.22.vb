@@ -116,6 +116,8 @@ Partial Module MOD_Walls
         Next i2
 
 
+        ' i2 is taken from the list count so that each layer added below gets the index it
+        ' occupies in UserRebars.
         i2 = SL.UserRebars.Count - 1
 
 
@@ -132,11 +134,6 @@ Partial Module MOD_Walls
 
 
         If SL.Tsection_HasInnerFlangeReinf = True Then
-
-
-            ' i2 is taken from the list count so that each layer added below gets the index it
-            ' occupies in UserRebars.
-            i2 = SL.UserRebars.Count - 1
 
 
             'left side
