@@ -301,7 +301,7 @@ ByRef MyI As MODprojectInfo.ProjectInformation
                 End If
 
                 ' The walk stops at the first segment that reaches ELW, on either side.
-                If (waveDirection < 0 AndAlso yMaxSeg >= ELW) OrElse (waveDirection >= 0 AndAlso yMaxSeg >= ELW) Then Exit For
+                If yMaxSeg >= ELW Then Exit For
             Next
 
             If weightedLen > 0.000001 Then
