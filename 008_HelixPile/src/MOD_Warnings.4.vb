@@ -157,9 +157,10 @@ Partial Module MOD_Warnings
 ' Reached after the left-wall checks or from a clay hit. The right-wall checks run in both cases.
 LeftWallDone:
                 If DS.UseRightWall Then
-                    SoilsCLOUGH_YTOP = Math.Max(DS.Staging(1).S(iStage).SurfaceL(DS.Staging(1).S(iStage).SurfaceL.GetUpperBound(0)).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
+                    SoilsCLOUGH_GW = DS.Staging(1).S(iStage).SurfaceL.GetUpperBound(0)
+                    SoilsCLOUGH_YTOP = Math.Max(DS.Staging(1).S(iStage).SurfaceL(SoilsCLOUGH_GW).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
                     SoilsCLOUGH_YTOP = Math.Max(SoilsCLOUGH_YTOP, DS.Staging(1).MyWall.Top)
-                    SoilsCLOUGH_YBOT = Math.Min(DS.Staging(1).S(iStage).SurfaceL(DS.Staging(1).S(iStage).SurfaceL.GetUpperBound(0)).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
+                    SoilsCLOUGH_YBOT = Math.Min(DS.Staging(1).S(iStage).SurfaceL(SoilsCLOUGH_GW).Y, DS.Staging(1).S(iStage).SurfaceR(0).Y)
                     SoilsCLOUGH_YBOT = Math.Min(SoilsCLOUGH_YBOT, DS.Staging(1).MyWall.Top)
 
                     SoilsCLOUGH_H = SoilsCLOUGH_YTOP - SoilsCLOUGH_YBOT : SoilsCLOUGH_H = Math.Max(SoilsCLOUGH_H, 0.0#)
