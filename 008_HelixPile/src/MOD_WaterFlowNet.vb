@@ -18,9 +18,6 @@ Module MOD_WaterFlowNet
         ''' </summary>
         Private Shared consecutiveNoWTMove As Integer = 0
 
-        ' Defined-head flags saved at the start of an attempt, restored with the heads.
-        Private Shared DefinedHead_prev(,) As Boolean = Nothing
-
 
         ''' <summary>
         ''' Builds the flow grid Pw(nx, ny), with column 0 at the left surface limit and row 0 at
@@ -2670,7 +2667,7 @@ Module MOD_WaterFlowNet
                     Pw(i, j).H = Pw(i, j).H_prev
                     Pw(i, j).H_new = Pw(i, j).H_prev
                     Pw(i, j).IsActive = Pw(i, j).IsActive_prev
-                    Pw(i, j).DefinedHead = DefinedHead_prev(i, j)
+                    Pw(i, j).DefinedHead = Pw(i, j).DefinedHead_prev
                     Pw(i, j).dHdt = 0.0
                     Pw(i, j).Residual = 0.0
                     Pw(i, j).IterationCount = 0
@@ -2901,13 +2898,12 @@ Module MOD_WaterFlowNet
         ''' </summary>
         Private Shared Sub StoreCurrentStateAsPrevious(ByRef Pw(,) As MODwater.GroundWaterPoint)
             Dim nx As Integer = Pw.GetUpperBound(0), ny As Integer = Pw.GetUpperBound(1)
-            ReDim DefinedHead_prev(nx, ny)
 
             For i As Integer = 0 To nx
                 For j As Integer = 0 To ny
                     Pw(i, j).H_prev = Pw(i, j).H
                     Pw(i, j).IsActive_prev = Pw(i, j).IsActive
-                    DefinedHead_prev(i, j) = Pw(i, j).DefinedHead
+                    Pw(i, j).DefinedHead_prev = Pw(i, j).DefinedHead
                 Next
             Next
         End Sub

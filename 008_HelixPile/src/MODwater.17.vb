@@ -420,6 +420,7 @@ Partial Module MODwater
         Public DefinedHead As Boolean ' Indicates whether the hydraulic head at this point is defined by the user
         Public FreeToMove As Boolean
         Public IsActive_prev As Boolean  ' Is this grid point active in the model?
+        Public DefinedHead_prev As Boolean ' DefinedHead saved with IsActive_prev, restored on a failed step
         Public H_prev As Double          ' Hydraulic (piezometric) head in meters ** DEPRECATED [SEE h_prev]
         Public H_new As Double          ' Hydraulic (piezometric) head in meters ** DEPRECATED [SEE h_new]
         Public dHdt As Double       ' Rate of change of hydraulic head with respect to time (m/s)
