@@ -226,6 +226,7 @@ Partial Module MODgraphs
         MyPen = MyG.XaxisPen
         MyPenMajor = MyG.MajorGridPenX
         MyPenMinor = MyG.MinorGridPenX
+        ' XminorMajor is the right end of the horizontal y gridlines drawn later.
         XminorMajor = CInt(Xo + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
         If Not MyG.ReverseX Then
             'draw the xaxes
@@ -233,10 +234,8 @@ Partial Module MODgraphs
             Y1 = Yo
             X2 = CInt(X1 + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
             Y2 = Yo
-            ' Far end of the vertical gridlines. XminorMajor is the
-            ' right end of the horizontal y gridlines drawn later.
+            ' Far end of the vertical gridlines.
             YminorMajor = CInt(Yo + (Math.Abs(MyG.Ymax - MyG.Ymin) * m))
-            XminorMajor = CInt(X1 + (Math.Abs(MyG.Xmax - MyG.Xmin) * k))
             g.DrawLine(MyPen, X1, Y1, X2, Y2)
             'Show the title of x axis
             If Not MyG.ReverseY Then
