@@ -344,6 +344,7 @@ Partial Module MODgraphs
 
 
         ' The X axis is drawn only when ReverseX is False, and its scale here is always linear.
+        ' X1 is the right end of the X axis. The Y grid lines below stop at this point.
         X1 = Xo + Math.Abs(MyG.Xmax - MyG.Xmin) * ScaleX
         If MyG.ReverseX = False Then
             xS = Xo
@@ -351,8 +352,6 @@ Partial Module MODgraphs
             Xe = xS + Math.Abs(MyG.Xmax - MyG.Xmin) * ScaleX
             Ye = Yo
             yEnd = Yo + Math.Abs(MyG.Ymax - MyG.Ymin) * ScaleY
-            ' X1 is the right end of the X axis. The Y grid lines below stop at this point.
-            X1 = xS + Math.Abs(MyG.Xmax - MyG.Xmin) * ScaleX
 
             g.DrawLine(MyP, xS, Ys, Xe, Ye)
 
