@@ -13,9 +13,9 @@ Friend Class Form_BridgeDeck
         tempBridgeModel = model.copyMe
         lengthdeck.Text = model.Deck.DeckPlanGeometry.Length
         ' 1/radius less the 1e-7 that OK adds back, so a saved radius reloads unchanged and the
-        ' 1e7 radius of a straight deck shows 0. A zero radius gives Infinity, replaced below.
+        ' 1e7 radius of a straight deck shows 0.
         deckcurvature.Text = (1 / model.Deck.DeckPlanGeometry.RadiusCurv - 10 ^ (-7)).ToString("G15")
-        ' A zero radius would otherwise show 1/1e-7 = 10000000, so 0 is shown instead.
+        ' A zero radius would otherwise show Infinity, so 0 is shown instead.
         If model.Deck.DeckPlanGeometry.RadiusCurv = 0 Then deckcurvature.Text = 0
         deckelevation.Text = model.Deck.DeckVerticalGeometry.inclination
         ' One pier sits between each pair of adjacent spans, so n spans give n-1 rows. With no
