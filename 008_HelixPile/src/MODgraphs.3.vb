@@ -12,7 +12,7 @@ Partial Module MODgraphs
         Dim tW As Integer
         Dim tH As Integer
         ' A NaN scale means there is no usable range, so nothing is drawn.
-        If Double.IsNaN(MyG.ScaleX) Then Return
+        If Double.IsNaN(MyG.ScaleX) Then MyBR.Dispose() : Return
         'Draws a horizitonal graph axis with ends at (Xo,yO) and (Xo+width,yo)
         ScaleX = MyG.ScaleX
         ScaleY = MyG.ScaleY
@@ -74,12 +74,12 @@ Partial Module MODgraphs
                 I1 += 1
                 If I1 = 3 Then Exit Do
             Loop
-            ' The end value is pushed out by the leftover fraction of a grid step, times the step.
-            ' Example: Xmin 0, Xmax 10 and MajorGridX 4 give 10/4 = 2.5, a fraction of 0.5, so 0.5
+            ' The end value is pushed out to the next whole number of grid steps from Xmin.
+            ' Example: Xmin 0, Xmax 10 and MajorGridX 4 give 10/4 = 2.5, which is 0.5 short of 3, so 0.5
             ' * 4 = 2 is added and Xmax becomes 12. MyG is ByRef, so the caller sees this new
             ' Xmax, and the doubled grid steps as well; calling again works from the changed
             ' values.
-            MyG.Xmax = (Math.Abs((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX) - Int((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX)) * MyG.MajorGridX + MyG.Xmax
+            MyG.Xmax = (Math.Ceiling(Math.Round((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX, 9)) - (MyG.Xmax - MyG.Xmin) / MyG.MajorGridX) * MyG.MajorGridX + MyG.Xmax
             If I1 > 0 Then
                 ' Only after widening, the scale is recomputed so that the new Xmin..Xmax range
                 ' fills the same tW pixels as the drawn axis line.
@@ -137,6 +137,7 @@ Partial Module MODgraphs
             g.DrawLine(myPen, X1, Y1, ixTemp, Y1)
         End If
 
+        MyBR.Dispose()
     End Sub
 
     Public Sub DrawYAxis(ByRef g As Graphics, ByVal Xo As Double, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByVal iRound As Integer)
@@ -186,18 +187,19 @@ Partial Module MODgraphs
                 I1 += 1
                 If I1 = 3 Then Exit Do
             Loop
-            MyG.Ymax = (Math.Abs((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY) - Int((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY)) * MyG.MajorGridY + MyG.Ymax
+            MyG.Ymax = (Math.Ceiling(Math.Round((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY, 9)) - (MyG.Ymax - MyG.Ymin) / MyG.MajorGridY) * MyG.MajorGridY + MyG.Ymax
             If I1 > 0 Then
                 MyG.ScaleY = (tW) / (MyG.Ymax - MyG.Ymin)
                 If MyG.CustomLocateZeroX Then MyG.CustomLocation.X = Xo + Math.Abs(MyG.Xmin) * MyG.ScaleX
+                ScaleY = MyG.ScaleY
             End If
             For X = MyG.Ymin To MyG.Ymax Step MyG.MajorGridY
                 ' In this branch Ymax maps to Yo and Ymin to the far end, so values grow toward
                 ' Yo.
                 YTemp = Yo + (MyG.Ymax - X) * ScaleY
-                If MyG.UseMajorTickX Then g.DrawLine(myPen, X1, YTemp, X2, YTemp)
+                If MyG.UseMajorTickY Then g.DrawLine(myPen, X1, YTemp, X2, YTemp)
                 If MyG.UseMajorTickY Or MyG.UseMajorGridY Then
-                    Dim valuee As String = Math.Round(X, 2)
+                    Dim valuee As String = Math.Round(X, iRound)
                     g.DrawString(valuee, MyFont, MyBR, X1 - 10 - g.MeasureString(valuee, MyFont, 50).Width, YTemp - 5)
                 End If
                 If MyG.UseMinorTickY = True And X < MyG.Ymax Then
@@ -230,6 +232,7 @@ Partial Module MODgraphs
                 ' The title is rotated by 270 and moved left by its own height. It is moved down
                 ' by half its width so that it centres on the axis midpoint.
                 DrawRotatedText(g, MyG.Ytitle, 270.0, Xo - SS.Height, 0.5 * (Y2 + Y1) + SS.Width / 2, sFnt, MyBR)
+                sFnt.Dispose()
             Catch ex As Exception
             End Try
             YTemp = Xo
@@ -248,18 +251,19 @@ Partial Module MODgraphs
                 I1 += 1
                 If I1 = 3 Then Exit Do
             Loop
-            MyG.Ymax = (Math.Abs((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY) - Int((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY)) * MyG.MajorGridY + MyG.Ymax
+            MyG.Ymax = (Math.Ceiling(Math.Round((MyG.Ymax - MyG.Ymin) / MyG.MajorGridY, 9)) - (MyG.Ymax - MyG.Ymin) / MyG.MajorGridY) * MyG.MajorGridY + MyG.Ymax
             If I1 > 0 Then
                 MyG.ScaleY = (tW) / (MyG.Ymax - MyG.Ymin)
                 If MyG.CustomLocateZeroX Then MyG.CustomLocation.X = Xo + Math.Abs(MyG.Xmin) * MyG.ScaleX
+                ScaleY = MyG.ScaleY
             End If
             For X = MyG.Ymin To MyG.Ymax Step MyG.MajorGridY
                 ' In this branch Ymin maps to Yo and values grow away from Yo, in the direction of
                 ' increasing screen y.
                 YTemp = Yo + (X - MyG.Ymin) * ScaleY
-                If MyG.UseMajorTickX Then g.DrawLine(myPen, X1, YTemp, X2, YTemp)
+                If MyG.UseMajorTickY Then g.DrawLine(myPen, X1, YTemp, X2, YTemp)
                 If MyG.UseMajorTickY Or MyG.UseMajorGridY Then
-                    Dim valuee As String = Math.Round(X, 2)
+                    Dim valuee As String = Math.Round(X, iRound)
                     Dim SS As SizeF = g.MeasureString(valuee, MyFont)
 
                     ' Labels are right-aligned to the axis, with a gap of a quarter of the text
@@ -276,6 +280,7 @@ Partial Module MODgraphs
         End If
 
 
+        MyBR.Dispose()
     End Sub
 
     Public Sub DrawXAxisBottom(ByRef g As Graphics, ByVal Xo As Double, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef MyFontTitle As Font, ByRef MyFont As Font)
@@ -338,7 +343,7 @@ Partial Module MODgraphs
                 I1 += 1
                 If I1 = 3 Then Exit Do
             Loop
-            MyG.Xmax = (Math.Abs((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX) - Int((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX)) * MyG.MajorGridX + MyG.Xmax
+            MyG.Xmax = (Math.Ceiling(Math.Round((MyG.Xmax - MyG.Xmin) / MyG.MajorGridX, 9)) - (MyG.Xmax - MyG.Xmin) / MyG.MajorGridX) * MyG.MajorGridX + MyG.Xmax
             If I1 > 0 Then
                 MyG.ScaleX = (tW) / (MyG.Xmax - MyG.Xmin)
                 If MyG.CustomLocateZeroX Then MyG.CustomLocation.X = Xo + Math.Abs(MyG.Xmin) * MyG.ScaleX
@@ -363,6 +368,7 @@ Partial Module MODgraphs
             g.DrawLine(myPen, X1, Y1, ixTemp, Y1)
         End If
 
+        MyBR.Dispose()
     End Sub
 
     Public Sub Draw_Arrow_FromTo(ByRef g As Graphics, ByRef x1 As Double, ByRef y1 As Double, ByRef x0 As Double, ByRef y0 As Double, ByRef VAL As String, ByRef ShowVAL As Boolean, ByRef MyCOL As Color, ByRef MyF As Font, ByRef MyBR As Brush)
@@ -396,6 +402,7 @@ Partial Module MODgraphs
             End If
         End If
 
+        myPen.Dispose()
     End Sub
     Public Sub Draw_Arrow_From(ByRef g As Graphics, ByRef MyArrowSize As Integer, ByRef x0 As Double, ByRef y0 As Double, ByRef L As Double, ByRef THETArad As Double, ByRef VAL As String, ByRef ShowVAL As Boolean, ByRef MyPen As Pen, ByRef MyF As Font)
         Dim ix0, iY0, ix1, iy1 As Integer
@@ -429,6 +436,7 @@ Partial Module MODgraphs
                 g.DrawString(VAL, MyF, MyBR, ix1 + 3, iy1 - 12)
             End If
         End If
+        MyBR.Dispose()
     End Sub
 
 End Module
