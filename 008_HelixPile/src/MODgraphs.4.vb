@@ -71,7 +71,7 @@ Partial Module MODgraphs
                 End If
             Next k
 
-            For k = 0 To nData - 2
+            For k = 0 To nData - 1
 
                 ' A horizontal step is two neighbours with equal Y and different X. Point k is
                 ' labelled 14 px above and point k + 1 3 px below. Indexes imax and imin get only
@@ -101,7 +101,7 @@ Partial Module MODgraphs
                         MyTextX2 = CStr(Math.Round(Xval(k + 1), RoundDD))
 
                         If Xval(k + 1) <= 0.0 Then
-                            BackExtend = -MyTextX.Length * 6
+                            BackExtend = -MyTextX2.Length * 6
                         ElseIf Xval(k + 1) > 0.0 Then
                             BackExtend = 10
                         End If
@@ -174,6 +174,7 @@ Partial Module MODgraphs
         Catch ex As Exception
 
         End Try
+        MySB.Dispose()
 
 
     End Sub
@@ -241,6 +242,8 @@ Partial Module MODgraphs
         ' The white background is filled before MyBrushf is replaced by series fill brushes, so
         ' those brushes only paint the sample strips.
         g.FillRectangle(MyBrushf, xcorner, ycorner, LegendColH, LegendRowH)
+        MyBrushf.Dispose()
+        MyPenl.Dispose()
 
 
         ix = xcorner + 5 ' left of data
@@ -274,6 +277,7 @@ Partial Module MODgraphs
             End If
 
         Next
+        MyBrushl.Dispose()
 
     End Sub
 
@@ -453,7 +457,7 @@ Partial Module MODgraphs
             ' For a vertical measured line the text uses its full width and is centred vertically
             ' on the midpoint. It goes left of the midpoint for MyOffset >= 0 and right otherwise,
             ' TickSize/2 clear of the line.
-            If x1 = x2 And Not y1 = 2.0 Then
+            If x1 = x2 And Not y1 = y2 Then
 
                 TextWidth = g.MeasureString(MyText, MyFont).Width
 
@@ -555,12 +559,14 @@ Partial Module MODgraphs
             Dim MyDimensionBrush As New Drawing2D.LinearGradientBrush(ptbl, ptbr, MyColor, MyColor)
 
             g.DrawString(MyText, MyFont, MyDimensionBrush, New RectangleF(CSng(xbl), CSng(ybl), xTick3, yTick4))
+            MyDimensionBrush.Dispose()
             MyPen2.Width = 1
             MyPen2.Color = Color.Black
 
         Catch ex As Exception
 
         End Try
+        MyPen2.Dispose()
 
 
     End Sub
@@ -763,6 +769,7 @@ Partial Module MODgraphs
             Dim MyDimensionBrush As New Drawing2D.LinearGradientBrush(MyRecta, MyRectb, MyPen.Color, MyPen.Color)
 
             g.DrawString(MyText, MyFont, MyDimensionBrush, New RectangleF(CSng(xbl), CSng(ybl), CSng(xtr), CSng(ytr)))
+            MyDimensionBrush.Dispose()
 
 
         Catch ex As Exception
