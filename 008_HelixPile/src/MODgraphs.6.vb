@@ -86,11 +86,11 @@ Partial Module MODgraphs
             Pd = MyD.MyPen
             XC = CInt(Xo + (Xval(0) - Xmin) * m * Sx)
             If MyG.LogScaleX = True Then
-                ' On a log X axis a point sits at log10(x - Xmin), so every X value must be
-                ' greater than Xmin. A value equal to Xmin gives minus infinity, and CInt then
+                ' On a log X axis a point sits at log10((x - Xmin) * m), so every X value must
+                ' lie beyond Xmin on the plotted side. A value equal to Xmin gives minus infinity, and CInt then
                 ' throws. The Catch below ends the sub silently, so points after that one are not
                 ' drawn.
-                XC = CInt(Xo + Math.Log(Xval(0) - Xmin, 10) * m * Sx)
+                XC = CInt(Xo + Math.Log((Xval(0) - Xmin) * m, 10) * Sx)
             End If
             YC = CInt(Yo + (Yval(0) - Ymin) * n * Sy)
             If MyG.LogScaleX = False Then
@@ -148,7 +148,7 @@ Partial Module MODgraphs
             Else
                 If MyD.MarkStyle = 0 Then
                     For i = 1 To nData
-                        XP = CInt(Xo + Math.Log(Xval(i) - Xmin, 10) * m * Sx)
+                        XP = CInt(Xo + Math.Log((Xval(i) - Xmin) * m, 10) * Sx)
                         YP = CInt(Yo + (Yval(i) - Ymin) * n * Sy)
                         gr.DrawLine(Pd, XC, YC, XP, YP)
                         XC = XP
@@ -159,7 +159,7 @@ Partial Module MODgraphs
                 If MyD.MarkStyle > 0 Then
                     PrintMark(True, XC, YC, MyWidth, MyHeight, MyD, ev)
                     For i = 1 To nData
-                        XP = CInt(Xo + Math.Log(Xval(i) - Xmin, 10) * m * Sx)
+                        XP = CInt(Xo + Math.Log((Xval(i) - Xmin) * m, 10) * Sx)
                         YP = CInt(Yo + (Yval(i) - Ymin) * n * Sy)
                         gr.DrawLine(Pd, XC, YC, XP, YP)
                         PrintMark(True, XP, YP, MyWidth, MyHeight, MyD, ev)
@@ -169,21 +169,21 @@ Partial Module MODgraphs
                 End If
                 If MyD.ShowXvalues = True And MyD.ShowYvalues = True Then
                     For i = 0 To nData
-                        XC = CInt(Xo + Math.Log(Xval(i) - Xmin, 10) * m * Sx)
+                        XC = CInt(Xo + Math.Log((Xval(i) - Xmin) * m, 10) * Sx)
                         YC = CInt(Yo + (Yval(i) - Ymin) * n * Sy)
                         Coord = "(" & Math.Round(Xval(i), 2) & "," & Math.Round(Yval(i), 2) & ")"
                         gr.DrawString(Coord, FontCoord, SBrushCoord, XC - 20, YC - 15)
                     Next
                 ElseIf MyD.ShowXvalues = False And MyD.ShowYvalues = True Then
                     For i = 0 To nData
-                        XC = CInt(Xo + Math.Log(Xval(i) - Xmin, 10) * m * Sx)
+                        XC = CInt(Xo + Math.Log((Xval(i) - Xmin) * m, 10) * Sx)
                         YC = CInt(Yo + (Yval(i) - Ymin) * n * Sy)
                         Coord = Math.Round(Yval(i), 2)
                         gr.DrawString(Coord, FontCoord, SBrushCoord, XC - 20, YC - 15)
                     Next
                 ElseIf (MyD.ShowXvalues = True And MyD.ShowYvalues = False) Then
                     For i = 0 To nData
-                        XC = CInt(Xo + Math.Log(Xval(i) - Xmin, 10) * m * Sx)
+                        XC = CInt(Xo + Math.Log((Xval(i) - Xmin) * m, 10) * Sx)
                         YC = CInt(Yo + (Yval(i) - Ymin) * n * Sy)
                         Coord = Math.Round(Xval(i), 2).ToString
                         gr.DrawString(Coord, FontCoord, SBrushCoord, XC - 20, YC - 15)
@@ -223,8 +223,8 @@ Partial Module MODgraphs
         Dim mStyle As Integer = MyD1.MarkStyle
         Dim Coord As String
         'get x and y scale based on width and height of the Picture Box
-        Dim sx As Double
-        Dim sy As Double
+        Dim sx As Double = MyG.ScaleX
+        Dim sy As Double = MyG.ScaleY
         Dim m As Integer
         Dim n As Integer
         Dim Xmin As Double
@@ -281,17 +281,17 @@ Partial Module MODgraphs
                     Xc = CInt(Xo + (Xval - Xmin) * m * sx)
                     Yc = CInt(Yo + (Yval - Ymin) * n * sy)
                     Coord = "(" & (Math.Round(Xval, 3)) & "," & (Math.Round(Yval, 3)) & ")"
-                    gr.DrawString(Coord, FontCoord, SBrush, Xc - 20, Yc - 15)
+                    gr.DrawString(Coord, FontCoord, Brushes.Black, Xc - 20, Yc - 15)
                 ElseIf (MyD1.ShowXvalues = False) And (MyD1.ShowYvalues = True) Then 'hien thi yValue
                     Xc = CInt(Xo + (Xval - Xmin) * m * sx)
                     Yc = CInt(Yo + (Yval - Ymin) * n * sy)
                     Coord = (Math.Round(Yval, 3))
-                    gr.DrawString(Coord, FontCoord, SBrush, Xc - 20, Yc - 15)
+                    gr.DrawString(Coord, FontCoord, Brushes.Black, Xc - 20, Yc - 15)
                 ElseIf (MyD1.ShowXvalues = True) And (MyD1.ShowYvalues = False) Then
                     Xc = CInt(Xo + (Xval - Xmin) * m * sx)
                     Yc = CInt(Yo + (Yval - Ymin) * n * sy)
                     Coord = (Math.Round(Xval, 2)).ToString
-                    gr.DrawString(Coord, FontCoord, SBrush, Xc - 20, Yc - 15)
+                    gr.DrawString(Coord, FontCoord, Brushes.Black, Xc - 20, Yc - 15)
                 End If
             Catch ex As Exception
 
@@ -437,9 +437,12 @@ Partial Module MODgraphs
                     myg.FillPath(SBrush, mypath)
                 End If
                 myg.DrawPath(mypen, mypath)
+                mypath.Dispose()
             Case Else
 
         End Select
+        mypen.Dispose()
+        SBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -627,6 +630,7 @@ Partial Module MODgraphs
             ' units above the axis line.
             gr.DrawString(MyG.Xtitle, FontMark, SBrush, (X1 + X2) / 2 - MyG.Xtitle.Length * 3, Y1 - 40)
             'draw the ticks and the marking
+            FontMark.Dispose()
             FontMark = New Font("Arial", 10, FontStyle.Regular)
             X1 = CInt(Xo)
             Y2 = CInt(Yo + MyG.TickSizeX)
@@ -648,13 +652,15 @@ Partial Module MODgraphs
                     ' before the next major tick, so they never fall on a major position. For
                     ' example, major 10 and minor 2 give minor ticks at 2, 4, 6 and 8. No minor
                     ' ticks are drawn past Xmax.
-                    For XMinor As Double = X + MyG.MinorGridX To X + MyG.MajorGridX - MyG.MinorGridX Step MyG.MinorGridX
+                    For XMinor As Double = X + MyG.MinorGridX To Math.Min(X + MyG.MajorGridX - MyG.MinorGridX, MyG.Xmax) Step MyG.MinorGridX
                         X1 = CInt(Xo + ((XMinor - MyG.Xmin) * SX))
                         gr.DrawLine(mypen, X1, Y1, X1, Y3)
                     Next
                 End If
             Next X
         End If
+        FontMark.Dispose()
+        SBrush.Dispose()
     End Sub
 #End Region
 End Module
