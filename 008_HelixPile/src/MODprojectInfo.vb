@@ -361,6 +361,7 @@ Module MODprojectInfo
                 MyI.ConvG = 1.0#
                 MyI.ConvC = 1.0#
                 MyI.ConvDX = 1.0#
+                MyI.ConvDC = 0.001
                 MyI.ConvLD = 1.0#
                 MyI.ConvEA = 1.0#
                 MyI.ConvEL = 1.0#
@@ -439,9 +440,11 @@ Module MODprojectInfo
         MyX = MyXo
         myPen.Width = 1
 
+        Myfont.Dispose()
         Myfont = New Drawing.Font("Times New Roman", 18, FontStyle.Bold)
         ev.Graphics.DrawString(MyI.Company, Myfont, myBrush, CSng(MyX), CSng(MyY))
 
+        Myfont.Dispose()
         Myfont = New Drawing.Font("Times New Roman", 10, FontStyle.Bold)
         ' The right-hand column sits at the fixed x = 600, whatever MyXo is.
         ev.Graphics.DrawString("Page: " & MyPGN, Myfont, myBrush, 600, CSng(MyY))
@@ -473,6 +476,9 @@ Module MODprojectInfo
         MyY += 35
         MyY1 = CSng(MyY)
         MyY += 10
+        Myfont.Dispose()
+        myPen.Dispose()
+        myBrush.Dispose()
         PrintHeader = MyY - MyYo
     End Function
     ''' <summary>
