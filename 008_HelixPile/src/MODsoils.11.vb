@@ -198,6 +198,7 @@ Partial Module MODsoils
                 Case "WellGradedPercent" : s.WellGradedPercent = CDbl(xN.InnerText)
 
                 Case "RatioErock_Side" : s.RatioErock_Side = CDbl(xN.InnerText)
+                Case "rEur" : s.rEur = CDbl(xN.InnerText)
 
                 Case "UseStrainSoftening" : s.UseStrainSoftening = CBool(xN.InnerText)
                 Case "RatioResidualReduce" : s.RatioResidualReduce = CDbl(xN.InnerText)
