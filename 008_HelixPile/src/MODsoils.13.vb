@@ -252,6 +252,8 @@ Partial Module MODsoils
             sl2.UseParatieResistance = UseParatieResistance
             sl2.N60 = N60
             sl2.nSPT = nSPT
+            sl2.nSPTmin = nSPTmin
+            sl2.nSPTmax = nSPTmax
             sl2.qC = qC
             sl2.qS = qS
             sl2.D50 = D50
@@ -851,7 +853,7 @@ Partial Module MODsoils
                 S = New Soil
             End If
             ' This replaces whatever the Nothing check above assigned.
-            S = Clone(CopyDatabaseIDS)
+            S = Clone(CopyDatabaseIDS, CopyTags)
         End Sub
 
         ''' <summary>
