@@ -252,8 +252,8 @@ Partial Module MODsoils
             ResetKoForClaysIfZero(S)
         End Sub
         ''' <summary>
-        ''' Same node layout as ReadXMLarray, but Soil nodes are appended with Add instead of
-        ''' written into existing entries. No ResetKoForClaysIfZero pass follows.
+        ''' Same node layout as ReadXMLarray, but Soil nodes fill existing entries when present
+        ''' and are otherwise appended with Add. No ResetKoForClaysIfZero pass follows.
         ''' </summary>
         Public Shared Sub ReadXMLarrayFromGeo(ByRef wn As Xml.XmlNodeList, ByRef S As List(Of Soil))
             S.Clear()
@@ -265,9 +265,9 @@ Partial Module MODsoils
                         RedimPreserve(S, nSoils)
                     Case "Soil"
                         i += 1
-                        ' Add appends at index S.Count, so S(i) on the next line is this new soil
-                        ' only while the list held exactly i entries before the Add.
-                        S.Add(New Soil(False))
+                        ' Entries sized by an earlier nSoils node are replaced; otherwise Add
+                        ' appends at index S.Count, which equals i here.
+                        If i < S.Count Then S(i) = New Soil(False) Else S.Add(New Soil(False))
                         S(i).ReadFromXML(n.ChildNodes)
                 End Select
             Next
