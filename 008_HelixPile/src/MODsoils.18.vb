@@ -80,7 +80,7 @@ Partial Module MODsoils
                     rock.Description = "Unknown Rock Type"
                     rock.gt = 140
                     rock.v = 0.18
-                    rock = AssignStrengthParameters(rock, strength, 1.0 * 1000, 3 * 1000, 1 * 10 ^ -6, 30, 40, 15 * 1, 0.7)
+                    rock = AssignStrengthParameters(rock, strength, 1.0 * 1000, 3 * 1000, 1 * 10 ^ -6, 30, 40, 15 * kPa, 0.7)
             End Select
 
 
