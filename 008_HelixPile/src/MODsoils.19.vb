@@ -84,7 +84,7 @@ Partial Module MODsoils
                 Dim paramValue As Double
 
                 ' 尝试解析参数值
-                If Double.TryParse(paramValueString, paramValue) Then
+                If Double.TryParse(paramValueString, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, paramValue) Then
                     ' 处理数值参数
                     Select Case paramName.ToLower
                         ' Any value that parses as a number takes this branch, so ".name=123" is
