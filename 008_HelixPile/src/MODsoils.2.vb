@@ -133,6 +133,7 @@ Partial Module MODsoils
                     VU = rEUR + STDe * S1.LIMmU_Rur
                     VU = Math.Max(VU, 1.01)
                     dE = GetGausse(rEUR, STDe, True, VD, VU)
+                    S2.rEur = dE
                 End If
 
                 If S1.VAR_mE = True Then
@@ -224,6 +225,7 @@ Partial Module MODsoils
                     VU = rEUR + STDe * S1.LIMmU_Rur
                     VU = Math.Max(VU, 1.01)
                     dE = GetGausse(rEUR, STDe, True, VD, VU)
+                    S2.rEur = dE
                 End If
 
                 If S1.VAR_mE = True Then
