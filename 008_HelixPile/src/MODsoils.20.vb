@@ -46,7 +46,7 @@ Partial Module MODsoils
                 ' The OCR factor raises oedometric stiffness with overconsolidation. With OCR =
                 ' 1.2, 1.2^0.6 is about 1.116. OCR must be assigned before this line, because it
                 ' is read here.
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 3 'see codes at form1 in picture box used for checking
@@ -91,7 +91,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(250 * myu.S, myu.rS)
                 Go = Math.Round(600 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 2 'see codes at form1 in picture box used for checking
@@ -101,10 +101,10 @@ Partial Module MODsoils
                 e0 = 2.0#
                 Cc = 0.5#
                 Cr = 0.07#
-                ' At 3.28E-11 this value already sits near the 10-decimal cutoff. Any myu.L below
-                ' about 1.5 rounds Kx to 0, and Kz needs an even larger factor to survive.
-                Kx = Math.Round(3.2808398950131233E-11 * myu.L, 10)
-                Kz = Math.Round(1.6404199475065617E-11 * myu.L, 10)
+                ' At 3.28E-11 this value sits below the 10-decimal cutoff, so these two lines
+                ' round to 15 decimals instead.
+                Kx = Math.Round(3.2808398950131233E-11 * myu.L, 15)
+                Kz = Math.Round(1.6404199475065617E-11 * myu.L, 15)
                 Cv = Math.Round(0.046512000000000005 * myu.L ^ 2, 4)
                 g70 = 0.0015#
                 PYmodel = 6
@@ -139,7 +139,7 @@ Partial Module MODsoils
                 ' reads on the next line. Moving Eoed above this line would compute it with OCR =
                 ' 1.0.
                 OCR = 1.1  '1.25 for Dr=50%
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 m = 0.8#
                 v = 0.2#
                 rEur = 5.0#
@@ -181,7 +181,7 @@ Partial Module MODsoils
                 Model = 1
                 KnownSoilType = 7 'see codes at form1 in picture box used for checking
                 OCR = 3.0#
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 m = 0.8#
                 v = 0.2#
                 rEur = 5.0#
@@ -219,7 +219,7 @@ Partial Module MODsoils
                 Pref = Math.Round(100 * myu.S, myu.rS)
                 E = Math.Round(45000 * myu.S, myu.rS)
                 Go = Math.Round(50000 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 m = 0.8#
                 SoilType = 1
                 Model = 1
@@ -258,7 +258,7 @@ Partial Module MODsoils
                 E = Math.Round(138 * myu.S, myu.rS)
                 Go = Math.Round(500 * myu.S, myu.rS)
                 m = 1.0#
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 9 'see codes at form1 in picture box used for checking
@@ -295,7 +295,7 @@ Partial Module MODsoils
                 Go = Math.Round(2500 * myu.S, myu.rS)
                 ' This entry uses exponent 0.5 rather than 0.6. With OCR = 5, 5^0.5 is about 2.24,
                 ' while 5^0.6 would be about 2.63.
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.5) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.5), myu.rS)
                 m = 0.7#
                 SoilType = 1
                 Model = 1
@@ -331,7 +331,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(600 * myu.S, myu.rS)
                 Go = Math.Round(2000 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 m = 0.7#
                 SoilType = 1
                 Model = 1
@@ -368,7 +368,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(1200 * myu.S, myu.rS)
                 Go = Math.Round(3500 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.5) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.5), myu.rS)
                 m = 0.4#
                 ' SoilType 0 means sand in the field comment, although this entry also sets Su, c
                 ' and plasticity limits. Because IsUndrained is False, it ends up drained-only.
@@ -381,8 +381,8 @@ Partial Module MODsoils
                 e0 = 0.8#
                 Cc = 0.15#
                 Cr = 0.02#
-                Kx = Math.Round(4.9212598425196857E-11 * myu.L, 10)  'mt/s
-                Kz = Math.Round(3.2808398950131233E-11 * myu.L, 10)
+                Kx = Math.Round(4.9212598425196857E-11 * myu.L, 15)  'mt/s
+                Kz = Math.Round(3.2808398950131233E-11 * myu.L, 15)
                 Cv = Math.Round(0.09302400000000001 * myu.L ^ 2, 4)
                 g70 = 0.0006#
                 PYmodel = 1
@@ -450,7 +450,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(300 * myu.S, myu.rS)
                 Go = Math.Round(800 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 4 'see codes at form1 in picture box used for checking
@@ -485,7 +485,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(1000 * myu.S, myu.rS)
                 Go = Math.Round(3000 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.5) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.5), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 5 'see codes at form1 in picture box used for checking
@@ -520,7 +520,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(800 * myu.S, myu.rS)
                 Go = Math.Round(2800 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.55) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.55), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 6 'see codes at form1 in picture box used for checking
@@ -555,7 +555,7 @@ Partial Module MODsoils
                 Pref = Math.Round(2.0# * myu.S, myu.rS)
                 E = Math.Round(1200 * myu.S, myu.rS)
                 Go = Math.Round(3500 * myu.S, myu.rS)
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.5) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.5), myu.rS)
                 m = 0.4#
                 SoilType = 0
                 Model = 1
@@ -611,7 +611,7 @@ Partial Module MODsoils
                 g70 = 0.0005#
                 PYmodel = 1
                 kReese = Math.Round(50 * myu.Fsub, myu.rS)
-                Bond = Math.Round(40 * myu.PR, myu.rfc)
+                Bond = Math.Round(7 * myu.PR, myu.rfc)
             ElseIf MyTmpKnownSoil = 16 Then
 
                 Dim myu As UnitConversion
@@ -632,7 +632,7 @@ Partial Module MODsoils
                 E = Math.Round(300 * myu.S, myu.rS)
                 Go = Math.Round(500 * myu.S, myu.rS)
                 m = 1.0#
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 16 'see codes at form1 in picture box used for checking
@@ -669,7 +669,7 @@ Partial Module MODsoils
                 E = Math.Round(617 * myu.S, myu.rS)
                 Go = Math.Round(1800 * myu.S, myu.rS)
                 m = 1.0#
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 17 'see codes at form1 in picture box used for checking
@@ -707,7 +707,7 @@ Partial Module MODsoils
                 E = Math.Round(617 * myu.S, myu.rS)
                 Go = Math.Round(1800 * myu.S, myu.rS)
                 m = 1.0#
-                Eoed = Math.Round(E * Math.Pow(OCR, 0.6) * myu.S, myu.rS)
+                Eoed = Math.Round(E * Math.Pow(OCR, 0.6), myu.rS)
                 SoilType = 1
                 Model = 1
                 KnownSoilType = 18 'see codes at form1 in picture box used for checking
@@ -735,7 +735,7 @@ Partial Module MODsoils
                 ' The importer's soil is treated as unit system 2 and converted only when the
                 ' project uses another system. Name is set to the soil code only on that
                 ' converting path.
-                If MyI.UnitSystem <> 2 Then
+                If mySoil IsNot Nothing AndAlso MyI.UnitSystem <> 2 Then
                     Dim myUnit As UnitConversion = DetermineUnitConvertor(2, MyI.UnitSystem)
                     ModifyUnits_Soil(mySoil, myUnit, True)
                     mySoil.Name = soilCode
