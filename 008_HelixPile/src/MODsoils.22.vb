@@ -379,6 +379,7 @@ Partial Module MODsoils
                 I += 1
                 MR(0, I) = Math.Round(MYL.AngleMin, 3)
                 MR(1, I) = Math.Round(MYL.AngleMax, 3)
+                MR(2, I) = MYL.AppliesToPlus180.ToString
                 ' Strength values are rounded to the project's RoundF decimals, while angles are
                 ' always rounded to 3 decimals.
                 MR(3, I) = Math.Round(MYL.c, MyI.RoundF)
