@@ -107,10 +107,10 @@ Partial Module MODsoils
         istring += temp.Length + 1
         S.rEur = CDbl(GetTextToChar(e, istring, IMAX, DIVS, True))
         ' A value above 100 is taken as an absolute unloading modulus and turned into a ratio to
-        ' E. For example, E = 20000 and rEur = 60000 give 3. The cursor then advances by the
-        ' length of the converted ratio, not of the text read.
-        If S.rEur > 100 Then S.rEur /= S.E
+        ' E. For example, E = 20000 and rEur = 60000 give 3. The cursor advances by the length
+        ' of the value as read, before the conversion.
         temp = S.rEur.ToString
+        If S.rEur > 100 Then S.rEur /= S.E
         istring += temp.Length + 1
         S.m = CDbl(GetTextToChar(e, istring, IMAX, DIVS, True))
         temp = S.m.ToString
@@ -457,7 +457,7 @@ Partial Module MODsoils
         S.LIMmD_mE = -5.0
         S.LIMmD_Rur = -5.0
         S.LIMmD_Su = -5.0
-        S.LIMmU_c = -5.0
+        S.LIMmU_c = 5.0
         S.LIMmU_E = 5.0
         S.LIMmU_Fr = 5.0
         S.LIMmU_K = 5.0
