@@ -478,7 +478,7 @@ Partial Module MODsoils
             Case Is > 0
                 Bwall_Rad = Math.Min(FR_Rad, Bwall_Rad)
             Case Is < 0
-                Bwall_Rad = Math.Max(Bwall_Rad, FR_Rad)
+                Bwall_Rad = Math.Max(Bwall_Rad, -FR_Rad)
         End Select
 
         Dim Bsur As Double
