@@ -83,19 +83,19 @@ Partial Module MODsoils
             AngleA = Math.Max(AngleA, -1)
             AngleA = Math.Min(AngleA, 1)
 
-            ' CInt rounds to nearest (half to even) rather than truncating. For example, 0.66
-            ' gives 7 and 0.64 gives 6. The cap of 10 limits the ratio to 1.0.
-            Dim DeltaStep1 As Integer = CInt(FrictionAngleRatio / 0.1)
+            ' Math.Floor truncates to the lower step. For example, 0.66 and 0.64 both give 6.
+            ' The cap of 10 limits the ratio to 1.0.
+            Dim DeltaStep1 As Integer = CInt(Math.Floor(FrictionAngleRatio / 0.1))
             Dim DeltaStep2 As Integer = CInt(DeltaStep1 + 1)
             DeltaStep1 = Math.Min(DeltaStep1, ROCK_TYPE_Dolerite)
             DeltaStep2 = Math.Min(DeltaStep2, ROCK_TYPE_Dolerite)
             Dim Delta1 As Double = 0.1 * DeltaStep1
             Dim Delta2 As Double = 0.1 * DeltaStep2
 
-            ' Phi runs on a 2-degree grid read from field StepA+2. For phi = 31, CInt(15.5) = 16,
-            ' so the columns are 32 and 34 degrees. Caps of 24 and 25 stop the grid at 48 and 50
+            ' Phi runs on a 2-degree grid read from field StepA+2. For phi = 31, Floor(15.5) = 15,
+            ' so the columns are 30 and 32 degrees. Caps of 24 and 25 stop the grid at 48 and 50
             ' degrees.
-            Dim StepA As Integer = CInt(FRval2 / 2)
+            Dim StepA As Integer = CInt(Math.Floor(FRval2 / 2))
             StepA = Math.Min(StepA, ROCK_TYPE_Schist)
             Dim AngleA1 As Double = CInt(StepA * 2)
             Dim StepB As Integer = CInt(StepA + 1)
@@ -189,6 +189,11 @@ Partial Module MODsoils
             ' Phi = 0 always returns 1.0, whatever the table holds.
             If FRval2 = 0 Then kp = 1.0
         Catch ex As Exception
+        Finally
+            Try
+                FileClose(TestNo)
+            Catch ex As Exception
+            End Try
         End Try
 
         ' Any failure inside the Try returns kp as it stood, which is 1.0 if it failed before kp
@@ -402,8 +407,8 @@ Partial Module MODsoils
         Dim GTmin As Double
         Dim DeltaR As Double
         Dim Decp As Integer = 0
-        ' In this overload, Type 2 uses the sand Nspt fit and the other types use N/30.
-        If Type <> 2 Then
+        ' In this overload, Type 2 uses N/30 and the other types use the sand Nspt fit.
+        If Type = 2 Then
             DeltaR = Nspt / 30 'SAND or CLAY
         Else
             DeltaR = Soil_EST_DR_Sand_Nspt(Nspt) / 100
@@ -415,8 +420,8 @@ Partial Module MODsoils
                 Case 0 'SILT
                     GTmax = 22 '(22-23)*1.1=24 'SILT
                     GTmin = 18
-                    ' The 1.1 cap lets silt exceed the upper bound by 10%, for example 1.1 × 4 +
-                    ' 18 = 22.4 in MyU 2.
+                    ' The 1.1 cap would allow up to 10% above the upper bound (1.1 × 4 + 18 =
+                    ' 22.4 in MyU 2); the sand fit itself stops at 100%.
                     DeltaR = Math.Min(DeltaR, 1.1)
                 Case 1 'SAND
                     GTmax = 22 '(22-23)
@@ -451,8 +456,8 @@ Partial Module MODsoils
             End Select
         End If
 
-        ' Linear between the bounds. For example, imperial sand with N = 15 gives 0.5 × 40 + 100 =
-        ' 120.
+        ' Linear between the bounds. For example, imperial cohesive soil with N = 15 gives 0.5 × 35
+        ' + 105 = 122.5, rounded to 122.
         Return Math.Round(DeltaR * (GTmax - GTmin) + GTmin, Decp)
     End Function
 
@@ -601,7 +606,7 @@ Partial Module MODsoils
             Merg3(5) = "0.58"
 
             MyXL.Add_MergeGeneric("N", "60",
-                                   Merg4, Merg1, Merg2, Merg5,
+                                   Merg4, Merg1, Merg2, Merg3,
                                    Math.Round(Result, 3),
                                    "Liao Whitman corrected SPT")
         Catch ex As Exception
