@@ -318,6 +318,8 @@ Partial Module MODsoils
         ' The note is placed below the table assuming 20 pixels per row: the header rows, the
         ' layers and one spare row.
         g.DrawString(MySTR, MyFont2, fillBrush, MyXo, MyYo + (MaxNumLayer + 3) * 20)
+        fillBrush.Dispose()
+        MyFont2.Dispose()
 
 
     End Sub
