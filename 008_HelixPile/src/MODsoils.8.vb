@@ -18,9 +18,8 @@ Partial Module MODsoils
 
         ' Select Case compares Doubles for exact equality, so DR must be one of the nine literals
         ' below. A value that is close but not equal matches no Case, such as 0.1 + 0.2 or an
-        ' in-between density like 0.35. There is no Case Else. X1 and Y1 then keep what the caller
-        ' passed, and the scaling after End Select still runs on them. If X1 is Nothing at that
-        ' point, GetUpperBound throws.
+        ' in-between density like 0.35. Case Else then leaves the sub at once, so X1 and Y1 keep
+        ' what the caller passed, unscaled and unconverted.
         Select Case DR
 
             ' This is the lowest density in the set. Before the factor of 1000, X1 runs from 3.699
@@ -1264,14 +1263,15 @@ Partial Module MODsoils
                 X1(48) = 81.967
                 X1(49) = 82.686
                 X1(50) = 83.398
+            Case Else
+                Exit Sub
         End Select
 
         'convert to N/m
         For i = 0 To X1.GetUpperBound(0)
             ' Only X1 is multiplied by 1000, and Y1 keeps its table values. For example, X1(0) =
             ' 27.203 for DR = 1.0 becomes 27203. Every matched case builds fresh arrays, so this
-            ' factor is applied once per call. With an unmatched DR, the arrays passed in are
-            ' multiplied again.
+            ' factor is applied once per call. An unmatched DR never reaches this loop.
             X1(i) *= 1000
         Next
 
