@@ -145,7 +145,7 @@ Partial Module MODsoils
 
     Public Function EstimateFrictionFromSPT_Kullhawy_Mayne_1990(ByRef N60 As Double, ByRef IsRAD As Boolean, ByRef MySVE As Double, ByRef MyXL As MyXML_Result, ByRef PA As Double) As Double
         ' Only the ratio MySVE/PA is used, so both must be in the same units.
-        Dim PHI As Double = Math.Atan(N60 / (12.2 + 20.3 * (MySVE / PA))) ^ 0.34
+        Dim PHI As Double = Math.Atan((N60 / (12.2 + 20.3 * (MySVE / PA))) ^ 0.34)
         If IsRAD = False Then PHI *= toDEG 'TO DEGREES
         Dim mystext1 As Double = (12.2 + 20.3 * (MySVE / PA))
         Dim MyText2 As Double = N60 / mystext1
