@@ -225,10 +225,10 @@ Partial Module MODsoils
         MySoils(I).f = 20.0
         MySoils(I).Bond = 20.0
 
-        ' This entry is labelled sand but typed SOIL_TYPE_SILT, so PrintSoils shows "N/A" in its
+        ' This entry is typed SOIL_TYPE_SAND, so PrintSoils shows "N/A" in its
         ' Su column.
         I = 4  ' medium dense sand
-        MySoils(I).SoilType = SOIL_TYPE_SILT
+        MySoils(I).SoilType = SOIL_TYPE_SAND
         MySoils(I).Name = "S1"
         MySoils(I).Description = "Medium dense sand"
         MySoils(I).c = 0.0
@@ -578,12 +578,14 @@ Partial Module MODsoils
             x = StrL 'left X coordinate
             y = Yo 'top Y coordinate
             ev.Graphics.DrawRectangle(pen1, x, y, w, h)
+            f.Dispose()
             ' Replaces the 14-point font created at the top, so all table text is 8 point.
             f = New Font("Times New Roman", 8, FontStyle.Italic)  'change font 
             ' Rough centring at 2.5 units per character. Example: "Name" in column 1 starts at x +
             ' 30 - 10.
             Dim MyStrL As Integer = CInt(x + (w / 2) - (MySoilList(i, 0).Length * 2.5))
             ev.Graphics.DrawString(MySoilList(i, 0), f, myBrush, MyStrL, Yo + 10)
+            f.Dispose()
             f = New Font("Times New Roman", 8, FontStyle.Regular)  'change font   
             MyStrL = CInt(x + (w / 2) - ((MySoilList(i, 1).Length) * 2.5))  'length for half string
             ev.Graphics.DrawString(MySoilList(i, 1), f, myBrush, MyStrL, Yo + 25)
@@ -610,6 +612,9 @@ Partial Module MODsoils
         ' LY is the top of the last soil row. With fewer than two entries in MySL no row is drawn,
         ' LY stays 0, and the notes go 40 from the top of the page.
         ev.Graphics.DrawString(str, f, myBrush, Xo, LY + 40)
+        f.Dispose()
+        pen1.Dispose()
+        MyBrush.Dispose()
 
         ' Example: eight entries give 40 + 20 * 6 + 60 = 220.
         PrintSoils = CInt(h + (ROCK_TYPE_Conglomerate * (SoilCount - 2)) + 60)
