@@ -182,14 +182,14 @@ Partial Module MODwater
                     kY(i) = Pw(Pw(iX, jY).I(i), Pw(iX, jY).J(i)).ky
                 Next i
 
-                ' Each weight is a neighbour's permeability times the distance to the neighbour on
-                ' the opposite side, divided by the sum c0. With every k = 1 and spacing 1, all
+                ' Each weight is a neighbour's permeability divided by the distance to that
+                ' neighbour, divided by the sum c0. With every k = 1 and spacing 1, all
                 ' four weights are 0.25.
-                c0 = (GridDistances(2) * kX(0) + GridDistances(0) * kX(2) + kY(1) * GridDistances(3) + kY(3) * GridDistances(1))
-                myFr(0) = kX(0) * GridDistances(2) / c0
-                myFr(1) = kY(1) * GridDistances(3) / c0
-                myFr(2) = kX(2) * GridDistances(0) / c0
-                myFr(3) = kY(3) * GridDistances(1) / c0
+                c0 = kX(0) / GridDistances(0) + kY(1) / GridDistances(1) + kX(2) / GridDistances(2) + kY(3) / GridDistances(3)
+                myFr(0) = kX(0) / GridDistances(0) / c0
+                myFr(1) = kY(1) / GridDistances(1) / c0
+                myFr(2) = kX(2) / GridDistances(2) / c0
+                myFr(3) = kY(3) / GridDistances(3) / c0
 
                 Exit Select
             Case 1 'left
