@@ -523,7 +523,7 @@ checkX:
             Xi = Math.Round(GS.PT(IX).X, 3)
             If Xi >= DS.Staging(0).MyWall.X And Xi <= DS.Staging(0).S(MyN).SurfaceR(0).X Then GoTo nextX
             If DS.UseRightWall = True Then
-                If Xi >= DS.Staging(1).MyWall.X And Xi <= DS.Staging(1).S(MyN).SurfaceR(1).X Then GoTo nextX
+                If Xi >= DS.Staging(1).MyWall.X And Xi <= DS.Staging(1).S(MyN).SurfaceR(0).X Then GoTo nextX
             End If
 
 
@@ -821,6 +821,7 @@ nextI:
         Catch ex As Exception
             MsgBox(ex.ToString)
             MyST.FlowNetIsCalculated = False
+            Exit Sub
         End Try
 
 
