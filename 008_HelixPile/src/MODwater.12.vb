@@ -646,16 +646,16 @@ RestartThisCase:
         If GWT.Zexc > R.y(0) + R.Tt Then ' portando verso sinistra la rigata di esercizio che magn risale
             Find_RT_Xlimits_AtEL(R, GWT.Zexc, xl, xr)
             For I = System.Math.Min(NX_tot, Ny_A.GetUpperBound(0)) To 1 Step -1
-                If Pw(I - 1, J).X <= Dz Then GoTo SkipALL  ' i punti a valle non sono stati inizializzati
                 J = Ny_A(I)
+                If Pw(I - 1, J).X <= Dz Then GoTo SkipALL  ' i punti a valle non sono stati inizializzati
                 If Pw(I, J).Y > GWT.Zexc Then  ' il punto sudietro la base non
                     Pw(I, J).Y = GWT.Zexc
                     Pw(I, J).DefinedHead = True
                     Pw(I, J).IsActive = True
                     Pw(I, J).ClosedFlow = False
                     Pw(I, J).Y = Pw(I, J).Y
-                    Pw(I, J).Ho = GWT.Z
-                    Pw(I, J).H = GWT.Z  ' aggiunto 9_2_16
+                    Pw(I, J).Ho = GWT.Zexc
+                    Pw(I, J).H = GWT.Zexc  ' aggiunto 9_2_16
 
                 End If
                 ' At the first column where xr falls between this node and its left neighbour, the
