@@ -466,8 +466,8 @@ LimitFound:
             Next MyY
             Pw(0, NY).ClosedFlow = True
             Pw(0, NY).DefinedHead = False
-            Pw(0, NY).Ho = MyFH
-            Pw(0, NY).H = MyFH
+            Pw(0, NY).Ho = MyWH
+            Pw(0, NY).H = MyWH
             Set_StandardGWTboundary(Pw, 0, NY, 5)
             For MyY = 0 To NY
                 Pw(NX, MyY).ClosedFlow = False
@@ -543,7 +543,7 @@ LimitFound:
 
         Dim MyY1 As Double
         Dim MyY2 As Double
-        Refine_RT_U_wall(MyN, R, GWT, MyW.RES.x)
+        Refine_RT_U_wall(MyN, R, GWT, MyXW)
         For MyX = 0 To NX
             If R.RL(MyX).yp IsNot Nothing Then
                 NP = R.RL(MyX).yp.GetUpperBound(0)
@@ -807,6 +807,7 @@ LimitFound:
                     If R.RL(MyX).yp(MyY) < Prof Then   'ONLY a point below foind GWt
                         If R.RL(MyX).up(MyY, MyN) = 0 Then    'NO UP DEFINE
                             'Find First Defined U up!
+                            MyN1 = -1
                             For MyJ = MyY To 0 Step -1
                                 ' Only positive pressures at or below the water level serve as
                                 ' sources.
@@ -815,26 +816,29 @@ LimitFound:
                                     Myh = R.RL(MyX).yp(MyJ)
                                     Myhx = R.RL(MyX).xp(MyJ)
                                     Myu = R.RL(MyX).up(MyJ, MyN)
+                                    MyN1 = MyJ
                                     Exit For
                                 End If
                             Next MyJ
                             'Find first down
+                            MyN2 = -1
                             For MyJ = MyY To NY
                                 If R.RL(MyX).up(MyJ, MyN) > 0 And R.RL(MyX).yp(MyJ) <= Prof Then
                                     'I have a Point for interpolation
                                     Myz = R.RL(MyX).yp(MyJ)
                                     Myhy = R.RL(MyX).xp(MyJ)
                                     Mypwe = R.RL(MyX).up(MyJ, MyN)
+                                    MyN2 = MyJ
                                     Exit For
                                 End If
                             Next MyJ
                             'ASSIGN
                             'INTERPOLATE
-                            If Myh <> Myz Then
+                            If MyN1 >= 0 And MyN2 >= 0 And Myh <> Myz Then
                                 ' When both sources are at one elevation, interpolation is on
                                 ' X instead.
                                 R.RL(MyX).up(MyY, MyN) = Find_VALinBetweenX(R.RL(MyX).yp(MyY), Myh, Myu, Myz, Mypwe)
-                            Else   ' INTEPOLATE ON X
+                            ElseIf MyN1 >= 0 And MyN2 >= 0 And Myhx <> Myhy Then   ' INTEPOLATE ON X
                                 R.RL(MyX).up(MyY, MyN) = Find_VALinBetweenX(R.RL(MyX).xp(MyY), Myhx, Myu, Myhy, Mypwe)
                             End If
                         End If
