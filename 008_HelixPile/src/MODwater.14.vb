@@ -143,7 +143,7 @@ Partial Module MODwater
         ' Rows above the wall 1 tip are divided by stepV + 1, not stepV. For example, y_max 10,
         ' z_bot -10 and stepV 1 give 10 intervals.
         nyW = Int((y_max - z_bot) / (stepV + 1))
-        ny = Int(z_bot - GRF.Ymin) / (stepV + 1)
+        ny = Int((z_bot - GRF.Ymin) / (stepV + 1))
 
         ny = nyW + 1 + ny 'vertical nodes
         nyWR = Int((y_max - z_top) / (stepV + 1))
@@ -164,7 +164,7 @@ Partial Module MODwater
         Pw(0, 0).Y = y_max
         For i = 0 To nx1W
             x = Pw(0, 0).X + i * (DS.Staging(0).MyWall.X - GRF.Xmin) / nx1W
-            dy = (y_max - DS.Staging(0).MyWall.Top + DS.Staging(0).MyWall.L)
+            dy = (y_max - z_bot)
             For j = 0 To nyW
                 Pw(i, j).X = x
                 Pw(i, j).Y = y_max - dy * j / nyW
@@ -186,7 +186,7 @@ Partial Module MODwater
         ' falls on wall 2's X and is rebuilt below with wall 2's row divisions.
         For i = nx1W + 1 To nx1W + 1 + NX2W
             x = DS.Staging(0).MyWall.X + DS.Staging(0).MyWall.W() + (DS.Staging(1).MyWall.X - DS.Staging(0).MyWall.X - DS.Staging(0).MyWall.W) * (i - nx1W - 1) / NX2W
-            dy = y_max - DS.Staging(0).MyWall.Top + DS.Staging(0).MyWall.L
+            dy = y_max - z_bot
             For j = 0 To nyW
                 Pw(i, j).X = x
                 Pw(i, j).Y = y_max - dy * j / nyW
@@ -217,7 +217,7 @@ Partial Module MODwater
         ' Right-side columns run from wall 2's X plus W to Xmax. The divisor equals NXR.
         For i = nx1W + 1 + NX2W + 1 To nx
             x = DS.Staging(1).MyWall.X + DS.Staging(1).MyWall.W + (GRF.Xmax - DS.Staging(1).MyWall.X - DS.Staging(1).MyWall.W) * (i - nx1W - 1 - NX2W - 1) / (nx - nx1W - 1 - NX2W - 1)
-            dy = y_max - DS.Staging(1).MyWall.Top + DS.Staging(1).MyWall.L
+            dy = y_max - z_top
             For j = 0 To nyWR
                 Pw(i, j).X = x
                 Pw(i, j).Y = y_max - dy * j / nyWR
