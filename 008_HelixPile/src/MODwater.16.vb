@@ -248,11 +248,14 @@ Partial Module MODwater
         End If
         'Uniform Area Surcharge
         Try
-            ' Loads with LoadIsGlobalOnly are excluded. A failure here stops the remaining area
-            ' loads, because one Try wraps the loop.
+            ' Loads with LoadIsGlobalOnly are excluded. The inner Try lets the remaining area
+            ' loads run when one load fails.
             For I = 0 To P3.UniformAreaSurcharges.Count - 1
                 If P3.UniformAreaSurcharges(I).LoadIsGlobalOnly = False Then
-                    Calc_SZ3D_DueToUniformAreaSurcharge(MyN, MyWinst, GP, P3.UniformAreaSurcharges(I), ST, tempUserCode, Wsec, P3)
+                    Try
+                        Calc_SZ3D_DueToUniformAreaSurcharge(MyN, MyWinst, GP, P3.UniformAreaSurcharges(I), ST, tempUserCode, Wsec, P3)
+                    Catch ex As Exception
+                    End Try
                 End If
             Next
 
@@ -261,7 +264,10 @@ Partial Module MODwater
         Try
             'point loads
             For I = 0 To P3.PointLoads.GetUpperBound(0)
-                Calc_SZ3D_DuePointLoadSurcharge(MyN, MyWinst, GP, P3.PointLoads(I), ST, tempUserCode, P3)
+                Try
+                    Calc_SZ3D_DuePointLoadSurcharge(MyN, MyWinst, GP, P3.PointLoads(I), ST, tempUserCode, P3)
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
 
@@ -319,7 +325,8 @@ Partial Module MODwater
                 ' side of the wall: both at or left of MyW.X, or both at or beyond the back face
                 ' MyW.X + W + offsetBuried. Columns inside the wall width or across from the load
                 ' get nothing.
-                If (U.X(0) <= MyW.X And GP(0, K).X <= MyW.X) OrElse (U.X(0) >= MyW.X + (MyW.W() + offsetBuried) And GP(0, K).X >= MyW.X + (MyW.W() + offsetBuried)) Then
+                npit = -1
+                If (U.X(0) <= MyW.X And GP(I, 0).X <= MyW.X) OrElse (U.X(0) >= MyW.X + (MyW.W() + offsetBuried) And GP(I, 0).X >= MyW.X + (MyW.W() + offsetBuried)) Then
                     ' For example, NY = 20 and Kstart = 4 give npit = 16, so rows 4 to 20 (17
                     ' points) are loaded.
                     npit = NY - Kstart(I)
@@ -393,7 +400,8 @@ Partial Module MODwater
                     End If
                 Next
                 ' Same side-of-wall rule as for area loads, using the point's X.
-                If (U.X <= MyW.X And GP(0, K).X <= MyW.X) OrElse (U.X >= MyW.X + (MyW.W() + offsetBuried) And GP(0, K).X >= MyW.X + (MyW.W() + offsetBuried)) Then
+                npit = -1
+                If (U.X <= MyW.X And GP(I, 0).X <= MyW.X) OrElse (U.X >= MyW.X + (MyW.W() + offsetBuried) And GP(I, 0).X >= MyW.X + (MyW.W() + offsetBuried)) Then
                     npit = NY - Kstart(I)
                     If npit >= 0 Then
                         ReDim T(npit), X(npit), Y(npit), z(npit), GammaF(npit)
