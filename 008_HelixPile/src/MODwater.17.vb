@@ -52,7 +52,7 @@ Partial Module MODwater
                 ' Loads are only added when the vehicle and the tested grid point lie on the same
                 ' side of the wall: both at or left of MyW.X, or both at or right of the far face
                 ' MyW.X + W() + TW0.
-                If (U.X(MyN) <= MyW.X And GP(0, J).X <= MyW.X) OrElse (U.X(MyN) >= MyW.X + (MyW.W() + TW0) And GP(0, J).X >= MyW.X + (MyW.W() + TW0)) Then
+                If (U.X(MyN) <= MyW.X And GP(I, 0).X <= MyW.X) OrElse (U.X(MyN) >= MyW.X + (MyW.W() + TW0) And GP(I, 0).X >= MyW.X + (MyW.W() + TW0)) Then
 
                     ' Points from the first one at or below the surface down to index n2. Example:
                     ' n2 = 20 and FOureachPoint(I) = 5 give n01 = 15, so 16 points with JJ = 5 to
@@ -74,9 +74,9 @@ Partial Module MODwater
 
                         For k = 0 To U.AxleOffset.GetUpperBound(0)
                             '1st axle load
-                            VehiclePointLoad.X = U.xA(I, 0, MyN)
-                            VehiclePointLoad.Y = U.yA(I, 0, MyN)
-                            VehiclePointLoad.Z(MyN) = U.zA(I, 0, MyN)
+                            VehiclePointLoad.X = U.xA(k, 0, MyN)
+                            VehiclePointLoad.Y = U.yA(k, 0, MyN)
+                            VehiclePointLoad.Z(MyN) = U.zA(k, 0, MyN)
                             ' Each of the two point loads carries half of AxleLoad. Example: an
                             ' axle load of 100 gives two loads of 50.
                             VehiclePointLoad.Pz(MyN) = U.AxleLoad(MyN) * 0.5 '(incl. DLA)
@@ -86,9 +86,9 @@ Partial Module MODwater
                             CALC_PointLoadQz(MyN, SL01, SLJ1, SLQ1, SLY1, SLDY0, VehiclePointLoad, TempFactor_permanent)
 
                             '2nd axle load
-                            VehiclePointLoad.X = U.xA(I, 1, MyN)
-                            VehiclePointLoad.Y = U.yA(I, 1, MyN)
-                            VehiclePointLoad.Z(MyN) = U.zA(I, 1, MyN)
+                            VehiclePointLoad.X = U.xA(k, 1, MyN)
+                            VehiclePointLoad.Y = U.yA(k, 1, MyN)
+                            VehiclePointLoad.Z(MyN) = U.zA(k, 1, MyN)
                             VehiclePointLoad.Pz(MyN) = U.AxleLoad(MyN) * 0.5 '(incl. DLA)
                             CALC_PointLoadQz(MyN, SL01, SLJ1, SLQ1, SLY1, SLDY0, VehiclePointLoad, TempFactor_permanent)
 
@@ -98,8 +98,8 @@ Partial Module MODwater
                             JJ = CInt(k + FOureachPoint(I))
 
                             GP(I, JJ).qZ += SL01(k)
-                            GP(I, J).SVT += SL01(k)
-                            GP(I, J).SVE += SL01(k)
+                            GP(I, JJ).SVT += SL01(k)
+                            GP(I, JJ).SVE += SL01(k)
                             ' qZtemp is what Calculate_GWT_FShyd adds to SVT as stabilising load
                             ' in the uplift factor.
                             GP(I, JJ).qZtemp += SL01(k)
