@@ -50,7 +50,7 @@ Partial Module MODwater
                 YEND = YP
                 DSEG = DSEG
                 For I = 1 To Ndiv
-                    XEND = XP + DX1
+                    XEND = XP + DX1 / Ndiv
                     UAT2 = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, XEND, YEND, 0, MyU, MyI, DS1, Wres, P3)
                     Udis += (UAT2 + UAT1) * DSEG / 2
                     XP = XEND
@@ -60,8 +60,8 @@ Partial Module MODwater
                 MSLOP = (Y2 - Y1) / (X2 - X1)
                 DX1 = X2 - X1
                 For I = 1 To Ndiv
-                    XEND = X1 + I * DX1
-                    YEND = YP + MSLOP * (XEND - X1)
+                    XEND = X1 + I * DX1 / Ndiv
+                    YEND = Y1 + MSLOP * (XEND - X1)
                     UAT2 = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, XEND, YEND, 0, MyU, MyI, DS1, Wres, P3)
                     Udis += (UAT2 + UAT1) * DSEG / 2
                     XP = XEND
@@ -119,7 +119,7 @@ Partial Module MODwater
                 YEND = YP
                 DSEG = DSEG
                 For I = 1 To Ndiv
-                    XEND = XP + DX1
+                    XEND = XP + DX1 / Ndiv
                     UAT2 = Water_UatXYZ(MyN, GWT, MyST, MyST, XEND, YEND, 0, MyU, MyI, DS1)
                     Udis += (UAT2 + UAT1) * DSEG / 2
                     XP = XEND
@@ -129,8 +129,8 @@ Partial Module MODwater
                 MSLOP = (Y2 - Y1) / (X2 - X1)
                 DX1 = X2 - X1
                 For I = 1 To Ndiv
-                    XEND = X1 + I * DX1
-                    YEND = YP + MSLOP * (XEND - X1)
+                    XEND = X1 + I * DX1 / Ndiv
+                    YEND = Y1 + MSLOP * (XEND - X1)
                     UAT2 = Water_UatXYZ(MyN, GWT, MyST, MyST, XEND, YEND, 0, MyU, MyI, DS1)
                     Udis += (UAT2 + UAT1) * DSEG / 2
                     XP = XEND
@@ -416,7 +416,7 @@ L99:
 
                 End Try
             Case 3
-                If MyST.FlowNetIsCalculated Then
+                If MySTF.FlowNetIsCalculated Then
                     Try
                         UU = U_FlowNetXYZ(MyN, MySTF.Pwp, MyW, GWT, X, Y, MyU, MyI, DS.Staging(0).Water)
                     Catch ex As Exception
@@ -472,7 +472,7 @@ L99:
                 ' pressure rules are integrated.
                 Us1 = Water_LineF_and_F_Elevation(MyN, xs, yb, ZWT, 0.1, DS, DS.ProjectInfo, F_Elev)
             Else
-                Force1 = (ZWT - Yground) * Conv2 * (ZWT - yb) / 2
+                Force1 = (ZWT - Yground) * Conv2 * (ZWT - Yground) / 2
                 Est = Yground + ((ZWT - Yground) / 3)
                 Us2 = Water_LineF_and_F_Elevation(MyN, xs, yb, Yground, 0.1, DS, DS.ProjectInfo, Est2)
                 ' The parts are combined by force-weighted elevation. If the forces sum to zero,
@@ -499,8 +499,8 @@ L99:
             Else
                 Dim Fyt = (ZWT - yt) * Conv2
                 Dim Fyb = (ZWT - Yground) * Conv2
-                Force1 = (Fyt + Fyb) * (yt - yb) / 2
-                Find_Centroid_TrapezoidVals(xs, yt, xs, Fyt, yb, Fyb, xs, Est)
+                Force1 = (Fyt + Fyb) * (yt - Yground) / 2
+                Find_Centroid_TrapezoidVals(xs, yt, xs, Fyt, Yground, Fyb, xs, Est)
                 Us2 = Water_LineF_and_F_Elevation(MyN, xs, yb, Yground, 0.1, DS, DS.ProjectInfo, Est2)
                 ' The same force-weighted combination and zero guard as above.
                 If (Force1 + Us2) <> 0 Then
@@ -559,7 +559,7 @@ L99:
                 YEND = YP
                 DSEG = DSEG
                 For I = 1 To Ndiv
-                    XEND = XP + DX1
+                    XEND = XP + DX1 / Ndiv
                     UAT3 = Water_UatXYZ(MyN, GWT, MyST, MyST, XEND, YEND, 0, MyU, MyI, DS1)
                     Udis += (UAT3 + UAT2) * DSEG / 2
                     XP = XEND
@@ -569,8 +569,8 @@ L99:
                 MSLOP = (Y2 - Y1) / (X2 - X1)
                 DX1 = X2 - X1
                 For I = 1 To Ndiv
-                    XEND = X1 + I * DX1
-                    YEND = YP + MSLOP * (XEND - X1)
+                    XEND = X1 + I * DX1 / Ndiv
+                    YEND = Y1 + MSLOP * (XEND - X1)
                     UAT3 = Water_UatXYZ(MyN, GWT, MyST, MyST, XEND, YEND, 0, MyU, MyI, DS1)
                     Udis += (UAT3 + UAT2) * DSEG / 2
                     XP = XEND
