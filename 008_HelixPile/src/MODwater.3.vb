@@ -333,15 +333,15 @@ Partial Module MODwater
                         MOD_WaterFlowNet.FlowNetCalculator.Calculate_GWT_SoilStresses_MultWALLS(MyST.Pwp, n, MyBR, MyI.UnitSystem, MySoils, DS, tempUserCode, P3, MyST)
 
                         ' An FShyd failure is caught here. A failure in the transient solve or the
-                        ' stresses is caught by the outer handler. Either way the method goes on
-                        ' to the hydraulic gradient step.
+                        ' stresses is passed on to the caller by the outer handler, so the stage
+                        ' does not go on with partial pressures.
                         Try
                             Calculate_GWT_FShyd(MyST.Pwp, n, DS, MyI.UnitSystem, tempUserCode, P3)
                         Catch ex As Exception
                         End Try
 
                     Catch ex As Exception
-                        n = n
+                        Throw
                     End Try
 
                 End If
