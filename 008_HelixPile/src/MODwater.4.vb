@@ -19,7 +19,7 @@ Partial Module MODwater
         ' Reading the last slot of HTL only probes the size. If the arrays are missing or too
         ' small, the inner handler grows them and keeps earlier stages. ReDim Preserve can only
         ' change the last dimension, so if nd changed that fails too, and the outer handler
-        ' reallocates HTL, HTR, WpresL and WpresR empty.
+        ' reallocates HTL, HTR, WpresL, WpresR and the wave and flow arrays empty.
         Try
             Try
                 If MyW.HTL(MyW.nd, nStages) Then
@@ -32,7 +32,7 @@ Partial Module MODwater
         Catch ex As Exception
             ReDim MyW.HTL(MyW.nd, nStages), MyW.HTR(MyW.nd, nStages)
             ReDim MyW.WpresL(MyW.nd, nStages), MyW.WpresR(MyW.nd, nStages)
-            ReDim Preserve MyW.uWaveL(MyW.nd, nStages), MyW.uWaveR(MyW.nd, nStages), MyW.uFlowL(MyW.nd, nStages), MyW.uFlowR(MyW.nd, nStages)
+            ReDim MyW.uWaveL(MyW.nd, nStages), MyW.uWaveR(MyW.nd, nStages), MyW.uFlowL(MyW.nd, nStages), MyW.uFlowR(MyW.nd, nStages)
         End Try
 
         Dim HWnew As Double
@@ -397,9 +397,9 @@ Partial Module MODwater
             End If
         End If
 
-        ' When either water level is at or below the wall tip there is no flow under the wall.
+        ' When both water levels are at or below the wall tip there is no flow under the wall.
         ' Both faces then get zero pressure at every node, not a hydrostatic profile.
-        If HWL <= ElWall Or HWR <= ElWall Then
+        If HWL <= ElWall And HWR <= ElWall Then
             DeltaH = 0
             GradTot = 1
             If MyScratch Is Nothing = False Then MyScratch.WriteMSG(pLine1 & "No flow to be considered.")
