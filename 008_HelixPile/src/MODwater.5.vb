@@ -52,7 +52,7 @@ Partial Module MODwater
                     idnewl = Find_iAtEL(MyW, System.Math.Min(MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y, System.Math.Max(Zl, MyST.WallBottomActive)))
 
                     DEL = MyW.RES.EL(idnewl) - MyW.RES.EL(ir)
-                    Delz = Zr - MyST.WallBottomActive
+                    Delz = System.Math.Max(Zr, MyST.WallBottomActive) - MyST.WallBottomActive
                     ' This factor is below 1 whenever DEL > 0, so the high-side pressures can only
                     ' fall. For example, DEL = 2, Delz = 4 and TW = 1 give 9 / 11 ≈ 0.82.
                     afactor = (2.0# * Delz + TW) / (DEL + 2.0# * Delz + TW)
@@ -70,7 +70,7 @@ Partial Module MODwater
 
                     idnewr = Find_iAtEL(MyW, System.Math.Min(MyST.SurfaceR(0).Y, System.Math.Max(Zr, MyST.WallBottomActive)))
                     DEL = MyW.RES.EL(idnewr) - MyW.RES.EL(il)
-                    Delz = Zl - MyST.WallBottomActive
+                    Delz = System.Math.Max(Zl, MyST.WallBottomActive) - MyST.WallBottomActive
                     afactor = (2.0# * Delz + TW) / (DEL + 2.0# * Delz + TW)
 
                     For i = idnewr To ir
@@ -248,9 +248,9 @@ Partial Module MODwater
         ' Points at or left of the wall line use the left profile.
         If X <= MyW.RES.x Then ' left side
             j = ST.UPRESSL.PT.Count - 1
-            If MyW.RES.EL(i) > ST.UPRESSL.Y(0) Then   'Stratigraphy in above profile - take stratigraphy top values
+            If Z > ST.UPRESSL.Y(0) And j > 0 Then   'Stratigraphy in above profile - take stratigraphy top values
                 Water = ST.UPRESSL.P(0)
-            ElseIf MyW.RES.EL(i) < ST.UPRESSL.Y(CInt(ST.UPRESSL.PT.Count - 1)) Then
+            ElseIf Z < ST.UPRESSL.Y(CInt(ST.UPRESSL.PT.Count - 1)) Then
                 Water = ST.UPRESSL.P(CInt(ST.UPRESSL.PT.Count - 1))
             ElseIf j > 0 Then
                 For k = 0 To j - 1
@@ -270,7 +270,7 @@ Partial Module MODwater
 
 
                     ElseIf ST.UPRESSL.Y(k) = ST.UPRESSL.Y(k + 1) Then
-                        If ST.UPRESSL.Y(k) <= Z And ST.UPRESSL.Y(k) > Z Then
+                        If ST.UPRESSL.Y(k) = Z Then
                             Water = ST.UPRESSL.P(k)
                         End If
                     End If   'Else cycle forward thru the soil
@@ -280,15 +280,15 @@ Partial Module MODwater
                 dv = ST.UPRESSL.P(0)
                 j = MyW.Nd
                 For i = 0 To j
-                    If MyW.RES.EL(i) < ST.UPRESSL.Y(0) Then Water = dv
-                    If MyW.RES.EL(i) = ST.UPRESSL.Y(0) Then Water = dv
+                    If Z < ST.UPRESSL.Y(0) Then Water = dv
+                    If Z = ST.UPRESSL.Y(0) Then Water = dv
                 Next i
             End If
         Else        ' right side
             j = ST.UPRESSR.PT.Count - 1
-            If MyW.RES.EL(i) > ST.UPRESSR.Y(0) Then   'Stratigraphy in above profile - take stratigraphy top values
+            If Z > ST.UPRESSR.Y(0) And j > 0 Then   'Stratigraphy in above profile - take stratigraphy top values
                 Water = ST.UPRESSR.P(0)
-            ElseIf MyW.RES.EL(i) < ST.UPRESSR.Y(CInt(ST.UPRESSR.PT.Count - 1)) Then
+            ElseIf Z < ST.UPRESSR.Y(CInt(ST.UPRESSR.PT.Count - 1)) Then
                 Water = ST.UPRESSR.P(CInt(ST.UPRESSR.PT.Count - 1))
             ElseIf j > 0 Then
                 For k = 0 To j - 1
@@ -306,7 +306,7 @@ Partial Module MODwater
 
 
                     ElseIf ST.UPRESSR.Y(k) = ST.UPRESSR.Y(k + 1) Then
-                        If ST.UPRESSR.Y(k) <= Z And ST.UPRESSR.Y(k) > Z Then
+                        If ST.UPRESSR.Y(k) = Z Then
                             Water = ST.UPRESSR.P(k)
                         End If
                     End If   'Else cycle forward thru the soil
@@ -316,8 +316,8 @@ Partial Module MODwater
                 dv = ST.UPRESSR.P(0)
                 j = MyW.Nd
                 For i = 0 To j
-                    If MyW.RES.EL(i) < ST.UPRESSR.Y(0) Then Water = dv
-                    If MyW.RES.EL(i) = ST.UPRESSR.Y(0) Then Water = dv
+                    If Z < ST.UPRESSR.Y(0) Then Water = dv
+                    If Z = ST.UPRESSR.Y(0) Then Water = dv
                 Next i
             End If
 
@@ -437,21 +437,21 @@ Partial Module MODwater
                 If X <= DS.Staging(i).MyWall.X Then
                     zw = DS.Staging(0).S(MyN).Water.Z
                     ReturnGWTindex = i
-                    ' Every branch in this loop returns, so the transient override below is
-                    ' reached only on the custom-surface path or when no branch matched.
-                    Return zw
+                    ' Every branch in this loop leaves it, so the transient override below is
+                    ' applied to these levels as well.
+                    Exit For
                 End If
                 If i < myC Then
                     If X <= DS.Staging(i + 1).MyWall.X Then
                         zw = DS.Staging(i).S(MyN).Water.Zexc
                         ReturnGWTindex = i
-                        Return zw
+                        Exit For
                     End If
                 Else
                     If X > DS.Staging(i).MyWall.X Then
                         zw = DS.Staging(i).S(MyN).Water.Zexc
                         ReturnGWTindex = i
-                        Return zw
+                        Exit For
                     End If
                 End If
             Next
