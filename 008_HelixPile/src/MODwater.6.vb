@@ -218,7 +218,8 @@ Partial Module MODwater
         Dim critikalL, critikalR As Double
         Dim foundsomeLeft, foundsomeRight As Boolean
         Dim ZGW1, ZGW2 As Double
-        Dim criticalLindex, criticalRindex As Integer
+        Dim criticalLindex As Integer = -1
+        Dim criticalRindex As Integer = -1
 
         critikalL = 1000000.0
         critikalR = 1000000.0
@@ -318,7 +319,7 @@ Partial Module MODwater
                         .Add_SimpleEqual("u", "R.El." & Math.Round(MyW.RES.EL(criticalRindex), 3), Math.Round(MyW.WpresR(criticalRindex, MyN), 3), MyI.UnitS & " (water pressure at point of interest)")
 
                         t_u1(0) = "LF"
-                        t_u2(0) = "stab"
+                        t_u2(0) = "g.stab"
                         t_u1(1) = "(" & GREEK_Sigma
                         t_u2(1) = "vR.tot.El." & Math.Round(MyW.RES.EL(criticalRindex), 3)
                         t_u1(2) = " - u"
