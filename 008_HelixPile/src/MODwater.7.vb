@@ -329,8 +329,8 @@ ErrH:
         Dim QfieldPressure(3) As Double
         Dim WaterEl(3) As Double
         Dim tmpPressure(3) As Double
-        Dim Xw(3) As Double, TopEl(3) As Double, Nmax As Integer
-        Dim gen As Integer = DS.Staging(0).Water.g * DS.ProjectInfo.ConvG
+        Dim Xw(3) As Double, TopEl(3) As Double, Nmax As Integer = 1
+        Dim gen As Double = DS.Staging(0).Water.g * DS.ProjectInfo.ConvG
         Dim HighestStage(3) As Double
 
         Xw(0) = DS.Staging(0).S(MyN).SurfaceL(DS.Staging(0).S(MyN).SurfaceL.GetUpperBound(0)).X
