@@ -265,7 +265,7 @@ Partial Module MODwater
         nx2 = Int((GRF.Xmax - MyW.X - (MyW.W + PileOffset)) / (DX + DXinc)) : Xloc = (GRF.Xmax - MyW.X - (MyW.W + PileOffset)) / nx2
         nx = nx1 + 1 + nx2
         nyW = Int((YMAX - (YWtop - WallHeight)) / (DY + DYinc)) : Yinc = (YMAX - (YWtop - WallHeight)) / nyW
-        nyBM = Int(YWtop - WallHeight - GRF.Ymin) / (DY + DXinc) : Yinc = (YWtop - WallHeight - GRF.Ymin) / nyBM
+        nyBM = Int((YWtop - WallHeight - GRF.Ymin) / (DY + DXinc)) : Yinc = (YWtop - WallHeight - GRF.Ymin) / nyBM
         Ny = nyW + 1 + nyBM
         Try
             ReDim Pw(nx, Ny)
@@ -364,9 +364,9 @@ Partial Module MODwater
                 YinsNew(i) = Math.Round(YinsNew(i), 5)
             Next
             For i = YinsNew.Count - 1 To 1 Step -1
-                For j = i - 1 To 1 Step -1
+                For j = i - 1 To 0 Step -1
                     If Math.Round(YinsNew(i), 3) = Math.Round(YinsNew(j), 3) Then
-                        YinsNew.RemoveAt(i)
+                        YinsNew.RemoveAt(i) : Exit For
                     ElseIf YinsNew.Count <= 1 Then
                         Exit For
                     End If
@@ -423,6 +423,7 @@ Partial Module MODwater
                     YServ = Y_Surface(MyN, Pw(i, j).X, MyST, MyW, P3, False)
                     If Pw(i, j).Y <= YServ Then
                         mysoil = ModMain.SoilAt_XYZ(MyN, Pw(i, j).X, Pw(i, j).Y, MyST, MyB2x, MyW, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0)
+                        Pw(i, j).SoilType = mysoil.SoilType
                         Pw(i, j).kx = mysoil.Kx
                         Pw(i, j).ky = mysoil.Kz
                         Pw(i, j).nPoisson = mysoil.v
@@ -457,7 +458,7 @@ Partial Module MODwater
 
     Public Sub SetWaterNyA(ByRef MyN As Integer, ByRef Pw(,) As GroundWaterPoint, ByRef MyW As WallInstance, ByRef MyST As Stage, ByRef P3 As Project3D_Deep, ByRef Ny_A() As Integer)
         Dim i As Integer, j As Integer, Yactual As Double, Ynext As Double, YServ As Double
-        Dim gs As Integer
+        Dim gs As Double
         Dim nx As Integer, Ny As Integer
         nx = Pw.GetUpperBound(0)
         Ny = Pw.GetUpperBound(1)
