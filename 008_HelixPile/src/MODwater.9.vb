@@ -88,7 +88,7 @@ Partial Module MODwater
         ' the wall bottom down to GRF.Ymin.
         nyW = Int((ySmax - (yWall_ref - DeltaY)) / (DYw + 1))
         DYWw = (ySmax - (yWall_ref - DeltaY)) / nyW
-        ny = Int(yWall_ref - DeltaY - GRF.Ymin) / (DYw + 1)
+        ny = Int((yWall_ref - DeltaY - GRF.Ymin) / (DYw + 1))
         DYww = (yWall_ref - DeltaY - GRF.Ymin) / ny
         ny = nyW + 1 + ny
         Try
@@ -402,7 +402,7 @@ Partial Module MODwater
                     PW(Nx, Ny).H = ELdown
                     Set_StandardGWTboundary(PW, Nx, Ny, 6)
                 Else
-                    For i = 1 To Ny - 1
+                    For i = 1 To Ny
                         PW(Nx, i).ClosedFlow = False
                         PW(Nx, i).DefinedHead = True
                         PW(Nx, i).Ho = ELdown
@@ -443,8 +443,8 @@ Partial Module MODwater
 
                     PW(0, Ny).ClosedFlow = True
                     PW(0, Ny).DefinedHead = False
-                    PW(0, Ny).Ho = ELdown
-                    PW(0, Ny).H = ELdown
+                    PW(0, Ny).Ho = ELup
+                    PW(0, Ny).H = ELup
                     Set_StandardGWTboundary(PW, 0, Ny, 5)
                 Else
                     For i = 1 To Ny
@@ -586,8 +586,8 @@ Partial Module MODwater
 
                     PW(0, Ny).ClosedFlow = True
                     PW(0, Ny).DefinedHead = False
-                    PW(0, Ny).Ho = ELdown
-                    PW(0, Ny).H = ELdown
+                    PW(0, Ny).Ho = ELup
+                    PW(0, Ny).H = ELup
                     Set_StandardGWTboundary(PW, 0, Ny, 5)
                 Else
                     For i = 1 To Ny
