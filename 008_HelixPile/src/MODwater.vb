@@ -314,6 +314,9 @@ Partial Module MODwater
         Try
             If MyWT.UseCustomSurface Then
                 MyWT.CustomSurface.Draw(g, Xo, Yo, MyI, MOD_3D_Project.DesignSections(0).WaterSettings(0), MyG, ModMain.MyFontSmall)
+                MyPen.Dispose()
+                MyBrush.Dispose()
+                MyBrushTextB.Dispose()
                 Exit Sub
             End If
         Catch ex As Exception
@@ -366,7 +369,12 @@ Partial Module MODwater
         End If
 
         ' Nothing is drawn when the level lies above Top or below Bottom.
-        If MyWT.Z > MyI.Top Or MyWT.Z < MyI.Bottom Then Exit Sub
+        If MyWT.Z > MyI.Top Or MyWT.Z < MyI.Bottom Then
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrushTextB.Dispose()
+            Exit Sub
+        End If
 
 
         ' A dashed line marks water that is plugged on the left.
@@ -390,6 +398,9 @@ Partial Module MODwater
             MyW = Math.Round(MyWT.Z, 1) & " " & MyI.UnitL
             g.DrawString(MyW, MyFontC, MyBrushTextB, MyX + 20, y1 - 10)
         End If
+        MyPen.Dispose()
+        MyBrush.Dispose()
+        MyBrushTextB.Dispose()
 
     End Sub
 
@@ -565,6 +576,8 @@ Partial Module MODwater
                             s = CStr(I) & ", " & J & "=" & Math.Round(Pw(I, J).SVE, Project3D.GeneralInfo.RoundF)           'stress effective
                         Case 4
                             s = CStr(I) & ", " & J & "=" & Math.Round(Pw(I, J).FShyd, 2)
+                        Case Else
+                            s = CStr(I) & ", " & J
                     End Select
                     g.DrawString(s, MyFont, MyBrush, MyX, MyY)
                 Else
@@ -588,6 +601,10 @@ Partial Module MODwater
 
             Next
         Next
+        MyFont.Dispose()
+        MyPen.Dispose()
+        MyPenV.Dispose()
+        MyBrush.Dispose()
 
 
     End Sub
