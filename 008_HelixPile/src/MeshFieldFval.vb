@@ -23,7 +23,8 @@ Public Class MeshFieldFval
         outputfile.WriteLine(" Field[" & i & "] = MathEval;")
         ' Writes F = c * r2^n + lnear, where r2 is the squared distance to (xo, yo, zo) and n is
         ' 1. For example, c 0.5, r2 4 and lnear 0.2 give 2.2.
-        outputfile.WriteLine(" Field[" & i & "].F =" & """" & c & "*((x - (" & xo & ")) ^ 2 + (y - (" & yo & ")) ^ 2 + (z - (" & zo & ")) ^ 2) ^ " & n & " +" & lnear & """" & ";")
+        Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        outputfile.WriteLine(" Field[" & i & "].F =" & """" & c.ToString(inv) & "*((x - (" & xo.ToString(inv) & ")) ^ 2 + (y - (" & yo.ToString(inv) & ")) ^ 2 + (z - (" & zo.ToString(inv) & ")) ^ 2) ^ " & n.ToString(inv) & " +" & lnear.ToString(inv) & """" & ";")
     End Sub
 
 
