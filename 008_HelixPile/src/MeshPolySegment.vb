@@ -160,9 +160,18 @@ Public Class MeshPolySegment
             Dim v = SegmentsIntersecting(New MeshSegment(New MeshNode(0, n(i).x, n(i).y, 0), New MeshNode(0, n(i + 1).x, n(i + 1).y, 0)), New MeshSegment(New MeshNode(0, xtestpoint, ytestpoint, 0), New MeshNode(0, xo, yo, 0)))
 
 
-            ' A touch ends the test at once. It returns True with includeperimeter, and otherwise
-            ' False even when includeinterior is set.
-            If v(0) = 1 Or v(0) = 2 Then
+            ' A touch at the point itself ends the test at once. It returns True with includeperimeter,
+            ' and otherwise False even when includeinterior is set.
+            If v(0) = 2 AndAlso v.Length = 3 AndAlso v(1) = 2 Then
+                ' The test line passes through an end node of this segment; it counts only when the
+                ' other end lies on the positive side, so a crossing vertex counts once.
+                Dim oth As MeshNode = n(i + 1)
+                If v(2) = 2 Then oth = n(i)
+                Dim side As Double = (xo - xtestpoint) * (oth.y - ytestpoint) - (yo - ytestpoint) * (oth.x - xtestpoint)
+                If side > 0 Then nintersectingsegments += 1
+            ElseIf v(0) = 1 AndAlso Not NodeInSegment(n(i).x, n(i).y, n(i + 1).x, n(i + 1).y, xo, yo) Then
+                ' Segment lies along the test line away from the point; its neighbours decide the count.
+            ElseIf v(0) = 1 Or v(0) = 2 Then
                 If includeperimeter Then
                     Return True
                 End If
