@@ -74,7 +74,7 @@ Partial Module ModBorings
 
             xc = CInt(Xo)
             For I = 1 To NLayer1
-                myc = Math.Round(Soils(MyB.MyLayers(I).LayerIndx).c, Ddist - 1)
+                myc = Math.Round(Soils(MyB.MyLayers(I).LayerIndx).c, Ddist)
                 myphi = Math.Round(Soils(MyB.MyLayers(I).LayerIndx).FR, 2)
                 myCname = "c= "
 
@@ -104,6 +104,8 @@ Partial Module ModBorings
                                 myphi = 0
                                 MyCF1(I) = " (UND.)"
                             Else
+                                myCname = "c'= "
+                                myc = Soils(MyB.MyLayers(I).LayerIndx).c
                                 MyCF1(I) = " (DR.)"
                             End If
                     End Select
@@ -150,6 +152,8 @@ Partial Module ModBorings
                             MyE1(I) = "E= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).E, 0) & " " & DS.ProjectInfo.UnitS & vbCrLf & "e= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).m, 3) & "eRF= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).eRF, 1)
                         Case 3
                             MyE1(I) = "kvc= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).f, 0) & " " & DS.ProjectInfo.UnitF & "/" & DS.ProjectInfo.UnitL & "3" & vbCrLf & "kur= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).f * Soils(MyB.MyLayers(I).LayerIndx).rEur, 0) & " " & DS.ProjectInfo.UnitF & "/" & DS.ProjectInfo.UnitL & "3"
+                        Case 4
+                            MyE1(I) = "Eu= " & Math.Round(Soils(MyB.MyLayers(I).LayerIndx).Eu, 0) & " " & DS.ProjectInfo.UnitS
                     End Select
                 End If
             Next
@@ -245,6 +249,9 @@ Partial Module ModBorings
                 g.DrawString(sT, MyFont, myB2, CSng(xc + LineX1 / 2 - (temp.Width / 2)), CSng(YT - temp.Height * 1.15))
             End If
         End If
+        pnB.Dispose()
+        MyB1.Dispose()
+        MyB2.Dispose()
     End Sub
     Public Sub DrawSoilPropertyTableBoring(ByRef g As System.Drawing.Graphics, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal MyXo As Integer, ByVal MyZo As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyG As MODgraphs.GraphSetting, ByRef MyFont As System.Drawing.Font, ByRef MyFcolor As Color, ByRef Borings As List(Of MOD_BoringClass.Boring), ByRef Soils As List(Of MODsoils.Soil))
         ' S is indexed (column, row). Rows 0 and 1 hold headers, and layer N goes in row N+1.
@@ -448,6 +455,10 @@ Partial Module ModBorings
         End If
 
         DrawTableGR(g, True, 0, 0, 1, MyXo, MyZo, S, False, "Soil properties", 6, 300, MyFont, myfont2, True, B, MyFcolor, DS.CustomSoilLineTablePosition)
+        myfont2.Dispose()
+        For N = 0 To B.GetUpperBound(0)
+            If B(N) IsNot Nothing Then B(N).Dispose()
+        Next
     End Sub
     Partial Public Class SurfaceLine
         Public MyName As String
