@@ -81,10 +81,10 @@ Partial Module ModBorings
                 PosSide = False
             End If
 
-            PT(0).X = Xbase
-            PT(0).Y = Zbase
+            MEL.PT(0).X = Xbase
+            MEL.PT(0).Y = Zbase
 
-            Generate_SurfaceFromAngleAndPoint = Find_Line_SurfaceIntersectionFromPoint(PT(0).X, PT(0).Y, LineInclination, PT(1).X, PT(1).Y, Xground, Zground, PosSide, PointingSide, InitialPointingSide)
+            Generate_SurfaceFromAngleAndPoint = Find_Line_SurfaceIntersectionFromPoint(MEL.PT(0).X, MEL.PT(0).Y, LineInclination, MEL.PT(1).X, MEL.PT(1).Y, Xground, Zground, PosSide, PointingSide, InitialPointingSide)
 
             ' On success the line is put in ascending X order.
             If Generate_SurfaceFromAngleAndPoint = True Then
@@ -256,12 +256,12 @@ L0:
             nP = SL.PT.GetUpperBound(0)
             ' Removing the only point leaves PT as Nothing rather than an empty array.
             If nP = 0 And iIns = 0 Then
-                PT = Nothing
+                SL.PT = Nothing
             Else
                 For n = iIns To nP - 1
                     SL.PT(n) = SL.PT(n + 1)
                 Next
-                ReDim Preserve PT(nP - 1)
+                ReDim Preserve SL.PT(nP - 1)
             End If
 L0:
         End Sub
@@ -419,6 +419,10 @@ L0:
 
             DrawTableGR(g, True, 0, 0, 1, MyXo, MyZo, SoilText, False,
                                   "Soil properties", 6, 300, MyFont, myfont1, True, bg, MyFcolor, DS.CustomSoilLineTablePosition)
+            myfont1.Dispose()
+            For Each b As Brush In bg
+                If b IsNot Nothing Then b.Dispose()
+            Next
 
 
         End Sub
@@ -462,6 +466,7 @@ L0:
             g.DrawPath(MyPen, myPath)
 
 L0:
+            If myPath IsNot Nothing Then myPath.Dispose()
             Return
         End Sub
 
@@ -498,6 +503,7 @@ L0:
 
             ' Widening with a 2 px pen turns the polyline into a thin area that can be hit-tested.
             DP.GRP.Widen(myPen)
+            myPen.Dispose()
             DP.GRP.CloseFigure()
             Try
                 For n = 0 To nP
