@@ -425,13 +425,14 @@ LoopX:
             If my1 = 0 Then 'one surface line and one layer only
                 GeneratePolygonAndBottomEL(XgLeft, YgLeft, XP, YP, ELbot)
                 MyLayer = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(0), MyN)
-                MyBrush = New SolidBrush(MySoils(MyLayer).Color)
+                MyBrush.Color = MySoils(MyLayer).Color
                 If ShowTransparentB Then
                     ' TranLevel becomes the alpha channel, and Color.FromArgb accepts only 0 to
                     ' 255.
                     MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
                 End If
                 FillRegion(g, MyBrush, XP, YP, MyG, Xo, Zo)
+                MyBrush.Dispose()
                 Exit Sub
             End If
 
@@ -452,7 +453,7 @@ LoopX:
                     GenerateRegionPolygon(DS.LayerLines(i), DS.LayerLines(i + 1), XgLeft, YgLeft, XP, YP, dummyXintersec)
 
                     MyLayer = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(i), MyN)
-                    MyBrush = New SolidBrush(MySoils(MyLayer).Color)
+                    MyBrush.Color = MySoils(MyLayer).Color
                     If ShowTransparentB Then
                         MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
                     End If
@@ -466,12 +467,13 @@ LoopX:
             GenerateRegionPolygonOneLineWithEL(DS.LayerLines(my1), ELbot, XgLeft, YgLeft, XP, YP, dummyXintersec)
 
             MyLayer = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(my1), MyN)
-            MyBrush = New SolidBrush(MySoils(MyLayer).Color)
+            MyBrush.Color = MySoils(MyLayer).Color
             If ShowTransparentB Then
                 MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
             End If
 
             FillRegion(g, MyBrush, XP, YP, MyG, Xo, Zo)
+            MyBrush.Dispose()
 
         End Sub
         ''' <summary>
@@ -499,6 +501,7 @@ LoopX:
             ' Joins the last vertex back to the first if the outline is not already closed.
             gp.CloseFigure()
             g.FillPath(MyBrush, gp)
+            gp.Dispose()
 
         End Sub
         ''' <summary>
