@@ -179,16 +179,38 @@ Partial Module ModBorings
             Dim I As Integer
             Dim J As Integer
             Dim J1 As Integer
+            Dim ELold() As Double
+            Dim OCRold() As Double
             J = Zint.GetUpperBound(0)
             If J = 0 Then
                 Call SetZoneBelowEL(EL, LI, Zint(0), IndexNew1, OCRVal, OCR1)
             Else
                 J1 = J / 2
                 For I = 0 To J - 1 Step 2
+                    ELold = CType(EL.Clone(), Double())
+                    OCRold = CType(OCR1.Clone(), Double())
                     Call InsertZone(EL, LI, Zint(I), Zint(I + 1), IndexNew1)
+                    Call AlignZoneOCR(ELold, OCRold, EL, OCR1, Zint(I), Zint(I + 1), OCRVal)
                 Next I
                 If IsEven(J) Then Call SetZoneBelowEL(EL, LI, Zint(J), IndexNew1, OCRVal, OCR1)
             End If
+        End Sub
+        Private Sub AlignZoneOCR(ByRef ELold() As Double, ByRef OCRold() As Double, ByRef EL() As Double, ByRef OCR1() As Double, ByVal ZTOP As Double, ByVal ZBOT As Double, ByVal OCRVal As Double)
+            Dim k As Integer
+            Dim j As Integer
+            Dim jz As Integer
+            ReDim OCR1(EL.GetUpperBound(0))
+            For k = 0 To EL.GetUpperBound(0)
+                If EL(k) <= ZTOP And EL(k) > ZBOT Then
+                    OCR1(k) = OCRVal
+                Else
+                    jz = 0
+                    For j = 0 To ELold.GetUpperBound(0)
+                        If ELold(j) >= EL(k) Then jz = j
+                    Next j
+                    OCR1(k) = OCRold(jz)
+                End If
+            Next k
         End Sub
         ''' <summary>
         ''' EL runs from the highest elevation down, and LI(k) is the layer below EL(k). The bottom
@@ -225,6 +247,7 @@ Partial Module ModBorings
                 Next I
             End If
 
+            MyLast = EL.GetUpperBound(0)
             If ZBOT >= EL(0) Then
                 Array_InsertPoint(EL, ZBOT, 0)
                 Array_InsertPoint(LI, -1, 0)
