@@ -8,8 +8,8 @@ Partial Module ModBorings
             Dim j As Integer
             Dim y As Double
             Dim nLnew As Integer
-            ' The new point's slot comes from the nL passed in, before the loop overwrites nL with
-            ' the segment index.
+            ' The new point's slot is set again below, once the loop has replaced nL with the
+            ' segment index.
             nLnew = nL + 1
             j = PT.GetUpperBound(0)
             For i = 0 To j - 1
@@ -24,6 +24,7 @@ Partial Module ModBorings
             Exit Sub
 OUTSect:
             If X = PT(nL + 1).X Or X = PT(nL).X Then Exit Sub  'the point is existing alreay
+            nLnew = nL + 1
             'add a new segment at index nL+1
             y = Y_Surface(X)
             j = PT.GetUpperBound(0)
@@ -415,8 +416,8 @@ FastExit:
                     S(nOFFSET + 2, j) = TXT
                 Next i
                 nRows = 5 + 1 + 3
-                nOFFSET = 9
-                nOFFSET_TEMP = 9
+                nOFFSET_TEMP = nOFFSET_TEMP + 3
+                nOFFSET = nOFFSET_TEMP
             End If
             If DS.UseFE() Then
                 i = 0
@@ -440,8 +441,8 @@ FastExit:
                     S(nOFFSET, j) = TXT
                 Next i
                 nRows = 5 + 1 + 1
-                nOFFSET = 7
-                nOFFSET_TEMP = 7
+                nOFFSET_TEMP = nOFFSET_TEMP + 1
+                nOFFSET = nOFFSET_TEMP
             End If
 
 
@@ -470,6 +471,10 @@ FastExit:
                         True, 0, 0, 1, MyXo, MyZo,
                         S, False, "Soil properties", 6, 300, MyFont, FONTopt, True,
                         myBrushes, MyFcolor, DS.CustomSoilLineTablePosition)
+            FONTopt.Dispose()
+            For i = 0 To nCount
+                If myBrushes(i) IsNot Nothing Then myBrushes(i).Dispose()
+            Next i
 
 
         End Sub
@@ -499,6 +504,8 @@ FastExit:
             Catch ex As Exception
 
             End Try
+            B.Dispose()
+            B2.Dispose()
         End Sub
 
         Public Function PathLineIntersections(ByRef PT1 As Dpoint, ByRef PT2 As Dpoint, ByRef Pint() As Dpoint, OptRemoveDuplicates As Boolean) As Boolean
@@ -530,11 +537,11 @@ FastExit:
 
         Public Function CheckBoringWhenCustomLayerIsDeselected(ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef Soils As List(Of Soil))
             Dim BIndex As Integer
-            Dim flagLAYERS As Boolean = True
+            Dim flagLAYERS As Boolean = False
             ' Errors, such as an empty LayerLines list or a missing boring, skip to the next
             ' statement instead of stopping.
             On Error Resume Next
-            If P3.Borings(DS.BoringIndex) Is Nothing Or P3.Borings(DS.BoringIndex).MyLayers.Count = 0 Then flagLAYERS = True
+            If P3.Borings(DS.BoringIndex) Is Nothing OrElse P3.Borings(DS.BoringIndex).MyLayers.Count = 0 Then flagLAYERS = True
 
             If flagLAYERS = True Then
                 BIndex = DS.BoringIndex
