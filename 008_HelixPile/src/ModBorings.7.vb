@@ -70,6 +70,12 @@ Partial Module ModBorings
                         Next
                     Next
                     If RR.Count > 0 Then
+                        For i = RR.Count - 1 To 1 Step -1
+                            If RR.IndexOf(RR(i)) < i Then
+                                RR.RemoveAt(i)
+                                Iint.RemoveAt(i)
+                            End If
+                        Next
                         ListRemoveDuplicates(RR)
                         ' Iint is trimmed with RR so both lists keep the same length and order.
                         If Math.Round(RR(0).X, 4) = Math.Round(PT(0).X, 4) Then
@@ -111,8 +117,8 @@ Partial Module ModBorings
                     If Math.Round(PTint(0).X, i1) = Math.Round(PT(Iint(0)).X, i1) And
                         Math.Round(PTint(0).Y, i1) = Math.Round(PT(Iint(0)).Y, i1) Then
                         ReDim Preserve PT(Iint(0))
-                        ReDim Preserve DXi(kk)
-                        ReDim Preserve DYi(kk)
+                        ReDim Preserve DXi(Iint(0))
+                        ReDim Preserve DYi(Iint(0))
                     Else
                         ' The crossing lies inside segment Iint(0), so it becomes the new last
                         ' point and every later point is dropped.
@@ -132,7 +138,7 @@ Partial Module ModBorings
                         Math.Round(PTint(kk).Y, i1) = Math.Round(PT(Iint(kk)).Y, i1) Then
                         ' Points are removed from the highest index down so the lower indices stay
                         ' valid during removal.
-                        For i = kk - 1 To 0 Step -1
+                        For i = Iint(kk) - 1 To 0 Step -1
                             RemovePoint(Me, i)
                             Array_RemoveItem(DXi, i)
                             Array_RemoveItem(DYi, i)
