@@ -89,7 +89,7 @@ Nextlayer:
             'Go back to originalEL
             P3.Borings(Ib).MyLayers(1).EL = OriginalEL
 
-            For Ilayer = 1 To P3.Borings(Ib).Nlayers - 1
+            For Ilayer = 1 To P3.Borings(Ib).Nlayers
                 P3.Borings(Ib).MyLayers(Ilayer).Ko = P3.Soils(P3.Borings(Ib).MyLayers(Ilayer).LayerIndx).KoNC * (P3.Borings(Ib).MyLayers(Ilayer).OCR ^ P3.Soils(P3.Borings(Ib).MyLayers(Ilayer).LayerIndx).nOCR)
             Next
 
@@ -315,7 +315,7 @@ Nextlayer:
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -511,9 +511,13 @@ nextline:
                                     c = Soils(MyB.MyLayers(J).LayerIndx).Su
                                     FR = 0#
                                 Case CDS_UndrainedAnalysis.CDS_GlobalUndrained
-                                    Stype = "Su"
-                                    c = Soils(MyB.MyLayers(J).LayerIndx).Su
-                                    If Soils(MyB.MyLayers(J).LayerIndx).IsUndrained Then FR = 0#
+                                    If Soils(MyB.MyLayers(J).LayerIndx).IsUndrained Then
+                                        Stype = "Su"
+                                        c = Soils(MyB.MyLayers(J).LayerIndx).Su
+                                        FR = 0#
+                                    Else
+                                        Stype = "c'= "
+                                    End If
 
                             End Select
                         End If
@@ -548,6 +552,10 @@ nextline:
                 End If
             Next J
         End If
+
+        myPen.Dispose()
+        myHatchBrush.Dispose()
+        myHatchBrushDot.Dispose()
 
     End Sub
 
