@@ -181,7 +181,7 @@ Partial Module MODgraphs
             Sy = Sy / ft_m
         End If
         MyG.ScaleX = Sx
-        MyG.ScaleY = Sy
+        If MyG.ReverseY = False Then MyG.ScaleY = -Sy Else MyG.ScaleY = Sy
     End Sub
 
     ''' <summary>
@@ -210,7 +210,7 @@ Partial Module MODgraphs
         Dim Si, Ri As Integer
         Dim Mi, Mj As Double
         Dim t As String
-        Dim ArialBrushMy As New SolidBrush(Color.Black)
+        Dim ArialBrushMy As Brush = Brushes.Black
         Dim LogoX0 As Double
         Dim nData As Integer = nData1
         ' nData is the last index drawn, not a count. Loops run 0 to nData, so a negative value
@@ -369,7 +369,7 @@ Partial Module MODgraphs
         Dim Si, Ri As Integer
         Dim Mi, Mj As Double
         Dim t As String
-        Dim ArialBrushMy As New SolidBrush(Color.Black)
+        Dim ArialBrushMy As Brush = Brushes.Black
         Dim LogoX0 As Double
         Dim nData As Integer = nData1
         ' As in the other overload, nData is the last index and a negative value means every
