@@ -164,9 +164,9 @@ Partial Module ModMain
         Select Case MyI.UnitSystem
             Case 1 : Return 2.1
             Case 2 : Return 101
-            ' The ratio is taken from Project3D's unit system, not MyI's. A UnitSystem below 1
+            ' The ratio is taken from MyI's unit system. A UnitSystem below 1
             ' matches no case and returns 0.
-            Case Is > 2 : Return 101 * UnitConvert(1).S / UnitConvert(Project3D.GeneralInfo.UnitSystem - 1).S
+            Case Is > 2 : Return 101 * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
         End Select
     End Function
 
@@ -216,8 +216,8 @@ Partial Module ModMain
     Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As Soil, ByRef MySoilIndex As Integer,
                                       ByRef MyB As Boring, ByRef DS As DesignSection, ByRef Z As Double,
                                       ByRef L As List(Of SuProfile), ByRef MyOCR As Double) As Double
-        ' When tags exist but none give a point at Z, the loop falls through and returns 0,
-        ' not InitVal. MyOCR changes only when a point is found.
+        ' When tags exist but none give a point at Z, the loop falls through and returns
+        ' InitVal. MyOCR changes only when a point is found.
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> 1 Then Return InitVal
 
@@ -234,7 +234,7 @@ Partial Module ModMain
                 End If
             End If
         Next S
-
+        Return InitVal
     End Function
     Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilSpring, ByRef MySL As Soil, ByRef MySoilIndex As Integer,
                                              ByRef MyN As Integer, ByRef MyB As Boring, ByRef DS As DesignSection, ByRef Z As Double,
@@ -361,10 +361,10 @@ Partial Module ModMain
 
         Public Function Clone() As CustomPressureEnvelope
             Dim NewItem As New CustomPressureEnvelope
-            ' MemberwiseClone is shallow, so the clone shares the PT list. SetPoint and
-            ' ModifyUnits on one affect the other until Resize or ReadFromXML assigns a new
+            ' MemberwiseClone is shallow, so the PT list is copied to give the clone its own
             ' list.
             NewItem = DirectCast(MemberwiseClone(), CustomPressureEnvelope)
+            If PT IsNot Nothing Then NewItem.PT = New List(Of Dpoint)(PT)
             Return NewItem
         End Function
 
