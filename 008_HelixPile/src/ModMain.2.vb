@@ -189,6 +189,7 @@ Partial Module ModMain
                 ST2.CustomSlopeSurface.Clear()
                 Exit Sub
             End If
+            ST2.CustomSlopeSurface.Clear()
             For i = 0 To ST1.CustomSlopeSurface.Count - 1
                 ' One new SurfaceLine is added per source entry, then Copy fills the target from
                 ' the source at the same index; myS serves only to call Copy.
@@ -575,7 +576,7 @@ Partial Module ModMain
         U(i).Dx = 1
         U(i).E = 0.00980665
         U(i).F = 9.80665
-        U(i).fc = 0.0098065
+        U(i).fc = 0.00980665
         U(i).g = 9.80665
         U(i).I = 1
         U(i).L = 1
