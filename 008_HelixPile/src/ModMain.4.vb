@@ -246,12 +246,11 @@ Partial Module ModMain
 
                 'SLOPE AT X--------
                 'account for sloping undrained clay
-                If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(0).S(MyN).UndrainedAnalysis <> 3 Then
+                If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(DS.GetWallIndexAtX(X)).S(MyN).UndrainedAnalysis <> 3 Then
 
                     ' Stages beyond the last slope search entry reuse the last one.
                     Uslopes = Math.Min(MyN, DS.SlopeSR.GetUpperBound(0))
-                    ' The slope Su uses the stage of the wall found at X, while the test above
-                    ' reads the stage of wall 0.
+                    ' The slope Su and the test above both use the stage of the wall found at X.
                     wallI = DS.GetWallIndexAtX(X)
                     wallST = DS.Staging(wallI).S(MyN)
 
@@ -283,7 +282,7 @@ Partial Module ModMain
 
                 'SLOPE AT X--------
                 'account for sloping undrained clay
-                If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(0).S(MyN).UndrainedAnalysis <> 3 Then
+                If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(DS.GetWallIndexAtX(X)).S(MyN).UndrainedAnalysis <> 3 Then
 
                     Uslopes = Math.Min(MyN, DS.SlopeSR.GetUpperBound(0))
                     wallI = DS.GetWallIndexAtX(X)
@@ -308,7 +307,7 @@ Partial Module ModMain
             myVAL = SoilAt_XYZ_BASE(MyN, X, Z, DS, myABlivI, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB, P3, ShearAngleRad)
 
             'account for sloping undrained clay
-            If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(0).S(MyN).UndrainedAnalysis <> 3 Then
+            If myVAL.SoilType = 1 And myVAL.UseClaySVEslope AndAlso DS.Staging(DS.GetWallIndexAtX(X)).S(MyN).UndrainedAnalysis <> 3 Then
 
                 Uslopes = Math.Min(MyN, DS.SlopeSR.GetUpperBound(0))
                 wallI = DS.GetWallIndexAtX(X)
