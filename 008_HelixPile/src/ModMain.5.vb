@@ -417,7 +417,6 @@ Partial Module ModMain
 
         Dim yM As Double, yZ As Double, UW As Double, Ilayer As Integer, undrainedMode As Integer, Ecsm As Double, Fcm As Double
         Dim StageIndex As Integer
-        Dim MyLayer As Integer
         Dim Fcs As Double, mySbV0 As Double
 
         SoilSuAt_XYZ = MySoil.c 'reset to design steady-state value
@@ -454,7 +453,7 @@ Partial Module ModMain
                             SoilSuAt_XYZ = Math.Min(SoilSuAt_XYZ, MySoil.Su) 'never exceed starting su
                             SoilSuAt_XYZ = Math.Max(SoilSuAt_XYZ, 0.0)
                         Case 2
-                            If MySoils(MyB.MyLayers(MyLayer).LayerIndx).IsUndrained Then
+                            If MySoil.IsUndrained Then
                                 SoilSuAt_XYZ = MySoil.SuStart + MySoil.fClaySVEslope * mySbV0 / DS.ProjectInfo.ConvC
                                 SoilSuAt_XYZ = Math.Min(SoilSuAt_XYZ, MySoil.Su) 'never exceed starting su
                                 SoilSuAt_XYZ = Math.Max(SoilSuAt_XYZ, 0.0)
@@ -494,7 +493,7 @@ Partial Module ModMain
                     Fcs = MOD_SoilCodes.SoilCodes(SL.SoilCode_Index).S(SL.SoilCode_Case).F_Su
                 End If
                 Fcm = 1.0
-                If MySoils(MyB.MyLayers(MyLayer).LayerIndx).SoilType = 1 Then
+                If MySoil.SoilType = 1 Then
                     Select Case MyST.UndrainedAnalysis
                         Case 0
                             Fcm = Ecsm
