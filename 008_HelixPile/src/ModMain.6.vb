@@ -106,7 +106,7 @@ Partial Module ModMain
         '**changes made on 10/10/2015 in order to include Snail's soil code effects
         '***********************************************************************
 
-        Dim UseStageCode As Boolean = True
+        Dim UseStageCode As Boolean = DS.Stages(0).UseMultipleCodes Or Not UseSlopeSearchCode
         ' Stage-code factors are loaded only when the soil takes part in variation, the stage uses
         ' a code, and multiple codes are off. When the first test passes but the second fails,
         ' UseStageCode becomes False and no reduction is applied in the stage-code branch.
@@ -297,7 +297,7 @@ Partial Module ModMain
         Dim F_Fr As Double
         Dim F_Final As Double
 
-        Dim UseStageCode As Boolean = True
+        Dim UseStageCode As Boolean = MyST.UseMultipleCodes Or Not UseSlopeSearchCode
         If MyST.UseMultipleCodes Or Not UseSlopeSearchCode Then
             If SoilAt_XYZ_BASE.UseInVariation And MyST.SoilCode_Use And (Not MyST.UseMultipleCodes) Then
 
@@ -417,7 +417,7 @@ Partial Module ModMain
         Dim F_Fr As Double
         Dim F_Final As Double
 
-        Dim UseStageCode As Boolean = True
+        Dim UseStageCode As Boolean = MyST.UseMultipleCodes Or Not UseSlopeSearchCode
         If MyST.UseMultipleCodes Or Not UseSlopeSearchCode Then  'use soil code if 1. stage code is used, 2. not using multocode reanalysis setting 
 
             If SoilAt_Stage.UseInVariation And MyST.SoilCode_Use And (Not MyST.UseMultipleCodes) Then
