@@ -110,7 +110,7 @@ Partial Module ModMain
         x.WriteElementString("EQ_Utop", S.EQ_Utop)
         x.WriteElementString("EQ_Ubot", S.EQ_Ubot)
         x.WriteElementString("EQ_Ztop", S.EQ_Ztop)
-        x.WriteElementString("EQ_Zbot", S.EQ_Ztop)
+        x.WriteElementString("EQ_Zbot", S.EQ_Zbot)
         x.WriteElementString("EQ_Ru", S.EQ_Ru)
         x.WriteElementString("EQ_kFlag", S.EQ_kFlag)
         x.WriteElementString("EQ_St", S.EQ_St)
@@ -207,7 +207,9 @@ Partial Module ModMain
 
         ' WaveSettings is used without a Nothing check, so it must always be set.
         S.WaveSettings.WriteToXml(x, "Waves")
-        x.WriteElementString("Water.IsTidal", S.Water.IsTidal)
+        If S.Water IsNot Nothing Then
+            x.WriteElementString("Water.IsTidal", S.Water.IsTidal)
+        End If
         ' Flood settings are optional and are skipped when Nothing.
         If S.FloodSettings IsNot Nothing Then
             S.FloodSettings.WriteToXML(x, "Flood", "FloodSettings")
