@@ -247,17 +247,19 @@ Partial Module ModMain
 
 
     Public Sub ValidatePositiveNumber(ByVal sender As Object)
-        Dim test As Long
+        Dim test As Double
         Try
             ' When the sender's ToString form is numeric, the sub returns here and none of the
-            ' text checks below run. Anything thrown inside this block is swallowed.
+            ' text checks below run. Apart from the positive value check, anything thrown inside
+            ' this block is swallowed.
             If IsNumeric(sender.ToString) Then
+                test = CDbl(sender.ToString)
                 If test < 0 Then
-                    Throw New Exception("Enter a positive value")
+                    Throw New ArgumentException("Enter a positive value")
                 End If
                 Exit Sub
             End If
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is ArgumentException
 
         End Try
 
@@ -274,9 +276,8 @@ Partial Module ModMain
         End If
 
         If isnum Then
-            ' Text converts to Long here, so decimals round before the sign test. For example,
-            ' "-0.4" becomes 0 and passes, and text beyond the Long range throws an overflow
-            ' instead of the messages below.
+            ' Text converts to Double here, so decimals keep their sign for the test. For
+            ' example, "-0.4" stays below 0 and is rejected.
             test = sender.Text
             If test < 0 Then
                 Throw New Exception("Enter a positive value")
