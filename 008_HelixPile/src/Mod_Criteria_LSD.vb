@@ -234,10 +234,11 @@ Starting:
                 CURVAL = Find_VALinBetweenX(LbyD, 10, TOPVAL, 40, BOTVAL)
             End If
 
-            ' The curves are capped at 3.45, so above that the adhesion is scaled in
-            ' proportion to VU. For example, VU = 6.9 doubles the interpolated value.
-            If VU > 3.45 Then
-                CURVAL *= VU / 3.45
+            ' The curves are capped at 3.45 (3.1 for steel), so above that the adhesion is scaled in
+            ' proportion to VU. For example, VU = 6.9 doubles the interpolated concrete value.
+            Dim CAPVAL As Double = If(PILE_MAT = MatType.Steel, 3.1, 3.45)
+            If VU > CAPVAL Then
+                CURVAL *= VU / CAPVAL
             End If
 
             If MyI.UnitSystem > 1 Then
