@@ -62,7 +62,7 @@ Partial Module Mod_Math
                 For i = 1 To Count
                     LocBif = e.IndexOf(DIV, n)
                     n = LocBif + 1
-                    If LocBif = 0 Then Exit Function
+                    If LocBif <= 0 Then Exit Function
                 Next
                 LocBiFin = e.IndexOf(DIVfin, n)
                 If LocBiFin > 0 Then
@@ -223,7 +223,7 @@ Partial Module Mod_Math
         End If
         'slope of the line
         Dim m As Double = (y2 - y1) / (x2 - x1)
-        Dim n As Double = 1 / m
+        Dim n As Double = -1 / m
 
         LinesInfiniteIntersect(x1, y1, m, False, Xp, Yp, n, Xprojct, Yprojct)
 
