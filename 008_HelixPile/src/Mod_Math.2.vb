@@ -591,7 +591,7 @@ L0:
 
     Function BooleanArrayReturnFirstTrue(ByRef L() As Boolean) As Integer
         If L Is Nothing Then Return -1
-        If L.GetUpperBound(0) = 0 Then Return -1
+        If L.GetUpperBound(0) < 0 Then Return -1
         Dim i As Integer
         For i = 0 To L.GetUpperBound(0)
             If L(i) = True Then
@@ -716,7 +716,7 @@ L0:
     Function Path_IsClockWise(ByRef p As List(Of Dpoint)) As Boolean
         Path_IsClockWise = True
         Dim iMax As Integer = p.Count - 1
-        If iMax = 0 Then
+        If iMax <= 0 Then
             Path_IsClockWise = True
             Exit Function
         End If
@@ -732,15 +732,16 @@ L0:
 
         Dim AreaSum As Double
 
-        For i = 1 To iMax - 1
+        For i = 1 To iMax
             B = p(i).X
             D = p(i).Y
             AreaSum += AreaUnderLineSegment(A, C, B, D)
             A = B
             C = D
         Next
+        AreaSum += AreaUnderLineSegment(A, C, p(0).X, p(0).Y)
 
-        If AreaSum >= 0 Then Path_IsClockWise = True
+        Path_IsClockWise = (AreaSum >= 0)
     End Function
 
     Function Path_IsClockWise(ByRef x() As Double, ByRef y() As Double) As Boolean
@@ -762,15 +763,16 @@ L0:
 
         Dim AreaSum As Double
 
-        For i = 1 To iMax - 1
+        For i = 1 To iMax
             B = x(i)
             D = y(i)
             AreaSum += AreaUnderLineSegment(A, C, B, D)
             A = B
             C = D
         Next
+        AreaSum += AreaUnderLineSegment(A, C, x(0), y(0))
 
-        If AreaSum >= 0 Then Path_IsClockWise = True
+        Path_IsClockWise = (AreaSum >= 0)
     End Function
 
     Function Path_IsClockWise(ByRef p As List(Of MitaRen.Vertex)) As Boolean
@@ -792,15 +794,16 @@ L0:
 
         Dim AreaSum As Double
 
-        For i = 1 To iMax - 1
+        For i = 1 To iMax
             B = p(i).x
             D = p(i).y
             AreaSum += AreaUnderLineSegment(A, C, B, D)
             A = B
             C = D
         Next
+        AreaSum += AreaUnderLineSegment(A, C, p(0).x, p(0).y)
 
-        If AreaSum >= 0 Then Path_IsClockWise = True
+        Path_IsClockWise = (AreaSum >= 0)
     End Function
 
     Function LineLength(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double) As Double
