@@ -409,9 +409,11 @@ Partial Module Mod_Math
                     Return True
                 End If
             Case Is = -1
-                Xc1 = Xo : Yc1 = Ymin : IsSide1 = 2
-                Xc2 = Xo : Yc2 = Ymax : IsSide2 = 0
-                Return True
+                If Xo >= Xmin And Xo <= Xmax Then
+                    Xc1 = Xo : Yc1 = Ymin : IsSide1 = 2
+                    Xc2 = Xo : Yc2 = Ymax : IsSide2 = 0
+                    Return True
+                End If
         End Select
 
         M = Math.Tan(THETArad)
@@ -599,7 +601,7 @@ Partial Module Mod_Math
         If PT2.X <> PT1.X Then
             Return PT1.Y + (Xi - PT1.X) * (PT2.Y - PT1.Y) / (PT2.X - PT1.X)
         Else
-            Return PT1.X
+            Return PT1.Y
         End If
     End Function
     Public Function Find_xVALinBetweenY(ByRef Yi As Double, ByRef PT1 As Node3D, ByRef PT2 As Node3D) As Double
