@@ -216,6 +216,7 @@ Partial Module Mod_Math
                 Find_ZeroValFromPoints = True
             End If
         Else
+            If Y1 = Y2 And Y1 <> 0 Then Exit Function
             MM = (Y2 - Y1) / (X2 - X1)
             Xzero = X1 - Y1 / MM    'Relative to X1
             Find_ZeroValFromPoints = True
@@ -499,11 +500,11 @@ Partial Module Mod_Math
         'HORIZONTAL CORRECTION
         If b2.Y = 0 Then
             v2uni.X = 0
-            v2uni.Y = 1
+            v2uni.Y = Math.Sign(b2.X)
         End If
         If b1.Y = 0 Then
             v1uni.X = 0
-            v1uni.Y = 1
+            v1uni.Y = Math.Sign(b1.X)
         End If
 
         Dim centerV1, centerV2 As PointF
@@ -581,9 +582,9 @@ Partial Module Mod_Math
             center.Y = TP.Y + radius * Math.Sin(th1)
         Else
             ' Right turn / corner: same tangent distance, centre on the opposite side
-            Dim inner As Double = FindAngle_From3Points(N2, N3, N1)       ' angle at N2 interior
-            Dim BA As Double = FindAnglefromX(N2, N3) + inner / 2      ' bisector direction of deflection angle
-            Dim delta As Double = FindAnglefromX(N2, N1) - BA                        ' offset from bisector
+            Dim inner As Double = FindAngle_From3Points(N2, N1, N3)       ' angle at N2 interior
+            Dim BA As Double = FindAnglefromX(N2, N1) + inner / 2      ' bisector direction of deflection angle
+            Dim delta As Double = FindAnglefromX(N2, N3) - BA                        ' offset from bisector
             Dim DIST As Double = radius / Math.Tan(delta)                            ' project radius -> tangent distance
 
             Dim TP As New PointF
@@ -616,12 +617,14 @@ Partial Module Mod_Math
                 If y1 < y2 Then
                     If y1 <= yc And yc <= y2 Then
                         yi = yc
+                        xi = x1
                         ang = Math.PI
                         Circle_InterLine = True
                     End If
                 Else
                     If y2 <= yc And yc <= y1 Then
                         yi = yc
+                        xi = x1
                         ang = Math.PI
                         Circle_InterLine = True
                     End If
@@ -635,6 +638,7 @@ Partial Module Mod_Math
                 If y0 <= Math.Max(y1, y2) And y0 >= Math.Min(y1, y2) Then
                     yi = y0
                     xi = x1
+                    ang = FindAnglefromX(xi, yi, xc, yc)
                     Circle_InterLine = True
                 End If
             End If
@@ -646,22 +650,25 @@ Partial Module Mod_Math
                 If y1 < y2 Then
                     If y1 <= yc And yc <= y2 Then
                         yi = yc
+                        xi = x1
                         ang = 0
                         Circle_InterLine = True
                     End If
                 Else
                     If y2 <= yc And yc <= y1 Then
                         yi = yc
+                        xi = x1
                         ang = 0
                         Circle_InterLine = True
                     End If
                 End If
             End If
-            If x0 > x1 Then
-                y0 = yc - Math.Sqrt(rc ^ 2 - (x1 - xc) ^ 2)
+            If x0 > x1 And Circle_InterLine = False Then
+                y0 = yc + Math.Sqrt(rc ^ 2 - (x1 - xc) ^ 2)
                 If y0 <= Math.Max(y1, y2) And y0 >= Math.Min(y1, y2) Then
                     yi = y0
                     xi = x1
+                    ang = FindAnglefromX(xi, yi, xc, yc)
                     Circle_InterLine = True
                 End If
             End If
