@@ -150,7 +150,7 @@ Partial Module Mod_Math
                 If y1 <= yc + rc And y1 >= yc - rc Then
 
                     ' ***Add value (Top Point ) if Draw included the top Vertical
-                    If IncludeTopPointB = True AndAlso y1 > yc Then GoTo 100
+                    If IncludeTopPointB = False AndAlso y1 > yc Then GoTo 100
 
                     ' LEFT Side
                     x_Val = xc - Sqrt((rc ^ 2) - (y1 - yc) ^ 2)
@@ -370,7 +370,7 @@ Handle_error:
         ' Nothing, so the result always has somewhere to go.
         Dim yang As Double = FindAnglefromX(LineP2.x, LineP2.y, LineP1.x, LineP1.y)
         If PRJ Is Nothing Then PRJ = New MitaRen.Vertex
-        Return FindProjectionPointToLine(LineP1.x, LineP1.y, yang, PT.x, PT.y, PRJ.x, PRJ.y)
+        Return FindProjectionPointToLine(LineP1.y, LineP1.x, yang, PT.x, PT.y, PRJ.x, PRJ.y)
     End Function
 
     ''' <summary>
