@@ -53,8 +53,8 @@ Partial Module Mod_Math
 
 
             ' Here the closing segment from the last point back to the first is tested only when
-            ' the end points differ in both X and Y. PathIsClosed is not consulted in this branch.
-            If Not pt(0).X = pt(pt.Count - 1).X And Not pt(0).Y = pt(pt.Count - 1).Y Then
+            ' the path is closed and the end points differ in both X and Y.
+            If PathIsClosed AndAlso Not pt(0).X = pt(pt.Count - 1).X And Not pt(0).Y = pt(pt.Count - 1).Y Then
                 i = pt.Count - 1
                 ii = 0
                 If pt(i).X <> pt(ii).X Then
@@ -910,7 +910,7 @@ L0:
                 ' (4, 0, 8) and a crossing at (1, 0) give dxTot = 4, dxSeg = 1 and Z = 2.
                 nInte.Z = P(i - 1).Z + dxSeg * (P(i).Z - P(i - 1).Z) / dxTot
 
-                nInt.Add(nInte)
+                nInt.Add(nInte.Clone)
 
                 ' Only crossings strictly inside the segment, compared at 4 decimals, are inserted
                 ' into split, so a crossing on an existing node adds no duplicate. nInt still
