@@ -396,7 +396,7 @@ Partial Module Mod_Math
         End If
         Dim delta As Double
         Dim x As Double = XC - X1
-        Dim c As Double = System.Math.Sqrt(x ^ 2 + Y1 ^ 2)
+        Dim c As Double = System.Math.Sqrt(x ^ 2 + (Y1 - YC) ^ 2)
         Dim gamma As Double = System.Math.Asin(R / c)
         delta = Math.Asin(x / c)
 
