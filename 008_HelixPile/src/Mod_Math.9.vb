@@ -83,9 +83,9 @@ Partial Module Mod_Math
         sumYa += xa * (Y(I) + Y(J))
         MinY = Math.Min(MinY, Y(I))
 
-        ' Xc and Yc are left as passed in when A is negative. The caller supplies A, so its sign
+        ' Xc and Yc are left as passed in when A is zero. The caller supplies A, so its sign
         ' must follow the same vertex order as X and Y.
-        If A >= 0 Then
+        If A <> 0 Then
             'test direction using Math.round A end analyze four digits with the minY
             Dim dir As Double = 1
             ' The sign is flipped when the Y result falls below the lowest vertex, which happens
@@ -337,9 +337,9 @@ Partial Module Mod_Math
     Sub SecantCirclesProperties(ByRef D As Double, ByRef S As Double, ByRef Aeq As Double, ByRef Sxx As Double, ByRef Ixx As Double)
         Dim A As Double, Iy As Double
         Dim r As Double = D / 2
-        ' With D <= S/2 the two circles are taken as separate. Area and inertia are twice those of
+        ' With D <= S the two circles are taken as separate. Area and inertia are twice those of
         ' one circle, and Sxx is returned as 2·πD³/32.
-        If D <= S / 2 Then
+        If D <= S Then
             A = 2 * Math.PI * D ^ 2 / 4
             Iy = 2 * Math.PI * D ^ 3 / 32
             Ixx = 2 * Math.PI * D ^ 4 / 64
@@ -352,10 +352,10 @@ Partial Module Mod_Math
             'circular segment
             Dim phi, Ms As Double, Jy As Double
 
-            ' In this branch D > S/2, so S*0.5/D is below 1 and Acos is defined for a non-negative
-            ' S. Example: D=2, S=2 gives r=1, phi≈1.047, Ms≈1.047, A≈6.283-2.094≈4.189 and
+            ' In this branch D > S, so S*0.5/r is below 1 and Acos is defined for a non-negative
+            ' S. Example: D=2, S=1 gives r=1, phi≈1.047, Ms≈1.047, A≈6.283-2.094≈4.189 and
             ' Jy≈0.154.
-            phi = Math.Acos(S * 0.5 / D)
+            phi = Math.Acos(S * 0.5 / r)
 
 
             Ms = phi * r ^ 2
@@ -644,13 +644,13 @@ Partial Module Mod_Math
         Dim ha As Double = OFFset * Math.Cos(AzRAD)
         N1.X += ha * Math.Cos(AlphaXYRAD)
         N1.Y += ha * Math.Sin(AlphaXYRAD)
-        N1.Z += ha * Math.Sin(AzRAD)
+        N1.Z += OFFset * Math.Sin(AzRAD)
     End Sub
     Sub OffSetNodeRAD(ByRef N1 As Node3D, ByRef OFFset As Double, ByRef AlphaXYRAD As Double, ByRef AzRAD As Double)
         Dim ha As Double = OFFset * Math.Cos(AzRAD)
         N1.X += ha * Math.Cos(AlphaXYRAD)
         N1.Y += ha * Math.Sin(AlphaXYRAD)
-        N1.Z += ha * Math.Sin(AzRAD)
+        N1.Z += OFFset * Math.Sin(AzRAD)
     End Sub
 
     Function OffSetNode(ByRef N1 As NODE, ByRef OFFset As Double, ByRef AlphaXY As Double, ByRef Az As Double)
@@ -676,7 +676,7 @@ Partial Module Mod_Math
         Dim n2 As New NODE(False)
         n2.X = N1.X + ha * Math.Cos(AlphaXY)
         n2.Y = N1.Y + ha * Math.Sin(AlphaXY)
-        n2.Z = N1.Z + ha * Math.Sin(Az)
+        n2.Z = N1.Z + ha * Math.Sin(Az * Math.PI / 180)
         Return n2
 
     End Function
