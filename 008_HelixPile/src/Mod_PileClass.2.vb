@@ -129,6 +129,9 @@ Partial Module MOD_PileClass
             x2 = (EndPt2(TCT).X + EndPt2(0).X) / 2 + 10
             y2 = (EndPt2(TCT).Y + EndPt2(0).Y) / 2 - 5
             g.DrawString(TT, MyFont, Brushes.Black, x2, y2)
+            sb.Dispose()
+            myP.Dispose()
+            pth.Dispose()
 
 
         End Sub
@@ -278,6 +281,8 @@ Partial Module MOD_PileClass
 
             TT = "Fshaft= " & System.Math.Round(Fshaft, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitF
             g.DrawString(TT, MyFont, Drawing.Brushes.Black, EndPtS.X, EndPtS.Y)
+            PenS.Dispose()
+            DrawBrush.Dispose()
 
 
         End Sub
@@ -367,6 +372,9 @@ Partial Module MOD_PileClass
                 pth.AddLine(pt5, pt4)
                 pth.CloseFigure()
                 g.DrawPath(PenS, pth)
+                PenS.Dispose()
+                DrawBrush.Dispose()
+                pth.Dispose()
 
 
             End If
