@@ -174,26 +174,20 @@ Partial Module MOD_SegmentalLining
                                 If Seg.THETA_DEG = SEG_INLIST.THETA_DEG Then
 
                                     If Seg.TAPER_CIRCUMFERANCE_TYPE = SEG_INLIST.TAPER_CIRCUMFERANCE_TYPE Then
-                                        Dim MATCHEDDIM As Boolean = True
-                                        ' MATCHEDDIM survives only if both this direct test and
-                                        ' the swapped test below pass. So a candidate reaches the
-                                        ' angle or offset check only when taperLongStart equals
-                                        ' taperLongEnd on both segments and the two segments share
-                                        ' that value.
+                                        Dim MATCHEDDIM As Boolean = False
+                                        ' MATCHEDDIM is set when either this direct test or the
+                                        ' swapped test below passes. So a candidate reaches the
+                                        ' angle or offset check when its taper lengths equal Seg's
+                                        ' directly or mirrored.
                                         If SEG_INLIST.taperLongStart = Seg.taperLongStart And SEG_INLIST.taperLongEnd = Seg.taperLongEnd Then
-                                        Else
-                                            MATCHEDDIM = False
-                                        End If
-                                        If SEG_INLIST.taperLongStart = Seg.taperLongEnd And SEG_INLIST.taperLongEnd = Seg.taperLongStart Then
-                                            If MATCHEDDIM Then
-                                                ' This can leave IsReverseMatch True even when the
-                                                ' candidate later fails and the function returns -1,
-                                                ' so read IsReverseMatch only after a result other
-                                                ' than -1.
-                                                IsReverseMatch = True
-                                            End If
-                                        Else
-                                            MATCHEDDIM = False
+                                            MATCHEDDIM = True
+                                        ElseIf SEG_INLIST.taperLongStart = Seg.taperLongEnd And SEG_INLIST.taperLongEnd = Seg.taperLongStart Then
+                                            ' This can leave IsReverseMatch True even when the
+                                            ' candidate later fails and the function returns -1,
+                                            ' so read IsReverseMatch only after a result other
+                                            ' than -1.
+                                            IsReverseMatch = True
+                                            MATCHEDDIM = True
                                         End If
 
                                         If MATCHEDDIM Then
