@@ -539,11 +539,11 @@ Partial Module MOD_SlopeStabl
                     'align with the lowest y-ground value, if there are differing y-ground values at x = xSLP
 
                     If UM > 1 Then
-                        ' This compares the first point with Ys(UM), the start of the last slice,
-                        ' not with the end point. Equal heights, or UM <= 1, keep DR_SideBase.
-                        If Ys(0) > Ys(UM) Then
+                        ' This compares the first point with Ys(UM + 1), the end point of the
+                        ' last slice. Equal heights, or UM <= 1, keep DR_SideBase.
+                        If Ys(0) > Ys(UM + 1) Then
                             SliceSide = -1
-                        ElseIf Ys(UM) > Ys(0) Then
+                        ElseIf Ys(UM + 1) > Ys(0) Then
                             SliceSide = 1
                         End If
                     End If
@@ -633,12 +633,12 @@ Partial Module MOD_SlopeStabl
                 End If
 
                 Zcrack = 0
-                ' Zcrack is measured on the left edge of the chosen slice, including the last
-                ' slice.
+                ' Zcrack is measured on the driving edge of the chosen slice: the left edge of
+                ' the first slice, or the right edge of the last slice.
                 If DR_SideBase <= 0 Then
                     Zcrack = Slices(0).ZT1 - Slices(0).Zs1
                 Else
-                    Zcrack = Slices(Slices.GetUpperBound(0)).ZT1 - Slices(Slices.GetUpperBound(0)).Zs1
+                    Zcrack = Slices(Slices.GetUpperBound(0)).ZT2 - Slices(Slices.GetUpperBound(0)).Zs2
                 End If
 
             End If
