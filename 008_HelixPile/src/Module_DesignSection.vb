@@ -426,7 +426,7 @@ Partial Public Class DesignSection
                     End If
 
                 ElseIf nW1 > 0 Then
-                    Dim nr = Staging(nW1).S(i).SurfaceR.GetUpperBound(0)
+                    Dim nr = If(Staging(nW1).S(i).SurfaceR Is Nothing, -1, Staging(nW1).S(i).SurfaceR.GetUpperBound(0))
 
                     If MySide = -1 Then
                         For i = n1 To n2
