@@ -26,21 +26,21 @@ Public Class MultiMeshSegment
     ''' </summary>
     Sub EliminateDegeneracies(seg As MeshSegment)
 
-        For i = 0 To Topsegments.Count - 1
+        For i = Topsegments.Count - 1 To 0 Step -1
             If Topsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, Topsegments(i))
 
                 ' Only code 2 (an end point strictly inside a segment) splits anything, and index
                 ' 2 tells which end of seg to split at: 1 for n1, 2 for n2.
-                If intersection(0) = 2 Then
+                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
                     If intersection(2) = 1 Then
                         Topsegments(i).Active = False
                         Topsegments.Insert(i, New MeshSegment(seg.n1, Topsegments(i).n2))
-                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 2).n1, seg.n1))
+                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 1).n1, seg.n1))
                     ElseIf intersection(2) = 2 Then
                         Topsegments(i).Active = False
                         Topsegments.Insert(i, New MeshSegment(seg.n2, Topsegments(i).n2))
-                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 2).n1, seg.n2))
+                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 1).n1, seg.n2))
                     End If
 
                 End If
@@ -48,7 +48,7 @@ Public Class MultiMeshSegment
 
         Next
 
-        For i = 0 To leftsegments.Count - 1
+        For i = leftsegments.Count - 1 To 0 Step -1
             If leftsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, leftsegments(i))
 
@@ -58,11 +58,11 @@ Public Class MultiMeshSegment
                     If intersection(2) = 1 Then
                         leftsegments(i).Active = False
                         leftsegments.Insert(i, New MeshSegment(seg.n1, leftsegments(i).n2))
-                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 2).n1, seg.n1))
+                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 1).n1, seg.n1))
                     ElseIf intersection(2) = 2 Then
                         leftsegments(i).Active = False
                         leftsegments.Insert(i, New MeshSegment(seg.n2, leftsegments(i).n2))
-                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 2).n1, seg.n2))
+                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 1).n1, seg.n2))
                     End If
 
                 End If
@@ -70,7 +70,7 @@ Public Class MultiMeshSegment
 
         Next
 
-        For i = 0 To rightsegments.Count - 1
+        For i = rightsegments.Count - 1 To 0 Step -1
             If rightsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, rightsegments(i))
 
@@ -79,11 +79,11 @@ Public Class MultiMeshSegment
                     If intersection(2) = 1 Then
                         rightsegments(i).Active = False
                         rightsegments.Insert(i, New MeshSegment(seg.n1, rightsegments(i).n2))
-                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 2).n1, seg.n1))
+                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 1).n1, seg.n1))
                     ElseIf intersection(2) = 2 Then
                         rightsegments(i).Active = False
                         rightsegments.Insert(i, New MeshSegment(seg.n2, rightsegments(i).n2))
-                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 2).n1, seg.n2))
+                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 1).n1, seg.n2))
                     End If
 
                 End If
@@ -91,7 +91,7 @@ Public Class MultiMeshSegment
 
         Next
 
-        For i = 0 To Bottomsegments.Count - 1
+        For i = Bottomsegments.Count - 1 To 0 Step -1
             If Bottomsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, Bottomsegments(i))
 
@@ -99,11 +99,11 @@ Public Class MultiMeshSegment
                     If intersection(2) = 1 Then
                         Bottomsegments(i).Active = False
                         Bottomsegments.Insert(i, New MeshSegment(seg.n1, Bottomsegments(i).n2))
-                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 2).n1, seg.n1))
+                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 1).n1, seg.n1))
                     ElseIf intersection(2) = 2 Then
                         Bottomsegments(i).Active = False
                         Bottomsegments.Insert(i, New MeshSegment(seg.n2, Bottomsegments(i).n2))
-                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 2).n1, seg.n2))
+                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 1).n1, seg.n2))
                     End If
 
                 End If
@@ -145,7 +145,7 @@ Public Class MultiMeshSegment
         If D = 0 And N1 = 0 Then                  ' they are collinear or degenerate
             ' check if they are degenerate  points
             If ((0 <= dotProduct(w, u)) And (dotProduct(w, u) <= dotProduct(u, u))) Or
-               ((0 <= dotProduct(w, v)) And (dotProduct(w, v) <= dotProduct(v, v))) Then
+               ((0 <= -dotProduct(w, v)) And (-dotProduct(w, v) <= dotProduct(v, v))) Then
                 Return {1}                   ' they are collinear segments
 
             End If
