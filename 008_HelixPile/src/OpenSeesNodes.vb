@@ -28,8 +28,8 @@ Public Class NodeLORNETIA
 
     Sub record()
         ' Writes a Tcl node command to file number 1, which must already be open. Doubles are
-        ' converted with the current culture's number format.
-        PrintLine(1, "node" & " " & id & " " & x & " " & y & " " & z)
+        ' converted with the invariant culture's number format.
+        PrintLine(1, "node" & " " & id & " " & x.ToString("R", Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture) & " " & z.ToString("R", Globalization.CultureInfo.InvariantCulture))
     End Sub
 
 End Class
