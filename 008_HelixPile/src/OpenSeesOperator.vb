@@ -24,6 +24,7 @@ Module OpenSeesOperator
         blahProcess = Process.Start(New ProcessStartInfo() With {.FileName = directoryUrl & "OpenSees.exe", .Arguments = tclname & ".tcl", .WorkingDirectory = directoryUrl, .WindowStyle = ProcessWindowStyle.Hidden})
         blahProcess.WaitForExit()
         Dim exitCodeLocal As Integer = blahProcess.ExitCode
+        blahProcess.Dispose()
         If exitCodeLocal <> 0 Then
             exitcode = exitCodeLocal
             If SkipLateralAnalysisMessages = False Then MsgBox("Analysis - error code: " & exitCodeLocal)
@@ -72,17 +73,17 @@ Module OpenSeesOperator
             comp = False
             objWMIService = GetObject("winmgmts:  ")
             If Environment.Is64BitOperatingSystem Then
-                For Each objProcess As Process In objWMIService.InstancesOf("Win64_process")
+                For Each objProcess As Object In objWMIService.InstancesOf("Win32_process")
                     ' InStr returns 1 only when name is a prefix of the process name.
-                    If InStr(UCase(objProcess.ProcessName), name) = 1 Then
+                    If InStr(UCase(objProcess.Name), name) = 1 Then
                         comp = True
                         Exit For
                     End If
                 Next
             Else
-                For Each objProcess As Process In objWMIService.InstancesOf("Win32_process")
+                For Each objProcess As Object In objWMIService.InstancesOf("Win32_process")
 
-                    If InStr(UCase(objProcess.ProcessName), name) = 1 Then
+                    If InStr(UCase(objProcess.Name), name) = 1 Then
 
                         comp = True
 
@@ -522,9 +523,9 @@ Module OpenSeesOperator
 
                 Else
                     ' angle is in degrees. With angle = 90, DX takes column 1 and DZ takes column
-                    ' 0.
+                    ' 0 negated.
                     stress.PYpileRES(i2).DX = CDbl(line2(0)) * Math.Cos(angle * 2 * Math.PI / 360.0) + CDbl(line2(1)) * Math.Sin(angle * 2 * Math.PI / 360.0)
-                    stress.PYpileRES(i2).DZ = CDbl(line2(1)) * Math.Cos(angle * 2 * Math.PI / 360.0) + CDbl(line2(0)) * Math.Sin(angle * 2 * Math.PI / 360.0)
+                    stress.PYpileRES(i2).DZ = CDbl(line2(1)) * Math.Cos(angle * 2 * Math.PI / 360.0) - CDbl(line2(0)) * Math.Sin(angle * 2 * Math.PI / 360.0)
 
                     stress.PYpileRES(i2).RY = CDbl(line2(2))
                     ' Unit conversion happens after the rotation and only to displacements; RY is
