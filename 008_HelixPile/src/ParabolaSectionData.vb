@@ -20,6 +20,7 @@ Public Class ParabolaSectionData
     Public Sub AddSection(xi, sectionid)
         secId = sectionid
         If DeckSections.sections(sectionid).splineParNum <> y.Count Then
+            x.Clear()
             y.Clear()
             For i = 1 To (DeckSections.sections(sectionid).splineParNum)
                 y.Add(New List(Of Double))
