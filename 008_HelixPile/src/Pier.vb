@@ -103,7 +103,6 @@ Class Pier
         For i = 0 To bents.Count - 1
             Me.Bents.Add(bents(i).copyMe)
         Next
-        Me.Bents = bents
 
         generateDrawPoints()
 
@@ -331,8 +330,10 @@ Class Pier
 
         End If
 
-        PrintLine(1, "########Pier " + CStr(Me.id + 1) + ":bent to cap connection  ########")
-        Me.exportCapbeamBentConnection()
+        If Me.hascapbeam Then
+            PrintLine(1, "########Pier " + CStr(Me.id + 1) + ":bent to cap connection  ########")
+            Me.exportCapbeamBentConnection()
+        End If
 
 
     End Sub
@@ -684,11 +685,17 @@ Class Pier
             Me.Bents(ik).drawDeformed(ho, scale, camera)
         Next
 
-        If Not MonolithicConnectionL Then
-            pierDeckConnectionL.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
-        End If
-        If Not MonolithicConnectionR Then
-            pierDeckConnectionR.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+        If deckIscontineous Then
+            If Not MonolithicConnection Then
+                pierDeckConnection.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
+        Else
+            If Not MonolithicConnectionL Then
+                pierDeckConnectionL.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
+            If Not MonolithicConnectionR Then
+                pierDeckConnectionR.drawDeformed(startpoint.x, startpoint.y, startpoint.z - ho, scale, camera)
+            End If
         End If
     End Sub
     Public Function BoleanDraw()
