@@ -18,6 +18,11 @@ Public Overrides Sub inputConcreteRectangular(ConfinedConcreteID, UnconfinedConc
     InputSqPatch(UnconfinedConcreteID, 2, 8, +(b / 2 - hc), -(h / 2 - hc), b/2, (h / 2 - hc) )
     InputstraightLayer(steelId, numbarsx, barArea, -(b / 2 - hc), -(h / 2 - hc), -(b / 2 - hc), (h / 2 - hc))
     InputstraightLayer(steelId, numbarsx, barArea, (b / 2 - hc), -(h / 2 - hc), (b / 2 - hc), (h / 2 - hc))
+    If numbarsy > 0 Then
+        Dim s As Single = (b - 2 * hc) / (numbarsy + 1)
+        InputstraightLayer(steelId, numbarsy, barArea, -(b / 2 - hc) + s, -(h / 2 - hc), (b / 2 - hc) - s, -(h / 2 - hc))
+        InputstraightLayer(steelId, numbarsy, barArea, -(b / 2 - hc) + s, (h / 2 - hc), (b / 2 - hc) - s, (h / 2 - hc))
+    End If
     Dim Cover As Single
     Cover = (h - 2 * hc) / (numbarsy + 1)
 
@@ -58,8 +63,8 @@ d_y = D
     Else
         InputCirLayer(steelId, numbars, bararea, 0, 0, (D - hc) / 2, "none", "none")
     End If
-    GJ += Ec / 1.4 * (Math.PI * D ^ 4 / 64)
-    EI += Ec * (Math.PI * D ^ 4 / 32)
+    GJ += Ec / 1.4 * (Math.PI * D ^ 4 / 32)
+    EI += Ec * (Math.PI * D ^ 4 / 64)
 End Sub
 Public Overrides Sub SectionRecorder(id)
     PrintSection(id, GJ)
