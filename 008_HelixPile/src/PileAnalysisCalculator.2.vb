@@ -226,11 +226,12 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 B.Ixx = I_ext + H.I
                 B.Iyy = B.Ixx
-                ' Because Iyy equals Ixx, J is about 1.414 × Ixx.
-                B.J = Math.Sqrt(B.Ixx ^ 2 + B.Iyy ^ 2)
+                ' Because Iyy equals Ixx, J is 2 × Ixx.
+                B.J = B.Ixx + B.Iyy
                 B.Sxx = B.Ixx / (0.5 * D_ext)
                 B.Syy = B.Sxx
                 B.Zxx = Math.Max(B.Sxx, H.ExternalPipe.Zxx)
+                B.Zyy = B.Zxx
                 ' With zero area, the radii keep the value taken from H.r.
                 If B.A > 0 Then B.rX = Math.Sqrt(B.Iyy / B.A)
                 B.rY = B.rX
