@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
                         RES.StressCheckSTRcomp(i) = 100
                         MyXL(i).Add_SimpleEqual("Stress check RAT", "STR.COMP", "100", " (set to 100, since compression structural capacity= 0.")
                     End If
-                    If (RES.PallSTR(i) > 0) Then
+                    If (RES.PallSTRtension(i) > 0) Then
                         RES.StressCheckSTRtension(i) = Math.Abs(Math.Min(RES.FxTension(i), 0)) / RES.PallSTRtension(i)
                         MyXL(i).Add_TwoParameterFractionExtended("Stress check RAT", "STR.TENSION", "F", "tension", "", "P", "CAP.TENSION.STR.DES", "", Math.Round(RES.StressCheckSTRtension(i), 3), " structural check in tension", Math.Round(Math.Max(Math.Abs(RES.FxTension(i)), 0), DS.ProjectInfo.RoundF), 1, 1, Math.Round(RES.PallSTRtension(i), DS.ProjectInfo.RoundF))
                     Else
