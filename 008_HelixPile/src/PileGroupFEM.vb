@@ -770,10 +770,12 @@ Class PileGroupFEM
         If ExitCode = 0 Then OpenSeesOperator.getExitCode(tclSaveDir, ExitCode)
         If ExitCode = 0 Then analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
         'post processing
-        For i = 0 To Pypiles.Count - 1
-            Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
-            Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
-        Next
+        If ExitCode = 0 Then
+            For i = 0 To Pypiles.Count - 1
+                Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
+                Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+            Next
+        End If
         If ExitCode = 0 Then analysisResultsSoilFEM(soilresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
 
 
