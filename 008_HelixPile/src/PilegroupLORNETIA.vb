@@ -36,6 +36,7 @@ Public Class PilegroupLORNETIA
         Me.SlabH = H
         Me.SlabLx = Lx
         Me.SlabLy = Ly
+        Me.SoilBoring = soilboring
     End Sub
 
     Public Sub DefineMesh()
