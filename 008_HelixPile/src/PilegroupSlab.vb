@@ -46,6 +46,8 @@ Class PilegroupSlab
         Me.g = g
         Me.rho = rho
         Me.Perimeter = perimeter
+        Me.xpile.Clear()
+        Me.ypile.Clear()
         For i = 0 To xpile.count - 1
             Me.xpile.Add(xpile(i))
             Me.xpile(Me.xpile.Count - 1) = Math.Round(Me.xpile(Me.xpile.Count - 1), 3)
@@ -494,7 +496,7 @@ Class PilegroupSlab
             Dim myProcess As Process = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir + "\gmsh.exe", .Arguments = "MeshInput.geo -2 -o MeshOutput.msh -2", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
             myProcess.WaitForExit()
             ExitCode = myProcess.ExitCode
-            If ExitCode = 0 And CheckIfTriangle(meshDir) = False Then Exit For
+            If ExitCode = 0 AndAlso CheckIfTriangle(meshDir) = False Then Exit For
 
             If ExitCode <> 0 Then
                 Dim meshGeoFile As String = meshDir + "\MeshInput.geo"
@@ -641,7 +643,6 @@ Class PilegroupSlab
             slabnodes(i).id += nodeid
             slabnodes(i).recordNode3D()
         Next
-        MassTCL()
         For i = 0 To slabElements.Count - 1
             slabElements(i).eletag += eleid
             slabElements(i).matTag = sectionid + 1
@@ -651,6 +652,7 @@ Class PilegroupSlab
             slabElements(i).node4 += nodeid
             slabElements(i).record()
         Next
+        MassTCL()
         sectionid += 1
         eleid += slabElements.Count
         nodeid += slabnodes.Count
@@ -672,6 +674,8 @@ Class PilegroupSlab
                 ' match the ones the zero-length elements use below.
                 raftElements(i).recordUniaxialMaterials()
                 If includeraftLatRes = True Then
+                    raftElements(i).matidLat1 += matid
+                    raftElements(i).matidLat2 += matid
                     raftElements(i).recordLateral()
                 End If
             Next
@@ -780,7 +784,11 @@ Class PilegroupSlab
         For i = 0 To slabLineLoads.Count - 1
             If slabLineLoads(i).isdynamic = True Then
                 PrintLine(1, "pattern Plain " + CStr(loadpatternid) + " " + CStr(slabLineLoads(i).excitationid + 1) + " {")
-                slabLineLoads(i).recordLoad(slabnodes)
+                If meshlessLoads = True Then
+                    slabLineLoads(i).recordLoadMeshless(slabnodes, slabElements)
+                Else
+                    slabLineLoads(i).recordLoad(slabnodes)
+                End If
                 PrintLine(1, "}")
                 loadpatternid += 1
             End If
