@@ -94,7 +94,7 @@ Partial Module MOD_PileClass
                 End If
             Loop
             'RELOCATE THE MAX
-            MyGraphSettings.Xmax = (Math.Abs((MyGraphSettings.Xmax - MyGraphSettings.Xmin) / MyGraphSettings.MajorGridX) - Int((MyGraphSettings.Xmax - MyGraphSettings.Xmin) / MyGraphSettings.MajorGridX)) * MyGraphSettings.MajorGridX + MyGraphSettings.Xmax
+            MyGraphSettings.Xmax = (Math.Ceiling(Math.Round((MyGraphSettings.Xmax - MyGraphSettings.Xmin) / MyGraphSettings.MajorGridX, 9)) - (MyGraphSettings.Xmax - MyGraphSettings.Xmin) / MyGraphSettings.MajorGridX) * MyGraphSettings.MajorGridX + MyGraphSettings.Xmax
             MyGraphSettings.XaxisPen = New Pen(Color.Black)
             MyGraphSettings.XaxisPen.Width = 1
             MyGraphSettings.UseAutoScale = False
