@@ -135,10 +135,10 @@ Partial Module MOD_PileClass
 
                 Loop
             End If
-            ' Pads the axis end by the fractional part of the major divisions. MyGS2.Xmin is still
+            ' Pads the axis end up to the next whole number of major divisions. MyGS2.Xmin is still
             ' 0 here, so Xmax 140 with a major step of 50 spans 2.8 divisions and the axis ends at
-            ' 140 + 40 = 180. A whole number of divisions adds nothing.
-            MyGS2.Xmax = (Math.Abs((MyGS2.Xmax - MyGS2.Xmin) / MyGS2.MajorGridX) - Int((MyGS2.Xmax - MyGS2.Xmin) / MyGS2.MajorGridX)) * MyGS2.MajorGridX + MyGS2.Xmax
+            ' 140 + 10 = 150. A whole number of divisions adds nothing.
+            MyGS2.Xmax = (Math.Ceiling(Math.Round((MyGS2.Xmax - MyGS2.Xmin) / MyGS2.MajorGridX, 9)) - (MyGS2.Xmax - MyGS2.Xmin) / MyGS2.MajorGridX) * MyGS2.MajorGridX + MyGS2.Xmax
             MyGS2.XaxisPen = New Pen(Color.Black)
             MyGS2.XaxisPen.Width = 1
             MyGS2.UseAutoScale = False
