@@ -72,11 +72,12 @@ Partial Module MODgraphs
         End Select
 
 
+        FactorH = Size.Height
         Select Case ALL_Y
             Case -1
                 YS = Y + 2
             Case 0
-                YS = Y + 2 + FactorH / 2
+                YS = Y + H / 2 - FactorH / 2
             Case 1
                 YS = Y + H - 2 - FactorH
         End Select
@@ -275,6 +276,7 @@ Partial Module MODgraphs
             End If
         Catch ex As Exception
         End Try
+        SolidFont.Dispose()
 
     End Sub
 
@@ -369,7 +371,7 @@ Partial Module MODgraphs
             ' Ticks point into the plot. That is downward when Y is reversed and upward otherwise.
             If MyG.ReverseY Then
                 Ye = Yo + MyG.TickSizeX
-                yM1 = Yo + MyG.TickSizeX / 2
+                yM1 = Yo + MyG.TickSizeXmin
             Else
                 Ye = Yo - MyG.TickSizeX
                 yM1 = Yo - MyG.TickSizeXmin
@@ -478,14 +480,14 @@ Partial Module MODgraphs
                 If MyG.UseMinorTickY And y1 > MyG.Ymin Then
                     For y As Double = y1 - MyG.MinorGridY To y1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ym = Yo + (MyG.Ymax - y) * ScaleY
-                        g.DrawLine(MyP, xS, ym, xM1, ym)
+                        If y >= MyG.Ymin Then g.DrawLine(MyP, xS, ym, xM1, ym)
                     Next
                 End If
 
                 If MyG.UseMinorGridY And y1 > MyG.Ymin Then
                     For y As Double = y1 - MyG.MinorGridY To y1 - MyG.MajorGridY + MyG.MinorGridY Step -MyG.MinorGridY
                         ym = Yo + (MyG.Ymax - y) * ScaleY
-                        g.DrawLine(MyPminX, xS, ym, X1, ym)
+                        If y >= MyG.Ymin Then g.DrawLine(MyPminX, xS, ym, X1, ym)
                     Next
                 End If
 
@@ -566,6 +568,7 @@ Partial Module MODgraphs
 
             Next
         End If
+        SolidFont.Dispose()
 
     End Sub
 End Module
