@@ -127,6 +127,8 @@ Partial Module MODgraphs
                     Next
                 End If
                 valmax /= DIV : valmin /= DIV
+                X0 = Xo + (Xplot - MyG.Xmin) * scalX
+                If MyGS.CustomLocateZeroX Then X0 = MyGS.CustomLocation.X
                 If MyDS.MarkStyle > 0 Then
                     For i = 0 To LimMinY
                         vQ1 = X0 + VAL(i) / DIV * SCLDraw
@@ -186,6 +188,7 @@ Partial Module MODgraphs
             Catch ex As Exception
             End Try
         End If
+        BlackPen.Dispose() : BlackBrush.Dispose() : BlackFont.Dispose() : PtPen.Dispose()
     End Sub
 
 
@@ -261,6 +264,7 @@ Partial Module MODgraphs
                     Case 1
                         ' GPF now refers to the same path object as GP, so the closing segments
                         ' below are added to GP as well.
+                        GPF.Dispose()
                         GPF = GP
                         i = LimMinY
                         vQ4 = Yo + (MyG.Ymax - Yval(i)) * scalY : vQ3 = X0
@@ -326,6 +330,7 @@ Partial Module MODgraphs
                             colorStrsolid.Color = interpolatedColor(percStr)
                             g.FillPath(colorStrsolid, GPFCLR)
                         Next
+                        colorStrsolid.Dispose()
                 End Select
                 If MyDS.ShowArrows Then
                     ' The depth span in pixels sets the arrow count, one per 30 px, and vQa
@@ -416,6 +421,8 @@ Partial Module MODgraphs
             Catch ex As Exception
             End Try
         End If
+        GP.Dispose() : GPF.Dispose() : GPFCLR.Dispose()
+        BlackPen.Dispose() : BlackBrush.Dispose() : BlackFont.Dispose() : PtPen.Dispose()
     End Sub
 
 
