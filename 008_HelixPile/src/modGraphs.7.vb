@@ -298,6 +298,7 @@ Partial Module MODgraphs
 
                     Case 1
                         'If flatten type is 1 then draw as regular line that is filled
+                        GraphPathFILL.Dispose()
                         GraphPathFILL = GraphPath
                         i = MyNP : Y2 = CInt(Yo + (MyG.Ymax - Yval(i)) * SCL)
                         X2 = CInt(Idy)
@@ -466,6 +467,8 @@ Partial Module MODgraphs
 
             End Try
         End If
+        GraphPath.Dispose() : GraphPathFILL.Dispose() : FillGraphPath.Dispose()
+        MyPen.Dispose() : MyBrush.Dispose() : GraphPen.Dispose()
     End Sub
 
 End Module
