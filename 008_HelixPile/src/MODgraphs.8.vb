@@ -125,6 +125,7 @@ Partial Module MODgraphs
                         ' This is the same object as MyPath, so the closing edges become part of
                         ' the series path itself. That is harmless here only because no outline is
                         ' drawn in this case.
+                        MyPath_Filled.Dispose()
                         MyPath_Filled = MyPath
                         i = ib
                         yp1 = Yo + (MyG.Ymax - Yval(i)) * SYo
@@ -339,6 +340,7 @@ Partial Module MODgraphs
                     Case 1
                         ' Same object as MyPath, so the closing edges are appended to the series
                         ' path itself.
+                        MyPath_Filled.Dispose()
                         MyPath_Filled = MyPath
                         i = ib
                         yp1 = Yo + (Yval(i) - MyG.Ymin) * SYo
@@ -472,6 +474,14 @@ Partial Module MODgraphs
             End Try
 
         End If
+
+        myPen.Dispose()
+        Mybrush.Dispose()
+        MyBrushG.Dispose()
+        MyGraphPen.Dispose()
+        MyPath.Dispose()
+        MyPath_Filled.Dispose()
+        MyPathMino.Dispose()
 
     End Sub
 
