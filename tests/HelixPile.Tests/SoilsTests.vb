@@ -278,4 +278,21 @@ Public Class SoilsTests
         ' A profile made after the reopening gets a tag of its own.
         Assert.NotEqual(su.TAG, New MOD_SuProfile.SuProfile(True).TAG)
     End Sub
+
+    <Fact>
+    Public Sub UnloadingRatioOfASoilIsKeptWhenTheProjectIsReopened()
+        ' The soil's unloading/reloading ratio rEur is saved with the project and must be read back,
+        ' not replaced by the default 3.
+        HelixPileTests.NewProject()
+        Project3D.Soils(1).rEur = 5.0
+        Dim file = HelixPileTests.TempFile(".HELX")
+        Try
+            SaveXMLFileProject(file)
+            Project3D.Soils(1).rEur = 1.5
+            GetFromXML(file)
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+        Assert.Equal(5.0, Project3D.Soils(1).rEur)
+    End Sub
 End Class
