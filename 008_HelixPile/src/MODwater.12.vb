@@ -72,10 +72,9 @@ Partial Module MODwater
         nyW = Int((GWTHeight - (MyW.RES.Top - MyW.RES.L)) / (DY_initial + 1))
         DY_f = (GWTHeight - (MyW.RES.Top - MyW.RES.L)) / nyW
 
-        ' Int applies only to the numerator here, so the quotient is rounded to the nearest
-        ' integer when stored in Ny_i. For example, 33 / 6 = 5.5 gives 6 and 32 / 6 gives 5. The
+        ' Int truncates the quotient, as for nyW. For example, 33 / 6 = 5.5 gives 5. The
         ' next lines then turn Ny_i into the last row index, nyW + 1 + that count.
-        Ny_i = Int(MyW.RES.Top - MyW.RES.L - GRF.Ymin) / (DY_initial + 1) ' serve per indicare l'intervallo in planta di partizionamento.
+        Ny_i = Int((MyW.RES.Top - MyW.RES.L - GRF.Ymin) / (DY_initial + 1)) ' serve per indicare l'intervallo in planta di partizionamento.
         DY_i = (MyW.RES.Top - MyW.RES.L - GRF.Ymin) / Ny_i
         Ny_i = nyW + 1 + Ny_i
 
