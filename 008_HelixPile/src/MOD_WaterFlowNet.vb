@@ -150,7 +150,7 @@ Module MOD_WaterFlowNet
                 nyW(Nw) = Int((TopElev - ZwallTipAtWall(Nw)) / (Dely + 1))
                 dy(Nw) = (TopElev - ZwallTipAtWall(Nw)) / nyW(Nw)
             Next
-            ny = CInt(Int(ZwallTipAtWall(0) - GRF.Ymin) / (Dely + 1))
+            ny = CInt(Int((ZwallTipAtWall(0) - GRF.Ymin) / (Dely + 1)))
             ' Rows above the tip of wall 0, the tip row itself, and the rows below it down to
             ' GRF.Ymin.
             ny = nyW(0) + 1 + ny
