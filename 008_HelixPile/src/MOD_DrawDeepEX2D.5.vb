@@ -419,8 +419,8 @@ L0:
 
                             If Soils(MyB.MyLayers(j).LayerIndx).SoilType = enumSoilType.Cohesive Then
                                 ' Drained shows c' and phi. Partially undrained shows Su with phi
-                                ' 0. Undrained shows Su, and phi is zeroed only for soils flagged
-                                ' undrained.
+                                ' 0. Undrained shows Su with phi 0 for soils flagged undrained,
+                                ' and c' and phi for the others.
                                 Select Case DS.Staging(0).S(MyN).UndrainedAnalysis
                                     Case enumDesignTypeUndrained.Drained
                                         stringC = "c'= "
@@ -431,9 +431,13 @@ L0:
                                         Lc = Soils(MyB.MyLayers(j).LayerIndx).Su
                                         Lfi = 0
                                     Case enumDesignTypeUndrained.Undrained
-                                        stringC = "Su"
-                                        Lc = Soils(MyB.MyLayers(j).LayerIndx).Su
-                                        If Soils(MyB.MyLayers(j).LayerIndx).IsUndrained = True Then Lfi = 0
+                                        If Soils(MyB.MyLayers(j).LayerIndx).IsUndrained = True Then
+                                            stringC = "Su"
+                                            Lc = Soils(MyB.MyLayers(j).LayerIndx).Su
+                                            Lfi = 0
+                                        Else
+                                            stringC = "c'= "
+                                        End If
                                 End Select
 
                             End If
