@@ -747,7 +747,7 @@ L0:
     Function Path_IsClockWise(ByRef x() As Double, ByRef y() As Double) As Boolean
         Path_IsClockWise = True
         Dim iMax As Integer = x.GetUpperBound(0)
-        If iMax = 0 Then
+        If iMax <= 0 Then
             Path_IsClockWise = True
             Exit Function
         End If
