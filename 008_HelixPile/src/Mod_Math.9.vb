@@ -658,7 +658,7 @@ Partial Module Mod_Math
         Dim ha As Double = OFFset * Math.Cos(Az * Math.PI / 180)
         N1.X += ha * Math.Cos(AlphaXY * Math.PI / 180)
         N1.Y += ha * Math.Sin(AlphaXY * Math.PI / 180)
-        N1.Z += ha * Math.Sin(Az * Math.PI / 180)
+        N1.Z += OFFset * Math.Sin(Az * Math.PI / 180)
     End Function
     Function OffSetNode(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef OFFset As Double, ByRef AlphaXY As Double, ByRef Az As Double) As Node3D
         'AZ reference from XY plane, counterc possitive
@@ -666,7 +666,7 @@ Partial Module Mod_Math
         Dim nn As New Node3D
         nn.X = x + ha * Math.Cos(AlphaXY * Math.PI / 180)
         nn.Y = y + ha * Math.Sin(AlphaXY * Math.PI / 180)
-        nn.Z = z + ha * Math.Sin(Az * Math.PI / 180)
+        nn.Z = z + OFFset * Math.Sin(Az * Math.PI / 180)
         Return nn
 
     End Function
@@ -676,7 +676,7 @@ Partial Module Mod_Math
         Dim n2 As New NODE(False)
         n2.X = N1.X + ha * Math.Cos(AlphaXY)
         n2.Y = N1.Y + ha * Math.Sin(AlphaXY)
-        n2.Z = N1.Z + ha * Math.Sin(Az * Math.PI / 180)
+        n2.Z = N1.Z + OFFset * Math.Sin(Az * Math.PI / 180)
         Return n2
 
     End Function
@@ -686,7 +686,7 @@ Partial Module Mod_Math
         Dim n2 As New Node3D
         n2.X = N1.X + ha * Math.Cos(AlphaXY * Math.PI / 180)
         n2.Y = N1.Y + ha * Math.Sin(AlphaXY * Math.PI / 180)
-        n2.Z = N1.Z + ha * Math.Sin(Az * Math.PI / 180)
+        n2.Z = N1.Z + OFFset * Math.Sin(Az * Math.PI / 180)
         Return n2
 
     End Function
@@ -699,7 +699,7 @@ Partial Module Mod_Math
         Dim n2 As New Node3D
         n2.X = N1.X + ha * Math.Cos(AlphaXYrad)
         n2.Y = N1.Y + ha * Math.Sin(AlphaXYrad)
-        n2.Z = N1.Z + ha * Math.Sin(Az * Math.PI / 180)
+        n2.Z = N1.Z + OFFset * Math.Sin(Az * Math.PI / 180)
         Return n2
 
     End Function
