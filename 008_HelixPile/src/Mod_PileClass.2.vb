@@ -204,6 +204,8 @@ Partial Module MOD_PileClass
 
             TT = "Fshaft= " & System.Math.Round(Fshaft, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitF
             g.DrawString(TT, MyFont, Drawing.Brushes.Black, EndPtS.X, EndPtS.Y)
+            PenS.Dispose()
+            DrawBrush.Dispose()
 
 
         End Sub
