@@ -339,7 +339,7 @@ Partial Module MOD_PileSettlementAnalysis
                     B.Ixx = I_ext
                 End If
                 B.Iyy = B.Ixx
-                B.J = Math.Sqrt(B.Ixx ^ 2 + B.Iyy ^ 2)
+                B.J = B.Ixx + B.Iyy
                 B.Sxx = B.Ixx / (0.5 * D_ext)
                 B.Syy = B.Sxx
                 B.Zxx = Math.Max(B.Sxx, H.ExternalPipe.Zxx)
