@@ -846,13 +846,15 @@ Class PileGroupFEM
         FileClose(1)
         OpenSeesOperator.RunTcl(tclSaveDir, tclfileName, ExitCode)
         If ExitCode = 0 Then OpenSeesOperator.getExitCode(tclSaveDir, ExitCode)
-        If latAnalysisType = 1 Then Pypiles(0).GetResultspushover3DfemSingle(tclSaveDir, ppiles(0).MyPile.MyRes.LateralPY(ist).PY, latoptionsst.PushoverDOF)
+        If ExitCode = 0 AndAlso latAnalysisType = 1 Then Pypiles(0).GetResultspushover3DfemSingle(tclSaveDir, ppiles(0).MyPile.MyRes.LateralPY(ist).PY, latoptionsst.PushoverDOF)
         'post processing
 
-        For i = 0 To Pypiles.Count - 1
-            Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
-            Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
-        Next
+        If ExitCode = 0 Then
+            For i = 0 To Pypiles.Count - 1
+                Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
+                Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
+            Next
+        End If
         If ExitCode = 0 Then analysisResultsSoilFEM(soilresults, tclSaveDir, False, latoptions.AnalysisType = 1)
 
 
