@@ -398,9 +398,8 @@ Class PileGroupFEM
     Public Sub GMSHgenerateMesh(ByRef mesh As meshGMSH, ByRef meshDir As String)
         Dim filepath As String = meshDir + "\MeshInput.geo"
         ' A mesh is accepted only if gmsh exits with 0 and its first surface element is not a
-        ' triangle. Both operands of And are evaluated, so MeshOutput.msh is read even after a
-        ' non-zero exit code.
-        If Not (CInt(rungmsh(meshDir)) = 0 And CheckIfTriangle(meshDir) = False) Then
+        ' triangle. MeshOutput.msh is read only after a zero exit code.
+        If Not (CInt(rungmsh(meshDir)) = 0 AndAlso CheckIfTriangle(meshDir) = False) Then
             Dim ifineMesh As Integer = 1
             ' Rewrites the geometry at finer levels 1 to 9. After the last failure only a message
             ' is shown, and the last written files stay in place.
@@ -408,7 +407,7 @@ Class PileGroupFEM
                 Using writer As New StreamWriter(filepath)
                     mesh.outMeshFinerMeshFEM(writer, 1, -1, ifineMesh)
                 End Using
-                If CInt(rungmsh(meshDir)) = 0 And CheckIfTriangle(meshDir) = False Then Exit Sub
+                If CInt(rungmsh(meshDir)) = 0 AndAlso CheckIfTriangle(meshDir) = False Then Exit Sub
                 ifineMesh = ifineMesh + 1
 
             Loop While ifineMesh <= 9
