@@ -39,6 +39,7 @@ Module OpenSeesOperator
         Do Until blahProcess.HasExited
         Loop
         Dim exitCodeLocal As Integer = blahProcess.ExitCode
+        blahProcess.Dispose()
         If exitCodeLocal <> 0 Then
             exitcode = exitCodeLocal
             MsgBox("Analysis - error code: " & exitCodeLocal)
