@@ -52,7 +52,7 @@ Public Class MultiMeshSegment
             If leftsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, leftsegments(i))
 
-                If intersection(0) = 2 Then
+                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
 
 
                     If intersection(2) = 1 Then
@@ -74,7 +74,7 @@ Public Class MultiMeshSegment
             If rightsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, rightsegments(i))
 
-                If intersection(0) = 2 Then
+                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
 
                     If intersection(2) = 1 Then
                         rightsegments(i).Active = False
@@ -95,7 +95,7 @@ Public Class MultiMeshSegment
             If Bottomsegments(i).Active = True Then
                 Dim intersection = SegmentsIntersecting(seg, Bottomsegments(i))
 
-                If intersection(0) = 2 Then
+                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
                     If intersection(2) = 1 Then
                         Bottomsegments(i).Active = False
                         Bottomsegments.Insert(i, New MeshSegment(seg.n1, Bottomsegments(i).n2))
