@@ -322,4 +322,17 @@ Public Class AnalysisTests
         Dim q = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman2024(rock, n, conv, New MOD_XmlResults.MyXML_Result, rqd, rec, True, GeneralInfo(), False)
         Assert.Equal(500, q, 3)
     End Sub
+
+    <Fact>
+    Public Sub AashtoSteelPileAdhesionKeepsItsRatioAboveTheSteelCurves()
+        ' AASHTO driven piles, smooth steel, L/D 10, US units: the steel curves end at 3.1 ksf with
+        ' 0.805 ksf (ratio 0.260); at c = 3.45 ksf the adhesion grows with c, so the ratio stays 0.260.
+        HelixPileTests.NewProject()
+        Assert.Equal(1, GeneralInfo().UnitSystem)
+        Dim tb = HelixPileTests.Settings.MyTB
+        tb.Adhesion_Mode = MOD_Tiebacks.Tieback.Adhesion_Mode_AASHTO_DrivenPiles
+        Dim c As Double = 3.45, mat As Integer = MatType.Steel, lbyd As Double = 10, depth As Double = 10
+        Dim sv As Double = 1, method As Integer = 0, igm As Boolean
+        Assert.Equal(0.26, MOD_Tiebacks.Tieback.TB_AdhesionTB(tb, c, mat, lbyd, New MODsoils.Soil(False), depth, sv, method, igm), 3)
+    End Sub
 End Class
