@@ -24,7 +24,6 @@ Partial Module MOD_DeepCalculator
             Dim L As Double = Math.Abs(x2 - x3)
 
             Dim excside As Integer = -1
-            Dim temp1 As Double = MyW.RES.x
 
             ' The boring is taken at the wall position, not at the load.
             Dim MyBoring As Boring = DS.BoringAtX(MyW.x, MyN, MySoils)
@@ -40,7 +39,7 @@ Partial Module MOD_DeepCalculator
                 Qo2 = S.Qz(1, MyN)
                 Qo1 = S.Qz(0, MyN)
             End If
-            Dim b As Double = Math.Abs(temp1 - x1)
+            Dim b As Double = Math.Abs(MyW.RES.x - x1)
 
             Dim IntS As Integer = MyN
             ' Sampled 0.01 below z1 so the lookup finds the soil under the load rather than
