@@ -190,8 +190,8 @@ Partial Module MOD_SteelBeamCalculator
                 Rb = 1 - Awc / (1200 + 300 * Awc) * (2 * D / tw - Lamda_rw) 'Eq. 6.10.1.10.2-3
                 MyXML.Add_SimpleEqual("R", "b", "1 - awc /(1200 + 300 awc) (2 Dc/ tw - " & GREEK_Lamda & " rw)=" & CStr(Round(Rb, 3)), ", Eq. 6.10.1.10.2-3")
 
-                ' Just past Lamda_rw the expression gives about 1, so this cap keeps Rb from
-                ' rising above 1.
+                ' Past Lamda_rw the expression is below 1 for any positive awc, so this cap
+                ' only keeps Rb from rising above 1 when awc is negative.
                 Rb = Math.Min(Rb, 1)
                 MyXML.Add_SimpleEqual("R", "b", CStr(Round(Rb, 3)), " but one or smaller")
 
