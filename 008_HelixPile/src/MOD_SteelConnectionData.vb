@@ -210,12 +210,7 @@ Module MOD_SteelConnectionData
         ''' does or it is switched off.
         ''' </summary>
         Public Function UseWeldsInteger(ByRef iW As Integer) As Integer
-            Dim A As Weld = ReturnMatchingWeld(iW)
-            If A Is Nothing OrElse Not A.Use Then
-                Return 0
-            Else
-                Return 1
-            End If
+            Return If(UseWelds(iW), 1, 0)
         End Function
         ''' <summary>
         ''' Returns the first weld whose SideIndex matches, so a later weld with the same index is
