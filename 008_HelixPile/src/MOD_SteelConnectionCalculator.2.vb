@@ -305,9 +305,7 @@ ProcessEqB:
                         MyEQN = "K1-10"
                         K9_10.Equation = 10
                     End If
-                End If
-
-                If C.ConsiderPanelDeformation = True And dc <> 0 Then
+                Else
                     If PaBeam <= 0.5 * LimitLoad Then
                         Rnp = 0.4 * Fy * Db * tw * (1.0# + (3.0# * Bf * tf ^ 2.0#) / (dc * Db * tw))
                         MyEQN = "K1-11"
