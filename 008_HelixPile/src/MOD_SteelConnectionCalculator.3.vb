@@ -85,8 +85,7 @@ Partial Module MOD_SteelConnectionCalculator
                         Rn = 0.6 * Fy * D * tw * (1.4 - Use / Ra)
                         DecribedEQ = "K1-10"
                     End If
-                End If
-                If C.ConsiderPanelDeformation And d1 <> 0 Then
+                Else
                     ' K1-12 joins K1-11 at Use = 0.75 * Ra, since 1.9 - 1.2 * 0.75 = 1.0. Above
                     ' that ratio the factor drops below one.
                     If Use <= 0.75 * Ra Then
@@ -604,8 +603,7 @@ endSub:
                         Rn = 0.6 * Ag * D * tw * (1.4 - Pr / ctwF) ' J10-10
                         DesString = "J10-10"
                     End If
-                End If
-                If C.ConsiderPanelDeformation And dc <> 0 Then
+                Else
                     If Pr <= 0.75 * ctwF Then
                         Rn = 0.6 * Ag * D * tw * (1 + (3 * bf * TF ^ 2) / (dc * D * tw)) ' J10-11
                         DesString = "J10-11"
