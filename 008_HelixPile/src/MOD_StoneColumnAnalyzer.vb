@@ -556,26 +556,12 @@ Module MOD_StoneColumnAnalyzer
                 y_matrix(2) += (x(i)) * y(i)
 
             Next
-            Dim detX As Double = Det3(x_matrix)
-            a1 = Det3Col(x_matrix, y_matrix, 0) / detX
-            b1 = Det3Col(x_matrix, y_matrix, 1) / detX
-            c1 = Det3Col(x_matrix, y_matrix, 2) / detX
+            Dim abc() As Double = LinearAlgebra3D.solve3x3(x_matrix, y_matrix)
+            a1 = abc(0)
+            b1 = abc(1)
+            c1 = abc(2)
 
         End Sub
-
-        Private Function Det3(ByVal m(,) As Double) As Double
-            Return m(0, 0) * (m(1, 1) * m(2, 2) - m(1, 2) * m(2, 1)) _
-                 - m(0, 1) * (m(1, 0) * m(2, 2) - m(1, 2) * m(2, 0)) _
-                 + m(0, 2) * (m(1, 0) * m(2, 1) - m(1, 1) * m(2, 0))
-        End Function
-
-        Private Function Det3Col(ByVal m(,) As Double, ByVal v() As Double, ByVal col As Integer) As Double
-            Dim t(,) As Double = CType(m.Clone(), Double(,))
-            For r As Integer = 0 To 2
-                t(r, col) = v(r)
-            Next
-            Return Det3(t)
-        End Function
 
         ''' <summary>
         ''' Mode 1 falls back to c.J when the tag is not found, and to 1 if c.J is zero. Any other
