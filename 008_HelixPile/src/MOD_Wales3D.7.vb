@@ -300,31 +300,7 @@ Partial Module MOD_Wales3D
                         If Me.IsCapBeam Then
                             ' Any lookup failure leaves EXTRA at zero, so the type 3 join falls
                             ' back to half the neighbour's plan width.
-                            Try
-                                If P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DoNotLinkToDesignSection Then
-                                    Dim WL As MOD_Walls.Wall = P3.WallSections(P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallSectionIndex)
-
-                                    EXTRA = WL.W / 2.0R
-                                    EXTRA = WL.W
-
-                                    If WL.WallTypeClassIndex = HelixPile.WallCat.DiaphragmWallSection Then
-                                        ' The diaphragm thickness is scaled by MyI.ConvDX to match
-                                        ' the plan units of the other widths.
-                                        EXTRA = (WL.Diaphragm(0).Tf * MyI.ConvDX) / 2.0R
-                                        EXTRA = (WL.Diaphragm(0).Tf * MyI.ConvDX)
-                                    End If
-                                Else
-                                    ' Segments linked to a design section take the wall width from
-                                    ' that section's staging entry.
-                                    Dim DSI As Integer = P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DSindex
-                                    Dim WI As Integer = P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallIndex
-
-                                    EXTRA = P3.DesignSections(DSI).Staging(WI).MyWall.W() / 2.0R
-                                    EXTRA = P3.DesignSections(DSI).Staging(WI).MyWall.W()
-
-                                End If
-                            Catch ex As Exception
-                            End Try
+                            ReadWallWidth(P3, MyI, HelixPile.WallCat.DiaphragmWallSection, EXTRA)
                         End If
                         THETA_RADstart = 0.0R : THETA_RADEND = 0.0R
                         Dim N1A = NN1.Clone(False) : Dim N2A = NN2.Clone(False)
