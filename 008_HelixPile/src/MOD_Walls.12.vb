@@ -479,6 +479,8 @@ CheckNxtSHT2:
         ' The bound is re-read so the loops cover the arrays as they are now.
         SIZENO = SIZEA.GetUpperBound(0)
         ReDim STRCH(SIZENO)
+        ' The window is inclusive at both ends. Example: D = 500, Dminus = 50 and Dplus = 100
+        ' keep depths from 450 to 600.
         dmin = MyS.D - Dminus
         DMAX = MyS.D + Dplus
 
@@ -506,10 +508,6 @@ CheckNxtSHT2:
             End If
         Else
             KeepWithinLimits = True
-            ' The window is inclusive at both ends. Example: D = 500, Dminus = 50 and Dplus = 100
-            ' keep depths from 450 to 600.
-            dmin = MyS.D - Dminus
-            DMAX = MyS.D + Dplus
             For index = 0 To SIZENO
                 ' Get the respective steel beam to check
                 Dim sht3 As New SteelBeam
