@@ -277,8 +277,6 @@ Partial Module MOD_WallElements
                 End If
             End If
 
-            ' With no stages at all, only the stage-0 normalisation is applied.
-            If nST < 0 Then Exit Sub
             nW = DS.GetNumberOfWalls
             For iw = 1 To nW
                 For isT = 0 To nST
