@@ -7,19 +7,17 @@ Partial Module MOD_Walls
     Public Sub WallToString(ByRef e As String, ByRef W As Wall, ByRef DIVS As String, ByRef MyVER As Double, ByRef Wi As WallInstance, ByRef ST As List(Of Stage))
         If W.Name Is Nothing Then W.Name = " "
         Dim L As Integer
-        Dim myWalltype = W.WallType
-        Dim myWallTypeIndex = W.WallTypeClassIndex
         Dim mySheet = W.Sheet
         ' Files older than 10.004 store wall type 8 as type 1 with class index 7, with the
         ' combined sheet written in the sheet-pile slot. myWalltype and myWallTypeIndex are
-        ' set to the same values.
+        ' read after this change.
         If W.WallType = 8 And MyVER < 10.004 Then
             W.WallType = 1
             W.WallTypeClassIndex = 7
-            myWalltype = 1
-            myWallTypeIndex = 7
             mySheet = W.CombinedSheet
         End If
+        Dim myWalltype = W.WallType
+        Dim myWallTypeIndex = W.WallTypeClassIndex
         e = e + W.Name + vbCrLf
         e = e & Wi.X & DIVS & Wi.Top & DIVS & W.Econc & DIVS & W.Esteel & DIVS
         e = e & W.Fc & DIVS & W.FyRebar & DIVS & W.FySteel & DIVS
