@@ -110,7 +110,7 @@ Partial Module ModMain
         ' Stage-code factors are loaded only when the soil takes part in variation, the stage uses
         ' a code, and multiple codes are off. When the first test passes but the second fails,
         ' UseStageCode becomes False and no reduction is applied in the stage-code branch.
-        If DS.Stages(0).UseMultipleCodes Or Not UseSlopeSearchCode Then
+        If UseStageCode Then
             If SoilAt_XYZ_BASE.UseInVariation And DS.Stages(MyN).SoilCode_Use And (Not DS.Stages(0).UseMultipleCodes) Then
 
 
@@ -298,7 +298,7 @@ Partial Module ModMain
         Dim F_Final As Double
 
         Dim UseStageCode As Boolean = MyST.UseMultipleCodes Or Not UseSlopeSearchCode
-        If MyST.UseMultipleCodes Or Not UseSlopeSearchCode Then
+        If UseStageCode Then
             If SoilAt_XYZ_BASE.UseInVariation And MyST.SoilCode_Use And (Not MyST.UseMultipleCodes) Then
 
 
@@ -418,7 +418,7 @@ Partial Module ModMain
         Dim F_Final As Double
 
         Dim UseStageCode As Boolean = MyST.UseMultipleCodes Or Not UseSlopeSearchCode
-        If MyST.UseMultipleCodes Or Not UseSlopeSearchCode Then  'use soil code if 1. stage code is used, 2. not using multocode reanalysis setting 
+        If UseStageCode Then  'use soil code if 1. stage code is used, 2. not using multocode reanalysis setting 
 
             If SoilAt_Stage.UseInVariation And MyST.SoilCode_Use And (Not MyST.UseMultipleCodes) Then
 
