@@ -76,7 +76,6 @@ Partial Module ModBorings
                                 Iint.RemoveAt(i)
                             End If
                         Next
-                        ListRemoveDuplicates(RR)
                         ' Iint is trimmed with RR so both lists keep the same length and order.
                         If Math.Round(RR(0).X, 4) = Math.Round(PT(0).X, 4) Then
                             RR.RemoveAt(0)
