@@ -8,9 +8,6 @@ Partial Module ModBorings
             Dim j As Integer
             Dim y As Double
             Dim nLnew As Integer
-            ' The new point's slot is set again below, once the loop has replaced nL with the
-            ' segment index.
-            nLnew = nL + 1
             j = PT.GetUpperBound(0)
             For i = 0 To j - 1
                 ' Only a strict interior hit counts. An X outside the line's range, or equal to an
