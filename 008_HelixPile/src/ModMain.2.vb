@@ -185,11 +185,10 @@ Partial Module ModMain
         ' skipped when the source is Nothing.
         If CopyCustomSlopeSurfaces = True Then
             Dim myS As New SurfaceLine
+            ST2.CustomSlopeSurface.Clear()
             If ST1.CustomSlopeSurface Is Nothing Then
-                ST2.CustomSlopeSurface.Clear()
                 Exit Sub
             End If
-            ST2.CustomSlopeSurface.Clear()
             For i = 0 To ST1.CustomSlopeSurface.Count - 1
                 ' One new SurfaceLine is added per source entry, then Copy fills the target from
                 ' the source at the same index; myS serves only to call Copy.
