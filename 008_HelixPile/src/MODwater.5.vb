@@ -235,7 +235,6 @@ Partial Module MODwater
     ''' branch assigns a value.
     ''' </summary>
     Public Function Water_Custom_UatXZ(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef X As Double, ByRef Z As Double) As Double
-        Dim i As Integer
         Dim j As Integer
         Dim nwall As Integer = MyW.Nd
 
@@ -278,11 +277,7 @@ Partial Module MODwater
 
             ElseIf j = 0 Then 'Only one point in UProfile
                 dv = ST.UPRESSL.P(0)
-                j = MyW.Nd
-                For i = 0 To j
-                    If Z < ST.UPRESSL.Y(0) Then Water = dv
-                    If Z = ST.UPRESSL.Y(0) Then Water = dv
-                Next i
+                If nwall >= 0 And Z <= ST.UPRESSL.Y(0) Then Water = dv
             End If
         Else        ' right side
             j = ST.UPRESSR.PT.Count - 1
@@ -314,11 +309,7 @@ Partial Module MODwater
 
             ElseIf j = 0 Then 'Only one point in UProfile
                 dv = ST.UPRESSR.P(0)
-                j = MyW.Nd
-                For i = 0 To j
-                    If Z < ST.UPRESSR.Y(0) Then Water = dv
-                    If Z = ST.UPRESSR.Y(0) Then Water = dv
-                Next i
+                If nwall >= 0 And Z <= ST.UPRESSR.Y(0) Then Water = dv
             End If
 
         End If
