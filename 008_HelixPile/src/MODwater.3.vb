@@ -322,26 +322,21 @@ Partial Module MODwater
 
                 If Windex = 0 Then
                     If MyScratch IsNot Nothing Then MyScratch.WriteMSG("            3.1.C2 Full flow net water pressures")
+
+
+                    MyST.MyXML.Add_SimpleText("Water pressures are calculated with 2D transient flownet method for stage: " & MyST.Name)
+                    Dim ISFS As Integer = WaterFlowSuggestedIterations(MyBR, MySoils, Math.Max(MyST.Water.Z, MyST.Water.Zexc))
+
+
+                    MOD_WaterFlowNet.FlowNetCalculator.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(n, ISFS, MyST, MyRefG, MyI.UnitSystem, MySoils, tempUserCode, DS, MyBR, UseCustomLineMode, P3)
+                    MOD_WaterFlowNet.FlowNetCalculator.Calculate_GWT_SoilStresses_MultWALLS(MyST.Pwp, n, MyBR, MyI.UnitSystem, MySoils, DS, tempUserCode, P3, MyST)
+
+                    ' An FShyd failure is caught here. A failure in the transient solve or the
+                    ' stresses is passed on to the caller, so the stage does not go on with
+                    ' partial pressures.
                     Try
-
-
-                        MyST.MyXML.Add_SimpleText("Water pressures are calculated with 2D transient flownet method for stage: " & MyST.Name)
-                        Dim ISFS As Integer = WaterFlowSuggestedIterations(MyBR, MySoils, Math.Max(MyST.Water.Z, MyST.Water.Zexc))
-
-
-                        MOD_WaterFlowNet.FlowNetCalculator.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(n, ISFS, MyST, MyRefG, MyI.UnitSystem, MySoils, tempUserCode, DS, MyBR, UseCustomLineMode, P3)
-                        MOD_WaterFlowNet.FlowNetCalculator.Calculate_GWT_SoilStresses_MultWALLS(MyST.Pwp, n, MyBR, MyI.UnitSystem, MySoils, DS, tempUserCode, P3, MyST)
-
-                        ' An FShyd failure is caught here. A failure in the transient solve or the
-                        ' stresses is passed on to the caller by the outer handler, so the stage
-                        ' does not go on with partial pressures.
-                        Try
-                            Calculate_GWT_FShyd(MyST.Pwp, n, DS, MyI.UnitSystem, tempUserCode, P3)
-                        Catch ex As Exception
-                        End Try
-
+                        Calculate_GWT_FShyd(MyST.Pwp, n, DS, MyI.UnitSystem, tempUserCode, P3)
                     Catch ex As Exception
-                        Throw
                     End Try
 
                 End If
