@@ -73,28 +73,13 @@ Module OpenSeesOperator
         While comp = True
             comp = False
             objWMIService = GetObject("winmgmts:  ")
-            If Environment.Is64BitOperatingSystem Then
-                For Each objProcess As Object In objWMIService.InstancesOf("Win32_process")
-                    ' InStr returns 1 only when name is a prefix of the process name.
-                    If InStr(UCase(objProcess.Name), name) = 1 Then
-                        comp = True
-                        Exit For
-                    End If
-                Next
-            Else
-                For Each objProcess As Object In objWMIService.InstancesOf("Win32_process")
-
-                    If InStr(UCase(objProcess.Name), name) = 1 Then
-
-                        comp = True
-
-                        Exit For
-
-                    End If
-
-                Next
-
-            End If
+            For Each objProcess As Object In objWMIService.InstancesOf("Win32_process")
+                ' InStr returns 1 only when name is a prefix of the process name.
+                If InStr(UCase(objProcess.Name), name) = 1 Then
+                    comp = True
+                    Exit For
+                End If
+            Next
         End While
 
     End Sub
