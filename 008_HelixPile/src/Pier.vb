@@ -328,9 +328,6 @@ Class Pier
             Me.capbeam.export(Me.startpoint.x, Me.startpoint.y, Me.startpoint.z, nodeid, elementid, sectionid, materialid, additionalnodes)
 
 
-        End If
-
-        If Me.hascapbeam Then
             PrintLine(1, "########Pier " + CStr(Me.id + 1) + ":bent to cap connection  ########")
             Me.exportCapbeamBentConnection()
         End If
