@@ -26,90 +26,28 @@ Public Class MultiMeshSegment
     ''' </summary>
     Sub EliminateDegeneracies(seg As MeshSegment)
 
-        For i = Topsegments.Count - 1 To 0 Step -1
-            If Topsegments(i).Active = True Then
-                Dim intersection = SegmentsIntersecting(seg, Topsegments(i))
+        For Each segments In {Topsegments, leftsegments, rightsegments, Bottomsegments}
+            For i = segments.Count - 1 To 0 Step -1
+                If segments(i).Active = True Then
+                    Dim intersection = SegmentsIntersecting(seg, segments(i))
 
-                ' Only code 2 (an end point strictly inside a segment) splits anything, and index
-                ' 2 tells which end of seg to split at: 1 for n1, 2 for n2.
-                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
-                    If intersection(2) = 1 Then
-                        Topsegments(i).Active = False
-                        Topsegments.Insert(i, New MeshSegment(seg.n1, Topsegments(i).n2))
-                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 1).n1, seg.n1))
-                    ElseIf intersection(2) = 2 Then
-                        Topsegments(i).Active = False
-                        Topsegments.Insert(i, New MeshSegment(seg.n2, Topsegments(i).n2))
-                        Topsegments.Insert(i, New MeshSegment(Topsegments(i + 1).n1, seg.n2))
+                    ' Only code 2 (an end point strictly inside a segment) splits anything, and
+                    ' index 2 tells which end of seg to split at: 1 for n1, 2 for n2.
+                    If intersection(0) = 2 AndAlso intersection(1) = 2 Then
+                        If intersection(2) = 1 Then
+                            segments(i).Active = False
+                            segments.Insert(i, New MeshSegment(seg.n1, segments(i).n2))
+                            segments.Insert(i, New MeshSegment(segments(i + 1).n1, seg.n1))
+                        ElseIf intersection(2) = 2 Then
+                            segments(i).Active = False
+                            segments.Insert(i, New MeshSegment(seg.n2, segments(i).n2))
+                            segments.Insert(i, New MeshSegment(segments(i + 1).n1, seg.n2))
+                        End If
+
                     End If
-
-                End If
-            End If
-
-        Next
-
-        For i = leftsegments.Count - 1 To 0 Step -1
-            If leftsegments(i).Active = True Then
-                Dim intersection = SegmentsIntersecting(seg, leftsegments(i))
-
-                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
-
-
-                    If intersection(2) = 1 Then
-                        leftsegments(i).Active = False
-                        leftsegments.Insert(i, New MeshSegment(seg.n1, leftsegments(i).n2))
-                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 1).n1, seg.n1))
-                    ElseIf intersection(2) = 2 Then
-                        leftsegments(i).Active = False
-                        leftsegments.Insert(i, New MeshSegment(seg.n2, leftsegments(i).n2))
-                        leftsegments.Insert(i, New MeshSegment(leftsegments(i + 1).n1, seg.n2))
-                    End If
-
-                End If
-            End If
-
-        Next
-
-        For i = rightsegments.Count - 1 To 0 Step -1
-            If rightsegments(i).Active = True Then
-                Dim intersection = SegmentsIntersecting(seg, rightsegments(i))
-
-                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
-
-                    If intersection(2) = 1 Then
-                        rightsegments(i).Active = False
-                        rightsegments.Insert(i, New MeshSegment(seg.n1, rightsegments(i).n2))
-                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 1).n1, seg.n1))
-                    ElseIf intersection(2) = 2 Then
-                        rightsegments(i).Active = False
-                        rightsegments.Insert(i, New MeshSegment(seg.n2, rightsegments(i).n2))
-                        rightsegments.Insert(i, New MeshSegment(rightsegments(i + 1).n1, seg.n2))
-                    End If
-
-                End If
-            End If
-
-        Next
-
-        For i = Bottomsegments.Count - 1 To 0 Step -1
-            If Bottomsegments(i).Active = True Then
-                Dim intersection = SegmentsIntersecting(seg, Bottomsegments(i))
-
-                If intersection(0) = 2 AndAlso intersection(1) = 2 Then
-                    If intersection(2) = 1 Then
-                        Bottomsegments(i).Active = False
-                        Bottomsegments.Insert(i, New MeshSegment(seg.n1, Bottomsegments(i).n2))
-                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 1).n1, seg.n1))
-                    ElseIf intersection(2) = 2 Then
-                        Bottomsegments(i).Active = False
-                        Bottomsegments.Insert(i, New MeshSegment(seg.n2, Bottomsegments(i).n2))
-                        Bottomsegments.Insert(i, New MeshSegment(Bottomsegments(i + 1).n1, seg.n2))
-                    End If
-
                 End If
 
-            End If
-
+            Next
         Next
 
     End Sub
