@@ -599,7 +599,8 @@ Partial Module Mod_Math
     End Sub
     ''' <summary>
     ''' Returns True with a single point (xi, yi) and its angle from the centre. When two points
-    ''' qualify, the last one tested replaces the earlier one.
+    ''' qualify, the last one tested replaces the earlier one, except on a vertical segment,
+    ''' where the crossing below the centre is kept.
     ''' </summary>
     Public Function Circle_InterLine(ByRef x1 As Double, y1 As Double, ByRef x2 As Double, ByRef y2 As Double, ByRef xc As Double, ByRef yc As Double, ByRef rc As Double, ByRef xi As Double, ByRef yi As Double, ByRef ang As Double) As Boolean
         'Finds the intersection of a line with a given circle
