@@ -10,7 +10,7 @@ Partial Module MOD_Walls
         Dim mySheet = W.Sheet
         ' Files older than 10.004 store wall type 8 as type 1 with class index 7, with the
         ' combined sheet written in the sheet-pile slot. myWalltype and myWallTypeIndex are
-        ' read after this change.
+        ' taken after this conversion.
         If W.WallType = 8 And MyVER < 10.004 Then
             W.WallType = 1
             W.WallTypeClassIndex = 7
