@@ -292,8 +292,8 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        ' Only the root with +Sqrt is taken.
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        ' Only the root with +Sqrt is taken. When a is zero the equation is linear in n.
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         ' m comes back from the x equation once n is known.
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         ' l1, d, e, f are the shape functions of nodes i, j, k, l. At m = n = 0 each is 0.25, so
@@ -316,7 +316,7 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         Dim l1 As Double = (1 - m) * (1 - n) / 4
         d = (1 + m) * (1 - n) / 4
@@ -335,7 +335,7 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         Dim l1 As Double = (1 - m) * (1 - n) / 4
         d = (1 + m) * (1 - n) / 4
@@ -354,7 +354,7 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         Dim l1 As Double = (1 - m) * (1 - n) / 4
         d = (1 + m) * (1 - n) / 4
@@ -374,7 +374,7 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         Dim l1 As Double = (1 - m) * (1 - n) / 4
         d = (1 + m) * (1 - n) / 4
@@ -394,7 +394,7 @@ Public Class PlotterQuad
         Dim e As Double
         Dim f As Double
 
-        Dim n As Double = (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a)
+        Dim n As Double = If(a = 0, -c / b, (-b + Math.Sqrt(b ^ 2 - 4 * a * c)) / (2 * a))
         Dim m As Double = (vx - a1 - a3 * n) / (a2 + a4 * n)
         Dim l1 As Double = (1 - m) * (1 - n) / 4
         d = (1 + m) * (1 - n) / 4
@@ -463,9 +463,9 @@ Public Class PlotterQuad
         Dim ss As Double = nodek.y + nodej.y - nodel.y - Nodei.y
         cc = cc / Math.Sqrt(cc ^ 2 + ss ^ 2)
         ss = ss / Math.Sqrt(cc ^ 2 + ss ^ 2)
-        ' Math.Sign makes the angle negative when the axis points below the x axis, so rot lies in
-        ' (-pi, pi].
-        Dim rot = Math.Sign(ss) * Math.Acos(cc)
+        ' The sign of ss makes the angle negative when the axis points below the x axis, so rot
+        ' lies in (-pi, pi].
+        Dim rot = If(ss < 0, -1, 1) * Math.Acos(cc)
 
         Dim xmo(2, 1) As Double
         xmo(1, 1) = cc
@@ -545,11 +545,12 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        ' CloseFigure adds the l-to-i edge, so four points are enough.
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        g.DrawPath(Pens.Black, gp)
+        Using gp As New GraphicsPath()
+            ' CloseFigure adds the l-to-i edge, so four points are enough.
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            g.DrawPath(Pens.Black, gp)
+        End Using
 
     End Sub
 
@@ -570,10 +571,11 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x + scale * Dx(3) - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y - scale * Dy(3)) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        g.DrawPath(Pens.SlateGray, gp)
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            g.DrawPath(Pens.SlateGray, gp)
+        End Using
 
     End Sub
 
@@ -592,26 +594,28 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        ' Any exception in the brush or colouring leaves this element unfilled, and the caller
-        ' carries on drawing.
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(Dx(0), dxmin, dxmax, False)
-            surc(1) = Coloring.getColor(Dx(1), dxmin, dxmax, False)
-            surc(2) = Coloring.getColor(Dx(2), dxmin, dxmax, False)
-            surc(3) = Coloring.getColor(Dx(3), dxmin, dxmax, False)
-            ' The mean of the four nodal values equals the bilinear value at the element centre.
-            br.CenterColor = Coloring.getColor((Dx(0) + Dx(1) + Dx(2) + Dx(3)) / 4, dxmin, dxmax, False)
-            ' GDI+ accepts at most one surround colour per path point. These four colours follow
-            ' the corner order i, j, k, l.
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            ' Any exception in the brush or colouring leaves this element unfilled, and the caller
+            ' carries on drawing.
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(Dx(0), dxmin, dxmax, False)
+                    surc(1) = Coloring.getColor(Dx(1), dxmin, dxmax, False)
+                    surc(2) = Coloring.getColor(Dx(2), dxmin, dxmax, False)
+                    surc(3) = Coloring.getColor(Dx(3), dxmin, dxmax, False)
+                    ' The mean of the four nodal values equals the bilinear value at the element centre.
+                    br.CenterColor = Coloring.getColor((Dx(0) + Dx(1) + Dx(2) + Dx(3)) / 4, dxmin, dxmax, False)
+                    ' GDI+ accepts at most one surround colour per path point. These four colours follow
+                    ' the corner order i, j, k, l.
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub PlotDy(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal dymin, ByVal dymax)
@@ -625,21 +629,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(Dy(0), dymin, dymax, False)
-            surc(1) = Coloring.getColor(Dy(1), dymin, dymax, False)
-            surc(2) = Coloring.getColor(Dy(2), dymin, dymax, False)
-            surc(3) = Coloring.getColor(Dy(3), dymin, dymax, False)
-            br.CenterColor = Coloring.getColor((Dy(0) + Dy(1) + Dy(2) + Dy(3)) / 4, dymin, dymax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(Dy(0), dymin, dymax, False)
+                    surc(1) = Coloring.getColor(Dy(1), dymin, dymax, False)
+                    surc(2) = Coloring.getColor(Dy(2), dymin, dymax, False)
+                    surc(3) = Coloring.getColor(Dy(3), dymin, dymax, False)
+                    br.CenterColor = Coloring.getColor((Dy(0) + Dy(1) + Dy(2) + Dy(3)) / 4, dymin, dymax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub PlotDz(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal dzmin, ByVal dzmax)
@@ -653,23 +659,25 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            ' Dz alone passes True as the last getColor argument. Keep this difference if the plot
-            ' routines are merged.
-            surc(0) = Coloring.getColor(Dz(0), dzmin, dzmax, True)
-            surc(1) = Coloring.getColor(Dz(1), dzmin, dzmax, True)
-            surc(2) = Coloring.getColor(Dz(2), dzmin, dzmax, True)
-            surc(3) = Coloring.getColor(Dz(3), dzmin, dzmax, True)
-            br.CenterColor = Coloring.getColor((Dz(0) + Dz(1) + Dz(2) + Dz(3)) / 4, dzmin, dzmax, True)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    ' Dz alone passes True as the last getColor argument. Keep this difference if the plot
+                    ' routines are merged.
+                    surc(0) = Coloring.getColor(Dz(0), dzmin, dzmax, True)
+                    surc(1) = Coloring.getColor(Dz(1), dzmin, dzmax, True)
+                    surc(2) = Coloring.getColor(Dz(2), dzmin, dzmax, True)
+                    surc(3) = Coloring.getColor(Dz(3), dzmin, dzmax, True)
+                    br.CenterColor = Coloring.getColor((Dz(0) + Dz(1) + Dz(2) + Dz(3)) / 4, dzmin, dzmax, True)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
 
@@ -688,21 +696,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(S11g(0), S11min, S11max, False)
-            surc(1) = Coloring.getColor(S11g(1), S11min, S11max, False)
-            surc(2) = Coloring.getColor(S11g(2), S11min, S11max, False)
-            surc(3) = Coloring.getColor(S11g(3), S11min, S11max, False)
-            br.CenterColor = Coloring.getColor((S11g(0) + S11g(1) + S11g(2) + S11g(3)) / 4, S11min, S11max, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(S11g(0), S11min, S11max, False)
+                    surc(1) = Coloring.getColor(S11g(1), S11min, S11max, False)
+                    surc(2) = Coloring.getColor(S11g(2), S11min, S11max, False)
+                    surc(3) = Coloring.getColor(S11g(3), S11min, S11max, False)
+                    br.CenterColor = Coloring.getColor((S11g(0) + S11g(1) + S11g(2) + S11g(3)) / 4, S11min, S11max, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
 
@@ -717,21 +727,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(S22g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(S22g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(S22g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(S22g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((S22g(0) + S22g(1) + S22g(2) + S22g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(S22g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(S22g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(S22g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(S22g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((S22g(0) + S22g(1) + S22g(2) + S22g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub PlotS12(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal Smin, ByVal Smax)
@@ -745,21 +757,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(S12g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(S12g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(S12g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(S12g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((S12g(0) + S12g(1) + S12g(2) + S12g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(S12g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(S12g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(S12g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(S12g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((S12g(0) + S12g(1) + S12g(2) + S12g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     ''' <summary>
@@ -776,22 +790,24 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
 
-            surc(0) = Coloring.getColor(M11g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(M11g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(M11g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(M11g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((M11g(0) + M11g(1) + M11g(2) + M11g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+                    surc(0) = Coloring.getColor(M11g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(M11g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(M11g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(M11g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((M11g(0) + M11g(1) + M11g(2) + M11g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub Plotm22(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal Smin, ByVal Smax)
@@ -805,21 +821,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(M22g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(M22g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(M22g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(M22g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((M22g(0) + M22g(1) + M22g(2) + M22g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(M22g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(M22g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(M22g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(M22g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((M22g(0) + M22g(1) + M22g(2) + M22g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub Plotm12(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal Smin, ByVal Smax)
@@ -833,21 +851,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(M12g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(M12g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(M12g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(M12g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((M12g(0) + M12g(1) + M12g(2) + M12g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(M12g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(M12g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(M12g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(M12g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((M12g(0) + M12g(1) + M12g(2) + M12g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub PlotQ1(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal Smin, ByVal Smax)
@@ -861,21 +881,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(Q1g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(Q1g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(Q1g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(Q1g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((Q1g(0) + Q1g(1) + Q1g(2) + Q1g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(Q1g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(Q1g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(Q1g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(Q1g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((Q1g(0) + Q1g(1) + Q1g(2) + Q1g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     Public Sub PlotQ2(ByVal Myxo, ByVal Myyo, ByVal Myg, ByVal Sclp, ByVal g, ByVal Smin, ByVal Smax)
@@ -889,21 +911,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(Q2g(0), Smin, Smax, False)
-            surc(1) = Coloring.getColor(Q2g(1), Smin, Smax, False)
-            surc(2) = Coloring.getColor(Q2g(2), Smin, Smax, False)
-            surc(3) = Coloring.getColor(Q2g(3), Smin, Smax, False)
-            br.CenterColor = Coloring.getColor((Q2g(0) + Q2g(1) + Q2g(2) + Q2g(3)) / 4, Smin, Smax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(Q2g(0), Smin, Smax, False)
+                    surc(1) = Coloring.getColor(Q2g(1), Smin, Smax, False)
+                    surc(2) = Coloring.getColor(Q2g(2), Smin, Smax, False)
+                    surc(3) = Coloring.getColor(Q2g(3), Smin, Smax, False)
+                    br.CenterColor = Coloring.getColor((Q2g(0) + Q2g(1) + Q2g(2) + Q2g(3)) / 4, Smin, Smax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
     ''' <summary>
@@ -921,21 +945,23 @@ Public Class PlotterQuad
         tps(3).X = Myxo + (nodel.x - Myg.Xmin) * Sclp
         tps(3).Y = Myyo + (Myg.Ymax - nodel.y) * Sclp
 
-        Dim gp As New GraphicsPath()
-        gp.AddLines(tps)
-        gp.CloseFigure()
-        Try
-            Dim br As New PathGradientBrush(gp)
-            Dim surc(3) As Color
-            surc(0) = Coloring.getColor(Rec(0), recmin, recmax, False)
-            surc(1) = Coloring.getColor(Rec(1), recmin, recmax, False)
-            surc(2) = Coloring.getColor(Rec(2), recmin, recmax, False)
-            surc(3) = Coloring.getColor(Rec(3), recmin, recmax, False)
-            br.CenterColor = Coloring.getColor((Rec(0) + Rec(1) + Rec(2) + Rec(3)) / 4, recmin, recmax, False)
-            br.SurroundColors = surc
-            g.FillPath(br, gp)
-        Catch ex As Exception
-        End Try
+        Using gp As New GraphicsPath()
+            gp.AddLines(tps)
+            gp.CloseFigure()
+            Try
+                Using br As New PathGradientBrush(gp)
+                    Dim surc(3) As Color
+                    surc(0) = Coloring.getColor(Rec(0), recmin, recmax, False)
+                    surc(1) = Coloring.getColor(Rec(1), recmin, recmax, False)
+                    surc(2) = Coloring.getColor(Rec(2), recmin, recmax, False)
+                    surc(3) = Coloring.getColor(Rec(3), recmin, recmax, False)
+                    br.CenterColor = Coloring.getColor((Rec(0) + Rec(1) + Rec(2) + Rec(3)) / 4, recmin, recmax, False)
+                    br.SurroundColors = surc
+                    g.FillPath(br, gp)
+                End Using
+            Catch ex As Exception
+            End Try
+        End Using
 
     End Sub
 End Class
