@@ -215,7 +215,7 @@ Partial Module MOD_PyPile
             End If
 
             PileSections.Add(New SteelSolidSquare())
-            PileSections(PileSections.Count - 1).inputSteelSolidSquare(materials(0).id, 0, section.Dp * D, section.Tp * D, 0, 0, 0, 0)
+            PileSections(PileSections.Count - 1).inputSteelSolidSquare(materials(0).id, 0, section.Dp * D, section.E * E, 0, 0, 0, 0)
 
             If pile.ShaftIsGrouted Then
                 groutS = pile.Lfree
@@ -244,9 +244,9 @@ Partial Module MOD_PyPile
                 ' The solid steel core is meshed as a 20 by 20 fiber patch centred on the section,
                 ' with side o.
                 circ.InputSqPatch(materials(0).id, 20, 20, -o / 2, -o / 2, o / 2, o / 2)
-                ' The patch has no torsional stiffness of its own, so a steel term scaled by o^4
-                ' is added to GJ.
-                circ.GJ = circ.GJ + ((section.E * E) / 1.6) * (2.25 * o ^ 4)
+                ' The patch has no torsional stiffness of its own, so a steel term scaled by
+                ' (o / 2)^4 is added to GJ.
+                circ.GJ = circ.GJ + ((section.E * E) / 1.6) * (2.25 * (o / 2) ^ 4)
                 PileSections.Add(circ)
                 If pile.LrcONLY > 0 Then
                     Dim circ2 As New concreteCirc()
@@ -267,7 +267,7 @@ Partial Module MOD_PyPile
                 Dim o As Double
                 o = section.Dp * D
                 circ.InputSqPatch(materials(0).id, 20, 20, -o / 2, -o / 2, o / 2, o / 2)
-                circ.GJ = circ.GJ + ((section.E * E) / 1.6) * (2.25 * o ^ 4)
+                circ.GJ = circ.GJ + ((section.E * E) / 1.6) * (2.25 * (o / 2) ^ 4)
                 PileSections.Add(circ)
             End If
 
