@@ -47,8 +47,8 @@ Partial Module MOD_RCsolver_Calculations
         ' come from Find_VALatX, which returns its result in A.
         If AsDividedBd100 <= X(0) Then
             IS456_TcM40 = Y(0)
-        ElseIf AsDividedBd100 >= X(Code_EC2_Finish) Then
-            IS456_TcM40 = Y(Code_EC2_Finish)
+        ElseIf AsDividedBd100 >= X(12) Then
+            IS456_TcM40 = Y(12)
         Else
             Find_VALatX(X, Y, AsDividedBd100, A, -1)
             IS456_TcM40 = A
