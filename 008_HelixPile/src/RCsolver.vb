@@ -82,7 +82,7 @@ Partial Module MOD_RCsolver_Calculations
 
                 For j = 0 To Njoints
 
-                    MyXML.MyRow.Add("<row><c><x v='" & Joints(j).Name &
+                    MyXML.MyRow.Add("<row><c><x v='" & (Joints(j).Name & "").Replace("'", "`") &
                                         " (x= " & Joints(j).Joint_node.X &
                                         " ,y= " & Joints(j).Joint_node.Y &
                                         " ,z= " & Joints(j).Joint_node.Z &
@@ -104,7 +104,7 @@ Partial Module MOD_RCsolver_Calculations
                     MyXML.MyRow.Add("<row><c><x v=' '/></c></row>")
                     ' Each element gets a blank row and a name heading first, so its own input
                     ' rows follow under its name.
-                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6413) & Elements_Beams(i).Name_Elem & lstr(6414) & " '/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6413) & (Elements_Beams(i).Name_Elem & "").Replace("'", "`") & lstr(6414) & " '/></c></row>")
 
                     Create_input_data_string_for_Single_beam(Elements_Beams(i), MyI, True, MyXML, MyCode)
 
@@ -119,7 +119,7 @@ Partial Module MOD_RCsolver_Calculations
 
 
                     MyXML.MyRow.Add("<row><c><x v=' '/></c></row>")
-                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6413) & Elements_Columns(j).Name_Elem & lstr(6414) & " '/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6413) & (Elements_Columns(j).Name_Elem & "").Replace("'", "`") & lstr(6414) & " '/></c></row>")
 
                     Create_input_data_string_for_Single_Column(Elements_Columns(j), MyI, True, MyXML, MyCode)
 
@@ -325,7 +325,7 @@ Partial Module MOD_RCsolver_Calculations
 
             ' With d in mm, d = 200 gives k_d = 2.0 and d = 800 gives 1.5. D must be positive,
             ' because D = 0 makes 200/d_ infinite.
-            k_d = 1 + Math.Sqrt(200 / d_)
+            k_d = Math.Min(1 + Math.Sqrt(200 / d_), 2.0)
 
             Dim k As Double = 0.1
 
@@ -804,7 +804,7 @@ Partial Module MOD_RCsolver_Calculations
         ''' <summary>
         ''' The spacing limit is the smaller of a fraction of the depth term and a fixed length.
         ''' That is 0.5 and 30 units without minimum reinforcement, 0.75 and 50 with it. The depth
-        ''' term is H + RStop(0).C because the cover is negated before subtracting.
+        ''' term is H - RStop(0).C.
         ''' </summary>
         Function AS_Max_Shear_Reinf_Spacing(ByRef C As ConcreteSection,
                                             ByRef MinShearReinfNeeded As Boolean,
@@ -816,11 +816,11 @@ Partial Module MOD_RCsolver_Calculations
 
             If MinShearReinfNeeded = False Then
 
-                Return Math.Min((0.5 * (C.H - (-C.RStop(0).C)) * MyI.ConvFY), (SizeInCM * 30))
+                Return Math.Min((0.5 * (C.H - C.RStop(0).C) * MyI.ConvFY), (SizeInCM * 30))
 
             Else
 
-                Return Math.Min((0.75 * (C.H - (-C.RStop(0).C)) * MyI.ConvFY), (SizeInCM * 50))
+                Return Math.Min((0.75 * (C.H - C.RStop(0).C) * MyI.ConvFY), (SizeInCM * 50))
 
             End If
 
