@@ -257,6 +257,7 @@ Partial Module Reports
                     Dim myPI As New ProjectInformation
                     Dim SK As Double = .SetDrawScale(0, 0, D2, D1, myPI)
                     .Draw(g0, False, True, SK, 0, 0, myPI, .GRP, 0, False, True)
+                    g0.Dispose()
                     MyReport.addImage(0, bmp0)
 
                     MyText = C.ReturnQuickDescribeShape
@@ -303,11 +304,11 @@ Partial Module Reports
                                     Else
                                         InternalList.Add("External")
                                     End If
-                                    Dim nCof(,) As String, nCofW() As Integer
-                                    Call GenerateSteelBeamTable(nCof, nCofW, MySteelBM, InternalList, Project3D.GeneralInfo)
-                                    MyReport.addTable(0, "Steel section data", nCofW, nCof, BorderSide.All, TABLE_FONT, 2, True)
 
                                 Next
+                                Dim nCof(,) As String, nCofW() As Integer
+                                Call GenerateSteelBeamTable(nCof, nCofW, MySteelBM, InternalList, Project3D.GeneralInfo)
+                                MyReport.addTable(0, "Steel section data", nCofW, nCof, BorderSide.All, TABLE_FONT, 2, True)
 
                             End If
                         End If
@@ -431,6 +432,7 @@ Partial Module Reports
                         ' Show_InfoOnSide was set to False above, so side info is always off in
                         ' printed sketches.
                         UpdateExcavationStages(MyDS, g, 560, 775, MyDS.Stages(K), MyDS.MyInfo, MyDS.GlobalXY, K, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, DrawMyResults, dsIndex, False, False, 0, 0)
+                        g.Dispose()
 
                         ModMain.Show_XY = _XYS
                         ModMain.Show_MinMax = _MM
