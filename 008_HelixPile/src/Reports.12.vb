@@ -134,6 +134,7 @@ Partial Module Reports
                         ' Each flag overwritten below must have a saved copy above and a restore
                         ' at the end of this stage. If a flag is added here without a restore, the
                         ' user's display setting stays changed after the report is built.
+                        Try
                         ModMain.Show_Soil_CF = False
                         ModMain.Show_XY = False
                         ModMain.Show_MinMax = True
@@ -290,8 +291,11 @@ Partial Module Reports
 
                             'add to PDF report
                             xrb.addImage(0, imRatios)
+                            myGraphic2.Dispose()
+                            im2Ratios.Dispose()
                         End If
 
+                        Finally
                         'restore variables
                         ModMain.Show_Soil_CF = bShow_Soil_CF
                         ModMain.Show_XY = bShow_XY
@@ -318,6 +322,9 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = bShow_ResultCylinder
                         MOD_Helical.Show_ResultPlates = bShow_ResultPlates
                         MOD_Helical.Show_ResultTension = bShow_ResultTension
+                        myGraphic.Dispose()
+                        myGraphic2.Dispose()
+                        End Try
                     End If
 
                 Next
@@ -462,6 +469,7 @@ Partial Module Reports
                         Dim bShow_ResultPlates As Boolean = MOD_Helical.Show_ResultPlates
                         Dim bShow_ResultTension As Boolean = MOD_Helical.Show_ResultTension
 
+                        Try
                         ModMain.Show_Soil_CF = False
                         ModMain.Show_XY = False
                         ModMain.Show_MinMax = True
@@ -775,9 +783,17 @@ Partial Module Reports
                                 ' Added after both shear and soil reaction are drawn on it, as
                                 ' with the x-axis images.
                                 xrb.addImage(0, imLat2RatiosYY)
+                                myGraphicYY.Dispose()
+                                myGraphic2YY.Dispose()
+                            Else
+                                myGraphicYY.Dispose()
+                                myGraphic2YY.Dispose()
+                                imLatRatiosYY.Dispose()
+                                imLat2RatiosYY.Dispose()
                             End If
                         End If
 
+                        Finally
                         'restore variables
                         ModMain.Show_Soil_CF = bShow_Soil_CF
                         ModMain.Show_XY = bShow_XY
@@ -804,6 +820,9 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = bShow_ResultCylinder
                         MOD_Helical.Show_ResultPlates = bShow_ResultPlates
                         MOD_Helical.Show_ResultTension = bShow_ResultTension
+                        myGraphic.Dispose()
+                        myGraphic2.Dispose()
+                        End Try
                     End If
 
                 Next
