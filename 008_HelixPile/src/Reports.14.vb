@@ -264,11 +264,12 @@ Partial Module Reports
 
 
                 Dim bmp As New Bitmap(622, 500)
-                Dim g As Graphics = Graphics.FromImage(bmp)
-                ' A new bitmap starts transparent, so it is cleared to white before the graph is
-                ' drawn.
-                g.Clear(Color.White)
-                sp.DrawSettlementPY_GraphOnly(MyN, g, DS.ProjectInfo, 60, 60, MyFontLarge, MyFontMedium, 600, 450, DS, 0)
+                Using g As Graphics = Graphics.FromImage(bmp)
+                    ' A new bitmap starts transparent, so it is cleared to white before the graph is
+                    ' drawn.
+                    g.Clear(Color.White)
+                    sp.DrawSettlementPY_GraphOnly(MyN, g, DS.ProjectInfo, 60, 60, MyFontLarge, MyFontMedium, 600, 450, DS, 0)
+                End Using
                 builder.addImage(0, bmp)
 
                 Return builder.getReport
