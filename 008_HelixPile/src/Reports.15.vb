@@ -33,6 +33,7 @@ Partial Module Reports
                     DrawMySavedResults(i) = DrawMyResults(i)
                 Next
 
+                Try
                 ' Turn off every shading flag first so that exactly one result shades the sketch,
                 ' whatever the user had on screen.
                 DrawMyResults(11) = False
@@ -100,12 +101,15 @@ Partial Module Reports
                         d.addSpace(10)
                     End If
                 Next
+                g.Dispose()
 
+                Finally
                 ' Put the saved flags back so the on-screen drawing choices are unchanged once the
                 ' report is built.
                 For i = 0 To DrawMyResults.GetUpperBound(0)
                     DrawMyResults(i) = DrawMySavedResults(i)
                 Next
+                End Try
 
                 shadingGraphs = d.getReport()
             Catch ex As Exception
