@@ -80,6 +80,7 @@ Partial Module Reports
                     Dim G As Graphics = graphics.FromImage(BM)
                     G.Clear(Color.White)
                     fshaft.DrawReportPlan(0, G, 622, 500, ds, False, 0, 0)
+                    G.Dispose()
                     RB.addImage(0, BM)
 
                     'generate tables of loads
@@ -265,6 +266,7 @@ Partial Module Reports
                                     ' Piles are taken from a band 0.4 wide centred on this
                                     ' row's y coordinate (PlY - 0.2 to PlY + 0.2).
                                     fshaft.DrawReportSideView(gstage, G1, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, False)
+                                    G1.Dispose()
                                     RB.addImage(0, BM1)
 
                                     Dim BM2 As New Bitmap(w, h)
@@ -274,6 +276,7 @@ Partial Module Reports
                                     drawpiles(8) = False
                                     drawpiles(10) = True
                                     fshaft.DrawReportSideView(gstage, G2, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, False)
+                                    G2.Dispose()
                                     RB.addImage(0, BM2)
 
                                     RB.addSpace(10)
@@ -290,6 +293,7 @@ Partial Module Reports
                                     drawpiles(8) = True
                                     drawpiles(10) = False
                                     fshaft.DrawReportSideView(gstage, G3, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, True)
+                                    G3.Dispose()
                                     RB.addImage(0, BM3)
 
                                     Dim BM4 As New Bitmap(w, h)
@@ -298,6 +302,7 @@ Partial Module Reports
                                     drawpiles(8) = False
                                     drawpiles(10) = True
                                     fshaft.DrawReportSideView(gstage, G4, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, True)
+                                    G4.Dispose()
                                     RB.addImage(0, BM4)
 
                                     RB.addSpace(10)
@@ -314,12 +319,14 @@ Partial Module Reports
                                     drawpiles(9) = True
                                     drawpiles(26) = False
                                     fshaft.DrawReportSideView(gstage, G5, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, False)
+                                    G5.Dispose()
                                     RB.addImage(0, BM5)
 
                                     Dim BM6 As New Bitmap(w, h)
                                     Dim G6 As Graphics = graphics.FromImage(BM6)
                                     G6.Clear(Color.White)
                                     fshaft.DrawReportSideView(gstage, G6, w, h, PlY - 0.2, PlY + 0.2, ds, drawpiles, True)
+                                    G6.Dispose()
                                     RB.addImage(0, BM6)
 
                                     RB.addSpace(10)
@@ -419,7 +426,7 @@ Partial Module Reports
                             Dim BM1 As New Bitmap(622, 600)
                             Dim G1 As Graphics = graphics.FromImage(BM1)
                             G1.Clear(Color.White)
-                            fshaft.DrawReportPlan(0, G1, 622, 600, ds, True, 1, 0)
+                            fshaft.DrawReportPlan(np, G1, 622, 600, ds, True, 1, 0)
                             RB.addImage(0, BM1)
 
                         End If
