@@ -169,6 +169,8 @@ Partial Module Reports
 
     Public Class Utils
 
+        Private Declare Function DeleteObject Lib "gdi32.dll" (ByVal hObject As IntPtr) As Boolean
+
         Public Shared Function infoRectOwner() As String
             Return "ZalreRel LCC"
         End Function
@@ -193,13 +195,17 @@ Partial Module Reports
 
         Public Shared Sub writeImageToXML(ByRef bmp As Bitmap, ByRef xml As XmlTextWriter)
             'save as bmp (alernative: convert to format32bppArgb as it doesn't use a palette)
-            Dim tempBmp As Bitmap = Bitmap.FromHbitmap(bmp.GetHbitmap)
+            Dim hBmp As IntPtr = bmp.GetHbitmap
+            Dim tempBmp As Bitmap = Bitmap.FromHbitmap(hBmp)
+            DeleteObject(hBmp)
             Dim stream As New IO.MemoryStream
 
             tempBmp.Save(stream, System.Drawing.Imaging.ImageFormat.Bmp)
 
-            Dim data() As Byte = stream.GetBuffer()
+            Dim data() As Byte = stream.ToArray()
             xml.WriteBase64(data, 0, data.Length)
+            stream.Dispose()
+            tempBmp.Dispose()
         End Sub
 
         Public Shared Function insertInfoRectangle(ByRef bmp As Bitmap, ByRef title As String, ByRef author As String, ByRef company As String, ByRef owner As String, ByRef version As String, ByRef fileName As String, ByRef time As String) As Bitmap
@@ -247,17 +253,23 @@ Partial Module Reports
             g.DrawString(lstr(347) & company, font, Brushes.Black, 6, height - boxHeight + 2)
             g.DrawString(fileName, font, Brushes.Black, 6, height - titleBoxHeight + 2)
 
+            font.Dispose()
             font = New Font("Times New Roman", 7, FontStyle.Regular)
             g.DrawString(owner, font, Brushes.Black, width - boxWidth + 5, height - boxHeight + 3)
             g.DrawString(version, font, Brushes.Black, width - boxWidth + 5, height - CInt(boxHeight * 0.666) + 3)
             g.DrawString(time, font, Brushes.Black, width - boxWidth + 5, height - CInt(boxHeight * 0.333) + 3)
 
 
+            font.Dispose()
             font = New Font("Times New Roman", 10, FontStyle.Regular)
             ' The title is centred between x = boxSplit and the right column; for width 800 the
             ' centre is (200 + 650) / 2 = 425. Images narrower than 350 pixels make the boxes
             ' overlap.
             g.DrawString(title, font, Brushes.Black, CInt((boxSplit + (width - boxWidth)) / 2) - CInt(g.MeasureString(title, font).Width / 2), height - boxHeight + 8)
+
+            font.Dispose()
+            pen.Dispose()
+            g.Dispose()
 
             Return result
         End Function
@@ -516,7 +528,7 @@ Partial Module Reports
         End Function
 
         Public Function addText(ByVal left As Integer, ByRef text As String, ByVal font As Font) As DevExpress.XtraReports.UI.XRLabel
-            Return addText(left, pageWidth(), text, font)
+            Return addText(left, pageWidth() - left, text, font)
         End Function
 
         Public Function addText(ByVal left As Integer, ByVal width As Integer, ByRef text As String, ByVal font As Font) As DevExpress.XtraReports.UI.XRLabel
