@@ -25,7 +25,11 @@ Partial Module Reports
                 ' A missing or unreadable logo is not an error, so the export goes on without it.
                 Dim logoFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments).ToString & "\"
                 logoFileName = logoFileName & TemporaryFilesDirectory & "Default\logoDefault.jpg"
-                If My.Computer.FileSystem.FileExists(logoFileName) Then logoImage = Image.FromFile(logoFileName)
+                If My.Computer.FileSystem.FileExists(logoFileName) Then
+                    Dim loadedLogo As Image = Image.FromFile(logoFileName)
+                    If logoImage IsNot Nothing Then logoImage.Dispose()
+                    logoImage = loadedLogo
+                End If
             Catch ex As Exception
 
             End Try
@@ -49,7 +53,9 @@ Partial Module Reports
             ' When this load succeeds, it replaces whichever logo was loaded above. The earlier
             ' loads only matter if this one fails.
             Try
-                logoImage = Bitmap.FromFile(ParentDirectory & "Report\Images\logoDefault.JPG")
+                Dim defaultLogo As Image = Bitmap.FromFile(ParentDirectory & "Report\Images\logoDefault.JPG")
+                If logoImage IsNot Nothing Then logoImage.Dispose()
+                logoImage = defaultLogo
             Catch ex_04 As Exception
             End Try
 
@@ -67,6 +73,7 @@ Partial Module Reports
             reportLocal = coverPage(-1)
             reportLocal.ExportOptions.Rtf.ExportMode = DevExpress.XtraPrinting.RtfExportMode.SingleFile
             reportLocal.ExportToRtf(tmpFileName.Replace(".doc", RTFcounter & ".rtf"))
+            reportLocal = Nothing
 
             dsCount = templ.sections.count
 
