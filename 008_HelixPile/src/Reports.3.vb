@@ -386,21 +386,25 @@ Partial Module Reports
                         Case 82             'installation torque table
                             ' These entries report on the first pile support of the section only
                             ' (index 0).
+                            If ds.PileSupports Is Nothing OrElse ds.PileSupports.Count = 0 Then Continue For
                             Dim rep = SubReport.InstallationTorqueTable(DesignSections(dsIndex).PileSupports(0), dsIndex)
                             insertReport(output, rep, currentTop, False, False)
                             currentTop += 32
 
                         Case 84             'Stress points along pile
+                            If ds.PileSupports Is Nothing OrElse ds.PileSupports.Count = 0 Then Continue For
                             Dim rep = SubReport.StressPointsAlongPile(DesignSections(dsIndex).PileSupports(0), dsIndex)
                             insertReport(output, rep, currentTop, False, False)
                             currentTop += 32
 
                         Case 87             'Stress points along pile Lateral Analysis
+                            If ds.PileSupports Is Nothing OrElse ds.PileSupports.Count = 0 Then Continue For
                             Dim rep = SubReport.StressPointsAlongPileLateral(DesignSections(dsIndex).PileSupports(0), dsIndex)
                             insertReport(output, rep, currentTop, False, False)
                             currentTop += 32
 
                         Case 88             'Stress points along pile Lateral Analysis table results
+                            If ds.PileSupports Is Nothing OrElse ds.PileSupports.Count = 0 Then Continue For
                             Dim rep = SubReport.StressPointsAlongPileLateralTableResults(DesignSections(dsIndex).PileSupports(0), dsIndex, ds)
                             insertReport(output, rep, currentTop, False, False)
                             currentTop += 32
@@ -696,7 +700,7 @@ Partial Module Reports
             '---------------------------------------------------------------------------
             Dim outputGlobal As XtraReport
             outputGlobal = createReportFromTemplate(templ, 0, True, False, OptionIncludeWallElementsB)
-            output.Pages.AddRange(outputGlobal.Pages)
+            If outputGlobal IsNot Nothing Then output.Pages.AddRange(outputGlobal.Pages)
             ' ------------------------------
 
 
