@@ -42,6 +42,8 @@ Partial Module Reports
                 MOD_DesignSection.UpdateExcavationStages(ds, gx, 570, 780, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex), MOD_3D_Project.DesignSections(dsIndex).MyInfo, MOD_3D_Project.DesignSections(dsIndex).GlobalXY, stIndex,
                                       XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
 
+                gx.Dispose()
+
                 If useInfoRectInSketches Then
                     xrb.addImage(0, Utils.insertInfoRectangle(img2, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex).Name, MOD_3D_Project.Project3D.GeneralInfo.Engineer, MOD_3D_Project.Project3D.GeneralInfo.Company,
                                                   Utils.infoRectOwner, Utils.infoRectVersion, mproj, Date.Now.ToShortDateString))
@@ -230,6 +232,8 @@ Partial Module Reports
 
                     End If  'condition for loading in y-y direction
 
+                    gr.Dispose()
+
                     Show_ResultControling = savedResultControling
                     Show_ResultCylinder = savedResultCylinder
                     Show_ResultPlates = savedResultPlates
@@ -415,6 +419,8 @@ Partial Module Reports
                                         xrb.addImage(0, objImg)
 
                                     End If
+
+                                    canvas.Dispose()
 
                                 End If
 
