@@ -19,6 +19,7 @@ Imports System.Drawing.Imaging
 Imports DevExpress.XtraPrinting
 Imports System.Drawing.Drawing2D
 Imports System.Security.Cryptography
+Imports System.Linq
 Imports HelixPile.MODhorizontalCalculations
 Imports HelixPile.WindowPileSingleEdit
 Imports HelixPile.ModModelMain
@@ -162,6 +163,7 @@ Partial Module Reports
                 Catch ex As Exception
 
                 End Try
+                graphics5.Dispose()
 
                 ' The restore runs after the inner Try, so it happens even when drawing the sketch
                 ' fails.
@@ -386,9 +388,10 @@ Partial Module Reports
                     If pileList.Count > 0 Then
                         ListRemoveDuplicates(pileList)
 
-                        ' Only the first footing's first pile is shown. The list serves to decide
+                        ' Only the first non-helical pile found is shown. The list serves to decide
                         ' whether any non-helical section exists.
-                        Dim mainSubreport As DevExpress.XtraReports.UI.XtraReport = PileSectionData(ds0.Footings(0).Piles(0).MyPile.MyPile, True)
+                        Dim sectionPile = ds0.Footings.SelectMany(Function(f) f.Piles).First(Function(p) Not p.MyPile.IsHelical)
+                        Dim mainSubreport As DevExpress.XtraReports.UI.XtraReport = PileSectionData(sectionPile.MyPile.MyPile, True)
                         _mainReport.addSubreport(0, mainSubreport)
                     End If
 
@@ -433,6 +436,7 @@ Partial Module Reports
                         myImage = correlationGraph.GraphControl.GetImage()
                         graphics1.Clear(Color.White)
                         graphics1.DrawImage(myImage, 0, 0)
+                        myImage.Dispose()
 
                         _mainReport.addImage(0, newImage)
 
@@ -453,6 +457,7 @@ Partial Module Reports
                         Dim myImageX As Image = correlationGraphX.GraphControl.GetImage()
                         graphicsX.Clear(Color.White)
                         graphicsX.DrawImage(myImageX, 0, 0)
+                        myImageX.Dispose()
 
                         _mainReport.addImage(0, newImageMx)
 
@@ -468,6 +473,8 @@ Partial Module Reports
                         ' Cleared before drawing so none of the x-x chart shows through.
                         graphics1.Clear(Color.White)
                         graphics1.DrawImage(myImage, 0, 0)
+                        myImage.Dispose()
+                        graphics1.Dispose()
 
                         _mainReport.addImage(0, newImage)
 
@@ -484,6 +491,8 @@ Partial Module Reports
                         ' Cleared before the My chart is drawn over the Mx bitmap.
                         graphicsX.Clear(Color.White)
                         graphicsX.DrawImage(myImageX, 0, 0)
+                        myImageX.Dispose()
+                        graphicsX.Dispose()
 
                         _mainReport.addImage(0, newImageMx)
 
