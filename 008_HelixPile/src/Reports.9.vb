@@ -130,13 +130,15 @@ Partial Module Reports
 
                 ' Add plates size use tables 
 
-                ReDim W(4)
+                ReDim W(6)
 
                 W(0) = 60
                 W(1) = 60
                 W(2) = 60
                 W(3) = 60
                 W(4) = 60
+                W(5) = 60
+                W(6) = 60
 
                 For i As Integer = 0 To NUM
                     Dim Nplates As Integer
@@ -374,10 +376,13 @@ Partial Module Reports
             ' transparent.
             graph.Clear(Color.White)
             graph.DrawImage(D1img, 0, 0)
+            graph.Dispose()
+            D1img.Dispose()
             ' The canvas is 600 × 400 while the control is 650 wide. The image is drawn at the
             ' origin with no fit-to-canvas scaling, so anything past 600 pixels is not in the
             ' report.
             REP1.addImage(0, BM)
+            CCP.Dispose()
 
         End Sub
 
