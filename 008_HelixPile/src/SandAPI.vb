@@ -100,6 +100,9 @@ Public Class SandAPI
         zo1 = zz - Me.zo
         z1 = zi - Me.zo
 
+        ' Keeps -zo1 nonzero, since y50 divides by depth.
+        If zo1 = 0 Then zo1 -= 0.001
+
         Plim = Math.Max(0.9, 3 - 0.8 * -zo1 / D) * Math.Min((C1 * -zo1 + C2 * D) * (stressZ + gb * -(zo1 - z1)), C3 * D * (stressZ + gb * -(zo1 - z1)))
 
         ' Uses depth without the zgeor shift and without the slope factor.
