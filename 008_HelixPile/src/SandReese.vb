@@ -92,6 +92,7 @@ Public Class SandReese
             Dim beta1 As Single
             Dim delta As Single
             beta1 = 0
+            Dim angle0 As Single = CType(theta, Single)
 
             ' The angle is shifted by 90 degrees and converted to radians, e.g. 10 gives 100
             ' degrees = 1.745 rad. K2 repeats the same expression at 90 degrees, so Betta is a
@@ -100,7 +101,7 @@ Public Class SandReese
             K1 = (Math.Sin(theta - delta) ^ 2) / ((Math.Sin(theta) ^ 2) * Math.Sin(theta + beta1)) * 1 / ((1 - Math.Sqrt(Math.Sin(delta + beta1) * Math.Sin(delta) / (Math.Sin(theta + beta1) * Math.Sin(theta)))) ^ 2)
             theta = Math.PI / 2
             K2 = (Math.Sin(theta - delta) ^ 2) / ((Math.Sin(theta) ^ 2) * Math.Sin(theta + beta1)) * 1 / ((1 - Math.Sqrt(Math.Sin(delta + beta1) * Math.Sin(delta) / (Math.Sin(theta + beta1) * Math.Sin(theta)))) ^ 2)
-            Betta = K1 / K2 * ((1 - ((-0.05 * Dr + 2.75)) * Math.Sin((a * 2 * Math.PI) / (360))))
+            Betta = K1 / K2 * ((1 - ((-0.05 * Dr + 2.75)) * Math.Sin((angle0 * 2 * Math.PI) / (360))))
             Betta = Math.Max(0.5, Betta)
             Betta = Math.Min(1.8, Betta)
         End If
@@ -194,7 +195,7 @@ Public Class SandReese
             End If
         End If
 
-        Ks = Betta * Ks
+        Dim KsB As Single = Betta * Ks
 
         ' Displacements scale with D; D = 0.8 gives chu = 0.0133, ro = 0.03, p3 = 0.06.
         p3 = 6 * D / 80
@@ -210,9 +211,9 @@ Public Class SandReese
         n1 = Pm / dq0 / chu
         Pi = Pm / (chu ^ (1 / n1))
 
-        ' qmax is where the initial line Ks * (-z) * y meets the power curve.
-        qmax = ((Pi / Ks / (-z)) ^ (n1 / (n1 - 1)))
-        qn = Ks * (-z) * qmax
+        ' qmax is where the initial line KsB * (-z) * y meets the power curve.
+        qmax = ((Pi / KsB / (-z)) ^ (n1 / (n1 - 1)))
+        qn = KsB * (-z) * qmax
         ' qo is the midpoint between qmax and chu, giving one extra point on the power curve.
         qo = (qmax + chu) / 2
         dq = Pi * (qo ^ (1 / n1))
@@ -291,7 +292,7 @@ Public Class SandReese
             End If
         End If
 
-        Ks = Betta * Ks
+        Dim KsB As Single = Betta * Ks
 
         p3 = 6 * D / 80
         ro = 3 * D / 80
@@ -304,8 +305,8 @@ Public Class SandReese
         n1 = Pm / dq0 / chu
         Pi = Pm / (chu ^ (1 / n1))
 
-        qmax = ((Pi / Ks / (-z)) ^ (n1 / (n1 - 1)))
-        qn = Ks * (-z) * qmax
+        qmax = ((Pi / KsB / (-z)) ^ (n1 / (n1 - 1)))
+        qn = KsB * (-z) * qmax
         qo = (qmax + chu) / 2
         dq = Pi * (qo ^ (1 / n1))
 
