@@ -135,15 +135,20 @@ Public Class ShellMit
         Dim X_2 As Double = (-B - Sqrt(delta_)) / 2 / A
         Dim y_1 As Double = argu1 * X_1 + argu2
         Dim y_2 As Double = argu1 * X_2 + argu2
+        ' With no bilinear term both equations are already linear and are solved directly.
+        If alpha = 0 And zeta = 0 Then
+            X_1 = (theta * phi - beta * psi) / (beta * epsilon - delta * theta)
+            y_1 = (delta * psi - phi * epsilon) / (beta * epsilon - delta * theta)
+        End If
         Dim Csi, Eeta As Double
         ' Only a root inside [-1, 1] lies on the element. If none is taken, Csi and Eeta stay 0
         ' and each shape function returns 0.25.
-        If X_1 >= -1 And X_1 <= 1 Then
+        If X_1 >= -1 And X_1 <= 1 And y_1 >= -1 And y_1 <= 1 Then
             If y_1 >= -1 And y_1 <= 1 Then
                 Csi = y_1
                 Eeta = X_1
             End If
-        ElseIf X_2 >= -1 And X_2 <= 1 Then
+        ElseIf X_2 >= -1 And X_2 <= 1 And y_2 >= -1 And y_2 <= 1 Then
             If y_2 >= -1 And y_2 <= 1 Then
                 Csi = y_2
                 Eeta = X_2
