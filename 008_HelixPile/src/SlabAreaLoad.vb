@@ -45,7 +45,14 @@ Class SlabAreaLoad
             Dim result = SegmentsIntersecting(New dpSegment(New dpNode(0, x(i), y(i), 0), New dpNode(0, x(i + 1), y(i + 1), 0)), New dpSegment(New dpNode(0, ss, tt, 0), New dpNode(0, xo, yo, 0)))
             ' A point on an edge or at a vertex counts as inside, so it is accepted before any
             ' crossings are counted.
-            If result(0) = 1 Or result(0) = 2 Then Return True
+            If result(0) = 1 Then
+                If xo >= Math.Min(x(i), x(i + 1)) And xo <= Math.Max(x(i), x(i + 1)) And yo >= Math.Min(y(i), y(i + 1)) And yo <= Math.Max(y(i), y(i + 1)) Then Return True
+            ElseIf result(0) = 2 Then
+                If result.Length = 1 OrElse result(1) = 1 Then Return True
+                ' The ray passes through a vertex: the edge counts only if its other end lies on the positive side.
+                Dim k As Integer = If(result(2) = 2, i, i + 1)
+                If (xo - ss) * (y(k) - tt) - (yo - tt) * (x(k) - ss) > 0 Then count += 1
+            End If
             If result(0) = 3 Then count += 1
         Next
         ' Ray casting: an odd number of edge crossings means the point is inside.
