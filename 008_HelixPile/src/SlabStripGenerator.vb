@@ -79,7 +79,7 @@ Module MOD_SlabStripGenerator
                         ' That strip already covers it.
                         If xp(xP_i) > XMAX Then
                             myW = GetPileStripWidth(f, iPilesX(xP_i), MyBaseWidth)
-                            MyBaseWidth = myW
+                            myWidth = myW
                             ' The new strip starts no lower than the end of the previous one, so
                             ' pile strips never overlap. Example: previous XMAX = 0.4, pile at
                             ' 0.6, half width 0.4 give XMIN = max(0.4, 0.2) = 0.4.
@@ -400,6 +400,7 @@ Module MOD_SlabStripGenerator
             Dim out As New List(Of SlabStrip)()
             'apply wall type footing
             Dim MyBaseWidth As Double = F.T
+            If PrefWidth > MyBaseWidth Then MyBaseWidth = PrefWidth
             Dim ybot As Double
             Dim ytop As Double
             Dim xMAX As Double
@@ -473,7 +474,7 @@ Module MOD_SlabStripGenerator
                 For xP_i As Integer = 1 To xplist.Count - 1
                     If xplist(xP_i) > stripXMAX Then
                         myW = GetPileStripWidth(F, iPilesX(xP_i), MyBaseWidth)
-                        MyBaseWidth = myW
+                        myWidth = myW
                         stripXMIN = Math.Max(stripXMAX, xplist(xP_i) - myWidth / 2) 'this will ensure that there are no overlapping strips
                         stripXMAX = xplist(xP_i) + myWidth / 2
                         stripXMAX = Math.Min(stripXMAX, xMAX) 'stay within the footing
@@ -1467,6 +1468,11 @@ Module MOD_SlabStripGenerator
                 Off = g.c
                 N1 = OffSetNode3DRad(N1, Off, alfa, 0)
                 N2 = OffSetNode3DRad(N2, -Off, alfa, 0)
+                N1.Z = ELref + g.c
+                N2.Z = N1.Z
+                g.N.Clear()
+                g.N.Add(N1.Clone)
+                g.N.Add(N2.Clone)
             Next g
 
             For Each g As Rebar3D In o.RPLACEDtop
@@ -1481,6 +1487,11 @@ Module MOD_SlabStripGenerator
                 Off = g.c
                 N1 = OffSetNode3DRad(N1, Off, alfa, 0)
                 N2 = OffSetNode3DRad(N2, -Off, alfa, 0)
+                N1.Z = ELref + T - g.c
+                N2.Z = N1.Z
+                g.N.Clear()
+                g.N.Add(N1.Clone)
+                g.N.Add(N2.Clone)
             Next g
 
         End Sub
@@ -1649,7 +1660,9 @@ Module MOD_SlabStripGenerator
             Dim Myy() As Double
             Dim Torsion() As Double
             If DS.ExamineHighSeismicReinfRequire Then
-                If DS.Stages(ND).EQ_Use Then UseEQ = True
+                For Each stg In DS.Stages
+                    If stg.EQ_Use Then UseEQ = True
+                Next stg
             End If
             If PassBotReinforcement And PassTopReinforcement Then
                 ReDim Myp(1)
@@ -1674,7 +1687,7 @@ Module MOD_SlabStripGenerator
                 ReDim Myy(0)
                 ReDim Torsion(0)
                 For Each s As SlabStripSegment In MyS.Strips
-                    Mx(0) = Math.Max(Mx(0), -s.MmaxUglobal)
+                    Mx(0) = Math.Min(Mx(0), -s.MmaxUglobal)
                     VI(0) = Math.Max(VI(0), Math.Abs(s.VmaxUglobal))
                     Dim ConcMatIndex As Integer = s.ConcMatIndex
                     Dim RebarMatIndex As Integer = s.RebarMatIndex
@@ -1723,6 +1736,7 @@ Module MOD_SlabStripGenerator
                     Next s
                 End If
             Catch ex2 As Exception
+                MyResult &= "Reinforcement optimization error" & AddBaseDescribe & ": " & ex2.Message
             End Try
 
 
@@ -2578,6 +2592,9 @@ Module MOD_SlabStripGenerator
                 For Each s As PunchingShearStageResults In F.PunchingResults.StageResTension
                     s.RAT_MAX = 0
                     For Each p As PunchingShearPerimeter In s.Cases
+                        If p.REFpt Is Nothing Then
+                            p.REFpt = New Node3D With {.X = F.Piles(p.iPILE).MyPile.X, .Y = F.Piles(p.iPILE).MyPile.Y, .Z = F.Piles(p.iPILE).MyPile.MyPile.Z}
+                        End If
                         'FIND ITR
                         Dim itr As Integer = s.MyN
                         Dim ITP As Integer = Math.Min(itr, STGMAX)
@@ -2600,6 +2617,7 @@ Module MOD_SlabStripGenerator
                             SlabStrip.CalculateReinforcementRatiosXYatPoint(F.SlabStrips, p.REFpt.X, p.REFpt.Y, RXXt, RYYt, T)
                             'call the punching shear Vcap
                             Vcap = rc.PunchingShearStressStrength(fc, myRes, DS.ProjectInfo, FY, massT, RXXt, RYYt, True, CC, 0, Umin)
+                            Vcap *= DS.ProjectInfo.ConvEA * (DS.ProjectInfo.ConvLD ^ 2)
 
                         End If
                         'then calculate capacity
@@ -2639,7 +2657,7 @@ Module MOD_SlabStripGenerator
             ' In the tension check the depth is the embedded length alone, since only that length
             ' resists pull-out.
             Dim H As Double = FT.T - Offset * MyI.ConvDX
-            If OptTensionOnly Then H = FT.Piles(o.iPILE).EmbedmentIntoCap
+            If OptTensionOnly Then H = FT.Piles(o.iPILE).EmbedmentIntoCap * MyI.ConvDX
             o.VCAP = TotalL * fvc * Math.Abs(H)
             If Not OptTensionOnly Then
                 ' Compression takes only positive axial force times the factor. A pile in tension
