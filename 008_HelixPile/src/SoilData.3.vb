@@ -468,7 +468,7 @@ Partial Public Class SoilData
                 TXT_KpCV.Enabled = True
                 TXT_KaCV.Enabled = True
                 TXT_KaP.Enabled = EnableSoilSpringParameters
-                TXT_KpCV.Enabled = EnableSoilSpringParameters
+                TXT_KpP.Enabled = EnableSoilSpringParameters
                 BTN_Est_KpP.Enabled = EnableSoilSpringParameters
                 BTN_KaCV_Est.Enabled = True
                 BTTN_Est_KpCV.Enabled = EnableSoilSpringParameters
@@ -566,9 +566,9 @@ Partial Public Class SoilData
                 MySoils(i).SoilType = 1
             Else
                 If LST_Model.Items.Count = 4 Then LST_Model.Items.RemoveAt(3)
-                ' Model 4 belongs only to clay, so leaving clay resets both the stored model and
-                ' the list to the first entry.
-                If (MySoils(i).Model = 4) Then
+                ' The fourth model (index 3) belongs only to clay, so leaving clay resets both the
+                ' stored model and the list to the first entry.
+                If (MySoils(i).Model >= 3) Then
                     MySoils(i).Model = 0
                     LST_Model.SelectedIndex = 0
                 End If
@@ -630,7 +630,7 @@ Partial Public Class SoilData
             If IsChecked = True Then
                 MySoils(i).SoilType = 5
             Else
-                PAN_RatioErock_Side.Visible = True
+                PAN_RatioErock_Side.Visible = False
             End If
 
         Catch ex As Exception
