@@ -109,7 +109,7 @@ Public Class SplineArcLength
         Dim i As Integer
         For i = 1 To n
             ' The first matching segment wins; xo outside the x range gives 0.
-            If xo >= x(i - 1) And xo <= x(i) Then
+            If (xo >= x(i - 1) And xo <= x(i)) Or (xo <= x(i - 1) And xo >= x(i)) Then
                 SplineL = L(i - 1) + simpsonRuleL(8, x(i - 1), xo, i)
                 Exit Function
             End If
