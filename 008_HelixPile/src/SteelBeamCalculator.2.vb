@@ -216,7 +216,7 @@ Partial Module MOD_SteelBeamCalculator
                                                         "t",
                                                         "",
                                                         "",
-                                                        Math.Round(RelativeSlenderness, 3), " ", Math.Round(S.T, MyI.RoundDX), 1, 1, Math.Round(S.tw, MyI.RoundDX))
+                                                        Math.Round(RelativeSlenderness, 3), " ", Math.Round(S.bf - 2 * MyWeBT, MyI.RoundDX), 1, 1, Math.Round(MyWeBT, MyI.RoundDX))
             Else
                 MyCalc.Add_TwoParameterFractionExtended("T/tw = C/t =",
                                                         "",
@@ -319,7 +319,7 @@ Partial Module MOD_SteelBeamCalculator
                                                         "t",
                                                         "",
                                                         "",
-                                                        Math.Round(RelativeSlenderness, 3), " ", Math.Round(S.T, MyI.RoundDX), 1, 1, Math.Round(S.tw, MyI.RoundDX))
+                                                        Math.Round(RelativeSlenderness, 3), " ", Math.Round(S.bf - 2 * MyWebT, MyI.RoundDX), 1, 1, Math.Round(MyWebT, MyI.RoundDX))
             Else
                 MyCalc.Add_TwoParameterFractionExtended("T/tw = C/t =",
                                                         "",
