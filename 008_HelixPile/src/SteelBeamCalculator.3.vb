@@ -103,15 +103,15 @@ Partial Public Class SteelBeamCalculator
             LIM3_WebClass34 = 15 * Epsilon
         End If
         '
-        Call MyCalc.Add_TwoParameterMultiply("Flange class 1 limit, LIM", "1", "80", "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM1_WebClass12, 3), ", Table 11")
-        Call MyCalc.Add_TwoParameterMultiply("Flange class 2 limit, LIM", "2", "100", "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM2_WebClass23, 3), ", Table 11")
-        Call MyCalc.Add_TwoParameterMultiply("Flange class 3 limit, LIM", "3", "120", "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM3_WebClass34, 3), ", Table 11")
+        Call MyCalc.Add_TwoParameterMultiply("Flange class 1 limit, LIM", "1", If(IsInternalElement, "28", If(IsWelded, "8", "9")), "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM1_WebClass12, 3), ", Table 11")
+        Call MyCalc.Add_TwoParameterMultiply("Flange class 2 limit, LIM", "2", If(IsInternalElement, "32", If(IsWelded, "9", "10")), "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM2_WebClass23, 3), ", Table 11")
+        Call MyCalc.Add_TwoParameterMultiply("Flange class 3 limit, LIM", "3", If(IsInternalElement, "40", If(IsWelded, "13", "15")), "", Mod_Math.GREEK_Epsilon, "", Math.Round(LIM3_WebClass34, 3), ", Table 11")
 
         '
         ' Q to be compared with WebClass
         Q_Flangeslenderness = 0.5 * S.bf / S.tf
         '
-        Call MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "", "0.5 b", "f", "", "t", "w", "", Math.Round(Q_Flangeslenderness, 3), " ", Math.Round(S.T, MyI.RoundDX), 1.0, 1.0, Math.Round(S.tw, MyI.RoundDX))
+        Call MyCalc.Add_TwoParameterFractionExtended("b/T = 0.5 bf/tf", "", "0.5 b", "f", "", "t", "f", "", Math.Round(Q_Flangeslenderness, 3), " ", Math.Round(0.5 * S.bf, MyI.RoundDX), 1.0, 1.0, Math.Round(S.tf, MyI.RoundDX))
 
         ' The ratio uses half of bf. With bf = 200 and tf = 12 that gives 8.33. With Fy = 355 this
         ' is above 7.92 but not above 8.80, so a rolled outstand is class 2.
@@ -208,7 +208,7 @@ Partial Public Class SteelBeamCalculator
         '
         Epsilon = F_275 / Fy
         '
-        Call MyCalc.Add_TwoParameterFractionExtendedWithRoot(Mod_Math.GREEK_Epsilon, "", "235 MPa", "", "", "F", "y", "", Math.Round(Math.Sqrt(Epsilon), 3), " ", Math.Round(F_275, 3), 0.0, 0.0, Math.Round(Fy, 3), 1)
+        Call MyCalc.Add_TwoParameterFractionExtendedWithRoot(Mod_Math.GREEK_Epsilon, "", "275 MPa", "", "", "F", "y", "", Math.Round(Math.Sqrt(Epsilon), 3), " ", Math.Round(F_275, 3), 0.0, 0.0, Math.Round(Fy, 3), 1)
         '
         LIM1_PipeClass12 = 40 * Epsilon
         ' Epsilon here is 275/Fy with no square root, so the limits scale linearly with that
@@ -217,9 +217,9 @@ Partial Public Class SteelBeamCalculator
         LIM2_PipeClass23 = 50 * Epsilon
         LIM3_PipeClass34 = 140 * Epsilon
         '
-        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 1 LIM", "1", "50", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM1_PipeClass12, 3), "")
-        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 2 LIM", "2", "70", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM2_PipeClass23, 3), "")
-        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 3 LIM", "3", "90", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM3_PipeClass34, 3), "")
+        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 1 LIM", "1", "40", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM1_PipeClass12, 3), "")
+        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 2 LIM", "2", "50", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM2_PipeClass23, 3), "")
+        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe limit class 3 LIM", "3", "140", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM3_PipeClass34, 3), "")
         '
         ' Q to be compared with WebClass
         Q_Flangeslenderness = S.D / S.tP
@@ -262,11 +262,11 @@ Partial Public Class SteelBeamCalculator
         '
         Epsilon = F_275 / Fy
         '
-        Call MyCalc.Add_TwoParameterFractionExtendedWithRoot(Mod_Math.GREEK_Epsilon, "", "235 MPa", "", "", "F", "y", "", Math.Round(Math.Sqrt(Epsilon), 3), " ", Math.Round(F_275, 3), 0.0, 0.0, Math.Round(Fy, 3), 1)
+        Call MyCalc.Add_TwoParameterFractionExtendedWithRoot(Mod_Math.GREEK_Epsilon, "", "275 MPa", "", "", "F", "y", "", Math.Round(Math.Sqrt(Epsilon), 3), " ", Math.Round(F_275, 3), 0.0, 0.0, Math.Round(Fy, 3), 1)
         '
         LIM3_PipeClass34 = 80 * Epsilon
 
-        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe compression limit class 3 LIM", "3", "90", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM3_PipeClass34, 3), "")
+        Call MyCalc.Add_TwoParameterLastParenthesesPower("Pipe compression limit class 3 LIM", "3", "80", "", Mod_Math.GREEK_Epsilon, "", "2", Math.Round(LIM3_PipeClass34, 3), "")
         ' Q to be compared with WebClass
         Q_Flangeslenderness = S.D / S.tP
         '
