@@ -203,9 +203,8 @@ Partial Module MOD_SteelBeamCalculator
                     MyCheck(SizesFound).Cb = MyB.Cb
                     MyCheck(SizesFound).CmX = MyB.CmX
                     MyCheck(SizesFound).CmY = MyB.CmY
-                    ' Here the self weight comes from the incoming section MyS, not from the
-                    ' candidate.
-                    If MyB.IncludeWeight Then DL_Moments(MyCheck(SizesFound), MyS.W * MyI.ConvWLtoF * FS_DL, SectionL(SizesFound).MxDL, SectionL(SizesFound).MyDL)
+                    ' Here the self weight comes from the candidate section.
+                    If MyB.IncludeWeight Then DL_Moments(MyCheck(SizesFound), SectionsToEvaluate(SizesFound).W * MyI.ConvWLtoF * FS_DL, SectionL(SizesFound).MxDL, SectionL(SizesFound).MyDL)
                     Try
                         SectionsToEvaluate(SizesFound).DES = SizesFound + 1
                         SectionsToEvaluate(SizesFound).Name = SizesFound + 1
@@ -492,6 +491,8 @@ Partial Module MOD_SteelBeamCalculator
                         End If
                     Next
                 Else
+                    MinDinUnits = MyS.D - Dminus
+                    MaxDinUnits = MyS.D + Dplus
                     For A = 0 To MaxIndex 'v create a new list with just the valid sections to the user sorted by steel weight
                         If SectionD(A) >= MinDinUnits And SectionD(A) <= MaxDinUnits And SectionsToEvaluate(A).Type = MyS.Type Then
                             If MyCheck(A).StressCheck <= 1 And MyCheck(A).StressCheck > 0 Then
