@@ -71,13 +71,13 @@ Partial Module MOD_SteelBeamCalculator
                 If Lb <= Lr Then
                     ' Lb lies between Lp and Lr on this branch, so Lr - Lp is positive. The Cb
                     ' factor is floored at 1 before the interpolation.
-                    Dim Cb1 = Math.Max(MyB.Cb, 1) * (1 - S.Fy * S.Sxx / (Rpc * Myc) * (Lb - Lp) / (Lr - Lp))
-                    MyXML.Add_SimpleEqual("val", "2", "Cb (1 - Fy Sxx /(Rpc Myc) (Lb - Lp) / (Lr - Lp))=", Math.Round(Cb1, 3) & " part Eq. A6.3.3-2")
-                    ' The factor is capped at 1, so this branch never returns more than Myc.
+                    Dim Cb1 = Math.Max(MyB.Cb, 1) * (1 - (1 - Fyr * S.Sxx / (Rpc * Myc)) * (Lb - Lp) / (Lr - Lp))
+                    MyXML.Add_SimpleEqual("val", "2", "Cb (1 - (1 - Fyr Sxx /(Rpc Myc)) (Lb - Lp) / (Lr - Lp))=", Math.Round(Cb1, 3) & " part Eq. A6.3.3-2")
+                    ' The factor is capped at 1, so this branch never returns more than Rpc Myc.
                     Cb1 = Math.Min(Cb1, 1)
                     MyXML.Add_SimpleEqual("But one or smaller, val", "2", Math.Round(Cb1, 3), " ")
-                    R = Cb1 * Myc
-                    MyXML.Add_TwoParameterMultiply("M", "nc.LTB", "val", "2", "M", "yc", Math.Round(R, 3), "k-in, Eq. A6.3.3-2")
+                    R = Cb1 * Rpc * Myc
+                    MyXML.Add_TwoParameterMultiply("M", "nc.LTB", "val", "2", "Rpc M", "yc", Math.Round(R, 3), "k-in, Eq. A6.3.3-2")
 
                 Else
                     Dim hc2 = S.D / 2 - S.tf
