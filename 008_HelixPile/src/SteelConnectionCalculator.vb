@@ -133,7 +133,7 @@ Partial Module MOD_SteelConnectionCalculator
                         RES.StrutCz = Math.Min(strutAefX, bfC) / 2.0#
                         RES.StrutCx = DC / 2.0#
                         If bfC > strutAefX Then
-                            strutAefA = 4 * (bfC - strutAefX) * (DC ^ 3 - DwC ^ 3)
+                            strutAefA = (bfC - strutAefX) * (DC ^ 3 - DwC ^ 3) / 12.0#
                             strutIeFx = strutIeFx - strutAefA
                             strutAefZ = 2 * tflC * (bfC ^ 3 - strutAefX ^ 3) / 12.0#
                             strutIeFz = strutIeFz - strutAefZ
@@ -211,7 +211,7 @@ Partial Module MOD_SteelConnectionCalculator
                         RES.StrutCz = Math.Min(strutAefX, bfC) / 2.0#
                         RES.StrutCx = DC / 2.0#
                         If bfC > strutAefX Then
-                            strutAefA = 4 * (bfC - strutAefX) * (DC ^ 3 - DwC ^ 3)
+                            strutAefA = (bfC - strutAefX) * (DC ^ 3 - DwC ^ 3) / 12.0#
                             strutIeFx = strutIeFx - strutAefA
                             strutAefZ = 2 * tflC * (bfC ^ 3 - strutAefX ^ 3) / 12.0#
                             strutIeFz = strutIeFz - strutAefZ
@@ -500,8 +500,8 @@ Partial Module MOD_SteelConnectionCalculator
 
             Dim mx As Double = 12.0# * MyL.Myy
             Dim my As Double = 12.0# * MyL.Mx
-            Dim IeFx As Double = RES.StrutIefX
-            Dim IeFz As Double = RES.StrutIefZ
+            Dim IeFx As Double = RES.StrutIefZ
+            Dim IeFz As Double = RES.StrutIefX
             Dim X1 As Double = RES.StrutCz
             Dim Z1 As Double = RES.StrutCx
             Dim ang1R As Double = C.UseStrutAngleAA * C.StrutAngleAA * Math.PI / 180.0#
