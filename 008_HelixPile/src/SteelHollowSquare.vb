@@ -17,7 +17,7 @@ Public Class SteelHollowSquare
         InputSqPatch(steelid, 10, 20, b / 2 - t, -b / 2 + t, b / 2, b / 2 - t)
         ' GJ is reset on each call while EI adds onto its current value.
         GJ = Es / 1.6 * ((b - t) ^ 3 * t)
-        EI += Es * (b ^ 4 / 12 - (b - t) ^ 4 / 12)
+        EI += Es * (b ^ 4 / 12 - (b - 2 * t) ^ 4 / 12)
         '并入内部普通混凝土
         If Dgrout > 0 Then
             ' Grout no wider than the tube diagonal sqrt(2)*b is one square patch; wider grout
@@ -27,8 +27,8 @@ Public Class SteelHollowSquare
             End If
             '并入内部约束混凝土
             If Dgrout > (Math.Sqrt(2) * b) Then
-                InputSqPatch(ConfconcId, 20, 10, -(b - t), -(b - t), (b - t), (b - t))
-                InputCirPatch(concId, 20, 10, 0, 0, Math.Sqrt(2) * b, Dgrout)
+                InputSqPatch(ConfconcId, 20, 10, -(b / 2 - t), -(b / 2 - t), (b / 2 - t), (b / 2 - t))
+                InputCirPatch(concId, 20, 10, 0, 0, Math.Sqrt(2) * b / 2, Dgrout / 2)
             End If
             GJ += Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 64)
             EI += Ec * (Math.PI * Dgrout ^ 4 / 32)
@@ -37,8 +37,8 @@ Public Class SteelHollowSquare
         '圆环
         If Dexternal > 0 Then
             InputCirPatch(steelid, 15, 10, 0, 0, Dexternal / 2 - hexternal, Dexternal / 2)
-            GJ += Es / 1.6 * ((Math.PI * Dexternal ^ 4) / 64 - (Math.PI * (Dexternal - hexternal) ^ 4) / 64)
-            EI += Es * ((Math.PI * Dexternal ^ 4) / 32 - (Math.PI * (Dexternal - hexternal) ^ 4) / 32)
+            GJ += Es / 1.6 * ((Math.PI * Dexternal ^ 4) / 64 - (Math.PI * (Dexternal - 2 * hexternal) ^ 4) / 64)
+            EI += Es * ((Math.PI * Dexternal ^ 4) / 32 - (Math.PI * (Dexternal - 2 * hexternal) ^ 4) / 32)
         End If
     End Sub
 #End Region
