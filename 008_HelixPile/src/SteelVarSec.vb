@@ -314,7 +314,7 @@ Friend Class SteelVarSec
         End If
     End Function
     Public Overrides Function cloneMe()
-        Dim clone As New SteelVarSec(Me.Name) With {.SectionType = Me.SectionType, .D = Me.D, .ConcreteId = Me.ConcreteId, .steelbeam = Me.steelbeam}
+        Dim clone As New SteelVarSec(Me.Name) With {.SectionType = Me.SectionType, .D = Me.D, .ConcreteId = Me.ConcreteId, .HasConcrete = Me.HasConcrete, .steelbeam = Me.steelbeam}
         ' The constructor built the concrete section from default values, so it must be
         ' rebuilt after the properties are copied, or it would keep D = 50 and concrete 0.
         clone.ParametrizationConcreteSection()
@@ -830,7 +830,7 @@ Friend Class SteelVarSec
     Public Function SideIndicesHS(ByVal vertexId)
         ' The previous section's 12 vertices must come directly before vertexId.
         Dim basis As Integer = 12
-        Dim toR() As Integer = {vertexId, vertexId + 1, vertexId + 1 - basis, vertexId - basis, vertexId, vertexId + 10, vertexId + 10 - basis, vertexId - basis, vertexId + 1, vertexId + 11, vertexId + 11 - basis, vertexId + 1 - basis, vertexId + 10, vertexId + 11, vertexId + 11 - basis, vertexId + 10 - basis, vertexId + 3, vertexId + 4, vertexId + 4 - basis, vertexId + 3 - basis, vertexId + 7, vertexId + 8, vertexId + 8 - basis, vertexId + 7 - basis}
+        Dim toR() As Integer = {vertexId, vertexId + 1, vertexId + 1 - basis, vertexId - basis, vertexId, vertexId + 10, vertexId + 10 - basis, vertexId - basis, vertexId + 1, vertexId + 11, vertexId + 11 - basis, vertexId + 1 - basis, vertexId + 10, vertexId + 11, vertexId + 11 - basis, vertexId + 10 - basis, vertexId + 3, vertexId + 4, vertexId + 4 - basis, vertexId + 3 - basis, vertexId + 7, vertexId + 8, vertexId + 8 - basis, vertexId + 7 - basis, vertexId + 3, vertexId + 7, vertexId + 7 - basis, vertexId + 3 - basis, vertexId + 4, vertexId + 8, vertexId + 8 - basis, vertexId + 4 - basis}
         SideIndicesHS = toR
     End Function
     Public Function WireIndicesHS(ByVal vertexId)
@@ -910,7 +910,7 @@ Friend Class SteelVarSec
         SideIndicesbeam = toR
     End Function
     Public Function WireIndicesbeam(ByVal vertexId)
-        Dim toR() As Integer = {vertexId + 0, vertexId + 1, vertexId + 1, vertexId + 2, vertexId + 2, vertexId + 3, vertexId + 3, vertexId + 4, vertexId + 4, vertexId + 5, vertexId + 5, vertexId + 6, vertexId + 6, vertexId + 7, vertexId + 7, vertexId + 8, vertexId + 8, vertexId + 9, vertexId + 10, vertexId + 11, vertexId + 11, vertexId + 0}
+        Dim toR() As Integer = {vertexId + 0, vertexId + 1, vertexId + 1, vertexId + 2, vertexId + 2, vertexId + 3, vertexId + 3, vertexId + 4, vertexId + 4, vertexId + 5, vertexId + 5, vertexId + 6, vertexId + 6, vertexId + 7, vertexId + 7, vertexId + 8, vertexId + 8, vertexId + 9, vertexId + 9, vertexId + 10, vertexId + 10, vertexId + 11, vertexId + 11, vertexId + 0}
         WireIndicesbeam = toR
     End Function
     Public Function WireColorsbeam()
@@ -962,7 +962,7 @@ Friend Class SteelVarSec
         z = z + zc
     End Sub
     Public Function getMass()
-        Dim Vc As Double = PI * D ^ 2 / 4 * Concrete(ConcreteId).g
+        Dim Vc As Double = If(HasConcrete, PI * D ^ 2 / 4 * Concrete(ConcreteId).g, 0)
         Dim Vs As Double = Steel(0).g * steelbeam.A
         Dim Vw As Double = DesignSections(0).Water.g
         ' The weight per length of the grout disc and the steel, divided by the water unit
