@@ -30,13 +30,14 @@ Public Class StiffClayReeseNW
         Dim zzz As Single
         Dim rez As Single
         Dim mult As Double
+        mult = 1
         zzz = zz - zo
         rez = zi - zo
         zzz = zzz + zgeor
         If theta <> 0 Then mult = 0.00005 * theta ^ 2 + 0.0114 * theta + 0.9887
         ' Resistance is the smaller of 9*cu*D and the wedge value, which grows as zzz becomes more
         ' negative.
-        Return Math.Min(9 * CuValue * D, 1 * CuValue * D * (3 + gb * (-zzz) / CuValue - zzz * J / D))
+        Return mult * Math.Min(9 * CuValue * D, 1 * CuValue * D * (3 + gb * (-zzz) / CuValue - zzz * J / D))
     End Function
     Public Overrides Function y50(ByRef zz As Object, ByVal D As Object)
         Dim zzz As Single
