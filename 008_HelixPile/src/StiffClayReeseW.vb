@@ -227,7 +227,7 @@ Public Class StiffClayReeseW
             Pfem(19) = Pmult * (0.5 * Pres * (6 * Ar) ^ 0.5 - 0.411 * Pres - (0.0625 / yc50 * Pres) * (y - 6 * Ar * yc50))
             y = 20 * Ar * yc50
             Ufem(20) = Umult * y
-            Pfem(20) = Pmult * (0.5 * Pres * (6 * Ar) ^ 0.5 - 0.411 * Pres - (0.0625 / yc50 * Pres) * (y - 6 * Ar * yc50))
+            Pfem(20) = Pmult * (0.5 * Pres * (6 * Ar) ^ 0.5 - 0.411 * Pres - 0.75 * Pres * Ar) * 0.999
             ' Indices 0 to 9 mirror 20 down to 11 through the zero point at index 10.
             For kj = 0 To 9
                 Ufem(kj) = -Ufem(20 - kj)
