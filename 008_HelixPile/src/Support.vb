@@ -56,6 +56,14 @@ Partial Module MOD_Supports
                         VRfactored(InSlab) = VRfactored(j1)
                         VultL(InSlab) = VultL(j1)
                         VultR(InSlab) = VultR(j1)
+                        FxBasic(InSlab) = FxBasic(j1)
+                        RmaxDYNAMIC(InSlab) = RmaxDYNAMIC(j1)
+                        RminDYNAMIC(InSlab) = RminDYNAMIC(j1)
+                        uBottom(InSlab) = uBottom(j1)
+                        CapGEOcalc(InSlab) = CapGEOcalc(j1)
+                        CapSTRcalc(InSlab) = CapSTRcalc(j1)
+                        MSE_DirectFSsliding(InSlab) = MSE_DirectFSsliding(j1)
+                        MSE_Eccentricity(InSlab) = MSE_Eccentricity(j1)
                     Catch ex As Exception
                     End Try
                 Next
@@ -199,8 +207,8 @@ Partial Module MOD_Supports
             Dim L As Double = Me.Lfree
             Dim ks As Double
             Dim SelfWeight As Double = CE.GetWeight(DS.ProjectInfo, P3.Concrete, P3.Timber, P3.Steel, P3.RebarSteel) / S
-            ' ks is overwritten on every active stage, so the second loop uses the modulus of the
-            ' last active stage for all stages. If no stage is active, ks stays 0 and the second
+            ' ks is overwritten on every active stage, and the second loop recomputes it for each
+            ' stage it processes. If no stage is active, ks stays 0 and the second
             ' loop does nothing.
             For i = 0 To Me.IsActive.GetUpperBound(0)
                 If Me.IsActive(i) Then
@@ -212,6 +220,7 @@ Partial Module MOD_Supports
                     ' Displacements must be set before pressures, because the pressures are
                     ' computed from R.dz.
                     Me.SetBaseSlabDisplacementsStage(Me.BaseSlabResults, Me.BaseSlabResults.RES(i), EIl, ML(i), MR(i), L, DS.ProjectInfo)
+                    ks = Me.ReturnBaseSubgradeModulus(i, DS, MySoils, Slabs, P3.Borings, P3)
 
 
                     Me.SetBaseSlabReactionPressuresStage(Me.BaseSlabResults, Me.BaseSlabResults.RES(i), ks, DS.ProjectInfo)
