@@ -225,6 +225,7 @@ Friend Class TimberRibClassLining
     Public Overrides Sub CalculatePropertieS()
 
         'conversion factor for length squared
+        If timberribid = -1 Then timberribid = 0
         timberribid = Math.Min(project3D.Steel.GetUpperBound(0), timberribid)
         Eeq = project3D.Steel(timberribid).E * project3D.GeneralInfo.ConvEA / project3D.GeneralInfo.ConvDX ^ 2
         Aeq = CalculateA(project3D.Steel) * project3D.GeneralInfo.ConvDX ^ 2
@@ -287,7 +288,9 @@ Friend Class TimberRibClassLining
 
         ' The lagging band is drawn a fixed 30 pixels thick, whatever lag.Thick is. It sits just
         ' outside the rib, offset by half the rib depth plus half the band.
-        sectionGraphics.drawFillRectangular(stroke, hb, 30 / scale, Styp, scale, scale, rib.y - rib.BM.D / 2 - 30 / scale / 2, 0, False)
+        If HasLagging Then
+            sectionGraphics.drawFillRectangular(stroke, hb, 30 / scale, Styp, scale, scale, rib.y - rib.BM.D / 2 - 30 / scale / 2, 0, False)
+        End If
 
         Dim strokeAxis As New Pen(Brushes.Black)
         strokeAxis.DashStyle = DashStyle.DashDot
@@ -312,6 +315,9 @@ Friend Class TimberRibClassLining
         sectionGraphics.drawVertDim(distT, -Srib, distT, 0, Srib & project3D.GeneralInfo.UnitD, 10 / scale, scale)
 
         sectionGraphics.RenderInPicture(graphics)
+        stroke.Dispose()
+        hb.Dispose()
+        strokeAxis.Dispose()
     End Sub
     Public Overrides Sub draw2DSectionRib(ByRef illustration As System.Windows.Forms.PictureBox, ByRef graphics As System.Drawing.Graphics)
         sectionGraphics.define(illustration, illustration.BackColor, False, 0)
