@@ -438,8 +438,8 @@ Public Class TunnelSegmentResults
         w.WriteStartElement(GENNAME)
         w.WriteAttributeString("ID", ID)
 
-        ' A failure part-way through is swallowed, but the closing element below is still written,
-        ' so the element is always closed even when its content is cut short.
+        ' A failure part-way through is passed on to the caller, and the closing element below is
+        ' then not written.
         Try
 
             WriteDoubleArrayToXM(w, "x", x, "Double")
@@ -503,7 +503,7 @@ Public Class TunnelSegmentResults
             WriteDoubleArrayToXM(w, "TlossFire", TlossFire, "FireLoss")
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         w.WriteEndElement()
