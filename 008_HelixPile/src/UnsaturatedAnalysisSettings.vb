@@ -103,6 +103,8 @@ Module MOD_UnsaturatedAnalysisSettings
                     L1 += "Infiltration"
                 Case UnsaturatedAnalysisSettings.SURFACE_INFILTRATION_CLIMATE_BASED
                     L1 += "Climate"
+                Case UnsaturatedAnalysisSettings.SURFACE_INFILTRATION_MEASURED_DATA
+                    L1 += "Measured"
             End Select
 
             Return L1
