@@ -127,6 +127,9 @@ Public Class UserDefinedLining
         sectionGraphics.drawline(PenLine, -sectionGraphics.width * 0.4 / illustrateScale, sectionGraphics.width * 0.4 / illustrateScale, -styp / 2, -styp / 2, illustrateScale, illustrateScale)
         sectionGraphics.drawline(PenLine, -sectionGraphics.width * 0.4 / illustrateScale, sectionGraphics.width * 0.4 / illustrateScale, styp / 2, styp / 2, illustrateScale, illustrateScale)
         sectionGraphics.RenderInPicture(graphics)
+        PenLine.Dispose()
+        brush.Dispose()
+        pen.Dispose()
     End Sub
     Public Overloads Function getScale(ByRef illustrationobject As System.Windows.Forms.PictureBox)
         ' The lining thickness fills 40% of the picture width and styp fills 80% of its height.
