@@ -124,7 +124,7 @@ Public Class VerticalGeometry
         Dim pens As New System.Drawing.Pen(System.Drawing.Brushes.DimGray, 1)
 
         ' The factor 0.9 leaves a margin, and the smaller ratio makes both spans fit.
-        Dim lscale As Single = 0.9 * Math.Min(sectionGraphics.width / xmin, sectionGraphics.height / zmin)
+        Dim lscale As Single = 0.9 * Math.Min(sectionGraphics.width / xmin, sectionGraphics.height / Math.Abs(zmin))
         Dim n = 20
         ' The curve is drawn as 20 straight segments.
         For i = 0 To n - 1
@@ -144,6 +144,8 @@ Public Class VerticalGeometry
         sectionGraphics.drawCartesian(pen, System.Drawing.Brushes.DarkSlateGray, "L", "Z", -sectionGraphics.Midwidth * 0.9, -sectionGraphics.Midheight * 0.8, 20)
 
         sectionGraphics.RenderInPicture(graphics)
+        pen.Dispose()
+        pens.Dispose()
 
     End Sub
 
