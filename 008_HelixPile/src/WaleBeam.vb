@@ -195,6 +195,8 @@ Partial Module MOD_WaleBeams
                         StressCheck(i) = StressCheck(k1)
                         StressCheckM(i) = StressCheckM(k1)
                         StressCheckV(i) = StressCheckV(k1)
+                        Vxx(i) = Vxx(k1)
+                        Vyy(i) = Vyy(k1)
                     Next i
                     ' Result arrays are cut to the new last stage index.
                     Call ResetResults(nFINALs - 1)
@@ -254,6 +256,8 @@ Partial Module MOD_WaleBeams
                         StressCheck(i) = StressCheck(k1)
                         StressCheckM(i) = StressCheckM(k1)
                         StressCheckV(i) = StressCheckV(k1)
+                        Vxx(i) = Vxx(k1)
+                        Vyy(i) = Vyy(k1)
                     Next i
                 Catch ex As Exception
                 End Try
@@ -327,7 +331,10 @@ Partial Module MOD_WaleBeams
                         ' walers are not solved and keep the values set by the reset above.
                         WB(k).IsActive(i) = DS.Supports(WB(k).Supportindex).IsActive(i)
                         If WB(k).IsActive(i) Then
-                            Call WB(k).SolveWaleBeam(i, DS, WLS, tempUserCode, MyScratch, P3)
+                            Try
+                                Call WB(k).SolveWaleBeam(i, DS, WLS, tempUserCode, MyScratch, P3)
+                            Catch ex As Exception
+                            End Try
                         End If
                     Next k
                 Next i
