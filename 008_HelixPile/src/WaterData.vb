@@ -181,6 +181,7 @@ Public Class WaterData
             TXTgw.Text = .Water.g
 
             TXBhydrostaticWater.Text = .Stages(MyN).Water.Z
+            TXT_Wexc.Text = .Stages(MyN).Water.Zexc
 
             ' A type outside 0 to 2 leaves the designer default, maintain at subgrade.
             If .Stages(MyN).Water.Type = 0 Then
@@ -245,7 +246,11 @@ Public Class WaterData
                 If k = 0 Then
                     .Z = CDbl(Sender.TXBhydrostaticWater.Text)
                 End If
-                .Zexc = .Z
+                If Sender.RB_GWTgeneral.Checked = True Then
+                    .Zexc = CDbl(Sender.TXT_Wexc.Text)
+                Else
+                    .Zexc = .Z
+                End If
                 ' Each stage in the range gets its own clone, so later edits to one stage do not
                 ' change another.
                 DS.Stages(i).UPRESSL = uPress.Clone
