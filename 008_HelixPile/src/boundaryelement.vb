@@ -45,14 +45,14 @@ Public Class boundaryelement
     End Sub
 
     ''' <summary>
-    ''' Uses the shear speed when dir equals SurDir, otherwise the P-wave speed. Area is 0 unless
+    ''' Uses the P-wave speed when dir equals SurDir, otherwise the shear speed. Area is 0 unless
     ''' the caller sets it.
     ''' </summary>
     Function getC(ByVal dir As Double)
         If SurDir = dir Then
-            Return Area * rho * vc
-        Else
             Return Area * rho * vp
+        Else
+            Return Area * rho * vc
         End If
     End Function
 
