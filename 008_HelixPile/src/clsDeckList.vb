@@ -15,7 +15,7 @@ Public Class ConcreteBatch
         For i = 0 To nx - 1
             For j = 0 To ny - 1
 
-                fibers.Add(New fiber(xo + dx * i, yo + dy * j, a))
+                fibers.Add(New fiber(xo + dx * (2 * i + 1), yo + dy * (2 * j + 1), a))
 
             Next j
         Next i
