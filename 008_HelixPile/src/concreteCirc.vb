@@ -25,10 +25,10 @@ Public Class concreteCirc
             InputCirLayer(steelId, numbars, bararea, 0, 0, (D - hc) / 2, "none", "none")
         End If
 
-        ' Both stiffnesses add to what the object already holds, e.g. D = 1 gives pi/64 ≈ 0.049
+        ' Both stiffnesses add to what the object already holds, e.g. D = 1 gives pi/32 ≈ 0.098
         ' for the first term.
-        Me.GJ += Ec / 1.4 * (Math.PI * (D ^ 4) / 64)
-        Me.EI += Ec * (Math.PI * (D ^ 4) / 32)
+        Me.GJ += Ec / 1.4 * (Math.PI * (D ^ 4) / 32)
+        Me.EI += Ec * (Math.PI * (D ^ 4) / 64)
 
     End Sub
 
