@@ -44,7 +44,10 @@ Public Class ConnectionShellToSoil
         If Me.connectionType = connectionType_Rinterface Then
             ' The group is looked up by InterfaceRegionName, so that name must be set before this
             ' call.
-            locateSoilInterface_doubleSide(shell, Me.getInterfaceGroup(interfacegroups))
+            Dim group As InterfaceGroupFE3D = Me.getInterfaceGroup(interfacegroups)
+            If group IsNot Nothing Then
+                locateSoilInterface_doubleSide(shell, group)
+            End If
         Else
             Me.locateSoilInterface_SingleSide(shell, soilnodes)
         End If
@@ -509,13 +512,14 @@ Public Class connectionVolumeToSoil
 
         Else 'desactivar el interface si se desactiva el volumen
 
+            If connectionType = connectionType_spring Then
+                For i = 0 To Me.springElements.Count - 1
 
-            For i = 0 To Me.springElements.Count - 1
 
+                    outputfile.WriteLine("EleDeactivate " & Me.springElements(i).eleid)
 
-                outputfile.WriteLine("EleDeactivate " & Me.springElements(i).eleid)
-
-            Next
+                Next
+            End If
 
         End If
 
