@@ -24,6 +24,7 @@ Public Class deckGirder
     ''' </summary>
     Public Sub Draw2DSection(ByRef sectionGraphics As graphics2dLORNETIA, ByRef illustration As PictureBox, ByRef graphics As Drawing.Graphics, ByRef scale As Double)
         Dim gridPen As New Pen(Brushes.Black, 0.1), drawPen As New Pen(Brushes.DimGray, 1)
+        Dim holeBrush As New SolidBrush(illustration.BackColor)
         Dim minbaricx, minbaricy As Double
         minbaricx = (polygonals(0).getXmax + polygonals(0).getXmin) / 2
         minbaricy = (polygonals(0).getYmax + polygonals(0).getYmin) / 2
@@ -46,9 +47,12 @@ Public Class deckGirder
                 For p As Integer = 0 To polygonals(0).polygons(pic).points2d.Count - 1
                     pts(p) = New pointLornetia(x - minbaricx + polygonals(0).polygons(pic).points2d(p).x, y - minbaricy + polygonals(0).polygons(pic).points2d(p).y, 0, 0)
                 Next
-                sectionGraphics.drawFillPolygon(gridPen, New SolidBrush(illustration.BackColor), pts, scale, 0, 0)
+                sectionGraphics.drawFillPolygon(gridPen, holeBrush, pts, scale, 0, 0)
             End If
         Next
+        holeBrush.Dispose()
+        gridPen.Dispose()
+        drawPen.Dispose()
     End Sub
 
     ''' <summary>
