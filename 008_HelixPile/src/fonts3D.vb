@@ -133,7 +133,7 @@ Public Class GenText3D
         GL.Enable(EnableCap.Texture2D)
 
 
-        GL.BindTexture(TextureTarget.Texture2D, 0)
+        GL.BindTexture(TextureTarget.Texture2D, font.id)
 
         GL.Begin(BeginMode.Quads)
         ' A Byte divided by an Integer gives a floating-point result, so each component falls
@@ -166,7 +166,9 @@ Public Class GenText3D
             GL.Vertex3(xo + ch * Nv(0), yo + ch * Nv(1), zo + ch * Nv(2) + z)
 
 
-            xo += cw
+            xo += cw * Nh(0)
+            yo += cw * Nh(1)
+            zo += cw * Nh(2)
         Next
         GL.End()
         GL.Disable(EnableCap.Texture2D)
