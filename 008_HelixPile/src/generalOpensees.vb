@@ -17,6 +17,7 @@ Module GeneralOpensees
         If Not errorCode = 0 Then
             MsgBox("Analysis - error code: " & errorCode)
         End If
+        runOpensee.Dispose()
     End Sub
 
     Sub OpenSeesLocalDir(ByVal z1 As Double, ByVal z2 As Double, ByVal z3 As Double)
