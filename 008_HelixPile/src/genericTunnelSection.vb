@@ -530,8 +530,10 @@ Class genericTunnelSection
     ''' starts at the new node.
     ''' </summary>
     Sub findInterfaces(p1 As MeshPolySegment, p2 As MeshPolySegment)
-        For i = 0 To p1.n.Count - 2
-            For j As Integer = 0 To p2.n.Count - 2
+        Dim i As Integer = 0
+        While i <= p1.n.Count - 2
+            Dim j As Integer = 0
+            While j <= p2.n.Count - 2
                 If p1.n(i).id = p2.n(j).id And p1.n(i + 1).id = p2.n(j + 1).id Then
                 ElseIf p1.n(i).id = p2.n(j + 1).id And p1.n(i + 1).id = p2.n(j).id Then
                 Else
@@ -571,8 +573,10 @@ Class genericTunnelSection
                         End If
                     End If
                 End If
-            Next
-        Next
+                j += 1
+            End While
+            i += 1
+        End While
     End Sub
     Public Sub EliminateCollinearSegments(intersec, i, z)
     End Sub
