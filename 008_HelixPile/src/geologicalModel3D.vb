@@ -57,8 +57,12 @@ Public Class geologicalModel3D
         If r1x <= BoxXi Or r1x >= BoxXf Or r2x <= BoxXi Or r2x >= BoxXf Or r1y <= BoxYi Or r1y >= BoxYf Or r2y <= BoxYi Or r2y >= BoxYf Then
             xr.Add(BoxXi + (BoxXf - BoxXi) / 3)
             xr.Add(BoxXi + (BoxXf - BoxXi) * 2 / 3)
+            xr.Add(BoxXi + (BoxXf - BoxXi) / 3)
+            xr.Add(BoxXi + (BoxXf - BoxXi) * 2 / 3)
             yr.Add(BoxYi + (BoxYf - BoxYi) / 3)
             yr.Add(BoxYi + (BoxYf - BoxYi) * 2 / 3)
+            yr.Add(BoxYi + (BoxYf - BoxYi) * 2 / 3)
+            yr.Add(BoxYi + (BoxYf - BoxYi) / 3)
         ElseIf r1x = r2x Then
             ' C holds a quarter of each borehole's distance to each box edge. Offsetting by the
             ' smallest of these keeps every copy inside the box.
@@ -136,9 +140,9 @@ Public Class geologicalModel3D
                     i1 = i
                 End If
             Next
-            ' Indices 0 to 2 shift along x and solve y from each line. Any other index shifts
+            ' Indices 0 to 3 shift along x and solve y from each line. Any other index shifts
             ' along y and solves x.
-            If i1 < 3 Then
+            If i1 < 4 Then
                 xr.Add(r1x + C(i1))
                 xr.Add(r2x + C(i1))
                 xr.Add(r1x - C(i1))
@@ -874,7 +878,7 @@ Public Class geologicalModel3D
             For i = 1 To SurfaceBottomPoints.GetUpperBound(0)
                 If SoilsIncluded(i) Then
                     For j = 0 To SurfaceBottomPoints(i).Count - 1
-                        writer.WriteLine("geo_model.add_surface_points(X = " + CStr(SurfaceBottomPoints(i)(j).x) + ", Y = " + CStr(SurfaceBottomPoints(i)(j).y) + ", Z = " + CStr(SurfaceBottomPoints(i)(j).z) + ", Surface ='surface" + CStr(i) + "')")
+                        writer.WriteLine("geo_model.add_surface_points(X = " + Convert.ToString(SurfaceBottomPoints(i)(j).x, System.Globalization.CultureInfo.InvariantCulture) + ", Y = " + Convert.ToString(SurfaceBottomPoints(i)(j).y, System.Globalization.CultureInfo.InvariantCulture) + ", Z = " + Convert.ToString(SurfaceBottomPoints(i)(j).z, System.Globalization.CultureInfo.InvariantCulture) + ", Surface ='surface" + CStr(i) + "')")
                     Next
                 End If
 
