@@ -68,7 +68,7 @@ Public Class groundMotion
     Public Sub ReadNGAdatabase(path As String)
         ag.Clear()
         time.Clear()
-        Dim reader As New System.IO.StreamReader(path)
+        Using reader As New System.IO.StreamReader(path)
         Dim line() As String = {}
         Dim t As Double = 0.0
         While Not reader.EndOfStream
@@ -79,7 +79,7 @@ Public Class groundMotion
                 t = t + dt
             Next
         End While
-        reader.Dispose()
+        End Using
     End Sub
     Public Sub chartPlot(ByRef chart1 As System.Windows.Forms.DataVisualization.Charting.Chart, name As String, hasdash As Boolean, color As Color, visiblelegend As Boolean)
         chart1.Series.Add(New DataVisualization.Charting.Series)
