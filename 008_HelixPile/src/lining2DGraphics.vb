@@ -234,7 +234,7 @@ Public Class lining2DGraphics
         Dim nbpoints As Integer = 9
         Dim points(nbpoints - 1) As System.Drawing.Point
         Dim xIn As Double = beam.BM.bf / 2
-        Dim xInIn As Double = -xIn + beam.BM.tw / 2
+        Dim xInIn As Double = -xIn + beam.BM.tw
         Dim yIn As Object = beam.BM.D / 2
         Dim yInIn As Object = beam.BM.D / 2 - beam.BM.tf
 
@@ -314,12 +314,13 @@ Public Class lining2DGraphics
         Me.myBuffer.Graphics.DrawLine(penPoint, x, y1width, x, y2width)
         Me.myBuffer.Graphics.DrawLine(penPoint, Convert.ToInt32(x - flecheSize * scale), y1width, Convert.ToInt32(x + flecheSize * scale), y1width)
         Me.myBuffer.Graphics.DrawLine(penPoint, Convert.ToInt32(x - flecheSize * scale), y2width, Convert.ToInt32(x + flecheSize * scale), y2width)
-        Dim SizeText As SizeF = Me.myBuffer.Graphics.MeasureString(value, New Font("Arial", 8))
-        ' A background-coloured box is painted first so the line under the label is hidden.
-        Dim rect As New RectangleF(x - SizeText.Width / 2, (y1width + y2width) / 2 - SizeText.Height / 2, SizeText.Width, SizeText.Height)
-        Dim b As New SolidBrush(backgroundcolor)
-        Me.myBuffer.Graphics.FillRectangle(b, rect)
-        Me.myBuffer.Graphics.DrawString(value, New Font("Arial", 8), Brushes.Black, x - SizeText.Width / 2, (y1width + y2width) / 2 - SizeText.Height / 2)
+        Using f As New Font("Arial", 8), b As New SolidBrush(backgroundcolor)
+            Dim SizeText As SizeF = Me.myBuffer.Graphics.MeasureString(value, f)
+            ' A background-coloured box is painted first so the line under the label is hidden.
+            Dim rect As New RectangleF(x - SizeText.Width / 2, (y1width + y2width) / 2 - SizeText.Height / 2, SizeText.Width, SizeText.Height)
+            Me.myBuffer.Graphics.FillRectangle(b, rect)
+            Me.myBuffer.Graphics.DrawString(value, f, Brushes.Black, x - SizeText.Width / 2, (y1width + y2width) / 2 - SizeText.Height / 2)
+        End Using
     End Sub
 
     Public Sub drawHorDim(ByVal x1, y1, x2, y2, ByVal value, ByVal dist, ByVal scale) '///value et distance
@@ -787,30 +788,30 @@ Public Class lining2DGraphics
     Friend Sub drawHollowRectangular(ByVal pen As Object, ByVal brush As Object, ByVal H As Object, ByVal B As Object, ByVal th As Object, ByVal tb As Object, ByVal scalex As Object, ByVal scaley As Object, ByVal xc As Object, ByVal yc As Object, ByVal theta As Object)
         Dim nbpoints As Single = 4
         Dim points(nbpoints - 1) As System.Drawing.Point
-        points(0).X = Midwidth + scalex * (xc - B / 2)
-        points(0).Y = Midheight - scaley * (yc - H / 2)
+        points(0).X = Midwidth + scalex * (-B / 2)
+        points(0).Y = Midheight - scaley * (-H / 2)
 
-        points(1).X = Midwidth + scalex * (xc + B / 2)
-        points(1).Y = Midheight - scaley * (yc - H / 2)
+        points(1).X = Midwidth + scalex * (B / 2)
+        points(1).Y = Midheight - scaley * (-H / 2)
 
-        points(2).X = Midwidth + scalex * (xc + B / 2)
-        points(2).Y = Midheight - scaley * (yc + H / 2)
+        points(2).X = Midwidth + scalex * (B / 2)
+        points(2).Y = Midheight - scaley * (H / 2)
 
-        points(3).X = Midwidth + scalex * (xc - B / 2)
-        points(3).Y = Midheight - scaley * (yc + H / 2)
+        points(3).X = Midwidth + scalex * (-B / 2)
+        points(3).Y = Midheight - scaley * (H / 2)
 
         Dim points2(nbpoints - 1) As System.Drawing.Point
-        points2(0).X = Midwidth + scalex * (xc - (B - 2 * tb) / 2)
-        points2(0).Y = Midheight - scaley * (yc - (H - 2 * th) / 2)
+        points2(0).X = Midwidth + scalex * (-(B - 2 * tb) / 2)
+        points2(0).Y = Midheight - scaley * (-(H - 2 * th) / 2)
 
-        points2(1).X = Midwidth + scalex * (xc + (B - 2 * tb) / 2)
-        points2(1).Y = Midheight - scaley * (yc - (H - 2 * th) / 2)
+        points2(1).X = Midwidth + scalex * ((B - 2 * tb) / 2)
+        points2(1).Y = Midheight - scaley * (-(H - 2 * th) / 2)
 
-        points2(2).X = Midwidth + scalex * (xc + (B - 2 * tb) / 2)
-        points2(2).Y = Midheight - scaley * (yc + (H - 2 * th) / 2)
+        points2(2).X = Midwidth + scalex * ((B - 2 * tb) / 2)
+        points2(2).Y = Midheight - scaley * ((H - 2 * th) / 2)
 
-        points2(3).X = Midwidth + scalex * (xc - (B - 2 * tb) / 2)
-        points2(3).Y = Midheight - scaley * (yc + (H - 2 * th) / 2)
+        points2(3).X = Midwidth + scalex * (-(B - 2 * tb) / 2)
+        points2(3).Y = Midheight - scaley * ((H - 2 * th) / 2)
 
         If theta <> 0 Then
             For i As Integer = 1 To nbpoints
