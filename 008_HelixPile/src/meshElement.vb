@@ -41,7 +41,7 @@ Class meshElement
                 PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & " -dir " & dir)
                 Return
             Else
-                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & " -dir " & dir & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
+                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & " -dir " & dir & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
 
             End If
         Else
@@ -115,7 +115,7 @@ Class meshElement
                 PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2)
                 Return
             Else
-                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
+                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   " & materialIDx & "  " & materialIDy & " -dir " & 1 & " " & 2 & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
                 Return
             End If
         Else
@@ -178,7 +178,7 @@ Class meshElement
         If angle = 0 Then
             PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 -dir 1")
         Else
-            PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 -dir 1 " & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 1 0")
+            PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 -dir 1 " & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 " & -Math.Sin(angle / 360 * 2 * Math.PI) & " " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0")
         End If
     End Sub
     Sub recordZeroSpring3D(angle, rot) 'ZeroSpring
@@ -186,7 +186,7 @@ Class meshElement
             If angle = 0 Then
                 PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 10000001 -dir 1 2")
             Else
-                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 10000001 -dir 1 2" & " -orient " & Math.Cos(angle / 360 * 2 * 3.14) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 1 0 1")
+                PrintLine(1, "element" & vbTab & "zeroLength " & id & "  " & Nodei & "  " & Nodej & " -mat   10000001 10000001 -dir 1 2" & " -orient " & Math.Cos(angle / 360 * 2 * Math.PI) & " 0 " & Math.Sin(angle / 360 * 2 * Math.PI) & " 0 1 0")
             End If
         Else
             Dim axuY, axuH, axuV As Double
