@@ -401,7 +401,7 @@ Class PileGroupFEM
         ' triangle. MeshOutput.msh is read only after a zero exit code.
         If Not (CInt(rungmsh(meshDir)) = 0 AndAlso CheckIfTriangle(meshDir) = False) Then
             Dim ifineMesh As Integer = 1
-            ' Rewrites the geometry at finer levels 1 to 9. After the last failure only a message
+            ' Rewrites the geometry with gmsh's mesh algorithms 1 to 9. After the last failure only a message
             ' is shown, and the last written files stay in place.
             Do
                 Using writer As New StreamWriter(filepath)

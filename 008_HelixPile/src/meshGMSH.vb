@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 Public Class meshGMSH
     Public externalLoop As New MultiMeshSegment
     Public points As New List(Of MeshNode)
@@ -696,11 +697,11 @@ Public Class meshGMSH
         outputfile.WriteLine("Physical Surface(1) = {1};")
 
         If recombAlgo > -1 Then
-            outputfile.WriteLine("'Mesh.RecombinationAlgorithm = " & recombAlgo & ";")
+            outputfile.WriteLine("Mesh.RecombinationAlgorithm = " & recombAlgo & ";")
         End If
 
         If meshalgo > -1 Then
-            outputfile.WriteLine("Mesh.Algorithm = " & 5 & ";")
+            outputfile.WriteLine("Mesh.Algorithm = " & meshalgo & ";")
         End If
 
         outputfile.WriteLine("Recombine Surface{1};")
@@ -809,7 +810,7 @@ Public Class meshGMSH
     End Sub
     Public Sub outPoints(ByVal outputfile)
         For i = 0 To points.Count - 1
-            outputfile.WriteLine("Point(" & points(i).id + 1 & ") = {" & points(i).x & ", " & points(i).y & ", " & 0 & ", " & points(i).meshD & "};")
+            outputfile.WriteLine("Point(" & points(i).id + 1 & ") = {" & Convert.ToString(points(i).x, CultureInfo.InvariantCulture) & ", " & Convert.ToString(points(i).y, CultureInfo.InvariantCulture) & ", " & 0 & ", " & Convert.ToString(points(i).meshD, CultureInfo.InvariantCulture) & "};")
         Next
     End Sub
     Public Sub outarcSegments(ByVal outputfile)
@@ -904,6 +905,7 @@ Public Class meshGMSH
 
         Dim meshoutput As String = meshdir + "\MeshOutput.msh"
         Dim oRead As StreamReader = New StreamReader(meshoutput)
+        Try
         Dim writepoint As Boolean = True
         While Not oRead.EndOfStream
             Dim line As String = oRead.ReadLine
@@ -973,7 +975,9 @@ Public Class meshGMSH
             End If
 
         End While
-        oRead.Close()
+        Finally
+            oRead.Close()
+        End Try
     End Sub
     Public Sub AdjustMesh(ByRef meshpointsTemp As List(Of MeshNode), ByRef meshTrianglesTemp As List(Of meshTriangle), ByRef meshquadsTemp As List(Of MeshQuad))
         ' Shares the list read from the file, so the soil nodes keep every node with its file id.
