@@ -48,7 +48,7 @@ Public Function AREMA_2021_Fa_Bending(ByRef klByr As Double, ByRef MyS As SteelB
 
                     ' Lb is converted here with ConvLD, so callers pass it in input units. klByr
                     ' is not used in this case.
-                    Dim first As Double = 0.55 * MyS.Fy - 0.55 * System.Math.Pow(MyS.Fy, 2.0) / (6.3 * System.Math.Pow(3.14159265358979, 2.0) * MyS.E) * System.Math.Pow(Lb * MyI.ConvLD / MyS.rY, 1)       'Eq. 15.6-7
+                    Dim first As Double = 0.55 * MyS.Fy - 0.55 * System.Math.Pow(MyS.Fy, 2.0) / (6.3 * System.Math.Pow(3.14159265358979, 2.0) * MyS.E) * System.Math.Pow(Lb * MyI.ConvLD / MyS.rY, 2)       'Eq. 15.6-7
                     MyXML.Add_SimpleEqual("F", "a.1" & myAXIS, "0.55 Fy - (0.55 Fy ^ 2) / (6.3 " & Mod_Math.GREEK_PI & "^ 2 * E) (Lb /rY))", Math.Round(first, MyI.RoundF) & MyI.UnitFy)
 
                     Dim m As Double = Lb * MyS.D * MyI.ConvLD * Math.Sqrt(1 + Fe) / (MyS.bf * MyS.tf)
@@ -60,6 +60,7 @@ Public Function AREMA_2021_Fa_Bending(ByRef klByr As Double, ByRef MyS As SteelB
 
 
                     Dim smallest As Double = Math.Min(first, second)
+                    Fa = Math.Min(Fa, smallest)
                     MyXML.Add_TwoParameterMinComma("F", "a.min" & myAXIS, "F", "a.1" & myAXIS, "F", "a.2" & myAXIS, Math.Round(smallest, MyI.RoundF) & MyI.UnitFy, " ")
 
                     MyXML.Add_TwoParameterMinComma("F", "a" & myAXIS, "F", "a.min" & myAXIS, "F", "a.min" & myAXIS, Math.Round(Fa, MyI.RoundF) & MyI.UnitFy, " ")
@@ -100,7 +101,7 @@ Public Function AREMA_2021_Fa_Bending(ByRef klByr As Double, ByRef MyS As SteelB
                 MyXML.Add_SimpleText("Examine symmetrical box member welded or built flexural")
 
                 ' Only the box case uses the kl/r supplied by the caller.
-                Dim Fa1 As Double = (0.55 * MyS.Fy - 0.55 * System.Math.Pow(MyS.Fy, 2.0) / (6.3 * System.Math.Pow(3.14159265358979, 2.0) * MyS.E) * System.Math.Pow(klByr, 1))      'Eq. 15.6-7
+                Dim Fa1 As Double = (0.55 * MyS.Fy - 0.55 * System.Math.Pow(MyS.Fy, 2.0) / (6.3 * System.Math.Pow(3.14159265358979, 2.0) * MyS.E) * System.Math.Pow(klByr, 2))      'Eq. 15.6-7
                 MyXML.Add_SimpleEqual("F", "a.1" & myAXIS, "0.55 Fy - (0.55 Fy ^ 2) / (6.3 " & Mod_Math.GREEK_PI & "^ 2 * E) (k L /r))", Math.Round(Fa1, MyI.RoundF) & MyI.UnitFy)
 
                 Fa = Math.Min(Fa1, Fa)
