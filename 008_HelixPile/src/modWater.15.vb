@@ -75,8 +75,8 @@ Partial Module MODwater
             'bordo inferiore di wall reservoir
             Pw(nxW1R, nyWR).ClosedFlow = True
             Pw(nxW1R, nyWR).DefinedHead = False
-            Pw(nxW1R, nyWR).H = Zup
-            Pw(nxW1R, nyWR).Ho = Zup
+            Pw(nxW1R, nyWR).H = Zexc
+            Pw(nxW1R, nyWR).Ho = Zexc
             ' Same as for the first wall: i equals nyWR here when nyWR is at least 1.
             Set_StandardGWTboundary(Pw, nxW1R, i, 7)
             'destra di water reservoir
@@ -206,7 +206,7 @@ Partial Module MODwater
         End If
 
         'FLOW che termina alla parete destra
-        For i = nxW1R + 2 To nx - 1 Step +1 ' spazio comune fra sx e dx  ' magenta puro
+        For i = nxW2R + 1 To nx - 1 Step +1 ' spazio comune fra sx e dx  ' magenta puro
             For j = Math.Max(Ny_A(i), 1) To ny - 1 Step +1
                 Pw(i, j).H = QupR
                 Pw(i, j).Ho = QupR
@@ -583,9 +583,9 @@ linea1:
                     End If
                 Next i
             End If
+            MinX_r = 0
 linea2:
             'ricerca fra definizione sinistra e definizione destra il nodo con Y piu vicina a quella  
-            MinX_r = 0
             For j = 0 To Ny Step +1
                 If System.Math.Round(Pw(MinX, j).Y, 2) = System.Math.Round(GWL, 2) Then
                     MinX_r = j
