@@ -797,7 +797,7 @@ Partial Module MOD_SoilCodes
         S1.S(j).F_C = 1 'Gamma coefficient of shear strength of cohesion
         S1.S(j).F_Fr = 1 'Gamma coefficient of internal friction
         S1.S(j).F_Su = 1 'Gamma coefficient of undrained shear strentgh
-        ' F_EQ is 1 only in the two extreme cases; every service and strength case sets it to 0.
+        ' F_EQ is 1 only in Extreme I; every service, strength and other extreme case sets it to 0.
         S1.S(j).F_EQ = 1 'Gamma factor for active seismic earth pressure (kad)
         S1.S(j).F_LP = 1 'Gamma coefficient of live load to be used in bearing capacity
         S1.S(j).F_LV = 0.5 'Gamma coefficient of live load external stability
@@ -906,7 +906,7 @@ Partial Module MOD_SoilCodes
             S1.S(j).F_C = 1 'Gamma coefficient of shear strength of cohesion
             S1.S(j).F_Fr = 1 'Gamma coefficient of internal friction
             S1.S(j).F_Su = 1 'Gamma coefficient of undrained shear strentgh
-            S1.S(j).F_EQ = 1 'Gamma factor for active seismic earth pressure (kad)
+            S1.S(j).F_EQ = 0 'Gamma factor for active seismic earth pressure (kad)
             S1.S(j).F_LP = 1 'Gamma coefficient of live load to be used in bearing capacity
             S1.S(j).F_LV = 0.5 'Gamma coefficient of live load external stability
             S1.S(j).F_ANCH_P = 1.11 'Load factor for passive anchor resistance
