@@ -24,13 +24,15 @@ Partial Module MOD_SteelBeams
 
         ' From here on grpPLAN is never Nothing. The parameter is ByVal, so when the caller passes
         ' none, the outlines collect in this local path and the caller never sees them.
-        If grpPLAN Is Nothing Then
+        Dim OwnsPLAN As Boolean = grpPLAN Is Nothing
+        If OwnsPLAN Then
             grpPLAN = New GraphicsPath
         End If
 
 
         ' Types 0 and 10 are H shapes, 1 a pipe, 2 the branch marked angle, 3 a channel and 6 a
         ' cold-formed channel. Types 4, 5, 7, 8 and 9 draw nothing and add nothing to grpPLAN.
+        Try
         Select Case S.Type
             Case 0, SteelBeam_Type_DoubleH
 
@@ -132,6 +134,7 @@ Partial Module MOD_SteelBeams
 
                     'draw path
                     g.DrawPath(MyP, PATH)
+                    PATH.Dispose()
 
                 Else
                     'double Channel
@@ -221,7 +224,11 @@ Partial Module MOD_SteelBeams
 
                     'draw path
                     g.DrawPath(MyP, PATH)
+                    If grpPLAN IsNot Nothing Then
+                        grpPLAN.AddPath(PATH, False)
+                    End If
                     PATH.CloseFigure()
+                    PATH.Dispose()
 
 
                     '========================SECOND SHAPE=============================
@@ -302,10 +309,11 @@ Partial Module MOD_SteelBeams
                     'draw path
                     g.DrawPath(MyP, PATH)
 
-                    ' In this branch only the second outline is added to grpPLAN.
+                    ' In this branch each of the two outlines is added to grpPLAN.
                     If grpPLAN IsNot Nothing Then
                         grpPLAN.AddPath(PATH, False)
                     End If
+                    PATH.Dispose()
 
                     '============================================================
                 End If
@@ -351,12 +359,12 @@ Partial Module MOD_SteelBeams
 
                 Dim PATH2 As New Drawing2D.GraphicsPath
                 PATH2.AddEllipse(xC2(0), yC2(0), xC2(1), xC2(1)) 'fill circle
-                ' Removing the inner disk leaves a ring. Both the disk and the ring are then
-                ' filled with IntFillColor; FILLcol is not used for this type.
+                ' Removing the inner disk leaves a ring. The disk is then filled with
+                ' IntFillColor and the ring with FILLcol.
                 RGN.Exclude(PATH2) 'make internal gap
                 'fill
                 g.FillPath(Solid_InternalFillBrush, PATH2)
-                g.FillRegion(Solid_InternalFillBrush, RGN)
+                g.FillRegion(SolidBrush_Fill, RGN)
 
                 efftw = 0.5 * (S.D - S.tP)   'this dimension is the outside diameter
 
@@ -377,6 +385,9 @@ Partial Module MOD_SteelBeams
                 If grpPLAN IsNot Nothing Then
                     grpPLAN.AddPath(PATH, False)
                 End If
+                RGN.Dispose()
+                PATH2.Dispose()
+                PATH.Dispose()
 
 
             Case 3 'channel
@@ -457,7 +468,10 @@ Partial Module MOD_SteelBeams
                 End If
 
                 '================================EXTRA PART
-                If Not UseDoubleH Then Return
+                If Not UseDoubleH Then
+                    PATH.Dispose()
+                    Return
+                End If
 
                 'left flange and right flange
                 'left flange
@@ -530,6 +544,7 @@ Partial Module MOD_SteelBeams
                 If grpPLAN IsNot Nothing Then
                     grpPLAN.AddPath(PATH, False)
                 End If
+                PATH.Dispose()
 
             ' Drawn as a hollow rectangle: the outer D by bf rectangle minus an inset inner one.
             Case 2 'Angle 
@@ -636,6 +651,9 @@ Partial Module MOD_SteelBeams
                 If grpPLAN IsNot Nothing Then
                     grpPLAN.AddPath(PATH, False)
                 End If
+                Rgn.Dispose()
+                PATH2.Dispose()
+                PATH.Dispose()
 
                 ''''''''''''''''' Save path in solid
 
@@ -699,8 +717,15 @@ Partial Module MOD_SteelBeams
                 If grpPLAN IsNot Nothing Then
                     grpPLAN.AddPath(PATH, False)
                 End If
+                PATH.Dispose()
 
         End Select
+        Finally
+            MyP.Dispose()
+            SolidBrush_Fill.Dispose()
+            Solid_InternalFillBrush.Dispose()
+            If OwnsPLAN Then grpPLAN.Dispose()
+        End Try
 
     End Sub
 
