@@ -123,6 +123,10 @@ Class netDXF_IO_DX : Inherits CalnotoCad.netDXF_IO
                     ' Counts only exportable viewports; it is the sheet number printed on each
                     ' page.
                     Dim layoutNr As Integer = 0
+                    Dim layoutTotal As Integer = 0
+                    For Each layCount As KeyValuePair(Of String, CalnotoCad.sViewport) In pr.viewports
+                        If layCount.Value.exportableAsLayout Then layoutTotal = layoutTotal + 1
+                    Next
                     For Each lay As KeyValuePair(Of String, CalnotoCad.sViewport) In pr.viewports
 
                         Dim vp As CalnotoCad.sViewport = lay.Value
@@ -179,9 +183,9 @@ Class netDXF_IO_DX : Inherits CalnotoCad.netDXF_IO
                             If ts.labelPageCounterUse Then
 
                                 Dim valpha1 As New netDxf.Vector2(ts.labelPageCounterPosX, ts.labelPageCounterPosY)
-                                ' Example: with 4 viewports the third exported sheet reads "Sheet
-                                ' 3 of 3".
-                                Dim labelVal As String = String.Format("Sheet {0:0} of {1:0}", layoutNr, pr.viewports.Count - 1)
+                                ' Example: with 4 exportable viewports the third exported sheet
+                                ' reads "Sheet 3 of 4".
+                                Dim labelVal As String = String.Format("Sheet {0:0} of {1:0}", layoutNr, layoutTotal)
                                 Dim txtalpha1 As New netDxf.Entities.Text(labelVal, valpha1, ts.labelPageCounterFontSize / rescale)
                                 dxf.AddEntity(txtalpha1)
                             End If
