@@ -35,7 +35,7 @@ Friend Class reinforcedConcreteLining
     Friend Sub New(name As String)
         Me.type = liningSectionType.reinforcedConcreteLining
         Me.name = name
-        If Project3D.GeneralInfo.UnitSystem = units.MetricNmm Then
+        If Project3D.GeneralInfo.UnitSystem <> units.imperial Then
             Wc = ft_m * Project3D.GeneralInfo.ConvLD
             Ws = 0.381 * Project3D.GeneralInfo.ConvLD
             hasrib = False
@@ -198,7 +198,7 @@ Friend Class reinforcedConcreteLining
         cp.conventional2layer = Me.conventional2layer
         cp.WireMesh.Clear()
         For io As Integer = 0 To Me.WireMesh.Count - 1
-            cp.WireMesh.Add(WireMesh.Item(io))
+            cp.WireMesh.Add(WireMesh.Item(io).clone)
         Next
         cp.steelrebarId = Me.steelrebarId
         cp.hasLatticebeam = Me.hasLatticebeam
@@ -210,6 +210,7 @@ Friend Class reinforcedConcreteLining
         cp.steelribid = Me.steelribid
         cp.HasSprayin = Me.HasSprayin
         cp.Ws = Me.Ws
+        cp.Ls = Me.Ls
         cp.Fe3 = Me.Fe3
         cp.UseFiberReinforcement = Me.UseFiberReinforcement
         cp.fiberReinfPercent = Me.fiberReinfPercent
@@ -470,7 +471,7 @@ Friend Class reinforcedConcreteLining
             End If
             'Area Steel
             If steelribid = -1 Then steelribid = 0
-            AA += rib.BM.A / (Srib * Project3D.GeneralInfo.ConvDX) * Steel(steelribid).E / Concrete(Me.concId).E
+            AA += rib.BM.A / (Srib * infoNew.ConvDX) * Steel(steelribid).E / Concrete(Me.concId).E
         End If
         Return AA
     End Function
@@ -513,7 +514,7 @@ Friend Class reinforcedConcreteLining
             End If
             'Area Steel
             'Lattice is always 1m length
-            WW += LatticeBeam.A / (LatticeBeam.S * Project3D.GeneralInfo.ConvDX) * Steel(steelribid).g
+            WW += LatticeBeam.A / (LatticeBeam.S * Project3D.GeneralInfo.ConvDX) * Steel(LatticeBeam.MatId).g
         ElseIf hasrib = True Then
             'Area Concrete
             If HasSprayin = True Then
@@ -587,6 +588,7 @@ Friend Class reinforcedConcreteLining
             conc.Bf = calculateSdesign()
             conc.H = 0.8 * Wc + 0.2 * Ws
             conc.Tw = 0.8 * Wc + 0.2 * Ws
+            conc.A = conc.Bf * conc.H
         ElseIf hasLatticebeam = True And HasSprayin = True Then
             conc = New ConcreteSection(1)
             conc.Name = name
@@ -625,9 +627,9 @@ Friend Class reinforcedConcreteLining
         ' bottom. The bottom cover is measured from the opposite face, so Wc = 12 with C = 2 gives
         ' 10. Int truncates the bar count, so Bf = 50 with spacing 12 gives 4.
         If WireMesh.Count = 2 Then
-            conc.RStop(0) = WireMesh.Item(0)
+            conc.RStop(0) = WireMesh.Item(0).clone
             conc.RStop(0).N = Int(conc.Bf / conc.RStop(0).Space)
-            conc.RSbot(0) = WireMesh.Item(1)
+            conc.RSbot(0) = WireMesh.Item(1).clone
             conc.RSbot(0).C = Wc - WireMesh.Item(1).C
             conc.RSbot(0).N = Int(conc.Bf / conc.RSbot(0).Space)
         End If
@@ -713,6 +715,9 @@ Friend Class reinforcedConcreteLining
             sectionGraphics.drawVertDim(Sprx, -Srib, Sprx, 0, Srib & Project3D.GeneralInfo.UnitD, 10 / scale, scale)
         End If
         sectionGraphics.RenderInPicture(graphics)
+        outPen.Dispose()
+        hBrush.Dispose()
+        Dashp.Dispose()
     End Sub
 
     Public Overrides Sub draw2DSectionRib(ByRef illustration As PictureBox, ByRef graphics As Graphics)
