@@ -102,9 +102,9 @@ Partial Module Reports
                     data(4, Nix + 2) = load.Q(Nix).qX1
                     data(5, Nix + 2) = load.Q(Nix).qZ1
                     data(6, Nix + 2) = load.X2
-                    data(7, Nix + 2) = load.Q(Nix).Z1
-                    data(8, Nix + 2) = load.Q(Nix).qX1
-                    data(9, Nix + 2) = load.Q(Nix).qZ1
+                    data(7, Nix + 2) = load.Q(Nix).Z2
+                    data(8, Nix + 2) = load.Q(Nix).qX2
+                    data(9, Nix + 2) = load.Q(Nix).qZ2
                 Next
 
                 Dim t As DevExpress.XtraReports.UI.XRTable = Utils.createTable(load.Q.Count + 1, 8, w, data,
