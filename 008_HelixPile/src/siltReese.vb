@@ -84,12 +84,13 @@ Public Class siltReese
         ' A nonzero theta scales the wedge term by rr, which is limited to 0.5..1.8.
         If theta <> 0 Then
             Dim delta As Single = 0
-            Dim phiw As Single
+            Dim phiw As Single = phi
+            Dim angle0 As Single = theta
             theta = (theta + 90) * 2 * Math.PI / 360
             Dim Nphie As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
             theta = Math.PI / 2
             Dim Nphi As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
-            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(2 * a * Math.PI / 360))
+            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(angle0 * 2 * Math.PI / 360))
             rr = Math.Max(0.5, rr)
             rr = Math.Min(1.8, rr)
         End If
@@ -129,12 +130,13 @@ Public Class siltReese
         Dim rr As Single = 1
         If theta <> 0 Then
             Dim delta As Single = 0
-            Dim phiw As Single
+            Dim phiw As Single = phi
+            Dim angle0 As Single = theta
             theta = (theta + 90) * 2 * Math.PI / 360
             Dim Nphie As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
             theta = Math.PI / 2
             Dim Nphi As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
-            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(2 * a * Math.PI / 360))
+            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(angle0 * 2 * Math.PI / 360))
             ' Here rr may reach 2, not 1.8.
             rr = Math.Min(2, Math.Max(0.5, rr))
         End If
@@ -207,11 +209,13 @@ Public Class siltReese
         Dim rr As Single = 1
         If theta <> 0 Then
             delta = 0
+            phiw = phi
+            Dim angle0 As Single = theta
             theta = (theta + 90) * 2 * Math.PI / 360
             Dim Nphie As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
             theta = Math.PI / 2
             Dim Nphi As Single = ((Math.Sin(theta - phiw)) ^ 2) / (((Math.Sin(theta)) ^ 2) * (Math.Sin(theta + delta))) * 1 / ((1 - Math.Sqrt((Math.Sin(phiw + delta) * Math.Sin(phiw)) / (Math.Sin(theta + delta) * Math.Sin(theta)))) ^ 2)
-            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(2 * a * Math.PI / 360))
+            rr = Nphie / Nphi * (1 - (-0.05 * Dr + 2.75) * Math.Sin(angle0 * 2 * Math.PI / 360))
             rr = Math.Max(0.5, rr)
             rr = Math.Min(1.8, rr)
         End If
@@ -245,7 +249,7 @@ Public Class siltReese
                 A4 = -0.00021 * (-z / D) ^ 3 + 0.0709 * (-z / D) ^ 2 - 0.7025 * (-z / D) + 2.2311
             End If
         End If
-        Kpy = Kpy * phi
+        Dim KpyPhi As Single = Kpy * phi
         Dim y0 As Double = 6 * D / 80
         Dim y50 As Double = 3 * D / 80
         Dim y100 As Double = D / 60
@@ -255,8 +259,8 @@ Public Class siltReese
         Dim gm As Single = (p0 - p50) / (y50 - y100)
         Dim nn As Single = p50 / gm / y100
         Dim p100 As Single = p50 / y100 ^ (1 / nn)
-        Dim y2000 = (p100 / Kpy / -z) ^ (nn / (nn - 1))
-        Dim p2000 = Kpy * -z * y2000
+        Dim y2000 = (p100 / KpyPhi / -z) ^ (nn / (nn - 1))
+        Dim p2000 = KpyPhi * -z * y2000
         Dim yu = (y2000 + y100) / 2
         Dim pyu = p100 * yu ^ (1 / nn)
         If y2000 > y100 Then
