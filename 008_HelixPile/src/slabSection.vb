@@ -95,6 +95,8 @@ Public Class slabSection
         pan(3) = New pointLornetia(-W / 2, -tf / 2, 0)
         sectionGraphics.drawFillPolygon(secline, Brushes.LightGray, pan, scale, 0, 0)
         sectionGraphics.RenderInPicture(graphics)
+        secline.Dispose()
+        centerline.Dispose()
     End Sub
 
     ''' <summary>
