@@ -210,7 +210,7 @@ Public Class slabSpring
     Friend Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As MODgraphs.GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As MODprojectInfo.ProjectInformation, Optional FootingTHETA As Double = 0)
         With MyI
             .Left = MyG.Xmin
-            .Right = MyG.Xmin
+            .Right = MyG.Xmax
             .Top = MyG.Ymax
             .Bottom = MyG.Ymin
         End With
@@ -239,7 +239,9 @@ Public Class slabSpring
 
 
         g.FillEllipse(Brushes.Black, xi - 4, yi - 4, 8, 8)
-        g.DrawString(name, New Font("Arial", 8, FontStyle.Regular), Brushes.Black, xi - 4, yi - 10)
+        Using nameFont As New Font("Arial", 8, FontStyle.Regular)
+            g.DrawString(name, nameFont, Brushes.Black, xi - 4, yi - 10)
+        End Using
 
     End Sub
 
