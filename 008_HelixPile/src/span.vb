@@ -190,7 +190,7 @@ Public Class span
         ' Only the first line is read. Its token 0 is the mode id written by exportModalRecorders,
         ' so node values start at token 1, six per node in Nodes order. ry is stored with its sign
         ' flipped.
-        Dim sr As New IO.StreamReader(Filepath)
+        Using sr As New IO.StreamReader(Filepath)
         Dim splitStrings() As String
         Dim n As Integer = 0
 
@@ -210,7 +210,7 @@ Public Class span
             Exit While
         End While
 
-        sr.Close()
+        End Using
 
     End Sub
     Public Sub ImportDisplacementRecorders(ByVal url As Object, ByVal analysisID As Object, ByVal timestep As Object)
@@ -220,7 +220,7 @@ Public Class span
         ' Line numbers count from zero, so timestep 0 is the first line. Token 0 is the time
         ' column from -time. If the file has fewer lines than timestep + 1, Disps keeps its
         ' previous values.
-        Dim sr As New IO.StreamReader(Filepath)
+        Using sr As New IO.StreamReader(Filepath)
 
         Dim splitStrings() As String
         Dim n As Integer = 0
@@ -243,7 +243,7 @@ Public Class span
             End If
         End While
 
-        sr.Close()
+        End Using
 
     End Sub
     ''' <summary>
