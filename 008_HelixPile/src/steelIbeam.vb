@@ -20,8 +20,8 @@ Public Class steelIbeam
 
         If Dgrout > 0 Then
             InputCirPatch(concId, 15, 10, 0, 0, 0, Dgrout / 2)
-            GJ += Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 64)
-            EI += Ec * (Math.PI * Dgrout ^ 4 / 32)
+            GJ += Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 32)
+            EI += Ec * (Math.PI * Dgrout ^ 4 / 64)
         End If
     End Sub
 #End Region
