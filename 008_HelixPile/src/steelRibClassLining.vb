@@ -88,6 +88,12 @@ Friend Class steelRibClassLining
 
         i.HasLagging = HasLagging
         i.lag = lag.Clone()
+        i.Lux = Lux
+        i.Luy = Luy
+        i.Lub = Lub
+        i.LagPosition = LagPosition
+        i.UnbracedLengthType = UnbracedLengthType
+        i.CalculatePropertieS()
         Return i
     End Function
 
@@ -250,7 +256,7 @@ Friend Class steelRibClassLining
         If steelribid = -1 Then steelribid = 0
         ' This is the area per unit length: the area of one rib divided by the rib spacing. Srib
         ' must not be zero.
-        Return rib.BM.A / (Srib * Project3D.GeneralInfo.ConvDX)
+        Return rib.BM.A / (Srib * infoNew.ConvDX)
     End Function
     Function CalculateA(ByRef Steel() As MOD_Materials.StructuralMaterial)
         If steelribid = -1 Then steelribid = 0
@@ -362,6 +368,9 @@ Friend Class steelRibClassLining
         sectionGraphics.drawSteelBeam(rib, Brushes.Red, Pens.Black, sc, sc, 0, -Srib)
         sectionGraphics.drawVertDim(Hlrib1, -Srib, Hlrib1, 0, CStr(Srib) & Project3D.GeneralInfo.UnitD, 10 / sc, sc)
         sectionGraphics.RenderInPicture(graphics)
+        tp.Dispose()
+        cp.Dispose()
+        Hatchfill.Dispose()
 
     End Sub
     Public Overrides Sub draw2DSectionRib(ByRef illustration As PictureBox, ByRef graphics As Graphics)
@@ -377,6 +386,7 @@ Friend Class steelRibClassLining
 
         sectionGraphics.drawSteelBeam(rib, Brushes.Red, Pens.Black, sc, sc, 0, 0)
         sectionGraphics.RenderInPicture(graphics)
+        tp.Dispose()
 
     End Sub
 
