@@ -38,6 +38,7 @@ Class steelplateLining
         St4.steelId = Me.steelId
         St4.tp = Me.tp
         St4.Styp = Me.Styp
+        St4.CalculatePropertieS()
         Return St4
     End Function
 
@@ -116,7 +117,7 @@ Class steelplateLining
         steelsection.Fy = Project3D.Steel(steelId).Ft(0)
         steelsection.Ixx = RectIxx(steelsection.bf, steelsection.D)
         steelsection.Iyy = RectIxx(steelsection.D, steelsection.bf)
-        steelsection.J = Math.Sqrt(steelsection.Ixx ^ 2 + steelsection.Iyy ^ 2)
+        steelsection.J = steelsection.bf * steelsection.D ^ 3 / 3
         steelsection.rX = Math.Sqrt(steelsection.Ixx / steelsection.A)
         steelsection.rY = Math.Sqrt(steelsection.Iyy / steelsection.A)
         steelsection.Zxx = RectZxx(steelsection.bf, steelsection.D)
@@ -155,6 +156,9 @@ Class steelplateLining
 
 
         sectionGraphics.RenderInPicture(graphics)
+        pen.Dispose()
+        penF.Dispose()
+        myBrush3.Dispose()
 
     End Sub
     Public Function getScale(ByRef illustrationobject As PictureBox)
