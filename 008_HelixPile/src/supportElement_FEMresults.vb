@@ -253,7 +253,7 @@ Public Class supportElement_FEMresults
             If Math.Round(a, 6) > Math.Round(Li(i), 6) And Math.Round(a, 6) < Math.Round(Li(i + 1), 6) Then
                 ' Shear changes linearly at rate wo per unit length from the start node's top
                 ' value.
-                Qtop = Qt(i) + wo * (a - Li(i))
+                Qtop = Qt(i) - wo * (a - Li(i))
                 Qbot = Qtop
                 Exit Sub
             End If
@@ -276,8 +276,8 @@ Public Class supportElement_FEMresults
             If Math.Round(a, 6) > Math.Round(Li(i), 6) And Math.Round(a, 6) < Math.Round(Li(i + 1), 6) Then
                 ' The moment is found from the start moment, the start shear and wo over the
                 ' distance s from the start node. With Mt = 10, Qt = 2, wo = 1 and s = 2, this
-                ' gives 10 - 4 - 2 = 4.
-                mtop = Mt(i) - Qt(i) * (a - Li(i)) - wo * (a - Li(i)) ^ 2 / 2
+                ' gives 10 - 4 + 2 = 8.
+                mtop = Mt(i) - Qt(i) * (a - Li(i)) + wo * (a - Li(i)) ^ 2 / 2
                 mbot = mtop
                 Exit Sub
             End If
@@ -636,7 +636,7 @@ Public Class supportElement_FEMresults
             If Math.Round(a, 6) > Math.Round(Li_fem(i), 6) And Math.Round(a, 6) < Math.Round(Li_fem(i + 1), 6) Then
                 dza = dz_fem(i) + (a - Li_fem(i)) / (Li_fem(i + 1) - Li_fem(i)) * (dz_fem(i + 1) - dz_fem(i))
                 Dim x, L As Double
-                x = a
+                x = a - Li_fem(i)
                 L = Li_fem(i + 1) - Li_fem(i)
                 aa(0) = (2.0# * x ^ 3 - 3.0# * x ^ 2 * L + L ^ 3) / L ^ 3
                 aa(1) = (x ^ 3 * L - 2.0# * x ^ 2 * L ^ 2 + x * L ^ 3) / L ^ 3
