@@ -131,6 +131,11 @@ Public Class surfaceTriangle
         Dim modulo As Double = Math.Sqrt(nx ^ 2 + ny ^ 2 + nz ^ 2)
         nx = nx / modulo
         ny = ny / modulo
-        nz = Math.Abs(nz / modulo)
+        nz = nz / modulo
+        If nz < 0 Then
+            nx = -nx
+            ny = -ny
+            nz = -nz
+        End If
     End Sub
 End Class
