@@ -27,6 +27,7 @@ Partial Friend Class systematicFEMmodel3D
         Dim liningnames As New List(Of String)
         Dim tiebacks As New List(Of FEtieback3D)
         Dim slabCollection As New List(Of FESlabCollection)
+        Dim ringPointIndex As New List(Of Integer)
         For ii = 0 To MyItems.Count - 2
             Dim p1 As ItemLinePoint = MyItems(ii)
             Dim p2 As ItemLinePoint = MyItems(ii + 1)
@@ -49,6 +50,7 @@ Partial Friend Class systematicFEMmodel3D
                 Dim pin As Plate3Dproperties = Plate3DpropertyGenerator.GeneratePlate3DLiningSection(project.Linings(Tsec.LiningId_final))
                 Dim liningSlabs As FESlabCollection = Me.AddCircularRing(p1, p2, secX, secX2, Tsec, pin, NodeIdCounter, isactivelining, 3)
                 slabCollection.Add(liningSlabs)
+                ringPointIndex.Add(ii)
                 If secX.cuts.Count = 1 Then
                     Dim isactiveris(nST) As Boolean
                     For iSTEP = 0 To nST
@@ -61,13 +63,15 @@ Partial Friend Class systematicFEMmodel3D
                 ' slabs in loss stages.
                 Me.AddRadialSoilLoss(slabCollection.Last, p1, p2, p2.StageProperties, Tsec)
                 Me.AddRadialSoilPressure(liningSlabs, p2.StageProperties, nST)
-                Dim ax2 = Me.AddSurchargeForTBMpressureAtFrontFace(secX2.cuts(0), p2, p2.StageProperties, nST, NodeIdCounter, secX2.cuts(0).TAG, 3)
+                If secX2.cuts.Count > 0 Then
+                    Dim ax2 = Me.AddSurchargeForTBMpressureAtFrontFace(secX2.cuts(0), p2, p2.StageProperties, nST, NodeIdCounter, secX2.cuts(0).TAG, 3)
 
-                Dim Fa As FEplaneloadSoil3D = ax2
-                If Fa Is Nothing = False Then
-                    Me.planeLoadsSoil.Add(Fa)
+                    Dim Fa As FEplaneloadSoil3D = ax2
+                    If Fa Is Nothing = False Then
+                        Me.planeLoadsSoil.Add(Fa)
+                    End If
+                    Me.AddFaceSoilLoss(p1, p2, Tsec, p2.StageProperties, secX2.cuts(0), 3)
                 End If
-                Me.AddFaceSoilLoss(p1, p2, Tsec, p2.StageProperties, secX2.cuts(0), 3)
 
             Next
         Next
@@ -86,12 +90,12 @@ Partial Friend Class systematicFEMmodel3D
 
         If U.Bolts.Count > 0 Then
             Dim itx As Integer = -1
-            ' itx pairs ring n with MyItems(n) and MyItems(n+1). Bolts use the outer perimeter of
-            ' the first section at those points.
+            ' itx pairs each ring with the two points it was built between. Bolts use the outer
+            ' perimeter of the first section at those points.
             For Each sld In slabCollection
                 itx = itx + 1
-                Dim p1 As ItemLinePoint = MyItems(itx)
-                Dim p2 As ItemLinePoint = MyItems(itx + 1)
+                Dim p1 As ItemLinePoint = MyItems(ringPointIndex(itx))
+                Dim p2 As ItemLinePoint = MyItems(ringPointIndex(itx) + 1)
                 Dim tibacks = GetTiebacksFEAtSlabRing(U, sld, liningnames, p1.Sections.Item(0).outer, p2.Sections.Item(0).outer, p1.TAG, OptUseCalcItemTags)
                 If tibacks Is Nothing = False Then
                     Me.Bolts.AddRange(tibacks)
