@@ -17,6 +17,7 @@ Partial Friend Class systematicFEMmodel3D
     Sub GenerateTunnelAtCenterLinesNATM(ByRef MyItems As List(Of ItemLinePoint), ByVal OptModelAsSlab As Boolean, ByVal nST As Integer, ByRef NodeIdCounter As Integer, ByRef U As ItemLineSegment, ByRef OptUseCalcItemTags As Boolean)
 
         Dim mySlabRings As New List(Of FESlabCollection)
+        Dim mySlabRingIndices As New List(Of Integer)
         Dim myExcavations As New List(Of FEexcavationVolume3D)
         Dim MyAddedItems As New List(Of String)
         Dim MyTIEBACKs As New List(Of FEtieback3D)
@@ -148,6 +149,7 @@ Partial Friend Class systematicFEMmodel3D
             ' have slabs.
             If mySlabCollection.Items.Count > 0 Then
                 mySlabRings.Add(mySlabCollection)
+                mySlabRingIndices.Add(iRING)
             End If
         Next
         If mySlabRings.Count > 1 Then
@@ -168,8 +170,8 @@ Partial Friend Class systematicFEMmodel3D
             Dim iRING As Integer = -1
             For Each r As FESlabCollection In mySlabRings
                 iRING = iRING + 1
-                Dim R1 As ItemLinePoint = MyItems(iRING)
-                Dim R2 As ItemLinePoint = MyItems(iRING + 1)
+                Dim R1 As ItemLinePoint = MyItems(mySlabRingIndices(iRING))
+                Dim R2 As ItemLinePoint = MyItems(mySlabRingIndices(iRING) + 1)
                 ' The attachment perimeter is always the outer perimeter of the first section of
                 ' each ring pair.
                 Dim TIEBACKS As List(Of FEtieback3D) = GetTiebacksFEAtSlabRing(U, r, MyAddedItems, R1.Sections(0).outer, R2.Sections(0).outer, R1.TAG, OptUseCalcItemTags)
@@ -356,7 +358,7 @@ Partial Friend Class systematicFEMmodel3D
                 Dim ClosestStartPoint As New Node3D
                 Dim stabbingSlabTag As String = ""
                 ' efficient attachment to Slab
-                If Dist1 < Dist2 Then
+                If (Dist1 < Dist2 AndAlso clostestStartIndex > 0) OrElse clostestStartIndex = N Then
                     stabbingSlabTag = rt.Items(n1).tag
                     ClosestStartPoint = GetTiebackIntersectionToFEMtunnelRingItem(B, rt.Items(n1))
                 Else
