@@ -234,9 +234,11 @@ Partial Class systematicFEMmodel3D
                 iNODES += 1
                 PT.Add(New FEnode3D(iNODES, NT2.X, NT2.Y, zTOP_2(i - 1), 0))
                 If zTOP_2(i) < zTOP_2(i - 1) Then
+                    iNODES += 1
                     PT.Add(New FEnode3D(iNODES, NT2.X, NT2.Y, zTOP_2(i), 0))
                 End If
                 If zTOP_1(i) < zTOP_1(i - 1) Then
+                    iNODES += 1
                     PT.Add(New FEnode3D(iNODES, NT1.X, NT1.Y, zTOP_1(i), 0))
                 End If
 
