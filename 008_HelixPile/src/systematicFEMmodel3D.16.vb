@@ -242,7 +242,7 @@ Partial Class systematicFEMmodel3D
         End Select
     End Function
     ''' <summary>
-    ''' The numbering 0 to 14 must match getCurrentsoilResultVmax, getCurrentsoilResultVmin and the
+    ''' The numbering 0 to 17 must match getCurrentsoilResultVmax, getCurrentsoilResultVmin and the
     ''' Select in update3DfemPostProcess_soil.
     ''' </summary>
     Function getCurrentsoilResultList() As List(Of Double)
@@ -281,6 +281,16 @@ Partial Class systematicFEMmodel3D
                 Return SoilResults.qy
             Case 14
                 Return SoilResults.Head
+            Case 15
+                Dim total As New List(Of Double)
+                For i As Integer = 0 To SoilResults.Dx.Count - 1
+                    total.Add(Math.Sqrt(SoilResults.Dx(i) ^ 2 + SoilResults.Dy(i) ^ 2 + SoilResults.Dz(i) ^ 2))
+                Next
+                Return total
+            Case 16
+                Return SoilResults.failureRatio
+            Case 17
+                Return SoilResults.lodeAngle
         End Select
 
 
@@ -322,6 +332,8 @@ Partial Class systematicFEMmodel3D
                 Return SoilResults.qyMax
             Case 14
                 Return SoilResults.HeadMax
+            Case 15, 16, 17
+                Return SoilResults.getmaxValue(SoilFEMresults)
         End Select
     End Function
     Function getCurrentsoilResultVmin() As Double
@@ -361,6 +373,8 @@ Partial Class systematicFEMmodel3D
                 Return SoilResults.qyMin
             Case 14
                 Return SoilResults.HeadMin
+            Case 15, 16, 17
+                Return SoilResults.getminValue(SoilFEMresults)
         End Select
     End Function
     ''' <summary>
@@ -593,7 +607,7 @@ Partial Class systematicFEMmodel3D
     ''' </summary>
     Function getScale()
 
-        Dim lmax As Double = Math.Max(Math.Abs(boxZi - boxZi), Math.Max(Math.Abs(boxXi - boxXf), Math.Abs(boxYi - boxYi)))
+        Dim lmax As Double = Math.Max(Math.Abs(boxZi - boxZf), Math.Max(Math.Abs(boxXi - boxXf), Math.Abs(boxYi - boxYf)))
         Dim dmax As Double = 0
         dmax = Math.Max(dmax, Math.Max(Math.Abs(SoilResults.Dxmin), Math.Abs(SoilResults.Dxmax)))
         dmax = Math.Max(dmax, Math.Max(Math.Abs(SoilResults.Dymin), Math.Abs(SoilResults.Dymax)))
