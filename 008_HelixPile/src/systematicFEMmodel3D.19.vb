@@ -81,11 +81,11 @@ Partial Class systematicFEMmodel3D
                 End If
 
             Case 4 'Hoek-Brown
-                ' GSI = 100 gives Em = 0.5, mb = 1 and s = mi, because every exponent becomes
+                ' GSI = 100 gives Em = 0.5, mb = mi and s = 1, because every exponent becomes
                 ' zero.
                 Dim Em As Double = 0.5 + 1 / 6 * (Math.Exp(-project.Soils(id).GSI / 15) - Math.Exp(-100 / 15))
-                Dim mb As Double = Math.Exp((project.Soils(id).GSI - 100) / (9 - 3 * project.Soils(id).Dhb))
-                Dim s As Double = project.Soils(id).mi * Math.Exp((project.Soils(id).GSI - 100) / (28 - 14 * project.Soils(id).Dhb))
+                Dim mb As Double = project.Soils(id).mi * Math.Exp((project.Soils(id).GSI - 100) / (28 - 14 * project.Soils(id).Dhb))
+                Dim s As Double = Math.Exp((project.Soils(id).GSI - 100) / (9 - 3 * project.Soils(id).Dhb))
                 ' v is written uncapped here, and the line is always drained whatever IsUndrained
                 ' says. HSSat is not used.
                 outputfile.WriteLine("HoekBrown " & i & " " & project.Soils(id).E & " " & project.Soils(id).v & " " & Em & " " & mb & " " & s & " " & project.Soils(id).sci & " " & yAngle & " drained ")
