@@ -47,7 +47,7 @@ Partial Friend Class systematicFEMmodel3D
         Gr3Dsect.Add(getStrutSteelBeam(section.GetSteelBeamForFEM(), Color.IndianRed))
         'inserimento proprietà
         Dim g1 As Double
-        g1 = section.A * ConvA * Steel(0).g
+        g1 = section.A * ConvA * (Steel(0).g) / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
         ' The id passed is Sect.Count after the Add, so it is the list index plus one. E is always
         ' the steel modulus, because grout and concrete are converted to steel-equivalent area and
         ' inertia.
@@ -98,6 +98,8 @@ Partial Friend Class systematicFEMmodel3D
         End If
 
         'sezione esterna di solo RC
+        Dim iRC As Integer = 1
+        Dim iRConly As Integer = 2
         If section.HasExternalRC Then
             'convertiamo il Ec in E steel
             Dim Ecs As Double = Concrete(section.RC.ConcMatIndex).E
@@ -106,7 +108,8 @@ Partial Friend Class systematicFEMmodel3D
             'definizione delle proprietà sezione
             Sect.Add(New ElasticSection)
             'inserimento proprietà
-            g1 = ((section.A + section.ExternalPipe.A) * ConvA * (Steel(0).g) + Ag * ConvA * (Concrete(0).g)) / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
+            iRC = Sect.Count - 1
+            g1 = (section.A * ConvA * (Steel(0).g) + Ag * ConvA * (Concrete(0).g)) / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
             Sect(Sect.Count - 1).inputElastic(Sect.Count, (Ag + section.A) * ConvA, section.E * EE, (Ig + section.I) * ConvJ, (Ig + section.I) * ConvJ, g1, section.RC.H * convL, section.RC.H * convL)
             'creazione della sezione grafica
             Gr3Dsect.Add(New Gr3D_Circle(section.RC.H * convL, 0, Color.LightGray))
@@ -115,8 +118,9 @@ Partial Friend Class systematicFEMmodel3D
                 'sezione RC anulare solo inferiore
                 Sect.Add(New ElasticSection)
                 'inserimento proprietà
+                iRConly = Sect.Count - 1
                 g1 = (Ag * ConvA * (Concrete(0).g)) / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
-                Sect(Sect.Count - 1).inputElastic(Sect.Count, Ag * ConvA, section.E * EE, Ig * ConvJ, (Ig + section.I) * ConvJ, g1, section.RC.H * convL, section.RC.H * convL)
+                Sect(Sect.Count - 1).inputElastic(Sect.Count, Ag * ConvA, section.E * EE, Ig * ConvJ, Ig * ConvJ, g1, section.RC.H * convL, section.RC.H * convL)
                 'creazione della sezione grafica
                 Gr3Dsect.Add(New Gr3D_Circle(section.RC.H * convL, 0, Color.LightGray))
             End If
@@ -139,27 +143,27 @@ Partial Friend Class systematicFEMmodel3D
                 'sezione anulare RC
                 If pile.Lexternal >= pile.Lfree + pile.Lfix Then
                     'caso RCpipe!
-                    L.Add(New Lsection(0, pile.Lfree + pile.Lfix, pile.Lfree + pile.Lfix, 1))
-                    GraphicsSections.Add(Gr3Dsect(1))
+                    L.Add(New Lsection(0, pile.Lfree + pile.Lfix, pile.Lfree + pile.Lfix, iRC))
+                    GraphicsSections.Add(Gr3Dsect(iRC))
                 ElseIf pile.LrcONLY <= 0 Then
                     'caso RCpipe
-                    L.Add(New Lsection(0, pile.Lexternal, pile.Lexternal, 1))
-                    GraphicsSections.Add(Gr3Dsect(1))
+                    L.Add(New Lsection(0, pile.Lexternal, pile.Lexternal, iRC))
+                    GraphicsSections.Add(Gr3Dsect(iRC))
                     L.Add(New Lsection(pile.Lexternal, pile.Lfree + pile.Lfix, pile.Lfree + pile.Lfix - pile.Lexternal, 0))
                     GraphicsSections.Add(Gr3Dsect(0))
                 Else
                     'CASI COMPLESSI 
-                    L.Add(New Lsection(0, pile.LrcONLY, pile.LrcONLY, 2))
-                    GraphicsSections.Add(Gr3Dsect(2))
-                    L.Add(New Lsection(pile.LrcONLY, pile.Lexternal, pile.Lexternal - pile.LrcONLY, 1))
-                    GraphicsSections.Add(Gr3Dsect(1))
+                    L.Add(New Lsection(0, pile.LrcONLY, pile.LrcONLY, iRConly))
+                    GraphicsSections.Add(Gr3Dsect(iRConly))
+                    L.Add(New Lsection(pile.LrcONLY, pile.Lexternal, pile.Lexternal - pile.LrcONLY, iRC))
+                    GraphicsSections.Add(Gr3Dsect(iRC))
                     L.Add(New Lsection(pile.Lexternal, pile.Lfree + pile.Lfix, pile.Lfree + pile.Lfix - pile.Lexternal, 0))
                     GraphicsSections.Add(Gr3Dsect(0))
                 End If
             Else
 
                 'caso RCpipe
-                L.Add(New Lsection(0, pile.Lfix, pile.Lfix, 0))
+                L.Add(New Lsection(0, pile.Lfree + pile.Lfix, pile.Lfree + pile.Lfix, 0))
                 GraphicsSections.Add(Gr3Dsect(0))
             End If
         ElseIf section.HasExternalPipe = True And pile.ShaftIsGrouted = False Then
@@ -227,8 +231,8 @@ Partial Friend Class systematicFEMmodel3D
                         L.Add(New Lsection(pile.Lfree + pile.Lfix - pile.ShaftGrout_Offset, pile.Lfree + pile.Lfix, pile.ShaftGrout_Offset, 2))
                         GraphicsSections.Add(Gr3Dsect(2))
                     Else
-                        L.Add(New Lsection(0, pile.Lfree, pile.Lfree, 0))
-                        GraphicsSections.Add(Gr3Dsect(0))
+                        L.Add(New Lsection(0, pile.Lfree, pile.Lfree, 2))
+                        GraphicsSections.Add(Gr3Dsect(2))
                         L.Add(New Lsection(pile.Lfree, pile.Lfree + pile.Lfix - pile.ShaftGrout_Offset, pile.Lfix - pile.ShaftGrout_Offset, 3))
                         GraphicsSections.Add(Gr3Dsect(3))
                         L.Add(New Lsection(pile.Lfree + pile.Lfix - pile.ShaftGrout_Offset, pile.Lfree + pile.Lfix, pile.ShaftGrout_Offset, 2))
@@ -332,7 +336,7 @@ Partial Friend Class systematicFEMmodel3D
             Dim Iy As Double = s.getIy
             Dim Iz As Double = s.GetIz
             Dim A As Double = s.getA
-            Dim J As Double = Math.Sqrt(Iy ^ 2 + Iz ^ 2)
+            Dim J As Double = Iy + Iz
             'incollamento dei dati per gli elementi finiti 
             Dim feb As New FEbeamEuler3D(inode, Nothing, Nothing, A, E, G, Iy, Iz, J, 0, 0)
             feb.Mass = A * Project3D.Concrete(0).g
