@@ -28,7 +28,6 @@ Partial Class systematicFEMmodel3D
                 ElseIf Stage_Properties(i).AnalysisType = 3 Then
                     outputFile.WriteLine("Dynamic " & Stage_Properties(i).dynaN & " " & Stage_Properties(i).dynaDt)
                 End If
-                recordDrainage(i, outputFile)
                 recordStage(i, outputFile, False)
             Next
 
@@ -265,24 +264,24 @@ Partial Class systematicFEMmodel3D
                     If soilNodes(j).x = boxXi Or soilNodes(j).x = boxXf Then
                         If soilNodes(j).y = boxYi Or soilNodes(j).y = boxYf Then
                             If soilNodes(j).z = boxZi Then
-                                outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 1 & " " & 1)
+                                outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 1 & " " & 1)
                             Else
-                                outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 1 & " " & 0)
+                                outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 1 & " " & 0)
                             End If
 
                         ElseIf soilNodes(j).z = boxZi Then      'zmin
-                            outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 1 & " " & 1)
+                            outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 1 & " " & 1)
                         Else
-                            outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 0 & " " & 0)
+                            outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 0 & " " & 0)
                         End If
                     ElseIf soilNodes(j).y = boxYi Or soilNodes(j).y = boxYf Then
                         If soilNodes(j).z = boxZi Then      'zmin
-                            outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 1 & " " & 1)
+                            outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 1 & " " & 1)
                         Else
-                            outputFile.WriteLine(Nodes(j).id & " " & 0 & " " & 1 & " " & 0)
+                            outputFile.WriteLine(soilNodes(j).id & " " & 0 & " " & 1 & " " & 0)
                         End If
                     ElseIf soilNodes(j).z = boxZi Then      'zmin
-                        outputFile.WriteLine(Nodes(j).id & " " & 1 & " " & 1 & " " & 1)
+                        outputFile.WriteLine(soilNodes(j).id & " " & 1 & " " & 1 & " " & 1)
                     End If
                 End If
             Next
