@@ -12,7 +12,7 @@ Partial Friend Class systematicFEMmodel3D
             For j As Integer = 1 To Me.project.Soils.Count - 1 'NO MATERIAL 0 NEEDED!
                 ' Material tag j equals soil index j, and elements write matId + 1, so element
                 ' matId 0 uses Soils(1).
-                file.WriteLine("nDMaterial ElasticIsotropic " + CStr(j) + " " + CStr(Me.project.Soils(j).E) + " " + CStr(Me.project.Soils(j).v))
+                file.WriteLine("nDMaterial ElasticIsotropic " + CStr(j) + " " + Convert.ToString(Me.project.Soils(j).E, System.Globalization.CultureInfo.InvariantCulture) + " " + Convert.ToString(Me.project.Soils(j).v, System.Globalization.CultureInfo.InvariantCulture))
             Next
             For i = 0 To Me.soilNodes.Count - 1
                 'node $nodeTag $xCrd $yCrd $zCrd
@@ -145,7 +145,7 @@ Partial Friend Class systematicFEMmodel3D
 
 
                 'adding load pattern for stages.....
-                file.WriteLine(" pattern Plain 1 Linear { ")
+                file.WriteLine(" pattern Plain " & CStr(istage + 1) & " Linear { ")
                 For j = 0 To Me.foundations.Count - 1
                     If istage = 0 Then
                         Me.foundations(j).slab.recordLoadsOpensees(file, istage)
@@ -197,6 +197,9 @@ Partial Friend Class systematicFEMmodel3D
         Else
             If continueAnalysis Then
                 Dim indxStartContinue As Integer = 0
+                While indxStartContinue <= Me.Nstages AndAlso Me.IsCalculated(indxStartContinue)
+                    indxStartContinue += 1
+                End While
                 pStart.Arguments = """" + modelfile + """ """ + resultsdirectory + """ " + CStr(disp_x) + " " + CStr(disp_y) + " RunFromStage " + CStr(indxStartContinue - 1)
             Else
                 pStart.Arguments = """" + modelfile + """ """ + resultsdirectory + """ " + CStr(disp_x) + " " + CStr(disp_y)
@@ -215,6 +218,7 @@ Partial Friend Class systematicFEMmodel3D
         'check return code
         Dim ReturnCode As Integer
         ReturnCode = proc.ExitCode
+        proc.Dispose()
 
         ' Exit code -1 means every stage finished, so IsCalculated must hold at least Nstages + 1
         ' entries.
@@ -333,7 +337,7 @@ Partial Friend Class systematicFEMmodel3D
         If System.IO.File.Exists(resultsfile) Then
             Dim FILE_NAME As String = resultsfile
             Dim fields2() As String
-            Dim TextFileReader As New System.IO.StreamReader(FILE_NAME)
+            Using TextFileReader As New System.IO.StreamReader(FILE_NAME)
             ' The file must hold at least NumberofElements + 1 lines, each with at most 34 values.
             ' Past the end, ReadLine returns Nothing and Split throws.
             For j As Integer = 1 To Me.NumberofElements + 1
@@ -345,6 +349,7 @@ Partial Friend Class systematicFEMmodel3D
                 Next
             Next
             TextFileReader.Close()
+            End Using
         End If
 
     End Sub
