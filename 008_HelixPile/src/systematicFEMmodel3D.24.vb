@@ -406,7 +406,7 @@ Partial Friend Class systematicFEMmodel3D
                 For pr = 0 To project.WallResultsFEM3D_STR(ws).RES(sg).RES.Count - 1
                     ' A segment that uses the continuous wall model gets a fixed 30 result points.
                     ' Otherwise it gets one per beam node of its FEM beam.
-                    If Not UseContinuousWallModelForWallSegment(project.WallPerimeters(ws).SEGS(sg), project.WallPerimeters(ws)) Then
+                    If Not UseContinuousWallModelForWallSegment(project.WallPerimeters(project.WallResultsFEM3D_STR(ws).WallPerimeterIndex).SEGS(sg), project.WallPerimeters(project.WallResultsFEM3D_STR(ws).WallPerimeterIndex)) Then
                         Dim beamT As String = project.WallResultsFEM3D_STR(ws).RES(sg).GetFEMtag(project.WallResultsFEM3D_STR(ws).WallPerimeterIndex, pr)
                         Dim beamC As FEgenericBeam3D = getComponent(beamT)
                         project.WallResultsFEM3D_STR(ws).RES(sg).RES(pr).RedimResults(Nstages, beamC.beamNodes.Count - 1)
