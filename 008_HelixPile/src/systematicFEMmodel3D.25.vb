@@ -71,7 +71,7 @@ Partial Class systematicFEMmodel3D
             End If
             lastStage = istage
         Next
-        If lastStage = lastIndex Then
+        If lastStage = lastIndex AndAlso IsCalculated(lastIndex) Then
             tbl(0, col) = "All stages calculated"
         Else
             tbl(0, col) = "Calculated to stage " & CStr(lastStage)
@@ -234,11 +234,12 @@ Partial Class systematicFEMmodel3D
                     ' IsActive is indexed by istage without clamping. AndAlso means it is read
                     ' only for structures with mode 3 or higher.
                     If es.DamageAnalysisMode >= 3 AndAlso es.IsActive(istage) Then
-                        ' An exception for one structure is discarded, and the loop goes on with
-                        ' the next structure and the next stage.
+                        ' An exception for one structure is written to the trace output, and the
+                        ' loop goes on with the next structure and the next stage.
                         Try
                             GetDdisplacement_ExtrudedStructureWallResults(es, istage, soilCopy)
                         Catch ex As Exception
+                            System.Diagnostics.Trace.TraceError("Extruded structure wall results failed at stage " & CStr(istage) & ": " & ex.ToString())
                         End Try
                     End If
                 Next
