@@ -77,10 +77,10 @@ Partial Class systematicFEMmodel3D
             Next
         Next
 
-        ' Math.Min keeps a net downward (negative) sum as it is. A zero or upward sum becomes
+        ' A net downward (negative) sum is kept as it is. A zero or upward sum becomes
         ' 0.001, so f1 stays slightly above zero and the points of U stay strictly increasing as
         ' long as Ks > 0.
-        Dim totaldown = Math.Min(sum, 0.001)
+        Dim totaldown As Double = If(sum < 0, sum, 0.001)
         ' Capacity is 0.4 * 0.701 = 0.2804 times the vertical load. Example: sum = -1000 kN gives
         ' f1 = 280.4 kN, and with Ks = 28040 kN/m it is reached at U = ±0.01 m.
         Dim f1 = f * 0.701 * Math.Abs(totaldown)
@@ -119,7 +119,11 @@ Partial Class systematicFEMmodel3D
                 If F.THETA <> 0 Then Rotate_CoordinatesMult(perim.PT, 0, 0, RAD(F.THETA))
                 'move
                 Move_Coordinates(perim.PT, F.x + F.xg, F.y + F.yg)
-                pilegroup.AddAreaLoad(New FEslabAreaload3D(pilegroup.getPerimeter(), dummy, dummy, loaddata3, dummy, dummy, dummy, activeload, 10000))
+                Dim perimNodes As New List(Of FEnode3D)
+                For Each pt In perim.PT
+                    perimNodes.Add(New FEnode3D(0, pt.X, pt.Y, F.z, 0))
+                Next
+                pilegroup.AddAreaLoad(New FEslabAreaload3D(perimNodes, dummy, dummy, loaddata3, dummy, dummy, dummy, activeload, 10000))
             End If
         Next
 
@@ -160,34 +164,30 @@ Partial Class systematicFEMmodel3D
                 Dim Py2(Nstages) As Double
                 Dim Pz2(Nstages) As Double
 
+                ' FEslabLineLoad3D takes a uniform force (qx, qy, qz) and moments (mx, my, mz) per
+                ' length, so the load from q1 to q2 enters as its mean value.
                 Dim DIR As Double = 1.0
                 Select Case (F.MyLinearLoads(iLL).ForceType)
                     Case Is = APPLIED_LOAD_FORCE.Normal_q1
                         DIR = POS_DIRZ  'If there is a tilt in pile cap then get the perpendicular component
                         ' Vertical line loads are negated so that downward is negative z, as for
                         ' qz of the point loads.
-                        Pz1(Nstages) = -F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Pz1(Nstages) = -F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Pz1(Nstages) = -(F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Normal_q2
                         DIR = POS_DIRY   'Global direction
-                        Px1(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Px1(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Px1(Nstages) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_p1
                         DIR = POS_DIRX   'Global direction
-                        Py1(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Py1(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Py1(Nstages) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_p2
                         DIR = POS_DIRX   'Global direction
-                        Py2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Py2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Py2(Nstages) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_Torsion_Mz1
                         DIR = POS_DIRY   'Global direction
-                        Px2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Px2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Px2(Nstages) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Normal_Torsion_Mx1
                         DIR = POS_DIRZ  'If there is a tilt in pile cap then get the perpendicular component
-                        Pz2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR)
-                        Pz2(Nstages) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)
+                        Pz2(Nstages) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(FF1, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(FF1, tempUserCode, DIR)) / 2
                     Case Else
                 End Select
 
@@ -323,7 +323,11 @@ Partial Class systematicFEMmodel3D
                 If F.THETA <> 0 Then Rotate_CoordinatesMult(perim.PT, 0, 0, RAD(F.THETA))
                 'move
                 Move_Coordinates(perim.PT, F.x + F.xg, F.y + F.yg)
-                pilegroup.slab.AddAreaLoad(New FEslabAreaload3D(pilegroup.slab.getPerimeter(), dummy, dummy, loaddata3, dummy, dummy, dummy, activeload, 10000))
+                Dim perimNodes As New List(Of FEnode3D)
+                For Each pt In perim.PT
+                    perimNodes.Add(New FEnode3D(0, pt.X, pt.Y, F.z, 0))
+                Next
+                pilegroup.slab.AddAreaLoad(New FEslabAreaload3D(perimNodes, dummy, dummy, loaddata3, dummy, dummy, dummy, activeload, 10000))
             End If
         Next
 
@@ -359,32 +363,28 @@ Partial Class systematicFEMmodel3D
             Dim Pz2(Nstages) As Double
 
             For i = 0 To Nstages
+                ' FEslabLineLoad3D takes a uniform force (qx, qy, qz) and moments (mx, my, mz) per
+                ' length, so the load from q1 to q2 enters as its mean value.
                 Dim DIR As Double = 1.0
                 Select Case (F.MyLinearLoads(iLL).ForceType)
                     Case Is = APPLIED_LOAD_FORCE.Normal_q1
                         DIR = POS_DIRZ  'If there is a tilt in pile cap then get the perpendicular component
-                        Pz1(i) = -F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Pz1(i) = -F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Pz1(i) = -(F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Normal_q2
                         DIR = POS_DIRY   'Global direction
-                        Px1(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Px1(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Px1(i) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_p1
                         DIR = POS_DIRX   'Global direction
-                        Py1(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Py1(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Py1(i) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_p2
                         DIR = POS_DIRX   'Global direction
-                        Px2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Px2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Px2(i) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Tangent_Torsion_Mz1
                         DIR = POS_DIRY   'Global direction
-                        Py2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Py2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Py2(i) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Is = APPLIED_LOAD_FORCE.Normal_Torsion_Mx1
                         DIR = POS_DIRZ  'If there is a tilt in pile cap then get the perpendicular component
-                        Pz2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR)
-                        Pz2(i) = F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)
+                        Pz2(i) = (F.MyLinearLoads(iLL).ReturnDesignLoadQ1(i, tempUserCode, DIR) + F.MyLinearLoads(iLL).ReturnDesignLoadQ2(i, tempUserCode, DIR)) / 2
                     Case Else
                 End Select
 
