@@ -56,11 +56,17 @@ Partial Friend Class systematicFEMmodel3D
 
                     For j As Integer = 0 To F.MyLoads(i).MyLoads.Count - 1
                         If F.MyLoads(i).MyLoads(j).isDynamicExcitation Then
+                            Px = New Double(Nstages) {}
+                            Py = New Double(Nstages) {}
+                            Pz = New Double(Nstages) {}
+                            Mx = New Double(Nstages) {}
+                            My = New Double(Nstages) {}
                             Px(ist) = F.MyLoads(i).MyLoads(j).FX(ist)
                             Py(ist) = F.MyLoads(i).MyLoads(j).FY(ist)
                             Pz(ist) = -F.MyLoads(i).MyLoads(j).FZ(ist)
                             Mx(ist) = F.MyLoads(i).MyLoads(j).Mx(ist)
                             My(ist) = F.MyLoads(i).MyLoads(j).My(ist)
+                            pilegroup.slab.AddPointLoad(New FEpointload3D(xp, yp, pilegroup.slab.zc, Px, Py, Pz, My, Mx, Mz, Pflag))
                         End If
                     Next
                 Next
@@ -228,6 +234,7 @@ Partial Friend Class systematicFEMmodel3D
         ImportWalers()
         ImportStruts()
         ImportSlabs(Nstages, ist, dummysoilcode)
+        ImportBasementWalls(ist)
         ImportAnchors()
         ImportBuildings()
         ImportBuildingsDK(ist)
