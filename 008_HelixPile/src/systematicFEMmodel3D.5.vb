@@ -202,6 +202,7 @@ Partial Friend Class systematicFEMmodel3D
 
 
                     jTAG = ""
+                    rotCnt = rotRigid
                     Select Case ele.BOT_CONNECTION_TYPE
                         Case = 0
                         Case = 1 : jTAG = ele.BOT_CONNECTED_ITEM_TAG
