@@ -358,8 +358,8 @@ Partial Class systematicFEMmodel3D
                 project.WaleSegments(iw).SetFEMProperties(project, Area, Itt, ILL, EI, GA, iRR, gammaWWW, EAx, m_ne)
 
             Catch ex As Exception
-                ' These defaults are used only when SetFEMProperties throws. iRR = (1/12 + 1/12) /
-                ' 1 = 1/6.
+                ' These defaults are set when SetFEMProperties throws, before the error is passed on.
+                ' iRR = (1/12 + 1/12) / 1 = 1/6.
                 Area = 1.0 'm
                 EI = 29000000.0 'kN/m
                 GA = 11400000.0 'kN/m
@@ -367,6 +367,7 @@ Partial Class systematicFEMmodel3D
                 ILL = 1.0 / 12.0
                 iRR = (Itt + ILL) / Area
                 m_ne = 0.3
+                Throw
             End Try
 
 
