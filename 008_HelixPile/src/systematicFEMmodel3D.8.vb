@@ -288,7 +288,7 @@ Partial Class systematicFEMmodel3D
 
         For J As Integer = 0 To NodeCoordIn3D.Count - 1
 
-            NodeID = NodeID + J
+            If J > 0 Then NodeID = NodeID + 1
             NodesFE.Add(New FEnode3D(NodeID, NodeCoordIn3D(J).X, NodeCoordIn3D(J).Y, NodeCoordIn3D(J).Z, 0))
 
         Next
