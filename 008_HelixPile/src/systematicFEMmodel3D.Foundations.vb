@@ -160,7 +160,7 @@ Partial Class systematicFEMmodel3D
             Dim ys = pile.pileSegments(0).ys + Lstar * (pile.pileSegments.Last.yf - pile.pileSegments(0).ys)
             Dim zs = pile.pileSegments(0).zs + Lstar * (pile.pileSegments.Last.zf - pile.pileSegments(0).zs)
             For Each E As FEgenericBeam3D In pile.pileSegments
-                Dim Ls = Math.Sqrt((stress.X(c) - E.xs) ^ 2 + (stress.Y(c) - E.ys) ^ 2 + (stress.Z(c) - E.zs) ^ 2)
+                Dim Ls = Math.Sqrt((xs - E.xs) ^ 2 + (ys - E.ys) ^ 2 + (zs - E.zs) ^ 2)
                 If E.Line.isInLineSegment(xs, ys, zs) Then
                     ' The sign of the axial force is flipped for the stored results.
                     stress.PYpileRES(c).Paxial = -E.GetN(Ls)
