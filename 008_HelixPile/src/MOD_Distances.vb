@@ -66,10 +66,10 @@ Public Class MeshFieldedge
         ' between them.
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "] = Threshold;")
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].IField = " & (2 * (id - 1) + 1) & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMin = " & meshSizeNear & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMax = " & meshSizeFar & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMin = " & Lnear & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMax = " & Lfar & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMin = " & meshSizeNear.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMax = " & meshSizeFar.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMin = " & Lnear.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMax = " & Lfar.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";")
 
     End Sub
     Public Sub recordFieldOpenCascade(ByVal outputfile)
