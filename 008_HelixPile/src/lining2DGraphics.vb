@@ -336,11 +336,12 @@ Public Class lining2DGraphics
         Me.myBuffer.Graphics.DrawLine(penPoint, x1width, y, x2width, y)
         Me.myBuffer.Graphics.DrawLine(penPoint, x1width, Convert.ToInt32(y - flecheSize * scale), x1width, Convert.ToInt32(y + flecheSize * scale))
         Me.myBuffer.Graphics.DrawLine(penPoint, x2width, Convert.ToInt32(y - flecheSize * scale), x2width, Convert.ToInt32(y + flecheSize * scale))
-        Dim SizeText As SizeF = Me.myBuffer.Graphics.MeasureString(value, New Font("Arial", 8))
-        Dim rect As New RectangleF((x1width + x2width) / 2 - SizeText.Width / 2, y - SizeText.Height / 2, SizeText.Width, SizeText.Height)
-        Dim b As New SolidBrush(backgroundcolor)
-        Me.myBuffer.Graphics.FillRectangle(b, rect)
-        Me.myBuffer.Graphics.DrawString(value, New Font("Arial", 8), Brushes.Black, (x1width + x2width) / 2 - SizeText.Width / 2, y - SizeText.Height / 2)
+        Using f As New Font("Arial", 8), b As New SolidBrush(backgroundcolor)
+            Dim SizeText As SizeF = Me.myBuffer.Graphics.MeasureString(value, f)
+            Dim rect As New RectangleF((x1width + x2width) / 2 - SizeText.Width / 2, y - SizeText.Height / 2, SizeText.Width, SizeText.Height)
+            Me.myBuffer.Graphics.FillRectangle(b, rect)
+            Me.myBuffer.Graphics.DrawString(value, f, Brushes.Black, (x1width + x2width) / 2 - SizeText.Width / 2, y - SizeText.Height / 2)
+        End Using
 
 
     End Sub
