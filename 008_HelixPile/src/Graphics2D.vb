@@ -569,10 +569,10 @@ Public Class Graphics2D
         Dim nbpoint As Integer = 9
         Dim buffpoint(nbpoint - 1) As Point
         Dim halfbf As Double = beam.BM.bf / 2
-        ' halftw is the x of the web's inner face, tw/2 in from the back of the channel at
+        ' halftw is the x of the web's inner face, tw in from the back of the channel at
         ' -halfbf. The flanges reach to +halfbf, so the channel opens toward +x. Example: bf 10,
-        ' tw 1 gives halfbf 5 and halftw -4.5.
-        Dim halftw As Double = -halfbf + beam.BM.tw / 2
+        ' tw 1 gives halfbf 5 and halftw -4.
+        Dim halftw As Double = -halfbf + beam.BM.tw
         Dim halfd As Object = beam.BM.D / 2
         Dim halfdminustf As Object = beam.BM.D / 2 - beam.BM.tf
         buffpoint(0).X = Midwidth + scalex * (-halfbf)
@@ -631,34 +631,34 @@ Public Class Graphics2D
         Dim Npoints As Single = 4
         Dim buffpoint(Npoints - 1) As Point
 
-        buffpoint(0).X = Midwidth + scalex * (xc - (B / 2))
-        buffpoint(0).Y = Midheight - scaley * (yc - (H / 2))
+        buffpoint(0).X = Midwidth + scalex * (-(B / 2))
+        buffpoint(0).Y = Midheight - scaley * (-(H / 2))
 
-        buffpoint(1).X = Midwidth + scalex * (xc + (B / 2))
-        buffpoint(1).Y = Midheight - scaley * (yc - (H / 2))
+        buffpoint(1).X = Midwidth + scalex * (B / 2)
+        buffpoint(1).Y = Midheight - scaley * (-(H / 2))
 
-        buffpoint(2).X = Midwidth + scalex * (xc + (B / 2))
-        buffpoint(2).Y = Midheight - scaley * (yc + (H / 2))
+        buffpoint(2).X = Midwidth + scalex * (B / 2)
+        buffpoint(2).Y = Midheight - scaley * (H / 2)
 
-        buffpoint(3).X = Midwidth + scalex * (xc - (B / 2))
-        buffpoint(3).Y = Midheight - scaley * (yc + (H / 2))
+        buffpoint(3).X = Midwidth + scalex * (-(B / 2))
+        buffpoint(3).Y = Midheight - scaley * (H / 2)
 
         Dim extbuffpath As New Drawing2D.GraphicsPath(Drawing2D.FillMode.Winding)
 
         ' remove the hollow section
         Dim Cutpoint(Npoints - 1) As Point
 
-        Cutpoint(0).X = Midwidth + scalex * (xc - ((B - 2 * tb) / 2))
-        Cutpoint(0).Y = Midheight - scaley * (yc - ((H - 2 * th) / 2))
+        Cutpoint(0).X = Midwidth + scalex * (-((B - 2 * tb) / 2))
+        Cutpoint(0).Y = Midheight - scaley * (-((H - 2 * th) / 2))
 
-        Cutpoint(1).X = Midwidth + scalex * (xc + ((B - 2 * tb) / 2))
-        Cutpoint(1).Y = Midheight - scaley * (yc - ((H - 2 * th) / 2))
+        Cutpoint(1).X = Midwidth + scalex * ((B - 2 * tb) / 2)
+        Cutpoint(1).Y = Midheight - scaley * (-((H - 2 * th) / 2))
 
-        Cutpoint(2).X = Midwidth + scalex * (xc + ((B - 2 * tb) / 2))
-        Cutpoint(2).Y = Midheight - scaley * (yc + ((H - 2 * th) / 2))
+        Cutpoint(2).X = Midwidth + scalex * ((B - 2 * tb) / 2)
+        Cutpoint(2).Y = Midheight - scaley * ((H - 2 * th) / 2)
 
-        Cutpoint(3).X = Midwidth + scalex * (xc - ((B - 2 * tb) / 2))
-        Cutpoint(3).Y = Midheight - scaley * (yc + ((H - 2 * th) / 2))
+        Cutpoint(3).X = Midwidth + scalex * (-((B - 2 * tb) / 2))
+        Cutpoint(3).Y = Midheight - scaley * ((H - 2 * th) / 2)
 
         If theta <> 0 Then
             Dim x, y As Single
