@@ -330,11 +330,13 @@ Friend Class steelRibClassLining
         Dim Hatchfill As New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.DottedDiamond, _
                                                                 Color.Black, _
                                                                 sectionGraphics.backgroundcolor)
-        ' The hatched strip is 30 pixels wide in model units (30 / sc) and Styp high, set beside
-        ' the rib's depth.
-        sectionGraphics.drawFillRectangular(tp, Hatchfill, 30 / (sc), Styp, sc, sc, _
-                                            rib.y - rib.BM.D / 2 - 30 / sc / 2, _
-                                            0, False)
+        ' The hatched lagging strip, drawn only with lagging, is 30 pixels wide in model units
+        ' (30 / sc) and Styp high, set beside the rib's depth.
+        If HasLagging Then
+            sectionGraphics.drawFillRectangular(tp, Hatchfill, 30 / (sc), Styp, sc, sc, _
+                                                rib.y - rib.BM.D / 2 - 30 / sc / 2, _
+                                                0, False)
+        End If
 
 
 
