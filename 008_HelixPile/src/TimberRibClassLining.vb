@@ -87,14 +87,18 @@ Friend Class TimberRibClassLining
         Return Srib
     End Function
     Public Overrides Function copyme() As Object
-        ' The copy keeps its unbraced lengths, Lub and LagPosition from the field defaults, not
-        ' from this instance.
         Dim t As New TimberRibClassLining With {.name = name, .Styp = Styp}
         t.rib = copyPositionedSteelBeam(rib)
         t.Srib = Srib
         t.timberribid = timberribid
         t.HasLagging = HasLagging
         t.lag = lag.Clone
+        t.Lux = Lux
+        t.Luy = Luy
+        t.Lub = Lub
+        t.LagPosition = LagPosition
+        t.UnbracedLengthType = UnbracedLengthType
+        t.CalculatePropertieS()
         Return t
     End Function
     Public Overrides Sub WriteToXML(ByRef v As XmlWriter, ByRef ID As String)
