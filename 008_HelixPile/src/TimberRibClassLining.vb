@@ -249,7 +249,7 @@ Friend Class TimberRibClassLining
         If timberribid = -1 Then timberribid = 0
         ' This is rib area per unit width of lining, which assumes one rib every Srib. A zero Srib
         ' gives a non-finite result.
-        Return rib.BM.A / (Srib * project3D.GeneralInfo.ConvDX)
+        Return rib.BM.A / (Srib * infoNew.ConvDX)
     End Function
     Function CalculateA(ByRef Steel() As StructuralMaterial)
         If timberribid = -1 Then timberribid = 0
