@@ -238,6 +238,7 @@ Friend Class steelRibClassLining
         heq = CalculateH() * infoNew.ConvDX
     End Sub
     Overrides Sub CalculatePropertieS()
+        If steelribid = -1 Then steelribid = 0
         Dim i As Integer = Math.Min(Project3D.Steel.GetUpperBound(0), steelribid)
         steelribid = i
         Me.Eeq = Project3D.Steel(i).E * Project3D.GeneralInfo.ConvEA / Project3D.GeneralInfo.ConvDX ^ 2
