@@ -253,11 +253,17 @@ Partial Class systematicFEMmodel3D
 
                     For i = 0 To F.MyLoads(L).MyLoads.Count - 1
                         If F.MyLoads(L).MyLoads(i).isDynamicExcitation Then
+                            qx = New Double(Nstages) {}
+                            qy = New Double(Nstages) {}
+                            qz = New Double(Nstages) {}
+                            mx = New Double(Nstages) {}
+                            my = New Double(Nstages) {}
                             qx(Nstages) = F.MyLoads(L).MyLoads(i).FX(ist)
                             qy(Nstages) = F.MyLoads(L).MyLoads(i).FY(ist)
                             qz(Nstages) = -F.MyLoads(L).MyLoads(i).FZ(ist)
                             my(Nstages) = F.MyLoads(L).MyLoads(i).My(ist)
                             mx(Nstages) = F.MyLoads(L).MyLoads(i).Mx(ist)
+                            pilegroup.AddPointLoad(New FEpointload3D(xx, yy, pz, qx, qy, qz, my, mx, mz, activeload))
                         End If
                     Next
                 Next
