@@ -114,6 +114,7 @@ Partial Friend Class systematicFEMmodel3D
         Dim liningnames As New List(Of String)
         Dim tiebacks As New List(Of FEtieback3D)
         Dim slabCollection As New List(Of FESlabCollection)
+        Dim ringPointIndex As New List(Of Integer)
         For ii = 0 To MyItems.Count - 2
             Dim p1 As ItemLinePoint = MyItems(ii)
             Dim p2 As ItemLinePoint = MyItems(ii + 1)
@@ -138,6 +139,7 @@ Partial Friend Class systematicFEMmodel3D
                 Dim pin As Plate3Dproperties = Plate3DpropertyGenerator.GeneratePlate3DLiningSection(project.Linings(Tsec.LiningId_final))
                 Dim liningSlabs As FESlabCollection = Me.AddCircularRing(p1, p2, secX, secX2, Tsec, pin, NodeIdCounter, isactivelining, 3)
                 slabCollection.Add(liningSlabs)
+                ringPointIndex.Add(ii)
                 ' Excavation, losses, radial pressure and face load are created here only for
                 ' sections with exactly one cut. They use the cut's stage properties rather than
                 ' the point's.
@@ -186,8 +188,8 @@ Partial Friend Class systematicFEMmodel3D
             Dim itx As Integer = -1
             For Each sld In slabCollection
                 itx = itx + 1
-                Dim p1 As ItemLinePoint = MyItems(itx)
-                Dim p2 As ItemLinePoint = MyItems(itx + 1)
+                Dim p1 As ItemLinePoint = MyItems(ringPointIndex(itx))
+                Dim p2 As ItemLinePoint = MyItems(ringPointIndex(itx) + 1)
                 Dim tibacks = GetTiebacksFEAtSlabRing(U, sld, liningnames, p1.Sections.Item(0).outer, p2.Sections.Item(0).outer, p1.TAG, OptUseCalcItemTags)
                 If tibacks Is Nothing = False Then
                     Me.Bolts.AddRange(tibacks)
