@@ -432,7 +432,6 @@ Partial Class systematicFEMmodel3D
                 ElseIf project.FEM3d_stageproperties(i).AnalysisType = 3 Then
                     outputfile.WriteLine("Dynamic " & project.FEM3d_stageproperties(i).dynaN & " " & project.FEM3d_stageproperties(i).dynaDt)
                 End If
-                recordDrainage(i, outputfile)
                 recordStage(i, outputfile, False)
             Next
         End Using
