@@ -9,9 +9,8 @@ Partial Class systematicFEMmodel3D
             For i = 0 To project.WallResultsFEM3D_STR.Count - 1
                 For j = 0 To project.WallResultsFEM3D_STR(i).RES.Count - 1
 
-                    ' WallPerimeters(i) is indexed in step with WallResultsFEM3D_STR(i), so
-                    ' both lists must share order and count.
-                    If UseContinuousWallModelForWallSegment(project.WallPerimeters(i).SEGS(j), project.WallPerimeters(i)) = False Then
+                    ' The perimeter is the one the result set records in WallPerimeterIndex.
+                    If UseContinuousWallModelForWallSegment(project.WallPerimeters(project.WallResultsFEM3D_STR(i).WallPerimeterIndex).SEGS(j), project.WallPerimeters(project.WallResultsFEM3D_STR(i).WallPerimeterIndex)) = False Then
 
                         For k = 0 To project.WallResultsFEM3D_STR(i).RES(j).RES.Count - 1
                             Dim FEMtag As String = project.WallResultsFEM3D_STR(i).RES(j).GetFEMtag(project.WallResultsFEM3D_STR(i).WallPerimeterIndex, k)
