@@ -193,11 +193,12 @@ Partial Friend Class systematicFEMmodel3D
             For Each b As ExtrudedStructure In project.ExtrudedStructures
                 If b.DamageAnalysisMode >= 3 Then
                     If b.IsActive(stgID) Then
-                        ' A failure on one extruded structure is ignored so the rest are still
-                        ' processed.
+                        ' A failure on one extruded structure is written to the trace output so
+                        ' the rest are still processed.
                         Try
                             GetDdisplacement_ExtrudedStructureWallResults(b, stgID, soilElements)
                         Catch ex As Exception
+                            System.Diagnostics.Trace.TraceError("Extruded structure wall results failed at stage " & CStr(stgID) & ": " & ex.ToString())
                         End Try
                     End If
                 End If
