@@ -25,9 +25,8 @@ Partial Module MOD_PyPile
                 For Each s In pile.pileSegments
                     ct2 = ct2 + 1
 
-                    ' Distance runs from the stress point itself to the segment start, while the
-                    ' segment test uses the mapped point.
-                    Dim distance = Math.Sqrt((stress.X(i) - s.xs) ^ 2 + (stress.Y(i) - s.ys) ^ 2 + (stress.Z(i) - s.zs) ^ 2)
+                    ' Distance runs from the mapped point to the segment start, as the segment test.
+                    Dim distance = Math.Sqrt((durx - s.xs) ^ 2 + (drury - s.ys) ^ 2 + (durz - s.zs) ^ 2)
 
                     If s.Line.isInLineSegment(durx, drury, durz) Then
                         Dim deltaOriginal As Double = 0
@@ -138,7 +137,7 @@ Partial Module MOD_PyPile
                 'for each segment of the PIle compare the location
                 For Each s In pile.pileSegments
 
-                    Dim distance = Math.Sqrt((stress.X(i) - s.xs) ^ 2 + (stress.Y(i) - s.ys) ^ 2 + (stress.Z(i) - s.zs) ^ 2)
+                    Dim distance = Math.Sqrt((durx - s.xs) ^ 2 + (drury - s.ys) ^ 2 + (durz - s.zs) ^ 2)
 
                     If s.Line.isInLineSegment(durx, drury, durz) Then
                         Ress(i).Paxial = -s.GetN(distance)
