@@ -30,8 +30,8 @@ Public Class SteelHollowSquare
                 InputSqPatch(ConfconcId, 20, 10, -(b / 2 - t), -(b / 2 - t), (b / 2 - t), (b / 2 - t))
                 InputCirPatch(concId, 20, 10, 0, 0, Math.Sqrt(2) * b / 2, Dgrout / 2)
             End If
-            GJ += Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 64)
-            EI += Ec * (Math.PI * Dgrout ^ 4 / 32)
+            GJ += Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 32)
+            EI += Ec * (Math.PI * Dgrout ^ 4 / 64)
         End If
         '并入圆管
         '圆环
