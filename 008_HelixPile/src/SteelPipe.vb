@@ -28,8 +28,8 @@ Public Class SteelPipe
             End If
             ' Grout stiffness is taken over the whole Dgrout disc, with nothing taken out for
             ' the pipe.
-            GJ = GJ + (Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 64))
-            EI += (Ec * (Math.PI * Dgrout ^ 4 / 32))
+            GJ = GJ + (Ec / 1.4 * (Math.PI * Dgrout ^ 4 / 32))
+            EI += (Ec * (Math.PI * Dgrout ^ 4 / 64))
         End If
 
         If Dexternal > 0 Then
