@@ -33,8 +33,8 @@ Public Class SteelSolidSquare
 
         If Dexternal > 0 Then
             InputCirPatch(steelid, 15, 10, 0, 0, Dexternal / 2 - hexternal, Dexternal / 2) 'patch for section discretisation49 to 11
-            GJ = GJ + (Es / 1.6 * (Math.PI * Dexternal ^ 4 / 64 - Math.PI * (Dexternal - hexternal) ^ 4 / 64))
-            EI += (Es * (Math.PI * Dexternal ^ 4 / 32 - Math.PI * (Dexternal - hexternal) ^ 4 / 32))
+            GJ = GJ + (Es / 1.6 * (Math.PI * Dexternal ^ 4 / 64 - Math.PI * (Dexternal - 2 * hexternal) ^ 4 / 64))
+            EI += (Es * (Math.PI * Dexternal ^ 4 / 32 - Math.PI * (Dexternal - 2 * hexternal) ^ 4 / 32))
         End If
     End Sub
 
