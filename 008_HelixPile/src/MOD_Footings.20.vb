@@ -452,7 +452,7 @@ Partial Module MOD_Footings
         Public Sub Draw(ByRef g As Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, ByRef MyPileX As Double, ByRef MyPileY As Double, Optional FootingTHETA As Double = 0)
             With MyI
                 .Left = MyG.Xmin
-                .Right = MyG.Xmin
+                .Right = MyG.Xmax
                 .Top = MyG.Ymax
                 .Bottom = MyG.Ymin
             End With
