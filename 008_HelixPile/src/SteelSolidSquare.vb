@@ -13,7 +13,7 @@ Public Class SteelSolidSquare
         d_x = d
         d_y = d
         InputSqPatch(steelid, 20, 20, -b / 2, -b / 2, b / 2, b / 2)
-        GJ = Es / 1.6 * (2.25 * b ^ 4)
+        GJ = Es / 1.6 * (2.25 * (b / 2) ^ 4)
         ' b^4/12 is the second moment of a b×b square.
         EI += Es * b ^ 4 / 12
         If Dgrout > 0 Then
