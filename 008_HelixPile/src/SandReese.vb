@@ -90,7 +90,7 @@ Public Class SandReese
 
         If theta <> 0 Then
             Dim beta1 As Single
-            Dim delta As Single
+            Dim delta As Single = phi
             beta1 = 0
             Dim angle0 As Single = CType(theta, Single)
 
@@ -156,6 +156,7 @@ Public Class SandReese
 
         If theta <> 0 Then
             Dim beta1 As Single = 0
+            delta = phi
             theta = (theta + 90) * 2 * Math.PI / 360
             Dim K1 As Single
             K1 = (Math.Sin(theta - delta) ^ 2) / ((Math.Sin(theta) ^ 2) * Math.Sin(theta + beta1)) * 1 / ((1 - Math.Sqrt(Math.Sin(delta + beta1) * Math.Sin(delta) / (Math.Sin(theta + beta1) * Math.Sin(theta)))) ^ 2)
@@ -256,6 +257,7 @@ Public Class SandReese
 
         If theta <> 0 Then
             Dim beta1 As Single = 0
+            delta = phi
             theta = (theta + 90) * 2 * Math.PI / 360
             Dim K1 As Single
             K1 = (Math.Sin(theta - delta) ^ 2) / ((Math.Sin(theta) ^ 2) * Math.Sin(theta + beta1)) * 1 / ((1 - Math.Sqrt(Math.Sin(delta + beta1) * Math.Sin(delta) / (Math.Sin(theta + beta1) * Math.Sin(theta)))) ^ 2)
