@@ -263,4 +263,28 @@ Public Class SettlementLateralTests
                                    End Sub)
         Assert.True(offered)
     End Sub
+
+    <Fact>
+    Public Sub StiffClayBelowWaterStaticCurveEndsOnTheResidual()
+        ' Reese stiff clay with free water, static: past 18 As y50 p stays at the residual
+        ' pc (0.5 (6 As)^0.5 - 0.411 - 0.75 As), so the 20 As y50 point is 0.999 of the 18 one.
+        Dim clay As New StiffClayReeseW
+        clay.inputStiffClayW(10, 0, -20, 100, 0, 18, 0.005, False)
+        Dim p() As Object = Nothing, y() As Object = Nothing
+        clay.MaterialRecorderDeepFEM(p, y, 0, -2, 0.5, 1, 0)
+        Assert.Equal(0.999 * CDbl(p(19)), CDbl(p(20)), 3)
+    End Sub
+
+    <Fact>
+    Public Sub SandCurveOfABatteredPileIsTheSameOnEveryCall()
+        ' Reese sand, batter 10 degrees: the layer's curve at one depth must not change when the
+        ' layer is asked again (one call per pile node), so its initial slope may not compound.
+        Dim sand As New SandReese
+        sand.inputSandReese(10, 0, -20, 35, 0, 18, False, 40000)
+        Dim p1() As Object = Nothing, p2() As Object = Nothing, y() As Object = Nothing
+        sand.MaterialRecorderDeepFEM(p1, y, 0, -2, 0.5, 1, 10)
+        sand.MaterialRecorderDeepFEM(p2, y, 0, -2, 0.5, 1, 10)
+        Assert.Equal(11, p1.Length)
+        Assert.Equal(CDbl(p1(6)), CDbl(p2(6)), 6)
+    End Sub
 End Class
