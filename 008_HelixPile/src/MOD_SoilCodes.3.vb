@@ -439,7 +439,7 @@ Partial Module MOD_SoilCodes
         S1.S(i).F_C = 1
         S1.S(i).F_Fr = 1
         S1.S(i).F_Su = 1
-        ' F_EQ is 1 only in the extreme cases and 0 everywhere else. F_LV drops to 0.5 here.
+        ' F_EQ is 1 only in Extreme I and 0 everywhere else. F_LV drops to 0.5 here.
         S1.S(i).F_EQ = 1
         S1.S(i).F_LP = 1
         S1.S(i).F_LV = 0.5#
@@ -542,7 +542,7 @@ Partial Module MOD_SoilCodes
             S1.S(i).F_C = 1
             S1.S(i).F_Fr = 1
             S1.S(i).F_Su = 1
-            S1.S(i).F_EQ = 1
+            S1.S(i).F_EQ = 0
             S1.S(i).F_LP = 1
             S1.S(i).F_LV = 0.5#
             S1.S(i).F_ANCH_P = 1.11
