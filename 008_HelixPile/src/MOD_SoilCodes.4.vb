@@ -658,7 +658,7 @@ Partial Module MOD_SoilCodes
 
         S1.S(i).Name = "Extreme I"
         S1.S(i).Description = "EQK: Load combination including earthquake, load factor gammaEQ might have to be determined for each project."
-        ' F_EQ is 1 only here and in Extreme II; every other case writes 0.
+        ' F_EQ is 1 only here; every other case writes 0.
         S1.S(i).F_C = 1 : S1.S(i).F_Fr = 1 : S1.S(i).F_Su = 1 : S1.S(i).F_EQ = 1
         S1.S(i).F_LP = 1 : S1.S(i).F_LV = 0.5
         S1.S(i).F_ANCH_P = 1.11 : S1.S(i).F_ANCH_T = 1
@@ -748,7 +748,7 @@ Partial Module MOD_SoilCodes
             S1.S(i).Name = "Extreme II"
             S1.S(i).Description = "Extreme load other than seismic"
 
-            S1.S(i).F_C = 1 : S1.S(i).F_Fr = 1 : S1.S(i).F_Su = 1 : S1.S(i).F_EQ = 1
+            S1.S(i).F_C = 1 : S1.S(i).F_Fr = 1 : S1.S(i).F_Su = 1 : S1.S(i).F_EQ = 0
             S1.S(i).F_LP = 1 : S1.S(i).F_LV = 0.5
 
             S1.S(i).F_ANCH_P = 1.11 : S1.S(i).F_ANCH_T = 1
