@@ -469,7 +469,7 @@ Partial Module Reports
                             Dim BM1 As New Bitmap(622, 600)
                             Dim G1 As Graphics = graphics.FromImage(BM1)
                             G1.Clear(Color.White)
-                            fshaft.DrawReportPlan(0, G1, 622, 600, ds, True, 1, 0)
+                            fshaft.DrawReportPlan(np, G1, 622, 600, ds, True, 1, 0)
                             RB.addImage(0, BM1)
 
                         End If
