@@ -52,7 +52,7 @@ Partial Module Reports
                             g.Clear(Color.White)
                             ' The five contour reports differ only in their titles and in the
                             ' sixth argument passed here (3 to 7).
-                            pileCap.DrawReportPlan(0, g, 622, 600, ds, True, 3, 0)
+                            pileCap.DrawReportPlan(jj, g, 622, 600, ds, True, 3, 0)
                             g.Dispose()
                             XtraReportBuilder.addImage(0, bmp)
                         End If
@@ -91,7 +91,7 @@ Partial Module Reports
                             Dim bmp As New Bitmap(622, 600)
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            pileCap.DrawReportPlan(0, g, 622, 600, ds, True, 4, 0)
+                            pileCap.DrawReportPlan(jj, g, 622, 600, ds, True, 4, 0)
                             XtraReportBuilder.addImage(0, bmp)
                         End If
 
@@ -130,7 +130,7 @@ Partial Module Reports
                             Dim bmp As New Bitmap(622, 600)
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            pileCap.DrawReportPlan(0, g, 622, 600, ds, True, 5, 0)
+                            pileCap.DrawReportPlan(jj, g, 622, 600, ds, True, 5, 0)
                             XtraReportBuilder.addImage(0, bmp)
                         End If
 
@@ -169,7 +169,7 @@ Partial Module Reports
                             Dim bmp As New Bitmap(622, 600)
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            pileCap.DrawReportPlan(0, g, 622, 600, ds, True, 6, 0)
+                            pileCap.DrawReportPlan(jj, g, 622, 600, ds, True, 6, 0)
                             XtraReportBuilder.addImage(0, bmp)
                         End If
 
@@ -208,7 +208,7 @@ Partial Module Reports
                             Dim bmp As New Bitmap(622, 600)
                             Dim g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            pileCap.DrawReportPlan(0, g, 622, 600, ds, True, 7, 0)
+                            pileCap.DrawReportPlan(jj, g, 622, 600, ds, True, 7, 0)
                             XtraReportBuilder.addImage(0, bmp)
                         End If
 
