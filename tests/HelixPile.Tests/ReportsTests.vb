@@ -240,4 +240,19 @@ Public Class ReportsTests
             File.Delete(rtf)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AllSectionsTemplateReportStartsAtTheFirstCalculatedSection()
+        ' The first section not calculated: the report is built from the second, holding it once.
+        Calculated(2)
+        Project3D.DesignSections(0).IsCalculated = False
+        Dim rtf = HelixPileTests.TempFile(".rtf")
+        Try
+            Reports.createReportFromTemplateAllDS(FRM_Reports.defaultTemplate, True).ExportToRtf(rtf)
+            Dim heading = "Detailed calculations for design section " & Project3D.DesignSections(1).Name
+            Assert.Equal(1, Regex.Matches(File.ReadAllText(rtf), Regex.Escape(heading)).Count)
+        Finally
+            File.Delete(rtf)
+        End Try
+    End Sub
 End Class
