@@ -233,17 +233,13 @@ Public Class AbutmentDeckConnection
         Next
     End Sub
     Public Sub exportFragility(analysisID As Object)
-        For i As Integer = 0 To TopNodes.Count - 1
-            PrintLine(1, "puts $fileAn" & analysisID & "AbutBearingNode" & TopNodes(i).id & "  [expr [ nodeDisp " & TopNodes(i).id & "  1 ] - [ nodeDisp " & BottomNodes(i).id & "  1 ]]")
-        Next
+        exportPerformancerecorders(analysisID)
     End Sub
     Public Sub exportFragilityFilesOpen(analysisID As Object, abutid As Object)
         exportPerformanceFileOpen(analysisID)
     End Sub
     Public Sub exportFragilityFiles(analysisID As Object, abutid As Object)
-        For i As Integer = 0 To TopNodes.Count - 1
-            PrintLine(1, "close $fileAn" & analysisID & "AbutBearingNode" & TopNodes(i).id)
-        Next
+        exportPerformanceFileclose(analysisID)
     End Sub
     Public Sub importDisplacementRecorders(url, analysisID, timestep, abutid)
         Dim filename As String = url + "/AnalysisResults/eq" & analysisID & "abutment" & abutid & "conn.out"
