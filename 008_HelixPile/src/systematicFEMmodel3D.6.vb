@@ -353,22 +353,7 @@ Partial Class systematicFEMmodel3D
             walers.Add(New FEgenericBeam3D(project.WaleSegments(iw).Tag, 1, SL(0).X, SL(0).Y, SL(0).Z, SL(1).X, SL(1).Y, SL(1).Z, ISA, getWalerSectionTo3Dgraphics(project.WaleSegments(iw).WL_Index), False))
 
             Dim EAx As Double, EI As Double, GA As Double, Area As Double, Itt As Double, ILL As Double, iRR As Double, m_ne As Double, gammaWWW As Double
-            Try
-
-                project.WaleSegments(iw).SetFEMProperties(project, Area, Itt, ILL, EI, GA, iRR, gammaWWW, EAx, m_ne)
-
-            Catch ex As Exception
-                ' These defaults are set when SetFEMProperties throws, before the error is passed on.
-                ' iRR = (1/12 + 1/12) / 1 = 1/6.
-                Area = 1.0 'm
-                EI = 29000000.0 'kN/m
-                GA = 11400000.0 'kN/m
-                Itt = 1.0 / 12.0
-                ILL = 1.0 / 12.0
-                iRR = (Itt + ILL) / Area
-                m_ne = 0.3
-                Throw
-            End Try
+            project.WaleSegments(iw).SetFEMProperties(project, Area, Itt, ILL, EI, GA, iRR, gammaWWW, EAx, m_ne)
 
 
             walers(walers.Count - 1).ModifyProperties(EI, GA, Area, Itt, ILL, iRR, Math.PI / 2, gammaWWW)
