@@ -348,7 +348,6 @@ Partial Friend Class systematicFEMmodel3D
                     stresses(j - 1, i5String) = CDbl(fields2(i5String))
                 Next
             Next
-            TextFileReader.Close()
             End Using
         End If
 
