@@ -265,26 +265,8 @@ Partial Module MOD_Wales3D
                                     AddOnCapL = 0.0
                                     ' If the wall lookup throws, AddOnCapL and thkIfcapBeamOrg
                                     ' stay at 0.
-                                    Try
-                                        If P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DoNotLinkToDesignSection Then
-                                            Dim mywall = P3.WallSections(P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallSectionIndex)   'Library wall section
-                                            AddOnCapL = mywall.W / 2
-                                            thkIfcapBeamOrg = mywall.W
-                                            ' Timber walls use the first diaphragm's Tf, converted
-                                            ' by ConvDX, in place of W.
-                                            If mywall.WallTypeClassIndex = MOD_ENUMS.WallTypeClasses.TimberWall Then
-                                                AddOnCapL = (mywall.Diaphragm(0).Tf) * MyI.ConvDX / 2
-                                                thkIfcapBeamOrg = (mywall.Diaphragm(0).Tf) * MyI.ConvDX
-                                            End If
-                                        Else
-                                            Dim myDsIndex As Integer = P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DSindex
-                                            Dim myWallIndex As Integer = P3.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).WallIndex
-                                            AddOnCapL = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W / 2
-                                            thkIfcapBeamOrg = P3.DesignSections(myDsIndex).Staging(myWallIndex).MyWall.W
-                                        End If
-                                    Catch ex As Exception
-
-                                    End Try
+                                    ReadWallWidth(P3, MyI, MOD_ENUMS.WallTypeClasses.TimberWall, thkIfcapBeamOrg)
+                                    AddOnCapL = thkIfcapBeamOrg / 2
 
                                     ' Cap beams turn off the automatic offset and are drawn
                                     ' semi-transparent (alpha 125).
