@@ -70,14 +70,13 @@ Partial Module MOD_Wales3D
                 ' Casts a ray from the connected beam's first node along that beam toward this
                 ' segment's line. The hit point locates where the load is picked up.
                 If VectorLineSegmentIntersect(myNodes(0), myANG2, MyOPPneighbouringNodes(0), MyOPPneighbouringNodes(1), MineToConnectedFirstNODE, True) Then
+                    Dim Dist1 As Double
                     If NodesMatchPlan(myNodes(0), MineToConnectedFirstNODE, True) Then
-                        Dim Dist1 As Double = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
-                        iOFF1 = Find_iAtX(Dist1)
+                        Dist1 = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
                         MineToConnectedclosestNODE = myNodes(0)
                     Else
                         If NodesMatchPlan(myNodes(1), MineToConnectedFirstNODE, True) Then
-                            Dim Dist1 As Double = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
-                            iOFF1 = Find_iAtX(Dist1)
+                            Dist1 = Node_DistancePlan(MyOPPneighbouringNodes(0), MineToConnectedFirstNODE)
 
                             MineToConnectedclosestNODE = myNodes(0)
                         Else
@@ -85,11 +84,11 @@ Partial Module MOD_Wales3D
                             ' the delta-shear line of this segment, and the delta-shear node
                             ' becomes the reference.
                             VectorLineSegmentIntersect(myNodes(0), myANG2, MyOPPneighbouringNodesDELTAShear(0), MyOPPneighbouringNodesDELTAShear(1), MineToConnectedFirstNODE, True)
-                            Dim Dist1 As Double = Node_DistancePlan(myNodes(0), MineToConnectedFirstNODE)
-                            iOFF1 = Find_iAtX(Node_DistancePlan(MyOPPneighbouringNodesDELTAShear(0), MineToConnectedFirstNODE))
+                            Dist1 = Node_DistancePlan(MyOPPneighbouringNodesDELTAShear(0), MineToConnectedFirstNODE)
                             MineToConnectedclosestNODE = myNodesDeltaShear(0)
                         End If
                     End If
+                    iOFF1 = Find_iAtX(Dist1)
 
 
                     ' Clamping to the connected beam's last l value keeps Find_iAtX within that
