@@ -234,9 +234,9 @@ Partial Module MOD_SubwayAlignment
                         Next
                         For k = 0 To connection.Count - 1
                             ' All but the last two nodes of each link are copied here, and those
-                            ' two are appended after the stations. For a 5-node link, nodes 0 to 2
-                            ' are copied now and nodes 3 and 4 after. Each link needs at least two
-                            ' nodes.
+                            ' two are appended just below. The stations were all added above. For
+                            ' a 5-node link, nodes 0 to 2 are copied now and nodes 3 and 4 after.
+                            ' Each link needs at least two nodes.
                             For l = 0 To p3.SubwayOptionNodes(connection(k)).NodeList.Count - 3
                                 Dim node As New AlignmentNode
                                 node.Shape = 0
