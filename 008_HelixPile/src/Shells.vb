@@ -144,15 +144,11 @@ Public Class ShellMit
         ' Only a root inside [-1, 1] lies on the element. If none is taken, Csi and Eeta stay 0
         ' and each shape function returns 0.25.
         If X_1 >= -1 And X_1 <= 1 And y_1 >= -1 And y_1 <= 1 Then
-            If y_1 >= -1 And y_1 <= 1 Then
-                Csi = y_1
-                Eeta = X_1
-            End If
+            Csi = y_1
+            Eeta = X_1
         ElseIf X_2 >= -1 And X_2 <= 1 And y_2 >= -1 And y_2 <= 1 Then
-            If y_2 >= -1 And y_2 <= 1 Then
-                Csi = y_2
-                Eeta = X_2
-            End If
+            Csi = y_2
+            Eeta = X_2
         Else
             MsgBox("shape function return out of boundaries!", MsgBoxStyle.Critical)
         End If
