@@ -207,14 +207,8 @@ Partial Module MOD_Supports
             Dim L As Double = Me.Lfree
             Dim ks As Double
             Dim SelfWeight As Double = CE.GetWeight(DS.ProjectInfo, P3.Concrete, P3.Timber, P3.Steel, P3.RebarSteel) / S
-            ' ks is overwritten on every active stage, and the second loop recomputes it for each
-            ' stage it processes. If no stage is active, ks stays 0 and the second
-            ' loop does nothing.
-            For i = 0 To Me.IsActive.GetUpperBound(0)
-                If Me.IsActive(i) Then
-                    ks = Me.ReturnBaseSubgradeModulus(i, DS, MySoils, Slabs, P3.Borings, P3)
-                End If
-            Next
+            ' ks is computed for each stage the loop processes. If no stage is active, the loop
+            ' does nothing.
             For i = 0 To Me.IsActive.GetUpperBound(0)
                 If Me.IsActive(i) And Me.TreatSlabAsPlug(i) Then
                     ' Displacements must be set before pressures, because the pressures are
