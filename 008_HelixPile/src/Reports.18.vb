@@ -445,12 +445,8 @@ Partial Module Reports
                     ' ReDim resizes ww to the tension table's first dimension, so the widths
                     ' passed with tt1 match tt1 and not tt.
                     ReDim ww(tt1.GetUpperBound(0))
-                    ReDim w1(tt1.GetUpperBound(0), tt1.GetUpperBound(1))
                     For ii = 0 To tt1.GetUpperBound(0)
                         ww(ii) = 80
-                        For jj = 0 To tt1.GetUpperBound(1)
-                            w1(ii, jj) = tt1(ii, jj)
-                        Next
                     Next
                     XtraReportBuilder.addTable(0, ww, tt1, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
 
