@@ -774,8 +774,8 @@ Class PileGroupFEM
                 Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
                 Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
             Next
+            analysisResultsSoilFEM(soilresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
         End If
-        If ExitCode = 0 Then analysisResultsSoilFEM(soilresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
 
 
     End Sub
@@ -853,8 +853,8 @@ Class PileGroupFEM
                 Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
                 Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
             Next
+            analysisResultsSoilFEM(soilresults, tclSaveDir, False, latoptions.AnalysisType = 1)
         End If
-        If ExitCode = 0 Then analysisResultsSoilFEM(soilresults, tclSaveDir, False, latoptions.AnalysisType = 1)
 
 
     End Sub
