@@ -74,7 +74,7 @@ Public Class weakRockReese
         If -zt <= 3 * D Then
             Pur = phir * ar * QuValue * D * (1 - ((1.4 * zt) / D))
             ' Etm is 100 at zt = 0 and a flat 500 in the deep branch.
-            Etm = 100 + (400 * -zt / 3) * D
+            Etm = 100 + (400 * -zt) / (3 * D)
         Else
             Pur = phir * 5.2 * ar * QuValue * D
             Etm = 500
@@ -127,7 +127,7 @@ Public Class weakRockReese
 
         If -zt <= 3 * D Then
             Pur = phir * ar * QuValue * D * (1 - ((1.4 * zt) / D))
-            Etm = 100 + (400 * -zt / 3) * D
+            Etm = 100 + (400 * -zt) / (3 * D)
         Else
             Pur = phir * 5.2 * ar * QuValue * D
             Etm = 500
