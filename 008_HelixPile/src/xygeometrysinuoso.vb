@@ -121,6 +121,8 @@ Public Class XYdeckGeometry
         sectionGraphics.drawFillCircle(drawPen, Brushes.DarkSlateGray, 0.03 * x2, factor, getX(x2) - delX / 2, getY(x2) - delY / 2)
         sectionGraphics.drawCartesian(drawPen, Brushes.DarkSlateGray, "X", "Y", -sectionGraphics.Midwidth * 0.9, -sectionGraphics.Midheight * 0.8, 20)
         sectionGraphics.RenderInPicture(graphics)
+        drawPen.Dispose()
+        drawPen2.Dispose()
     End Sub
     Function Splinegetx(Li)
         Return XYSpline.SplineXvalue(Li)
@@ -233,6 +235,7 @@ theend:
                     Else
                         flagConjuntoParabolico = True
                         ParabolaSectionData.Add(New ParabolaSectionData)
+                        ParabolaSectionData(ParabolaSectionData.Count - 1).AddSection(L(i - 1), sectionIds(i - 1))
                         ParabolaSectionData(ParabolaSectionData.Count - 1).AddSection(L(i), sectionIds(i))
                     End If
                 ElseIf TypeToNext(i) = "linear" Then
