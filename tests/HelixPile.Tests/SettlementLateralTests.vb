@@ -287,4 +287,16 @@ Public Class SettlementLateralTests
         Assert.Equal(11, p1.Length)
         Assert.Equal(CDbl(p1(6)), CDbl(p2(6)), 6)
     End Sub
+
+    <Fact>
+    Public Sub WeakRockCurveThreeDiametersDownMeetsTheDeepCurve()
+        ' Reese weak rock: the stiffness ratio runs from 100 at the rock surface to 500 at
+        ' 3 D, where the deep branch holds it, so both branches give the same first point there.
+        Dim rock As New weakRockReese
+        rock.inputweakRockReese(10, 0, -20, 5000, 0, 22, 100000, 0, 0.0005)
+        Dim p() As Object = Nothing, uShallow() As Object = Nothing, uDeep() As Object = Nothing
+        rock.MaterialRecorderDeepFEM(p, uShallow, 0, -1.5, 0.5, 1, 0)
+        rock.MaterialRecorderDeepFEM(p, uDeep, 0, -1.6, 0.5, 1, 0)
+        Assert.Equal(CDbl(uDeep(11)), CDbl(uShallow(11)), 8)
+    End Sub
 End Class
