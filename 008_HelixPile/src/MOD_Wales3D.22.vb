@@ -58,7 +58,6 @@ Partial Module MOD_Wales3D
                 rMULT = 1 / WLS.nBeams
             End If
             Bcheck.AnB = 90
-            Bcheck.IncludeWeight = True
 
             Dim FSstructural As Double = GetFS_Structural(MyN, DS)
             ' Service codes work with allowable capacities, so FS is set to 1 and every later
