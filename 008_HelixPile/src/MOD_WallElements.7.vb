@@ -224,7 +224,6 @@ Partial Module MOD_WallElements
             Catch ex As Exception
                 MsgBox(ex.ToString)
             End Try
-            S_tempForFs = 1
             S_tempForFsDrive = 1
             Dim DoNotPassUser As Integer = 0
             DC_USER = New MOD_SoilCodes.General_SoilCode(DoNotPassUser)
