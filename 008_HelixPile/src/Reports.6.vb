@@ -19,7 +19,6 @@ Imports System.Drawing.Imaging
 Imports DevExpress.XtraPrinting
 Imports System.Drawing.Drawing2D
 Imports System.Security.Cryptography
-Imports System.Linq
 Imports HelixPile.MODhorizontalCalculations
 Imports HelixPile.WindowPileSingleEdit
 Imports HelixPile.ModModelMain
@@ -373,11 +372,13 @@ Partial Module Reports
                     ' this is a foundation design section
 
                     Dim pileList As New List(Of Integer)
+                    Dim sectionPile As FootingPile = Nothing
                     ' Collects the section indices of every non-helical pile across all footings.
                     ' Duplicates are removed next.
                     For Each f0 In ds0.Footings
                         For Each p0 In f0.Piles
                             If p0.MyPile.IsHelical = False Then
+                                If sectionPile Is Nothing Then sectionPile = p0
                                 For Each section0 In p0.MyPile.MyPile.Li
                                     pileList.Add(section0.NonHelicalIndex)
                                 Next
@@ -390,7 +391,6 @@ Partial Module Reports
 
                         ' Only the first non-helical pile found is shown. The list serves to decide
                         ' whether any non-helical section exists.
-                        Dim sectionPile = ds0.Footings.SelectMany(Function(f) f.Piles).First(Function(p) Not p.MyPile.IsHelical)
                         Dim mainSubreport As DevExpress.XtraReports.UI.XtraReport = PileSectionData(sectionPile.MyPile.MyPile, True)
                         _mainReport.addSubreport(0, mainSubreport)
                     End If
