@@ -180,8 +180,6 @@ Partial Module MOD_Walls
         If MySP.Count Then
             Nsp = MySP.Count - 1
             Dim sp_used(Nsp) As Boolean
-            ' This sets the layer counter used by the boundary loop below.
-            i = 1
 
             ' Add support points
             For j = 0 To MyWall.Nd - 1
