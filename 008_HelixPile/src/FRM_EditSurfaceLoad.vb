@@ -197,9 +197,8 @@ Public Class FRM_EditSurfaceLoad
             sender.Text = a
 
             Dim MaxStage As Integer = CInt(TXT_Pr2.Text)
-            ' The upper limit is never below the section's stage count, even if TXT_Pr2 holds a
-            ' smaller value.
-            MaxStage = Math.Max(MaxStage, DesignSections(nSectionCur).Nstages)
+            ' The upper limit is the To stage, but never above the section's stage count.
+            MaxStage = Math.Min(MaxStage, DesignSections(nSectionCur).Nstages)
             Dim MinStage As Integer = 0
 
             If a < MinStage Or a > MaxStage Then
@@ -232,10 +231,10 @@ Public Class FRM_EditSurfaceLoad
             ErrorProvider1.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Px_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Px.Validated
+    Private Sub TXT_Px_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Px.Validated, TXT_Px2.Validated
         ErrorProvider1.SetError(sender, "")
     End Sub
-    Private Sub TXT_Px_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Px.Validating
+    Private Sub TXT_Px_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Px.Validating, TXT_Px2.Validating
         Try
             ValidateNumber(sender)
             Dim a As Double = sender.Text
@@ -244,10 +243,10 @@ Public Class FRM_EditSurfaceLoad
             ErrorProvider1.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Pz_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Pz.Validated
+    Private Sub TXT_Pz_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Pz.Validated, TXT_Pz2.Validated
         ErrorProvider1.SetError(sender, "")
     End Sub
-    Private Sub TXT_Pz_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Pz.Validating
+    Private Sub TXT_Pz_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Pz.Validating, TXT_Pz2.Validating
         Try
             ValidateNumber(sender)
             Dim a As Double = sender.Text
