@@ -220,6 +220,7 @@ Public Class FRM_ExternalLoadImporter
     End Sub
 
     Private Sub CHK_PassAlltoSingleMat_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_PassAlltoSingleMat.Click
+        If Not CHK_PassAlltoSingleMat.Checked Then Exit Sub
         ' An upper bound of 0 means exactly one design section.
         Dim t = Project3D.DesignSections.GetUpperBound(0)
         ' UseIP is compared as a Boolean: 0 means use the existing section iandex, and any other
