@@ -135,7 +135,7 @@ Friend Class FRM_FEslabVisualizer
                 Values(i) = slab.getRzGslabValue(currentsecX, currentsecY, currentsecz)
 
             End If
-            L(i) = currentsecz - startz + (currentsecX - startx) + (currentsecY - starty)
+            L(i) = Math.Sqrt((currentsecz - startz) ^ 2 + (currentsecX - startx) ^ 2 + (currentsecY - starty) ^ 2)
         Next
 
         Me.CorrelationValuePicker1.clearCurves()
