@@ -225,9 +225,9 @@ Partial Public Class FRM_FHWAProjectBrowser
         Me.progressBar = New ProgressBar()
         Me.progressBar.Width = 200
         Me.progressBar.Height = 20
-        Me.progressBar.Dock = DockStyle.Right
-        Me.progressBar.Visible = False
         Me.progressBar.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right
+        Me.progressBar.Visible = False
+        Me.progressBar.Dock = DockStyle.Right
         Me.progressBar.Margin = New Padding(0, 5, 5, 5)
 
         statusPanel.Controls.Add(Me.lblStatus)
@@ -403,6 +403,7 @@ Partial Public Class FRM_FHWAProjectBrowser
         ' Before a successful connect there is nothing to load.
         If Me.retriever Is Nothing Then Return
 
+        Me.btnRefresh.Enabled = False
         Try
             Me.SetStatus("Loading projects...")
             Me.ShowProgress(True)
@@ -484,6 +485,7 @@ Partial Public Class FRM_FHWAProjectBrowser
             Me.SetStatus("Error loading projects")
         Finally
             Me.ShowProgress(False)
+            Me.btnRefresh.Enabled = True
         End Try
     End Sub
 
