@@ -73,8 +73,8 @@ Class FRM_FloodAnalysisSettings
         Me.LAB_L5.Text = MyI.UnitL
 
 
-        ' The stiffness unit label is built as force over force from the project unit.
-        Me.LAB_FL1.Text = MyI.UnitF + "/" + MyI.UnitF
+        ' The stiffness unit label is built as force over length from the project units.
+        Me.LAB_FL1.Text = MyI.UnitF + "/" + MyI.UnitL
         Me.LAB_V1.Text = MyI.UnitL + "/sec"
 
         Me.LAB_L8.Text = MyI.UnitL
@@ -146,7 +146,7 @@ Class FRM_FloodAnalysisSettings
 
     Private Sub CBX_WaterVelocityDistribution_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_WaterVelocityDistribution.SelectedIndexChanged
         If Me.CBX_WaterVelocityDistribution.SelectedIndex = 2 Then
-            Me.PAN_VPERCENT_BASE.Visible = False
+            Me.PAN_VPERCENT_BASE.Visible = True
         Else
             Me.PAN_VPERCENT_BASE.Visible = False
         End If
