@@ -63,7 +63,7 @@ Partial Friend Class FRM_Footing
                     Dim msg As String = "This action will reset all calculation results." & vbCrLf & "Do you want to proceed?"
                     Beep()
                     If MsgBox(msg, MsgBoxStyle.YesNo, MyProgName & ": WARNING") <> MsgBoxResult.Yes Then
-                        Exit Sub
+                        Exit Try
                     End If
                     IsCalculated = False
                     ' Results are reset before the edits are written back, so nothing calculated
