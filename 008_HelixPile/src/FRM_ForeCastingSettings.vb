@@ -13,11 +13,13 @@ Public Class FRM_ForeCastingSettings
         TXT_TOL.Text = o.ToleranceForSuGoodData
 		CHK_AllowOtherPileTypes.Checked = o.AllowOnlyExactPileType
         CHK_LimitDistance.Checked = o.LimitDistance
+		Dim shownDist As String = Nothing
 		If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = UnitSystemType.Standard Then
-			' Uses the same 1.65 factor as the save path so values round-trip, but rounding shifts
-			' them: 200 km shows as 121 and is saved back as 199.65.
+			' Uses the same 1.65 factor as the save path. The shown value is rounded, so an
+			' unedited value is kept as stored rather than converted back.
 			Dim limdist As Double = Math.Round(o.MaxDistanceKM / 1.65, 0)
 			TXT_LimDistance.Text = limdist
+			shownDist = TXT_LimDistance.Text
 		Else
 			TXT_LimDistance.Text = o.MaxDistanceKM
 		End If
@@ -38,9 +40,11 @@ Public Class FRM_ForeCastingSettings
             o.AllowOnlyExactPileType = CHK_AllowOtherPileTypes.Checked
 
 			If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = UnitSystemType.Standard Then
-				Dim limdist As Double = TXT_LimDistance.Text
-				o.MaxDistanceKM = limdist * 1.65
-			Else
+				Dim limdist As Double
+				If TXT_LimDistance.Text <> shownDist AndAlso Double.TryParse(TXT_LimDistance.Text, limdist) Then
+					o.MaxDistanceKM = limdist * 1.65
+				End If
+			ElseIf IsNumeric(TXT_LimDistance.Text) Then
 				o.MaxDistanceKM = TXT_LimDistance.Text
 			End If
             o.LimitDistance = CHK_LimitDistance.Checked
