@@ -140,7 +140,7 @@ Public Class FRM_GeotextileDatabase
 
             Dim i As Integer = LST.SelectedIndex
             If i >= 0 Then
-                ' Load errors are ignored, and the grid keeps whatever was read.
+                ' Load errors are reported, and the grid is emptied.
                 PopulateFromDatabase(myfiles(i).FullName)
             End If
         Catch ex As Exception
@@ -259,7 +259,7 @@ Public Class FRM_GeotextileDatabase
                 AllValues(7) = GetTextToCharNew(S2, N2, vbTab)
                 AllValues(8) = GetTextToCharNew(S2, N2, vbCr)
 
-                If Project3D.GeneralInfo.UnitSystem = 1 Then
+                If Project3D.GeneralInfo.UnitSystem = 1 AndAlso AllValues(0) <> "" Then
 
 
                     Dim L As Double = AllValues(1)
@@ -302,10 +302,11 @@ Public Class FRM_GeotextileDatabase
 
 
         Catch ex As Exception
-
+            DGV.Rows.Clear()
+            MsgBox(ex.Message)
         End Try
-        ' This runs after the Try, so the file is closed even when parsing fails. Rows read before
-        ' a failure stay in the grid.
+        ' This runs after the Try, so the file is closed even when parsing fails. The grid is
+        ' emptied when a load fails.
         FileClose(N1)
     End Sub
 
