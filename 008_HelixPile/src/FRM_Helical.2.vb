@@ -347,7 +347,19 @@ Partial Public Class FRM_Helical
 
 
     Private Sub DGV_MultiR_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles DGV_Plates.CellValidating
-
+        If DGV_PlatesIsUpdating OrElse Not DGV_Plates.IsCurrentCellInEditMode Then Exit Sub
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+        Dim col As DataGridViewColumn = DGV_Plates.Columns(e.ColumnIndex)
+        If Not (col Is COL_Dh OrElse col Is COL_B OrElse col Is COL_Bext OrElse col Is COL_S OrElse col Is COL_TH OrElse col Is COL_AEFF OrElse col Is COL_Qs) Then Exit Sub
+        Try
+            ValidatePositiveNumber(DGV_Plates.EditingControl)
+            DGV_Plates.Item(e.ColumnIndex, e.RowIndex).ErrorText = ""
+        Catch ex As Exception
+            ' Cancelling keeps the cell in edit until the input passes, so the grid and the
+            ' stored plate data stay in step.
+            e.Cancel = True
+            DGV_Plates.Item(e.ColumnIndex, e.RowIndex).ErrorText = ex.Message
+        End Try
     End Sub
 
     Private Sub DGV_MultiR_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles DGV_Plates.CellValidated
