@@ -46,15 +46,18 @@ Partial Public Class FRM_Helical
                 ' selected" (-1) into shape 0.
                 HTemp(nLST).MyPlates(ii).Shape = Math.Max(CBX_PlateShape.SelectedIndex, 0)
 
-                ' Cell values are converted implicitly. A value that cannot convert ends the loop
-                ' through the empty Catch, and the plates after it stay as ReDim left them.
-                If idx_Dh >= 0 Then HTemp(nLST).MyPlates(ii).Dh = DGV_Plates(idx_Dh, ii).Value
-                If idx_b >= 0 Then HTemp(nLST).MyPlates(ii).B = DGV_Plates(idx_b, ii).Value
-                If idx_bext >= 0 Then HTemp(nLST).MyPlates(ii).Bext = DGV_Plates(idx_bext, ii).Value
-                If idx_s >= 0 Then HTemp(nLST).MyPlates(ii).S = DGV_Plates(idx_s, ii).Value
-                If idx_th >= 0 Then HTemp(nLST).MyPlates(ii).Th = DGV_Plates(idx_th, ii).Value
-                If idx_aEff >= 0 Then HTemp(nLST).MyPlates(ii).AhelixEffective = DGV_Plates(idx_aEff, ii).Value
-                If idx_Qs >= 0 Then HTemp(nLST).MyPlates(ii).Qs = DGV_Plates(idx_Qs, ii).Value
+                ' Cell values are converted implicitly. A value that cannot convert leaves that
+                ' property and the ones after it on this plate at their defaults.
+                Try
+                    If idx_Dh >= 0 Then HTemp(nLST).MyPlates(ii).Dh = DGV_Plates(idx_Dh, ii).Value
+                    If idx_b >= 0 Then HTemp(nLST).MyPlates(ii).B = DGV_Plates(idx_b, ii).Value
+                    If idx_bext >= 0 Then HTemp(nLST).MyPlates(ii).Bext = DGV_Plates(idx_bext, ii).Value
+                    If idx_s >= 0 Then HTemp(nLST).MyPlates(ii).S = DGV_Plates(idx_s, ii).Value
+                    If idx_th >= 0 Then HTemp(nLST).MyPlates(ii).Th = DGV_Plates(idx_th, ii).Value
+                    If idx_aEff >= 0 Then HTemp(nLST).MyPlates(ii).AhelixEffective = DGV_Plates(idx_aEff, ii).Value
+                    If idx_Qs >= 0 Then HTemp(nLST).MyPlates(ii).Qs = DGV_Plates(idx_Qs, ii).Value
+                Catch
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -68,7 +71,7 @@ Partial Public Class FRM_Helical
         nLST = LST_Tiebacks.SelectedIndex
         Try
             ' If MyPlates is empty, the upper bound is -1. The array is then grown to one element,
-            ' but the read of index -1 fails, so nHelix is never updated.
+            ' which keeps the new default plate.
             Dim nMax As Integer = HTemp(nLST).MyPlates.GetUpperBound(0)
             Dim nCurrent As Integer = nMax
             nMax += 1
@@ -76,7 +79,7 @@ Partial Public Class FRM_Helical
             HTemp(nLST).MyPlates(nMax) = New Helical_Plate
             ' The new last plate takes the entry of the previous last plate, so an added plate
             ' starts from the values of the one before it.
-            HTemp(nLST).MyPlates(nMax) = HTemp(nLST).MyPlates(nCurrent)
+            If nCurrent >= 0 Then HTemp(nLST).MyPlates(nMax) = HTemp(nLST).MyPlates(nCurrent)
             HTemp(nLST).nHelix = nMax + 1
 
         Catch ex As Exception
@@ -115,7 +118,7 @@ Partial Public Class FRM_Helical
     Private Sub BTN_KT_EST_Click(sender As Object, e As EventArgs) Handles BTN_KT_EST.Click
         ' ContextMenuStrip.Show(Me, x, y) takes coordinates relative to the form, so the button's
         ' offsets inside the tab control and the group box are added up here.
-        Dim xx As Integer = TabControl1.Location.X + sender.location.x + sender.width + 2
+        Dim xx As Integer = TabControl1.Location.X + GRB_Torque.Location.X + sender.location.x + sender.width + 2
         Dim yy As Integer = TabControl1.Location.Y + GRB_Torque.Location.Y + sender.location.y + 23
         Try
             CNTM_Kt.Show(Me, xx, yy)
