@@ -41,6 +41,7 @@ Partial Public Class FRM_Helical
             End If
         Else
             Call Me.Htemp(Index).HelicalPlateConfigs.Add(ConfigNow)
+            NCCs = Me.Htemp(Index).HelicalPlateConfigs.Count
         End If
         Call UpdatePlateConfigList(Me.Htemp(Index))
         Me.CBX_Configs.SelectedIndex = NCCs
