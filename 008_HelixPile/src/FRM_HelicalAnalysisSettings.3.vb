@@ -417,6 +417,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Else
             Htemp.MyTB.UserGeoCap = False
         End If
+        TXT_FallGeo.Enabled = CHK_UserGeoCap.Checked
+        TXT_FmaxGeo.Enabled = CHK_UserGeoCap.Checked
         EnableItems(Htemp)
     End Sub
 
