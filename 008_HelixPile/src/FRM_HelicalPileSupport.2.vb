@@ -44,7 +44,7 @@ Partial Public Class FRM_HelicalPileSupport
         DesignSections(nSectionCur).PileSupports(MyCurrentSP).MyPile.Copy(MySP)
         MySPindexNew = MyCurrentSP
         ' The install method at open is kept so it can be compared after the dialog closes.
-        MyInitPileType = DesignSections(nSectionCur1).PileSupports(MyCurrentSP).MyPile.PileInstallMethod
+        MyInitPileType = DesignSections(nSectionCur).PileSupports(MyCurrentSP).MyPile.PileInstallMethod
         MyXmin = DesignSections(nSectionCur).ProjectInfo.Left
         MyXmax = DesignSections(nSectionCur).ProjectInfo.Right
         ' When helicals are not enabled, the type is locked to index 1 and the helical page is
@@ -282,9 +282,9 @@ Partial Public Class FRM_HelicalPileSupport
         Dim MyPrevIndexes(iMax) As Integer
         For i As Integer = 1 To iMax
             If Not (DataGridView1.Rows(i - 1).IsNewRow) Then
-                ' An empty section cell is filled from MySPTemp.Li only when that list has more
-                ' than i entries.
-                If DataGridView1(1, i - 1).Value Is Nothing AndAlso MySPTemp.Li.Count - 1 > i - 1 Then DataGridView1(1, i - 1).Value = DGV_Section.Items.IndexOf(MySPTemp.Li(i - 1).NonHelicalIndex)
+                ' An empty section cell is filled from MySPTemp.Li only when that list has an
+                ' entry for this row.
+                If DataGridView1(1, i - 1).Value Is Nothing AndAlso MySPTemp.Li.Count > i - 1 Then DataGridView1(1, i - 1).Value = DGV_Section.Items.IndexOf(MySPTemp.Li(i - 1).NonHelicalIndex)
                 If DataGridView1(1, i - 1).Value.ToString <> "" Then
                     MyPrevIndexes(i) = DGV_Section.Items.IndexOf(DataGridView1(1, i - 1).Value)
                 Else
@@ -295,7 +295,7 @@ Partial Public Class FRM_HelicalPileSupport
         Next
         For i As Integer = 1 To iMax
             If Not (DataGridView1.Rows(i - 1).IsNewRow) Then
-                If DataGridView1(1, i - 1).Value.ToString = "" Or (i - 1 = 0) Or MyPrevIndexes(i) = -1 Then
+                If DataGridView1(1, i - 1).Value.ToString = "" Or (i - 1 = 0) Or MyPrevIndexes(i) = -1 Or MyPrevIndexes(i - 1) = -1 Then
                     DataGridView1(3, i - 1).Value = False
                     DataGridView1(3, i - 1).ReadOnly = True
                 ElseIf NonHelicalSections(MyPrevIndexes(i)).SectionType = ConcreteSection.enSectionType.HPile And NonHelicalSections(MyPrevIndexes(i - 1)).SectionType = ConcreteSection.enSectionType.HPile Then
