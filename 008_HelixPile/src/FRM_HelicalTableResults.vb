@@ -19,11 +19,15 @@ Public Class FRM_HelicalTableResults
         ' Fires CBX_DS_SelectedIndexChanged, which fills the stages and selects stage 0. That
         ' selection builds the first tables.
         CBX_DS.SelectedIndex = nDES
+        If iST > 0 AndAlso iST < CBX_StageN.Items.Count Then CBX_StageN.SelectedIndex = iST
         ShowDialog()
+        iST = MyN
     End Sub
 
     Private Sub CBX_DS_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_DS.SelectedIndexChanged
         CBX_StageN.Items.Clear()
+        Me.CBX_PIle.Items.Clear()
+        Me.CBX_PileCap.Items.Clear()
         For n = 0 To DesignSections(CBX_DS.SelectedIndex).Stages.Count - 1
             CBX_StageN.Items.Add(DesignSections(CBX_DS.SelectedIndex).Stages(n).Name)
         Next
@@ -79,7 +83,7 @@ Public Class FRM_HelicalTableResults
                 ' A cap or pile index of -1 leaves the grid cleared and empty.
                 If iFT >= 0 Then
                     If iPile >= 0 Then
-                        DS.Footings(iFT).Piles(iPile).MyPile.MyRes.GenerateStressPointTable(DS.Footings(iFT).Piles(iPile).MyPile.MyRes.StressPoints(iST), Str, True, DS.ProjectInfo, DS.PileSupports(0).MyPile)
+                        DS.Footings(iFT).Piles(iPile).MyPile.MyRes.GenerateStressPointTable(DS.Footings(iFT).Piles(iPile).MyPile.MyRes.StressPoints(iST), Str, True, DS.ProjectInfo, DS.Footings(iFT).Piles(iPile).MyPile.MyPile)
                         GenerateGridFromString(DGV, Str, True, True)
                     End If
                 End If
@@ -108,16 +112,20 @@ Public Class FRM_HelicalTableResults
         End If
     End Sub
     Private Sub Update_DGV_AXIAL(ByRef DS As DesignSection, ByRef D As DataGridView, ByRef iST As Integer, Optional ByRef iFT As Integer = Nothing, Optional ByRef iPile As Integer = Nothing)
-        On Error Resume Next
+        On Error GoTo AxialFail
         D.Rows.Clear()
         D.Columns.Clear()
         Dim Str(,) As String
         If DS.IsCalculated Then
             If DS.DaldaDexanalysisMode = DeepFoundationAnalysisMode.YieldFromPYcurves Then
                 DS.PileSupports(0).MyRes.GenerateDepthCapacityTable(Str, DS.PileSupports(0).MyPile)
-                GenerateGridFromString(DGV_Axial, Str, True, True)
+                ' Str stays Nothing when the section has no depth results, which leaves the grid empty.
+                If Str IsNot Nothing Then GenerateGridFromString(DGV_Axial, Str, True, True)
             End If
         End If
+        Exit Sub
+AxialFail:
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation)
     End Sub
     Private Sub CopyTableToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyTableToolStripMenuItem.Click
         ' Always copies the General grid, whichever tab is open.
