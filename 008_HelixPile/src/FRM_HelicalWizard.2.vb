@@ -235,12 +235,12 @@ Partial Public Class FRM_HelicalWizard
             DS.Staging(0).S(I).SurfaceR = Nothing
 
 
-            DS.Staging(0).S(I).HelicalSettings.LateralAssume.NonLinearPile = True
-
             DS.Staging(0).S(I).Name = "Stage " & CStr(I)
             ' Each stage gets a new settings object, and every setting below is written onto that
             ' object.
             DS.Staging(0).S(I).HelicalSettings = New Helical_Analysis_Settings(GeneralInfo)
+
+            DS.Staging(0).S(I).HelicalSettings.LateralAssume.NonLinearPile = True
             'performs the depth analysis for the helical pile
             DS.Staging(0).S(I).HelicalSettings.PerformDepthAnalysis = RB_ANALYSIS_DEPTH_AUTO.Checked
 
