@@ -235,8 +235,10 @@ Partial Public Class FRM_HelicalWizard
 
     Private Sub TXT_Lfix2_Validated(sender As Object, e As EventArgs) Handles TXT_Lcasing.Validated, TXT_Lfix2.Validated
         If RB_PT_MICROPILE.Checked = True Then
-            Dim Diam_C = CDbl(Me.TXT_Lfix2.Text)
-            Dim Lcasing = CDbl(Me.TXT_Lcasing.Text)
+            Dim Diam_C As Double
+            Dim Lcasing As Double
+            ' An empty or non-numeric box leaves the total and the preview pile as they are.
+            If Not (Double.TryParse(Me.TXT_Lfix2.Text, Diam_C) AndAlso Double.TryParse(Me.TXT_Lcasing.Text, Lcasing)) Then Exit Sub
             ' The fixed length is the sum of both fields. For example, 5 + 15 = 20.
             Dim Lfix = Diam_C + Lcasing
             Me.TXT_Lfix.Text = CStr(Lfix)
