@@ -159,7 +159,10 @@ Public Class FRM_LEVEL
 
         ' When all sections are moved, soil layers and boreholes are kept out of the per-section
         ' Move_All. The boreholes are moved once, after the loop, so a shared set is not shifted
-        ' once per section.
+        ' once per section, and only when one of them is checked and a section was moved.
+        Dim bMoveBorings As Boolean = cbSOIL Or cbPERF
+        Dim bMoved As Boolean = False
+        Dim dBorings As Double = 0
         If (nSECT < 0) Then
             cbSOIL = False
             cbPERF = False
@@ -211,18 +214,22 @@ Public Class FRM_LEVEL
                             nFrom = CInt(MsgBox("           WARNING                  " & vbCrLf _
                                                 + " THIS ACTION WILL READJUST ALL COORDINATES BY " & Math.Round(EL - EL0, 2) & vbCrLf _
                         & " DO YOU WANT TO PROCEED?", vbOKCancel, "DEEP WARNING: COORDINATE READJUSTMENT"))
-                            If nFrom = 1 Then Call Move_All(0, EL - EL0, Project3D.DesignSections(i1), cbSURF, cbSOIL, cbPERF, cbWALL, cbSTAGE, cbANCH, cbSURC, cbFOOT)
+                            If nFrom = 1 Then
+                                Call Move_All(0, EL - EL0, Project3D.DesignSections(i1), cbSURF, cbSOIL, cbPERF, cbWALL, cbSTAGE, cbANCH, cbSURC, cbFOOT)
+                                bMoved = True
+                                dBorings = EL - EL0
+                            End If
                         End If
                     End With
                 End If
             End If
         Next
         ' The For loop leaves i1 one past i9, so step back to the last section index. EL0 also
-        ' still holds that last section's value, and it sets the shift applied to the boreholes
-        ' and layer lines below.
+        ' still holds that last section's value, and it sets the shift applied to the layer
+        ' lines below.
         i1 = i1 - 1
         If (nSECT < 0) Then
-            Call Move_Borings(Project3D.Borings, 0, EL - EL0)
+            If bMoveBorings AndAlso bMoved Then Call Move_Borings(Project3D.Borings, 0, dBorings)
             If (Project3D.DesignSections(i1).LayerLines IsNot Nothing) Then
                 For i = 0 To Project3D.DesignSections(i1).LayerLines.Count - 1
                     Project3D.DesignSections(i1).LayerLines(i).Move(0, EL - EL0)
@@ -286,9 +293,9 @@ Public Class FRM_LEVEL
             TXT = CInt(sender.Text)
             sender.Text = TXT
             Dim MaxS = CInt(TXT_Pr2.Text)
-            ' The upper limit for the first stage is the larger of the "to" box and the section's
+            ' The upper limit for the first stage is the smaller of the "to" box and the section's
             ' Nstages.
-            MaxS = Math.Max(MaxS, Project3D.DesignSections(nSectionCur).Nstages)
+            MaxS = Math.Min(MaxS, Project3D.DesignSections(nSectionCur).Nstages)
             Dim MinS = 0
             If (TXT < MinS) Or (TXT > MaxS) Then Throw New System.Exception("Enter a stage between " & MinS & " and " & MaxS)
 
