@@ -42,7 +42,7 @@ Public Class FRM_LinearLoading
             TXT_q.Text = "Not defined"
         End Try
 
-        ' CDbl raises on empty or non-numeric text, and that exception leaves this method.
+        ' OK accepts only numeric coordinates, so these conversions succeed.
         L.x1 = CDbl(TXT_X1.Text)
         L.x2 = CDbl(TXT_X2.Text)
         L.y1 = CDbl(TXT_Y1.Text)
@@ -52,13 +52,15 @@ Public Class FRM_LinearLoading
         L.ForceType = CBX_ForceType.SelectedIndex
 
         ' Keeps the existing stage count and active flags and overwrites q1 and q2 of every stage
-        ' with the single value.
+        ' with the single value when it is numeric.
         If L.IsSameAllStages = True Then
-            L.Load(0).q2 = CDbl(TXT_q.Text)
-            For i = 0 To L.Load.Count - 1
-                L.Load(i).q1 = CDbl(TXT_q.Text)
-                L.Load(i).q2 = CDbl(TXT_q.Text)
-            Next
+            If IsNumeric(TXT_q.Text) Then
+                L.Load(0).q2 = CDbl(TXT_q.Text)
+                For i = 0 To L.Load.Count - 1
+                    L.Load(i).q1 = CDbl(TXT_q.Text)
+                    L.Load(i).q2 = CDbl(TXT_q.Text)
+                Next
+            End If
         Else
 
             ' Rebuilds the stage list from the grid, one stage per row, in row order.
@@ -85,7 +87,7 @@ Public Class FRM_LinearLoading
         ' Clamps the current stage to the last one. For example, MyN = 5 with 3 stages sets stage
         ' 2. This runs after the grid copy, so the checkbox wins for that stage.
         Dim tempi As Integer = Math.Min(MyN, L.Load.Count - 1)
-        L.Load(tempi).IsActive = CHK_IsActive.Checked
+        If tempi >= 0 Then L.Load(tempi).IsActive = CHK_IsActive.Checked
 
         ' lines for timeHistory Id
         L.isDynamicExcitation = CHBX_isdynamic.Checked
@@ -157,6 +159,10 @@ Public Class FRM_LinearLoading
 
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        If Not (IsNumeric(TXT_X1.Text) AndAlso IsNumeric(TXT_X2.Text) AndAlso IsNumeric(TXT_Y1.Text) AndAlso IsNumeric(TXT_Y2.Text)) Then
+            MsgBox("Enter numeric values for all coordinates.", MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
         GetVals = True
         Me.Hide()
     End Sub
@@ -219,6 +225,7 @@ Public Class FRM_LinearLoading
                 Dim configFormA As FRM_timeHistory
                 configFormA = New FRM_timeHistory()
                 configFormA.ShowDialog()
+                configFormA.Dispose()
                 If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
                     ' Unchecking re-enters this handler in the Else branch and hides the controls.
                     CHBX_isdynamic.Checked = False
@@ -249,9 +256,16 @@ Public Class FRM_LinearLoading
         Dim configFormA As FRM_timeHistory
         configFormA = New FRM_timeHistory()
         configFormA.ShowDialog()
+        configFormA.Dispose()
 
+        Dim prevIndex As Integer = CBX_dynamicMultipliers.SelectedIndex
         ' Clearing the items drops the selection to -1.
         updateTimeHistoriesCombo()
+        If prevIndex > -1 AndAlso prevIndex < CBX_dynamicMultipliers.Items.Count Then
+            CBX_dynamicMultipliers.SelectedIndex = prevIndex
+        ElseIf CBX_dynamicMultipliers.Items.Count > 0 Then
+            CBX_dynamicMultipliers.SelectedIndex = 0
+        End If
     End Sub
 
     Public Sub updateTimeHistoriesCombo()
