@@ -266,7 +266,7 @@ Public Class FRM_LoadAlongPile
         L.Type = CBX_Type.SelectedIndex
         L.IsSameAllStages = CHK_ApplySameAllStages.Checked
         L.isDynamicExcitation = CHBX_isdynamic.Checked
-        If L.isDynamicExcitation Then
+        If L.isDynamicExcitation AndAlso CBX_dynamicMultipliers.SelectedIndex > -1 Then
             L.excitationMultiplierId = CBX_dynamicMultipliers.SelectedIndex
         End If
 
@@ -394,7 +394,7 @@ Public Class FRM_LoadAlongPile
     ''' Cancelling keeps focus in the box until ValidateNumber accepts the text. The error is
     ''' cleared in the matching Validated handler.
     ''' </summary>
-    Private Sub TXT_F_Validating(sender As Object, e As CancelEventArgs) Handles TXT_Fx.Validating, TXT_Fz.Validating, TXT_Mx.Validating
+    Private Sub TXT_F_Validating(sender As Object, e As CancelEventArgs) Handles TXT_Fx.Validating, TXT_Fz.Validating, TXT_Mx.Validating, TXT_Fyy.Validating, TXT_My.Validating
         Try
             ValidateNumber(sender)
         Catch ex As Exception
@@ -442,7 +442,8 @@ Public Class FRM_LoadAlongPile
         Dim s As String
         Try
             For iL1 As Integer = 0 To LST.Items.Count - 1
-                If StrComp(Val, s, CompareMethod.Text) = 0 Then Throw New Exception("This load name already exists. Enter another name.")
+                s = MyL.MyLoads(iL1).Name
+                If iL1 <> iL AndAlso StrComp(Val, s, CompareMethod.Text) = 0 Then Throw New Exception("This load name already exists. Enter another name.")
             Next
             MyL.MyLoads(iL).Name = Val
             LST.Items(iL) = Lname1(MyL.MyLoads(iL))
@@ -531,8 +532,9 @@ Public Class FRM_LoadAlongPile
             ' controls.
             If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
                 MsgBox("No time history multipliers have been defined. Define a new time history multiplier.", vbCritical)
-                Dim FRMnew As New FRM_timeHistory
-                FRMnew.ShowDialog()
+                Using FRMnew As New FRM_timeHistory
+                    FRMnew.ShowDialog()
+                End Using
                 If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
                     CHBX_isdynamic.Checked = False
                     Exit Sub
@@ -554,8 +556,9 @@ Public Class FRM_LoadAlongPile
     End Sub
 
     Private Sub BTN_editTimeHistory_Click(sender As Object, e As EventArgs) Handles BTN_editTimeHistory.Click
-        Dim FRMnew As New FRM_timeHistory
-        FRMnew.ShowDialog()
+        Using FRMnew As New FRM_timeHistory
+            FRMnew.ShowDialog()
+        End Using
         ' Reloading clears the selection to -1, which CBX_dynamicMultipliers_SelectedIndexChanged
         ' ignores.
         updateTimeHistoriesCombo()
