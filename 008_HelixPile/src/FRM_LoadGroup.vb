@@ -151,7 +151,7 @@ Public Class FRM_LoadGroup
             Dim i As Integer = Me.LST.SelectedIndex
             ' The selected load's controls are read back first, so edits still sitting in the form
             ' reach the copy.
-            getForm(MyL.MyLoads(i))
+            If i >= 0 Then getForm(MyL.MyLoads(i))
             For i = 0 To MyL.MyLoads.Count - 1
                 ' A load that is the same in all stages has its values taken from stage MyN and
                 ' written to every stage. ExtraVal is never assigned here, so it is passed as 0.
@@ -504,10 +504,10 @@ Public Class FRM_LoadGroup
     End Sub
 
     ''' <summary>
-    ''' Only TXT_Fx, TXT_Mx and TXT_Fz are handled here. Cancel keeps focus in the box until the
+    ''' TXT_Fx, TXT_Fyy, TXT_Mx, TXT_My and TXT_Fz are handled here. Cancel keeps focus in the box until the
     ''' text is accepted.
     ''' </summary>
-    Private Sub TXT_F_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_Fx.Validating, TXT_Mx.Validating, TXT_Fz.Validating
+    Private Sub TXT_F_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_Fx.Validating, TXT_Mx.Validating, TXT_Fz.Validating, TXT_Fyy.Validating, TXT_My.Validating
 
         Try
             ValidateNumber(sender)
@@ -583,7 +583,8 @@ Public Class FRM_LoadGroup
 
         Try
             For j = 0 To LST.Items.Count - 1
-                If StrComp(S, currName, vbTextCompare) = 0 Then Throw New Exception("This load name already exists. Enter another name.")
+                currName = MyL.MyLoads(j).Name
+                If j <> i AndAlso StrComp(S, currName, vbTextCompare) = 0 Then Throw New Exception("This load name already exists. Enter another name.")
             Next
 
             MyL.MyLoads(i).Name = S
@@ -688,6 +689,7 @@ Public Class FRM_LoadGroup
                 Dim editor As FRM_timeHistory
                 editor = New FRM_timeHistory()
                 editor.ShowDialog()
+                editor.Dispose()
                 ' If the editor is closed without defining a multiplier, unchecking re-enters this
                 ' handler. The Else branch then clears the flag and hides the controls.
                 If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
@@ -717,7 +719,12 @@ Public Class FRM_LoadGroup
         Dim editor As FRM_timeHistory
         editor = New FRM_timeHistory()
         editor.ShowDialog()
+        editor.Dispose()
         updateTimeHistoriesCombo()
+        If LST.SelectedIndex >= 0 Then
+            Dim id As Integer = MyL.MyLoads(LST.SelectedIndex).excitationMultiplierId
+            If id >= 0 AndAlso id < Me.CBX_dynamicMultipliers.Items.Count Then Me.CBX_dynamicMultipliers.SelectedIndex = id
+        End If
 
     End Sub
 
