@@ -255,6 +255,7 @@ Public Class FRM_LoadTest
         Dim Removei3 As Integer
         Removei3 = BoringList.SelectedIndex
         RowRemovei = Math.Max(0, RowRemovei)
+        If BorTemp(Removei3).PY.P Is Nothing Then Exit Sub
         ' Clamps to the last stored point, so the new-row placeholder counts as the last point.
         RowRemovei = Math.Min(RowRemovei, BorTemp(Removei3).PY.P.GetUpperBound(0))
         If RowRemovei = 0 Then
@@ -341,9 +342,9 @@ Public Class FRM_LoadTest
             InvokeValidateB = True
             Try
                 i = n
-                BorTemp(Removei).PY.P(i) = BorTemp(Removei).PY.P(i - 1)
+                BorTemp(Removei).PY.P(i) = BorTemp(Removei).PY.P(i - 1) + ni
                 BorTemp(Removei).PY.y(i) = BorTemp(Removei).PY.y(i - 1)
-                DGV.Item(0, i).Value = BorTemp(Removei).PY.P(i) + ni
+                DGV.Item(0, i).Value = BorTemp(Removei).PY.P(i)
                 DGV.Item(1, i).Value = BorTemp(Removei).PY.y(i)
             Catch ex As Exception
             End Try
@@ -361,9 +362,10 @@ Public Class FRM_LoadTest
         If IsDeletingRow = False Then
             Dim RowRemovei As Integer = e.Row.Index
             Dim Removei As Integer = BoringList.SelectedIndex
-            If DGV.Rows.Count > 1 Then
+            If BorTemp(Removei).PY.P.GetUpperBound(0) > 0 Then
                 BorTemp(Removei).DeletePoint(RowRemovei)
                 DGV.Rows.RemoveAt(RowRemovei)
+                e.Cancel = True
             Else
                 e.Cancel = True
             End If
@@ -441,6 +443,7 @@ Public Class FRM_LoadTest
     ''' </summary>
     Private Sub BoringList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BoringList.SelectedIndexChanged
         Dim Removei As Integer = BoringList.SelectedIndex
+        If BorTemp Is Nothing Then Exit Sub
         Removei = Math.Max(BoringList.SelectedIndex, 0)
         UpdateSPT(BorTemp(Removei))
     End Sub
