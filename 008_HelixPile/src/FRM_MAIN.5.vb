@@ -489,8 +489,8 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_StartSettings_Click(sender As Object, e As EventArgs) Handles BTN_StartSettings.Click
 
-        ' Any error, including a failed file write, jumps to the end without a message and skips
-        ' the tree and view updates.
+        ' Any error, including a failed file write, jumps to the end, closes the settings file,
+        ' shows the error and skips the tree and view updates.
         On Error GoTo 10
         ' TemporaryFilesDirectory is joined without a separator, so it must end with a backslash
         ' for the file to land in its Settings subfolder.
@@ -512,7 +512,10 @@ Partial Public Class FRM_Main
             UpdateNewGUIdesignSection(Project3D.DesignSections(nDesignSection), Project3D.DesignSections(nDesignSection).Stages(Project3D.DesignSections(nDesignSection).StageCur))
             refreshViews()
         End If
+        Exit Sub
 10:
+        FileClose(ChosenCountryFIle)
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, MyProgName & ": Error")
     End Sub
 
 
