@@ -296,6 +296,7 @@ Partial Public Class FRM_Main
 
             If OBef <> ONew Then
                 Project3D.DesignSections(nParent).TorqueFactorProfile = ONew
+                ResetCalculatedDesignSection(Project3D.DesignSections(nParent), False)
                 str = CStr(CBX_TorqueProfile.Items(ONew + 1))
                 CBX_TorqueProfile.Text = str
 
