@@ -274,11 +274,11 @@ Partial Public Class FRM_Main
         Dim bExist = False
         Try
             ' Tabs are found by caption, so at most one "Top view" tab exists. An existing tab
-            ' gets focus and no new form is built.
+            ' is selected and no new form is built.
             For Each Item As TabPage In TabControlDesignSection.TabPages
                 If Item.Text = "Top view" Then
                     bExist = True
-                    Item.Focus()
+                    TabControlDesignSection.SelectTab(Item)
                     Exit Sub
                 End If
             Next
