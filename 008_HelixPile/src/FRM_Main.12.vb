@@ -561,7 +561,7 @@ Partial Public Class FRM_Main
 
 
                 Dim jFileName As String = targetDirectory & fnameX & ".JSON"
-                ExportDaldaDextoJSON.ExportToJSONfileAsync(Project3D, jFileName)
+                ExportDaldaDextoJSON.ExportToJSONfile(Project3D, jFileName)
                 wait(0.25)
 
                 'increment file counter
