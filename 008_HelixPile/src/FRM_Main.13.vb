@@ -482,7 +482,8 @@ Partial Public Class FRM_Main
             ExamineAllLinks(DSparent, Project3D.DesignSections)
             refreshViews()
         Catch ex As Exception
-
+            MessageBox.Show($"Pile plugging error: {ex.Message}",
+                      MyProgName & ": Pile plugging", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -563,7 +564,8 @@ Partial Public Class FRM_Main
 
                     UpdateGenTreeNow = True
                 Catch ex As Exception
-
+                    MessageBox.Show($"Unable to import borings: {ex.Message}",
+                              MyProgName & ": Import borings", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
                 ' The views are refreshed even when the import throws, so the display matches
