@@ -659,7 +659,7 @@ Partial Public Class FRM_Main
 
     End Sub
     Private Sub LST_Sections_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles LST_Sections.SelectedIndexChanged
-        Dim I As Integer
+        Dim I As Integer = -1
         Dim I2 As Integer
         Try
 
