@@ -386,7 +386,7 @@ Partial Class FRM_Main
         Me.TOG_TORQUE_METHOD_Kt.LargeImages.Images.AddRange(New Elegant.Ui.ControlImage() {New Elegant.Ui.ControlImage("Normal", CType(resources.GetObject("TOG_TORQUE_METHOD_Kt.LargeImages.Images"), System.Drawing.Image))})
         Me.TOG_TORQUE_METHOD_Kt.Location = New System.Drawing.Point(2, 2)
         Me.TOG_TORQUE_METHOD_Kt.Name = "TOG_TORQUE_METHOD_Kt"
-        Me.TOG_TORQUE_METHOD_Kt.RadioGroupName = "v"
+        Me.TOG_TORQUE_METHOD_Kt.RadioGroupName = "TORQUE_METHOD"
         Me.TOG_TORQUE_METHOD_Kt.Size = New System.Drawing.Size(440, 55)
         Me.TOG_TORQUE_METHOD_Kt.SmallImages.Images.AddRange(New Elegant.Ui.ControlImage() {New Elegant.Ui.ControlImage("Normal", CType(resources.GetObject("TOG_TORQUE_METHOD_Kt.SmallImages.Images"), System.Drawing.Image))})
         Me.TOG_TORQUE_METHOD_Kt.TabIndex = 3
