@@ -293,6 +293,7 @@ Partial Public Class FRM_Main
             If File.Exists(fullPath) Then
                 OpenAFile(fullPath)
             Else
+                recentFiles.Remove(CType(e.Item, RecentFile))
                 recentDocumentControl.Items.Remove(e.Item)
             End If
         End If
@@ -540,13 +541,14 @@ Partial Public Class FRM_Main
             ' A non-numeric entry makes CDbl throw. The catch below then puts the stored stage
             ' value back in the box, or 0.6 if even that lookup fails.
             Dim SSS = CDbl(TXT_Tieback_FS_STR.Text)
+            ' The factor is kept within 0.05 to 0.95. For example, 1.2 becomes 0.95 and 0 becomes
+            ' 0.05. The comparison below uses the value after this clamp.
+            SSS = Min(SSS, 0.95)
+            SSS = Max(SSS, 0.05)
+            TXT_Tieback_FS_STR.Text = SSS
             ' This handler runs on both Validated and LostFocus. An unchanged value returns here
             ' without prompting, and that also skips the refresh at the end.
             If SSS = Project3D.DesignSections(nd).Stages(OldStagenumber).FS_TiebackSTR Then Return
-            ' The factor is kept within 0.05 to 0.95. For example, 1.2 becomes 0.95 and 0 becomes
-            ' 0.05. The comparison above uses the value before this clamp.
-            SSS = Min(SSS, 0.95)
-            SSS = Max(SSS, 0.05)
 
             Dim msgText As String
             Dim MSGboxTitle As String
