@@ -34,6 +34,8 @@ Partial Public Class FRM_Main
 
             ' The safety factor is never below 1. For example, typing 0.8 stores 1.
             WS = Math.Max(WS, 1)
+            ' Writes the clamped value back, so an entry of 0.5 shows as 1.
+            RTXT_Wall_STR_FS.Text = WS
 
             ' If the value is unchanged, the prompt, the link check and the refresh are all
             ' skipped.
@@ -66,9 +68,6 @@ Partial Public Class FRM_Main
             Catch ex As Exception
 
             End Try
-
-            ' Writes the clamped value back, so an entry of 0.5 shows as 1.
-            RTXT_Wall_STR_FS.Text = WS
 
         Catch ex As Exception
             ' Falls back to the stored factor. If that cannot be read either, the box shows 1.
@@ -799,6 +798,7 @@ DefaultOpened:
 
         ' Modal preview. The ribbon is blocked until the preview is closed.
         printTool.ShowPreviewDialog()
+        printTool.PreviewForm.Dispose()
     End Sub
 
     Private Sub SPLT_Reports_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_Reports.ButtonClick
