@@ -93,6 +93,7 @@ Public Class FRM_MapLocateNew
                 Try
                     MapReference.SaveGoogleAPItoFile(TXT_GoogleKEY.Text)
                 Catch ex As Exception
+                    MsgBox(ex.ToString)
                 End Try
             End If
             Try
@@ -141,8 +142,8 @@ Public Class FRM_MapLocateNew
         '' get map localion if exists
         ''MapReference
         Dim M As New MapReference
-        M.ExcavationPins = Me.ExcavationPins
         M = Project3D.MapRef
+        M.ExcavationPins = Me.ExcavationPins
         ' Update Map file issue
         CBX_MAP_TYPE.SelectedIndex = Math.Max(M.MapSourceType, 0)
         CBX_Providers.SelectedItem = M.MapProvider
@@ -240,7 +241,10 @@ Public Class FRM_MapLocateNew
             If M.Img Is Nothing Then
             Else
                 Dim Strmr As New System.IO.StreamReader(MapReference.MapDirectory & MapReference.MapImageFileName)
-                Dim bpm As Bitmap = Image.FromStream(Strmr.BaseStream)
+                Dim bpm As Bitmap
+                Using src As Image = Image.FromStream(Strmr.BaseStream)
+                    bpm = New Bitmap(src)
+                End Using
                 Strmr.Close()
                 BTN_Regen.Image = bpm
             End If
@@ -394,6 +398,7 @@ Public Class FRM_MapLocateNew
 
             ' Make a bitmap to save the result and
             ' make a Graphics object for it.
+            If Img IsNot Nothing Then Img.Dispose()
             Img = New Bitmap(BTN_Regen.Width, BTN_Regen.Height)
             ' This bitmap repeats the transform without the x and y pixel offsets, so Img is
             ' always centred on the picture box. Each paint rebuilds it, so Save Map Image writes
@@ -418,6 +423,7 @@ Public Class FRM_MapLocateNew
 
             ' Save the result.
             gr_bm.Save()
+            gr_bm.Dispose()
 
         End If
     End Sub
@@ -749,8 +755,9 @@ Public Class FRM_MapLocateNew
         Dim p1 As GPoint = GMP.FromLatLngToLocal(New PointLatLng(lat1, lng1))
         Dim p2 As GPoint = GMP.FromLatLngToLocal(New PointLatLng(lat2, lng2))
 
-        Dim myPen As New Pen(Color.Red, 3)
-        g.DrawLine(myPen, p1.X, p1.Y, p2.X, p2.Y)
+        Using myPen As New Pen(Color.Red, 3)
+            g.DrawLine(myPen, p1.X, p1.Y, p2.X, p2.Y)
+        End Using
     End Sub
 #Region "moved code"
 
