@@ -164,7 +164,7 @@ JumpToHere:
 
         'update form
         UpdateSupportForm(MySP, MyStage)  ' call update support form
-        UpdateResults(Project3D.DesignSections(nSectionCur1).Supports(MyCurrentSP), MyStage)
+        UpdateResults(Project3D.DesignSections(nSectionCur).Supports(MyCurrentSP), MyStage)
         MySPIndex = MySP.Index
 
         ' deal with avaialbe point supports
