@@ -225,6 +225,7 @@ Partial Public Class FRM_ModSupport
             TXT_LuH.Enabled = True
             TXT_LuV.Enabled = True
         Else
+            CHK_UserUnbraced.Checked = False
             TXT_LuH.Enabled = False
             TXT_LuV.Enabled = False
 
