@@ -120,7 +120,7 @@ Partial Public Class FRM_ModSupport
                             TXT_VRdesign.Text = Math.Round(MySPT.VRfactored(CurStage), 2)
                             TXT_MuC.Text = Math.Round(MySPT.MCFactored(CurStage), 2)
                             TXT_VcapL.Text = Math.Round(MySPT.VultL(CurStage), 2)
-                            TXT_VCapR.Text = Math.Round(MySPT.VultL(CurStage), 2)
+                            TXT_VCapR.Text = Math.Round(MySPT.VultR(CurStage), 2)
                             Label19.Text = Math.Round(MySPT.MxULTtop(CurStage), 2)
                             ' uBottom is rounded with RoundA, while the other slab values use 2
                             ' decimals.
@@ -164,7 +164,7 @@ Partial Public Class FRM_ModSupport
                             TXT_VRdesign.Text = Math.Round(MySPT.VRfactored(CurStage), 2)
                             TXT_MuC.Text = Math.Round(MySPT.MCFactored(CurStage), 2)
                             TXT_VcapL.Text = Math.Round(MySPT.VultL(CurStage), 2)
-                            TXT_VCapR.Text = Math.Round(MySPT.VultL(CurStage), 2)
+                            TXT_VCapR.Text = Math.Round(MySPT.VultR(CurStage), 2)
                             Label19.Text = Math.Round(MySPT.MxULTtop(CurStage), 2)
                             TXT_Ubotton.Text = Math.Round(MySPT.uBottom(CurStage), Project3D.GeneralInfo.RoundA)
                             TXT_Rnormal.Text = Math.Round(MySPT.Rnormal(CurStage), 2)
