@@ -123,8 +123,8 @@ Partial Public Class FRM_ModSupport
         ErrorProvider1.SetError(sender, "")
     End Sub
     ''' <summary>
-    ''' A first stage above the last stage is accepted as long as it does not exceed Nstages. For
-    ''' example, with Pr2 = 3 and Nstages = 5, any value from 0 to 5 passes.
+    ''' The first stage must not exceed the last stage or Nstages. For
+    ''' example, with Pr2 = 3 and Nstages = 5, any value from 0 to 3 passes.
     ''' </summary>
     Private Sub TXT_Pr1_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Pr1.Validating
         Try
@@ -136,7 +136,7 @@ Partial Public Class FRM_ModSupport
             ' If TXT_Pr2 does not hold a number, the conversion throws and the error is shown on
             ' TXT_Pr1.
             Dim stagemax As Integer = TXT_Pr2.Text
-            stagemax = Math.Max(stagemax, Project3D.DesignSections(nSectionCur).Nstages)
+            stagemax = Math.Min(stagemax, Project3D.DesignSections(nSectionCur).Nstages)
             Dim stagemin As Integer = 0
             If out < stagemin Or out > stagemax Then
                 Throw New Exception("Enter a stage between " & stagemin & " and " & stagemax)
@@ -402,11 +402,10 @@ Partial Public Class FRM_ModSupport
             End If
 
             ' An index past the end of the list selects the first entry. With an empty list,
-            ' selecting 0 throws, and the empty Catch skips the rest of this block. The controls
-            ' below are then left as they were.
+            ' nothing is selected and the controls below are still set up.
             If MySPIndex <= j Then
                 CBX_Index.SelectedIndex = MySPIndex
-            Else
+            ElseIf CBX_Index.Items.Count > 0 Then
                 CBX_Index.SelectedIndex = 0
             End If
             EnableGRBoxes(False)
