@@ -60,11 +60,10 @@ Partial Class FRM_ModSupport
 
 
                 ' MySPIndex keeps its position if it fits the rebuilt list and otherwise falls
-                ' back to 0. If the list is empty, index 0 is out of range. The exception goes to
-                ' the empty Catch and the remaining setup in this Try is skipped.
-                If MySPIndex <= Nd Then
+                ' back to 0. If the list is empty, no item is selected.
+                If MySPIndex <= CBX_Index.Items.Count - 1 Then
                     CBX_Index.SelectedIndex = MySPIndex
-                Else
+                ElseIf CBX_Index.Items.Count > 0 Then
                     CBX_Index.SelectedIndex = 0
                 End If
 
@@ -274,7 +273,7 @@ Partial Class FRM_ModSupport
 
                 If MySPIndex <= Nd Then
                     CBX_Index.SelectedIndex = MySPIndex
-                Else
+                ElseIf Nd >= 0 Then
                     CBX_Index.SelectedIndex = 0
                 End If
                 Me.TXT_X.Text = Project3D.DesignSections(nn).Staging(MySP.WallIndex).MyWall.X + Project3D.DesignSections(nn).Staging(MySP.WallIndex).MyWall.W
@@ -369,7 +368,7 @@ Partial Class FRM_ModSupport
 
                 If MySPIndex <= nd Then
                     CBX_Index.SelectedIndex = MySPIndex
-                Else
+                ElseIf nd >= 0 Then
                     CBX_Index.SelectedIndex = 0
                 End If
 
