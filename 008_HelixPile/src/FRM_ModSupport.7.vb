@@ -156,7 +156,7 @@ Partial Public Class FRM_ModSupport
 
         Select Case MyType
 
-            Case 0
+            Case 0, 8, 9, 10
                 MySPT.Index = CBX_Index.SelectedIndex
             Case 1
                 MySPT.Index = CBX_Index.SelectedIndex
