@@ -34,6 +34,8 @@ Partial Public Class FRM_ModSupport
         Else
             Me.CHK_ELPL_UseMaterial.Visible = False
             Me.TXT_Krot.Enabled = True
+            Me.TXT_K.Enabled = True
+            Me.PAN_SPRING_REGULAR.Visible = True
             Me.TXT_FSP_MAX.Enabled = False
             Me.TXT_FSP_MIN.Enabled = False
             If Me.CBX_SupportType.SelectedIndex = 5 Then
@@ -658,11 +660,11 @@ Partial Public Class FRM_ModSupport
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1N.Click
         Dim x As Integer
         Dim y As Integer
-        ' The button's location is relative to GRB_5 inside EfgGroupBox1 inside TabControl1, so
-        ' the parent offsets are added to get form coordinates. Adding the button width opens the
-        ' menu to the right of the button.
-        x = TabControl1.Location.X + sender.location.x + 2 + sender.width
-        y = TabControl1.Location.Y + EfgGroupBox1.Top + GRB_5.Top + sender.location.y + 23
+        ' The button's location is relative to GRB_5 inside Panel8 inside EfgGroupBox1 inside
+        ' TabControl1, so the parent offsets are added to get form coordinates. Adding the button
+        ' width opens the menu to the right of the button.
+        x = TabControl1.Location.X + EfgGroupBox1.Left + Panel8.Left + GRB_5.Left + sender.location.x + 2 + sender.width
+        y = TabControl1.Location.Y + EfgGroupBox1.Top + Panel8.Top + GRB_5.Top + sender.location.y + 23
         Me.CNTM_Alpha.Show(Me, x, y)
     End Sub
     Private Sub Right0DegToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Right0DegToolStripMenuItem.Click, Left180DegToolStripMenuItem.Click
