@@ -33,6 +33,7 @@ Public Class FRM_MultipleSelect
         InitializeComponent()
         InitFormLocale()
         Me.nSectionCur = nSectionCur1
+        Me.nST = DesignSections(Me.nSectionCur).StageCur
 
         If PushErase = True Or DeepCommandManager.IsActive("PushErase") Then
             Me.Text = "Available items to ERASE"
@@ -102,9 +103,9 @@ Public Class FRM_MultipleSelect
         LST_Items.SelectedIndex = 0
         Me.ShowDialog()
 
-        ' The edit branch runs unless PushErase is True and the "PushErase" command is active. The
-        ' title switch above needs only one of the two.
-        If PushErase <> True Or Not DeepCommandManager.IsActive("PushErase") Then
+        ' The edit branch runs unless PushErase is True or the "PushErase" command is active, as
+        ' with the title switch above.
+        If PushErase <> True And Not DeepCommandManager.IsActive("PushErase") Then
             ' EditVal is set only by BTNOk, so Cancel or closing the window skips any action.
             If EditVal = True Then
                 Me.LaunchEditOptions()
@@ -124,8 +125,7 @@ Public Class FRM_MultipleSelect
         End Try
     End Sub
     ''' <summary>
-    ''' nI selects the type: 0 points, 1 line loads, 2 surcharges, 3 footings, 4 supports. No case
-    ''' matches 3, so footings leave the list empty.
+    ''' nI selects the type: 0 points, 1 line loads, 2 surcharges, 3 footings, 4 supports.
     ''' </summary>
     Sub Update_Multiple_Form(ByVal MyN As Int32, ByVal nI As Integer, ByRef PL() As Integer, ByRef PR() As Integer, ByRef L() As Int32, ByRef S() As Int32, ByRef SP() As Int32, ByRef F() As Int32)
         Dim sTmp() As String
@@ -185,6 +185,21 @@ Public Class FRM_MultipleSelect
                         ReDim sTmp(nE)
                         For i = 0 To nU1
                             LST_Items.Items.Add("Surcharge " & S(i))
+                        Next
+                    End If
+                Catch ex As Exception
+
+                End Try
+
+            Case 3
+                Try
+                    nU1 = F.GetUpperBound(0)
+
+                    If nU1 >= 0 Then
+                        nE = nU1
+                        ReDim sTmp(nE)
+                        For i = 0 To nU1
+                            LST_Items.Items.Add("Footing " & F(i))
                         Next
                     End If
                 Catch ex As Exception
@@ -337,10 +352,10 @@ Public Class FRM_MultipleSelect
         erT1 = MsgBox(s, MsgBoxStyle.YesNo, sT1)
         If erT1 = MsgBoxResult.Yes Then
             If RB_LineLoads.Checked = True Then
-                ' Line loads and surcharges are removed from the section collections by list
-                ' position I1. Each erase is followed by ResetCalculated on the stages.
-                DesignSections(Me.nSectionCur).LineLoads.RemoveAt(I1)
-                ResetCalculated(DesignSections(Me.nSectionCur).Stages(), L(I1), True)
+                ' Line loads and surcharges are removed from the section collections by their
+                ' stored numbers L(I1) and S(I1). Each erase is followed by ResetCalculated on the stages.
+                DesignSections(Me.nSectionCur).LineLoads.RemoveAt(L(I1))
+                ResetCalculated(DesignSections(Me.nSectionCur).Stages(), DesignSections(Me.nSectionCur).StageCur, True)
             ElseIf RB_Supports.Checked = True Then
                 Dim mySup As New Helical_Pile
                 ' Supports are erased through Helical_Pile using the stored support number SP(I1),
@@ -348,7 +363,7 @@ Public Class FRM_MultipleSelect
                 mySup.Erase_HelicalSupport(SP(I1), DesignSections(Me.nSectionCur).PileSupports, DesignSections(Me.nSectionCur), True)
                 ResetCalculated(DesignSections(Me.nSectionCur).Stages(), DesignSections(Me.nSectionCur).StageCur, True)
             ElseIf RB_Surcharges.Checked = True Then
-                DesignSections(Me.nSectionCur).Surcharges.RemoveAt(I1)
+                DesignSections(Me.nSectionCur).Surcharges.RemoveAt(Me.S(I1))
                 ResetCalculated(DesignSections(Me.nSectionCur).Stages(), DesignSections(Me.nSectionCur).StageCur, True)
             End If
             Exit Sub
