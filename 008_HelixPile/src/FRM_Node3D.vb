@@ -33,9 +33,9 @@ Public Class FRM_Node3D
             Dim y1Old As Double = y1
             Dim z1Old As Double = z1
 
-            x1 = TXT_X.Text
-            y1 = TXT_Y.Text
-            z1 = TXT_Z.Text
+            If Not Double.TryParse(TXT_X.Text, x1) Then x1 = x1Old
+            If Not Double.TryParse(TXT_Y.Text, y1) Then y1 = y1Old
+            If Not Double.TryParse(TXT_Z.Text, z1) Then z1 = z1Old
             ' ValsChanged stays False when OK returns all three values unchanged.
             If x1Old <> x1 Then Me.ValsChanged = True
             If y1Old <> y1 Then Me.ValsChanged = True
