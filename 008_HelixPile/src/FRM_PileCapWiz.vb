@@ -13,9 +13,9 @@ Public Class FRM_PileCapWiz
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
 
-    ' Both lists must hold at least one entry, otherwise setting index 0 throws.
-    CBX_HelicalPile.SelectedIndex = 0
-    CBX_GenPileSec.SelectedIndex = 0
+    ' Setting index 0 on an empty list throws, so it is only set when the list has entries.
+    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
+    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
 
 
@@ -44,8 +44,8 @@ Public Class FRM_PileCapWiz
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
 
-    CBX_HelicalPile.SelectedIndex = 0
-    CBX_GenPileSec.SelectedIndex = 0
+    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
+    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
 
     CHK_UseDSpile.Checked = True
@@ -80,8 +80,8 @@ Public Class FRM_PileCapWiz
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
 
-    CBX_HelicalPile.SelectedIndex = 0
-    CBX_GenPileSec.SelectedIndex = 0
+    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
+    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
     CHK_UseDSpile.Checked = True
     Me.ShowDialog()
@@ -123,9 +123,9 @@ Public Class FRM_PileCapWiz
       pt = 2
     End If
     ' Combo indexes equal collection indexes because UpdatePileSecs adds names in collection order
-    ' to empty lists.
+    ' to empty lists. With no stone column picked, the first one is used.
     Dim PileIndex As Integer = CBX_HelicalPile.SelectedIndex
-    Dim PileSecIndex As Integer = CBX_GenPileSec.SelectedIndex
+    Dim PileSecIndex As Integer = If(pt = 2, Math.Max(CBX_STONEC.SelectedIndex, 0), CBX_GenPileSec.SelectedIndex)
 
     'grab spacing terms
     Dim dIn As Double = CBX_PileSpacing.Text
@@ -237,7 +237,7 @@ Public Class FRM_PileCapWiz
     PAN_DIM_CHAMFER.Visible = useChamf
     PAN_PILES_RECT.Visible = useNxy
     ' Rectangular-style shapes show the spacing panel only through CHK_UsePileSpacing.
-    PAN_PILE_SPACE.Visible = useRad
+    PAN_PILE_SPACE.Visible = useRad OrElse (useRect AndAlso CHK_UsePileSpacing.Checked)
     CHK_UsePileSpacing.Visible = useRect
 
   End Sub
