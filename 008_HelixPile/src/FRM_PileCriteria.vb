@@ -110,6 +110,7 @@ Public Class FRM_PileCriteria
     Private Sub BTNColor_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNColor.Click
         Dim ColorD As New ColorDialog
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         ColorD.AnyColor = True
         ColorD.FullOpen = True
         ColorD.AllowFullOpen = True
@@ -132,7 +133,8 @@ Public Class FRM_PileCriteria
         Dim P2 As String
         Try
             For I2 As Integer = 0 To LST.Items.Count - 1
-                If StrComp(P1, P2, CompareMethod.Text) = 0 Then
+                P2 = LST.Items(I2)
+                If StrComp(P1, P2, CompareMethod.Text) = 0 And I2 <> I1 Then
                     Throw New Exception("This name already exists. Enter another name.")
                 End If
             Next
@@ -231,6 +233,7 @@ Public Class FRM_PileCriteria
     Private Sub TXT_a_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_A.Validated
         ErrorProvider1.SetError(sender, "")
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         MyC(I1).a = CDbl(TXT_A.Text)
     End Sub
 
@@ -248,6 +251,7 @@ Public Class FRM_PileCriteria
     Private Sub TXT_Bs_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_Bs.Validated
         ErrorProvider1.SetError(sender, "")
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         MyC(I1).bS = CDbl(TXT_Bs.Text)
     End Sub
 
@@ -263,6 +267,7 @@ Public Class FRM_PileCriteria
     Private Sub TXT_bpl_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_Bpl.Validated
         ErrorProvider1.SetError(sender, "")
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         MyC(I1).bP = CDbl(TXT_Bpl.Text)
     End Sub
     Private Sub TXT_bpl_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Bpl.Validating
@@ -277,6 +282,7 @@ Public Class FRM_PileCriteria
     Private Sub TXT_mEL_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_mEL.Validated
         ErrorProvider1.SetError(sender, "")
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         MyC(I1).mEL = CDbl(TXT_mEL.Text)
     End Sub
 
@@ -331,6 +337,7 @@ Public Class FRM_PileCriteria
     Private Sub TXT_MaxNetSettlement_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TXT_MaxNetSettlement.Validated
         ErrorProvider1.SetError(sender, "")
         Dim I1 As Integer = LST.SelectedIndex
+        If I1 < 0 Then Exit Sub
         MyC(I1).MaxNetSettlement = CDbl(TXT_MaxNetSettlement.Text)
     End Sub
 
