@@ -144,12 +144,14 @@ Public Class FRM_PileFins
         Dim iSelectedObject = LST.SelectedIndex
         If iSelectedObject < 0 Then Exit Sub
         L(iSelectedObject).NAME = TXT_Name.Text
+        LST.Items(iSelectedObject) = TXT_Name.Text
     End Sub
     Private Sub TXT_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Dp.Validating
         Try
             ' Any exception from the check cancels leaving the box and shows its message next to
             ' the box.
             ValidatePositiveNumber(sender)
+            ErrorProvider1.SetError(sender, "")
             Dim iSelectedObject = LST.SelectedIndex
             If iSelectedObject < 0 Then Exit Sub
             L(iSelectedObject).D = TXT_Dp.Text
@@ -162,6 +164,7 @@ Public Class FRM_PileFins
     Private Sub TXT_Tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Tp.Validating
         Try
             ValidatePositiveNumber(sender)
+            ErrorProvider1.SetError(sender, "")
             Dim iSelectedObject = LST.SelectedIndex
             If iSelectedObject < 0 Then Exit Sub
             L(iSelectedObject).t = TXT_Tp.Text
@@ -173,6 +176,7 @@ Public Class FRM_PileFins
     Private Sub TXT_L_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_L.Validating
         Try
             ValidatePositiveNumber(sender)
+            ErrorProvider1.SetError(sender, "")
             Dim iSelectedObject = LST.SelectedIndex
             If iSelectedObject < 0 Then Exit Sub
             L(iSelectedObject).L = TXT_L.Text
@@ -207,6 +211,7 @@ Public Class FRM_PileFins
     End Sub
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         L.Clear()
+        LST.Items.Clear()
         LST.Enabled = False
         RBTN_Delete1.Enabled = False
     End Sub
@@ -317,6 +322,7 @@ Leave1:
     Private Sub TXT_Bf_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_Bf.Validating
         Try
             ValidatePositiveNumber(sender)
+            ErrorProvider1.SetError(sender, "")
             Dim iSelectedObject = LST.SelectedIndex
             If iSelectedObject < 0 Then Exit Sub
             L(iSelectedObject).Bf = TXT_Bf.Text
