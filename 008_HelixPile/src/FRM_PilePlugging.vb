@@ -25,6 +25,8 @@ Public Class FRM_PilePlugging
                 Next
                 ResetCalculatedDesignSection(DesignSections(d), False)
                 ExamineAllLinks(d, DesignSections)
+            Else
+                ResetCalculatedDesignSection(DesignSections(d), False)
             End If
             ' Covers every stage of every section, whether or not "All stages" is ticked.
             If CHK_ApplyToAll.Checked Then
@@ -37,6 +39,7 @@ Public Class FRM_PilePlugging
 
             End If
         End If
+        Me.Dispose()
     End Sub
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
         ' Hide ends ShowDialog, so the constructor resumes here.
