@@ -121,10 +121,11 @@ Public Class FRM_PilotDatabaseSelector
         Try
             ' Opening and closing the connection only proves the provider can read the file. The
             ' connection is not kept.
-            Dim testConnection As OleDb.OleDbConnection = MOD_ImportPILOTdatabase.CreatePILOTConnection(txtFilePath.Text)
-            testConnection.Open()
-            testConnection.Close()
-            testConnection.Dispose()
+            Using testConnection As OleDb.OleDbConnection = MOD_ImportPILOTdatabase.CreatePILOTConnection(txtFilePath.Text)
+                testConnection.Open()
+                testConnection.Close()
+                testConnection.Dispose()
+            End Using
         Catch ex As Exception
             MessageBox.Show($"Unable to connect to the database:{vbCrLf}{vbCrLf}{ex.Message}", "Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.DialogResult = DialogResult.None
