@@ -17,6 +17,7 @@ Public Class FRM_PositionedSteelBeam
         If GetVals = True Then
             Call GetFRM(BM)
         End If
+        Me.Dispose()
     End Sub
     Private Sub UpdateFRM(ByRef B As PositionedSteelBeam)
         On Error Resume Next
@@ -55,6 +56,7 @@ Public Class FRM_PositionedSteelBeam
         If MYFrm.GetValues = True Then
             TXT_HYDinn.Text = MyBM.BM.DES
         End If
+        MYFrm.Dispose()
 
     End Sub
 
@@ -73,6 +75,7 @@ Public Class FRM_PositionedSteelBeam
             CHK_IsInternal.Checked = True
 
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub BTN_IMPORT_DIP_Click(sender As Object, e As EventArgs) Handles BTN_IMPORT_DIP.Click
@@ -84,5 +87,6 @@ Public Class FRM_PositionedSteelBeam
             MyBM.IsInternal = True
             CHK_IsInternal.Checked = True
         End If
+        frm.Dispose()
     End Sub
 End Class
