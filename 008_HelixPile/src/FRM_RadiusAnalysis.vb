@@ -45,9 +45,11 @@ Public Class FRM_RadiusAnalysis
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
         Pressed_Ok = True
-        ' Reads the radius box directly, so a typed radius wins over the last derived one. CDbl
-        ' throws on text it cannot convert.
-        Radius = CDbl(TextBox2.Text)
+        ' Reads the radius box directly, so a typed radius wins over the last derived one. Text
+        ' that cannot be converted leaves Radius at its previous value.
+        If IsNumeric(TextBox2.Text) Then
+            Radius = CDbl(TextBox2.Text)
+        End If
         CalculateAllAngles()
 
 
@@ -57,6 +59,8 @@ Public Class FRM_RadiusAnalysis
 
 
             Me.Close()
+        Else
+            Pressed_Ok = False
         End If
 
         ' Reset so the next OK starts clean.
@@ -101,8 +105,8 @@ Public Class FRM_RadiusAnalysis
         Dim Thetamax As Double = Math.Atan((trainvelocityMax ^ 2) / (gravitatonalpullCall * Radiusthetamax))
         Dim Aligmentcanbesmoothed As Boolean = True
         Dim StartingAngle As Double
-        Dim i As Integer = 1
-        ' i is increased before use, so the first index handled is 2 and the last is Count - 2,
+        Dim i As Integer = 0
+        ' i is increased before use, so the first index handled is 1 and the last is Count - 2,
         ' which keeps Points(i + 1) valid. The first and last points are added outside the loop.
         While i < subwayaligment.Points.Count - 2
             i += 1
@@ -725,7 +729,7 @@ Public Class FRM_RadiusAnalysis
                                     subwayalignmentB.Points.Add(subwayalignmentA.Points(i).Clone)
                                 Next
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 3).Point = NodeX1
-                                subwayalignmentB.Points(subwayalignmentB.Points.Count - 2).Point = subwayalignmentA.Points(i).Point
+                                subwayalignmentB.Points(subwayalignmentB.Points.Count - 2).Point = subwayalignmentA.Points(i).Point.Clone
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 1).Point = NodeX2
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 1).Shape = 1
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 3).Shape = subwayalignmentA.Points(i).Shape
@@ -782,7 +786,11 @@ Public Class FRM_RadiusAnalysis
 
                                 Dim Aligment1 As New List(Of Node3D)
                                 Dim Aligment2 As New List(Of Node3D)
-                                Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
+                                If i >= 2 Then
+                                    Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
+                                Else
+                                    Aligment1 = Nothing
+                                End If
                                 If Aligment1 IsNot Nothing Then
                                     Aligment2 = SubwayAlignment.ArcPoints(Aligment1(Aligment1.Count - 3), NodeX2, subwayalignmentA.Points(i).Point, 1, 20)
                                     Dim angle1stsmoothed As Double = GetDet2(Aligment1(Aligment1.Count - 3), subwayalignmentA.Points(i).Point)
@@ -898,7 +906,7 @@ Public Class FRM_RadiusAnalysis
 
             End If
         Next
-        For i = 2 To subwayalignmentB.Points.Count - 4
+        For i = 3 To subwayalignmentB.Points.Count - 4
             If subwayalignmentB.Points(i).Point.TAG = "ChangedPoint2" Then
                 If subwayalignmentB.Points(i + 1).Shape = 0 Then
                     Dim Aligment1 As New List(Of Node3D)
@@ -1132,7 +1140,7 @@ Public Class FRM_RadiusAnalysis
                                     subwayalignmentB.Points.Add(subwayalignmentA.Points(i).Clone)
                                 Next
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 3).Point = NodeX1
-                                subwayalignmentB.Points(subwayalignmentB.Points.Count - 2).Point = subwayalignmentA.Points(i).Point
+                                subwayalignmentB.Points(subwayalignmentB.Points.Count - 2).Point = subwayalignmentA.Points(i).Point.Clone
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 1).Point = NodeX2
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 1).Shape = 1
                                 subwayalignmentB.Points(subwayalignmentB.Points.Count - 3).Shape = subwayalignmentA.Points(i).Shape
@@ -1195,10 +1203,14 @@ Public Class FRM_RadiusAnalysis
 
                                 Dim Aligment1 As New List(Of Node3D)
                                 Dim Aligment2 As New List(Of Node3D)
-                                ' Points(i - 2) is read here, so this branch needs i of at least
-                                ' 2. Aligment1 samples the arc ending at this point, and Count - 3
-                                ' needs at least three samples.
-                                Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
+                                ' Points(i - 2) is read here, so the arc is sampled only from i of
+                                ' 2; below that the point is copied. Aligment1 samples the arc
+                                ' ending at this point, and Count - 3 needs at least three samples.
+                                If i >= 2 Then
+                                    Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
+                                Else
+                                    Aligment1 = Nothing
+                                End If
                                 If Aligment1 IsNot Nothing Then
                                     Aligment2 = SubwayAlignment.ArcPoints(Aligment1(Aligment1.Count - 3), NodeX2, subwayalignmentA.Points(i).Point, 1, 20)
                                     ' These four values are distances, not angles.
@@ -1334,8 +1346,8 @@ Public Class FRM_RadiusAnalysis
             End If
         Next
         ' Runs after the ChangedPoint pass, so a neighbouring corner sampled through Points(i - 2)
-        ' has already been moved. The upper bound keeps i + 3 in range.
-        For i = 2 To subwayalignmentB.Points.Count - 4
+        ' has already been moved. The bounds keep i - 3 and i + 3 in range.
+        For i = 3 To subwayalignmentB.Points.Count - 4
             If subwayalignmentB.Points(i).Point.TAG = "ChangedPoint2" Then
                 ' With a Shape 0 next point, the outgoing direction is the segment from Points(i +
                 ' 1) to Points(i + 2). Otherwise it is the first chord of the arc through Points(i
@@ -1649,7 +1661,7 @@ Public Class FRM_RadiusAnalysis
                         Gauge = 84.25196850393701
                         TextBox5.Text = 84.25196850393701
                     Case 4
-                        Gauge = 12700
+                        Gauge = 19.68503937007874
                         TextBox5.Text = 19.68503937007874
                 End Select
             Case UnitSystemType.SI
