@@ -141,6 +141,13 @@ Public Class FRM_ReinforcementLayerEdit
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTNOk.Click
+        For Each T As Control In {TXT_NRtop, TXT_X1, TXT_X2, TXT_Y1, TXT_Y2, TXT_Ang1, TXT_Ang2, TXT_Rad}
+            If Not IsNumeric(T.Text) Then
+                MsgBox("Please enter a numeric value.")
+                T.Focus()
+                Exit Sub
+            End If
+        Next
         GetVals = True
         ' Hiding ends ShowDialog, so the constructor can go on to read the fields.
         Me.Hide()
