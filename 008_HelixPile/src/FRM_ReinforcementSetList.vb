@@ -85,7 +85,7 @@ Public Class FRM_ReinforcementSetList
                     Select Case e.FormattedValue
                         Case 0
                             L(i).UseSpacing = False
-                        Case 1
+                        Case 1, -1
                             L(i).UseSpacing = True
                     End Select
                 Case 3
