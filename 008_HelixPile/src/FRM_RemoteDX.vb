@@ -94,6 +94,7 @@ Public Class FRM_RemoteDX
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        updateusers()
         getVals = True
         Me.Hide()
     End Sub
@@ -303,13 +304,16 @@ Public Class FRM_RemoteDX
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Btn_DeleteUser.Click
         changeingvalues = True
         If ComB_UserName.Items.Count > 1 Then
-            If ComB_UserName.Items.Count = 1 Then
-                ComB_UserName.Items.Item(1).value = ""
+            If ComB_UserName.Items.Count = 2 Then
+                ComB_UserName.Items.Item(1) = ""
                 Usernames(1) = ""
                 Passwords(1) = ""
                 ActivCodes(1) = ""
                 indexselection = 1
                 ComB_UserName.SelectedIndex = 1
+                ComB_UserName.Text = ""
+                TXT_Pass.Text = ""
+                TXT_ActCode.Text = ""
             ElseIf indexselection = ComB_UserName.Items.Count - 1 Then
                 ComB_UserName.Items.RemoveAt(indexselection)
                 Passwords.RemoveAt(indexselection)
@@ -319,7 +323,7 @@ Public Class FRM_RemoteDX
                 ComB_UserName.Text = Usernames(indexselection)
                 TXT_Pass.Text = Passwords(indexselection)
                 TXT_ActCode.Text = ActivCodes(indexselection)
-            ElseIf indexselection > 1 Then
+            ElseIf indexselection >= 1 Then
                 ComB_UserName.Items.RemoveAt(indexselection)
                 Passwords.RemoveAt(indexselection)
                 Usernames.RemoveAt(indexselection)
