@@ -46,14 +46,17 @@ Partial Public Class FRM_Reports
         ' If the logo cannot be loaded, the default logo is tried. template.logoFile is
         ' overwritten either way, so a later save stores the default name. If the default also
         ' fails, the previous image stays on screen.
+        Dim oldLogo As Image = imgReportLogo.Image
         Try
             txtReportLogo.Text = template.logoFile
             imgReportLogo.Image = Image.FromFile(reportLogoDirectory & template.logoFile)
+            If oldLogo IsNot Nothing Then oldLogo.Dispose()
         Catch ex As Exception
             Try
                 template.logoFile = "logoDefault.jpg"
                 txtReportLogo.Text = template.logoFile
                 imgReportLogo.Image = Image.FromFile(reportLogoDirectory & template.logoFile)
+                If oldLogo IsNot Nothing Then oldLogo.Dispose()
             Catch ex2 As Exception
             End Try
         End Try
@@ -70,7 +73,7 @@ Partial Public Class FRM_Reports
 
             ReDim reportSectionStrings(SEC_COUNT - 1)
             ReDim detailResultStrings(9)
-            ReDim stageGraphStrings(7)
+            ReDim stageGraphStrings(9)
 
             Dim data As New Xml.XmlDataDocument
             ' With no resolver, external DTDs and entities in the language file are not fetched.
@@ -102,12 +105,12 @@ Partial Public Class FRM_Reports
             Next
 
             node = frmStrings.SelectSingleNode("StageGraphs")
-            For index = 0 To 7
+            For index = 0 To 9
                 stageGraphStrings(index) = node.SelectSingleNode("Cur" & index).InnerText
             Next
 
         Catch ex As Exception
-            Return True
+            Return False
         End Try
 
 
@@ -132,7 +135,7 @@ Partial Public Class FRM_Reports
                 End If
 
                 If designSections(Index).Stages IsNot Nothing Then
-                    For index2 = designSections(Index).GetNumberOfStages To designSections(Index).Stages.Count - 1
+                    For index2 = 0 To designSections(Index).Stages.Count - 1
                         Dim nodeChild As TreeNode
                         nodeChild = node.Nodes.Add("ds" & Index & "st" & index2, "Stage " & index2)
                         nodeChild.Checked = designSections(Index).stages(index2).IncludeInReport
@@ -251,8 +254,8 @@ Partial Public Class FRM_Reports
     End Sub
 
     Public Sub populateStageCurves()
-        For Index = 0 To detailResultStrings.GetUpperBound(0)
-            chkStageCurves.Items.Add(New ListElement(detailResultStrings(Index), Index))
+        For Index = 0 To stageGraphStrings.GetUpperBound(0)
+            chkStageCurves.Items.Add(New ListElement(stageGraphStrings(Index), Index))
         Next
     End Sub
 
@@ -605,6 +608,12 @@ Partial Public Class FRM_Reports
 
             Dim ind As Integer = templateView.SelectedIndex
             templateView.Items.Remove(templateView.SelectedItem)
+
+            template.sections.clear()
+
+            For Each item As ListElement In templateView.Items
+                template.sections.addSection(item.item)
+            Next
             If ind < templateView.Items.Count Then
                 templateView.SelectedIndex = ind
             ElseIf ind - 1 >= 0 And ind - 1 < templateView.Items.Count Then
