@@ -515,7 +515,7 @@ Public Class Localization
         For Each childControl As Control In control.Controls
             ' The control name is used as an XPath step, so only a direct child element with
             ' exactly that name matches.
-            Dim childNode As Xml.XmlNode = node.SelectSingleNode(childControl.Name)
+            Dim childNode As Xml.XmlNode = If(childControl.Name = "", Nothing, node.SelectSingleNode(childControl.Name))
             If (childNode IsNot Nothing) Then
                 applyLanguage(childControl, childNode)
             End If
@@ -567,7 +567,7 @@ Public Class Localization
         Dim baseNode As Xml.XmlNode
         Try
             Dim dataDocument As New Xml.XmlDataDocument()
-            dataDocument.InnerXml = "<" + form.Name + " test=""" + form.Text + """></" + form.Name + ">"
+            dataDocument.InnerXml = "<" + form.Name + " test=""" + System.Security.SecurityElement.Escape(form.Text) + """></" + form.Name + ">"
 
             baseNode = dataDocument.SelectSingleNode(form.Name)
             For Each control As Control In form.Controls
