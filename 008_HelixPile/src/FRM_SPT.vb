@@ -369,6 +369,8 @@ Out:
                 UB = NRows
                 ' SPT and recovery are copied from the point above. RQD is not copied.
                 BorTemp(iRec).DP(UB).SPT = BorTemp(iRec).DP(UB - 1).SPT
+                BorTemp(iRec).DP(UB).Z = BorTemp(iRec).DP(UB - 1).Z + Dz
+                BorTemp(iRec).DP(UB).REC = BorTemp(iRec).DP(UB - 1).REC
                 DGV.Item(0, UB).Value = BorTemp(iRec).DP(UB - 1).Z + Dz
                 DGV.Item(1, UB).Value = BorTemp(iRec).DP(UB - 1).SPT
                 DGV.Item(4, UB).Value = BorTemp(iRec).DP(UB - 1).REC
@@ -388,7 +390,7 @@ Out:
         Dim MyRow As Integer = e.Row.Index
         Dim iRec As Integer = BoringList.SelectedIndex
         If DGV.Rows.Count > 1 Then
-            DGV.Rows.RemoveAt(MyRow)
+            ' The grid removes the row itself; UserDeletedRow then reads the points back.
         Else
             e.Cancel = True
         End If
@@ -451,7 +453,7 @@ Out:
             Dim I As Integer
             Dim Ub As Integer = DG.Rows.Count - 1
 
-            ReDim Preserve B.DP(Ub)
+            ReDim Preserve B.DP(Ub - 1)
             For I = 0 To Ub - 1
                 B.DP(I).Z = DG.Item(0, I).Value
                 B.DP(I).SPT = DG.Item(1, I).Value
@@ -542,6 +544,7 @@ Out:
 
     End Sub
     Private Sub BoringList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BoringList.SelectedIndexChanged
+        If BorTemp Is Nothing Then Exit Sub
         Dim R As Integer = BoringList.SelectedIndex
         ' SelectedIndex is -1 while the list is empty or being cleared.
         R = Math.Max(R, 0)
@@ -589,6 +592,16 @@ Out:
         Exit Sub
 
 Out:
+        MsgBox(Err.Description, vbOKOnly, "Import failed")
+        ' Drops any records added before the error so the list and index map stay parallel.
+        If BorTemp IsNot Nothing AndAlso BorTemp.GetUpperBound(0) > UB Then
+            If UB < 0 Then BorTemp = Nothing Else ReDim Preserve BorTemp(UB)
+        End If
+        If UB < 0 Then MyLST = Nothing Else ReDim Preserve MyLST(UB)
+        Do While BoringList.Items.Count > UB + 1
+            BoringList.Items.RemoveAt(BoringList.Items.Count - 1)
+        Loop
+        Call EnableBoxes(BorTemp)
         Exit Sub
 
     End Sub
