@@ -111,6 +111,7 @@ Public Class FRM_SegmentalJoint
         LST.Items.Add(JN.Name)
         LST.SelectedIndex = LST.Items.Count - 1
         BTN_DELETE.Enabled = True
+        LST.Enabled = True
         BTN_Clone.Enabled = True
     End Sub
     Private Sub BTN_DELETE_Click(sender As Object, e As EventArgs) Handles BTN_DELETE.Click
@@ -137,7 +138,7 @@ Public Class FRM_SegmentalJoint
 
         Dim JN As New SegmentalJoint(False)
         JN = L(I).Clone(False)
-        JN.tag = SegmentalLining.GetNextTag
+        JN.tag = SegmentalJoint.GetNextTag
         JN.Name = "J" & L.Count + 1
         L.Add(JN)
         LST.Items.Add(JN.Name)
