@@ -39,6 +39,7 @@ Partial Public Class FRM_SeismicNew
 
         ' This call is required by the designer.
         InitializeComponent()
+        InitFormLocale()
 
         ' Add any initialization after the InitializeComponent() call
 
@@ -62,7 +63,9 @@ Partial Public Class FRM_SeismicNew
             PARATIE_OKB = False
         End If
 
-        Update_CalcForm(Project3D.DesignSections(ModMain.nDesignSection).Stages(MyN), Project3D.DesignSections(nDS))
+        Update_CalcForm(Project3D.DesignSections(nDS).Stages(MyN), Project3D.DesignSections(nDS))
+        ' As in the DesignSection constructor; an empty box would stop GetCalcData at EQ_Hwall.
+        TXT_Hwall.Text = Project3D.DesignSections(nDS).Stages(MyN).EQ_Hwall
         MyWindex = 0
 
         ' LangNumber 1 gets the Italian title suffix; every other value gets the English one.
@@ -93,13 +96,14 @@ Partial Public Class FRM_SeismicNew
         ' The stage is written back only when GetValues is True; otherwise the stage is not
         ' written back.
         If GetValues Then
-            ' Any exception from GetCalcData is discarded, and ExamineAllLinks still runs
-            ' afterwards.
+            ' Any exception from GetCalcData is shown to the user, and ExamineAllLinks then
+            ' does not run.
             Try
                 GetCalcData(MyN, EditRight, EditBoth, Project3D.DesignSections(nDS))
+                ExamineAllLinks(nDS, Project3D.DesignSections)
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
             End Try
-            ExamineAllLinks(nDS, Project3D.DesignSections)
         End If
 
 
@@ -150,6 +154,7 @@ Partial Public Class FRM_SeismicNew
             Try
                 GetCalcData(MyN, EditRight, EditBoth, DS)
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
             End Try
         End If
 
