@@ -141,7 +141,7 @@ Partial Public Class FRM_SeismicNew
             Dim pnt As Point
             ' Offsets of the enclosing group boxes are summed to get form coordinates. The menu
             ' opens 4 px to the right of the button.
-            pnt.X = GRB_3C1.Location.X + sender.location.X + sender.Width + 4
+            pnt.X = GRB2.Location.X + GRB2B.Location.X + sender.location.X + sender.Width + 4
             pnt.Y = GRB2.Location.Y + GRB2B.Location.Y + BTN_I.Location.Y
             CNTM_Importance.Show(Me, pnt)
         Catch ex As Exception
@@ -192,6 +192,7 @@ Partial Public Class FRM_SeismicNew
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning: Equation Cannot be Used.")
 
         End Try
 
@@ -230,6 +231,7 @@ Partial Public Class FRM_SeismicNew
             Dim r2 As Double = SeismicWallResultCalculator.R_SeismicFromDallow(ac2, sc, ab, Project3D.GeneralInfo.UnitSystem, st, dX)
             TXT_EQ_R.Text = Math.Round(r2, 3)
         Catch ex As Exception
+            If part = 0 Then msg = ex.Message
             MsgBox(msg, MsgBoxStyle.OkOnly, "Warning: Equation Cannot be Used.")
             If part = 1 Then
                 TXT_AxBase.Focus()
@@ -318,6 +320,7 @@ Partial Public Class FRM_SeismicNew
             ac = (aBase * C * i * st) / r
             TXT_Ax.Text = Math.Round(ac, 3)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning")
 
         End Try
 
