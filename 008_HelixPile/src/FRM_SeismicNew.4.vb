@@ -63,7 +63,7 @@ Partial Public Class FRM_SeismicNew
                 ErrorString = ErrorString & "to use this equation."
                 Throw New System.Exception
             End If
-            If R = 0 Then
+            If I = 0 Then
                 Step1 = 4
                 ErrorString = "You must specify an importance factor" & vbNewLine
                 ErrorString = ErrorString & "to use this equation."
@@ -185,7 +185,8 @@ Partial Public Class FRM_SeismicNew
     Private Sub CHK_EQ_UseCodeAx_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_EQ_UseCodeAx.CheckedChanged
         LST_EQ_Code.Enabled = CHK_EQ_UseCodeAx.Checked
         LST_EQ_SoilClass.Enabled = CHK_EQ_UseCodeAx.Checked
-        Dim bSemirigid As Double = CDbl(TXT_EQ_B.Text)
+        Dim bSemirigid As Double
+        Double.TryParse(TXT_EQ_B.Text, bSemirigid)
         Dim LST_EQ_CodeIndex As Integer = LST_EQ_Code.SelectedIndex
         ' Under the Italian code (index 1), beta semirigid is forced to 1. The same reset is done
         ' before both displacement and DM08 calculations.
@@ -495,13 +496,14 @@ Partial Public Class FRM_SeismicNew
 
             '2008 Code. Section 7.11.6.3
             aX_DM08 = Math.Round(Ao * S * St * Max(MyB_DM08_M01 * MyA_DM08_M01, 0.2) * I, 3)
-            aY_DM08 = aY_DM08 * Ratio
+            aY_DM08 = aX_DM08 * Ratio
 
             Dim eR As Double
 
             Try
                 ' aX_DM08 contains the same Ao·S·St·I, so before rounding eR is 1/max(a·b, 0.2),
                 ' which is at most 5. In the example above, 0.3 / 0.06 = 5.
+                If aX_DM08 = 0 Then Throw New System.Exception
                 eR = Math.Round(Ao * S * St * I / aX_DM08, 3)
             Catch ex As Exception
                 eR = 1
@@ -516,6 +518,7 @@ Partial Public Class FRM_SeismicNew
             TXT_ITA_aFactor.Text = Math.Round(MyA_DM08_M01, 3)
 
         Catch ex As Exception
+            If Step1 <> 1 Then MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.DefaultButton1, "Warning: Equation Cannot be Used.")
             If Step1 = 1 Then TXT_ITA_Us.Focus()
         End Try
 
