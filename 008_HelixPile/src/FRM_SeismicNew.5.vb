@@ -78,6 +78,7 @@ Partial Public Class FRM_SeismicNew
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MyProgName)
 
 
         End Try
@@ -226,7 +227,7 @@ Partial Public Class FRM_SeismicNew
         If CHK_EQ_UseCodeAx.Checked = True Then
 
             ' These conversions are outside the Try below, so non-numeric text throws here. When
-            ' called from the soil-class handler, that handler's Catch absorbs it.
+            ' called from the soil-class handler, that handler's Catch shows its message.
             peak_axial = Me.TXT_AxBase.Text
             Fo = TXT_EQ_Fo.Text
 
