@@ -10,9 +10,9 @@ Public Class FRM_ShowcaseSoilProfiles
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         generatesoilprofile()
-        ' The constructor opens the dialog modally, so creating the form blocks until it is hidden
-        ' or closed.
-        Me.ShowDialog()
+        ' When there are soils the constructor opens the dialog modally, so creating the form blocks
+        ' until it is hidden or closed.
+        If SoilsList.Items.Count > 0 Then Me.ShowDialog()
     End Sub
     Private Sub generatesoilprofile()
         SoilsList.Items.Clear()
