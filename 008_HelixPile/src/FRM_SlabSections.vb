@@ -420,7 +420,7 @@ Public Class FRM_SlabSections
 
     Private Sub CBX_RebarMat_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_RebarMat.SelectedIndexChanged
         On Error Resume Next
-        CBX_fyRebar.Text = Project3D.Concrete(CBX_RebarMat.SelectedIndex).Fc
+        CBX_fyRebar.Text = Project3D.RebarSteel(CBX_RebarMat.SelectedIndex).Fc
     End Sub
 
     Private Sub CBX_RebarMat_SelectedValueChanged(sender As Object, e As EventArgs) Handles CBX_RebarMat.SelectedValueChanged
