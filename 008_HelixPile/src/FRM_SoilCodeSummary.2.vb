@@ -119,6 +119,7 @@ Partial Public Class FRM_SoilCodeSummary
             Update_DGR_UserDSnew(DGV_DSuserNew, MOD_3D_Project.Project3D.DesignSections, UserSoilCodes1, True)
             Dim Kmaximum As Double = UserSoilCodes1.Count - 1
             For i = 0 To kDS
+                Try
 
                 If MOD_3D_Project.Project3D.DesignSections(i).Stages(0).UseMultipleCodes Then
                     DGV_DSuserNew.Item(0, i).Value = 1 'Use multiple codes
@@ -131,7 +132,7 @@ Partial Public Class FRM_SoilCodeSummary
                         ' The stored index is clamped into 0..Kmaximum before it is used as a list
                         ' position. With 3 user codes, 5 becomes 2 and -1 becomes 0. With no user
                         ' codes Kmaximum is -1, so the index becomes -1, Items(-1) throws, and the
-                        ' catch ends the loop for every later section.
+                        ' catch skips only this section.
                         k1 = Math.Min(Math.Max(k1, 0), Kmaximum)
                         DGV_DSuserNew.Item(1, i).Value = COL_UseList.Items(k1).ToString
                     Else
@@ -140,6 +141,8 @@ Partial Public Class FRM_SoilCodeSummary
 
                 End If
 
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
 
