@@ -463,7 +463,7 @@ Partial Public Class FRM_SoilCodeSummary
 
             For i = 0 To Dn
                 LS = DSuserCodeUsage.GetUpperBound(1)
-                For j = 0 To LS
+                For j = 1 To LS
                     ' Usage entry j is written to column j + 1.
                     W = j + 1
                     If DSuserCodeUsage(i, j) = True Then
@@ -493,6 +493,8 @@ Partial Public Class FRM_SoilCodeSummary
                 ' MyComb each gain one entry per section.
                 If DS(i).Stages(0).MultCode.Count > 0 Then
                     Cm = DS(i).Stages(0).MultCode(0).Clone()
+                Else
+                    Cm = New MultCodeUse()
                 End If
                 Suse(i) = Cm.CodesIsIncluded
                 MyComb.Add(Cm)
@@ -557,8 +559,8 @@ Partial Public Class FRM_SoilCodeSummary
                             ' skips such rows.
                             Name1 = "User Defined Multiple"
                             Name2 = "None"
-                            RowSoilCaseIndex(ii) = -2
-                            RowSoilCodeIndex(ii) = -2
+                            RowSoilCaseIndex(jj) = -2
+                            RowSoilCodeIndex(jj) = -2
 
                         Else
                             ' Index -1 shows the names of standard code 0 and case 0. An index
@@ -644,9 +646,8 @@ Partial Public Class FRM_SoilCodeSummary
 
         Dim SC = CBX_SoilCode2.SelectedIndex
         Dim SCC = CBX_SoilCodeCase2.SelectedIndex
-        Dim SCU = DGR.CurrentCell.RowIndex
-
         Try
+            Dim SCU = DGR.CurrentCell.RowIndex
 
             Dim M As New MOD_SoilCodes.General_SoilCode
 
