@@ -59,6 +59,7 @@ Partial Public Class FRM_SoilCodeSummary
         Dim X As Integer
         Try
             UserSoilCodes1.Add(New General_SoilCode(0))
+            X = UserSoilCodes1.Count - 1
 
             CopySoilCode(SoilCodes(0), UserSoilCodes1.Item(X))
 
@@ -97,7 +98,7 @@ Partial Public Class FRM_SoilCodeSummary
         Dim X As Integer
         Dim Y As Integer
         Try
-            X = DGR.CurrentCell.RowIndex
+            X = e.Row.Index
             ' With only one row left, the throw jumps to the Catch, which cancels the delete, so
             ' the grid always keeps a row.
             If DGR.Rows.Count - 1 = 0 Then
@@ -761,7 +762,7 @@ SkipRead:
             UpdateDGRuserRowHeaders()
             Try
                 FirstIndex = DGR.Rows.Count - 1
-                LastIndex = DSuserCodeUsage.GetLength(0)
+                LastIndex = DSuserCodeUsage.GetUpperBound(0)
                 ReDim Preserve DSuserCodeUsage(0 To LastIndex, 0 To FirstIndex)
             Catch ex As Exception
 
@@ -799,10 +800,10 @@ SkipRead:
 
         If ANS = MsgBoxResult.Ok Then
             Try
-                ' Errors from saving are swallowed, so a failed save shows no message here.
+                ' Errors from saving are reported to the user.
                 SaveExternalUserCodes(tempFILE)
             Catch ex As Exception
-
+                MsgBox("The database could not be saved: " + ex.Message, MsgBoxStyle.Exclamation, MyProgName + ": WARNING")
             End Try
         End If
 
