@@ -58,6 +58,8 @@ Public Class FRM_SoilComparison
         For Each prop In propertiesToCompare
             dgv.Columns.Add(prop & "_v1", prop & " (Old)")
             dgv.Columns.Add(prop & "_v2", prop & " (New)")
+            dgv.Columns(prop & "_v1").DefaultCellStyle.Format = "0.###"
+            dgv.Columns(prop & "_v2").DefaultCellStyle.Format = "0.###"
             dgv.Columns.Add(prop & "_Diff", "Δ " & prop & " (%)")
         Next
         Dim L_col As Integer = -1
@@ -90,10 +92,10 @@ Public Class FRM_SoilComparison
                 If ShouldIncludeParam(s1, prop) Then
                     Dim value1 = GetSoilParam(s1, prop)
                     Dim value2 = GetSoilParam(s2, prop)
-                    ' Apply reads these displayed cells back, so applied values carry this
-                    ' 3-decimal rounding.
-                    rowData.Add(Math.Round(value1, 3))
-                    rowData.Add(Math.Round(value2, 3))
+                    ' Apply reads these cells back, so they hold the full values and only the
+                    ' column format shows them to 3 decimals.
+                    rowData.Add(value1)
+                    rowData.Add(value2)
                     If value1 <> 0 Then
                         ' For example, old 200 and new 250 give 25.0.
                         rowData.Add(Math.Round(((value2 - value1) / value1 * 100), 1))
