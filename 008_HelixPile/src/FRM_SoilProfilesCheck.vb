@@ -95,15 +95,15 @@ Public Class FRM_SoilProfilesCheck
         End If
     End Sub
     ''' <summary>
-    ''' Relies on grid row i still matching SoilProfiles(i), since rows are matched by position, not
-    ''' by Tag.
+    ''' Takes each ticked row's project from its Tag, so the result follows the grid's current
+    ''' row order.
     ''' </summary>
     Private Sub getSoilProfiles(ByRef SoilProfiles As List(Of SoilParametersGeneration.ProjectInputForGpt))
         SoilProfilesReturn.Clear()
         Dim rowIndex = 0
         For Each row As DataGridViewRow In ProjectSoilsGrid.Rows
             If row.Cells(0).Value = True Then
-                SoilProfilesReturn.Add(SoilProfiles(rowIndex))
+                SoilProfilesReturn.Add(DirectCast(row.Tag, SoilParametersGeneration.ProjectInputForGpt))
             End If
             rowIndex += 1
         Next
