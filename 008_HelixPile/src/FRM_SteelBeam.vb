@@ -131,13 +131,16 @@ Public Class FRM_SteelBeam
         If RB_DoubleBeam.Checked = True Then
             BM.Type = 10
         End If
-        ' Rotation depends only on IsFlat: 0 when flat, 90 otherwise. TXT_AngleB is not read.
+        ' Rotation is 90 when flat, 0 when vertical and 90 for a custom choice. TXT_AngleB is not
+        ' read.
         If RB_IsFlat.Checked = True Then
             BM.IsFlat = True
         Else
             BM.IsFlat = False
         End If
         If BM.IsFlat = True Then
+            BM.Rotation = 90.0
+        ElseIf RB_IsVertical.Checked = True Then
             BM.Rotation = 0.0
         Else
             BM.Rotation = 90.0
@@ -736,9 +739,8 @@ Project3D.GeneralInfo.UnitSystem, True) Then
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
-        ' Fy must be greater than zero. The text is converted to Double for the comparison, so it
-        ' must be numeric.
-        If TXT_Fy.Text <= 0.0 Then
+        ' Fy must be greater than zero. Non-numeric text is treated as not specified.
+        If Not IsNumeric(TXT_Fy.Text) OrElse CDbl(TXT_Fy.Text) <= 0.0 Then
             MsgBox("Yield strength of steel not specified.", MsgBoxStyle.OkOnly, MyProgName & ": Warning")
             TXT_Fy.Focus()
             Exit Sub
@@ -860,7 +862,7 @@ Project3D.GeneralInfo.UnitSystem, True) Then
 
     ''' <summary>
     ''' The output file is overwritten. File number 189 is closed first in case it was left open,
-    ''' and On Error Resume Next hides write failures.
+    ''' and write failures are reported to the user.
     ''' </summary>
     Private Sub tplSaveAs_Click(sender As Object, e As EventArgs) Handles BTN_DataBaseSave.Click
         Dim Str As String
@@ -873,12 +875,16 @@ Project3D.GeneralInfo.UnitSystem, True) Then
         Dim val As DialogResult = SaveFile.ShowDialog()
         If val = DialogResult.OK Then
             Dim h As Integer = 189
-            On Error Resume Next
-            Str = SteelBeamToDatabase(MyBM, MyVersion, Project3D.GeneralInfo, "~")
-            FileClose(h)
-            FileOpen(h, SaveFile.FileName, OpenMode.Output)
-            PrintLine(h, Str)
-            FileClose(h)
+            Try
+                Str = SteelBeamToDatabase(MyBM, MyVersion, Project3D.GeneralInfo, "~")
+                FileClose(h)
+                FileOpen(h, SaveFile.FileName, OpenMode.Output)
+                PrintLine(h, Str)
+                FileClose(h)
+            Catch ex As Exception
+                FileClose(h)
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, MyProgName & ": Warning")
+            End Try
         End If
     End Sub
     ''' <summary>
