@@ -290,12 +290,17 @@ Public Class FRM_StoneColumnSections
 
         Dim jk = New StoneColumn
 
-        ' For example, with two sections the new one is named SC3.
-        jk.Name = "SC" & L.Count + 1
+        ' For example, with two sections the new one is named SC3, or the next free number.
+        Dim n = L.Count + 1
+        Do While LST.FindStringExact("SC" & n) >= 0
+            n += 1
+        Loop
+        jk.Name = "SC" & n
 
         L.Add(jk)
 
         LST.Items.Add(jk.Name)
+        LST.Enabled = True
         LST.SelectedIndex = LST.Items.Count - 1
 
     End Sub
