@@ -240,7 +240,7 @@ Partial Public Class FRM_StructuralMaterials
             DGR_Steel.Rows.Add()
             DGR_Steel.Rows(j).HeaderCell.Value = j.ToString
             DGR_Steel.Item(0, j).Value = M(j).Name
-            DGR_Steel.Item(1, j).Value = M(j).Ft
+            DGR_Steel.Item(1, j).Value = M(j).Ft(0)
             DGR_Steel.Item(2, j).Value = M(j).E
             DGR_Steel.Item(3, j).Value = M(j).g
          Next
@@ -400,7 +400,7 @@ Partial Public Class FRM_StructuralMaterials
       ReDim Preserve Msteel(ii + 1)
       ReDim Preserve MSindex(ii + 1)
       ' The new steel starts from the values of the last one.
-      Msteel(ii + 1) = Msteel(ii)
+      Copy_Material(Msteel(ii), Msteel(ii + 1))
       ' -1 marks a row that does not come from the project's steel list. Rows loaded in the
       ' constructor keep their project index.
       MSindex(ii + 1) = -1
@@ -419,7 +419,7 @@ Partial Public Class FRM_StructuralMaterials
       Try
          DGR_Steel.Rows(i).HeaderCell.Value = i.ToString
          DGR_Steel.Item(0, i).Value = M.Name
-         DGR_Steel.Item(1, i).Value = M.Ft
+         DGR_Steel.Item(1, i).Value = M.Ft(0)
          DGR_Steel.Item(2, i).Value = M.E
          DGR_Steel.Item(3, i).Value = M.g
       Catch ex As Exception
@@ -435,7 +435,7 @@ Partial Public Class FRM_StructuralMaterials
       Try
          j = e.ColumnIndex
          i = e.RowIndex
-         CellVal = sender(j, i).Value.ToString
+         CellVal = e.FormattedValue.ToString
 
          Select Case j
             Case 0
@@ -591,7 +591,7 @@ Partial Public Class FRM_StructuralMaterials
          j = e.ColumnIndex
          i = e.RowIndex
 
-         CellVal = sender(j, i).Value.ToString
+         CellVal = e.FormattedValue.ToString
          Select Case j
             Case 0
 
