@@ -37,11 +37,12 @@ Partial Public Class FRM_StructuralMaterials
             teeID = Math.Max(teeID, 0)
             ReinforcementMaterials_GetFromDataBase(S, teeID, Project3D.GeneralInfo, Mrebar(ID))
         Catch ex As Exception
-
+            MsgBox(ex.ToString, , "ERROR: IMPORTING Rebar material from database")
+            Exit Sub
         End Try
 
 
-        ' Each step has its own Try, so the panel and list still refresh when the import fails.
+        ' Each step has its own Try; a failed import returns before the panel and list refresh.
         Try
             Update_REB_Panel(Mrebar(ID))
         Catch ex As Exception
@@ -70,7 +71,8 @@ Partial Public Class FRM_StructuralMaterials
             teeID = Math.Max(teeID, 0)
             ConcreteMaterials_GetFromDataBase(S, teeID, Project3D.GeneralInfo, Mconc(ID))
         Catch ex As Exception
-
+            MsgBox(ex.ToString, , "ERROR: IMPORTING Concrete material from database")
+            Exit Sub
         End Try
 
 
@@ -598,7 +600,7 @@ Partial Public Class FRM_StructuralMaterials
         Try
             ColumnIndex = e.ColumnIndex
             RowIndex = e.RowIndex
-            Cvalue = sender(ColumnIndex, RowIndex).Value.ToString
+            Cvalue = e.FormattedValue.ToString
             Select Case ColumnIndex
                 Case 0
                     ' An empty diameter cell is replaced by a single space.
@@ -650,9 +652,9 @@ Partial Public Class FRM_StructuralMaterials
         Dim ID As Integer = LST_GFRP.SelectedIndex
         Dim Rcount As Integer
         Try
-            Rcount = (sender.Rows.Count - 1)
+            Rcount = (Mgfrp(ID).DiamCombos.Count - 1)
 
-            ' The delete is cancelled when Rows.Count is 1 or less. Otherwise the combo at the
+            ' The delete is cancelled when only one combo remains. Otherwise the combo at the
             ' deleted row's index is removed, so the grid rows and DiamCombos stay aligned by
             ' position.
             If Rcount <= 0 Then
