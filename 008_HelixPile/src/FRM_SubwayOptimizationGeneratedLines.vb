@@ -8,8 +8,8 @@ Public Class FRM_SubwayOptimizationGeneratedLines
         InitializeComponent()
         ' costs sets the row count; the other lists need as many items.
         For i = 0 To costs.Count - 1
-            ' Every line starts ticked; closing by the title bar leaves them all True.
-            FRM_checked.Add(True)
+            ' Every line starts unselected; closing by the title bar leaves them all False, as Cancel does.
+            FRM_checked.Add(False)
             Sub_Al_DGV.Rows.Add()
             Sub_Al_DGV(0, i).Value = names(i)
             Sub_Al_DGV(1, i).Value = stations(i)
