@@ -343,8 +343,22 @@ Public Class FRM_SummaryPage
             Dim MyPile As Pile
             If DS.DaldaDexanalysisMode = 0 Then
                 MyPile = DS.PileSupports(0)
-                MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPile, DS, MyPile)
+                MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
                 'add columns
+                ReDim myResultsPile(myResultsPilei.GetUpperBound(0), DS.PileSupports.Count * myResultsPilei.GetUpperBound(1))
+                For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
+                    myResultsPile(kk, 0) = myResultsPilei(kk, 0)
+                Next
+                For ii As Integer = 0 To DS.PileSupports.Count - 1
+                    MyPile = DS.PileSupports(ii)
+                    MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
+                    For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
+                        For kk As Integer = 1 To myResultsPilei.GetUpperBound(0)
+                            myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
+                        Next
+                        myResultsPile(0, ii * myResultsPilei.GetUpperBound(1) + jj) = "pile " & CStr(ii + 1) & ", " & myResultsPilei(0, jj)
+                    Next
+                Next
             Else
                 Dim MyFnum As Integer = CBX_Caps.SelectedIndex
                 MyFnum = Math.Max(0, MyFnum)
@@ -367,15 +381,15 @@ Public Class FRM_SummaryPage
                     MyPile = DS.Footings(MyFnum).Piles(ii).MyPile
                     MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
 
-                    Dim iO As Integer = ii + 1
+                    Dim iO As Integer = ii
                     For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
                         For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
                             ' Only the row header column gets the pile name prefix, so rows from
                             ' different piles can be told apart.
                             If kk = 0 Then
-                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj - 1) = "pile " & DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name & ", " & myResultsPilei(kk, jj)
+                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj) = "pile " & DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name & ", " & myResultsPilei(kk, jj)
                             Else
-                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj - 1) = myResultsPilei(kk, jj)
+                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
                             End If
 
 
@@ -448,7 +462,13 @@ Public Class FRM_SummaryPage
             D.Columns.Clear()
 
             Dim myResultsPY(,) As String
-            DS.PileSupports(iH).MyRes.GenerateSummaryTablePYcriteria(myResultsPY, PileSettlementCriteria, DS)
+            Dim MyPile As Pile
+            If DS.DaldaDexanalysisMode = 0 Then
+                MyPile = DS.PileSupports(iH)
+            Else
+                MyPile = DS.Footings(Math.Max(0, CBX_Caps.SelectedIndex)).Piles(iH).MyPile
+            End If
+            MyPile.MyRes.GenerateSummaryTablePYcriteria(myResultsPY, PileSettlementCriteria, DS)
 
             'add columns
             Dim j As Integer
@@ -483,8 +503,15 @@ Public Class FRM_SummaryPage
             D.Columns.Clear()
 
             Dim myResultsPlates(,) As String
-            ' iH picks the pile support and MyN the stage.
-            DS.PileSupports(iH).MyPile.GenerateSummaryTable_IndividualPlates(myResultsPlates, DS, MyN, DS.PileSupports(iH).MyRes)
+            ' iH picks the pile, from PileSupports in mode 0 or else from the selected footing, and
+            ' MyN the stage.
+            Dim MyPile As Pile
+            If DS.DaldaDexanalysisMode = 0 Then
+                MyPile = DS.PileSupports(iH)
+            Else
+                MyPile = DS.Footings(Math.Max(0, CBX_Caps.SelectedIndex)).Piles(iH).MyPile
+            End If
+            MyPile.MyPile.GenerateSummaryTable_IndividualPlates(myResultsPlates, DS, MyN, MyPile.MyRes)
 
             'add columns
             Dim j As Integer
@@ -1011,10 +1038,10 @@ FinishColoring:
             DGV_PY_Response.Rows.Clear()
             PassResultsToGridPYcriteriaOneDS(DGV_PY_Response, DesignSections(nSectionCur), nWall)
 
-            ' Setting the stage combo raises its SelectedIndexChanged handler, which always fills
-            ' the plate grid for pile 0. The fill with nWall below must run after it, so the
-            ' chosen pile's plates are the ones left on screen.
-            CBX_StagesPlates.SelectedIndex = 0
+            ' Setting the stage combo may raise its SelectedIndexChanged handler, which fills
+            ' the plate grid for the selected pile. The fill with nWall below covers the case
+            ' where the index does not change, so the chosen pile's plates are left on screen.
+            If CBX_StagesPlates.Items.Count > 0 Then CBX_StagesPlates.SelectedIndex = 0
 
             Dim iStage As Integer = 0
             iStage = Math.Max(iStage, 0)
@@ -1048,6 +1075,16 @@ FinishColoring:
                     Call CopyDataGridToClipBoard(DGV_ExtendedSummary)
                 Case 1
                     Call CopyDataGridToClipBoard(DGV_ExtendedOneDS)
+                Case 2
+                    Call CopyDataGridToClipBoard(DGV_PY_Response)
+                Case 3
+                    Call CopyDataGridToClipBoard(DGV_Plates)
+                Case 4
+                    Call CopyDataGridToClipBoard(DGV_PileCapResults)
+                Case 5
+                    Call CopyDataGridToClipBoard(DGV_PILE_CAP_REINFORCEMENT)
+                Case 6
+                    Call CopyDataGridToClipBoard(DGV_PUNCHING)
             End Select
             MessageBox.Show("Data copied to clipboard.", "Note: Table Copied", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
@@ -1160,9 +1197,9 @@ FinishColoring:
         Dim iStage As Integer = CBX_StagesPlates.SelectedIndex
         iStage = Math.Max(iStage, 0)
 
-        ' This always draws pile 0 of the current section. listWall_ItemChanged redraws for the
-        ' chosen pile after it resets this combo.
-        PassResultsToGridPlateResultsStage(DGV_Plates, DesignSections(nSectionCur), 0, iStage)
+        ' This draws the pile selected in listWalls, or pile 0 when none is selected, of the
+        ' current section.
+        PassResultsToGridPlateResultsStage(DGV_Plates, DesignSections(nSectionCur), Math.Max(listWalls.SelectedIndex, 0), iStage)
 
     End Sub
 
@@ -1209,6 +1246,15 @@ FinishColoring:
         ' Skipped when no design section is selected, since the index would not address
         ' DesignSections.
         If iStage >= 0 Then
+            nWall = 0
+            DGV_ExtendedOneDS.Rows.Clear()
+            If AllPiles Then
+                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(DGV_ExtendedOneDS, DesignSections(iStage))
+            Else
+                PassResultsToGridAllDesignSectionsExtendedViewOneDS(DGV_ExtendedOneDS, DesignSections(iStage), nWall)
+            End If
+            PassResultsToGridPYcriteriaOneDS(DGV_PY_Response, DesignSections(iStage), nWall)
+            PassResultsToGridPlateResultsStage(DGV_Plates, DesignSections(iStage), nWall, Math.Max(CBX_StagesPlates.SelectedIndex, 0))
             Try
                 PassResultsToGridPileCapStageSummary(DGV_PileCapResults, DesignSections(iStage), CBX_Caps.SelectedIndex)
             Catch ex As Exception
