@@ -5,7 +5,7 @@ Partial Public Class FRM_Tiebacks
     ''' partly updated.
     ''' </summary>
     Private Sub GetTBform(ByRef MyT As Tieback)
-        TXT_Name.Text = MyT.Name
+        MyT.Name = TXT_Name.Text
         Dim BarName As String
         ' An empty bar name is stored as a single space. CBX_Rtop_SelectedIndexChanged does the
         ' same.
