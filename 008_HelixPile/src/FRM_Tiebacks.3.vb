@@ -9,10 +9,11 @@ Partial Public Class FRM_Tiebacks
         If FRM.PassValues Then
             Dim Mess1 As String = "Select YES to replace the current section with the imported section." + vbNewLine +
                                   "Select No to add the imported section as a new section." + vbNewLine
-            ' Response holds the index of the last section, so replacing always targets the last
-            ' section and adding goes just after it.
+            ' Response starts as the index of the last section, so adding goes just after it.
+            ' Replacing targets the selected section, or the last one when none is selected.
             Dim Response As Integer = MyTB1.GetUpperBound(0)
             If MsgBox(Mess1, MsgBoxStyle.YesNo, "Warning: Replace section?") = MsgBoxResult.Yes Then
+                If LST_Tiebacks.SelectedIndex >= 0 Then Response = LST_Tiebacks.SelectedIndex
                 FRM.PassToTieback(MyTB1(Response))
                 UpdateMaterials1()
                 LST_Tiebacks.Items(Response) = MyTB1(Response).Name
