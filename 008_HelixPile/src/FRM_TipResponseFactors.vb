@@ -35,6 +35,11 @@ Public Class FRM_TipResponseFactors
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        Dim v As Double
+        If Not Double.TryParse(TXT_mCAP.Text, v) OrElse Not Double.TryParse(TXT_mEL.Text, v) Then
+            MessageBox.Show("Enter numeric values for both factors.")
+            Return
+        End If
         Me.getVALS = True
         Me.Hide()
     End Sub
