@@ -180,7 +180,7 @@ Public Class FRM_TorqueProfiles
         Dim SelectedIndex As Integer = BoringList.SelectedIndex
         Dim NRows As Integer = DGV.Rows.Count
         Try
-            If NRows > 1 And SelectedRow >= 0 And BorTemp(SelectedIndex).DIAM.GetUpperBound(0) > 1 Then
+            If NRows > 1 And SelectedRow >= 0 And BorTemp(SelectedIndex).DIAM.GetUpperBound(0) > 0 Then
                 DGV.Rows.RemoveAt(SelectedRow)
                 GetBoringFromDG(BorTemp(SelectedIndex), DGV)
                 Call UpdateSPTgrid(BorTemp(SelectedIndex))
@@ -315,11 +315,12 @@ Public Class FRM_TorqueProfiles
     Private Sub DGV2_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DGV.UserDeletingRow
         Dim nrow As Integer = e.Row.Index
         Dim SELIND As Integer = BoringList.SelectedIndex
-        If DGV.Rows.Count > 1 Then
+        If DGV.Rows.Count - If(DGV.AllowUserToAddRows, 1, 0) > 1 Then
             ' The row is removed here so the profile can be re-read from the grid. Deletion is
             ' refused when only one row remains.
             DGV.Rows.RemoveAt(nrow)
             Call GetBoringFromDG(BorTemp(SELIND), DGV)
+            e.Cancel = True
         Else
             e.Cancel = True
         End If
@@ -378,6 +379,7 @@ Public Class FRM_TorqueProfiles
 
         ' With no selection (-1), the first profile is shown.
         INDX = Math.Max(BoringList.SelectedIndex, 0)
+        If BorTemp Is Nothing OrElse INDX > BorTemp.GetUpperBound(0) Then Exit Sub
         Call UpdateSPT(BorTemp(INDX))
 
     End Sub
@@ -441,9 +443,10 @@ Public Class FRM_TorqueProfiles
 
     Private Sub BTN_DeleteAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_DeleteAll.Click
         Dim SELIND As Integer = BoringList.SelectedIndex
-        BorTemp(SELIND).DIAM = Nothing
-        BorTemp(SELIND).FACTOR = Nothing
+        ReDim Preserve BorTemp(SELIND).DIAM(0)
+        ReDim Preserve BorTemp(SELIND).FACTOR(0)
         DGV.Rows.Clear()
+        Call UpdateSPTgrid(BorTemp(SELIND))
 
     End Sub
 
