@@ -251,6 +251,13 @@ Public Class FRM_WaveOptions
     ''' Cancel leaves GetVals False.
     ''' </summary>
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        Dim chk As New MOD_WavePressures.WaveAnalysisSettings
+        Try
+            GetFRM(chk)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return
+        End Try
         GetVals = True
         Me.Hide()
     End Sub
@@ -316,7 +323,7 @@ Public Class FRM_WaveOptions
     End Sub
 
     Private Sub BTN_Cr_EST_Click(sender As Object, e As EventArgs) Handles BTN_Cr_EST.Click
-        CNTM_Cr.Show(BTN_Cr_EST.Location.X + 30, BTN_Cr_EST.Location.Y + 60)
+        CNTM_Cr.Show(BTN_Cr_EST.Parent, BTN_Cr_EST.Location.X + 30, BTN_Cr_EST.Location.Y + 60)
     End Sub
 
     ''' <summary>
