@@ -12,10 +12,14 @@ Public Class FRM_analysisSteps
         ' ShowDialog blocks here, so the constructor returns only after the form closes, on solver
         ' exit or on Cancel.
         Me.ShowDialog()
+        Timer1.Stop()
+        Me.Dispose()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        procref.Kill()
+        If Not procref.HasExited Then
+            procref.Kill()
+        End If
         Me.Close()
     End Sub
 
