@@ -68,11 +68,15 @@ Class FRM_bridgeStructure
 
         If Not IsNothing(bridgemodelTEMP) Then
 
-            bridgemodelTEMP.Deck.DeckPlanGeometry.Draw2DSection(PICB_horizontal, PICB_horizontal.CreateGraphics)
+            Using g As System.Drawing.Graphics = PICB_horizontal.CreateGraphics
+                bridgemodelTEMP.Deck.DeckPlanGeometry.Draw2DSection(PICB_horizontal, g)
+            End Using
 
         End If
         If Not IsNothing(bridgemodelTEMP) Then
-            bridgemodelTEMP.Deck.DeckVerticalGeometry.Draw2DSection(PCB_vertical, PCB_vertical.CreateGraphics, bridgemodelTEMP.Deck.DeckPlanGeometry.decklength)
+            Using g As System.Drawing.Graphics = PCB_vertical.CreateGraphics
+                bridgemodelTEMP.Deck.DeckVerticalGeometry.Draw2DSection(PCB_vertical, g, bridgemodelTEMP.Deck.DeckPlanGeometry.decklength)
+            End Using
         End If
 
     End Sub
@@ -147,9 +151,10 @@ Class FRM_bridgeStructure
             If e.RowIndex > -1 Then
                 ' The row index is used directly as the index into Deck.spans, so the grid rows
                 ' must stay in the same order as that list.
-                Dim frm As New Form_spanEdit(bridgemodelTEMP.Deck.spans(e.RowIndex))
+                Using frm As New Form_spanEdit(bridgemodelTEMP.Deck.spans(e.RowIndex))
 
-                frm.ShowDialog()
+                    frm.ShowDialog()
+                End Using
             End If
 
         End If
