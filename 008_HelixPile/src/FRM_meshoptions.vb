@@ -78,6 +78,13 @@ Public Class FRM_meshoptions
         End If
     End Sub
 
+    Private Sub validateTextraftFEM(ByVal sender As Object, ByVal e As EventArgs) Handles TXT_DLraftFEM.Validating
+        If Not IsNumeric(TXT_DLraftFEM.Text) Then
+            TXT_DLraftFEM.Text = DSref.meshraftFEM
+            MsgBox("Add numeric value", MsgBoxStyle.Exclamation)
+        End If
+    End Sub
+
     ''' <summary>
     ''' Custom sizes and the preset list are mutually exclusive.
     ''' </summary>
