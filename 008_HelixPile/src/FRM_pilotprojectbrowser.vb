@@ -104,8 +104,8 @@ Public Class FRM_pilotprojectbrowser
             txtFilePath.ReadOnly = True
             Try
                 SetStatus("Connecting to selected database...")
-                ' Use "Connect" button's Click event to load data
-                btnConnect.PerformClick()
+                ' Run the "Connect" button's Click handler to load data
+                btnConnect_Click(btnConnect, EventArgs.Empty)
             Catch ex As Exception
                 ' btnConnect_Click handles its own errors, so this catch only sees what escapes
                 ' it.
@@ -522,6 +522,7 @@ Public Class FRM_pilotprojectbrowser
             ShowProgress(True)
 
             ' Create connection using existing method
+            If dbConnection IsNot Nothing Then dbConnection.Close()
             dbConnection = CreatePILOTConnection(dbFilePath)
             dbConnection.Open()
 
@@ -753,9 +754,9 @@ Public Class FRM_pilotprojectbrowser
             Dim selectedCounty As String = cmbCountyFilter.SelectedItem.ToString()
             ' Counties, PileTypes and SoilTypes are never Nothing after grouping, because
             ' String.Join returns an empty string for an empty sequence. The match is a
-            ' case-sensitive substring test on the joined list.
+            ' case-sensitive test for a whole entry of the joined list.
             filteredProjects = filteredProjects.Where(
-            Function(p) p.Counties.Contains(selectedCounty)
+            Function(p) (", " & p.Counties & ", ").Contains(", " & selectedCounty & ", ")
         ).ToList()
         End If
 
@@ -763,7 +764,7 @@ Public Class FRM_pilotprojectbrowser
         If cmbPileTypeFilter.SelectedIndex > 0 Then
             Dim selectedPileType As String = cmbPileTypeFilter.SelectedItem.ToString()
             filteredProjects = filteredProjects.Where(
-            Function(p) p.PileTypes.Contains(selectedPileType)
+            Function(p) (", " & p.PileTypes & ", ").Contains(", " & selectedPileType & ", ")
         ).ToList()
         End If
 
@@ -771,7 +772,7 @@ Public Class FRM_pilotprojectbrowser
         If cmbSoilTypeFilter.SelectedIndex > 0 Then
             Dim selectedSoilType As String = cmbSoilTypeFilter.SelectedItem.ToString()
             filteredProjects = filteredProjects.Where(
-            Function(p) p.SoilTypes.Contains(selectedSoilType)
+            Function(p) (", " & p.SoilTypes & ", ").Contains(", " & selectedSoilType & ", ")
         ).ToList()
         End If
 
