@@ -63,12 +63,11 @@ Public Class FRM_projectProperties3DFEM
 
         FEM3dpropertiesREF.UseMinimumCohesion = CHK_UseMinC.Checked
         FEM3dpropertiesREF.MinCohesion = TXT_minC.Text
+        FEM3dpropertiesREF.ModelWallSegmentsAsSingleItems = CHK_WallsAsSinglePanel.Checked
 
         ' Rebuilds the analysis model from Project3D after the values above are written.
         Project3D.systematic3d = New systematicFEMmodel3D(Project3D, False, False)
         Project3D.systematic3d.PostProcesstype = enumPostProcesstype.FEM
-
-        FEM3dpropertiesREF.ModelWallSegmentsAsSingleItems = CHK_WallsAsSinglePanel.Checked
 
         Me.Close()
     End Sub
