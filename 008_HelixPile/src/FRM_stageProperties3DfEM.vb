@@ -135,17 +135,17 @@ Public Class FRM_stageProperties3DfEM
             Pnl_dynamic.Visible = False
             Exit Sub
         End If
-        If Me.CBX_AnalysisType.SelectedIndex = 3 Then
+        If Me.CBX_AnalysisType.SelectedIndex = 1 Then
             Pnl_consolidation.Visible = True
             Pnl_dynamic.Visible = False
             Exit Sub
         End If
-        If Me.CBX_AnalysisType.SelectedIndex = 4 Then
+        If Me.CBX_AnalysisType.SelectedIndex = 2 Then
             Pnl_consolidation.Visible = False
             Pnl_dynamic.Visible = False
             Exit Sub
         End If
-        If Me.CBX_AnalysisType.SelectedIndex = 2 Then
+        If Me.CBX_AnalysisType.SelectedIndex = 3 Then
             Pnl_consolidation.Visible = False
             Pnl_dynamic.Visible = True
             Exit Sub
