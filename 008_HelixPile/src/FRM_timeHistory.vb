@@ -104,7 +104,7 @@ Public Class FRM_timeHistory
 
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles BTN_deletePoint.Click
         For Each cell As Object In DGV_data.SelectedCells
-            If cell.Selected = True Then
+            If cell.Selected = True AndAlso cell.RowIndex > -1 Then
                 DGV_data.Rows.RemoveAt(cell.RowIndex)
             End If
         Next
