@@ -211,8 +211,8 @@ Partial Public Class FormMainNew
                     Select Case ntype
                         Case -1
                             ' When no surcharge is under the cursor, the status text becomes a
-                            ' blank, replacing any pile, load or line-load text set above.
-                            Text = " "
+                            ' blank unless a pile, load or line-load text was set above.
+                            If Text = "" Then Text = " "
                         Case Is >= 0
                             Text = "Surcharge: " & ntype
                             If UserDoubleClick = True And ButtonIsLeft = True Then
