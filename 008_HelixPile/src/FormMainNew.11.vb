@@ -562,7 +562,7 @@ Partial Public Class FormMainNew
             Else
                 MyY = Zcur
             End If
-            tempSurcharge.Q(MyN).Z1 = MyY
+            tempSurcharge.Q(iST).Z1 = MyY
         Next
     End Sub
 
