@@ -290,12 +290,14 @@ Partial Public Class FormMainNew
         Catch : End Try
 
         Try
-            If Project3D.DesignSections(ModMain.nDesignSection).CPTindex >= 0 Then
+            If Project3D.DesignSections(nSectionParent).CPTindex >= 0 Then
                 Dim CPT_leftMargin As Integer = 0
                 ' Screen distance from the first pile to the left edge, less 100 px. Under 140 px,
                 ' the logs start 60 px in so they clear the axis area.
-                x = (Project3D.DesignSections(nSectionParent).PileSupports(0).X - GRAPHpile.Xmin) * GRAPHpile.ScaleX - 100 - Xo
-                If x < 140 Then CPT_leftMargin = 60
+                If Project3D.DesignSections(nSectionParent).PileSupports.Count > 0 Then
+                    x = (Project3D.DesignSections(nSectionParent).PileSupports(0).X - GRAPHpile.Xmin) * GRAPHpile.ScaleX - 100 - Xo
+                    If x < 140 Then CPT_leftMargin = 60
+                End If
 
                 If Show_CPT_SBTN = True Then
                     Project3D.CPTlogs(Project3D.DesignSections(nSectionParent).CPTindex).DrawSBTNgraph(g, Project3D.DesignSections(nSectionParent).MyInfo, GRAPHpile.ScaleY, Project3D.Borings(Project3D.DesignSections(nSectionParent).BoringIndex).EL(1), Xo, Zo, fntText, fntBoring, 150, GRAPHpile, Project3D.DesignSections(nSectionParent), CPT_leftMargin)
@@ -774,6 +776,7 @@ Partial Public Class FormMainNew
         ' ran while zooming was flagged.
         Project3D.DesignSections(nSectionCur).UpdateBitmapsNow = False
         UserIsZooming = False
+        If fntText IsNot MyFontMedium Then fntText.Dispose()
 
     End Sub
 
