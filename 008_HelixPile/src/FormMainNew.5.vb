@@ -5,14 +5,17 @@ Partial Public Class FormMainNew
     Inherits System.Windows.Forms.UserControl
 
     Sub ClearMe(ByRef target As Object)
-        CType(target.CreateGraphics, Graphics).Clear(Color.Yellow)
+        Using g As Graphics = CType(target.CreateGraphics, Graphics)
+            g.Clear(Color.Yellow)
+        End Using
     End Sub
 
     Sub GetMyFocus(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         WhatCalledMe = "1: FormMain_New.vb . Me.GotFocus"
         Try
             Call DrawRoutines123()
-        Catch : Dispose()
+        Catch ex As Exception
+
         End Try
         Try
 
