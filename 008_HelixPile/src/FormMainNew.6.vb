@@ -67,7 +67,7 @@ Partial Public Class FormMainNew
         ISCALC = Project3D.DesignSections(nSectionCur).Stages(tmpStage).IsCalculated
         ISDSCALC = Project3D.DesignSections(nSectionCur).IsCalculated
 
-        myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+        myDS = GetMyDSparent(Project3D.DesignSections, nSectionCur)
 
         Dim UpdateLayers As Boolean = False
         Dim moveNow As Boolean = False
@@ -154,6 +154,7 @@ Partial Public Class FormMainNew
                 End Try
 
                 UpdateLayers = True
+                myDS2 = GetMyDSparent(Project3D.DesignSections, myDS)
 
             Else
 
@@ -251,7 +252,7 @@ Partial Public Class FormMainNew
                                 Project3D.DesignSections(myDS).Stages(i).Name = "Fase " & i
                             End If
 
-                            TBC_Stages.TabPages(i).Text = "Stage " & i
+                            TBC_Stages.TabPages(i).Text = Project3D.DesignSections(myDS).Stages(i).Name
                         Next
                     End If
 
@@ -641,6 +642,7 @@ Stopp:
 
                                 IsCalculated = False
                                 ISCALC = False
+                                Project3D.DesignSections(myDS2).Stages(tmpStage).IsCalculated = False
 
                                 PerformBackfill(tmpStage, Project3D.DesignSections(myDS2).Stages(tmpStage), ClickedX, ClickedY)
                                 AdjustSurfaceLoads(Project3D.DesignSections(myDS2))
@@ -730,9 +732,9 @@ Stopp2:
 
 
                             With Project3D.DesignSections(myDS2)
-                                ' The question depends on the UseCustomSurface flag of stage 0.
+                                ' The question depends on the UseCustomSurface flag of the current stage.
                                 ' The answer is stored on the current stage only.
-                                If Not .Stages(0).Water.UseCustomSurface Then
+                                If Not .Stages(tmpStage).Water.UseCustomSurface Then
                                     If LangNumber <> 1 Then
                                         tstr = "Would you like to use this custom water surface?"
                                         tstr2 = "Option: Use custom water surface?"
