@@ -67,7 +67,7 @@ Partial Public Class FormMainNew
                             Xcur = X
                             Zcur = Y
                             PointSelectX(2) = X
-                            PointSelectY(2) = Z
+                            PointSelectY(2) = Y
 
                             ResetCalculated(Project3D.DesignSections(nDesignSection).Stages, StageDes, True)
                             Try
