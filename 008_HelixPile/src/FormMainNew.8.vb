@@ -555,18 +555,22 @@ Partial Public Class FormMainNew
                             GoTo CCC1
                         Else
                             'trapezoid Pile's F() element
+                            If project3D.DesignSections(myPileWall).PileSupports.Count > 0 Then
                             For GroupPile = 1 To project3D.DesignSections(myPileWall).PileSupports(0).myLoadsTrap.Combinations.Count
                                 ' GroupPile counts from 1, so the combination index is
                                 ' GroupPile - 1. The form itself is given the section at
                                 ' ModMain.nDesignSection.
                                 If (DetectLoadGroupTrapPixel(project3D.DesignSections(myPileWall).PileSupports(0).myLoadsTrap.Combinations(GroupPile - 1), MouseCur.X, MouseCur.Y, BCS_triggered)) >= 0 Then
-                                    Call New FRM_TrapezoidLoadInput(project3D.DesignSections(ModMain.nDesignSection).PileSupports(0).myLoadsTrap, project3D.DesignSections(ModMain.nDesignSection).Nstages).ShowDialog()
+                                    Using frmTrap As New FRM_TrapezoidLoadInput(project3D.DesignSections(ModMain.nDesignSection).PileSupports(0).myLoadsTrap, project3D.DesignSections(ModMain.nDesignSection).Nstages)
+                                        frmTrap.ShowDialog()
+                                    End Using
 
                                     UpdateTr = True
                                     ButtonIsLeft = False : ButtonIsRight = False
                                     GoTo CCC1
                                 End If
                             Next
+                            End If
                             '---------------added -----start
                             iREV = DetectLineLoadPixel(project3D.DesignSections(myPileWall).LineLoads, MouseCur.X, MouseCur.Y, BCS_triggered)
                             iPor = DetectSurchargePixel(project3D.DesignSections(myPileWall).Surcharges, MouseCur.X, MouseCur.Y, BCS_triggered)
