@@ -25,7 +25,7 @@ Partial Public Class FormMainNew
         ' nParent.
         Dim CurrSectionIndex As Integer = Project3D.DesignSections(nSectionCur).StageCur
         Dim nParent As Integer
-        nParent = GetMyDSparent(Project3D.DesignSections, nParent)
+        nParent = GetMyDSparent(Project3D.DesignSections, nSectionCur)
 
         WhatCalledMe = "1: FormMain_New.vb . Me.MouseUp"
         If (DeepCommandManager.IsActive("PushSelect")) Then
@@ -152,7 +152,7 @@ aa:
                                 Project3D.DesignSections(nParent).Surcharges(SEL_i).Swap_Surcharge_Points()
                             End If
                             For g = 0 To Project3D.DesignSections(nParent).Stages.Count - 1
-                                Project3D.DesignSections(nParent).Surcharges(SEL_i).SetZ(SEL_j, Zcur, CurrSectionIndex)
+                                Project3D.DesignSections(nParent).Surcharges(SEL_i).SetZ(SEL_j, Zcur, g)
                             Next
                             AdjustSurfaceLoads(Project3D.DesignSections(nParent))
                             MoveOK = True
