@@ -17,9 +17,11 @@ Partial Class Form_Abutment
 
         ' Abutment A sits at distance 0, the start of the deck.
         model.abutmentA.modifyStartingPosition(model.Deck.getxyFromLi(0))
-        ' Abutment B goes at the Lf of the last span. With an empty span list the index is -1 and
-        ' this throws.
-        model.abutmentB.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).Lf))
+        ' Abutment B goes at the Lf of the last span. With an empty span list it keeps its
+        ' current position.
+        If model.Deck.spans.Count > 0 Then
+            model.abutmentB.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).Lf))
+        End If
         Me.wizard = wizard
         If Me.wizard Then
             Me.Ok.Text = "Finish"
@@ -36,11 +38,13 @@ Partial Class Form_Abutment
             ' Rows 0 and 1 must stay in the order the constructor adds them, A then B. A header
             ' click gives -1 and opens nothing.
             If e.RowIndex = 0 Then
-                Dim ss As New Form_AbutmentEdit(mainModelRef.abutmentA)
-                ss.ShowDialog()
+                Using ss As New Form_AbutmentEdit(mainModelRef.abutmentA)
+                    ss.ShowDialog()
+                End Using
             ElseIf e.RowIndex = 1 Then
-                Dim ss As New Form_AbutmentEdit(mainModelRef.abutmentB)
-                ss.ShowDialog()
+                Using ss As New Form_AbutmentEdit(mainModelRef.abutmentB)
+                    ss.ShowDialog()
+                End Using
             End If
         End If
     End Sub
