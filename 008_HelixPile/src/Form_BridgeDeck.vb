@@ -25,7 +25,7 @@ Friend Class Form_BridgeDeck
             DataGridView1.Rows(i).Cells.Item(0).Value = "Pier " & i + 1
             DataGridView1.Rows(i).Cells.Item(1).Value = model.Deck.spans(i).Lf
         Next
-        wizard = Wizard
+        Me.wizard = Wizard
         If Wizard = True Then
             Me.StartPosition = FormStartPosition.CenterScreen
             Me.Ok.Text = "Next Step"
