@@ -24,8 +24,13 @@ Public Class Form_GroundMotionSelection
 
         TempGMselection.responseSpectrum.EurocodeSpectrum(SoilType.SelectedIndex, 0, ImportanceClass.SelectedIndex)
 
-        ' CDbl throws if the box is empty or not numeric.
-        TempGMselection.NumberofGMsPerPga = CDbl(numGMs.Text)
+        ' The count box must hold a number; otherwise the user is told and the count is left as it was.
+        Dim gmCount As Double
+        If Not Double.TryParse(numGMs.Text, gmCount) Then
+            MessageBox.Show("Please enter a numeric number of ground motions.")
+            Exit Sub
+        End If
+        TempGMselection.NumberofGMsPerPga = gmCount
 
         UpdateForm()
 
