@@ -31,8 +31,9 @@ Friend Class Form_Pier
 
             ' Row index doubles as the pier index, so grid rows must stay in model.piers order,
             ' one row per pier.
-            Dim myEdit As New Form_pierEdit(mainModelRef.piers(e.RowIndex))
-            myEdit.ShowDialog()
+            Using myEdit As New Form_pierEdit(mainModelRef.piers(e.RowIndex))
+                myEdit.ShowDialog()
+            End Using
         End If
     End Sub
 
