@@ -26,18 +26,27 @@ Public Class Form_pierEdit
     End Sub
 
     Private Sub Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ok.Click
-        ' The pier length comes from the first row only, Lf minus Li; for example, a first row
-        ' from 0 to 12 gives 12. An empty grid fails here.
-        Dim LP As Double = DataGridView2.Rows(0).Cells(1).Value - DataGridView2.Rows(0).Cells(0).Value
+        ' The pier length spans all rows, the highest Lf minus the lowest Li; for example, rows
+        ' from 0 to 12 and from 12 to 20 give 20. An empty grid fails here.
+        Dim minLi As Double = DataGridView2.Rows(0).Cells(0).Value
+        Dim maxLf As Double = DataGridView2.Rows(0).Cells(1).Value
         Dim newSectionEvolution As PierSectionEvolution = New PierSectionEvolution
 
         For i = 0 To DataGridView2.Rows.Count - 1
             newSectionEvolution.Li.Add(DataGridView2.Rows(i).Cells(0).Value)
             newSectionEvolution.Lf.Add(DataGridView2.Rows(i).Cells(1).Value)
+            minLi = Math.Min(minLi, CDbl(DataGridView2.Rows(i).Cells(0).Value))
+            maxLf = Math.Max(maxLf, CDbl(DataGridView2.Rows(i).Cells(1).Value))
             Dim ddlColumn As DataGridViewComboBoxColumn = CType(DataGridView2.Columns(3), DataGridViewComboBoxColumn)
             ' A cell whose text is not in the list gives an id of -1.
-            newSectionEvolution.sectionIds.Add(ddlColumn.Items.IndexOf(DataGridView2.Rows(i).Cells(3).Value))
+            Dim sectionId As Integer = ddlColumn.Items.IndexOf(DataGridView2.Rows(i).Cells(3).Value)
+            If sectionId < 0 Then
+                MessageBox.Show("Select a section for every row.")
+                Exit Sub
+            End If
+            newSectionEvolution.sectionIds.Add(sectionId)
         Next
+        Dim LP As Double = maxLf - minLi
         columnRef.modifyPierProperties(newSectionEvolution, LP)
         Me.Close()
     End Sub
