@@ -56,8 +56,10 @@ Friend Class Form_PierToDeckConnection
     Private Sub RBTN_singleBearingLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_singleBearingLine.CheckedChanged
         If RBTN_singleBearingLine.Checked Then
             TabControl1.SelectTab(0)
+            piertemp.deckIscontineous = True
         ElseIf RBTN_doubleBearingLine.Checked Then
             TabControl1.SelectTab(1)
+            piertemp.deckIscontineous = False
         End If
 
     End Sub
@@ -65,8 +67,10 @@ Friend Class Form_PierToDeckConnection
     Private Sub RBTN_doubleBearingLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_doubleBearingLine.CheckedChanged
         If RBTN_singleBearingLine.Checked Then
             TabControl1.SelectTab(0)
+            piertemp.deckIscontineous = True
         ElseIf RBTN_doubleBearingLine.Checked Then
             TabControl1.SelectTab(1)
+            piertemp.deckIscontineous = False
         End If
     End Sub
 
@@ -75,14 +79,24 @@ Friend Class Form_PierToDeckConnection
         Dim f = New Form_BearingSections
         f.ShowDialog()
 
-        ' Only the single-line combo box is rebuilt here.
+        ' All three combo boxes are rebuilt; each keeps its bearing by name if it is still listed.
+        Dim selName = CBX_bearings.SelectedItem
+        Dim selLeft = CBX_bearingsLeft.SelectedItem
+        Dim selRight = CBX_bearingsright.SelectedItem
         CBX_bearings.Items.Clear()
+        CBX_bearingsLeft.Items.Clear()
+        CBX_bearingsright.Items.Clear()
         For i = 0 To bearingcomponents.bearings.Count - 1
             CBX_bearings.Items.Add(bearingcomponents.bearings(i).name)
+            CBX_bearingsLeft.Items.Add(bearingcomponents.bearings(i).name)
+            CBX_bearingsright.Items.Add(bearingcomponents.bearings(i).name)
         Next
 
-        ' Needs at least one bearing in the list; setting index 0 on an empty combo box throws.
-        CBX_bearings.SelectedIndex = 0
+        ' IndexOf gives -1 when the bearing is gone, which also covers an empty list.
+        CBX_bearings.SelectedIndex = CBX_bearings.Items.IndexOf(selName)
+        CBX_bearingsLeft.SelectedIndex = CBX_bearingsLeft.Items.IndexOf(selLeft)
+        CBX_bearingsright.SelectedIndex = CBX_bearingsright.Items.IndexOf(selRight)
+        loadBearingConnectiontoModel(piertemp)
     End Sub
 
     ''' <summary>
@@ -120,26 +134,38 @@ Friend Class Form_PierToDeckConnection
     End Sub
 
     ''' <summary>
-    ''' Fills only the controls of the active mode; if that side is monolithic its bearing fields
-    ''' stay blank.
+    ''' Fills the bearing fields of both modes, monolithic or not, so they hold the stored values
+    ''' if the mode is switched or a box is unchecked.
     ''' </summary>
     Public Sub loadBearingConnectiontoForm(ByRef pier As Pier)
+        Sx.Text = pier.pierDeckConnection.Sx
+        Sy.Text = pier.pierDeckConnection.Sy
+        Nx.Text = pier.pierDeckConnection.nx
+        Ny.Text = pier.pierDeckConnection.ny
+        CBX_bearings.SelectedIndex = pier.pierDeckConnection.bearid
+
+        TXT_Sxleft.Text = pier.pierDeckConnectionL.Sx
+        TXT_Syleft.Text = pier.pierDeckConnectionL.Sy
+        TXT_Nxleft.Text = pier.pierDeckConnectionL.nx
+        TXT_Nyleft.Text = pier.pierDeckConnectionL.ny
+        CBX_bearingsLeft.SelectedIndex = pier.pierDeckConnectionL.bearid
+
+        TXT_Sxright.Text = pier.pierDeckConnectionR.Sx
+        TXT_Syright.Text = pier.pierDeckConnectionR.Sy
+        TXT_Nxright.Text = pier.pierDeckConnectionR.nx
+        TXT_Nyright.Text = pier.pierDeckConnectionR.ny
+        CBX_bearingsright.SelectedIndex = pier.pierDeckConnectionR.bearid
+
         If pier.deckIscontineous Then
             ' The radio button is set before the checkboxes so that, when a checkbox event writes
             ' back to the model, the bearing-line mode is already right.
             RBTN_singleBearingLine.Checked = True
             If pier.MonolithicConnection Then
                 ' Changing Checked raises CHB_monolithic_CheckedChanged, which writes the form
-                ' back into piertemp.
+                ' back into piertemp, so the fields above are filled first.
                 CHB_monolithic.Checked = True
             Else
                 CHB_monolithic.Checked = False
-                Sx.Text = pier.pierDeckConnection.Sx
-                Sy.Text = pier.pierDeckConnection.Sy
-                Nx.Text = pier.pierDeckConnection.nx
-                Ny.Text = pier.pierDeckConnection.ny
-
-                CBX_bearings.SelectedIndex = pierref.pierDeckConnection.bearid
             End If
 
         Else
@@ -149,24 +175,12 @@ Friend Class Form_PierToDeckConnection
                 CHB_monolithicLeft.Checked = True
             Else
                 CHB_monolithicLeft.Checked = False
-                TXT_Sxleft.Text = pier.pierDeckConnectionL.Sx
-                TXT_Syleft.Text = pier.pierDeckConnectionL.Sy
-                TXT_Nxleft.Text = pier.pierDeckConnectionL.nx
-                TXT_Nyleft.Text = pier.pierDeckConnectionL.ny
-
-                CBX_bearingsLeft.SelectedIndex = pierref.pierDeckConnectionL.bearid
             End If
 
             If pier.MonolithicConnectionR Then
                 CHB_monolithicRight.Checked = True
             Else
                 CHB_monolithicRight.Checked = False
-                TXT_Sxright.Text = pier.pierDeckConnectionR.Sx
-                TXT_Syright.Text = pier.pierDeckConnectionR.Sy
-                TXT_Nxright.Text = pier.pierDeckConnectionR.nx
-                TXT_Nyright.Text = pier.pierDeckConnectionR.ny
-                CBX_bearingsright.SelectedIndex = pierref.pierDeckConnectionR.bearid
-
             End If
         End If
     End Sub
@@ -188,7 +202,7 @@ Friend Class Form_PierToDeckConnection
                 pier.pierDeckConnection.Sy = Sy.Text
                 pier.pierDeckConnection.nx = Nx.Text
                 pier.pierDeckConnection.ny = Ny.Text
-                pierref.pierDeckConnection.bearid = CBX_bearings.SelectedIndex
+                pier.pierDeckConnection.bearid = CBX_bearings.SelectedIndex
 
             End If
         ElseIf RBTN_doubleBearingLine.Checked Then
@@ -201,7 +215,7 @@ Friend Class Form_PierToDeckConnection
                 pier.pierDeckConnectionL.Sy = TXT_Syleft.Text
                 pier.pierDeckConnectionL.nx = TXT_Nxleft.Text
                 pier.pierDeckConnectionL.ny = TXT_Nyleft.Text
-                pierref.pierDeckConnectionL.bearid = CBX_bearingsLeft.SelectedIndex
+                pier.pierDeckConnectionL.bearid = CBX_bearingsLeft.SelectedIndex
 
             End If
 
@@ -213,7 +227,7 @@ Friend Class Form_PierToDeckConnection
                 pier.pierDeckConnectionR.Sy = TXT_Syright.Text
                 pier.pierDeckConnectionR.nx = TXT_Nxright.Text
                 pier.pierDeckConnectionR.ny = TXT_Nyright.Text
-                pierref.pierDeckConnectionR.bearid = CBX_bearingsright.SelectedIndex
+                pier.pierDeckConnectionR.bearid = CBX_bearingsright.SelectedIndex
 
             End If
         End If
@@ -401,9 +415,13 @@ Friend Class Form_PierToDeckConnection
     End Sub
 
     ''' <summary>
-    ''' Handles Validated, not SelectedIndexChanged, so the left and right bearing choices reach the
+    ''' Handles Validated, not SelectedIndexChanged, so the bearing choices reach the
     ''' model only when the combo box loses focus.
     ''' </summary>
+    Private Sub CBX_bearings_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearings.Validated
+        loadBearingConnectiontoModel(piertemp)
+    End Sub
+
     Private Sub CBX_bearingsright_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearingsright.Validated
         loadBearingConnectiontoModel(piertemp)
     End Sub
