@@ -47,7 +47,7 @@ Public Class Form_TimeHistory
 
     Private Sub Ok_Click(sender As Object, e As EventArgs) Handles Ok.Click
         GMtemp.copyme(GMref)
-        GMref.scale = 9.89
+        GMref.scale = 1
         Me.Close()
     End Sub
 
