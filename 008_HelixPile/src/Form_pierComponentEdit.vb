@@ -68,6 +68,7 @@ Friend Class Form_pierComponentEdit
             LBL_angle.Enabled = True
             TXB_pierangle.Enabled = True
         End If
+        loadFormToPier()
     End Sub
 
     Private Sub CHBX_hasCapBeam_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CHBX_hasCapBeam.CheckedChanged
@@ -266,12 +267,18 @@ Friend Class Form_pierComponentEdit
     End Sub
 
     Private Sub BTN_deleteColumn_Click(sender As System.Object, e As System.EventArgs) Handles BTN_deleteColumn.Click
+        Dim rowsToDelete As New List(Of Integer)
         For Each cell As Object In DGV_columns.SelectedCells
-            If cell.selected Then
-                ' Removing the bent and the row together keeps row n matched to Bents(n).
-                piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents.RemoveAt(cell.RowIndex)
-                DGV_columns.Rows.RemoveAt(cell.RowIndex)
+            If cell.selected AndAlso Not rowsToDelete.Contains(cell.RowIndex) Then
+                rowsToDelete.Add(cell.RowIndex)
             End If
+        Next
+        rowsToDelete.Sort()
+        rowsToDelete.Reverse()
+        For Each rowIndex As Integer In rowsToDelete
+            ' Removing the bent and the row together keeps row n matched to Bents(n).
+            piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents.RemoveAt(rowIndex)
+            DGV_columns.Rows.RemoveAt(rowIndex)
         Next
     End Sub
     Public Sub validateCoordinate(ByVal dgv As System.Windows.Forms.DataGridView, ByVal row As Integer, ByVal column As Integer)
