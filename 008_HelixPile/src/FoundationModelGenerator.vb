@@ -67,11 +67,16 @@ Module FoundationModelGenerator
                 layer.addPoint(New point2d(model.Nodes(matrixindex(node2)).x, model.Nodes(matrixindex(node2)).y))
                 layer.addPoint(New point2d(model.Nodes(matrixindex(node3)).x, model.Nodes(matrixindex(node3)).y))
                 layer.addPoint(New point2d(model.Nodes(matrixindex(node4)).x, model.Nodes(matrixindex(node4)).y))
-                ' Despite its name, thisvolume holds a mass: density × area × slice height. Every
-                ' brick uses ndMaterials(0).rho and material 1. The signed area turns negative
-                ' when the corners run clockwise.
-                Dim thisvolume As Double = model.ndMaterials(0).rho * getArea(layer) * Math.Abs(model.Nodes(matrixindex(node4)).z - model.Nodes(matrixindex(node8)).z)
-                model.bricks.Add(New Brick(Eindex, Node1, node2, node3, node4, node5, node6, node7, node8, 1, thisvolume))
+                ' Despite its name, thisvolume holds a mass: density × area × slice height. Each
+                ' brick uses the rho and material of the layer holding its mid-depth. The signed
+                ' area turns negative when the corners run clockwise.
+                Dim zmid As Double = (Zcoordinates(layerindex) + Zcoordinates(layerindex + 1)) / 2
+                Dim soil As Integer = 0
+                While soil < layers.count - 1 AndAlso Math.Abs(zmid) > Math.Abs(layers(soil).Zf)
+                    soil += 1
+                End While
+                Dim thisvolume As Double = model.ndMaterials(soil).rho * getArea(layer) * Math.Abs(model.Nodes(matrixindex(node4)).z - model.Nodes(matrixindex(node8)).z)
+                model.bricks.Add(New Brick(Eindex, Node1, node2, node3, node4, node5, node6, node7, node8, soil + 1, thisvolume))
                 Eindex += 1
             Next
         Next
@@ -79,29 +84,29 @@ Module FoundationModelGenerator
             ' Compares after rounding to 5 decimals, so floating-point drift in the coordinates
             ' does not miss the edge. ElseIf allows at most one x face per brick; the same holds
             ' for y.
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).x, 5) = -LX / 2 Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).x, 5) = -Math.Round(20 * bx / 2, 5) Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node4, model.bricks(i).Node1, model.bricks(i).node5, model.bricks(i).node8, layers(0).E, layers(0).G, layers(0).rho, dist, 1, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node4)), model.Nodes(matrixindex(model.bricks(i).Node1)), model.Nodes(matrixindex(model.bricks(i).node5)), model.Nodes(matrixindex(model.bricks(i).node8)), 1))
                 Eindex += 1
-            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).x, 5) = LX / 2 Then
+            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).x, 5) = Math.Round(20 * bx / 2, 5) Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node7)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node3, model.bricks(i).node2, model.bricks(i).node6, model.bricks(i).node7, layers(0).E, layers(0).G, layers(0).rho, dist, 1, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node3)), model.Nodes(matrixindex(model.bricks(i).node2)), model.Nodes(matrixindex(model.bricks(i).node6)), model.Nodes(matrixindex(model.bricks(i).node7)), 1))
                 Eindex += 1
             End If
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).y, 5) = -ly / 2 Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).y, 5) = -Math.Round(20 * by / 2, 5) Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).Node1, model.bricks(i).node5, model.bricks(i).node6, model.bricks(i).node2, layers(0).E, layers(0).G, layers(0).rho, dist, 2, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).Node1)), model.Nodes(matrixindex(model.bricks(i).node5)), model.Nodes(matrixindex(model.bricks(i).node6)), model.Nodes(matrixindex(model.bricks(i).node2)), 2))
                 Eindex += 1
-            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).y, 5) = ly / 2 Then
+            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).y, 5) = Math.Round(20 * by / 2, 5) Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node4, model.bricks(i).node8, model.bricks(i).node7, model.bricks(i).node3, layers(0).E, layers(0).G, layers(0).rho, dist, 2, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node4)), model.Nodes(matrixindex(model.bricks(i).node8)), model.Nodes(matrixindex(model.bricks(i).node7)), model.Nodes(matrixindex(model.bricks(i).node3)), 2))
                 Eindex += 1
             End If
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).z, 5) = Zcoordinates(Zcoordinates.Count - 1) Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).z, 5) = Math.Round(Zcoordinates(Zcoordinates.Count - 1), 5) Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 ' The bottom face gets absorbing coefficients unless RigidBottom is set, in which
                 ' case other constants and False are passed. Every boundary face uses layers(0)
