@@ -62,12 +62,12 @@ Partial Module MOD_NL
             'MOET 1X OP RECHTERZIJDE en 1X OP LINKERZIJDE
             If DR_Side(i) > 0 Then
                 ' The third argument is False for a positive driving side and True for zero or
-                ' negative, so the two slope calls get opposite flags in most stages.
+                ' negative, so the two slope calls get opposite flags.
                 UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), False)
             Else
                 UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), True)
             End If
-            If DR_SideMin <= 0 Then
+            If DR_Side(i) <= 0 Then
                 UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), False)
             Else
                 UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), True)
@@ -75,6 +75,8 @@ Partial Module MOD_NL
             'OUTPUT NAAR GEHEUGEN...
             UseSingleAlphaUphill(i) = UseSingleAlphaU
             UseSingleAlphaDownHill(i) = UseSingleALphaD
+            AlphaUphill(i) = AlphaD
+            AlphaDownHill(i) = AlphaU
 
         Next i
 
@@ -593,7 +595,7 @@ Partial Module MOD_NL
 CheckSupports:
         Next WA
         'DAN SUPPORTS
-        If DS.Supports.Count - 1 <> 0 Then
+        If DS.Supports.Count <> 0 Then
             For SU = 0 To DS.Supports.Count - 1
                 ' The jump to CheckElements lands just before Next SU, so it only moves on to the
                 ' next support.
