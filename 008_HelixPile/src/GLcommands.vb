@@ -210,7 +210,7 @@ Module GLcommands
 
 
     Function Convert3Dto2D(ByRef x, ByRef y, ByRef z, ByRef glcontrol1, camera, target)
-        Dim v = New Vector4(x, y, z, 0)
+        Dim v = New Vector4(x, y, z, 1)
         Dim modelview As Matrix4 = Matrix4.Identity
         Dim projection As Matrix4 = Matrix4.Identity
         ' The up vector is fixed at (0, 0, 1). The result matches the drawn view only when the
@@ -221,8 +221,8 @@ Module GLcommands
         v = Vector4.Transform(v, modelview)
         v = Vector4.Transform(v, projection)
 
-        v.X /= v.Z
-        v.Y /= v.Z
+        v.X /= v.W
+        v.Y /= v.W
 
         v.X = (v.X + 1) * glcontrol1.Width / 2
         v.Y = (v.Y + 1) * glcontrol1.Height / 2
@@ -262,24 +262,24 @@ Module GLcommands
         Dim xposf() As Double = {41.2464455, 65.02843602, 103.4454976, 143.6919431, 185.7677725,
         226.014218, 266.2606635, 306.507109, 346.7535545, 385}
         'top left
-        GL.TexCoord2(xposi(4) / 386, 1)
-        GL.Vertex3(0, 0, zc)
+        GL.TexCoord2(xposi(i) / 386, 1)
+        GL.Vertex3(xc, yc, zc)
         'bottom left
-        GL.TexCoord2(xposf(4) / 386, 1)
-        GL.Vertex3(Height * (xposf(4) - xposi(4)) / 62, 0, zc)
+        GL.TexCoord2(xposf(i) / 386, 1)
+        GL.Vertex3(xc + Height * (xposf(i) - xposi(i)) / 62, yc, zc)
         ' bottom right
-        GL.TexCoord2(xposf(4) / 386, 0)
-        GL.Vertex3(Height * (xposf(4) - xposi(4)) / 62, 0, zc + Height)
+        GL.TexCoord2(xposf(i) / 386, 0)
+        GL.Vertex3(xc + Height * (xposf(i) - xposi(i)) / 62, yc, zc + Height)
 
         'top right
-        GL.TexCoord2(xposi(4) / 386, 0)
-        GL.Vertex3(0, 0, zc + Height)
+        GL.TexCoord2(xposi(i) / 386, 0)
+        GL.Vertex3(xc, yc, zc + Height)
         GL.End()
 
     End Sub
 
     Sub printSinglequadTexture(xo, yo, w, h)
-        GL.BindTexture(TextureTarget.Texture2D, 0)
+        GL.BindTexture(TextureTarget.Texture2D, textures(0))
         GL.Begin(BeginMode.Quads)
 
         GL.TexCoord2(0, 1)
@@ -312,7 +312,7 @@ Module GLcommands
         Dim bitmap As Bitmap = New Bitmap(filename.Replace("\"c, IO.Path.DirectorySeparatorChar))
         ' Without a current OpenGL context (the GLControl stand-in has none) there is nothing to
         ' load the texture into, and a GL call would end the process.
-        If OpenTK.Graphics.GraphicsContext.CurrentContext Is Nothing Then Exit Sub
+        If OpenTK.Graphics.GraphicsContext.CurrentContext Is Nothing Then bitmap.Dispose() : Exit Sub
 
         Dim data As BitmapData = bitmap.LockBits(New System.Drawing.Rectangle(0, 0, bitmap.Width, bitmap.Height),
             ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
@@ -326,6 +326,7 @@ Module GLcommands
 
         ' TexImage2D has copied the pixels by now, so the bitmap can be unlocked.
         bitmap.UnlockBits(data)
+        bitmap.Dispose()
 
         ' Without mipmaps, the default minification filter would leave the texture incomplete.
         GL.TexParameter(TextureTarget.Texture2D, TextureParameterName.TextureMinFilter, All.Linear)
@@ -337,6 +338,7 @@ Module GLcommands
            ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
         GL.BindTexture(TextureTarget.Texture1D, textureId)
 
+        GL.TexParameter(TextureTarget.Texture1D, TextureParameterName.TextureMinFilter, All.Linear)
         GL.TexParameter(TextureTarget.Texture1D, TextureParameterName.TextureMagFilter, All.Linear)
 
         ' Only the first Width pixels from Scan0 are read, which is the top row of the bitmap.
@@ -350,6 +352,7 @@ Module GLcommands
             , data.Scan0)
 
         bitmap.UnlockBits(data)
+        bitmap.Dispose()
     End Sub
 
     Sub loadColorbar(xo, yo, w, h, description, minValue, MaxValue)
