@@ -76,10 +76,12 @@ Module GLcommandsLornetia
         target.z = target.z + dy
         camera.z = camera.z + dy
         Dim angle = 0.7
-        target.x -= (-radialvariationx) * angle / L * dx
-        target.y -= angle * dx
-        camera.x -= (-radialvariationx) * angle / L * dx
-        camera.y -= angle * dx
+        If L <> 0 Then
+            target.x -= (-radialvariationx) * angle / L * dx
+            target.y -= angle * dx
+            camera.x -= (-radialvariationx) * angle / L * dx
+            camera.y -= angle * dx
+        End If
 
     End Sub
     Public Sub printArrowToMouseLornetia(ByVal target, ByVal mousex, ByVal mousey, ByVal size, ByRef point)
