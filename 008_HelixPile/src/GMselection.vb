@@ -122,6 +122,7 @@ Public Class GMselection
 
         Dim retVal As Integer 'ExitCode of the process stores the error code of an exit
         retVal = aProcess.ExitCode
+        aProcess.Dispose()
         ' A nonzero exit code only shows a message and the results file is still read below.
         If retVal <> 0 Then MsgBox("error code: " & retVal)
 
@@ -142,7 +143,7 @@ Public Class GMselection
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         For j = 1 To Line.Count - 2
-            GMbuckets(PgaIteration).GMlist(j - 1).dt = Line(j)
+            GMbuckets(PgaIteration).GMlist(j - 1).dt = Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture)
         Next
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
@@ -153,19 +154,19 @@ Public Class GMselection
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         For j = 1 To Line.Count - 2
-            GMbuckets(PgaIteration).GMlist(j - 1).scale = Line(j)
+            GMbuckets(PgaIteration).GMlist(j - 1).scale = Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture)
         Next
 
         While Not sr.EndOfStream
             Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
 
-            ' String values are converted to Double using the current culture.
-            Dim period As Double = Line(0)
+            ' String values are converted to Double using the invariant culture.
+            Dim period As Double = Double.Parse(Line(0), Globalization.CultureInfo.InvariantCulture)
             For j = 1 To Line.Count - 2
-                GMbuckets(PgaIteration).GMlist(j - 1).addPoints(period, Line(j))
+                GMbuckets(PgaIteration).GMlist(j - 1).addPoints(period, Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture))
             Next
             ' The last column of a spectrum row is the mean over the selected records.
-            GMbuckets(PgaIteration).Mean.addPoints(period, Line(Line.Count - 1))
+            GMbuckets(PgaIteration).Mean.addPoints(period, Double.Parse(Line(Line.Count - 1), Globalization.CultureInfo.InvariantCulture))
         End While
         sr.Close()
     End Sub
