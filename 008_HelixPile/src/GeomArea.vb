@@ -68,8 +68,15 @@ Public Class GeomArea
         For i = 0 To x.Count - 2
             Dim v = SegmentsIntersecting(New MeshSegment(New MeshNode(0, x(i), y(i), 0), New MeshNode(0, x(i + 1), y(i + 1), 0)), New MeshSegment(New MeshNode(0, xtestpoint, ytestpoint, 0), New MeshNode(0, xo, yo, 0)))
 
-            ' Codes 1 and 2 (collinear or touching) end the test at once as inside.
-            If v(0) = 1 Or v(0) = 2 Then
+            ' A ray through a vertex counts once, for the edge whose other end lies on the positive
+            ' side of the ray. Other codes 1 and 2 (collinear or touching) end the test at once as
+            ' inside.
+            If v(0) = 2 AndAlso v.Length = 3 AndAlso v(1) = 2 Then
+                Dim k As Integer = If(v(2) = 2, i, i + 1)
+                If (xo - xtestpoint) * (y(k) - ytestpoint) - (yo - ytestpoint) * (x(k) - xtestpoint) > 0 Then
+                    nintersectingsegments += 1
+                End If
+            ElseIf v(0) = 1 Or v(0) = 2 Then
                 Return True
             ElseIf (v(0) = 3) Then
                 nintersectingsegments += 1
@@ -119,6 +126,9 @@ Public Class GeomArea
         End If
 
         If (Math.Abs(denomT) <= EPSILON And Math.Abs(numeT) <= EPSILON) Then
+            If Math.Max(v1.x, v2.x) < Math.Min(v3.x, v4.x) Or Math.Max(v3.x, v4.x) < Math.Min(v1.x, v2.x) Or Math.Max(v1.y, v2.y) < Math.Min(v3.y, v4.y) Or Math.Max(v3.y, v4.y) < Math.Min(v1.y, v2.y) Then
+                Return {0} 'collinear, not overlapping
+            End If
             Return {1} 'coincidEnt
         ElseIf (Math.Abs(denomT) <= EPSILON And numeT <> 0) Then
             Return {0} 'Parallel
