@@ -13,8 +13,8 @@ Module Geometry
         z = z - zc
 
 
-        ' Rotated coordinates pass through Single, so they keep only single precision.
-        Dim newx, newy, newz As Single
+        ' Rotated coordinates pass through Double, so they keep double precision.
+        Dim newx, newy, newz As Double
 
         If thetaz <> 0 Then
             newx = (x * Math.Cos(thetaz) - y * Math.Sin(thetaz))
