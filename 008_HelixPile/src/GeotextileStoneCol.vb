@@ -68,8 +68,8 @@ Public Class GeotextileStoneCol
     End Function
 
     Public Overrides Function getA(Optional ByVal Isplugged As Boolean = False, Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0, Optional ByVal isNonPrismatic As Boolean = False)
-        ' Aeq is cached for the same reason as Ieq. Until getA, getAbearing or ReadFromXML runs,
-        ' Aeq is still 0, so the section built in the constructor carries A=0 and Ixx=0.
+        ' Aeq is cached for the same reason as Ieq. ParametrizationConcreteSection calls getA and
+        ' getI, so the section built in the constructor carries the computed A and Ixx.
         Aeq = Math.PI * D ^ 2 / 4
         If isNonPrismatic = True Then
             Dim prc2 As Single = percentage * (D - Project3D.StoneColumnSections(previousSectionId).D * Project3D.GeneralInfo.ConvLD) _
@@ -202,10 +202,10 @@ Public Class GeotextileStoneCol
 
     Public Overrides Function cloneMe()
         ' The copy is built from D and SectionId only, so cached Ieq/Aeq are not carried over.
-        Dim nSec As New TimberCirSec(Name)
+        Dim nSec As New GeotextileStoneCol(Name)
         nSec.SectionType = SectionType
         nSec.D = D
-        nSec.TimberId = SectionId
+        nSec.SectionId = SectionId
 
         nSec.ParametrizationConcreteSection()
         Return nSec
@@ -243,8 +243,8 @@ Public Class GeotextileStoneCol
 
     Sub WriteToXML(ByRef x As Xml.XmlWriter, ByRef ID As String)
         x.WriteStartElement("NonHelicalSection")
-        ' Ieq and Aeq are written as last cached, so they are 0 unless getI/getA ran before
-        ' saving.
+        ' Ieq and Aeq are written as last cached by getI/getA, which the constructor and
+        ' ReadFromXML run through ParametrizationConcreteSection.
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("SectionType", SectionType)
         x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
@@ -285,8 +285,8 @@ Public Class GeotextileStoneCol
         SectionConcreteSection.Type = ConcreteSection.SectionType.TimberCircular
         SectionConcreteSection.TimberMatIndex = SectionId
         SectionConcreteSection.H = D
-        SectionConcreteSection.A = Aeq
-        SectionConcreteSection.Ixx = Ieq
+        SectionConcreteSection.A = getA()
+        SectionConcreteSection.Ixx = getI()
         ' Iyy mirrors Ixx since the section is circular.
         SectionConcreteSection.Iyy = SectionConcreteSection.Ixx
     End Sub
