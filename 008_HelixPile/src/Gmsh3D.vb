@@ -473,7 +473,7 @@ Public Class Gmsh3D
             If IgnoreBox = False Then
                 outputfile.WriteLine("//Create box volume:")
                 ' Box takes a corner and its extents, hence the differences.
-                outputfile.WriteLine("Box(1) = {" & xi & ", " & yi & ", " & zi & ", " & xf - xi & ", " & yf - yi & ", " & zf - zi & "};")
+                outputfile.WriteLine("Box(1) = {" & xi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & yi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & zi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (xf - xi).ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (yf - yi).ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (zf - zi).ToString(System.Globalization.CultureInfo.InvariantCulture) & "};")
             End If
 
 
@@ -492,6 +492,7 @@ Public Class Gmsh3D
                 For s1 = 1 To seginVolume.Count - 1
                     seglist &= "," & seginVolume(s1)
                 Next
+                outputfile.WriteLine("v() = BooleanFragments { Volume{:}; Delete; }{ Curve{" & seglist & "}; Delete; };")
             End If
             Dim pointinvolume As New List(Of Integer)
             For p0 = 0 To points.Count - 1
@@ -562,7 +563,7 @@ Public Class Gmsh3D
                 ' With no size fields, or with SuperCoarseMesh set, one constant field equal
                 ' to lsoil gives a uniform size.
                 outputfile.WriteLine(" Field[1] = MathEval;")
-                outputfile.WriteLine("Field[1].F =""" & lsoil & """;")
+                outputfile.WriteLine("Field[1].F =""" & lsoil.ToString(System.Globalization.CultureInfo.InvariantCulture) & """;")
                 outputfile.WriteLine("Background Field = " & 1 & ";")
                 outputfile.WriteLine("Mesh.CharacteristicLengthExtendFromBoundary = 0;")
                 outputfile.WriteLine("Mesh.CharacteristicLengthFromPoints = 0;")
@@ -613,7 +614,7 @@ Public Class Gmsh3D
         For ii = 0 To points.Count - 1
             ' The size 4 given to each point has no effect in the scripts written here,
             ' because both set Mesh.CharacteristicLengthFromPoints = 0.
-            outputfile.WriteLine("Point(" & points(ii).id + 1 & ") = {" & points(ii).x & ", " & points(ii).y & ", " & points(ii).z & ", " & 4 & "};")
+            outputfile.WriteLine("Point(" & points(ii).id + 1 & ") = {" & points(ii).x.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & points(ii).y.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & points(ii).z.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & 4 & "};")
         Next
     End Sub
     Public Sub outSurfaces(ByVal outputfile)
@@ -649,7 +650,9 @@ Public Class Gmsh3D
         processo = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir & "\gmsh.exe",
                    .Arguments = "MeshInput.geo -3 -order " & meshorder & " -o MeshOutput.msh", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
         processo.WaitForExit()
-        Return processo.ExitCode
+        Dim exitCode As Integer = processo.ExitCode
+        processo.Dispose()
+        Return exitCode
     End Function
     Public Function rungmsh2D(ByRef meshDir As String)
         Dim processo As Process
@@ -657,7 +660,9 @@ Public Class Gmsh3D
         processo = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir & "\gmsh.exe",
                    .Arguments = "MeshInput.geo -2 -order " & meshorder & " -o MeshOutput.msh", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
         processo.WaitForExit()
-        Return processo.ExitCode
+        Dim exitCode As Integer = processo.ExitCode
+        processo.Dispose()
+        Return exitCode
     End Function
     ''' <summary>
     ''' Reads meshdir\MeshOutput.msh as produced by rungmsh3D or rungmsh2D and appends to nodes
@@ -666,6 +671,7 @@ Public Class Gmsh3D
     Public Sub ReadMesh(ByVal meshdir As String)
         Dim meshreader As String = meshdir & "\MeshOutput.msh"
         Dim fileinput As New System.IO.StreamReader(meshreader)
+        Try
         Dim NodeSection As Boolean = True
         While fileinput.EndOfStream = False
             Dim line = fileinput.ReadLine
@@ -677,7 +683,7 @@ Public Class Gmsh3D
                 ' Elements later fetch nodes as nodes(id - 1), so node ids in the file must
                 ' run 1, 2, 3... without gaps. The scripts written here set
                 ' Mesh.MshFileVersion = 2.2 to get this layout.
-                nodes.Add(New FEnode3D(CInt(chars(0)), CDbl(chars(1)), CDbl(chars(2)), CDbl(chars(3)), 3))
+                nodes.Add(New FEnode3D(CInt(chars(0)), Double.Parse(chars(1), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(chars(2), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(chars(3), System.Globalization.CultureInfo.InvariantCulture), 3))
             ElseIf NodeSection = False And chars.GetUpperBound(0) > 1 Then
                 ' An element line reads id, type, tag count, tags, then node ids. Taking the
                 ' first node from field 5 holds only when there are exactly two tags. Types
@@ -717,7 +723,9 @@ Public Class Gmsh3D
             If chars(0) = "$Elements" Then NodeSection = False
 
         End While
-        fileinput.Close()
+        Finally
+            fileinput.Close()
+        End Try
 
     End Sub
 End Class
