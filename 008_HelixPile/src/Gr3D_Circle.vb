@@ -125,7 +125,7 @@ Partial Public Class Gr3D_Circle
         Dim colors() As Single = SectionColorsCir(color)
 
         'calculation of the section normals
-        Dim normals() As Single = SectionNormalsCir(vertices, xc, yc, zc, lcx)
+        Dim normals() As Single = SectionNormalsCir(vertices, xc, yc, zc, nsec)
 
         Dim ind() As Integer
         Dim wireind() As Integer
