@@ -55,11 +55,11 @@ Public Class Gr3D_rectangular
         Dim lcy(2) As Double
         Dim lcz(2) As Double
         calcLocalCoordinates(lcx, lcy, lcz, x1, y1, z1, x2, y2, z2)
-        ' The first end must pass False, or its indices would point 12 vertices below 0. nsec runs
-        ' from end 2 to end 1 and is the cap normal at both ends. Each call gets a new array
-        ' because calcSection3D normalizes it in place.
+        ' The first end must pass False, or its indices would point 12 vertices below 0. nsec is
+        ' the outward cap normal: from end 2 to end 1 at end 1, and from end 1 to end 2 at end 2.
+        ' Each call gets a new array because calcSection3D normalizes it in place.
         calcSection3D(graphics, Bx, By, x1, y1, z1, False, lcx, lcy, lcz, thetax, thetay, thetaz, wireoffset, color1, vertexid, indexid, wireindexid, New Single() {x1 - x2, y1 - y2, z1 - z2})
-        calcSection3D(graphics, Bx, By, x2, y2, z2, True, lcx, lcy, lcz, thetax, thetay, thetaz, wireoffset, color2, vertexid, indexid, wireindexid, New Single() {x1 - x2, y1 - y2, z1 - z2})
+        calcSection3D(graphics, Bx, By, x2, y2, z2, True, lcx, lcy, lcz, thetax, thetay, thetaz, wireoffset, color2, vertexid, indexid, wireindexid, New Single() {x2 - x1, y2 - y1, z2 - z1})
         Return graphics
 
     End Function
