@@ -125,10 +125,10 @@ Partial Public Class FormMainNew
 
             End If
             Try
-                ' A failure here shows a message and drawing continues.
+                ' A failure here is written to the debug output and drawing continues.
                 Me.UpdateMyDetectionPaths(Xo, Zo, Project3D.DesignSections(nSectionCur).StageCur, myBuffer.Graphics, SCLLOAD, limYmin, limYmax, MyFontMedium, MyFontSmall, SCLlineLoad)
             Catch ex As Exception
-                MsgBox(ex.ToString)
+                System.Diagnostics.Debug.WriteLine(ex.ToString)
             End Try
 
             Try
