@@ -340,8 +340,10 @@ Partial Public Class FormMainNew
                 If UseSPT_data = True Or (Show_Soil_CF = True) Then
                     If Project3D.DesignSections(nSectionParent).SPTindex >= 0 Then
                         Dim SPT_leftMargin As Integer = 0
-                        x = (Project3D.DesignSections(nSectionParent).PileSupports(0).X - GRAPHpile.Xmin) * GRAPHpile.ScaleX - 100 - Xo
-                        If x < 140 Then SPT_leftMargin = 60
+                        If Project3D.DesignSections(nSectionParent).PileSupports.Count > 0 Then
+                            x = (Project3D.DesignSections(nSectionParent).PileSupports(0).X - GRAPHpile.Xmin) * GRAPHpile.ScaleX - 100 - Xo
+                            If x < 140 Then SPT_leftMargin = 60
+                        End If
                         Project3D.SPT_Records(Project3D.DesignSections(nSectionParent).SPTindex).DrawSPTgraph(g, Project3D.DesignSections(nSectionParent).MyInfo, GRAPHpile.ScaleY, Project3D.Borings(Project3D.DesignSections(nSectionParent).BoringIndex).EL(1), Xo, Zo, fntText, fntBoring, 150, GRAPHpile, Project3D.DesignSections(nSectionParent), SPT_leftMargin)
                         If Project3D.SPT_Records(Project3D.DesignSections(nSectionParent).SPTindex).MaxRQD > 0 Then
                             ' The RQD graph sits 50 px right of the SPT graph. It is drawn only
