@@ -51,8 +51,9 @@ Friend Class Form_pierComponentEdit
     End Sub
 
     Private Sub BTN_editCapBeam_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_editCapBeam.Click
-        Dim editform As New Form_capEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).capbeam)
-        editform.ShowDialog()
+        Using editform As New Form_capEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).capbeam)
+            editform.ShowDialog()
+        End Using
     End Sub
 
     Private Sub BTN_editCommonFoundation_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_editCommonFoundation.Click
@@ -106,8 +107,9 @@ Friend Class Form_pierComponentEdit
             ' Grid row n is Bents(n) and Bentfoundations(n), so the rows must stay in the same
             ' order as Bents.
             If e.ColumnIndex = 1 Then
-                Dim editform As New Form_pierEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents(e.RowIndex))
-                editform.ShowDialog()
+                Using editform As New Form_pierEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents(e.RowIndex))
+                    editform.ShowDialog()
+                End Using
             ElseIf e.ColumnIndex = 2 Then
                 Dim editForm As New FRM_Footing(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bentfoundations(e.RowIndex), Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
 
@@ -173,8 +175,9 @@ Friend Class Form_pierComponentEdit
     End Sub
 
     Private Sub BTN_editPierDeckConn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_editPierDeckConn.Click
-        Dim editform As New Form_PierToDeckConnection(piercomponentsTemp(LSB_piercomponents.SelectedIndex))
-        editform.ShowDialog()
+        Using editform As New Form_PierToDeckConnection(piercomponentsTemp(LSB_piercomponents.SelectedIndex))
+            editform.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
