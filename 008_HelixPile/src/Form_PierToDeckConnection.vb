@@ -76,8 +76,9 @@ Friend Class Form_PierToDeckConnection
 
     Private Sub BTN_editBearings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_editBearings.Click
         ' Modal, so the list below is rebuilt only after the bearing editor closes.
-        Dim f = New Form_BearingSections
-        f.ShowDialog()
+        Using f As New Form_BearingSections
+            f.ShowDialog()
+        End Using
 
         ' All three combo boxes are rebuilt; each keeps its bearing by name if it is still listed.
         Dim selName = CBX_bearings.SelectedItem
