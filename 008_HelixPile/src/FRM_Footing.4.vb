@@ -89,7 +89,7 @@ Partial Friend Class FRM_Footing
             Dim n As Integer = sender.Text
             sender.Text = n
             Dim n2 As Integer = TXT_Pr2.Text
-            n2 = Math.Max(n2, nStages)
+            n2 = Math.Min(n2, nStages)
             Dim n1 As Integer = 0
             ' Both ends of the stage range are inclusive, and stage 0 is allowed.
             If n < n1 Or n > n2 Then Throw New Exception("Enter a stage between " & n1 & " and " & n2)
