@@ -61,9 +61,9 @@ Partial Friend Class FRM_Footing
                                                  "Do you want to proceed?")
                     Beep()
                     Dim R = MsgBox(sMessage, vbYesNo, MyProgName + ": WARNING")
-                    ' Declining leaves the footing and the existing results untouched and returns
-                    ' at once, which also skips the Hide and Dispose below.
-                    If R <> vbYes Then Exit Sub
+                    ' Declining leaves the footing and the existing results untouched and goes on
+                    ' to the Hide and Dispose below.
+                    If R <> vbYes Then Exit Try
 
                     ' Results are cleared before the new inputs are written, so no stored result
                     ' refers to the old footing.
