@@ -164,9 +164,8 @@ Public Class FRM_EditLineLoad
             Dim s1 As Integer = sender.Text
             sender.Text = s1
             Dim s2 As Integer = Me.TXT_Pr2.Text
-            ' The upper bound is never below Nstages. Pr1 ≤ Pr2 is enforced only when TXT_Pr2
-            ' validates.
-            s2 = Math.Max(s2, DesignSections(nSectionCur).Nstages)
+            ' The upper bound is the To stage, but never above Nstages.
+            s2 = Math.Min(s2, DesignSections(nSectionCur).Nstages)
             Dim MIN As Integer = 0
             If s1 < MIN Or s1 > s2 Then Throw New Exception("Enter a stage between " & MIN & " and " & s2)
         Catch ex As Exception
