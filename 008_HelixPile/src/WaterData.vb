@@ -119,8 +119,8 @@ Public Class WaterData
             ' If the end box is empty or not numeric, CInt throws here and the error is shown on
             ' the start box.
             Dim MaxStage As Integer = CInt(TXT_Pr2.Text)
-            ' The start stage may go up to the larger of the end box value and Nstages.
-            MaxStage = Math.Max(MaxStage, DesignSections(nSectionCur).Nstages)
+            ' The start stage may go up to the end box value, but never above Nstages.
+            MaxStage = Math.Min(MaxStage, DesignSections(nSectionCur).Nstages)
             Dim MinStage As Integer = 0
             If NS < MinStage Or NS > MaxStage Then
                 Throw New Exception("Enter a stage between " & MinStage & " and " & MaxStage)
