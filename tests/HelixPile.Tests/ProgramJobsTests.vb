@@ -351,6 +351,27 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub WaterOptionsRefuseAFromStageAboveTheToStage()
+        ' Three stages; in the water options "From ... To" with To stage 1, a From stage of 2 is
+        ' refused: taken, the stage loop would run from 2 to 1 and the level would go to no stage.
+        Dim frm = HelixPileTests.MainWindow()
+        For i = 1 To 2
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Stage_Add")), Sub(f) HelixPileTests.Press(f, "Yes"))
+        Next
+        Dim taken As Boolean = True
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnWater")),
+            Sub(f)
+                Dim d = DirectCast(f, WaterData)
+                d.RB_PrestFromTo.Checked = True
+                Assert.True(HelixPileTests.TypeInto(d.TXT_Pr2, "1"))
+                taken = HelixPileTests.TypeInto(d.TXT_Pr1, "2")
+                HelixPileTests.Press(d, "Cancel")
+            End Sub)
+        Assert.Equal(3, Project3D.DesignSections(0).Stages.Count)
+        Assert.False(taken)
+    End Sub
+
+    <Fact>
     Public Sub WaveAndFloodSettingsGoToTheCurrentStage()
         Dim frm = HelixPileTests.MainWindow()
         Dim ST = Project3D.DesignSections(0).Stages(0)
