@@ -275,13 +275,12 @@ Public Class FRM_Geotextiles
 
                 If Not Res = MsgBoxResult.Yes Then Exit Sub
 
-                ' Removing the only section leaves nothing to edit, so the editor is disabled
-                ' along with the list.
-                If NItems = 0 Then Enable_form(False)
-
                 MySS1.RemoveAt(NselectedItem)
                 MyInit.RemoveAt(NselectedItem)
                 LST_Geosynthetics.Items.RemoveAt(NselectedItem)
+                ' Removing the only section leaves nothing to edit, so the editor is disabled
+                ' along with the list.
+                If NItems = 0 Then Enable_form(False)
                 LST_Geosynthetics.SelectedIndex = NItems - 1
 
             End If
@@ -311,8 +310,8 @@ Public Class FRM_Geotextiles
     End Sub
 
     ''' <summary>
-    ''' When the list already has sections, Yes replaces the last section in the list, not the
-    ''' selected one, and No appends. An empty list gets the import appended without asking.
+    ''' When the list already has sections, Yes replaces the selected section, or the last one when
+    ''' nothing is selected, and No appends. An empty list gets the import appended without asking.
     ''' </summary>
     Private Sub BTN_Import_Click(sender As Object, e As EventArgs) Handles BTN_Import.Click
         Dim DBsection As New FRM_GeotextileDatabase
@@ -331,10 +330,12 @@ Public Class FRM_Geotextiles
                 MyInit.Add(-1)
                 LST_Geosynthetics.Items.Add(MySS1(Nitem).Name)
                 LST_Geosynthetics.SelectedIndex = Nitem
+                Enable_form(True)
             Else
 
                 If MsgBox(MsgTxt, MsgBoxStyle.YesNo, "Warning: Replace section?") = vbYes Then
 
+                    If LST_Geosynthetics.SelectedIndex >= 0 Then Nitem = LST_Geosynthetics.SelectedIndex
                     DBsection.PassToGeotextile(MySS1(Nitem))
                     LST_Geosynthetics.Items(Nitem) = MySS1(Nitem).Name
 
@@ -381,6 +382,7 @@ Public Class FRM_Geotextiles
         ErrorProvider1.SetError(sender, "")
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).J = CDbl(sender.Text)
     End Sub
 
@@ -390,6 +392,7 @@ Public Class FRM_Geotextiles
         ErrorProvider1.SetError(sender, "")
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).J = CDbl(sender.Text)
     End Sub
     Private Sub TXT_name_Validated(sender As Object, e As EventArgs) Handles TXT_Name.Validated
@@ -404,7 +407,8 @@ Public Class FRM_Geotextiles
 
         Try
             For i = 0 To LST_Geosynthetics.Items.Count - 1
-                If StrComp(Ntext, N, vbTextCompare) = 0 Then _
+                N = LST_Geosynthetics.Items(i)
+                If StrComp(Ntext, N, vbTextCompare) = 0 And i <> NSS Then _
                 Throw New Exception("This geotextile name already exists. Enter another name.")
             Next
             ' The list text is updated along with MySS1 because the uniqueness check reads names
@@ -461,6 +465,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).LL = CDbl(sender.Text)
     End Sub
 
@@ -482,6 +487,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).LW = CDbl(sender.Text)
     End Sub
 
@@ -503,6 +509,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).Uweight = CDbl(sender.Text)
     End Sub
 
@@ -524,6 +531,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).Strain = CDbl(sender.Text)
     End Sub
 
@@ -582,6 +590,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).Creep = CDbl(sender.Text)
     End Sub
 
@@ -602,6 +611,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).LTS = CDbl(sender.Text)
     End Sub
 
@@ -623,6 +633,7 @@ Public Class FRM_Geotextiles
 
         Ntext = sender.text
         NSS = LST_Geosynthetics.SelectedIndex
+        If NSS < 0 Then Exit Sub
         MySS1(NSS).TTS = CDbl(sender.Text)
 
     End Sub
