@@ -240,6 +240,26 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub WizardMicropileWithItsCasingLengthClearedKeepsTheTotalLength()
+        ' A micropile (a common pile) whose casing length box is cleared and left: the wizard keeps
+        ' the total length it had and goes on.
+        HelixPileTests.MainWindow()
+        Dim took As Boolean, total As String = Nothing
+        HelixPileTests.WithDialogs(Sub()
+                                       Dim w As New FRM_HelicalWizard(False)
+                                   End Sub,
+                                   Sub(f)
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RB_TYPE_COMMON"))
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RB_PT_MICROPILE"))
+                                       took = HelixPileTests.TypeInto(HelixPileTests.Ctl(f, "TXT_Lcasing"), "")
+                                       total = CType(HelixPileTests.Ctl(f, "TXT_Lfix"), Control).Text
+                                       f.Close()
+                                   End Sub)
+        Assert.True(took)
+        Assert.Equal("20", total)
+    End Sub
+
+    <Fact>
     Public Sub AiAssistantWindowOpensAndAQuestionEndsInTheNoConnectionMessage()
         ' AI assistant: its settings dialog (OK), then the chat window; a question there meets no
         ' online service and ends in the program's own "Could not connect" message.
