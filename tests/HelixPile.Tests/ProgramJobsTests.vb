@@ -124,6 +124,26 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub MoveModelOfAllSectionsCancelledAtEachWarningLeavesTheBorings()
+        ' Two sections, "move the coordinates for all the design sections": each section's warning
+        ' cancelled moves no section, and so no boring either.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "buttonAddBlankDS"))
+        Dim boring As Double = Project3D.Borings(1).MyLayers(1).EL
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_MoveModel")),
+            Sub(f)
+                If TypeOf f Is FRM_LEVEL Then
+                    DirectCast(f, FRM_LEVEL).TXT_EL.Text = "5"
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    HelixPileTests.Press(f, If(HelixPileTests.MessageText(f).Contains("all the design sections"), "Yes", "Cancel"))
+                End If
+            End Sub)
+        Assert.Equal(0.0, Project3D.DesignSections(0).Stages(0).SurfaceL(0).Y)
+        Assert.Equal(boring, Project3D.Borings(1).MyLayers(1).EL)
+    End Sub
+
+    <Fact>
     Public Sub BoringEditorAddsALayerAndASecondBoringThatTheSectionCanUse()
         Dim frm = HelixPileTests.MainWindow()
         Dim layers As Integer = Project3D.Borings(1).MyLayers.Count
