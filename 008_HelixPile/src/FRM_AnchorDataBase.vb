@@ -271,7 +271,7 @@ Public Class FRM_AnchorDataBase
                 myRow(6) = GetTextToCharNew(myLine, n, vbTab)
                 myRow(7) = GetTextToCharNew(myLine, n, vbCrLf)
 
-                If GeneralInfo.UnitSystem = eUnitSystem.SI_CmKn Then
+                If GeneralInfo.UnitSystem = eUnitSystem.SI_CmKn AndAlso myRow(0) <> "" Then
                     'file is in SI units
                     'convert to current unit system
                     formattedNumber = myRow(1)
@@ -317,11 +317,12 @@ Public Class FRM_AnchorDataBase
 
 
         Catch ex As Exception
+            DGV.Rows.Clear()
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
-        ' This runs after a reported exception too, so the file is released. Rows read before a
-        ' failure stay in the grid.
+        ' This runs after a reported exception too, so the file is released. The grid is emptied
+        ' when a load fails.
         FileClose(myfile)
 
     End Sub
