@@ -235,9 +235,9 @@ Partial Public Class FRM_HelicalPileSupport
         'Check CheckBoxes status
 
         For I = 1 To DataGridView1.Rows.Count
-            ' The first row, an empty row or a row that had no section can never be tapered, so
-            ' its checkbox is cleared and locked.
-            If DataGridView1.Rows(I - 1).Cells(1).Value = "" Or I - 1 = 0 Or rowSectionIndex(I) = -1 Then
+            ' The first row, an empty row, or a row that had no section or follows one that had
+            ' none can never be tapered, so its checkbox is cleared and locked.
+            If DataGridView1.Rows(I - 1).Cells(1).Value = "" Or I - 1 = 0 Or rowSectionIndex(I) = -1 Or rowSectionIndex(I - 1) = -1 Then
                 DataGridView1(3, I - 1).Value = False 'Ensure false
                 DataGridView1(3, I - 1).ReadOnly = True ' Ensure False
             ElseIf (MOD_3D_Project.NonHelicalSections(rowSectionIndex(I)).SectionType = 3 And MOD_3D_Project.NonHelicalSections(rowSectionIndex(I - 1)).SectionType = 3) Then
