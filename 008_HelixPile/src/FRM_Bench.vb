@@ -252,9 +252,9 @@ Public Class FRM_Bench
             ' The value is written back as an integer, so "2.6" shows as "3".
             sender.Text = MyVal
             Dim My2 As Integer = CInt(Me.TXT_Pr2.Text)
-            ' The upper limit is the larger of the To box and the last stage index. Example: To =
-            ' 2 with 5 stages allows up to 4.
-            My2 = Math.Max(My2, DesignSections(nSectionCur).Stages.Count - 1)
+            ' The upper limit is the smaller of the To box and the last stage index. Example: To =
+            ' 2 with 5 stages allows up to 2.
+            My2 = Math.Min(My2, DesignSections(nSectionCur).Stages.Count - 1)
             Dim My1 As Integer = 0
             If MyVal < My1 Or MyVal > My2 Then
                 Throw New Exception("Enter a stage between " & My1 & " and " & My2)
