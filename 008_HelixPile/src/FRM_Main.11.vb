@@ -523,7 +523,7 @@ Partial Public Class FRM_Main
             For Each Item As TabPage In TabControlDesignSection.TabPages
                 If Item.Text = "3D view" Then
                     bExist = True
-                    Item.Focus()
+                    TabControlDesignSection.SelectTab(Item)
                     Exit Sub
                 End If
             Next
