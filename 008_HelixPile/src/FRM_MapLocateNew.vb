@@ -170,6 +170,7 @@ Public Class FRM_MapLocateNew
                 Try
                     MapReference.SaveGoogleAPItoFile(TXT_GoogleKEY.Text)
                 Catch ex As Exception
+                    MsgBox(ex.ToString)
                 End Try
             End If
             Try
