@@ -589,7 +589,7 @@ Module MOD_MapReferences
                     PrintLine(195, MyKey)
                     FileClose(195)
                 Catch ex As Exception
-
+                    Throw
                 End Try
             End If
         End Sub
