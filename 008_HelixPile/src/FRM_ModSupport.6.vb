@@ -187,9 +187,9 @@ Partial Class FRM_ModSupport
                         Next
                 End Select
 
-                If MySPIndex <= Nd Then
+                If MySPIndex <= CBX_Index.Items.Count - 1 Then
                     CBX_Index.SelectedIndex = MySPIndex
-                Else
+                ElseIf CBX_Index.Items.Count > 0 Then
                     CBX_Index.SelectedIndex = 0
                 End If
                 ShowStrutSlabBoxes(False, False, False, False)
@@ -705,7 +705,7 @@ Partial Class FRM_ModSupport
 
             If MySPIndex <= nd Then
                 CBX_Index.SelectedIndex = MySPIndex
-            Else
+            ElseIf nd >= 0 Then
                 CBX_Index.SelectedIndex = 0
             End If
 
