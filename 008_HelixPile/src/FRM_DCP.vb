@@ -291,7 +291,8 @@ L2:
                 ' For the first point j - 1 is -1, so this throws and the new point keeps its
                 ' defaults.
                 BorTemp(Ci).DP(j).N10 = BorTemp(Ci).DP(j - 1).N10
-                DGV.Item(0, j).Value = BorTemp(Ci).DP(j - 1).Z + MaxGap
+                BorTemp(Ci).DP(j).Z = BorTemp(Ci).DP(j - 1).Z + MaxGap
+                DGV.Item(0, j).Value = BorTemp(Ci).DP(j).Z
             Catch err As Exception
 
             End Try
@@ -303,7 +304,7 @@ L2:
         Dim i As Integer = e.Row.Index
         Dim Ci As Integer = BoringList.SelectedIndex
         Dim MyUnit As String
-        If DGV.Rows.Count > 1 Then
+        If BorTemp(Ci).DP.Count > 1 Then
             DGV.Rows.RemoveAt(i)
             e.Cancel = True
             GetDCPFromDG(BorTemp(Ci), DGV)
