@@ -137,6 +137,22 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub EditPileLoadsKeepsTheDeletionOfEveryLoad()
+        Dim frm = HelixPileTests.MainWindow()
+        ' OK with the load list emptied by Delete.
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EditLoads")),
+                                   Sub(f)
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RBTN_New1"))
+                                       Dim lst = CType(HelixPileTests.Ctl(f, "LST"), ListBox)
+                                       While lst.Items.Count > 0
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RBTN_Delete1"))
+                                       End While
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.Empty(Project3D.DesignSections(0).PileSupports(0).MyLoads.MyLoads)
+    End Sub
+
+    <Fact>
     Public Sub UnitsListConvertsTheProject()
         Dim frm = HelixPileTests.MainWindow()
         Dim units = HelixPileTests.Ctl(frm, "listMeasurementUnits")
