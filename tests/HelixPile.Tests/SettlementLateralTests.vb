@@ -169,6 +169,21 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
+    Public Sub DeletingTheOnlyAxialLoadTestUnlinksTheStage()
+        ' Axial load test records: Delete on the only record, then OK.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.LoadTestRecords = {New MOD_LoadTest.LoadTest With {.Name = "PT-1"}}
+        Project3D.DesignSections(0).Stages(0).LoadTestIndex = 0
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_LoadTests")),
+                                   Sub(f)
+                                       HelixPileTests.Press(f, "RBTN_Delete")
+                                       HelixPileTests.Press(f, "BTNok")
+                                   End Sub)
+        Assert.Null(Project3D.LoadTestRecords)
+        Assert.Equal(-1, Project3D.DesignSections(0).Stages(0).LoadTestIndex)
+    End Sub
+
+    <Fact>
     Public Sub LateralAnalysisOptionsSetTheStage()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_LAT_PUSHOVER"))
