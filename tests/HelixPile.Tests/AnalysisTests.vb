@@ -3,6 +3,7 @@
 ' method, torque method, torque table, torque profile for all sections, 3D view), then the rules and
 ' error paths these rest on.
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -253,6 +254,20 @@ Public Class AnalysisTests
                                        HelixPileTests.Press(f, "Cancel")
                                    End Sub)
         Assert.IsType(Of FRM_TorqueProfiles)(opened)
+    End Sub
+
+    <Fact>
+    Public Sub TorqueProfilePickedForTheOnlySectionResetsItsResults()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim cbx = HelixPileTests.Ctl(frm, "CBX_TorqueProfile")
+        ' The profiles' list, as FRM_Main.New fills it ("Not assigned", then each profile).
+        GetType(FRM_Main).GetMethod("Update_TorqueProfileListElegant", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {cbx, MOD_Helical.TorqueInstallationProfiles})
+        Project3D.DesignSections(0).TorqueFactorProfile = 0
+        frm.PerformAllCalcs(True)
+        Assert.True(Project3D.DesignSections(0).IsCalculated)
+        cbx.SelectedIndex = 2 ' the second profile
+        Assert.Equal(1, Project3D.DesignSections(0).TorqueFactorProfile)
+        Assert.False(Project3D.DesignSections(0).IsCalculated)
     End Sub
 
     <Fact>
