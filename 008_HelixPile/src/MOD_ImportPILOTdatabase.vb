@@ -19,16 +19,18 @@ Partial Module MOD_ImportPILOTdatabase
             ' fresh, unopened one, so callers must call Open themselves. The file is therefore
             ' opened twice on success.
             Try
-                Dim testConn As New OleDbConnection(connectionString)
-                testConn.Open()
-                testConn.Close()
+                Using testConn As New OleDbConnection(connectionString)
+                    testConn.Open()
+                    testConn.Close()
+                End Using
                 Return New OleDbConnection(connectionString)
             Catch ex As Exception
                 ' Fallback to Jet for older files
                 connectionString = $"Provider=Microsoft.Jet.OLEDB.4.0;Data Source={dbPath};Persist Security Info=False;"
-                Dim jetConn As New OleDbConnection(connectionString)
-                jetConn.Open()
-                jetConn.Close()
+                Using jetConn As New OleDbConnection(connectionString)
+                    jetConn.Open()
+                    jetConn.Close()
+                End Using
                 Return New OleDbConnection(connectionString)
             End Try
         Catch ex As Exception
