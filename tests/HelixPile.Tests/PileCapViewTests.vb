@@ -181,6 +181,30 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub CapWizardOpensOnAProjectWithoutHelicalAnchors()
+        ' A project with no helical anchors: the Pile Cap Wizard opens all the same and builds its
+        ' 2 x 2 cap on the section's (drilled) pile.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Project3D.HelicalAnchors = Nothing
+        Dim wizard As Boolean
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Pile_CapWiz")),
+            Sub(f)
+                If TypeOf f Is FRM_PileCapWiz Then
+                    wizard = True
+                    DirectCast(f, FRM_PileCapWiz).TXT_nX.Text = "2" : DirectCast(f, FRM_PileCapWiz).TXT_nY.Text = "2"
+                    HelixPileTests.Press(f, "OK")
+                ElseIf TypeOf f Is FRM_Footing Then
+                    HelixPileTests.Press(f, "OK")
+                Else
+                    HelixPileTests.Press(f, "Yes")
+                End If
+            End Sub)
+        Assert.True(wizard)
+        Assert.Equal(4, ds.Footings(0).Piles.Count)
+    End Sub
+
+    <Fact>
     Public Sub CapPilesFromTheWizardAreDrawnOnThePlan()
         ' Pile Cap Wizard (2 x 2 helical piles, 12 x 10), OK in the cap editor: the plan shows a
         ' plate in each quarter of the cap, and the main window is usable again.
