@@ -58,6 +58,22 @@ Public Class SettlementLateralTests
         Assert.Equal(CStr(rm), box.Text)
     End Sub
 
+    <Fact>
+    Public Sub CriteriaDialogTakesACoefficientTypedAfterADelete()
+        ' Edit pile settlement acceptance criteria: Delete the selected criterion (the list then has
+        ' no selection), type a coefficient and leave the box; OK stores the other criteria.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim n As Integer = MOD_Helical.PileSettlementCriteria.Length
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_PY_Criteria")),
+            Sub(f)
+                Dim c = DirectCast(f, FRM_PileCriteria)
+                HelixPileTests.ClickOn(c.RBTN_Delete1)
+                HelixPileTests.TypeInto(c.TXT_A, "2")
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(n - 1, MOD_Helical.PileSettlementCriteria.Length)
+    End Sub
+
     ' A left click of the mouse on control c (button down and up at a point inside it): as in a user's
     ' click, the control takes the focus first, so the box being left is validated.
     Private Shared Sub MouseClick(c As Control)
