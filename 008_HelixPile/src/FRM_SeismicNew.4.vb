@@ -34,8 +34,8 @@ Partial Public Class FRM_SeismicNew
         'Inputs and related checks
         Dim Step1 As Integer = 1
         ' ErrorString is set only by the zero checks below, and Step1 starts at 1. A CDbl failure
-        ' therefore reaches the catch with no message text and moves focus to the displacement
-        ' field.
+        ' therefore reaches the catch with no message text, shows its own message instead and
+        ' moves focus to the displacement field.
         Dim ErrorString As String
         Try
             Dim Ao As Double = CDbl(TXT_AxBase.Text)
@@ -95,6 +95,7 @@ Partial Public Class FRM_SeismicNew
             R = Math.Round(R, 3)
             TXT_EQ_R.Text = R
         Catch ex As Exception
+            If ErrorString Is Nothing Then ErrorString = ex.Message
             MsgBox(ErrorString, MsgBoxStyle.OkOnly + MsgBoxStyle.DefaultButton1, "Warning: Equation Cannot be Used.")
             If Step1 = 1 Then TXT_EQ_Dx.Focus()
             If Step1 = 2 Then TXT_AxBase.Focus()
