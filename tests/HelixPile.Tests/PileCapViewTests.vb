@@ -144,6 +144,24 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub SeismicOptionsKeepTheSettingsAfterTheWallHeight()
+        ' Seismic options on a stage without a custom wall height: "hydrodynamic pressures" ticked,
+        ' then OK, is kept on the stage, with no error shown.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim st = Project3D.DesignSections(0).Stages(0)
+        st.EQ_HydroDynamic_UsePressures = False
+        Dim messages As New List(Of String)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_LEM_EQ),
+                                   Sub(f)
+                                       If Not TypeOf f Is FRM_SeismicNew Then messages.Add(HelixPileTests.MessageText(f)) : HelixPileTests.Press(f, "OK") : Exit Sub
+                                       HelixPileTests.ClickOn(DirectCast(f, FRM_SeismicNew).CHK_EQ_HydroPressures)
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.Empty(messages)
+        Assert.True(st.EQ_HydroDynamic_UsePressures)
+    End Sub
+
+    <Fact>
     Public Sub DynamicSettingsButtonSetsTheStageTimeSteps()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_DynamicSettings),
