@@ -162,6 +162,30 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub SeismicDm08RecalculationKeepsTheVerticalToHorizontalRatio()
+        ' Seismic options, code DM08 (Italian), "Recalculate R": class "None" (a = 1) and a large
+        ' design displacement (b at its 0.2 floor) give aX = 0.25 * 1.2 * 1 * 0.2 * 1 = 0.06, and
+        ' aY keeps the fields' ratio aY/aX = 0.1/0.2, so 0.03.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ax As String = Nothing, ay As String = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_LEM_EQ),
+                                   Sub(f)
+                                       If Not TypeOf f Is FRM_SeismicNew Then HelixPileTests.Press(f, "OK") : Exit Sub
+                                       Dim eq = DirectCast(f, FRM_SeismicNew)
+                                       eq.CHK_EQ_UseCodeAx.Checked = True
+                                       eq.LST_EQ_Code.SelectedIndex = 1
+                                       For Each entry In {"TXT_AxBase:0.25", "TXT_EQ_S:1.2", "TXT_EQ_St:1", "TXT_EQ_I:1", "TXT_Ax:0.2", "TXT_Ay:0.1", "TXT_Hwall:10", "TXT_ITA_Us:100000"}
+                                           HelixPileTests.TypeInto(CType(HelixPileTests.Ctl(f, entry.Split(":"c)(0)), Control), entry.Split(":"c)(1))
+                                       Next
+                                       HelixPileTests.ClickOn(eq.BTN_R_DM08_Calculate)
+                                       ax = eq.TXT_Ax.Text : ay = eq.TXT_Ay.Text
+                                       HelixPileTests.Press(f, "Cancel")
+                                   End Sub)
+        Assert.Equal("0.06", ax)
+        Assert.Equal("0.03", ay)
+    End Sub
+
+    <Fact>
     Public Sub DynamicSettingsButtonSetsTheStageTimeSteps()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_DynamicSettings),
