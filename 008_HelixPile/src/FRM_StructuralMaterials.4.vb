@@ -99,7 +99,8 @@ Partial Public Class FRM_StructuralMaterials
             ID = LST_STL.SelectedIndex
             Material_fromSteelWDatabase(S, tempDataFile, Msteel(ID), Project3D.GeneralInfo.UnitSystem)
         Catch ex As Exception
-
+            MsgBox(ex.ToString, , "ERROR: IMPORTING Steel material from database")
+            Exit Sub
         End Try
 
         Try
