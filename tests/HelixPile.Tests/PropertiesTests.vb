@@ -226,6 +226,18 @@ Public Class PropertiesTests
     End Sub
 
     <Fact>
+    Public Sub DeletingTheOnlySptRecordLeavesNoRecord()
+        Dim frm = Window()
+        AddSptRecord(frm, "12", "30")
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Delete")
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(0, Project3D.SPT_Records.Count)
+    End Sub
+
+    <Fact>
     Public Sub CptAnalysisOptionsSetOnlyTheirOwnStageSetting()
         Dim frm = Window()
         Dim h = Project3D.DesignSections(0).Stages(0).HelicalSettings
