@@ -238,6 +238,25 @@ Public Class PropertiesTests
     End Sub
 
     <Fact>
+    Public Sub SptRowGivenOnlyItsBlowCountKeepsTheDepthTheGridShows()
+        ' The added row shows the depth above plus the step; the record keeps that depth.
+        Dim frm = Window()
+        Dim shown As Object = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Add")
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
+                TypeCell(g, 0, 1, "12")
+                TypeCell(g, 1, 1, "30")
+                shown = g(0, 1).Value
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal(6.0, CDbl(shown))
+        Assert.Equal({1.0, 6.0}, Project3D.SPT_Records(0).DP.Select(Function(p) p.Z))
+        Assert.Equal(30.0, Project3D.SPT_Records(0).DP(1).SPT)
+    End Sub
+
+    <Fact>
     Public Sub CptAnalysisOptionsSetOnlyTheirOwnStageSetting()
         Dim frm = Window()
         Dim h = Project3D.DesignSections(0).Stages(0).HelicalSettings
