@@ -257,6 +257,24 @@ Public Class PropertiesTests
     End Sub
 
     <Fact>
+    Public Sub SptLayerDeletedWithDeleteLayerGoesAlone()
+        Dim frm = Window()
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPLT_SPT")),
+            Sub(f)
+                HelixPileTests.Press(f, "RBTN_Add")
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
+                TypeCell(g, 0, 0, "1") : TypeCell(g, 0, 1, "3")
+                TypeCell(g, 1, 0, "2") : TypeCell(g, 1, 1, "5")
+                TypeCell(g, 2, 0, "3") : TypeCell(g, 2, 1, "7")
+                g.CurrentCell = g(0, 1)
+                HelixPileTests.Press(f, "BTN_DeleteLayer")
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        Assert.Equal({1.0, 3.0}, Project3D.SPT_Records(0).DP.Select(Function(p) p.Z))
+        Assert.Equal({3.0, 7.0}, Project3D.SPT_Records(0).DP.Select(Function(p) p.SPT))
+    End Sub
+
+    <Fact>
     Public Sub CptAnalysisOptionsSetOnlyTheirOwnStageSetting()
         Dim frm = Window()
         Dim h = Project3D.DesignSections(0).Stages(0).HelicalSettings
