@@ -21,6 +21,7 @@ Public Class Graphics2D
     ''' </summary>
     Sub define(ByRef illustrationObject As Object, ByRef backgroundcolor As Object, Optional ByVal usePredefinedBuff As Object = False, Optional ByRef PredefinedBuffer As Object = 0)
 
+        If myBuffer IsNot Nothing AndAlso Not PredefinedBuff Then myBuffer.Dispose()
         PredefinedBuff = usePredefinedBuff
         ' When usePredefinedBuff is True, PredefinedBuffer must hold a BufferedGraphics; its
         ' default of 0 cannot be assigned to myBuffer.
@@ -244,6 +245,9 @@ Public Class Graphics2D
         Dim xRegion As New Region(buffpath)
         xRegion.Exclude(bufferpath)
         myBuffer.Graphics.FillRegion(brush, xRegion)
+        xRegion.Dispose()
+        buffpath.Dispose()
+        bufferpath.Dispose()
 
         myBuffer.Graphics.DrawPolygon(pen, buffpoint)
         myBuffer.Graphics.DrawPolygon(pen, bufferpoint)
@@ -322,7 +326,9 @@ Public Class Graphics2D
     Sub drawtext(ByVal word As Object, ByVal x As Object, ByVal y As Object, ByVal scaleX As Object, ByVal scaleY As Object)
         ' The text is 7 pt Arial with its top-left corner at the point, so it hangs below the
         ' given y.
-        myBuffer.Graphics.DrawString(word, New Font("Arial", 7, FontStyle.Regular), Brushes.Black, New PointF(Midwidth + Convert.ToInt32(scaleX * x), Midheight - Convert.ToInt32(scaleY * y)))
+        Using labelFont As New Font("Arial", 7, FontStyle.Regular)
+            myBuffer.Graphics.DrawString(word, labelFont, Brushes.Black, New PointF(Midwidth + Convert.ToInt32(scaleX * x), Midheight - Convert.ToInt32(scaleY * y)))
+        End Using
     End Sub
 
     Sub drawHorizontalDimensions(ByVal pen As Object, ByVal x1 As Object, ByVal x2 As Object, ByVal y1 As Object, ByVal y2 As Object, ByVal text As Object, ByVal scalex As Object, ByVal scaley As Object)
@@ -686,6 +692,9 @@ Public Class Graphics2D
         Dim xRegion As New Region(extbuffpath)
         xRegion.Exclude(extCutpath)
         myBuffer.Graphics.FillRegion(brush, xRegion)
+        xRegion.Dispose()
+        extbuffpath.Dispose()
+        extCutpath.Dispose()
 
         myBuffer.Graphics.DrawPolygon(pen, buffpoint)
         myBuffer.Graphics.DrawPolygon(pen, Cutpoint)
