@@ -162,6 +162,9 @@ Public Class Graphics2D
         Dim xRegion As New Region(extbuffpath)
         xRegion.Exclude(intbuffpath)
         myBuffer.Graphics.FillRegion(brush, xRegion)
+        xRegion.Dispose()
+        extbuffpath.Dispose()
+        intbuffpath.Dispose()
 
         myBuffer.Graphics.DrawPolygon(pen, buffpoint)
         myBuffer.Graphics.DrawPolygon(pen, intbuffpoint)
