@@ -68,7 +68,7 @@ Partial Public Class Gr3D_Circle
         Call calcSection3D(graphics, x1, y1, z1, False, xlocal, ylocal, zlocal, thetax, thetaz, thetay, wireoffset, color1, vertexId, indexId, wireIndexId, New Single() {x1 - x2, y1 - y2, z1 - z2})
 
         ' create graphic 2. section
-        Call calcSection3D(graphics, x2, y2, z2, True, xlocal, ylocal, zlocal, thetax, thetaz, thetay, wireoffset, color2, vertexId, indexId, wireIndexId, New Single() {x1 - x2, y1 - y2, z1 - z2})
+        Call calcSection3D(graphics, x2, y2, z2, True, xlocal, ylocal, zlocal, thetax, thetaz, thetay, wireoffset, color2, vertexId, indexId, wireIndexId, New Single() {x2 - x1, y2 - y1, z2 - z1})
 
         Return graphics
     End Function
