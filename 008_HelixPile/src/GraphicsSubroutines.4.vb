@@ -9,9 +9,9 @@ Partial Module GraphicsSubroutines
         x -= xc
         y -= yc
         z -= zc
-        Dim newx As Single
-        Dim newy As Single
-        Dim newz As Single
+        Dim newx As Double
+        Dim newy As Double
+        Dim newz As Double
         If thetaz <> 0 Then
             newx = x * Math.Cos(thetaz) - y * Math.Sin(thetaz)
             newy = x * Math.Sin(thetaz) + y * Math.Cos(thetaz)
