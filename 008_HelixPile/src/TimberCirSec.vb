@@ -38,7 +38,7 @@ Friend Class TimberCirSec
     End Function
     Public Overrides Function getI(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional ByVal isNonPrismatic As Boolean = False)
         ' Ieq is refreshed on every call, even in the tapered branch.
-        ' ParametrizationConcreteSection copies whatever Ieq and Aeq were last stored.
+        ' ParametrizationConcreteSection takes Ixx and A from getI and getA.
         Ieq = Math.PI * D ^ 4 / 64
         If isNonPrismatic = True Then
             ' The diameter is interpolated linearly from the previous section's D (percentage
@@ -143,8 +143,7 @@ Friend Class TimberCirSec
         returnSection.SectionType = SectionType
         returnSection.D = D
         returnSection.TimberId = TimberId
-        ' Aeq and Ieq are not copied. The clone's concrete section takes them as they stand in
-        ' the clone.
+        ' Aeq and Ieq are not copied. The clone's concrete section computes them from D.
         returnSection.ParametrizationConcreteSection()
         Return returnSection
     End Function
@@ -218,8 +217,8 @@ Friend Class TimberCirSec
         SectionConcreteSection.TimberMatIndex = TimberId
         ' H carries the diameter. ParametrizationFromConcreteSection reads it back as D.
         SectionConcreteSection.H = D
-        SectionConcreteSection.A = Aeq
-        SectionConcreteSection.Ixx = Ieq
+        SectionConcreteSection.A = getA()
+        SectionConcreteSection.Ixx = getI()
         ' Iyy equals Ixx because the section is round.
         SectionConcreteSection.Iyy = SectionConcreteSection.Ixx
     End Sub
