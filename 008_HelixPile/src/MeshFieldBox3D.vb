@@ -30,14 +30,15 @@ Public Class MeshFieldBox3D
     ''' </summary>
     Sub recordField(ByVal i, ByVal outputfile)
         outputfile.WriteLine("Field[" & i & "] = Box;")
-        outputfile.WriteLine("Field[" & i & "].VIn = " & meshIn & ";")
-        outputfile.WriteLine("Field[" & i & "].VOut = " & meshOut & ";")
-        outputfile.WriteLine("Field[" & i & "].XMin = " & xmin & ";")
-        outputfile.WriteLine("Field[" & i & "].XMax = " & xmax & ";")
-        outputfile.WriteLine("Field[" & i & "].YMin = " & ymin & ";")
-        outputfile.WriteLine("Field[" & i & "].YMax = " & ymax & ";")
-        outputfile.WriteLine("Field[" & i & "].ZMin = " & zmin & ";")
-        outputfile.WriteLine("Field[" & i & "].ZMax = " & zmax & ";")
+        Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        outputfile.WriteLine("Field[" & i & "].VIn = " & meshIn.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].VOut = " & meshOut.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].XMin = " & xmin.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].XMax = " & xmax.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].YMin = " & ymin.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].YMax = " & ymax.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].ZMin = " & zmin.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & i & "].ZMax = " & zmax.ToString(inv) & ";")
     End Sub
 
 End Class
