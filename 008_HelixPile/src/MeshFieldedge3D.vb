@@ -54,6 +54,7 @@ Public Class MeshFieldedge3D
             list = list & "," & edgeList(i)
         Next
 
+        Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         ' Each instance takes two field numbers from id, so ids start at 1 and must be unique. For
         ' example, id 3 writes field 5 (Distance) and field 6 (Threshold).
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 1 & "] = Distance;")
@@ -62,17 +63,18 @@ Public Class MeshFieldedge3D
 
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "] = Threshold;")
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].IField = " & 2 * (id - 1) + 1 & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMin = " & meshNear & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMax = " & meshFar & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMin = " & Lnear & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMax = " & Lfar & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMin = " & meshNear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMax = " & meshFar.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMin = " & Lnear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMax = " & Lfar.ToString(inv) & ";")
     End Sub
 
     Sub recordFieldOpenCascade(ByVal outputfile)
 
         ' Min and Max order the corners whatever the segment direction. eps must be defined
         ' earlier in the script; it widens the box so that curves on its faces are caught.
-        outputfile.WriteLine("c" & id & "() = Curve In BoundingBox{" & Math.Min(xi, xf) & "-eps, " & Math.Min(yi, yf) & "-eps, " & Math.Min(zi, zf) & "-eps," & Math.Max(xi, xf) & "+eps, " & Math.Max(yi, yf) & "+eps, " & Math.Max(zi, zf) & "+eps};")
+        Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        outputfile.WriteLine("c" & id & "() = Curve In BoundingBox{" & Math.Min(xi, xf).ToString(inv) & "-eps, " & Math.Min(yi, yf).ToString(inv) & "-eps, " & Math.Min(zi, zf).ToString(inv) & "-eps," & Math.Max(xi, xf).ToString(inv) & "+eps, " & Math.Max(yi, yf).ToString(inv) & "+eps, " & Math.Max(zi, zf).ToString(inv) & "+eps};")
 
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 1 & "] = Distance;")
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 1 & "].NNodesByEdge = 100;")
@@ -81,10 +83,10 @@ Public Class MeshFieldedge3D
 
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "] = Threshold;")
         outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].IField = " & 2 * (id - 1) + 1 & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMin = " & meshNear & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMax = " & meshFar & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMin = " & Lnear & ";")
-        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMax = " & Lfar & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMin = " & meshNear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].LcMax = " & meshFar.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMin = " & Lnear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & 2 * (id - 1) + 2 & "].DistMax = " & Lfar.ToString(inv) & ";")
     End Sub
 
 End Class
