@@ -461,7 +461,9 @@ Class PileGroupFEM
         .WindowStyle = ProcessWindowStyle.Normal
       })
         p.WaitForExit()
-        Return p.ExitCode
+        Dim exitCode As Integer = p.ExitCode
+        p.Dispose()
+        Return exitCode
 
     End Function
 
@@ -478,7 +480,9 @@ Class PileGroupFEM
         .WindowStyle = ProcessWindowStyle.Normal
       })
         p.WaitForExit()
-        Return p.ExitCode
+        Dim exitCode As Integer = p.ExitCode
+        p.Dispose()
+        Return exitCode
 
     End Function
 
