@@ -496,6 +496,7 @@ Class PilegroupSlab
             Dim myProcess As Process = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir + "\gmsh.exe", .Arguments = "MeshInput.geo -2 -o MeshOutput.msh -2", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
             myProcess.WaitForExit()
             ExitCode = myProcess.ExitCode
+            myProcess.Dispose()
             If ExitCode = 0 AndAlso CheckIfTriangle(meshDir) = False Then Exit For
 
             If ExitCode <> 0 Then
@@ -538,6 +539,7 @@ Class PilegroupSlab
         Dim myProcess As Process = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir + "\gmsh.exe", .Arguments = "MeshInput.geo -2 -o MeshOutput.msh -2", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
         myProcess.WaitForExit()
         rungmsh = myProcess.ExitCode
+        myProcess.Dispose()
     End Function
     ''' <summary>
     ''' Reads MeshOutput.msh and decides from the first element line after "$Elements" (8 or 9
