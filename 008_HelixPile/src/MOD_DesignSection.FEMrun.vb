@@ -46,6 +46,7 @@ Partial Module MOD_DesignSection
             Dim proc As Process = Process.Start(pStart)
             proc.WaitForExit()
             Dim returnCode As Integer = proc.ExitCode
+            proc.Dispose()
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("Finite element engine exit code: " & returnCode)
             If OnlyFlow Then Exit Sub
 
