@@ -271,9 +271,11 @@ Public Class FEManalysis
         Dim process As System.Diagnostics.Process = System.Diagnostics.Process.Start(pi)
         ' Blocks the calling thread until the engine process ends.
         process.WaitForExit()
+        Dim exitCode As Integer = process.ExitCode
+        process.Dispose()
         ''crash error
 
-        If process.ExitCode <> -1 Then
+        If exitCode <> -1 Then
             Return False
         End If
 
