@@ -35,8 +35,8 @@ Public Class FEperimeter3D
 
 
     ''' <summary>
-    ''' Even-odd ray test: the ray runs from (xo, yo) to a point right of every vertex. A collinear
-    ''' or endpoint hit counts as inside, so a point on the outline returns True.
+    ''' Even-odd ray test: the ray runs from (xo, yo) to a point right of every vertex. A point on
+    ''' the outline returns True; a ray through a vertex is counted by FEhelix3D.RayHit.
     ''' </summary>
     Function withinperimeterHorizontal(ByVal xo As Double, ByVal yo As Double) As Boolean
         Dim xmax As Double = -1000000
@@ -56,18 +56,17 @@ Public Class FEperimeter3D
         For i = 0 To xi.Count - 2
             'STP2 compare this segment if it intersects any of the boundary segments
             Dim segexc As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(i), yi(i), 0), New MeshNode(0, xi(i + 1), yi(i + 1), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-            If segexc(0) = 1 Or segexc(0) = 2 Then
-                Return True
-            ElseIf segexc(0) = 3 Then
-                number_intersections += 1
-            End If
+            Dim touch As Integer = FEhelix3D.RayHit(segexc, xi(i), yi(i), xi(i + 1), yi(i + 1), xo, yo, TOO, DELTAO)
+            If touch < 0 Then Return True
+            number_intersections += touch
         Next
 
         Dim segexc2 As Object = SegmentsIntersecting(New MeshSegment(New MeshNode(0, xi(xi.Count - 1), yi(xi.Count - 1), 0), New MeshNode(0, xi(0), yi(0), 0)), New MeshSegment(New MeshNode(0, TOO, DELTAO, 0), New MeshNode(0, xo, yo, 0)))
-        If Not (xi(xi.Count - 1) = xi(0) And yi(xi.Count - 1) = yi(0)) AndAlso (segexc2(0) = 1 Or segexc2(0) = 2) Then
+        Dim touch2 As Integer = FEhelix3D.RayHit(segexc2, xi(xi.Count - 1), yi(xi.Count - 1), xi(0), yi(0), xo, yo, TOO, DELTAO)
+        If Not (xi(xi.Count - 1) = xi(0) And yi(xi.Count - 1) = yi(0)) AndAlso touch2 < 0 Then
             Return True
-        ElseIf segexc2(0) = 3 Then
-            number_intersections += 1
+        ElseIf touch2 > 0 Then
+            number_intersections += touch2
         End If
 
         If number_intersections Mod 2 = 0 Then
@@ -79,8 +78,8 @@ Public Class FEperimeter3D
 
 
     ''' <summary>
-    ''' Classifies two segments by element 0 of the result: 0 none, 1 collinear, 2 endpoint contact,
-    ''' 3 crossing, followed by its rounded x and y.
+    ''' Classifies two segments by element 0 of the result: 0 none, 1 collinear and overlapping, 2
+    ''' endpoint contact, 3 crossing, followed by its rounded x and y.
     ''' </summary>
     Function SegmentsIntersecting(ByVal seg1 As MeshSegment, ByVal seg2 As MeshSegment)
         'tolerance Dim
@@ -107,6 +106,7 @@ Public Class FEperimeter3D
 
         '       PARALLEL LINES OR IDENTICAL
         If Math.Abs(D) <= tol And Math.Abs(sI) <= tol Then
+            If Math.Max(P1.x, P2.x) < Math.Min(P3.x, P4.x) Or Math.Max(P3.x, P4.x) < Math.Min(P1.x, P2.x) Or Math.Max(P1.y, P2.y) < Math.Min(P3.y, P4.y) Or Math.Max(P3.y, P4.y) < Math.Min(P1.y, P2.y) Then Return New Integer() {0}
             Return New Integer() {1}
         ElseIf Math.Abs(D) <= tol And sI <> 0.0 Then
             Return New Integer() {0}
