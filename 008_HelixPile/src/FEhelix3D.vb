@@ -559,19 +559,19 @@ Public Class FEhelix3D
         For i = 0 To xpRot_internal.Count - 2
             Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal(i), ypRot_internal(i), 0), New dpNode(0, xpRot_internal(i + 1), ypRot_internal(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
 
-            If check(0) = 1 Or check(0) = 2 Then
+            Dim hit As Integer = RayHit(check, xpRot_internal(i), ypRot_internal(i), xpRot_internal(i + 1), ypRot_internal(i + 1), xo, yo, minx, miny)
+            If hit < 0 Then
                 Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-            ElseIf check(0) = 3 Then
-                countIntersections += 1
             End If
+            countIntersections += hit
         Next
 
         Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal.Last, ypRot_internal.Last, 0), New dpNode(0, xpRot_internal(0), ypRot_internal(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        If check2(0) = 1 Or check2(0) = 2 Then
+        Dim hit2 As Integer = RayHit(check2, xpRot_internal.Last, ypRot_internal.Last, xpRot_internal(0), ypRot_internal(0), xo, yo, minx, miny)
+        If hit2 < 0 Then
             Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-        ElseIf check2(0) = 3 Then
-            countIntersections += 1
         End If
+        countIntersections += hit2
 
         If countIntersections Mod 2 = 0 Then
             Return False
@@ -582,9 +582,10 @@ Public Class FEhelix3D
     ''' <summary>
     ''' Classifies how two segments meet, using only x and y. The first array entry is the code: 0
     ''' for no contact, for two segments with the same end points, or for parallel lines that are
-    ''' not collinear; 1 for collinear; 2 when an end point of one segment lies on the other; 3 for
-    ''' a proper crossing, with the crossing's x and y in entries 1 and 2. The return type is Object
-    ''' and both Integer and Double arrays come back, so callers read check(0) late-bound.
+    ''' not collinear or do not overlap; 1 for collinear and overlapping; 2 when an end point of one
+    ''' segment lies on the other; 3 for a proper crossing, with the crossing's x and y in entries 1
+    ''' and 2. The return type is Object and both Integer and Double arrays come back, so callers
+    ''' read check(0) late-bound.
     ''' </summary>
     Function SegmentsIntersecting(ByVal seg1 As dpSegment, ByVal seg2 As dpSegment)
 
@@ -618,6 +619,7 @@ Public Class FEhelix3D
             ' This collinear test must stay ahead of the parallel test below. Both use the
             ' absolute tolerance tol, and D grows with the product of the two segment lengths.
             Dim a(0) As Integer
+            If Math.Max(u.x, v.x) < Math.Min(w.x, endNode.x) Or Math.Max(w.x, endNode.x) < Math.Min(u.x, v.x) Or Math.Max(u.y, v.y) < Math.Min(w.y, endNode.y) Or Math.Max(w.y, endNode.y) < Math.Min(u.y, v.y) Then Return a 'collinear, not overlapping
             a(0) = 1
             Return a 'collinear
         ElseIf Math.Abs(D) <= tol And Sc <> 0 Then
