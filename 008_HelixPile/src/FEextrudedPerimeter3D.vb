@@ -290,10 +290,10 @@ Public Class FEextrudedPerimeter3D
     End Function
 
     ''' <summary>
-    ''' Classifies two 2D segments by the first element of the returned array: 0 none, 1 collinear,
-    ''' 2 meeting at an endpoint, 3 crossing, followed by the crossing x and y. Callers read
-    ''' element 0, and for code 2 also elements 1 and 2 (which end touches), never the crossing
-    ''' x and y.
+    ''' Classifies two 2D segments by the first element of the returned array: 0 none, 1 collinear
+    ''' and overlapping, 2 meeting at an endpoint, 3 crossing, followed by the crossing x and y.
+    ''' Callers read element 0, and for code 2 also elements 1 and 2 (which end touches), never the
+    ''' crossing x and y.
     ''' </summary>
     Function SegmentsIntersecting(ByVal seg1 As MeshSegment, ByVal seg2 As MeshSegment)
         'tolerance Dim
@@ -321,6 +321,7 @@ Public Class FEextrudedPerimeter3D
 
         '       PARALLEL LINES OR IDENTICAL
         If Math.Abs(D) <= tol And Math.Abs(sI) <= tol Then
+            If Math.Max(P1.x, P2.x) < Math.Min(P3.x, P4.x) Or Math.Max(P3.x, P4.x) < Math.Min(P1.x, P2.x) Or Math.Max(P1.y, P2.y) < Math.Min(P3.y, P4.y) Or Math.Max(P3.y, P4.y) < Math.Min(P1.y, P2.y) Then Return New Integer() {0}
             Return New Integer() {1}
         ElseIf Math.Abs(D) <= tol And sI <> 0.0 Then
             Return New Integer() {0}
