@@ -410,6 +410,27 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub WaveOptionsOkWithAnEmptyBoxKeepsTheDialogAndTheStageSettings()
+        ' OK with the Hs box empty says why and leaves the dialog open; Cancel then keeps the
+        ' stage's settings, the changed wall angle too.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ST = Project3D.DesignSections(0).Stages(0)
+        Dim beta As Double = ST.WaveSettings.BETA
+        Dim said As New List(Of String)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_WaveOptions")),
+            Sub(f)
+                If TypeOf f IsNot FRM_WaveOptions Then said.Add(HelixPileTests.MessageText(f)) : HelixPileTests.Press(f, "OK") : Return
+                Dim w = DirectCast(f, FRM_WaveOptions)
+                w.TXT_BETA.Text = CStr(beta + 10)
+                w.TXT_Hs.Text = ""
+                HelixPileTests.Press(w, "OK")
+                HelixPileTests.Press(w, "Cancel")
+            End Sub)
+        Assert.Single(said)
+        Assert.Equal(beta, ST.WaveSettings.BETA)
+    End Sub
+
+    <Fact>
     Public Sub DisturbanceToggleAndPlateFactorsScaleThePlateCapacity()
         Dim frm = HelixPileTests.MainWindow()
         Helical()
