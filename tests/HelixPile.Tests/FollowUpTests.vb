@@ -178,4 +178,21 @@ Public Class FollowUpTests
         Assert.Equal(second, MOD_Helical.TorqueInstallationProfiles(0).Name)
         Assert.Equal(0, Project3D.DesignSections(0).TorqueFactorProfile)
     End Sub
+
+    <Fact>
+    Public Sub DeletingEveryTorqueProfileLeavesNoneAndUnlinksTheSection()
+        ' "Torque Factor Profile" editor: deleting both profiles, then OK, leaves no profiles and
+        ' the section linked to none.
+        Dim frm = HelixPileTests.MainWindow()
+        Assert.Equal(2, MOD_Helical.TorqueInstallationProfiles.Length)
+        Project3D.DesignSections(0).TorqueFactorProfile = 1
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "Button4")),
+                                   Sub(f)
+                                       HelixPileTests.Press(f, "RBTN_Delete")
+                                       HelixPileTests.Press(f, "RBTN_Delete")
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Assert.Null(MOD_Helical.TorqueInstallationProfiles)
+        Assert.Equal(-1, Project3D.DesignSections(0).TorqueFactorProfile)
+    End Sub
 End Class
