@@ -115,7 +115,7 @@ Public Class FRM_LoadAlongPile
     ''' </summary>
     Private Sub GetBasicFRM(ByRef L As Object,ByRef MyN1 As Integer)
         If Not MyL.MyLoads Is Nothing Then
-            Call getForm(MyL.MyLoads(LST.SelectedIndex))
+            If LST.SelectedIndex >= 0 Then Call getForm(MyL.MyLoads(LST.SelectedIndex))
             For iL = 0 To MyL.MyLoads.Count - 1
                 If MyL.MyLoads(iL).IsSameAllStages Then
                     Dim Fx As Double = MyL.MyLoads(iL).FX(MyN)
