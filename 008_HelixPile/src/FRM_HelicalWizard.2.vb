@@ -573,9 +573,9 @@ Partial Public Class FRM_HelicalWizard
     Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles BTN_ToolLuV.Click
 
         ' The menu opens just right of the button and below it, in form coordinates built from the
-        ' tab and group box offsets.
-        Dim L As Integer = TAB_WIZ.Location.X + sender.location.x + 15 + sender.width
-        Dim t As Integer = TAB_WIZ.Location.Y + GRB_Unbraced.Location.Y + sender.location.y + 23
+        ' tab, group box and panel offsets (the button sits in PAN_Unbraced inside GRB_Unbraced).
+        Dim L As Integer = TAB_WIZ.Location.X + GRB_Unbraced.Location.X + PAN_Unbraced.Location.X + sender.location.x + 15 + sender.width
+        Dim t As Integer = TAB_WIZ.Location.Y + GRB_Unbraced.Location.Y + PAN_Unbraced.Location.Y + sender.location.y + 23
         CNTM_LuV.Show(Me, L, t)
     End Sub
 
