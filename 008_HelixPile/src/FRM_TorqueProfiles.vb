@@ -298,9 +298,9 @@ Public Class FRM_TorqueProfiles
             Try
 
                 i = NR
-                BorTemp(SELIND).DIAM(i) = BorTemp(SELIND).DIAM(i - 1)
+                BorTemp(SELIND).DIAM(i) = BorTemp(SELIND).DIAM(i - 1) + inc
                 BorTemp(SELIND).FACTOR(i) = BorTemp(SELIND).FACTOR(i - 1)
-                DGV(0, i).Value = BorTemp(SELIND).DIAM(i) + inc
+                DGV(0, i).Value = BorTemp(SELIND).DIAM(i)
                 DGV(1, i).Value = BorTemp(SELIND).FACTOR(i)
             Catch ex As Exception
             End Try
