@@ -195,4 +195,28 @@ Public Class FollowUpTests
         Assert.Null(MOD_Helical.TorqueInstallationProfiles)
         Assert.Equal(-1, Project3D.DesignSections(0).TorqueFactorProfile)
     End Sub
+
+    <Fact>
+    Public Sub TorqueProfileRowGivenOnlyItsFactorKeepsTheDiameterTheGridShows()
+        ' "Torque Factor Profile" editor: a row started by typing only its factor shows the
+        ' diameter above plus the step; OK keeps that diameter.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim diams = MOD_Helical.TorqueInstallationProfiles(0).DIAM.ToArray()
+        Dim shown As Object = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "Button4")),
+                                   Sub(f)
+                                       Dim g = CType(HelixPileTests.Ctl(f, "DGV"), DataGridView)
+                                       Dim row = g.Rows.Add()
+                                       HelixPileTests.Raise(g, "UserAddedRow", New DataGridViewRowEventArgs(g.Rows(g.Rows.Count - 1)))
+                                       g(1, row).Value = "0.5"
+                                       HelixPileTests.Raise(g, "CellValidated", New DataGridViewCellEventArgs(1, row))
+                                       shown = g(0, row).Value
+                                       HelixPileTests.Press(f, "OK")
+                                   End Sub)
+        Dim saved = MOD_Helical.TorqueInstallationProfiles(0)
+        Assert.Equal(diams.Length + 1, saved.DIAM.Length)
+        Assert.True(CDbl(shown) > diams.Last())
+        Assert.Equal(CDbl(shown), saved.DIAM.Last())
+        Assert.Equal(0.5, saved.FACTOR.Last())
+    End Sub
 End Class
