@@ -201,6 +201,32 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub TimeHistoryDeletePointRemovesOnlyTheSelectedRow()
+        ' Time histories: both cells of the middle point of three selected, Delete Point removes
+        ' that point alone.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim left As New List(Of String)
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(frm.BTN_TimeHistories),
+                                   Sub(f)
+                                       Dim th = DirectCast(f, FRM_timeHistory)
+                                       HelixPileTests.ClickOn(th.RBTN_New1)
+                                       th.DGV_data.Rows.Clear()
+                                       For Each t In {"0", "1", "2"}
+                                           th.DGV_data.Rows.Add(New String() {t, t})
+                                       Next
+                                       th.DGV_data.ClearSelection()
+                                       th.DGV_data(0, 1).Selected = True
+                                       th.DGV_data(1, 1).Selected = True
+                                       HelixPileTests.ClickOn(th.BTN_deletePoint)
+                                       For Each r As DataGridViewRow In th.DGV_data.Rows
+                                           left.Add(CStr(r.Cells(0).Value))
+                                       Next
+                                       HelixPileTests.ClickOn(th.BTNCancel)
+                                   End Sub)
+        Assert.Equal({"0", "2"}, left)
+    End Sub
+
+    <Fact>
     Public Sub CancelInTheCapEditorKeepsTheCapAsItWas()
         ' The buttons work on the editor's copy of the cap: Cancel drops the added pile and load group.
         Dim frm = HelixPileTests.MainWindow()
