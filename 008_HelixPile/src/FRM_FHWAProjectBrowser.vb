@@ -225,7 +225,6 @@ Partial Public Class FRM_FHWAProjectBrowser
         Me.progressBar = New ProgressBar()
         Me.progressBar.Width = 200
         Me.progressBar.Height = 20
-        Me.progressBar.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right
         Me.progressBar.Visible = False
         Me.progressBar.Dock = DockStyle.Right
         Me.progressBar.Margin = New Padding(0, 5, 5, 5)
