@@ -124,7 +124,6 @@ Public Class FRM_PilotDatabaseSelector
             Using testConnection As OleDb.OleDbConnection = MOD_ImportPILOTdatabase.CreatePILOTConnection(txtFilePath.Text)
                 testConnection.Open()
                 testConnection.Close()
-                testConnection.Dispose()
             End Using
         Catch ex As Exception
             MessageBox.Show($"Unable to connect to the database:{vbCrLf}{vbCrLf}{ex.Message}", "Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
