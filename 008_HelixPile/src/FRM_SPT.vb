@@ -387,7 +387,6 @@ Out:
     End Sub
 
     Private Sub DGV2_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles DGV.UserDeletingRow
-        Dim MyRow As Integer = e.Row.Index
         Dim iRec As Integer = BoringList.SelectedIndex
         If DGV.Rows.Count > 1 Then
             ' The grid removes the row itself; UserDeletedRow then reads the points back.
