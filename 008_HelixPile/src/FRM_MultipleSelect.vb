@@ -196,8 +196,6 @@ Public Class FRM_MultipleSelect
                     nU1 = F.GetUpperBound(0)
 
                     If nU1 >= 0 Then
-                        nE = nU1
-                        ReDim sTmp(nE)
                         For i = 0 To nU1
                             LST_Items.Items.Add("Footing " & F(i))
                         Next
