@@ -100,12 +100,10 @@ Public Class FRM_SoilProfilesCheck
     ''' </summary>
     Private Sub getSoilProfiles(ByRef SoilProfiles As List(Of SoilParametersGeneration.ProjectInputForGpt))
         SoilProfilesReturn.Clear()
-        Dim rowIndex = 0
         For Each row As DataGridViewRow In ProjectSoilsGrid.Rows
             If row.Cells(0).Value = True Then
                 SoilProfilesReturn.Add(DirectCast(row.Tag, SoilParametersGeneration.ProjectInputForGpt))
             End If
-            rowIndex += 1
         Next
     End Sub
     ''' <summary>
