@@ -381,15 +381,14 @@ Public Class FRM_SummaryPage
                     MyPile = DS.Footings(MyFnum).Piles(ii).MyPile
                     MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
 
-                    Dim iO As Integer = ii
                     For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
                         For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
                             ' Only the row header column gets the pile name prefix, so rows from
                             ' different piles can be told apart.
                             If kk = 0 Then
-                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj) = "pile " & DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name & ", " & myResultsPilei(kk, jj)
+                                myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = "pile " & DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name & ", " & myResultsPilei(kk, jj)
                             Else
-                                myResultsPile(kk, iO * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
+                                myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
                             End If
 
 
