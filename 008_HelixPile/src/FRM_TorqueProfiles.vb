@@ -326,13 +326,6 @@ Public Class FRM_TorqueProfiles
         End If
     End Sub
 
-    Private Sub DGV2_UserDeletedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles DGV.UserDeletedRow
-        Dim nrow As Integer = e.Row.Index
-        Dim SELIND As Integer = BoringList.SelectedIndex
-        If DGV.Rows.Count >= 1 Then Call UpdateSPTgrid(BorTemp(SELIND))
-
-    End Sub
-
     Private Sub GetBoringFromDG(ByRef B As TorqueFactorProfile, ByRef DG As DataGridView)
         Try
 
