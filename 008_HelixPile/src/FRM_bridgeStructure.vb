@@ -27,14 +27,7 @@ Class FRM_bridgeStructure
     End Sub
 
     Private Sub deletepierlocation_Click(sender As Object, e As EventArgs) Handles deletepierlocation.Click
-        ' Several selected cells can share a row, so each row is removed once, highest first.
-        Dim rowIndices As New List(Of Integer)
-        For Each cell In DGV_pierlocations.SelectedCells
-            If cell.Selected = True AndAlso Not rowIndices.Contains(cell.rowIndex) Then rowIndices.Add(cell.rowIndex)
-        Next
-        rowIndices.Sort()
-        rowIndices.Reverse()
-        For Each rowIndex As Integer In rowIndices
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DGV_pierlocations)
             DGV_pierlocations.Rows.RemoveAt(rowIndex)
         Next
     End Sub

@@ -103,14 +103,7 @@ Public Class FRM_timeHistory
     End Sub
 
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles BTN_deletePoint.Click
-        ' Several selected cells can share a row, so each row is removed once, highest first.
-        Dim rowIndices As New List(Of Integer)
-        For Each cell As Object In DGV_data.SelectedCells
-            If cell.Selected = True AndAlso Not rowIndices.Contains(cell.RowIndex) Then rowIndices.Add(cell.RowIndex)
-        Next
-        rowIndices.Sort()
-        rowIndices.Reverse()
-        For Each rowIndex As Integer In rowIndices
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DGV_data)
             DGV_data.Rows.RemoveAt(rowIndex)
         Next
     End Sub

@@ -110,19 +110,7 @@ Friend Class Form_BridgeDeck
     End Sub
 
     Private Sub deletepierlocation_Click(sender As Object, e As EventArgs) Handles deletepierlocation.Click
-        Dim rowIndices As New List(Of Integer)
-        ' Several selected cells can share a row, so each row index is kept once.
-        For Each item In DataGridView1.SelectedCells
-            If item.Selected Then
-                Dim rowIndex As Integer = CInt(item.rowIndex)
-                If Not rowIndices.Contains(rowIndex) Then rowIndices.Add(rowIndex)
-            End If
-        Next
-        ' Rows are removed from the highest index down, so each removal does not shift the rows
-        ' still to be removed.
-        rowIndices.Sort()
-        rowIndices.Reverse()
-        For Each rowIndex As Integer In rowIndices
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DataGridView1)
             DataGridView1.Rows.RemoveAt(rowIndex)
         Next
     End Sub

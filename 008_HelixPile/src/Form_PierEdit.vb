@@ -60,14 +60,7 @@ Public Class Form_pierEdit
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Several selected cells can share a row, so each row is removed once, highest first.
-        Dim rowIndices As New List(Of Integer)
-        For Each myCell In DataGridView2.SelectedCells
-            If myCell.Selected AndAlso Not rowIndices.Contains(myCell.rowIndex) Then rowIndices.Add(myCell.rowIndex)
-        Next
-        rowIndices.Sort()
-        rowIndices.Reverse()
-        For Each rowIndex As Integer In rowIndices
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DataGridView2)
             DataGridView2.Rows.RemoveAt(rowIndex)
         Next
     End Sub

@@ -67,14 +67,7 @@ Public Class Form_capEdit
     End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         'qui elimino punti del piano, ora la cosa più importante è che si comporti bene..
-        ' Several selected cells can share a row, so each row is removed once, highest first.
-        Dim rowIndices As New List(Of Integer)
-        For Each cellselected In DataGridView2.SelectedCells
-            If cellselected.Selected AndAlso Not rowIndices.Contains(cellselected.rowIndex) Then rowIndices.Add(cellselected.rowIndex)
-        Next
-        rowIndices.Sort()
-        rowIndices.Reverse()
-        For Each rowIndex As Integer In rowIndices
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DataGridView2)
             DataGridView2.Rows.RemoveAt(rowIndex)
         Next
     End Sub

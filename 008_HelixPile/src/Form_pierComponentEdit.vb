@@ -270,15 +270,7 @@ Friend Class Form_pierComponentEdit
     End Sub
 
     Private Sub BTN_deleteColumn_Click(sender As System.Object, e As System.EventArgs) Handles BTN_deleteColumn.Click
-        Dim rowsToDelete As New List(Of Integer)
-        For Each cell As Object In DGV_columns.SelectedCells
-            If cell.selected AndAlso Not rowsToDelete.Contains(cell.RowIndex) Then
-                rowsToDelete.Add(cell.RowIndex)
-            End If
-        Next
-        rowsToDelete.Sort()
-        rowsToDelete.Reverse()
-        For Each rowIndex As Integer In rowsToDelete
+        For Each rowIndex As Integer In SelectedRowsHighestFirst(DGV_columns)
             ' Removing the bent and the row together keeps row n matched to Bents(n).
             piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents.RemoveAt(rowIndex)
             DGV_columns.Rows.RemoveAt(rowIndex)

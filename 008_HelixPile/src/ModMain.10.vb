@@ -140,6 +140,18 @@ Partial Module ModMain
     End Function
 
 
+    ' The rows of the grid's selected cells, each once (several cells can share a row), highest
+    ' first, so removing them in this order does not shift the rows still to be removed.
+    Public Function SelectedRowsHighestFirst(ByVal DGR As DataGridView) As List(Of Integer)
+        Dim rowIndices As New List(Of Integer)
+        For Each cell As DataGridViewCell In DGR.SelectedCells
+            If Not rowIndices.Contains(cell.RowIndex) Then rowIndices.Add(cell.RowIndex)
+        Next
+        rowIndices.Sort()
+        rowIndices.Reverse()
+        Return rowIndices
+    End Function
+
     Public Sub CopyDataGridToClipBoard1(ByRef DGR As DataGridView)
         Try
             ' The clipboard is emptied first. If a later step throws, such as on an empty grid
