@@ -247,6 +247,14 @@ Public Class FRM_SummaryPage
         End Try
     End Sub
 
+    ' Pile iH of the section. Mode 0 takes piles from PileSupports. Any other mode takes them from
+    ' the footing picked in CBX_Caps, or the first footing when none is picked, so iH indexes a
+    ' different list in each mode.
+    Private Function SelectedPile(ByRef DS As DesignSection, ByVal iH As Integer) As Pile
+        If DS.DaldaDexanalysisMode = 0 Then Return DS.PileSupports(iH)
+        Return DS.Footings(Math.Max(0, CBX_Caps.SelectedIndex)).Piles(iH).MyPile
+    End Function
+
     'gets results into the Single Design Section vs Extended Summary View Summary View
     Private Sub PassResultsToGridAllDesignSectionsExtendedViewOneDS(ByRef D As DataGridView, ByRef DS As DesignSection, ByRef iH As Integer)
         Try
@@ -255,17 +263,7 @@ Public Class FRM_SummaryPage
             D.Columns.Clear()
 
             Dim myResultsPile(,) As String
-            Dim MyPile As Pile
-            ' Mode 0 takes piles from PileSupports. Any other mode takes them from the footing
-            ' picked in CBX_Caps, or the first footing when none is picked, so iH indexes a
-            ' different list in each mode.
-            If DS.DaldaDexanalysisMode = 0 Then
-                MyPile = DS.PileSupports(iH)
-            Else
-                Dim MyFnum As Integer = CBX_Caps.SelectedIndex
-                MyFnum = Math.Max(0, MyFnum)
-                MyPile = DS.Footings(MyFnum).Piles(iH).MyPile
-            End If
+            Dim MyPile As Pile = SelectedPile(DS, iH)
 
             MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPile, DS, MyPile)
 
@@ -461,13 +459,7 @@ Public Class FRM_SummaryPage
             D.Columns.Clear()
 
             Dim myResultsPY(,) As String
-            Dim MyPile As Pile
-            If DS.DaldaDexanalysisMode = 0 Then
-                MyPile = DS.PileSupports(iH)
-            Else
-                MyPile = DS.Footings(Math.Max(0, CBX_Caps.SelectedIndex)).Piles(iH).MyPile
-            End If
-            MyPile.MyRes.GenerateSummaryTablePYcriteria(myResultsPY, PileSettlementCriteria, DS)
+            SelectedPile(DS, iH).MyRes.GenerateSummaryTablePYcriteria(myResultsPY, PileSettlementCriteria, DS)
 
             'add columns
             Dim j As Integer
@@ -502,14 +494,8 @@ Public Class FRM_SummaryPage
             D.Columns.Clear()
 
             Dim myResultsPlates(,) As String
-            ' iH picks the pile, from PileSupports in mode 0 or else from the selected footing, and
-            ' MyN the stage.
-            Dim MyPile As Pile
-            If DS.DaldaDexanalysisMode = 0 Then
-                MyPile = DS.PileSupports(iH)
-            Else
-                MyPile = DS.Footings(Math.Max(0, CBX_Caps.SelectedIndex)).Piles(iH).MyPile
-            End If
+            ' iH picks the pile (SelectedPile) and MyN the stage.
+            Dim MyPile As Pile = SelectedPile(DS, iH)
             MyPile.MyPile.GenerateSummaryTable_IndividualPlates(myResultsPlates, DS, MyN, MyPile.MyRes)
 
             'add columns
