@@ -338,62 +338,40 @@ Public Class FRM_SummaryPage
             Dim myResultsPile(,) As String
 
             Dim myResultsPilei(,) As String
-            Dim MyPile As Pile
+            ' The piles side by side: the section's pile supports in mode 0, else the piles of the
+            ' footing picked in CBX_Caps (the first when none is picked).
+            Dim piles As New List(Of Pile), pileNames As New List(Of String)
             If DS.DaldaDexanalysisMode = 0 Then
-                MyPile = DS.PileSupports(0)
-                MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
-                'add columns
-                ReDim myResultsPile(myResultsPilei.GetUpperBound(0), DS.PileSupports.Count * myResultsPilei.GetUpperBound(1))
-                For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
-                    myResultsPile(kk, 0) = myResultsPilei(kk, 0)
-                Next
                 For ii As Integer = 0 To DS.PileSupports.Count - 1
-                    MyPile = DS.PileSupports(ii)
-                    MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
-                    For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
-                        For kk As Integer = 1 To myResultsPilei.GetUpperBound(0)
-                            myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
-                        Next
-                        myResultsPile(0, ii * myResultsPilei.GetUpperBound(1) + jj) = "pile " & CStr(ii + 1) & ", " & myResultsPilei(0, jj)
-                    Next
+                    piles.Add(DS.PileSupports(ii)) : pileNames.Add(CStr(ii + 1))
                 Next
             Else
-                Dim MyFnum As Integer = CBX_Caps.SelectedIndex
-                MyFnum = Math.Max(0, MyFnum)
-                MyPile = DS.Footings(MyFnum).Piles(0).MyPile
-                MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
-
-                'add columns
-                ReDim myResultsPile(myResultsPilei.GetUpperBound(0), DS.Footings(MyFnum).Piles.Count * myResultsPilei.GetUpperBound(1))
-
-                ' The first pile's table is copied whole, header row 0 included, so the combined
-                ' array takes its column titles from it.
-                For ii As Integer = 0 To myResultsPilei.GetUpperBound(0)
-                    For jj As Integer = 0 To myResultsPilei.GetUpperBound(1)
-                        myResultsPile(ii, jj) = myResultsPilei(ii, jj)
-                    Next
-                Next
-
-
+                Dim MyFnum As Integer = Math.Max(0, CBX_Caps.SelectedIndex)
                 For ii As Integer = 0 To DS.Footings(MyFnum).Piles.Count - 1
-                    MyPile = DS.Footings(MyFnum).Piles(ii).MyPile
-                    MyPile.MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, MyPile)
-
-                    For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
-                        For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
-                            ' Only the row header column gets the pile name prefix, so rows from
-                            ' different piles can be told apart.
-                            If kk = 0 Then
-                                myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = "pile " & DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name & ", " & myResultsPilei(kk, jj)
-                            Else
-                                myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
-                            End If
-
-
-                        Next
-                    Next
+                    piles.Add(DS.Footings(MyFnum).Piles(ii).MyPile) : pileNames.Add(DS.Footings(MyFnum).Piles(ii).MyPile.MyPile.Name)
                 Next
             End If
+            piles(0).MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, piles(0))
+
+            'add columns
+            ReDim myResultsPile(myResultsPilei.GetUpperBound(0), piles.Count * myResultsPilei.GetUpperBound(1))
+
+            ' The row titles (column 0) come from the first pile's table.
+            For kk As Integer = 0 To myResultsPilei.GetUpperBound(0)
+                myResultsPile(kk, 0) = myResultsPilei(kk, 0)
+            Next
+
+            For ii As Integer = 0 To piles.Count - 1
+                piles(ii).MyPile.GenerateSummaryTableAllStagesReportPile(myResultsPilei, DS, piles(ii))
+                For jj As Integer = 1 To myResultsPilei.GetUpperBound(1)
+                    For kk As Integer = 1 To myResultsPilei.GetUpperBound(0)
+                        myResultsPile(kk, ii * myResultsPilei.GetUpperBound(1) + jj) = myResultsPilei(kk, jj)
+                    Next
+                    ' Only the row header gets the pile name prefix, so rows from different piles
+                    ' can be told apart.
+                    myResultsPile(0, ii * myResultsPilei.GetUpperBound(1) + jj) = "pile " & pileNames(ii) & ", " & myResultsPilei(0, jj)
+                Next
+            Next
 
             Dim j As Integer
             Dim MyMaxN As Integer = myResultsPile.GetUpperBound(1)
