@@ -11,6 +11,7 @@ Public Class graphics2dLORNETIA
     Friend Midwidth As Single
     Friend Midheight As Single
     Friend PredefinedBuff As Boolean
+    Private ownedTargetGraphics As Drawing.Graphics
     Sub New()
         ' Buffers are allocated from the application's shared BufferedGraphicsContext.
         currentContext = BufferedGraphicsManager.Current
@@ -23,11 +24,17 @@ Public Class graphics2dLORNETIA
         ' When usePredefinedBuff is true, drawing goes into the caller's BufferedGraphics.
         ' Otherwise a new buffer the size of the control's DisplayRectangle is allocated. The
         ' buffer, sizes and centre keep the values read here until define runs again.
+        If ownedTargetGraphics IsNot Nothing Then
+            myBuffer.Dispose()
+            ownedTargetGraphics.Dispose()
+            ownedTargetGraphics = Nothing
+        End If
         PredefinedBuff = CBool(usePredefinedBuff)
         If PredefinedBuff Then
             myBuffer = CType(PredefinedBuffer, BufferedGraphics)
         Else
-            myBuffer = currentContext.Allocate(illustrationObject.CreateGraphics, illustrationObject.DisplayRectangle)
+            ownedTargetGraphics = illustrationObject.CreateGraphics
+            myBuffer = currentContext.Allocate(ownedTargetGraphics, illustrationObject.DisplayRectangle)
         End If
         width = illustrationObject.width
         height = illustrationObject.height
@@ -114,13 +121,16 @@ Public Class graphics2dLORNETIA
         myBuffer.Graphics.DrawLine(pen, x11, Convert.ToInt32(xq - aa * scale), x11, Convert.ToInt32(xq + aa * scale))
         myBuffer.Graphics.DrawLine(pen, x21, Convert.ToInt32(xq - aa * scale), x21, Convert.ToInt32(xq + aa * scale))
         'stampo il valore
-        Dim textsize As SizeF = myBuffer.Graphics.MeasureString(CStr(value), New Font("Arial", 10))
-        Dim rect As New RectangleF(CSng((x11 + x21) / 2 - textsize.Width / 2), CSng(xq - textsize.Height / 2), textsize.Width, textsize.Height)
-        ' The label box is painted in the background colour first so the dimension line does not
-        ' run through the text.
-        Dim backBrush As New SolidBrush(backgroundcolor)
-        myBuffer.Graphics.FillRectangle(backBrush, rect)
-        myBuffer.Graphics.DrawString(CStr(value), New Font("Arial", 10), Brushes.Black, CSng((x11 + x21) / 2 - textsize.Width / 2), CSng(xq - textsize.Height / 2))
+        Using labelFont As New Font("Arial", 10)
+            Dim textsize As SizeF = myBuffer.Graphics.MeasureString(CStr(value), labelFont)
+            Dim rect As New RectangleF(CSng((x11 + x21) / 2 - textsize.Width / 2), CSng(xq - textsize.Height / 2), textsize.Width, textsize.Height)
+            ' The label box is painted in the background colour first so the dimension line does not
+            ' run through the text.
+            Using backBrush As New SolidBrush(backgroundcolor)
+                myBuffer.Graphics.FillRectangle(backBrush, rect)
+            End Using
+            myBuffer.Graphics.DrawString(CStr(value), labelFont, Brushes.Black, CSng((x11 + x21) / 2 - textsize.Width / 2), CSng(xq - textsize.Height / 2))
+        End Using
     End Sub
     Sub drawFillPolygon(ByVal pen, ByVal brush, ByVal pointsIn, ByVal scale, ByVal xcenter, ByVal ycenter)
         Dim pointsOUt(pointsIn.getupperbound(0)) As Point
@@ -389,7 +399,9 @@ Err_:
     Sub drawtext(ByVal word, ByVal x, ByVal y, ByVal scaleX, ByVal scaleY)
         ' The point is the top-left corner of the text, with each offset rounded to whole pixels
         ' first.
-        myBuffer.Graphics.DrawString(CStr(word), New Font("Arial", 7, FontStyle.Regular), Brushes.Black, New PointF(Midwidth + Convert.ToInt32(scaleX * x), Midheight - Convert.ToInt32(scaleY * y)))
+        Using labelFont As New Font("Arial", 7, FontStyle.Regular)
+            myBuffer.Graphics.DrawString(CStr(word), labelFont, Brushes.Black, New PointF(Midwidth + Convert.ToInt32(scaleX * x), Midheight - Convert.ToInt32(scaleY * y)))
+        End Using
     End Sub
     Sub drawHorizontalDimensions(ByVal pen, ByVal x1, ByVal x2, ByVal y1, ByVal y2, ByVal text, ByVal scalex, ByVal scaley)
         Dim offsetText As Single
@@ -478,8 +490,6 @@ Err_:
         pointsExt(2).Y = Midheight - scaley * (yc + H / 2)
         pointsExt(3).X = Midwidth + scalex * (xc - B / 2)
         pointsExt(3).Y = Midheight - scaley * (yc + H / 2)
-        Dim grPathExt As New Drawing2D.GraphicsPath(FillMode.Winding)
-        grPathExt.AddLines(pointsExt)
         Dim pointsInt(N - 1) As Point
         ' tb trims each side and th trims top and bottom, so the inner box is (B − 2·tb) by (H −
         ' 2·th).
@@ -497,27 +507,29 @@ Err_:
             Dim x, y As Single
             Dim ii As Single
             For ii = 1 To N
-                x = pointsExt(ii - 1).X - Midwidth
-                y = -(pointsExt(ii - 1).Y - Midheight)
+                x = pointsExt(ii - 1).X - Midwidth - scalex * xc
+                y = -(pointsExt(ii - 1).Y - Midheight) - scaley * yc
                 pointsExt(ii - 1).X = Midwidth + (x * Math.Cos(theta) - y * Math.Sin(theta))
                 pointsExt(ii - 1).Y = Midheight - (y * Math.Cos(theta) + x * Math.Sin(theta))
 
-                x = pointsInt(ii - 1).X - Midwidth
-                y = -(pointsInt(ii - 1).Y - Midheight)
+                x = pointsInt(ii - 1).X - Midwidth - scalex * xc
+                y = -(pointsInt(ii - 1).Y - Midheight) - scaley * yc
                 pointsInt(ii - 1).X = Midwidth + (x * Math.Cos(theta) - y * Math.Sin(theta))
                 pointsInt(ii - 1).Y = Midheight - (y * Math.Cos(theta) + x * Math.Sin(theta))
             Next
+
+            Dim iii As Single
+            For iii = 1 To N
+                pointsExt(iii - 1).X = (scalex * xc) + pointsExt(iii - 1).X
+                pointsExt(iii - 1).Y = (-scaley * yc) + pointsExt(iii - 1).Y
+
+                pointsInt(iii - 1).X = (scalex * xc) + pointsInt(iii - 1).X
+                pointsInt(iii - 1).Y = (-scaley * yc) + pointsInt(iii - 1).Y
+            Next
         End If
 
-        Dim iii As Single
-        For iii = 1 To N
-            pointsExt(iii - 1).X = (scalex * xc) + pointsExt(iii - 1).X
-            pointsExt(iii - 1).Y = (-scaley * yc) + pointsExt(iii - 1).Y
-
-            pointsInt(iii - 1).X = (scalex * xc) + pointsInt(iii - 1).X
-            pointsInt(iii - 1).Y = (-scaley * yc) + pointsInt(iii - 1).Y
-        Next
-
+        Dim grPathExt As New Drawing2D.GraphicsPath(FillMode.Winding)
+        grPathExt.AddLines(pointsExt)
         Dim grPathIn As New Drawing2D.GraphicsPath(FillMode.Winding)
         grPathIn.AddLines(pointsInt)
         Dim reg As New Region(grPathExt)
