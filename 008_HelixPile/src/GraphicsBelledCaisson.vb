@@ -40,8 +40,8 @@ Public Class GraphicsBelledCaisson
 
             ' A zero scale means automatic; a caller's own scales are kept so the caisson matches
             ' the pile drawn with it.
-            If scalex = 0 Then scalex = scale
-            If scaley = 0 Then scaley = scale
+            Dim scalex As Single = If(Me.scalex = 0, scale, Me.scalex)
+            Dim scaley As Single = If(Me.scaley = 0, scale, Me.scaley)
 
             If pileside = False Then
 
