@@ -54,7 +54,9 @@ Public Class GraphicsHelicalHollowSquare
 
         If D_RC > 0 Then
             drawFillCircle(pen, Brushes.LightGray, D_RC, scaleUsed, 0, 0)
-            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, dforscale / 2 + shiftscreen * 3 / 4, dforscale / 2 + shiftscreen * 3 / 4, Math.Round(D_RC, 2) & MOD_3D_Project.DesignSections(0).MyInfo.UnitL, scaleUsed, scaleUsed)
+            ' With grout also present, this row goes on the opposite side so the two labels stay apart.
+            Dim yRC As Single = If(Dgrout > 0, -(dforscale / 2 + shiftscreen * 3 / 4), dforscale / 2 + shiftscreen * 3 / 4)
+            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, yRC, yRC, Math.Round(D_RC, 2) & MOD_3D_Project.DesignSections(0).MyInfo.UnitL, scaleUsed, scaleUsed)
             Dim i As Integer
             Dim x, y As Double
             ' Bars are spaced evenly on a circle inset by hc_RC, starting at the top. N_RC_bar = 0
