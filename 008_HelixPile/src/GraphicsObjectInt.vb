@@ -83,7 +83,8 @@ Public Class GraphicsObjectInt
         vertices = {CSng(n1(0)), CSng(n1(1)), CSng(n1(2)), CSng(n2(0)), CSng(n2(1)), CSng(n2(2)),
                     CSng(n1f(0)), CSng(n1f(1)), CSng(n1f(2)), CSng(n2f(0)), CSng(n2f(1)), CSng(n2f(2)), CSng(nc(0)), CSng(nc(1)), CSng(nc(2))}
         colors = {CSng(color1.R / 255), CSng(color1.G / 255), CSng(color1.B / 255), CSng(color2.R / 255), CSng(color2.G / 255), CSng(color2.B / 255),
-                  CSng(color1.R / 255), CSng(color1.G / 255), CSng(color1.B / 255), CSng(color2.R / 255), CSng(color2.G / 255), CSng(color2.B / 255)}
+                  CSng(color1.R / 255), CSng(color1.G / 255), CSng(color1.B / 255), CSng(color2.R / 255), CSng(color2.G / 255), CSng(color2.B / 255),
+                  CSng((CInt(color1.R) + CInt(color2.R)) / 510), CSng((CInt(color1.G) + CInt(color2.G)) / 510), CSng((CInt(color1.B) + CInt(color2.B)) / 510)}
         ' Two triangles, n1-nc-n1f and nc-n2-n2f, meet at nc, which is vertex 4.
         indices = {0, 4, 2, 4, 1, 3}
         'triangles
