@@ -65,7 +65,7 @@ Partial Public Class GraphicsSteelPipeSide : Inherits Graphics2D
         ' MaxDiameter is the widest of grout, pipe and casing, and it sets how far the cut line
         ' reaches. D and Dex still count when their flag is off, and stay zero unless an earlier
         ' call set them.
-        MaxDiameter = Math.Max(Me.D, Math.Max(Me.Dpipe, Dex))
+        MaxDiameter = Math.Max(Me.D, Math.Max(Me.Dpipe, Me.Dex))
 
     End Sub
 
