@@ -18,6 +18,7 @@ Public Class GraphicsTimberCirc
         Dim ScaleFactor As Single = 0.7 * Math.Min(width, height) / SojD
         Dim hBrush1 As HatchBrush = New HatchBrush(HatchStyle.DarkUpwardDiagonal, Color.SandyBrown, Color.SaddleBrown)
         Me.drawFillCircle(Me.pen, hBrush1, D, ScaleFactor, 0, 0)
+        hBrush1.Dispose()
         ' delta is the gap above the circle in model units. The dimension is placed three quarters
         ' of the way out.
         Dim delta As Single = (height / 2 / ScaleFactor - D / 2)
