@@ -58,6 +58,7 @@ Public Class GraphicsTimberCircSide
             MaxDiameter = Math.Max(Me.D, 0)
             Me.drawFillRectangular(Me.pen, myLinearGradient, MaxDiameter, DL, Me.scalex, Me.scaley, 0, L / 2 - li - DL / 2)
         End If
+        myLinearGradient.Dispose()
         ' Markers are drawn only when the section depth (1 - pointofaxis) * L falls between li and
         ' li + DL.
         If (L - pointofaxis * L >= li And L - pointofaxis * L <= li + DL) Then
