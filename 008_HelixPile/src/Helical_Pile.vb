@@ -83,10 +83,10 @@ Partial Module MOD_Helical
             ' Any exception, such as Prestress being Nothing, is swallowed. The steps after the
             ' failing one in this block do not run.
             Try
+                PileWeight *= U.F
                 For i = 0 To Prestress.GetUpperBound(0)
                     Prestress(i) *= U.F
                 Next
-                PileWeight *= U.F
             Catch ex As Exception
             End Try
 
@@ -113,7 +113,7 @@ Partial Module MOD_Helical
                 ShaftGrout_Offset = Math.Round(ShaftGrout_Offset, U.rL)
 
                 EA = Math.Round(EA, U.rF)
-                EI = Math.Round(EI, U.rE * U.rI)
+                EI = Math.Round(EI, U.rE + U.rI)
 
                 Try
                     ' PileWeight is rounded before the Prestress loop, so it is still rounded if
