@@ -96,8 +96,10 @@ Partial Public Class RCsolver
 
                 As_design = Return_As_calc(MyCE.Sections(Section_index), TempS, MyI, MyCode,
                                            Calc_resulted, MyXML, MyCE.Load_Min(Section_index).Mxx, IsSagging, False)
+                If Calc_resulted = False Then Exit Sub
                 Calc_resulted = True
 
+                AsMax = 0.08 * MyCE.Sections(Section_index).A
                 As_req = Math.Min(As_design, AsMax)
                 As_req = Math.Max(As_req, AsMin)
                 As_req = Math.Round(As_req, 3)
@@ -212,11 +214,10 @@ Partial Public Class RCsolver
             End If
 
             ' The number of bars is driven by the clear width Tw - 2*Cmain divided by the ACI
-            ' maximum spacing. A non-integer ratio gets +1 added rather than being cut to a whole
-            ' number. Math.Max then returns a Double, which the Integer assignment rounds to even.
-            ' For example, (30 - 2*5) / 8 = 2.5 becomes 3.5, which is stored as 4.
+            ' maximum spacing. A non-integer ratio is rounded up to the next whole number.
+            ' For example, (30 - 2*5) / 8 = 2.5 becomes 3.
             Dim X2 As Double = ((MyCE.Sections(Section_index).Tw) - 2 * Cmain) / Smax
-            If Int(X2) <> X2 Then X2 = X2 + 1
+            If Int(X2) <> X2 Then X2 = Int(X2) + 1
             N_bars = Math.Max(N_bars, X2)
         End If
         ' The count never drops below the number of stirrup legs.
@@ -272,7 +273,7 @@ Partial Public Class RCsolver
             End If
 
             Dim X2 As Double = ((MySEC.Tw) - 2 * Cmain) / Smax
-            If Int(X2) <> X2 Then X2 = X2 + 1
+            If Int(X2) <> X2 Then X2 = Int(X2) + 1
             N_bars = Math.Max(N_bars, X2)
         End If
         If OptCheckStirrupsB = True Then
