@@ -51,6 +51,7 @@ Public Class InterfaceGroupFE3D
 
                     'STEP 2: Relocate node N1(i.e. copy node N1)
                     Dim R As Double = Math.Sqrt(((Me.perimeter.xc - system.soilNodes(soilCounter).x) ^ 2) + (Me.perimeter.yc - system.soilNodes(soilCounter).y) ^ 2)
+                    If R = 0 Then R = 1 ' node on the centre has no offset direction, so both copies keep the real coordinates
                     'move 0.1R closer (to avoid numerical inaccuracy in spotting the common nodes between beams/pile connectivity
                     Dim xn1 As Double = system.soilNodes(soilCounter).x - 0.1 * (Me.perimeter.xc - system.soilNodes(soilCounter).x) / R
                     Dim yn1 As Double = system.soilNodes(soilCounter).y - 0.1 * (Me.perimeter.yc - system.soilNodes(soilCounter).y) / R
