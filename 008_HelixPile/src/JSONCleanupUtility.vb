@@ -131,7 +131,12 @@ Public Class JSONCleanupUtility
         If line.Contains(":") AndAlso line.StartsWith("""") Then
             Dim sectionType As String = GetArrayContext(index, lines)
             If sectionType = "piles" OrElse sectionType = "stages" OrElse sectionType = "design_sections" Then
-                Return True
+                ' Only the first field straight after the array's "[" can be missing its brace
+                Dim prevIndex As Integer = index - 1
+                While prevIndex >= 0 AndAlso String.IsNullOrWhiteSpace(lines(prevIndex))
+                    prevIndex -= 1
+                End While
+                Return prevIndex >= 0 AndAlso lines(prevIndex).Trim().EndsWith("[")
             End If
         End If
         Return False
