@@ -57,8 +57,9 @@ Public Class Layer
     End Function
     Function BottomStress()
         If UnderWater = True Then
-            ' Under water, the unit weight used is the larger of gb - gw and gw.
-            Return stressZ - (zf - zi) * Max(gb - gw, gw)
+            ' Under water, gb already holds the buoyant weight (the input sets it to the bulk weight
+            ' less gw), as the layer's own stress with depth uses.
+            Return stressZ - (zf - zi) * gb
         Else
             Return stressZ - (zf - zi) * gb
         End If
