@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Linq
 Imports System.Drawing.Drawing2D
 Public Class LiningSection
     Public name As String = ""
@@ -179,6 +180,9 @@ Friend Class corrugatedSheetLining
         Me.sectionGraphics.drawline(p2, -Me.sectionGraphics.width * 0.4 / scale, Me.sectionGraphics.width * 0.4 / scale, -L / 2, -L / 2, scale, scale)
         Me.sectionGraphics.drawline(p2, -Me.sectionGraphics.width * 0.4 / scale, Me.sectionGraphics.width * 0.4 / scale, L / 2, L / 2, scale, scale)
         Me.sectionGraphics.RenderInPicture(graphics)
+        penc.Dispose()
+        hb.Dispose()
+        p2.Dispose()
     End Sub
     Public Function getScale(ByRef illustrationobject As PictureBox)
         ' A zero height would divide by zero, so scale 1 is used instead.
@@ -289,6 +293,10 @@ End Class
             sectiongraphics.drawFillCircle(pc, Brushes.Black, d1.D, scale, y4, x4)
             sectiongraphics.drawline(pc, y1, y4, x1, x4, scale, scale)
             sectiongraphics.drawline(pc, y2, y3, x2, x3, scale, scale)
+            sectiongraphics.drawline(pc, y1, y2, x1, x2, scale, scale)
+            sectiongraphics.drawline(pc, y3, y4, x3, x4, scale, scale)
+            sectiongraphics.drawline(pc, y1, y3, x1, x3, scale, scale)
+            sectiongraphics.drawline(pc, y2, y4, x2, x4, scale, scale)
         End If
     End Sub
     ''' <summary>
@@ -306,7 +314,7 @@ End Class
         ' Any read or parse error is swallowed, so fields set before the failure keep their new
         ' values and the rest keep their old ones.
         Try
-            Dim objReader As New System.IO.StreamReader(filename)
+            Using objReader As New System.IO.StreamReader(filename)
             Dim sLine As String = ""
             Dim arrText As String()
             ' The first two lines are headers and are discarded.
@@ -342,7 +350,7 @@ End Class
                     End If
                 End If
             Loop
-            objReader.Dispose()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -369,7 +377,7 @@ End Class
         x.WriteEndElement()
     End Sub
     Sub ReadToXML(ByRef x1 As XmlNode)
-        For Each x2 As XmlNode In x1.ChildNodes
+        For Each x2 As XmlNode In x1.Attributes.Cast(Of XmlNode)().Concat(x1.ChildNodes.Cast(Of XmlNode)())
             Select Case x2.LocalName
                 Case "name"
                     name = x2.InnerText
