@@ -140,11 +140,11 @@ Partial Module MOD_Seismic
 
             tempECHO = tempECHO & vbNewLine & MySpaceS & "* " & BoxMsg & vbNewLine
             tempECHO = tempECHO & MySpaceS & "* " & sMsg & vbNewLine
-            tempECHO = tempECHO & MySpaceS & "* " & "Ax= " & Math.Round(mkAccx, 3) & "g, Az= " & Math.Round(mkAccz, 3) & "g, BetaWall= " & Math.Round(xBetaWall * 180 / Math.PI, 1) & "deg" & ", AlphaSurface= " & Math.Round(AlphaSurface * Math.PI / 180) & "deg" & vbNewLine
-
             ' A vertical wall is the default; it is replaced by R.an(X) at every node with
             ' non-negative sve.
             xBetaWall = 0.5 * Math.PI 'soils are pushing, not sliding
+
+            tempECHO = tempECHO & MySpaceS & "* " & "Ax= " & Math.Round(mkAccx, 3) & "g, Az= " & Math.Round(mkAccz, 3) & "g, BetaWall= " & Math.Round(xBetaWall * 180 / Math.PI, 1) & "deg" & ", AlphaSurface= " & Math.Round(AlphaSurface * 180 / Math.PI, 1) & "deg" & vbNewLine
 
             MyYo = R.yp(0)
 
@@ -245,6 +245,7 @@ Partial Module MOD_Seismic
 
             ' This must run before the final loop because it overwrites Eae_left and Eae_right
             ' with the redistributed pressures. It also overwrites TOTH through H.
+            NEXC = iEnd
             EQ_DistributeTrapezoidRTline(ST, R, iSur, TOTH, FEQ, iDUM, NEXC, tempECHO, MySpaceS, Eae_left, Eae_right, MyI, OptRecordXML, MyXML)
 
             GammaW = GWT.g * MyI.ConvG
@@ -304,8 +305,8 @@ Partial Module MOD_Seismic
             If ST.EQ_UseCustomTrapezoid = False Then
                 If ST.EQ_Hexc = False Then
                     iBot = iSUR
-                    ' Without EQ_Hexc the height always runs to the last point of the line.
-                    H = R.yp(iBot) - R.yp(yp_Base)
+                    ' Without EQ_Hexc the height runs to nBase, the bottom used for the thrust.
+                    H = R.yp(iBot) - R.yp(nBase)
                     ' The top value is 0.8*meqmax = 1.6*F/H, the slope is 1.2*F/H^2 and the
                     ' bottom value is 0.4*F/H. The area equals F and the resultant sits 0.6*H
                     ' above the base. For example, F=100 and H=10 give 16 at the top and 4 at
@@ -314,7 +315,7 @@ Partial Module MOD_Seismic
                     ddEQ = 0.6 * meqmax / H
 
                     tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at surface EQK.top= 1.6 x Feqk x / H = 2 x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.8 * meqmax, 3) & MyI.UnitS & vbNewLine
-                    tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at bottom EQK.bot= 0.4 x Feqk x / H = 2 x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.8 * ddEQ, 3) & MyI.UnitS & vbNewLine
+                    tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at bottom EQK.bot= 0.4 x Feqk x / H = 0.4 x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.4 * FEQ / H, 3) & MyI.UnitS & vbNewLine
 
                     If OptRecordXML Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid with centroid at 60% of H:")
@@ -372,7 +373,7 @@ Partial Module MOD_Seismic
                 Dim TopPercent As Double = ST.EQ_TrapTopPercent
                 If ST.EQ_Hexc = False Then
                     iBot = iSUR
-                    H = (R.yp(iSUR) - R.yp(yp_Base))
+                    H = (R.yp(iSUR) - R.yp(nBase))
                     ' meqmax is the top value as a percent of 2F/H. In this branch ddEQ is the
                     ' bottom value, not a slope. For example, F=100, H=10 and 60% give 12 at
                     ' the top and 8 at the bottom, area 100. At 100% the shape is a triangle
