@@ -244,8 +244,8 @@ Partial Module MOD_RCsolver_Calculations
                         End If
                     Next
 
-                    ' Options are offered as long as at least one face had no failing load case.
-                    If CheckTensionB = True Or CheckTensionT = True Then
+                    ' Options are offered only when neither face had a failing load case.
+                    If CheckTensionB = True And CheckTensionT = True Then
                         If CheckCompressionT = True Then
                             CalcTFlagB = False
                             ReturnRequiredBarsAreaList(MaxAsreq, CalcTFlagB, MySizeStandard, MinST, MaxST, MinReb, MaxReb, LC_As_GEOM_req_T, SelectedRebarIndexesT, NoBarsSelectedT, 6, OptForceMinBars, MinNoBars, MaxNumberOfBars, True)
