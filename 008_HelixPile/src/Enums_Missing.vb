@@ -1346,8 +1346,8 @@ Public Enum SectionType
     I_Section = SteelBeam_Type_Beam
     Rectangular = 3
     Square = SteelBeam_Type_HS ' BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
-    CircularHollow = SteelBeam_Type_HS ' BS 5950 gives it the RHS modulus (3.5.6.3 for RHS)
-    RightAngle = SteelBeam_Type_Pipe ' BS 5950 gives it the CHS modulus (D/tP)
+    CircularHollow = SteelBeam_Type_Pipe ' BS 5950 gives it the CHS modulus (D/tP)
+    RightAngle = 6
     Circular = 7
     BSection = SteelBeam_Type_Beam ' HK 2021 gives it the I-section modulus
     RectBox = 9

@@ -123,9 +123,9 @@ Partial Module MOD_SteelBeamCalculator
                         ' Rectangular class 3 sections take the elastic modulus with no
                         ' interpolation.
                         BS5950_ZxxEff = S.Sxx
-                    Case SectionType.Square, SectionType.CircularHollow
+                    Case SectionType.Square
                         BS5950_ZxxEff = BS5950_ZxEff_RSSsection_Class3(S, Fy, MyI.UnitSystem, MyCalc, MyI)
-                    Case SectionType.RightAngle
+                    Case SectionType.CircularHollow
                         BS5950_ZxxEff = BS5950_ZxEff_CHSsection_Class3(S, Fy, MyI.UnitSystem, MyCalc, MyI)
                 End Select
             ElseIf SectionClass < 3 Then
@@ -146,9 +146,9 @@ Partial Module MOD_SteelBeamCalculator
                         BS5950_ZyyEff = BS5950_ZyEff_Isection_Class3(S, Fy, MyI.UnitSystem, MyCalc, MyI, IsInternalElement, IsWelded)
                     Case SectionType.Rectangular
                         BS5950_ZyyEff = S.Syy
-                    Case SectionType.Square, SectionType.CircularHollow
+                    Case SectionType.Square
                         BS5950_ZyyEff = BS5950_ZyEff_RSSsection_Class3(S, Fy, MyI.UnitSystem, MyCalc, MyI)
-                    Case SectionType.RightAngle
+                    Case SectionType.CircularHollow
                         BS5950_ZyyEff = BS5950_ZyEff_CHSsection_Class3(S, Fy, MyI.UnitSystem, MyCalc, MyI)
                 End Select
             ElseIf SectionClass < 3 Then
