@@ -161,6 +161,7 @@ Module MOD_3DCalculator
             ' pass. The whole axial chain then runs a second time in the same order as above.
             If Opt5 And HasWalersWithExt Then
                 AnalyzeWalersWithOnlyExtension(DS, P3)
+                PassStrutAnchorLoads(P3.Struts3D, P3.Anchors3D, Calculator3D.UseMaximumAxialLoadsForWalers)
                 ' Axial results are cleared first so the second pass is not built on top of the
                 ' first.
                 ResetAxialWalerLoadsAllStages(P3.WaleSegments)
@@ -587,7 +588,7 @@ Module MOD_3DCalculator
         ''' </summary>
         Public Sub OptimizeFrame(ByRef W As List(Of WaleSegment), ByRef S3 As List(Of Strut3DD), ByRef WLS As List(Of WaleSection), ByRef ST3() As Strut, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim IndDS As Integer = 0
-            If P3.WallPerimeters Is Nothing = False Then IndDS = P3.WallPerimeters(0).DS_Index
+            If P3.WallPerimeters Is Nothing = False AndAlso P3.WallPerimeters.Count > 0 Then IndDS = P3.WallPerimeters(0).DS_Index
             Call OptimizeFrame(W, S3, WLS, ST3, P3.DesignSections(IndDS), P3)
 
             Call MOD_SteelConnectionInstance.SteelConnectionGenerator.RegenAll(False, P3)
@@ -596,6 +597,7 @@ Module MOD_3DCalculator
         Public Sub OptimizeFrame(ByRef W As List(Of WaleSegment), ByRef S3 As List(Of Strut3DD), ByRef WLS As List(Of WaleSection), ByRef ST3() As Strut, ByRef DS As DesignSection, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             If P3.Frame3DisCalculated = False Then
                 MsgBox("Frame analysis has not been performed. Optimization is not possible", MsgBoxStyle.OkOnly, MyProgName + ":  Warning")
+                Exit Sub
             End If
 
             If W Is Nothing = False AndAlso W.Count > 0 Then
@@ -1018,7 +1020,7 @@ Module MOD_3DCalculator
                                     End If
                                 Case 4 'Anchors
                                     If .StartConnectionItemTag = s.Tag Then
-                                        L2 = s.ReturnDistanceFromStartLength(.OFFset1, .OffsetFromEnd, P3)
+                                        L2 = s.ReturnDistanceFromStartLength(.OFFset1, .OffsetStartFromEnd, P3)
                                         Ly.Add(L2)
                                     End If
 
