@@ -435,13 +435,13 @@ Partial Module MOD_3D_Project
                                 ' The segment base moves to the terrain only when the start point
                                 ' has a DTM elevation. Otherwise items are measured from the old
                                 ' base.
-                                If FindElevationAtNTDM(ELEV, sNODE.X, sNODE.Y, topoDtm) = True Then
+                                If sNODE IsNot Nothing AndAlso FindElevationAtNTDM(ELEV, sNODE.X, sNODE.Y, topoDtm) = True Then
                                     Seg3D.Transform.Position.z = ELEV
                                     SEG.UseCustomElevationStart = True
                                     SEG.StartElevation = ELEV
                                 End If
                                 Dim eNODE As NODE = SEG.GetEndVertexDX(P3.NODES, P3.NODES_VAR)
-                                If FindElevationAtNTDM(ELEV, eNODE.X, eNODE.Y, topoDtm) = True Then
+                                If eNODE IsNot Nothing AndAlso FindElevationAtNTDM(ELEV, eNODE.X, eNODE.Y, topoDtm) = True Then
                                     SEG.EndElevation = ELEV
                                 End If
 
@@ -482,7 +482,7 @@ Partial Module MOD_3D_Project
                                 ' values set above with Surfaces3D(0).GetElevationAtXY. The end
                                 ' value defaults to the start value when there is no end node.
                                 If ExamineCustomStartEND = True AndAlso topoDtm IsNot Nothing AndAlso Seg3D.useSingleSection Then
-                                    If ExamineWallsAboveMinElevationOnly = False OrElse (Not (sNODE.Z < MinElevation) AndAlso Not (eNODE.Z < MinElevation)) Then
+                                    If ExamineWallsAboveMinElevationOnly = False OrElse ((sNODE Is Nothing OrElse Not (sNODE.Z < MinElevation)) AndAlso (eNODE Is Nothing OrElse Not (eNODE.Z < MinElevation))) Then
 
                                         If sNODE IsNot Nothing Then
                                             SEG.UseCustomElevationStart = True
