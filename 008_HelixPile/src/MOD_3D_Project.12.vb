@@ -375,9 +375,9 @@ Partial Module MOD_3D_Project
                 ListClosest.Add(i)
             Next
 
-            ' Needs at least one candidate, that is Borings.Count >= 2. Otherwise indexing
-            ' ListClosest(0) throws.
-            di = ListClosest(0)
+            ' With no candidate, that is Borings.Count < 2, the list stays empty and is returned
+            ' as it is.
+            If ListClosest.Count > 0 Then di = ListClosest(0)
             For i = 0 To ListClosest.Count - 2
                 For j = i + 1 To ListClosest.Count - 1
                     ' Exchange sort, ascending by distance. Both lists are swapped together so
