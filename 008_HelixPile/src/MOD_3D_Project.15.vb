@@ -508,8 +508,8 @@ Partial Module MOD_3D_Project
                     Dim LastDir As Integer = ProjectFileName1.LastIndexOf("\")
                     Dim LastPoint As Integer = ProjectFileName1.LastIndexOf(".")
                     ' Keeps the project name up to and including its last dot, then appends
-                    ' Extension exactly as stored.
-                    FilePath = ProjectFileName1.Substring(0, LastPoint + 1) & Extension
+                    ' Extension without any leading dot.
+                    FilePath = ProjectFileName1.Substring(0, LastPoint + 1) & If(Extension, "").TrimStart("."c)
                     Return FilePath
                 Case ConnectionType_SpecifiedFileLocation
                     Return FullFilePath
