@@ -100,7 +100,7 @@ Partial Module MOD_3D_Project
             If Not valUtils Is Nothing Then
                 receive.valUtils.AddRange(valUtils)
             Else
-                valUtils = Nothing
+                receive.valUtils = Nothing
             End If
             If valEXTbuildings Is Nothing Then
                 receive.valEXTbuildings = Nothing
