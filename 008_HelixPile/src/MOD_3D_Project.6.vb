@@ -567,6 +567,7 @@ Partial Module MOD_3D_Project
             End Try
 
             Dim iCnt As Integer
+            Dim perEx As Exception = Nothing
 
 
 
@@ -610,7 +611,8 @@ Partial Module MOD_3D_Project
                     End If
                 End If
             Catch ex As Exception
-
+                perEx = ex
+                If IgnorePerimeters = False AndAlso iCnt >= 0 Then Call SetItemPerimeterIndexesFromTags()
             End Try
 
             ' Surfaces are examined after perimeters, against the already pruned iPerOriginal.
@@ -648,9 +650,10 @@ Partial Module MOD_3D_Project
                     End If
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
+            If perEx IsNot Nothing Then System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(perEx).Throw()
 
         End Sub
 
