@@ -33,7 +33,7 @@ Partial Module MOD_3D_Project
                 Try
                     For k = 0 To iPerOriginal.GetUpperBound(0)
                         If A3D.PER_Index = iPerOriginal(k) Then
-                            A3D.PER_Index = iPerOriginal(k)
+                            A3D.PER_Index = k
                             Examine_Slab3D = False
                             Exit Function
                         End If
@@ -46,7 +46,7 @@ Partial Module MOD_3D_Project
                 Try
                     For k = 0 To iSurOriginal.GetUpperBound(0)
                         If A3D.SUR_Index = iSurOriginal(k) Then
-                            A3D.SUR_Index = iSurOriginal(k)
+                            A3D.SUR_Index = k
                             Examine_Slab3D = False
                             Exit Function
                         End If
@@ -169,7 +169,7 @@ Partial Module MOD_3D_Project
                             ' unchanged.
                             Array.Sort(asd)
                             For i = asd.GetUpperBound(0) To 0 Step -1
-                                WP.RemoveSegment3D(asd(i), WP.PER_Index, P3)
+                                If i = asd.GetUpperBound(0) OrElse asd(i) <> asd(i + 1) Then WP.RemoveSegment3D(asd(i), WP.PER_Index, P3)
                             Next
                         End If
                     Catch ex As Exception
@@ -264,9 +264,9 @@ Partial Module MOD_3D_Project
                 End If
             Next
             icount = tDL.Count - 1
-            ' D3_L is overwritten only when at least two distinct levels exist. With zero or one,
-            ' D3_LS stays Nothing and D3_L keeps its previous contents.
-            If icount > 0 Then
+            ' D3_L is overwritten when at least one distinct level exists. With none, D3_LS stays
+            ' Nothing and D3_L is cleared.
+            If icount >= 0 Then
                 ReDim D3_LS(icount)
                 For k = 0 To icount
                     D3_LS(k) = tDL(k)
@@ -279,21 +279,21 @@ Partial Module MOD_3D_Project
                 Array_Copy(D3_LS, D3_L, -1)
             Else
                 D3_LS = Nothing
+                D3_L = Nothing
             End If
         End Sub
         Public Shared Function Return_3D_LowestLevel(ByRef MyN As Integer, ByRef WL3 As List(Of MOD_Wales3D.WaleSegment), ByRef A3 As List(Of MOD_Anchors3D.Anchor3D)) As Double
             Dim i, n As Integer
-            ' This Integer sentinel is returned when no wale or anchor is active at the stage.
-            Dim tmpD As Integer = 100000001
+            ' This sentinel is returned when no wale or anchor is active at the stage.
+            Dim tmpD As Double = 100000001
             If WL3 IsNot Nothing Then
                 For i = 0 To WL3.Count - 1
                     ' A stage past the end of an IsActive array reuses its last entry. MyN = 7
                     ' with an upper bound of 4 reads IsActive(4).
                     n = Math.Min(MyN, WL3(i).IsActive.GetUpperBound(0))
                     If WL3(i).IsActive(n) = True Then
-                        ' CInt rounds Z to the nearest whole number with ties to even, so -2.5
-                        ' counts as -2 and -3.5 as -4. The result is always a whole number.
-                        tmpD = CInt(Math.Min(tmpD, WL3(i).Z))
+                        ' Z is taken as is, so fractional levels are kept.
+                        tmpD = Math.Min(tmpD, WL3(i).Z)
                     End If
                 Next
             End If
@@ -301,7 +301,7 @@ Partial Module MOD_3D_Project
                 For i = 0 To A3.Count - 1
                     n = Math.Min(MyN, A3(i).IsActive.GetUpperBound(0))
                     If A3(i).IsActive(n) = True Then
-                        tmpD = CInt(Math.Min(tmpD, A3(i).X_START.Z))
+                        tmpD = Math.Min(tmpD, A3(i).X_START.Z)
                     End If
                 Next
             End If
@@ -328,19 +328,19 @@ Partial Module MOD_3D_Project
             End If
         End Function
         ''' <summary>
-        ''' Same scan, sentinel and rounding as Return_3D_LowestLevel, but only over wales whose
+        ''' Same scan and sentinel as Return_3D_LowestLevel, but only over wales whose
         ''' WP_Index equals iPER. Anchors are not considered.
         ''' </summary>
         Public Shared Function Return_3D_LowestLevel_iPER(ByRef MyN As Integer, ByRef WL3 As List(Of MOD_Wales3D.WaleSegment), ByRef iPER As Integer) As Double
             Dim i As Integer
             Dim n As Integer
-            Dim tmpD As Integer = 100000001
+            Dim tmpD As Double = 100000001
             If WL3 IsNot Nothing Then
                 For i = 0 To WL3.Count - 1
                     n = Math.Min(MyN, WL3(i).IsActive.GetUpperBound(0))
                     If WL3(i).IsActive(n) = True Then
                         If WL3(i).WP_Index = iPER Then
-                            tmpD = CInt(Math.Min(tmpD, WL3(i).Z))
+                            tmpD = Math.Min(tmpD, WL3(i).Z)
                         End If
                     End If
                 Next
@@ -390,7 +390,11 @@ Partial Module MOD_3D_Project
             Dim liA As New List(Of Integer)
             For Each iDS As Integer In lDS
                 Dim a As List(Of Integer) = ListOfWaleSegmentsAffectedBySupportIndexAndDesignSectionAboveSelected(P3, iDS, SPindex)
-                If liA IsNot Nothing Then liA.AddRange(a)
+                If a IsNot Nothing Then
+                    For Each x As Integer In a
+                        If Not liA.Contains(x) Then liA.Add(x)
+                    Next
+                End If
             Next
             Dim j, jmax As Integer
             jmax = P3.WallPerimeters.Count - 1
@@ -487,9 +491,9 @@ Partial Module MOD_3D_Project
                     End Try
                 Else
                     ' A pattern-based wale matches when any of its patterns targets the section at
-                    ' the wale's own support index. Exit For keeps it to a single entry.
+                    ' support SPindex. Exit For keeps it to a single entry.
                     For Each ld As MOD_Wales3D.WaleLoadingPattern In WR.LoadingPatterns
-                        If ld.DSindex = DXindex And ld.SPindex = WR.SP_Index Then
+                        If ld.DSindex = DXindex And ld.SPindex = SPindex Then
                             tmpList.Add(index)
                             Exit For
                         End If
@@ -535,7 +539,7 @@ Partial Module MOD_3D_Project
                     End Try
                 Else
                     For Each ld As MOD_Wales3D.WaleLoadingPattern In WR.LoadingPatterns
-                        If ld.DSindex = DXindex And WR.SP_Index > ld.SPindex Then
+                        If ld.DSindex = DXindex And ld.SPindex > SPindex Then
                             tmpList.Add(index)
                             Exit For
                         End If
@@ -648,11 +652,12 @@ Partial Module MOD_3D_Project
                         End If
                     Case MOD_Anchors3D.Anchor3D.enumConnected.[Structure]
                         ' Structure-connected anchors are removed when N1 or N2 equals the removed
-                        ' position nI.
+                        ' position nI, and higher positions drop by one after a NODES removal.
                         If A3.N1 = nI Then
                             Anchors3D.RemoveAt(n)
                             Continue For
                         End If
+                        If Not IsNodeVAR AndAlso A3.N1 > nI Then A3.N1 -= 1
                 End Select
                 Select Case A3.ConnectedAtEndType
                     Case MOD_Anchors3D.Anchor3D.enumConnected.Diaphragm
@@ -666,6 +671,7 @@ Partial Module MOD_3D_Project
                             Anchors3D.RemoveAt(n)
                             Continue For
                         End If
+                        If Not IsNodeVAR AndAlso A3.N2 > nI Then A3.N2 -= 1
                 End Select
             Next
             ' This check runs after struts are pruned, so a connection whose strut was removed
