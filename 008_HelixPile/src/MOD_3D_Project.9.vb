@@ -30,7 +30,7 @@ Partial Module MOD_3D_Project
                         Return True
                     End If
                     Dim DistanceFirst As Double = MOD_Math.PointIntersectionWithinLineDistanceProjection(N1, N2, P)
-                    If DistanceFirst >= 0 Then
+                    If DistanceFirst >= 0 AndAlso DistanceFirst <= LSEARCH Then
                         Return True
                     End If
 
@@ -59,7 +59,7 @@ Partial Module MOD_3D_Project
                                 Return True
                             End If
                             Dim DistanceFirst As Double = MOD_Math.PointIntersectionWithinLineDistanceProjection(N1, N2, P)
-                            If DistanceFirst >= 0 Then
+                            If DistanceFirst >= 0 AndAlso DistanceFirst <= LSEARCH Then
                                 Return True
                             End If
 
