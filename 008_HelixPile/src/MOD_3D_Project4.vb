@@ -110,7 +110,7 @@ Partial Module MOD_3D_Project
                 Try
                     For I = 0 To iWallPerOriginal.GetUpperBound(0)
                         If WL.WP_Index = iWallPerOriginal(I) Then
-                            WL.WP_Index = iWallPerOriginal(I)
+                            WL.WP_Index = I
                             Return False
                         End If
                     Next
@@ -227,9 +227,8 @@ RESULT:
         Public Sub SetStrut3DwalerIndexFromTags(ByRef s As Strut3DD)
 
             Try
-                ' Only types below 3 resolve the first index here, so a type 4 strut keeps its
-                ' WL1_Index.
-                If s.GENERALTYPE < 3 Then
+                ' Types below 3 and type 4 resolve the first index here.
+                If s.GENERALTYPE < 3 Or s.GENERALTYPE = 4 Then
                     If s.UseWaleN1 Then
                         Dim newIndex = WaleSegment.ReturnIndexFromTag(WaleSegments, s.WL1_TAG)
                         s.WL1_Index = newIndex
@@ -663,11 +662,13 @@ RESULT:
 NEXTI:
                 Next
 
-                ' Only the last unresolved point is removed. The function returns False whether or
+                ' Every unresolved point is removed, last first. The function returns False whether or
                 ' not a point was removed.
                 If iNok >= 0 Then
 
-                    PER.PTS.RemoveAt(index(iNok))
+                    For J = iNok To 0 Step -1
+                        PER.PTS.RemoveAt(index(J))
+                    Next J
                 End If
                 Return False
             Catch ex As Exception
