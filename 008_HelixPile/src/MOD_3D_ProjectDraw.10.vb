@@ -100,6 +100,7 @@ Partial Module MOD_3D_ProjectDraw
             ' the drawing.
             Dim B As New SolidBrush(Color.FromArgb(235, Color.LightGray))
             MODgraphs.DrawCenterTextAt(g, TT, ModMain.MyFontLarge, Drawing.Brushes.Black, Xt, Yo, B)
+            B.Dispose()
 
         End Sub
 
@@ -138,7 +139,7 @@ Partial Module MOD_3D_ProjectDraw
                 PP(i).X = xo + (b.PT(i).X - MyG.Xmin) * MyG.ScaleX
                 ' Screen Y grows downward, so Y is measured from Ymax. For example, Ymax 50, a
                 ' point at 30 and scale 2 give yo + 40.
-                PP(i).Y = yo + (MyG.Ymax - b.PT(i).Y) * MyG.ScaleX
+                PP(i).Y = yo + (MyG.Ymax - b.PT(i).Y) * MyG.ScaleY
             Next i
 
             GP.AddLines(PP)
@@ -148,6 +149,7 @@ Partial Module MOD_3D_ProjectDraw
 
             ' The detection path is rebuilt on every draw so hit testing follows the current zoom
             ' and pan.
+            If b.MyDetect.GRP IsNot Nothing Then b.MyDetect.GRP.Dispose()
             b.MyDetect.GRP = New Drawing2D.GraphicsPath
             b.MyDetect.GRP.AddPath(GP, True)
 
@@ -157,6 +159,8 @@ Partial Module MOD_3D_ProjectDraw
             ' always drawn.
             If b.IsActive(MyN) Then g.FillPath(Drawing.Brushes.DarkSlateGray, GP)
             g.DrawPath(P, GP)
+            P.Dispose()
+            GP.Dispose()
 
         End Sub
 
@@ -186,6 +190,7 @@ Partial Module MOD_3D_ProjectDraw
                 y2 = y1 + MyH(i)
                 Dim B As New SolidBrush(MyC(i))
                 g.FillRectangle(B, xo, y1, MyWidth, MyH(i))
+                B.Dispose()
                 g.DrawRectangle(Drawing.Pens.Black, xo, y1, MyWidth, MyH(i))
 
                 g.DrawLine(Drawing.Pens.Black, xo + MyWidth, y2, xo + MyWidth + 5, y2)
@@ -334,14 +339,17 @@ Partial Module MOD_3D_ProjectDraw
                 PEN.Color = o.MySupport.ReturnGEOcolor(MyN, P3.Tiebacks(i), MyDrawResults, P3.Frame3DisCalculated)
                 Dim B As Brush = New SolidBrush(PEN.Color)
                 g.FillPath(B, GP)
+                B.Dispose()
                 g.DrawPath(Drawing.Pens.Black, GP)
 
                 ' The holder is created on first use. Its path is replaced on every draw.
                 If o.MySupport.DetectPath Is Nothing Then
                     o.MySupport.DetectPath = New DetectionPath
                 End If
+                If o.MySupport.DetectPath.GRP IsNot Nothing Then o.MySupport.DetectPath.GRP.Dispose()
                 o.MySupport.DetectPath.GRP = New Drawing2D.GraphicsPath
                 o.MySupport.DetectPath.GRP.AddPath(GP, True)
+                GP.Dispose()
 
             Else
                 ' This branch needs at least three draw nodes.
@@ -393,6 +401,8 @@ Partial Module MOD_3D_ProjectDraw
                 Dh = 10
             End If
             Dim HH As Double = Dh * MyG.ScaleX
+            PEN.Dispose()
+            BR.Dispose()
 
 
         End Sub
@@ -409,7 +419,7 @@ Partial Module MOD_3D_ProjectDraw
         Public Shared Sub DrawSoilZone3Dplan(ByRef o As SoilZone3D, ByRef MyN As Integer, ByRef g As Drawing.Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef P3 As Project3D_Deep)
 
             Dim PEN As New Pen(Drawing.Color.LightGray)
-            Dim Gp As New Drawing2D.GraphicsPath
+            Dim Gp As Drawing2D.GraphicsPath
             Gp = o.GenerateGraphicsPath(MyG, Xo, Yo, MyG.ScaleX, 0.0)
 
             Dim dMin As Double
@@ -424,6 +434,7 @@ Partial Module MOD_3D_ProjectDraw
                     ' fill.
                     Dim B As Drawing.Brush = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent25, P3.Soils(MyK).Color, Drawing.Color.Transparent)
                     g.FillPath(B, Gp)
+                    B.Dispose()
                 End If
             Else
                 ' Inactive zones keep the light grey pen in dash-dot-dot style with no fill.
@@ -431,6 +442,8 @@ Partial Module MOD_3D_ProjectDraw
             End If
 
             g.DrawPath(PEN, Gp)
+            Gp.Dispose()
+            PEN.Dispose()
 
         End Sub
 
@@ -485,6 +498,7 @@ Partial Module MOD_3D_ProjectDraw
                     MOD_DrawHelicalPileResults.DrawHelicalPileResults.DrawShearsOnPlan(g, MyN, S.MyRes.StressPoints(MyN), MyG, MyXo, MyYo, S.MyPile, LAT_RES, PEN, SCLR, P3.GeneralInfo, MOD_DrawHelicalPileResults.DrawHelicalPileResults.ShowLocalReactions)
                 Next
             Next
+            PEN.Dispose()
 
         End Sub
 
