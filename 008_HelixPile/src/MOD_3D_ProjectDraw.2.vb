@@ -115,8 +115,9 @@ Partial Module MOD_3D_ProjectDraw
 
                         For Each Ls In P3.SubwayLinesVisible
 
-                            Dim myPenx As New Pen(P3.SubwayLines(Ls).MyColor, 3)
-                            P3.SubwayLines(Ls).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            Using myPenx As New Pen(P3.SubwayLines(Ls).MyColor, 3)
+                                P3.SubwayLines(Ls).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            End Using
 
                         Next
 
@@ -125,12 +126,14 @@ Partial Module MOD_3D_ProjectDraw
 
                         For LS = 0 To P3.SubwayLines.Count - 1
 
-                            Dim myPenx As New Pen(P3.SubwayLines(LS).MyColor, 3)
-                            P3.SubwayLines(LS).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            Using myPenx As New Pen(P3.SubwayLines(LS).MyColor, 3)
+                                P3.SubwayLines(LS).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            End Using
 
                         Next
 
                     End If
+                    MypenSub.Dispose()
 
                 End If
 
@@ -164,9 +167,10 @@ Partial Module MOD_3D_ProjectDraw
                                 lineWidth = Math.Max(lineWidth, (P3.UtilityLines(Ls).DiameterDX * MyI.ConvDX))
                             End If
 
-                            Dim myPenx As New Pen(P3.UtilityLines(Ls).MyColor, lineWidth)
-                            myPenx.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
-                            P3.UtilityLines(Ls).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            Using myPenx As New Pen(P3.UtilityLines(Ls).MyColor, lineWidth)
+                                myPenx.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+                                P3.UtilityLines(Ls).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            End Using
 
                         Next
 
@@ -178,9 +182,10 @@ Partial Module MOD_3D_ProjectDraw
                                 lineWidth = Math.Max(lineWidth, (P3.UtilityLines(LS).DiameterDX * MyI.ConvDX))
                             End If
 
-                            Dim myPenx As New Pen(P3.UtilityLines(LS).MyColor, lineWidth)
-                            myPenx.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
-                            P3.UtilityLines(LS).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            Using myPenx As New Pen(P3.UtilityLines(LS).MyColor, lineWidth)
+                                myPenx.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+                                P3.UtilityLines(LS).Draw(g, MyG, myPenx, -1, MyXo, MyYo)
+                            End Using
 
                         Next
                     End If
@@ -613,7 +618,7 @@ Partial Module MOD_3D_ProjectDraw
             For Each X In P3.GeoSections
                 ' A dashed orange pen is built for each section, and each section has its own Try
                 ' so one failure does not stop the others.
-                Dim myPen2 As New Pen(Color.Orange)
+                Using myPen2 As New Pen(Color.Orange)
                 myPen2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
 
                 Try
@@ -623,6 +628,7 @@ Partial Module MOD_3D_ProjectDraw
                 Catch ex As Exception
 
                 End Try
+                End Using
 
             Next
 
@@ -650,6 +656,11 @@ Partial Module MOD_3D_ProjectDraw
             Catch ex As Exception
 
             End Try
+
+            MyPen.Dispose()
+            MyArrowsFont.Dispose()
+            MyFont.Dispose()
+            myFontBig.Dispose()
 
         End Sub
 
