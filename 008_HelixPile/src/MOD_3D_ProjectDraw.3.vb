@@ -57,6 +57,7 @@ Partial Public Class ProjectPlanDraw
 
 
             Call DrawProjectRegion(g, MyXo, MyYo, GMP, P3.ProjectRegion, MyG, MyPen1)
+            MyPen1.Dispose()
             Call Draw_ProjectPlan(g, iSTAGE, P3.WallPerimeters, P3.DesignSections, P3.Footings, P3.Buildings, P3.GeneralInfo, MyG, MyHeight, MyWidth, MyXo, MyYo, MyXc, MyYc, SCLP, ShowLetters, ShowLetters, P3.D3_CurrentLevel, False, DrawMyResults, D3_ShowBlackWhite, Show_Assumptions, Project3D_Deep.Show_3D_StructuralSections, MOD_SoilStatPlanMap.SoilStatPlanView, P3, MyWidth, MyHeight, OptConsiderZoomExtends, optregenextends)
 
             Dim EXT_Visible_subset As List(Of MOD_ExtrudedStructure.ExtrudedStructure) = New List(Of MOD_ExtrudedStructure.ExtrudedStructure)
@@ -101,6 +102,10 @@ Partial Public Class ProjectPlanDraw
 
             If MOD_BuildingDamageCostProfile.BuildingDamageCostAnalysisSettings.ShowAverageCosts Then
                 If optregenextends Then
+                    EXT_Visible_subset.Clear()
+                    For Each i As Integer In P3.ExtrudedStructuresVisible
+                        EXT_Visible_subset.Add(P3.ExtrudedStructures(i))
+                    Next
                     MOD_ExtrudedStructure.ExtrudedStructure.DrawCostAtStageAllBuildings(g, EXT_Visible_subset, P3, MyG, iSTAGE, Brushes.Yellow, MyFontMedium, MyXo, MyYo, COST_y)
 
                 Else
@@ -179,6 +184,7 @@ Partial Public Class ProjectPlanDraw
 
         End If
 
+        MyActivePen.Dispose()
 
     End Sub
 
@@ -196,6 +202,7 @@ Partial Public Class ProjectPlanDraw
                 DrawExtrudedStructureWithAlertStatus(g, EXT, MyXo, MyYo, MyG, MyN, P3)
             Next
         End If
+        MyActivePen.Dispose()
 
     End Sub
 
@@ -371,6 +378,7 @@ Partial Public Class ProjectPlanDraw
 
         End If
 
+        MyActivePen.Dispose()
 
     End Sub
 
@@ -406,7 +414,11 @@ Partial Public Class ProjectPlanDraw
                             If Wi Is Nothing Or ST3 Is Nothing Then Continue For
                             If Wi.ReturnIsActive(MyN) = True And ST3.IsActive(MyN) = True Then
                                 Done = True
-                                Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
+                                Try
+                                    Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
+                                Catch exW As Exception
+                                    System.Diagnostics.Debug.WriteLine(exW.ToString())
+                                End Try
                             End If
 
                         End If
@@ -422,9 +434,13 @@ Partial Public Class ProjectPlanDraw
                     Dim CI As MOD_SteelConnectionInstance.SteelConnectionInstance = P3.SteelConnections(j)
                     If CI.STRUT_TAG_TYPE = 1 Then
                         Done = True
-                        Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(CI, Done, g, MyG, Xo, Yo,
-                                                                                                CI.DetectPath.GRP, Draw_Print_Results, MyN,
-                                                                                                P3.Frame3DisCalculated)
+                        Try
+                            Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(CI, Done, g, MyG, Xo, Yo,
+                                                                                                    CI.DetectPath.GRP, Draw_Print_Results, MyN,
+                                                                                                    P3.Frame3DisCalculated)
+                        Catch exW As Exception
+                            System.Diagnostics.Debug.WriteLine(exW.ToString())
+                        End Try
                     End If
                 Next
                 Exit Sub
@@ -440,7 +456,11 @@ Partial Public Class ProjectPlanDraw
                         ' Zlowest.
                         If Mod_Math.VAL_IsWithinTolerance(Wi.Z, Zlowest, 0.5) Then
                             Done = True
-                            Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
+                            Try
+                                Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
+                            Catch exW As Exception
+                                System.Diagnostics.Debug.WriteLine(exW.ToString())
+                            End Try
                         End If
 
                     End If
@@ -448,7 +468,7 @@ Partial Public Class ProjectPlanDraw
 
             Next
         Catch ex As Exception
-
+            System.Diagnostics.Debug.WriteLine(ex.ToString())
         End Try
     End Sub
 
