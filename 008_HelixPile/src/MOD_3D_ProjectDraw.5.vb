@@ -240,6 +240,8 @@ Partial Module MOD_3D_ProjectDraw
             End If
             g.FillEllipse(mySolidBrush, PX, PY, AnchorWidth, AnchorWidth)
             g.DrawEllipse(myPen, PX, PY, AnchorWidth, AnchorWidth)
+            mySolidBrush.Dispose()
+            myPen.Dispose()
 
 
         End Sub
@@ -346,7 +348,11 @@ Partial Module MOD_3D_ProjectDraw
                 Dim Y As Single = Ycurrent - 10
                 mySolidBrush.Color = Color.Black
                 g.DrawString(Mystring, FONT, mySolidBrush, X, Y)
+                FONT.Dispose()
             End If
+            MyPath.Dispose()
+            mySolidBrush.Dispose()
+            myPen.Dispose()
 
         End Sub
         ''' <summary>
@@ -521,6 +527,7 @@ Partial Module MOD_3D_ProjectDraw
                 g.DrawString(P3.WaleSegments(current.Waler1).Name & ": " & Math.Round(current.Offset1, 3), MyFontLarge, Brushes.Red, PX1, PY1 + 10)
                 g.DrawString(P3.WaleSegments(current.Waler2).Name & ": " & Math.Round(current.Offset2, 3), MyFontLarge, Brushes.Red, PX2, PY2 + 10)
             Next
+            myPen.Dispose()
 
         End Sub
     End Class
