@@ -260,7 +260,7 @@ Partial Module MOD_3D_ProjectDraw
                                             SP_INDEX = WS(MySP(i).WS_Index1).SP_Index
                                             ' Type 0 supports are spaced at S along the wale. Any
                                             ' other type gets a single anchor at index 0.
-                                            If SP_INDEX >= 0 And DS(DS_INDEX).Supports(SP_INDEX).Type = 0 Then
+                                            If SP_INDEX >= 0 AndAlso DS(DS_INDEX).Supports(SP_INDEX).Type = 0 Then
                                                 S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                 A = 0
                                                 B = CInt(L / S)
@@ -281,7 +281,7 @@ Partial Module MOD_3D_ProjectDraw
                                                     B = Min(B, kount)
                                                 End If
                                             Else
-                                                S = DS(DS_INDEX).Supports(SP_INDEX).S
+                                                If SP_INDEX >= 0 Then S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                 A = 0
                                                 B = 0
                                             End If
@@ -331,7 +331,7 @@ Partial Module MOD_3D_ProjectDraw
                                                     WP_INDEX = WS(maxN).WP_Index
                                                     DS_INDEX = WP(WP_INDEX).DS_Index
                                                     SP_INDEX = WS(maxN).SP_Index
-                                                    If SP_INDEX >= 0 And DS(DS_INDEX).Supports(SP_INDEX).Type = 0 Then
+                                                    If SP_INDEX >= 0 AndAlso DS(DS_INDEX).Supports(SP_INDEX).Type = 0 Then
                                                         S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                         A = 0
                                                         B = CInt(L / S)
@@ -359,7 +359,7 @@ Partial Module MOD_3D_ProjectDraw
                                                             B = Min(B, kount)
                                                         End If
                                                     Else
-                                                        S = DS(DS_INDEX).Supports(SP_INDEX).S
+                                                        If SP_INDEX >= 0 Then S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                         A = 0
                                                         B = 0
                                                     End If
@@ -448,6 +448,7 @@ Partial Module MOD_3D_ProjectDraw
             Next
 
 errH:
+        If MPEN IsNot Nothing Then MPEN.Dispose()
         End Sub
 
     End Class
