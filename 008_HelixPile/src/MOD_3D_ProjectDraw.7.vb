@@ -90,10 +90,10 @@ Partial Module MOD_3D_ProjectDraw
                 ' applied for section dimensions.
                 Dim sY1 As Double = sX1 * ConvD
 
-                MOD_Struts.Pass_Strut_To_Beam(P3.Struts(i), BM)
+                MOD_Struts.Pass_Strut_To_Beam(MyStrut, BM)
 
-                ROT = P3.Struts(i).BM.Rotation
-                If P3.Struts(i).IsDoubleMember = False Then
+                ROT = MyStrut.BM.Rotation
+                If MyStrut.IsDoubleMember = False Then
 
 
                     ' The end node is the start node plus the plan projection of the free length
@@ -108,22 +108,22 @@ Partial Module MOD_3D_ProjectDraw
                     ' (sin, -cos) of THETArad. The twin below takes the opposite side, so the pair
                     ' sits Hspace apart and is centred on the support line. For example, THETArad
                     ' 0 and Hspace 2 put the members at Y-1 and Y+1.
-                    i1.X = Xcoord + P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    i1.Y = Ycoord - P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
-                    i2.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    i2.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
+                    i1.X = Xcoord + MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    i1.Y = Ycoord - MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
+                    i2.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    i2.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
 
                     MOD_Draw2DPlan.DrawPlan_Beam(g, BM, Xo, Yo, MyG, sX1, sY1, i1, i2, ROT, 0, False, 0, 0, Nothing, Brushes.Crimson, True)
 
                     ' Duplicate
-                    j1a.X = Xcoord - P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    j1a.Y = Ycoord + P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
-                    j1b.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    j1b.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
+                    j1a.X = Xcoord - MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    j1a.Y = Ycoord + MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
+                    j1b.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    j1b.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
                     MOD_Draw2DPlan.DrawPlan_Beam(g, BM, Xo, Yo, MyG, sX1, sY1, j1a, j1b, ROT, 0, False, 0, 0, Nothing, Brushes.Crimson, True)
 
                     ' Flange braces
-                    DrawPlan_StrutFlangeBracesDoubleStrut(g, P3.Struts(i), Xo, Yo, MyG, sX1, sY1, i1, i2, j1a, j1b)
+                    DrawPlan_StrutFlangeBracesDoubleStrut(g, MyStrut, Xo, Yo, MyG, sX1, sY1, i1, i2, j1a, j1b)
                 End If
 
             End If
@@ -254,11 +254,16 @@ Partial Module MOD_3D_ProjectDraw
                     myYPos = (Yi + Yj) / 2.0
                     myYText = myYPos - 6 * 2
                     g.DrawString(StrutLabel, MyFont, bAnn, myXText, myYText)
+                    MyFont.Dispose()
                 End If
 
 
+                GP1.Dispose()
             End If
 
+            MyPen.Dispose()
+            MyPenDash.Dispose()
+            bAnn.Dispose()
 
         End Sub
 
@@ -343,10 +348,10 @@ Partial Module MOD_3D_ProjectDraw
                 Dim sX1 As Double = MyG.ScaleX
                 Dim sY1 As Double = sX1 * ConvD
 
-                MOD_Struts.Pass_Strut_To_Beam(P3.Struts(i), BM)
+                MOD_Struts.Pass_Strut_To_Beam(MyStrut, BM)
 
-                ROT = P3.Struts(i).BM.Rotation
-                If P3.Struts(i).IsDoubleMember = False Then
+                ROT = MyStrut.BM.Rotation
+                If MyStrut.IsDoubleMember = False Then
 
 
                     i2.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0)
@@ -355,22 +360,22 @@ Partial Module MOD_3D_ProjectDraw
                     MOD_Draw2DPlan.DrawPlan_Beam(g, BM, Xo, Yo, MyG, sX1, sY1, i1, i2, ROT, 0, False, 0, 0, Nothing, Brushes.Crimson, True)
 
                 Else
-                    i1.X = Xcoord + P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    i1.Y = Ycoord - P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
-                    i2.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    i2.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
+                    i1.X = Xcoord + MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    i1.Y = Ycoord - MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
+                    i2.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    i2.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
 
                     MOD_Draw2DPlan.DrawPlan_Beam(g, BM, Xo, Yo, MyG, sX1, sY1, i1, i2, ROT, 0, False, 0, 0, Nothing, Brushes.Crimson, True)
 
                     ' Duplicate
-                    j1a.X = Xcoord - P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    j1a.Y = Ycoord + P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
-                    j1b.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - P3.Struts(i).Hspace * 0.5 * Math.Sin(THETArad)
-                    j1b.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + P3.Struts(i).Hspace * 0.5 * Math.Cos(THETArad)
+                    j1a.X = Xcoord - MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    j1a.Y = Ycoord + MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
+                    j1b.X = Xcoord + MySP.Lfree * Math.Cos(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) - MyStrut.Hspace * 0.5 * Math.Sin(THETArad)
+                    j1b.Y = Ycoord + MySP.Lfree * Math.Sin(THETArad) * Math.Cos(MySP.Angle * Math.PI / 180.0) + MyStrut.Hspace * 0.5 * Math.Cos(THETArad)
                     MOD_Draw2DPlan.DrawPlan_Beam(g, BM, Xo, Yo, MyG, sX1, sY1, j1a, j1b, ROT, 0, False, 0, 0, Nothing, Brushes.Crimson, True)
 
                     ' Flange braces
-                    DrawPlan_StrutFlangeBracesDoubleStrut(g, P3.Struts(i), Xo, Yo, MyG, sX1, sY1, i1, i2, j1a, j1b)
+                    DrawPlan_StrutFlangeBracesDoubleStrut(g, MyStrut, Xo, Yo, MyG, sX1, sY1, i1, i2, j1a, j1b)
 
                 End If
 
@@ -494,6 +499,7 @@ Partial Module MOD_3D_ProjectDraw
                     myYPos = (Yi + Yj) / 2.0
                     myYText = myYPos - 6 * 2
                     g.DrawString(StrutLabel, MyFont, bAnn, myXText, myYText)
+                    MyFont.Dispose()
                 End If
 
 
@@ -501,6 +507,11 @@ Partial Module MOD_3D_ProjectDraw
                 MyPen.Color = Color.DimGray
 
             End If
+
+            GP.Dispose()
+            MyPen.Dispose()
+            MyPenDash.Dispose()
+            bAnn.Dispose()
 
         End Sub
 
