@@ -50,6 +50,7 @@ Module MOD_AdaptableNote
 
                 End Select
             Next
+            Return Me
         End Function
 
         Public Function Clone() As MOD_AdaptableNote.AdaptableNote
@@ -77,7 +78,11 @@ Module MOD_AdaptableNote
             Dim mm() As System.Reflection.PropertyInfo = Me.text.GetType.GetProperties
             For Each mf As System.Reflection.PropertyInfo In mm
                 If mf.CanRead Then
-                    If M.text.GetType.GetProperty(mf.Name).CanWrite Then M.text.GetType.GetProperty(mf.Name).SetValue(M.text, mf.GetValue(Me.text, Nothing))
+                    Try
+                        If M.text.GetType.GetProperty(mf.Name).CanWrite Then M.text.GetType.GetProperty(mf.Name).SetValue(M.text, mf.GetValue(Me.text, Nothing))
+                    Catch ex As Exception
+
+                    End Try
                 End If
             Next
             Return M
