@@ -997,7 +997,8 @@ Module MOD_ArchingLEM
 
                         ' A value of -1 means no override in ReturnArchPressure.
                         Dim FS_Basal As Double = -1
-                        If DS.Staging(Windex).S(MyN).FS_BasalIsCalculated Then FS_Basal = DS.Staging(Windex).S(MyN).FS_BasalStability
+                        Dim iStage As Integer = If(Windex = -1, 0, Windex)
+                        If DS.Staging(iStage).S(MyN).FS_BasalIsCalculated Then FS_Basal = DS.Staging(iStage).S(MyN).FS_BasalStability
 
 
                         'GET THE STRESS AT THE LOWEST SUPPORT AT THIS CROSS SECTION: (This is the method for prestress calculations)
