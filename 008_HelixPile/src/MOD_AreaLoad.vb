@@ -93,7 +93,7 @@ Module MOD_AreaLoad
 
         ''' <summary>
         ''' Appends a stage that takes the values of the stage before it, so the q of 1.0 set here
-        ''' is overwritten by that copy.
+        ''' is overwritten by that copy when a stage before it exists.
         ''' </summary>
         Public Sub AddStage()
             Dim S As New StageAreaLoadParameters
@@ -101,7 +101,7 @@ Module MOD_AreaLoad
             S.q = 1.0#
             Call Load.Add(S)
             '==============================
-            If Load.Count() > 0 Then            'copy the load of the previous stage
+            If Load.Count() > 1 Then            'copy the load of the previous stage
                 CopyStage(Load.Count() - 2, Load.Count() - 1)
             End If
         End Sub
