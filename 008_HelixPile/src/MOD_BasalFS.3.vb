@@ -268,8 +268,8 @@ Partial Module MOD_BasalFS
                             GR1.MajorGridY = 1
                             GR1.MinorGridY = 0.25
                             If MaxYc > 10 Then
-                                GR1.MajorGridX = 5
-                                GR1.MinorGridX = 1
+                                GR1.MajorGridY = 5
+                                GR1.MinorGridY = 1
                             End If
                         Case Is >= 2
                             GR1.Ytitle = "dx (" & MyI.UnitD & ")"
@@ -391,10 +391,12 @@ Partial Module MOD_BasalFS
             Catch ex As Exception
             End Try
 
+            Dim BoldFont As Drawing.Font = Nothing
             Try
                 ' MyFont is passed ByVal, so the bold font replaces only the local reference, not
                 ' the caller's font.
-                MyFont = New Drawing.Font("Arial", 10, Drawing.FontStyle.Bold)
+                BoldFont = New Drawing.Font("Arial", 10, Drawing.FontStyle.Bold)
+                MyFont = BoldFont
                 For CountS = 0 To CountM
                     TitleText = "FS= 2.0"
                     ' Each stage label sits 80 px left of and 10 px above its point. It is drawn
@@ -406,6 +408,7 @@ Partial Module MOD_BasalFS
                         MyYtemp = MyDXPmax(CountS)
                     End If
                     TitleText = "FS= " & Math.Round(MyFSmax(CountS), 3)
+                    MyBrush.Dispose()
                     MyBrush = New Drawing.SolidBrush(Drawing.Color.Red)
                     MyYpos = CInt(MyYo + (GR1.Ymax - MyYtemp) * ScaleYp - 10)
                     If MyYtemp <= GR1.Ymax And MyYtemp >= GR1.Ymin Then
@@ -415,6 +418,9 @@ Partial Module MOD_BasalFS
             Catch ex As Exception
 
             End Try
+            If BoldFont IsNot Nothing Then BoldFont.Dispose()
+            MyBrush.Dispose()
+            MyPen.Dispose()
 
         End If
     End Sub
