@@ -170,6 +170,7 @@ nextpR:
         ' only up to the new length.
         ReDim Preserve ST.SETTL_xy(b), STR.SETTL_xy(b), ST.SETTL_dv(b), STR.SETTL_dv(b), ST.SETTL_dH(b), STR.SETTL_dH(b)
 
+        ST.SETTL_Max = 0
         STR.SETTL_Max = 0
         ST.SETTL_Min = 0
         For k = 0 To b
