@@ -278,7 +278,7 @@ Partial Module MOD_BasalFS
                 For I = 0 To SoilsInLayer
 
                     ' get soil AT BOTTOM OF WALL
-                    SLmin = ST.WallBottomActive - I * IncreaseFactor
+                    SLmin = Elevation(I)
                     tempS = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, SLmin, ST, MyB, MyWinst, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0)
                     caux(I) = tempS.c
                     phiaux(I) = tempS.FR
@@ -295,7 +295,7 @@ Partial Module MOD_BasalFS
                 For I = 0 To SoilsInLayer
 
                     ' get soil AT BOTTOM OF WALL
-                    SLmin = ST.WallBottomActive - I * IncreaseFactor
+                    SLmin = Elevation(I)
                     tempS = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, SLmin, ST, MyB, MyWinst, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0)
                     tempS2 = ModMain.SoilAt_XYZ(MyN, ST.SurfaceR(0).X, SLmin, ST, MyB, MyWinst, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0)
                     caux(I) = (tempS.c + tempS2.c) / 2
