@@ -111,9 +111,9 @@ Partial Module MOD_BasalFS
                 tempSVE_Ai = SVE(P3.Slabs, MyN, MyW.X + MyW.W(), MyEL, ELwR, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
                 tempSVE_Bi = SVE(P3.Slabs, MyN, MyW.X + MyW.W() + 0.5 * Math.Abs(Htemp), MyEL, ELwR, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
                 tempSVE_Ci = SVE(P3.Slabs, MyN, MyW.X + MyW.W() + Math.Abs(Htemp), MyEL, ELwR, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
-                tempSVE_Di = SVE(P3.Slabs, MyN, MyW.X, MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
-                tempSVE_Ei = SVE(P3.Slabs, MyN, MyW.X - 0.5 * Math.Abs(Htemp), MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
-                tempSVE_Fi = SVE(P3.Slabs, MyN, MyW.X - Math.Abs(Htemp), MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, False, False, tempUserCode, True, P3)
+                tempSVE_Di = SVE(P3.Slabs, MyN, MyW.X, MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, True, False, tempUserCode, True, P3)
+                tempSVE_Ei = SVE(P3.Slabs, MyN, MyW.X - 0.5 * Math.Abs(Htemp), MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, True, False, tempUserCode, True, P3)
+                tempSVE_Fi = SVE(P3.Slabs, MyN, MyW.X - Math.Abs(Htemp), MyEL, ELwl, 0.0, ST, MyB, MyW, True, MyI.UnitSystem, MySoils, DS, True, False, tempUserCode, True, P3)
 
                 tempUtopRES = MyWres.WpresL(MyWres.RES.iSUR(MyN), MyN)
                 tempUtopDR = MyWres.WpresR(MyWres.RES.iExc(MyN), MyN)
