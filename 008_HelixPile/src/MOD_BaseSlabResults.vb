@@ -189,11 +189,11 @@ Module MOD_BaseSlabResults
                     ' This is the node step that spaces arrows about DXmin pixels apart. For
                     ' example, 101 nodes over 1000 px with DXmin 50 gives 101*50/1000 = 5.05,
                     ' which rounds to 5, so every 5th node gets an arrow. When the step is 1 or
-                    ' less, the nodes are already wider apart than DXmin and no arrows are drawn
-                    ' at all.
-                    Dim myN As Integer = (j + 1) * DXmin / length
+                    ' less, the nodes are already wider apart than DXmin and every node gets an
+                    ' arrow.
+                    Dim myN As Integer = Math.Max(1.0, (j + 1) * DXmin / length)
 
-                    If myN > 1 Then
+                    If myN >= 1 Then
                         For i = 0 To j Step myN
                             '
                             y2 = Yo + (MyG.Ymax - z(i)) * sclY + VALI(i) * SCLDraw * Math.Sin(AngleSec) + offset * Math.Sin(AngleSec) * sclY 'riporto sempre indietro l'asse
@@ -218,6 +218,10 @@ Module MOD_BaseSlabResults
                 ' Values are always read from VALI, so these labels mark the plotted tips.
                 PlotValuesLocalMaxMin(g, MyG, SCLDraw, Xo, Yo, Offset, VALI, iR, MyUnit)
             End If
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            MyFontBrush.Dispose()
+            ListPoint1.Dispose()
 
         End Sub
 
@@ -369,6 +373,10 @@ Module MOD_BaseSlabResults
             If Show_MinMax Then
                 PlotValuesLocalMaximaMin(g, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
             End If
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            MyFontBrush.Dispose()
+            ListPoint1.Dispose()
 
         End Sub
 
