@@ -71,7 +71,7 @@ Module MOD_BatchTesting
 
             Nr = SA.GetUpperBound(1)
 
-            D.Rows.Add(Nr + 1)
+            If Nr >= 0 Then D.Rows.Add(Nr + 1)
             For i = 0 To Nr
                 For j = 0 To Nc
                     D.Item(j, i).Value = SA(j, i)
@@ -147,16 +147,20 @@ Module MOD_BatchTesting
         Private Sub Button1_Click(sender As Object, e As EventArgs)
             Dim writer As XmlTextWriter = New XmlTextWriter("batch.xml", System.Text.Encoding.UTF8)
 
-            ' Use automatic indentation for readability.
-            writer.WriteStartDocument(True)
-            writer.Formatting = Formatting.Indented
-            writer.Indentation = 2
+            Try
+                ' Use automatic indentation for readability.
+                writer.WriteStartDocument(True)
+                writer.Formatting = Formatting.Indented
+                writer.Indentation = 2
+                writer.WriteStartElement("Project")
 
-            ' End the element.
-            writer.WriteEndElement()
+                ' End the element.
+                writer.WriteEndElement()
 
-            writer.WriteEndDocument()
-            writer.Close()
+                writer.WriteEndDocument()
+            Finally
+                writer.Close()
+            End Try
         End Sub
 
         Public Sub CreateXMLNodeDS(ByRef writer As XmlTextWriter, ByRef DS() As DesignSection, ByRef fname As String)
@@ -544,7 +548,7 @@ Module MOD_BatchTesting
                 ' Each pair of columns, one from the first result set and one from the second, is
                 ' coloured by case-insensitive text equality, so "1.50" and "1.5" show as
                 ' different.
-                If SA(3, i).ToUpper = SA(7, i).ToUpper Then
+                If UCase(SA(3, i)) = UCase(SA(7, i)) Then
                     D.Rows(i).Cells(3).Style.BackColor = Color.LightGreen
                     D.Rows(i).Cells(7).Style.BackColor = Color.LightGreen
                 Else
@@ -552,7 +556,7 @@ Module MOD_BatchTesting
                     D.Rows(i).Cells(7).Style.BackColor = Color.Red
                 End If
 
-                If SA(4, i).ToUpper = SA(8, i).ToUpper Then
+                If UCase(SA(4, i)) = UCase(SA(8, i)) Then
                     D.Rows(i).Cells(4).Style.BackColor = Color.LightGreen
                     D.Rows(i).Cells(8).Style.BackColor = Color.LightGreen
                 Else
@@ -560,7 +564,7 @@ Module MOD_BatchTesting
                     D.Rows(i).Cells(8).Style.BackColor = Color.Red
                 End If
 
-                If SA(5, i).ToUpper = SA(9, i).ToUpper Then
+                If UCase(SA(5, i)) = UCase(SA(9, i)) Then
                     D.Rows(i).Cells(5).Style.BackColor = Color.LightGreen
                     D.Rows(i).Cells(9).Style.BackColor = Color.LightGreen
                 Else
@@ -568,7 +572,7 @@ Module MOD_BatchTesting
                     D.Rows(i).Cells(9).Style.BackColor = Color.Red
                 End If
 
-                If SA(6, i).ToUpper = SA(10, i).ToUpper Then
+                If UCase(SA(6, i)) = UCase(SA(10, i)) Then
                     D.Rows(i).Cells(6).Style.BackColor = Color.LightGreen
                     D.Rows(i).Cells(10).Style.BackColor = Color.LightGreen
                 Else
