@@ -97,7 +97,7 @@ Module MOD_BearingCapacityFactors
 
                     Dc = BearingCapacityFactors.Vesic_Dc(D, B1)
                     Dq = BearingCapacityFactors.Vesic_Dq(D, B1, PHIrad)
-                    Dg = BearingCapacityFactors.Vesic_Dc(D, B1)
+                    Dg = BearingCapacityFactors.Vesic_Dg()
 
             End Select
 
@@ -115,8 +115,8 @@ Module MOD_BearingCapacityFactors
             Return Vesic_Nc(PHIrad)
         End Function
         Public Shared Function Meyerhoff_Ng(ByRef PHIrad As Double, ByRef Nq As Double) As Double
-            ' At 30 degrees, Nq is about 10.62 and tan(42 degrees) is about 0.9004, so Ng is about
-            ' 8.66. At zero friction Nq is 1, so Ng is 0.
+            ' At 30 degrees, Nq is about 18.40 and tan(42 degrees) is about 0.9004, so Ng is about
+            ' 15.67. At zero friction Nq is 1, so Ng is 0.
             Return (Nq - 1) * Math.Tan(1.4 * PHIrad)
         End Function
 
@@ -125,7 +125,7 @@ Module MOD_BearingCapacityFactors
             Dim Nc As Double
             Dim B2 = Math.Min(B1, L1)
             Dim L2 = Math.Max(B1, L1)
-            Dim D As Double = 0.0
+            Dim D As Double = Df1
             D = Math.Max(D, 0)
 
             'depth factor only for squares!
@@ -203,7 +203,7 @@ Module MOD_BearingCapacityFactors
         End Function
         Public Shared Function Hansen_Ng(ByRef PHIrad As Double) As Double
             Dim Nq = Hansen_Nq(PHIrad)
-            Return 1.8 * (Nq + 1) * Math.Tan(PHIrad)
+            Return 1.8 * (Nq - 1) * Math.Tan(PHIrad)
         End Function
 
 
@@ -212,7 +212,7 @@ Module MOD_BearingCapacityFactors
             'Equation 1 Vesic
             'Bearing Capacity of Deep Foundations in Sand
             'BEST 5/5/2011
-            Return (Math.E ^ (Math.PI * Math.Tan(PHIrad))) * Math.Tan(Math.PI / 4 + PHIrad / 2)
+            Return (Math.E ^ (Math.PI * Math.Tan(PHIrad))) * Math.Tan(Math.PI / 4 + PHIrad / 2) ^ 2
 
         End Function
         Public Shared Function Vesic_Nc(ByRef PHIrad As Double) As Double
