@@ -57,7 +57,7 @@ Module MOD_Bolts
                 ' tension stress of the type is used, times ftu. The first report row labels the
                 ' result in kips. It is then scaled by the force ratio Cconv into the project
                 ' force unit for the second row and the return value.
-                Ftension = FTensionBoltLRFD(ASTM_Type, 0, ftu, MyXMLR, MyI) * Ast * UnitConvert(MyI.UnitSystem - 1).A / UnitConvert(0).A
+                Ftension = FTensionBoltLRFD(ASTM_Type, 0, ftu, MyXMLR, MyI) * UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(0).fc * Ast * UnitConvert(MyI.UnitSystem - 1).A / UnitConvert(0).A
                 MyXMLR.Add_SimpleEqual("Design bolt tension F", "t.bolts", "A x ft = " & Math.Round(Ftension, 2), "kips")
                 Cconv = UnitConvert(0).F / UnitConvert(MyI.UnitSystem - 1).F
                 Ftension *= Cconv
@@ -214,6 +214,11 @@ Module MOD_Bolts
             Select Case MyType
                 Case Type_NotDefined
                     FTensionBoltLRFD = Math.Pow(tmyfu, 2) - 3.54 * Math.Pow(myShearStress, 2)
+                    If FTensionBoltLRFD >= 0 Then
+                        FTensionBoltLRFD = Math.Pow(FTensionBoltLRFD, 1 / 2)
+                    Else
+                        FTensionBoltLRFD = 0
+                    End If
                 Case Type_A325X
                     'Threads are excluded in shear plane
                     MyXMLR.Add_SimpleText("Bolts are A325X (threads excluded in shear plane), with area A= " & Math.Round(Ast, MyI.RoundA) & MyI.UnitA)
@@ -472,8 +477,8 @@ Module MOD_Bolts
                 ' crebar.D and crebar.Ast are used as RebarFrom returns them, with no conversion
                 ' here. Only the head sizes use ccon.
                 Bx.Diam = crebar.D
-                Bx.HeadDiam = Bx.Diam + Math.Round((1 / 2) / ccon, 3)   'Diam of head
-                Bx.HeadThick = Math.Round(1 / ccon, 3)  'Thick of head
+                Bx.HeadDiam = Bx.Diam + Math.Round((1 / 2) * ccon, 3)   'Diam of head
+                Bx.HeadThick = Math.Round(1 * ccon, 3)  'Thick of head
                 Bx.Ast = crebar.Ast
                 Bx.ASTM_Type = ASTM_TYPE1
                 B.Add(Bx)
@@ -629,8 +634,8 @@ Module MOD_Bolts
             ' The combined ratio uses the signed forces, while the shear-only ratio below takes
             ' Abs(ForceV). A negative ForceT therefore lowers the combined ratio, while the
             ' initial tension ratio stays 0.
-            StCombR = ForceV / StFVrd + ForceT / (1.5 * StFTrd)
-            MyXML.Add_OneParameterMergeTwoParameterFraction("rat", "comb", "rat.bolt.t/1.5", "", "+", "F", "shear.ULS", "F", "vrd", Math.Round(StCombR, 3), " combined tension-shear stress check")
+            StCombR = ForceV / StFVrd + ForceT / (1.4 * StFTrd)
+            MyXML.Add_OneParameterMergeTwoParameterFraction("rat", "comb", "rat.bolt.t/1.4", "", "+", "F", "shear.ULS", "F", "vrd", Math.Round(StCombR, 3), " combined tension-shear stress check")
 
             StTenR = Math.Abs(ForceV) / StFVrd
             MyXML.Add_FractionSimple("rat", "bolt.v", "", "F", "shear.ULS", "", "", "F", "vrd", "", "", Math.Round(StTenR, 3), " shear only stress check")
@@ -648,9 +653,9 @@ Module MOD_Bolts
             End If
             StMaxR = Math.Max(StShaR, StTenR)
             MyXML.Add_TwoParameterMaxComma("rat", "bolt.max", "rat", "bolt.max1", "rat", "bolt.v", Math.Round(StMaxR, 3), " max bolt stress check")
-            ' The returned ratio is the larger of the combined and tension ratios only. The
-            ' shear-only ratio reaches StMaxR, which is written to the report but not returned.
-            Return StShaR
+            ' The returned ratio is StMaxR, the largest of the combined, tension and shear-only
+            ' ratios, as written to the report.
+            Return StMaxR
         End Function
     End Class
 End Module
