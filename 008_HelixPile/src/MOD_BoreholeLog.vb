@@ -426,7 +426,7 @@ Module MOD_BoreholeLog
             ' page edge is still drawn.
             If s.EndDepth < StartDepth Then Exit Sub
             If s.StartDepth > EndDepth Then Exit Sub
-            Dim MyFont As Font = CType(c.MyFont.Clone, Font)
+            Dim MyFont As Font = c.MyFont
             Select Case c.SubItemType(0)
                 Case 0 'Depth To vertical
                     MyText = MOD_BoreholeSample.BoreHoleSample.ReturnSamplerQuickDescribe(s.Type)
@@ -498,6 +498,7 @@ Module MOD_BoreholeLog
                 g.DrawString(MyText, MyFont, Brushes.Black, r)
                 AddViewItemFromRect(c, r, s)
             End If
+            If MyFont IsNot c.MyFont Then MyFont.Dispose()
         End Sub
         Private Function GetYpixelFromDepth(ByRef yo As Integer, ByRef hStart As Integer, ByRef depthval As Double, ByRef StartDepth As Double, ByRef t As MOD_BoreholeLogTemplate.BoreholeLogTemplate) As Integer
             GetYpixelFromDepth = yo + hStart + (depthval - StartDepth) * SCLY(t)
@@ -1160,7 +1161,7 @@ Module MOD_BoreholeLog
             ' Tests outside the page depths, ends included, are skipped.
             If s.Position.Depth < StartDepth Then Exit Sub
             If s.Position.Depth > EndDepth Then Exit Sub
-            Dim MyFont As Font = CType(c.MyFont.Clone, Font)
+            Dim MyFont As Font = c.MyFont
 
             Select Case c.SubItemType(0)
                 Case 18 'Atterberg Limits
@@ -1599,9 +1600,10 @@ Module MOD_BoreholeLog
             ' Notes come after every graphic so the text is not covered. wNote matches the 60 px
             ' boring width used in DrawPiezometerSegment, so the notes start to the right of it.
             Dim xp As Integer
+            Dim notePage As Integer = ReturnPageNumber(CInt(StartDepth), t.DepthInc)
             For Each s As MOD_PiezometerInstall.PiezometerSeg In p.Segs
                 xp = PiezometerSegmentArrowX(g, s, c, xC, yo, hStart, StartDepth, EndDepth)
-                DrawPiezometerNoteWithArrow(g, s, c, xC, yo, hStart, StartDepth, EndDepth, yo, wNote, xp, t)
+                DrawPiezometerNoteWithArrow(g, s, c, xC, yo, hStart, StartDepth, EndDepth, notePage, wNote, xp, t)
             Next
 
         End Sub
@@ -1747,7 +1749,7 @@ Module MOD_BoreholeLog
                     pts(0).Y = y
                     pts(1).X = pts(0).X + w
                     pts(1).Y = y
-                    pts(2).X = xC + WC / 2 - w / 2
+                    pts(2).X = xC + WC / 2 - w / 2 + offset
                     pts(2).Y = y + w
                     Dim MyPen As New Pen(Color.Black, 1)
                     Dim MyB As New SolidBrush(Color.Black)
@@ -1808,7 +1810,7 @@ Module MOD_BoreholeLog
                     Return WC
                 Case 6 'Rounded Sand Column
                     w = 5
-                    PiezometerSegmentArrowX = WC / 2 + w / 2 + offset
+                    PiezometerSegmentArrowX = WC / 2 + offset - 8
                 Case 7 'Bentonita plug
                     w = 20
                     PiezometerSegmentArrowX = WC / 2 + w / 2 + offset
@@ -1917,7 +1919,7 @@ Module MOD_BoreholeLog
             Dim numAxis As Integer = c.Axes.Count
 
             'computes the header Location
-            Dim HeightAxis As Integer = CInt(HColumn / numAxis)
+            Dim HeightAxis As Integer = CInt(HColumn / Math.Max(numAxis, 1))
             Hnext = HeightAxis
             Height = 0 - HeightAxis
             ' RoundF is not reset for each axis. Once an axis of type 2 or 6 sets it to 0, every
@@ -2123,7 +2125,7 @@ Module MOD_BoreholeLog
                     ' The label box is 12 px tall and starts 10 px above the point. The last
                     ' adjustment keeps its right edge at or inside the column's right edge.
                     r.Y = yDraw - 10
-                    r.X = Math.Min(xDraw - 15, xC)
+                    r.X = Math.Max(xDraw - 15, xC)
                     r.Height = 12
                     r.Width = Math.Max(((xC + c.Width) - xDraw), 0.5 * c.Width)
                     r.X = Math.Min(r.X, (xC + c.Width) - r.Width)
@@ -2136,7 +2138,7 @@ Module MOD_BoreholeLog
         Public Sub DrawAtterbergGraphTestOnColumn(ByRef g As Graphics, ByRef s As MOD_GeotechTest.GeotechTest, ByRef c As MOD_BoreholeLogTemplate.BoreholeColumn, ByRef xC As Integer, ByRef yo As Integer, ByRef hStart As Integer, ByRef StartDepth As Double, ByRef EndDepth As Double, ByRef t As MOD_BoreholeLogTemplate.BoreholeLogTemplate, ByRef ax As MOD_BoreholeLogTemplate.BoreholeColumnAxisSetting, ByRef ColWidth As Integer)
             If s.Position.Depth < StartDepth Then Exit Sub
             If s.Position.Depth > EndDepth Then Exit Sub
-            Dim MyFont As Font = CType(c.MyFont.Clone, Font)
+            Dim MyFont As Font = c.MyFont
             'We will draw three values, such as MU, LL, PL and IP
 
 
@@ -2508,7 +2510,7 @@ Module MOD_BoreholeLog
         End Sub
         ''' <summary>
         ''' Entries 0 to 4 name marker codes 0 to 4 of DrawSimpleMarkGR, where 0 draws nothing.
-        ''' Codes 9 and 10 have no entry.
+        ''' Code 10 has no entry.
         ''' </summary>
         Public Shared Function SimpleMarkListDescriptions() As List(Of String)
             Dim ls As New List(Of String)
@@ -2517,6 +2519,7 @@ Module MOD_BoreholeLog
             ls.Add("x mark")
             ls.Add("Rectangle")
             ls.Add("Circle")
+            ls.Add("Triangle")
             ls.Add("Circle with cross fill")
             ls.Add("Circle with cross, no fill")
             ls.Add("Circle with x, no fill")
@@ -2551,13 +2554,13 @@ Module MOD_BoreholeLog
             Dim newStrig As String
             newStrig = MyPRoj
             ' Long names keep the first 10 characters, then "...", then a tail. For example, 50
-            ' characters with maxCount 35 give endIndex 29 and Cc 20, so characters 29 to 48
-            ' follow the ellipsis, 33 characters in all.
+            ' characters with maxCount 35 give endIndex 28 and Cc 22, so characters 28 to 49
+            ' follow the ellipsis, 35 characters in all.
             If MyPRoj.Length > maxCount Then
                 Dim startIndex As Integer = MyPRoj.Length - maxCount
                 Dim offsetToPoint As Integer = 10
-                Dim endIndex As Integer = MyPRoj.Length - startIndex + 3 - offsetToPoint + 1
-                Dim Cc As Integer = MyPRoj.Length - endIndex - 1
+                Dim endIndex As Integer = startIndex + 3 + offsetToPoint
+                Dim Cc As Integer = MyPRoj.Length - endIndex
                 newStrig = MyPRoj.Substring(0, offsetToPoint) & "..." & MyPRoj.Substring(endIndex, Cc)
             End If
 
@@ -2631,6 +2634,9 @@ Module MOD_BoreholeLog
             ppt.X = Rectang.Left
             ppt.Y = Rectang.Top
             g.DrawImage(bt, ppt)
+            g2.Dispose()
+            bt.Dispose()
+            t2.Dispose()
             If OptShowRect = True Then
                 g.DrawRectangle(MyPen, Rectang)
             Else
