@@ -514,11 +514,12 @@ Partial Module MOD_BoreholeLogTemplate
                 R.Y = Yo + Y
                 R.Width = Width
                 R.Height = Height
-                Dim MyStringFormat As New StringFormat()
+                Using MyStringFormat As New StringFormat()
                 ' The integers are taken as StringAlignment values: 0 Near, 1 Center, 2 Far.
                 MyStringFormat.Alignment = HorizontalAligment
                 MyStringFormat.LineAlignment = VerticalAlignment
                 g.DrawString(s, MyFont, MyBrush, R, MyStringFormat)
+                End Using
             Else
                 Dim MyX As Integer = Xo + X
                 Dim MyY As Integer = Yo + Y
@@ -531,6 +532,9 @@ Partial Module MOD_BoreholeLogTemplate
             ' Numbers are written as text and read back by implicit conversion in ReadXML, so the
             ' tag names here must match the Case labels there.
             w.WriteElementString("TextType", TextType)
+            w.WriteElementString("TextSubType", TextSubType)
+            w.WriteElementString("RawDataType", RawDataType)
+            w.WriteElementString("ColumnSubItemType", ColumnSubItemType)
             w.WriteElementString("VerticalAlignment", VerticalAlignment)
             w.WriteElementString("HorizontalAlignment", HorizontalAligment)
             w.WriteElementString("X", X)
@@ -547,6 +551,9 @@ Partial Module MOD_BoreholeLogTemplate
                 Select Case xchild.LocalName
                     Case "Text" : Text = xchild.InnerText
                     Case "TextType" : TextType = xchild.InnerText
+                    Case "TextSubType" : TextSubType = xchild.InnerText
+                    Case "RawDataType" : RawDataType = xchild.InnerText
+                    Case "ColumnSubItemType" : ColumnSubItemType = xchild.InnerText
                     Case "VerticalAlignment" : VerticalAlignment = xchild.InnerText
                     Case "HorizontalAlignment" : HorizontalAligment = xchild.InnerText
                     Case "X" : Me.X = xchild.InnerText
