@@ -143,7 +143,7 @@ Module MOD_BoringClass
                                                ByRef Soils As List(Of Soil))
 
             For i = 0 To MyBor.Count - 1
-                ResetBoringLayersToSoilType1(Soils, 1)
+                MyBor(i).ResetBoringLayersToSoilType1(Soils, 1)
             Next
         End Sub
         ''' <summary>
@@ -447,9 +447,9 @@ Module MOD_BoringClass
                 For j = i + 1 To B.Count - 1
                     If B(i).X > B(j).X Then
                         Dim B2 As New Boring(True)
-                        B(i).CopyTo(B2)
-                        B(j).CopyTo(B(i))
-                        B2.CopyTo(B(j))
+                        B(i).CopyTo(B2, True, True)
+                        B(j).CopyTo(B(i), True, True)
+                        B2.CopyTo(B(j), True, True)
                     End If
                 Next
             Next
@@ -613,7 +613,7 @@ Module MOD_BoringClass
             Me.Z *= U.L
             ' TotalDepth is an Object, so this multiplication is bound at run time under Option
             ' Strict Off.
-            Me.TotalDepth *= U.L
+            If Me.TotalDepth IsNot Nothing Then Me.TotalDepth *= U.L
             Me.HoleSize *= U.D
             For i = 1 To N
                 MyLayers(i).EL *= U.L
@@ -748,13 +748,16 @@ Module MOD_BoringClass
             If DetectPathPlan.IsSelected = True Then
                 Dim p As New Pen(Color.Cyan, 2)
                 g.DrawPath(p, DetectPathPlan.GRP)
+                p.Dispose()
             End If
             Dim ffH As Integer = Math.Min(rm, 15)
             If ffH > 2 Then
                 ' The font size equals the symbol diameter; the label sits to the right and above.
                 Dim fF As New Font("Arial", CSng(rm), FontStyle.Regular)
                 g.DrawString(Name, fF, BRUSH, CSng(Xm + 3), Ym - rm - ffH)
+                fF.Dispose()
             End If
+            BRUSH.Dispose() : BRUSHBACK.Dispose() : PEN.Dispose()
         End Sub
         Public Sub DrawPlanCircleNoFillCross(ByRef g As Graphics, ByRef BackColor As Color, ByRef FrontColor As Color, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyI As ProjectInformation, OptUseXoYo As Boolean)
             Dim Xm As Integer = CInt(Xo + (X - MyG.Xmin) * MyG.ScaleX)
@@ -789,12 +792,15 @@ Module MOD_BoringClass
             If DetectPathPlan.IsSelected = True Then
                 Dim p As New Pen(Color.Cyan, 2)
                 g.DrawPath(p, DetectPathPlan.GRP)
+                p.Dispose()
             End If
             Dim ffH As Integer = Math.Min(rm, 15)
             If ffH > 2 Then
                 Dim fF As New Font("Arial", CSng(rm), FontStyle.Regular)
                 g.DrawString(Name, fF, BRUSH, CSng(Xm + 3), Ym - rm - ffH)
+                fF.Dispose()
             End If
+            BRUSH.Dispose() : BRUSHBACK.Dispose() : PEN.Dispose()
         End Sub
         Public Sub DrawPlanCircleNoFillX(ByRef g As Graphics, ByRef BackColor As Color, ByRef FrontColor As Color, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyI As ProjectInformation, OptUseXoYo As Boolean)
             Dim Xm As Integer = CInt(Xo + (X - MyG.Xmin) * MyG.ScaleX)
@@ -831,12 +837,15 @@ Module MOD_BoringClass
             If DetectPathPlan.IsSelected = True Then
                 Dim p As New Pen(Color.Cyan, 2)
                 g.DrawPath(p, DetectPathPlan.GRP)
+                p.Dispose()
             End If
             Dim ffH As Integer = Math.Min(rm, 15)
             If ffH > 2 Then
                 Dim fF As New Font("Arial", CSng(rm), FontStyle.Regular)
                 g.DrawString(Name, fF, BRUSH, CSng(Xm + 3), Ym - rm - ffH)
+                fF.Dispose()
             End If
+            BRUSH.Dispose() : BRUSHBACK.Dispose() : PEN.Dispose()
         End Sub
         Public Sub DrawPlanCircleFillDiagX(ByRef g As Graphics, ByRef BackColor As Color, ByRef FrontColor As Color, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyI As ProjectInformation, OptUseXoYo As Boolean)
             Dim Xm As Integer = CInt(Xo + (X - MyG.Xmin) * MyG.ScaleX)
@@ -878,12 +887,15 @@ Module MOD_BoringClass
             If DetectPathPlan.IsSelected = True Then
                 Dim p As New Pen(Color.Cyan, 2)
                 g.DrawPath(p, DetectPathPlan.GRP)
+                p.Dispose()
             End If
             Dim ffH As Integer = Math.Min(rm, 15)
             If ffH > 2 Then
                 Dim fF As New Font("Arial", CSng(rm), FontStyle.Regular)
                 g.DrawString(Name, fF, BRUSH, CSng(Xm + 3), Ym - rm - ffH)
+                fF.Dispose()
             End If
+            BRUSH.Dispose() : BRUSHBACK.Dispose() : PEN.Dispose()
         End Sub
 
         Shared Sub DrawPlanBorings(ByRef B As List(Of Boring), ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer,
@@ -1076,6 +1088,7 @@ Module MOD_BoringClass
             Next
             j = -1
             For Each G In GeoUnits
+                j += 1
                 G.WriteToXML(w, j)
             Next
             j = -1
