@@ -57,7 +57,7 @@ Module MOD_BoxSheetPiles
                     If THETAr <> 0.0 Then
                         Rotate_Coordinates(X, Y, 0.0, 0.0, THETAr)
                     End If
-                    SetSheetBaseCoord(True, MyBaseSheet, x1, y1, X, Y, THETAr, False)
+                    SetSheetBaseCoord(True, MyBaseSheet, x1, y1, X, Y, THETAr, True)
                     GenAndDrawSheetPath(g, x1, y1, Xo, Yo, MyPEN, MyB, SCL)
 
                     X = MyBaseSheet.h / 2.0 + MyBaseSheet.Tf
@@ -74,6 +74,7 @@ Module MOD_BoxSheetPiles
                     SetSheetBaseCoord(True, MyBaseSheet, x1, y1, -MyBaseSheet.Tf, 0.0, THETAr, False)
                     GenAndDrawSheetPath(g, x1, y1, Xo, Yo, MyPEN, MyB, SCL)
             End Select
+            GP.Dispose() : GPin.Dispose() : MyPEN.Dispose() : MyB.Dispose() : MyBin.Dispose() : MyFont.Dispose()
         End Sub
         Public Sub Draw(ByRef g As System.Drawing.Graphics, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Fcolor As System.Drawing.Color, ByRef FcolorIn As System.Drawing.Color, ByRef THETA As Double, ByRef MyG As MODgraphs.GraphSetting)
             Dim GP As New System.Drawing.Drawing2D.GraphicsPath
@@ -136,6 +137,7 @@ Module MOD_BoxSheetPiles
             GP.CloseFigure()
             g.FillPath(MyB, GP)
             g.DrawPath(MyPEN, GP)
+            GP.Dispose()
         End Sub
         Private Sub SetSheetBaseCoord(ByRef DrawUp As Boolean, ByRef S As SheetPile, ByRef x1() As Double, ByRef y1() As Double, ByRef DX As Double, ByRef DY As Double, ByRef THETArad As Double, ByRef OptRotateAboutPTbase As Boolean)
             Dim wWeb As Double 'width of web/2
@@ -375,7 +377,7 @@ Module MOD_BoxSheetPiles
             Do Until EOF(Filenum) = True
                 Dim LINEREAD As String = LineInput(Filenum)
                 ' Matching is by prefix, so a DES that begins a longer designation also matches
-                ' that line. The loop leaves early only when a unit conversion runs.
+                ' that line. The loop leaves at the first matching line.
                 If LINEREAD.StartsWith(DES) = True Then 'that's a match
                     Dim SS() As String = LINEREAD.Split(vbTab)
                     SheetEquivalent.Designation = SS(0)
@@ -416,9 +418,9 @@ Module MOD_BoxSheetPiles
                         ' both the file's code in column 6 and MyI.UnitSystem must be 1 or more.
                         Dim U As UnitConversion = DetermineUnitConvertor(UnitConvert(CURRUNITSYS - 1), UnitConvert(MyI.UnitSystem - 1))
                         ModifyUnits(U, True)
-                        ReadFromDatabase = True
-                        Exit Do
                     End If
+                    ReadFromDatabase = True
+                    Exit Do
                 End If
             Loop
             FileClose(Filenum)
