@@ -300,6 +300,7 @@ Module MOD_BracingLine3D
             ' Closes the piece with a point at Ls when no kept point lies exactly on it.
             If secondLine.PT.Count > 0 Then
                 If secondLine.PT(secondLine.PT.Count - 1).X < Ls Then
+                    q = New NODE(False)
                     q.Z = GetElevationAtL(Ls, True)
                     q.X = Ls : secondLine.PT.Add(q)
                 End If
