@@ -122,9 +122,9 @@ Module MOD_BuildingDamageCostProfile
             If NAME = "" Or NAME.StartsWith("Burland") Then
                 NAME = "Athens, Greece cost"
             End If
-            ' AreaUnits is not reset by SetBurlandMaier, so it keeps whatever value the profile
-            ' already had.
+            ' AreaUnits is not reset by SetBurlandMaier, so it is set here.
             CurrencyDescribe = "EUR"
+            AreaUnits = "m2"
             GeneralPropertyCostPerUnitArea = 1100
         End Sub
         Sub SetParis()
@@ -134,6 +134,7 @@ Module MOD_BuildingDamageCostProfile
                 NAME = "Paris France costs"
             End If
             CurrencyDescribe = "EUR"
+            AreaUnits = "m2"
             GeneralPropertyCostPerUnitArea = 4500
         End Sub
         ''' <summary>
