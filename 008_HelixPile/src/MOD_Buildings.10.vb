@@ -306,6 +306,9 @@ Partial Module MOD_Buildings
             BY = CInt((Zt - Zb) * SCLz)
             g.FillRectangle(drawBrushElement, X1, Y1, BX, BY)
             g.DrawRectangle(myPen, X1, Y1, BX, BY)
+            myPen.Dispose()
+            drawFontElement.Dispose()
+            drawBrushElement.Dispose()
 
         End Sub
 
@@ -356,6 +359,9 @@ Partial Module MOD_Buildings
             BY = CInt((Zt - Zb) * SCLz)
             g.FillRectangle(drawBrushElement, X1, Y1, BX, BY)
             g.DrawRectangle(myPen, X1, Y1, BX, BY)
+            myPen.Dispose()
+            drawFontElement.Dispose()
+            drawBrushElement.Dispose()
 
         End Sub
 
