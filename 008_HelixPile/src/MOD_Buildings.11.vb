@@ -318,6 +318,7 @@ Partial Module MOD_Buildings
                     B2.IsActive(ii) = Me.IsActive(ii)
                     B2.R1z(ii) = Me.R1z(ii)
                     B2.R2z(ii) = Me.R2z(ii)
+                    B2.IsSupportedOnCol(ii) = Me.IsSupportedOnCol(ii)
 
                     For jj = 0 To N
                         B2.SupFL_I(jj, ii) = Me.SupFL_I(jj, ii)
@@ -623,6 +624,9 @@ Partial Module MOD_Buildings
 
             g.FillRectangle(mybrush, xx, zz, wd, H)
             g.DrawRectangle(BeamPen, xx, zz, wd, H)
+            BeamPen.Dispose()
+            MyFONTsmall.Dispose()
+            mybrush.Dispose()
 
 
         End Sub
