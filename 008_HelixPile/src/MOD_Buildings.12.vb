@@ -59,6 +59,9 @@ Partial Module MOD_Buildings
                 Dim H As Integer = SEC.by * SCLz
                 g.FillRectangle(MyBrush, iX1, iY1, W, H)
                 g.DrawRectangle(MyPen, iX1, iY1, W, H)
+                MyPen.Dispose()
+                MyFont.Dispose()
+                MyBrush.Dispose()
 
             End If
 
@@ -259,6 +262,9 @@ Partial Module MOD_Buildings
                 MyBrush.Color = MyColor
                 g.FillRectangle(MyBrush, iX1, iY1, W, hW)
                 g.DrawRectangle(MyPen, iX1, iY1, W, hW)
+                MyPen.Dispose()
+                MyFont.Dispose()
+                MyBrush.Dispose()
 
             End If
 
@@ -311,6 +317,9 @@ Partial Module MOD_Buildings
 
                 g.FillRectangle(MyBrush, iX1, iY1, W, hW)
                 g.DrawRectangle(MyPen, iX1, iY1, W, hW)
+                MyPen.Dispose()
+                MyFont.Dispose()
+                MyBrush.Dispose()
 
             End If
 
@@ -480,6 +489,9 @@ Partial Module MOD_Buildings
             End If
 
             g.DrawPath(MyPen, fuseriesGR)
+            fuseriesGR.Dispose()
+            MyPen.Dispose()
+            MyBrush.Dispose()
 
 
         End Sub
