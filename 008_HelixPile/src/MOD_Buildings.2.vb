@@ -193,7 +193,7 @@ Partial Module MOD_Buildings
                     End If
                     For SC = 0 To nST
                         Columns(i, j, 0).IsSupportedOnFooting(SC) = True
-                        If nFloors > 0 Or nBasement > 0 Then
+                        If nFloors + nBasement > 1 Then
                             Columns(i, j, 0).IsSupportingCol(SC) = True
                         Else
                             Columns(i, j, 0).IsSupportingCol(SC) = False
@@ -579,7 +579,7 @@ Partial Module MOD_Buildings
                                     Beams(n).SupFL_J(1, SC) = j
                                     Beams(n).SupFL_K(1, SC) = 0
 
-                                    Beams(n).SupIndex(1, SC) = 1
+                                    Beams(n).SupIndex(1, SC) = 0
 
                                     m = 1
 
@@ -851,7 +851,7 @@ Partial Module MOD_Buildings
                                             Beams(n).SupFL_J(1, SC) = j
                                             Beams(n).SupFL_K(1, SC) = K
 
-                                            Beams(n).SupIndex(1, SC) = 1
+                                            Beams(n).SupIndex(1, SC) = 0
 
                                             m = 1
 
