@@ -144,7 +144,7 @@ Partial Module MOD_Buildings
                     BeamSec.by = 0.3
                     BeamSec.r = 0.3
                     BeamSec.IsCircular = False
-                    BeamDENS = 25 'kcm
+                    BeamDENS = 25 * KN 'kcm
 
                     BasementWall.DENS = Math.Round(25 * KN, 3) 'kcm
                     InteriorWall.DENS = Math.Round(10 * KN, 3) 'kcm
@@ -390,7 +390,7 @@ Partial Module MOD_Buildings
                     ' because pixel rows grow downward. Assigning to Integer rounds to the nearest
                     ' pixel.
                     xx = Xo + (X1 - MyG.Xmin) * MyG.ScaleX
-                    yy = Zo + (MyG.Ymax - Z0 - Foot(0, 0).T) * MyG.ScaleY
+                    yy = Zo + (MyG.Ymax - Z0) * MyG.ScaleY
                     BH = FloorTBase * MyG.ScaleY
                     BW = (X2 - X1) * MyG.ScaleX
                     g.FillRectangle(Brushes.Gray, xx, yy, BW, BH)
