@@ -13,6 +13,8 @@ Partial Module MOD_Buildings
                 ' Skips drawing when the roof elevation GradeEL + H is outside the vertical plot
                 ' range.
                 If GradeEL + H > MyG.Ymax Or GradeEL + H < MyG.Ymin Then
+                    printFont.Dispose()
+                    myBrush.Dispose()
                     Exit Sub
                 End If
             End If
@@ -35,6 +37,9 @@ Partial Module MOD_Buildings
                 g.DrawString(myString, printFont, myBrush, X, Z)
             Catch ex As Exception
                 Exit Sub
+            Finally
+                printFont.Dispose()
+                myBrush.Dispose()
             End Try
         End Sub
         Public Sub Draw_BuildingDeactivated(ByRef MyN As Integer, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef SCLx As Double, ByRef SCLz As Double, ByRef Xo As Integer, ByRef Zo As Integer, ByRef DrawWithinLimits As Boolean)
@@ -65,6 +70,7 @@ Partial Module MOD_Buildings
             End If
             wz = Hwall
             g.DrawRectangle(myPen, x, z, wx, wz)
+            myPen.Dispose()
         End Sub
         Public Sub Reset_BuildingLoads(ByRef MyN As Integer)
             Dim X, Y As Integer
@@ -268,6 +274,8 @@ L0:
             For X = 0 To nST
                 If X = 0 Then
                     FirstStage = True
+                Else
+                    FirstStage = False
                 End If
                 Me.CALC_BuildingLoads(X, FirstStage, MyI, P3)
             Next
