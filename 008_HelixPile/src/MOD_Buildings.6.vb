@@ -525,7 +525,7 @@ Partial Module MOD_Buildings
             'saving active floors
             Dim nfX As Integer
             Try
-                nfX = Me.IsActive.GetUpperBound(0)
+                If Me.IsActive Is Nothing Then nfX = -1 Else nfX = Me.IsActive.GetUpperBound(0)
                 e = e & nfX & vbCrLf
                 If nfX >= 0 Then
                     For i = 0 To nfX
@@ -546,8 +546,13 @@ Partial Module MOD_Buildings
 
                 'FOOTINGS
                 Try
-                    nfX = Me.Foot.GetUpperBound(0)
-                    nfY1 = Me.Foot.GetUpperBound(1)
+                    If Me.Foot Is Nothing Then
+                        nfX = -1
+                        nfY1 = -1
+                    Else
+                        nfX = Me.Foot.GetUpperBound(0)
+                        nfY1 = Me.Foot.GetUpperBound(1)
+                    End If
                     If nfX >= 0 And nfY1 >= 0 Then
                         e = e & nfX & DIVS & nfY1 & vbCrLf
                     Else
@@ -563,13 +568,22 @@ Partial Module MOD_Buildings
                     Next j
 
                 Catch ex As Exception
+                    If nfX >= 0 And nfY1 >= 0 Then
+                        MsgBox(ex.ToString, , MyProgName & ": Error saving footings for building")
+                    End If
                 End Try
 
                 'FLOORS
                 Try
-                    nfX = Me.Floors.GetUpperBound(0)
-                    nfY1 = Me.Floors.GetUpperBound(1)
-                    nfb1 = Me.Floors.GetUpperBound(2)
+                    If Me.Floors Is Nothing Then
+                        nfX = -1
+                        nfY1 = -1
+                        nfb1 = -1
+                    Else
+                        nfX = Me.Floors.GetUpperBound(0)
+                        nfY1 = Me.Floors.GetUpperBound(1)
+                        nfb1 = Me.Floors.GetUpperBound(2)
+                    End If
 
                     If nfX >= 0 And nfY1 >= 0 And nfb1 >= 0 Then
                         e = e & nfX & DIVS & nfY1 & DIVS & nfb1 & vbCrLf
@@ -593,9 +607,15 @@ Partial Module MOD_Buildings
 
                 'COLUMNS
                 Try
-                    nfX = Me.Columns.GetUpperBound(0)
-                    nfY1 = Me.Columns.GetUpperBound(1)
-                    nfb1 = Me.Columns.GetUpperBound(2)
+                    If Me.Columns Is Nothing Then
+                        nfX = -1
+                        nfY1 = -1
+                        nfb1 = -1
+                    Else
+                        nfX = Me.Columns.GetUpperBound(0)
+                        nfY1 = Me.Columns.GetUpperBound(1)
+                        nfb1 = Me.Columns.GetUpperBound(2)
+                    End If
 
                     If nfX >= 0 And nfY1 >= 0 And nfb1 >= 0 Then
                         e = e & nfX & DIVS & nfY1 & DIVS & nfb1 & vbCrLf
