@@ -109,9 +109,11 @@ Partial Module MOD_Buildings
                         Me.FloorTB = CDbl(xNode.InnerText)
                     Case "FloorTBase"
                         Me.FloorTBase = CDbl(xNode.InnerText)
+                    Case "ColSec"
                         ReadSectionToXML(xNode, Me.ColSec)
                     Case "ColDENS"
                         Me.ColDENS = CDbl(xNode.InnerText)
+                    Case "BeamSec"
                         ReadSectionToXML(xNode, Me.BeamSec)
                     Case "BeamDENS"
                         Me.BeamDENS = CDbl(xNode.InnerText)
