@@ -64,6 +64,7 @@ Partial Module MOD_Buildings
 
             ' Sizes F2 before any element is assigned. Both bounds are upper bounds taken from F1.
             F2.Redim_ForStages(nST, nSIDES)
+            If F1.Sup_WallIndex IsNot Nothing Then F2.Sup_WallIndex = CType(F1.Sup_WallIndex.Clone(), Integer(,))
 
             F2.Level_N = F1.Level_N
 
@@ -87,8 +88,8 @@ Partial Module MOD_Buildings
                     F2.IsSupportedOnCol(j, i) = F1.IsSupportedOnCol(j, i)
                     F2.IsSupportedOnWall(j, i) = F1.IsSupportedOnWall(j, i)
                     Try
-                        ' Redim_ForStages does not size Sup_WallIndex, so this assignment can
-                        ' fail; the Try skips that entry and leaves F2's value as it was.
+                        ' Sup_WallIndex is cloned above; when F1 has none this assignment fails
+                        ' and the Try skips it.
                         F2.Sup_WallIndex(j, i) = F1.Sup_WallIndex(j, i)
                     Catch ex As Exception
 
@@ -111,6 +112,7 @@ Partial Module MOD_Buildings
         End Sub
         Public Sub CopyStage(ByRef N1 As Integer, ByRef N2 As Integer)
             DL(N2) = DL(N1)
+            LL(N2) = LL(N1)
             ' The side bound comes from HasBeam's first dimension. Only stage N2 of this floor is
             ' overwritten.
             Dim nSIDES = HasBeam.GetUpperBound(0)
@@ -124,6 +126,7 @@ Partial Module MOD_Buildings
                 HasBeam(j, N2) = HasBeam(j, N1)
                 HasWall(j, N2) = HasWall(j, N1)
                 IsSupportedOnCol(j, N2) = IsSupportedOnCol(j, N1)
+                IsSupportedOnWall(j, N2) = IsSupportedOnWall(j, N1)
 
             Next j
         End Sub
@@ -438,13 +441,16 @@ Partial Module MOD_Buildings
             ' Only outline points 0 and 1 set the slab width. Example: Ymax = 10, Z = 7, SCLz =
             ' 20, Zo = 30 gives YY = 90. The rectangle extends T downward, so its top edge sits at
             ' Z.
-            XX = Xo + (Me.X(1) - MyG.Xmin) * SCLx
+            XX = Xo + (Math.Min(Me.X(0), Me.X(1)) - MyG.Xmin) * SCLx
             YY = Zo + (MyG.Ymax - Me.Z) * SCLz
             ww = Math.Abs(Me.X(1) - Me.X(0)) * SCLx
             h = Me.T * SCLz
 
             g.FillRectangle(SB, XX, YY, ww, h)
             g.DrawRectangle(myPen, XX, YY, ww, h)
+            myPen.Dispose()
+            myF.Dispose()
+            SB.Dispose()
 
         End Sub
         Public Sub Draw_Floor2D_RotatedAxis(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef SCLx As Double, ByRef SCLz As Double, ByRef Xo As Integer, ByRef Zo As Integer, ByRef DrawWithinLimits As Boolean,
@@ -498,6 +504,9 @@ Partial Module MOD_Buildings
 
             g.FillRectangle(SB, XX, YY, ww, h)
             g.DrawRectangle(myPen, XX, YY, ww, h)
+            myPen.Dispose()
+            myF.Dispose()
+            SB.Dispose()
 
         End Sub
         Public Sub WriteToXML(ByRef wn As XmlWriter, ByRef GENNAME As String, ByRef ID As String)
