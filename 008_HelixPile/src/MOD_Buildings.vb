@@ -61,7 +61,7 @@ Public Sub Draw_Buildings2D(ByRef MyN As Integer, ByRef g As System.Drawing.Grap
                 YY2 = Ysection - Lext * Math.Sin(RAD(THETAdeg))
                 Dim X1, Y1 As Double
                 If Path_Segment_Intersect(V, XX1, YY1, XX2, YY2, X1, Y1) Then
-                    B(Ind(n)).Draw2D_AtRotatedSection(MyN, g, MyG, Xo, Zo, Ysection, a,
+                    B(Ind(n)).Draw2D_AtRotatedSection(MyN, g, MyG, Xo, Zo, Ysection, 0,
                                                   MyI, Xwall, Ysection, THETAdeg, Viewwidth)
                 End If
             Catch ex As Exception
@@ -123,10 +123,10 @@ Public Function BuildingIntersectsDS(ByRef BL As Building, ByRef DS As DesignSec
     Dim Yi As Double
     Dim THETA0 As Double = Winst.RES.xAxisRAD
     ' This builds a 2000 unit line centred on the wall point along the wall axis.
-    XX(0) = X0 - 1000 * Math.Cos(RAD(THETA0))
-    XX(1) = X0 + 1000 * Math.Cos(RAD(THETA0))
-    YY(0) = Winst.y - 1000 * Math.Sin(RAD(THETA0))
-    YY(1) = Winst.y + 1000 * Math.Sin(RAD(THETA0))
+    XX(0) = X0 - 1000 * Math.Cos(THETA0)
+    XX(1) = X0 + 1000 * Math.Cos(THETA0)
+    YY(0) = Winst.y - 1000 * Math.Sin(THETA0)
+    YY(1) = Winst.y + 1000 * Math.Sin(THETA0)
 
 
     Dim Vert As List(Of MitaRen.Vertex) = BL.GeneratePerimeterNodes(False)
@@ -216,7 +216,6 @@ End Sub
 Public Sub ModifyUnits_STRMaterial(ByRef M As StructuralMaterial, ByRef U As UnitConversion, ByRef DoROund As Boolean)
     Dim i, N As Integer
     M.E *= U.E
-    M.Fb *= U.fc
     M.Fc *= U.fc
     ' A material without tension arrays gets a single entry, and Ft(0) is seeded from Fb before
     ' scaling so it is converted along with the rest.
@@ -227,6 +226,7 @@ Public Sub ModifyUnits_STRMaterial(ByRef M As StructuralMaterial, ByRef U As Uni
         ReDim M.TH(0)
         M.Ft(0) = M.Fb
     End If
+    M.Fb *= U.fc
     N = M.Ft.GetUpperBound(0)
     ' Fut and TH are indexed by the bounds of Ft, so they must be at least as long.
     For i = 0 To N
