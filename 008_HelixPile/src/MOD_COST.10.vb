@@ -83,7 +83,7 @@ Partial Module MOD_COST
                 Qwall_SW_Steel_L = WallLength / W.S
             Case 7
                 Qwall_SW_Steel_L = 0
-            Case 8 'combined wall
+            Case 8, 9 'combined wall and box sheet wall
                 Qwall_SW_Steel_L = 0
                 Qwall_sheet_L = WallLength
                 Qwall_sheet_Area = WallLength
@@ -672,6 +672,7 @@ Partial Module MOD_COST
         SC.Cwall_INST_TrenchRock += C.Cwall_INST_TrenchRock
         SC.Cwall_INST_TrenchSoil += C.Cwall_INST_TrenchSoil
         SC.Cwall_INST_Tremie += C.Cwall_INST_Tremie
+        SC.Cwall_INST_Conc += C.Cwall_INST_Conc
         SC.Cwall_INST_Trench += C.Cwall_INST_Trench
         SC.Cwall_INST_Lagging += C.Cwall_INST_Lagging
         SC.Cwall_MAT += C.Cwall_MAT
