@@ -302,6 +302,7 @@ Partial Module MOD_COST
                 STC.Ctb = STC.Ctb_MAT + STC.Ctb_INST
             Catch oError As Exception
                 STC.Qtb_Lsoil = 0.0#
+                STC.Qtb_Wsteel = 0.0#
                 STC.Qtb_Lrock = 0.0#
                 STC.Qtb_Vgrout = 0.0#
                 STC.Qtb_Nheader = 0.0#
