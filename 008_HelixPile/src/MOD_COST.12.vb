@@ -46,7 +46,7 @@ Partial Module MOD_COST
             Dim QSLAB_rebar As Double = 0
             For j = 0 To Nslabs
                 If n(j) > 0 Then
-                    RebarPermL(j) = P3.Slabs(SP(j).Index).RSbot(0).Ast + P3.Slabs(SP(j).Index).RSbot(0).Ast
+                    RebarPermL(j) = P3.Slabs(SP(j).Index).RStop(0).Ast + P3.Slabs(SP(j).Index).RSbot(0).Ast
                     REbarWeight(j) = RebarPermL(j) * SP(j).Lfree * C.C_SLB.Mties * P_SLAB2
                     REbarWeight(j) *= n(j) 'Multiply by number of stages
                     QSLAB_rebar += REbarWeight(j)
