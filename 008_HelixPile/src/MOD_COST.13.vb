@@ -350,17 +350,18 @@ Partial Module MOD_COST
 
 
             For i As Integer = 1 To iiL
+                D_ActualB = 0
 
                 For j As Integer = 0 To MyN
                     Dim D_Stageb As Double
                     D_Stageb = DS.Staging(1).MyWall.Top - DS.Staging(i).Wres.RES.EL(DS.Staging(i).Wres.RES.iExc(j))
 
-                    ' D_ActualB is not reset per wall, so each wall is sized with the greatest
-                    ' depth found for it or any earlier wall.
+                    ' D_ActualB is reset per wall, so each wall is sized with the greatest
+                    ' depth found for it.
                     D_ActualB = Math.Max(D_ActualB, D_Stageb)
                 Next
 
-                If DS.BaseWallIsActive(1, MyN) Then
+                If DS.BaseWallIsActive(i, MyN) Then
 
                     Calculate_Wall_Quantities(DS.GetWallSection(i, P3), DS.Staging(i).S(MyN).Cost_S, _
         C, B, C.Use_Length, MyI, D_ActualB, _
@@ -460,6 +461,7 @@ Partial Module MOD_COST
 
 
             For i As Integer = 1 To iiL
+                D_ActualB = 0
 
                 For j As Integer = 0 To MyN
                     Dim D_Stageb As Double
@@ -597,44 +599,44 @@ Partial Module MOD_COST
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Back = DS.Staging(0).S(MyN).Cost_S.Vexc_Back + DS.Staging(i).S(MyN).Cost_S.Vexc_Back
                 ' Every excavation volume and cost of wall i, per stage and running, is added into
                 ' wall 0's stage cost. A field left out here drops from the section total.
-                DS.Staging(0).S(MyN).Cost_S.Vexc_BackT = DS.Staging(0).S(MyN).Cost_S.Vexc_BackT + DS.Staging(i).S(MyN).Cost_S.Vexc_BackT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_BackT = DS.Staging(0).S(MyN).Cost_S.Vexc_BackT + DS.Staging(i).S(MyN).Cost_S.Vexc_BackT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_BackT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Comp = DS.Staging(0).S(MyN).Cost_S.Vexc_Comp + DS.Staging(i).S(MyN).Cost_S.Vexc_Comp
-                DS.Staging(0).S(MyN).Cost_S.Vexc_CompT = DS.Staging(0).S(MyN).Cost_S.Vexc_CompT + DS.Staging(i).S(MyN).Cost_S.Vexc_CompT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_CompT = DS.Staging(0).S(MyN).Cost_S.Vexc_CompT + DS.Staging(i).S(MyN).Cost_S.Vexc_CompT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_CompT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Cont = DS.Staging(0).S(MyN).Cost_S.Vexc_Cont + DS.Staging(i).S(MyN).Cost_S.Vexc_Cont
-                DS.Staging(0).S(MyN).Cost_S.Vexc_ContT = DS.Staging(0).S(MyN).Cost_S.Vexc_ContT + DS.Staging(i).S(MyN).Cost_S.Vexc_ContT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_ContT = DS.Staging(0).S(MyN).Cost_S.Vexc_ContT + DS.Staging(i).S(MyN).Cost_S.Vexc_ContT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_ContT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Haul = DS.Staging(0).S(MyN).Cost_S.Vexc_Haul + DS.Staging(i).S(MyN).Cost_S.Vexc_Haul
-                DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Vexc_HaulT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Vexc_HaulT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_HaulT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Rock = DS.Staging(0).S(MyN).Cost_S.Vexc_Rock + DS.Staging(i).S(MyN).Cost_S.Vexc_Rock
-                DS.Staging(0).S(MyN).Cost_S.Vexc_RockT = DS.Staging(0).S(MyN).Cost_S.Vexc_RockT + DS.Staging(i).S(MyN).Cost_S.Vexc_RockT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_RockT = DS.Staging(0).S(MyN).Cost_S.Vexc_RockT + DS.Staging(i).S(MyN).Cost_S.Vexc_RockT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_RockT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Soil = DS.Staging(0).S(MyN).Cost_S.Vexc_Soil + DS.Staging(i).S(MyN).Cost_S.Vexc_Soil
-                DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Vexc_SoilT
+                DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Vexc_SoilT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_SoilT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc = DS.Staging(0).S(MyN).Cost_S.Cexc + DS.Staging(i).S(MyN).Cost_S.Cexc
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Back = DS.Staging(0).S(MyN).Cost_S.Cexc_Back + DS.Staging(i).S(MyN).Cost_S.Cexc_Back
-                DS.Staging(0).S(MyN).Cost_S.Cexc_BackT = DS.Staging(0).S(MyN).Cost_S.Cexc_BackT + DS.Staging(i).S(MyN).Cost_S.Cexc_BackT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_BackT = DS.Staging(0).S(MyN).Cost_S.Cexc_BackT + DS.Staging(i).S(MyN).Cost_S.Cexc_BackT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_BackT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Comp = DS.Staging(0).S(MyN).Cost_S.Cexc_Comp + DS.Staging(i).S(MyN).Cost_S.Cexc_Comp
-                DS.Staging(0).S(MyN).Cost_S.Cexc_CompT = DS.Staging(0).S(MyN).Cost_S.Cexc_CompT + DS.Staging(i).S(MyN).Cost_S.Cexc_CompT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_CompT = DS.Staging(0).S(MyN).Cost_S.Cexc_CompT + DS.Staging(i).S(MyN).Cost_S.Cexc_CompT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_CompT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Cont = DS.Staging(0).S(MyN).Cost_S.Cexc_Cont + DS.Staging(i).S(MyN).Cost_S.Cexc_Cont
-                DS.Staging(0).S(MyN).Cost_S.Cexc_ContT = DS.Staging(0).S(MyN).Cost_S.Cexc_ContT + DS.Staging(i).S(MyN).Cost_S.Cexc_ContT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_ContT = DS.Staging(0).S(MyN).Cost_S.Cexc_ContT + DS.Staging(i).S(MyN).Cost_S.Cexc_ContT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_ContT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Haul = DS.Staging(0).S(MyN).Cost_S.Cexc_Haul + DS.Staging(i).S(MyN).Cost_S.Cexc_Haul
-                DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Cexc_HaulT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Cexc_HaulT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_HaulT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Rock = DS.Staging(0).S(MyN).Cost_S.Cexc_Rock + DS.Staging(i).S(MyN).Cost_S.Cexc_Rock
-                DS.Staging(0).S(MyN).Cost_S.Cexc_RockT = DS.Staging(0).S(MyN).Cost_S.Cexc_RockT + DS.Staging(i).S(MyN).Cost_S.Cexc_RockT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_RockT = DS.Staging(0).S(MyN).Cost_S.Cexc_RockT + DS.Staging(i).S(MyN).Cost_S.Cexc_RockT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_RockT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Soil = DS.Staging(0).S(MyN).Cost_S.Cexc_Soil + DS.Staging(i).S(MyN).Cost_S.Cexc_Soil
-                DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Cexc_SoilT
+                DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Cexc_SoilT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_SoilT, 0.0#)
 
-                DS.Staging(0).S(MyN).Cost_S.CexcT = DS.Staging(0).S(MyN).Cost_S.CexcT + DS.Staging(i).S(MyN).Cost_S.CexcT
+                DS.Staging(0).S(MyN).Cost_S.CexcT = DS.Staging(0).S(MyN).Cost_S.CexcT + DS.Staging(i).S(MyN).Cost_S.CexcT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.CexcT, 0.0#)
 
             Next
 
@@ -671,8 +673,8 @@ Partial Module MOD_COST
                 ST(MyN).Cost_S.Cwtr = ST(MyN).Cost_S.Cwtr + DS.Staging(i).S(MyN).Cost_S.Cwtr
 
                 ST(MyN).Cost_S.Cwtr_Pumps_I = ST(MyN).Cost_S.Cwtr_Pumps_I + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_I
-                ST(MyN).Cost_S.Cwtr_Pumps_IT = ST(MyN).Cost_S.Cwtr_Pumps_IT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_IT
-                ST(MyN).Cost_S.Cwtr_T = ST(MyN).Cost_S.Cwtr_T + DS.Staging(i).S(MyN).Cost_S.Cwtr_T
+                ST(MyN).Cost_S.Cwtr_Pumps_IT = ST(MyN).Cost_S.Cwtr_Pumps_IT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_IT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cwtr_Pumps_IT, 0.0#)
+                ST(MyN).Cost_S.Cwtr_T = ST(MyN).Cost_S.Cwtr_T + DS.Staging(i).S(MyN).Cost_S.Cwtr_T - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cwtr_T, 0.0#)
 
                 ST(MyN).Cost_S.Cwtr_Wells_INST = ST(MyN).Cost_S.Cwtr_Wells_INST + DS.Staging(i).S(MyN).Cost_S.Cwtr_Wells_INST
                 ST(MyN).Cost_S.Cwtr_Wells_MAT = ST(MyN).Cost_S.Cwtr_Wells_MAT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Wells_MAT
