@@ -62,23 +62,24 @@ Partial Module MOD_COST
             For k = 1 To DS.GetNumberOfWalls
 
                 'get the length of all the wall length
+                y = 0
                 For i = 0 To MyN
-                    ' y is not reset between k iterations, so each section's length is at least
-                    ' the deepest value found for the sections before it.
-                    y = Math.Max(y, DS.Staging(1).MyWall.Top - DS.Staging(k).Wres.RES.EL(DS.Staging(k).Wres.RES.iExc(i)))
+                    ' y is reset for each k, so each section's length comes from its own
+                    ' excavation levels only.
+                    y = Math.Max(y, DS.Staging(k).MyWall.Top - DS.Staging(k).Wres.RES.EL(DS.Staging(k).Wres.RES.iExc(i)))
                 Next
 
                 'calculate wall length,rebar,concrete, soldier piles, etc.
-                If DS.BaseWallIsActive(1, MyN) Then
+                If DS.BaseWallIsActive(k, MyN) Then
 
                     ' A section with the same wall index as the base reuses Wsec0; any other gets
                     ' a section object built from DS.
                     If DS.MyWall(k).MyWallIndex = DS.MyWall(0).MyWallIndex Then
-                        Calculate_Wall_Quantities(Wsec0, DS.Staging(k).S(MyN).Cost_S, C, B, C.Use_Length, MyI, y, DS.Staging(1).RT_Wal, DS.Staging(1).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(k).MyWall, P3)
+                        Calculate_Wall_Quantities(Wsec0, DS.Staging(k).S(MyN).Cost_S, C, B, C.Use_Length, MyI, y, DS.Staging(k).RT_Wal, DS.Staging(k).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(k).MyWall, P3)
                     Else
                         'get the wall section therefore here we create a new object
                         Dim WX As Wall = DS.GetWallSection(k, P3)
-                        Calculate_Wall_Quantities(WX, DS.Staging(k).S(MyN).Cost_S, C, B, C.Use_Length, MyI, y, DS.Staging(1).RT_Wal, DS.Staging(1).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(k).MyWall, P3)
+                        Calculate_Wall_Quantities(WX, DS.Staging(k).S(MyN).Cost_S, C, B, C.Use_Length, MyI, y, DS.Staging(k).RT_Wal, DS.Staging(k).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(k).MyWall, P3)
                     End If
 
                 End If
@@ -89,10 +90,10 @@ Partial Module MOD_COST
                 ' Quantities of section k are already in stage 0 at this point; only its cost is
                 ' still to be added below.
                 If DS.MyWall(k).MyWallIndex = DS.MyWall(0).MyWallIndex Then
-                    CostCalc_Wall(Minst, Mmat, Wsec0, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(1).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
+                    CostCalc_Wall(Minst, Mmat, Wsec0, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
                 Else
                     Dim WX As Wall = DS.GetWallSection(k, P3)
-                    CostCalc_Wall(Minst, Mmat, WX, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(1).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
+                    CostCalc_Wall(Minst, Mmat, WX, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
                 End If
 
 
@@ -326,6 +327,10 @@ Partial Module MOD_COST
             Dim S As String = "STAGE COST NOT ESTIMATED"
             g.DrawString(S, Fnt, xBrush, xLOC, Yloc)
         End If
+        NewPen.Dispose()
+        Fnt.Dispose()
+        xBrush.Dispose()
+        smallBrush.Dispose()
     End Sub
     ''' <summary>
     ''' S is indexed (column, row): columns 0..9 follow the list below, row 0 holds the headers and
