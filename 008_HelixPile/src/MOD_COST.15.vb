@@ -251,6 +251,9 @@ Partial Module MOD_COST
 
             Ts = Ts.ToString + " , State: " & C.StateDes
             g.DrawString(Ts, FontSmall, SolidBrush, CSng(MyXo + MyWidth / 2 - Ts.Length * 3.5), 30)
+            MyFont.Dispose()
+            FontSmall.Dispose()
+            SolidBrush.Dispose()
 
         Catch ex As Exception
 
@@ -546,7 +549,7 @@ Partial Module MOD_COST
             MyG.UseMinorTickY = False
 
             MyG.UseMinorGridX = True
-            MyG.UseMinorTickY = True
+            MyG.UseMinorTickX = True
 
 
             MyG.XaxisPen = New Pen(Color.Black)
@@ -731,9 +734,14 @@ Partial Module MOD_COST
 
             Ts = Ts.ToString + " , State: " & P3.DEEP_COST(0).StateDes
             g.DrawString(Ts, FontSmall, SolidBrush, CSng(target.Width / 2 - Ts.Length * 3.5), 30)
+            MyFont.Dispose()
+            FontSmall.Dispose()
+            SolidBrush.Dispose()
         Catch ex As Exception
 
         End Try
+
+        g.Dispose()
 
 
     End Sub
