@@ -203,7 +203,7 @@ Partial Module MOD_COST
                     L += 1
                     S(0, L) = "Drilled Piles/Concrete"
                     S(1, L) = sUM
-                    S(2, L) = Math.Round(SC.Qwall_Steel_W, 1)
+                    S(2, L) = Math.Round(SC.Qwall_Conc_V, 1)
                     S(3, L) = Math.Round(SC.Cwall_MAT_Conc, 1)
                     S(4, L) = " - "
                     ' The total includes Cwall_INST_Conc even though the installation column shows
