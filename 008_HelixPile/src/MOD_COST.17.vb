@@ -115,7 +115,7 @@ Partial Module MOD_COST
         S(13, I) = Area$ : S(14, I) = C99 : S(15, I) = C99 : S(16, I) = C99 : S(17, I) = C5 : S(18, I) = C99 : S(19, I) = C99 : S(20, I) = C99
         S(21, I) = C5 : S(22, I) = C99 : S(23, I) = C99 : S(24, I) = C99
         S(25, I) = C3 : S(26, I) = C99
-        S(27, I) = C99 : S(28, I) = C99
+        S(27, I) = C3 : S(28, I) = C99
         S(29, I) = C3 : S(30, I) = C99 : S(31, I) = C99 : S(32, I) = C99
 
         For I = 0 To ST.Count - 1
@@ -419,7 +419,7 @@ Partial Module MOD_COST
             Try
                 ' Cost per day, spread evenly across the stage. For example, a stage from day 10
                 ' to day 20 costing 500 gives 50 per day.
-                AC(j) = DY(j) / (ST(j).Stage_EndDate.ToOADate - ST(j).Stage_StartDate.ToOADate)
+                If ST(j).Stage_EndDate.ToOADate = ST(j).Stage_StartDate.ToOADate Then AC(j) = 0 Else AC(j) = DY(j) / (ST(j).Stage_EndDate.ToOADate - ST(j).Stage_StartDate.ToOADate)
             Catch ex As Exception
                 AC(j) = 0
             End Try
