@@ -31,6 +31,7 @@ Partial Module MOD_COST
                 ' final row even when the file has no trailing newline.
                 s += line + vbCrLf
             End While
+            FileClose(d)
             i = s.Length
         Catch ex As Exception
             ' Any read failure shows this message, not only a missing file.
@@ -879,7 +880,7 @@ Partial Module MOD_COST
         C.UnitSystem = Max(C.UnitSystem, 1)
 
 ' This label is reached after a normal parse and after a failed read. An exception thrown while
-' parsing fields leaves the Sub before it, so the FileClose below is skipped in that case.
+' parsing fields leaves the Sub before it, but the file is already closed once reading ends.
 ErrorHandler:
         Try
             ' The Try lets FileClose fail quietly when file number 1 was never opened.
