@@ -31,6 +31,7 @@ Partial Module MOD_COST
                 ' final field.
                 TEXT_ALL = TEXT_ALL & MyText & vbCrLf
             Loop
+            FileClose(MyI)
             Dim B = TEXT_ALL.Length
         Catch ex As Exception
             ' On a failed open or read, parsing is skipped and C keeps its earlier values.
@@ -165,8 +166,8 @@ LINE1:
 
     ''' <summary>
     ''' Writes the general cost table text built from C to FileLocation2, replacing any existing
-    ''' file. File number 249 is fixed. An open or write failure is swallowed, so the caller gets no
-    ''' sign that the save failed.
+    ''' file. File number 249 is fixed. An open or write failure is shown in a message box and the
+    ''' file number is released.
     ''' </summary>
     Public Sub Save_Default_GeneralCost(ByRef C As COST, ByVal FileLocation2 As String, ByRef tempCUR As Currency, ByRef MyI As Integer, ByRef DIVS As String, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
@@ -181,6 +182,11 @@ LINE1:
             PrintLine(MyI2, MyText)
             FileClose(MyI2)
         Catch ex As Exception
+            Try
+                FileClose(MyI2)
+            Catch ex2 As Exception
+            End Try
+            MsgBox(ex.ToString(), Title:=MyProgName & ": SAVING ERROR GENERAL COST DATA")
         End Try
 
     End Sub
@@ -201,6 +207,11 @@ LINE1:
             PrintLine(MyI2, MyText)
             FileClose(MyI2)
         Catch ex As Exception
+            Try
+                FileClose(MyI2)
+            Catch ex2 As Exception
+            End Try
+            MsgBox(ex.ToString(), Title:=MyProgName & ": SAVING ERROR GENERAL COST OPTIONS DATA")
         End Try
 
     End Sub
@@ -229,6 +240,11 @@ LINE1:
             PrintLine(MyI2, MyText)
             FileClose(MyI2)
         Catch ex As Exception
+            Try
+                FileClose(MyI2)
+            Catch ex2 As Exception
+            End Try
+            MsgBox(ex.ToString(), Title:=MyProgName & ": SAVING ERROR FULL COST DATA")
         End Try
 
     End Sub
