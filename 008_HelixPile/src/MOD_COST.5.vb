@@ -317,11 +317,15 @@ Partial Module MOD_COST
                 End If
             Next
 
-        Catch
-            ' Any exception, including a non-numeric field, stops parsing. The message appears
-            ' only if no full line was read, so a bad first line also reports the database as not
-            ' found. Rows parsed before a later error are kept.
-            If I2 = 0 Then MsgBox("Cost Database not Found." & FileLocation)
+        Catch exc As Exception
+            ' Any exception, including a non-numeric field, stops parsing. If no full line was
+            ' read, the message reports the database as not found, so a bad first line does too;
+            ' otherwise it reports the error and the line. Rows parsed before a later error are kept.
+            If I2 = 0 Then
+                MsgBox("Cost Database not Found." & FileLocation)
+            Else
+                MsgBox("Cost Database read error at line " & (I2 + 1) & ". " & FileLocation & vbCrLf & exc.Message)
+            End If
 
         Finally
             FileClose(iFL1)
