@@ -46,7 +46,6 @@ Partial Module MOD_COST
         C.C_STR.INST *= Mult
 
         C.C_STR.Steel_C_50 *= Mult
-        C.C_STR.INST *= Mult
 
         C.C_SLB.C_MAT *= Mult
         C.C_SLB.C_INST *= Mult
@@ -153,7 +152,6 @@ Partial Module MOD_COST
         C.C_STR.Steel_C_36 *= MULT01
         C.C_STR.INST *= MULT01
         C.C_STR.Steel_C_50 *= MULT01
-        C.C_STR.INST *= MULT01
 
         C.C_SLB.C_MAT *= MULT3
         C.C_SLB.C_INST *= MULT3
@@ -267,14 +265,14 @@ Partial Module MOD_COST
     ''' indices that the conversion and rounding routines touch.
     ''' </summary>
     Public Sub Copy_Cost(ByRef C1 As COST, ByRef C2 As COST)
-        ReDim C2.C_WALL.SP_INST(1)
-        ReDim C2.C_WALL.SHP_MAT(1)
-        ReDim C2.C_WALL.SHP_INST(1)
-        ReDim C2.C_WALL.SCP_INST(1)
-        ReDim C2.C_TB.RC(2)
-        ReDim C2.C_TB.SC(2)
-        ReDim C2.C_TB.Strand_MAT(3)
         C2 = C1
+        ReDim Preserve C2.C_WALL.SP_INST(1)
+        ReDim Preserve C2.C_WALL.SHP_MAT(1)
+        ReDim Preserve C2.C_WALL.SHP_INST(1)
+        ReDim Preserve C2.C_WALL.SCP_INST(1)
+        ReDim Preserve C2.C_TB.RC(2)
+        ReDim Preserve C2.C_TB.SC(2)
+        ReDim Preserve C2.C_TB.Strand_MAT(3)
     End Sub
 
 
@@ -283,12 +281,13 @@ Partial Module MOD_COST
             ' The upper bound is inclusive, so this loop runs GetNumberOfStages + 1 times. There
             ' is no EnableCostItems or VersionDemo check in this routine.
             For I As Integer = 0 To DS.GetNumberOfStages
-                ' Any exception ends the loop silently. Stages before it keep CostIsCalculated =
+                ' Any exception ends the loop with an error message. Stages before it keep CostIsCalculated =
                 ' True, and later stages are not touched.
                 Calculate_StageCost(I, DS.Staging(0).S, DS.Supports, DS.Staging(0).Water, P3.Borings(DS.BoringIndex), P3.DEEP_COST(0), DS.ProjectInfo, DS, False, 0, P3, MyStruts, MyTiebacks, Wsec0)
                 DS.Staging(0).S(I).CostIsCalculated = True
             Next I
         Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, MyProgName & ": COST ESTIMATION ERROR")
         End Try
     End Sub
 
@@ -345,7 +344,7 @@ Partial Module MOD_COST
                 If DS.Staging(0).S(0).UseCost = False Then
                     If VersionDemo = False Then
                         For I = 0 To DS.GetNumberOfStages
-                            Calculate_StageCost(I, DS.Staging(I).S, DS.Supports, DS.Staging(0).Water, P3.Borings(DS.BoringIndex), P3.DEEP_COST(0), DS.ProjectInfo, DS, False, 0, P3, P3.Struts, P3.Tiebacks)
+                            Calculate_StageCost(I, DS.Staging(0).S, DS.Supports, DS.Staging(0).Water, P3.Borings(DS.BoringIndex), P3.DEEP_COST(0), DS.ProjectInfo, DS, False, 0, P3, P3.Struts, P3.Tiebacks)
                             DS.Staging(0).S(I).CostIsCalculated = True
                         Next I
                     End If
@@ -371,7 +370,11 @@ Partial Module MOD_COST
                     If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    " & Msg)
                 End Try
             End If
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, MyProgName & ": COST ESTIMATION ERROR")
+            Msg = MyProgName & ": Cost estimation error" & vbCrLf
+            Update_TXTbox(TXT_Msg, Msg)
+            If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    " & Msg)
         End Try
     End Sub
 
