@@ -1220,9 +1220,9 @@ WRONG:
             MyN = Math.Min(MyN1, S3.IsActive.GetUpperBound(0))
             El = S3.Zuser(MyN)
             For i = 0 To MyN
-                El = Math.Min(El, S3.Zuser(MyN))
+                El = Math.Min(El, S3.Zuser(i))
             Next
-            HexcL = S3.Zuser(0) - S3.Zuser(MyN)
+            HexcL = S3.Zuser(0) - El
             Return Surface3Darea(S3, PER, NN, NV) * HexcL
         End Function
         ''' <summary>
@@ -1615,7 +1615,7 @@ WRONG:
         ''' wells or pumps are not included, the matching counts stay 0.
         ''' </summary>
         Private Sub Calculate_DewateringCosts(ByRef Minst As Double, ByRef Mmat As Double, ByVal MyN As Integer, ByRef STC As StageCost, ByRef C As COST, ByRef ST As List(Of Stage), ByRef AdewaterALL As Double)
-            Dim nS As Integer
+            Dim nS As Integer = ST.Count - 1
             Dim nw_AREA As Double
             If C.C_WTR.Include_wells = True Then
                 If C.C_WTR.Wells_User = True Then
@@ -1647,7 +1647,7 @@ WRONG:
                     ' for one pump even when there are no wells.
                     npACT = Math.Max(np, 1)
                     If npACT > 0 Then
-                        If CInt(npACT) <> np Then npACT = Int(npACT + 1)
+                        If CInt(npACT) <> npACT Then npACT = Int(npACT + 1)
                     End If
                 End If
             End If
@@ -1681,7 +1681,7 @@ WRONG:
         ''' list.
         ''' </summary>
         Private Sub Calculate_DewateringCostsAdd(ByRef Minst As Double, ByRef Mmat As Double, ByVal MyN As Integer, ByRef STC As StageCost, ByRef C As COST, ByRef ST As List(Of Stage), ByRef AdewaterALL As Double)
-            Dim nS As Integer
+            Dim nS As Integer = ST.Count - 1
             Dim nw_AREA As Double
             If C.C_WTR.Include_wells = True Then
                 If C.C_WTR.Wells_User = True Then
@@ -1727,7 +1727,7 @@ WRONG:
                         T += ST(i).Stage_Duration
                     Next
                     If MyN > m Then
-                        For i As Integer = m To MyN
+                        For i As Integer = m + 1 To MyN
                             T += ST(m).Stage_Duration
                         Next
                     End If
@@ -1745,8 +1745,8 @@ WRONG:
             ' running sum.
             STC.Cwtr_Pumps_I = COSTinst
             STC.Cwtr_Pumps_IT += STC.Cwtr_Pumps_I
-            STC.Cwtr += STC.Cwtr_Wells_INST + STC.Cwtr_Wells_MAT + STC.Cwtr_Pumps_I
-            STC.Cwtr_T += STC.Cwtr
+            STC.Cwtr += Vinst + Cmat + STC.Cwtr_Pumps_I
+            STC.Cwtr_T += Vinst + Cmat + STC.Cwtr_Pumps_I
         End Sub
 
 #End Region
@@ -2021,7 +2021,7 @@ WRONG:
                 For i = 0 To b
                     If TRUESLAB(i) > 0 Then
                         Wreb(i) = SP(i).GetArea(P3)
-                        Wrebar(i) = (P3.Slabs(SP(i).SL_Index).RSbot(0).Ast + P3.Slabs(SP(i).SL_Index).RSbot(0).Ast) * 2 / (P3.Slabs(SP(i).SL_Index).Bf * P3.GeneralInfo.ConvDX)
+                        Wrebar(i) = (P3.Slabs(SP(i).SL_Index).RStop(0).Ast + P3.Slabs(SP(i).SL_Index).RSbot(0).Ast) * 2 / (P3.Slabs(SP(i).SL_Index).Bf * P3.GeneralInfo.ConvDX)
                         Vslab(i) = Wrebar(i) * Wreb(i) * C.C_SLB.Mties * Wunit
                         Vslab(i) *= TRUESLAB(i)
                         W_all += Vslab(i)
@@ -2175,8 +2175,8 @@ WRONG:
                         STC.Cslab_INST_Conc += V_all * C.C_SLB.C_INST * C.C_SLB.Mtop * Minst
                         STC.Cslab_INST_Rebar += W_all * C.C_SLB.R_INST * C.C_SLB.Mtop * Minst
                     Else
-                        STC.Cslab_INST_Conc = V_all * C.C_SLB.C_INST * Minst
-                        STC.Cslab_INST_Rebar = W_all * C.C_SLB.R_INST * Minst
+                        STC.Cslab_INST_Conc += V_all * C.C_SLB.C_INST * Minst
+                        STC.Cslab_INST_Rebar += W_all * C.C_SLB.R_INST * Minst
                     End If
                 Else
                     Dim DepthFactor1 As Double
