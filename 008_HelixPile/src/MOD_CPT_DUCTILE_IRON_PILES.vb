@@ -80,7 +80,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
 
         ''' <summary>
         ''' PercFromLow is taken to lie in 10..90, and every caller here clamps it first. The branch
-        ''' switches at lPerc 50, which is PercFromLow 60.
+        ''' switches at lPerc 40, which is PercFromLow 50.
         ''' </summary>
         Public Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
             'we are returning the value between Qlow, Qmid, Qhigh based on three sets of values with a linear slope.  Here
@@ -96,11 +96,11 @@ Module MOD_CPT_DUCTILE_IRON_PILES
             'we now take the absolute value of the difference of the lQave - 50
             'this number will always be between 0 and 40
             Dim outQval As Double
-            If lPerc <= 50.0 Then
-                'meaning we want a value <= 60%
-                outQval = Qave + (Qave - Qlow) * lPerc / 40.0
+            If lPerc <= 40.0 Then
+                'meaning we want a value <= 50%
+                outQval = Qlow + (Qave - Qlow) * lPerc / 40.0
             Else
-                outQval = Qave + (Qhigh - Qave) * lPerc / 40.0
+                outQval = Qave + (Qhigh - Qave) * (lPerc - 40.0) / 40.0
             End If
             Return outQval
         End Function
