@@ -220,7 +220,7 @@ Module MOD_CPT_PileMethods
             CapMethods.Add(M2)
         End Sub
         Public Sub SetSideFrom_LPCL_ClaySilts_Curve3()
-            Me.Name = "LPC Method for Clay-silts, Graph 2"
+            Me.Name = "LPC Method for Clay-silts, Graph 3"
             Me.SoilTypes.Add(SoilSubTypes.St2_CL)
             Me.SoilTypes.Add(SoilSubTypes.St1_SM)
             Dim M2 As New CPT_Equation_Parameters
@@ -629,7 +629,8 @@ Module MOD_CPT_PileMethods
             Me.IsTip = True
             Dim M As New CPT_Equation_Parameters
             M.IsRelatedTo.Add(0) 'related to qc
-            M.IsDefinedPTS = True
+            M.IsDefinedPTS = False
+            M.UnitSystem = UnitInd.GTS
 
             M.alpha = 0.6
 
@@ -832,7 +833,7 @@ Module MOD_CPT_PileMethods
             CapMethods.Add(M)
         End Sub
         Public Sub SetTipFrom_LCPC_Silt_GroupII()
-            Me.Name = "LCPC method clays"
+            Me.Name = "LCPC method silts II"
             Me.PileType.Add(PileGeneralTypes.Auger)
             Me.PileType.Add(PileSubTypes.DisplacementCFA)
             Me.PileType.Add(PileSubTypes.DisplacementScrewPile)
@@ -939,8 +940,10 @@ Module MOD_CPT_PileMethods
         End Sub
         Public Sub SetTipFrom_LCPC_Chalk_GroupII()
             Me.Name = "LCPC method Chalk"
-            Me.PileType.Add(PileGeneralTypes.Driven)
-            Me.PileType.Add(PileGeneralTypes.Continuous)
+            Me.PileType.Add(PileGeneralTypes.Auger)
+            Me.PileType.Add(PileSubTypes.DisplacementCFA)
+            Me.PileType.Add(PileSubTypes.DisplacementScrewPile)
+            Me.PileType.Add(PileGeneralTypes.Bored)
             Me.SoilTypes.Add(SoilSubTypes.St2_CH)
             Me.IsTip = True
             Dim M As New CPT_Equation_Parameters
@@ -1135,9 +1138,9 @@ Module MOD_CPT_PileMethods
             CapMethods.Add(M)
         End Sub
         Public Sub SetSideFrom_LCPC_SILT_GroupIB()
-            Me.Name = "LCPC method clays"
+            Me.Name = "LCPC method Silt"
             Me.PileType.Add(PileGeneralTypes.Continuous)
-            Me.SoilTypes.Add(SoilSubTypes.St1_SM)
+            Me.SoilTypes.Add(SoilSubTypes.St2_CL)
             Dim M As New CPT_Equation_Parameters
             M.IsRelatedTo = New List(Of Integer)
             M.IsRelatedTo.Add(0) 'related to qc
@@ -1168,9 +1171,9 @@ Module MOD_CPT_PileMethods
             CapMethods.Add(M)
         End Sub
         Public Sub SetSideFrom_LCPC_SILT_GroupIIB()
-            Me.Name = "LCPC method clays"
+            Me.Name = "LCPC method SILT"
             Me.PileType.Add(PileGeneralTypes.Auger)
-            Me.SoilTypes.Add(SoilSubTypes.St1_SM)
+            Me.SoilTypes.Add(SoilSubTypes.St2_CL)
             Dim M As New CPT_Equation_Parameters
             M.IsRelatedTo = New List(Of Integer)
             M.IsRelatedTo.Add(0) 'related to qc
@@ -1348,9 +1351,9 @@ Module MOD_CPT_PileMethods
             CapMethods.Add(M)
         End Sub
         Public Sub SetSideFrom_LCPC_CHALK_GroupIIB()
-            Me.Name = "LCPC method clays"
+            Me.Name = "LCPC method chalk"
             Me.PileType.Add(PileGeneralTypes.Auger)
-            Me.SoilTypes.Add(SoilSubTypes.St1_SM)
+            Me.SoilTypes.Add(SoilSubTypes.St2_CH)
             Dim M As New CPT_Equation_Parameters
             M.IsRelatedTo = New List(Of Integer)
             M.IsRelatedTo.Add(0) 'related to qc
