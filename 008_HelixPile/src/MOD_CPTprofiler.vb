@@ -93,7 +93,7 @@ Module MOD_CPTprofiler
                                      ' set as soon as it is taken. The order of the CPTs therefore
                                      ' decides which seed claims a profile.
                                      If ProfileMatches(CP_List(i).c(j), CP_List(k).c(l),
-                                                 MATCH_ELEVATION_P, MATCH_SU_P, MATCH_DEG, MATCH_E_P) = True Then
+                                                 MATCH_ELEVATION_P, MATCH_SU_P, MATCH_E_P, MATCH_DEG) = True Then
                                         match.v.Add(New CPT_profile_Index With {.CPT_Index = k, .ProfileIndex = l})
                                         CP_List(k).IsMatched(l) = True
                                     End If
@@ -106,7 +106,7 @@ Module MOD_CPTprofiler
                 Next
             Next
             'add all unmached so far
-            If CP_List.GetUpperBound(0) > 0 Then
+            If CP_List.GetUpperBound(0) >= 0 Then
                 Dim ll = CP_List.GetUpperBound(0)
                 For l = 0 To CP_List(ll).c.Count - 1
                     If CP_List(ll).IsMatched(l) = False Then
@@ -594,13 +594,13 @@ Module MOD_CPTprofiler
         End Function
         Public Function MergeCPTprofilers(ByRef SL1 As CPTprofiler, ByRef SL2 As CPTprofiler, ByRef gwater As Double, ByRef MyI As MODprojectInfo.ProjectInformation, Optional ByRef ResetAverage As Boolean = False) As CPTprofiler
             Dim SL As New CPTprofiler
-            If SL1.StartDepth > SL2.StartDepth Then
+            If SL1.StartDepth < SL2.StartDepth Then
                 SL.CP.AddRange(SL1.CP)
                 Dim x As Double = SL1.CP(SL1.CP.Count - 1).EndDepth
                 For i = 0 To SL2.CP.Count - 1
-                    ' Only samples of the second profile that start at or above the end of the
+                    ' Only samples of the second profile that start at or below the end of the
                     ' first profile's last sample are added.
-                    If SL2.CP(i).StartDepth <= x Then
+                    If SL2.CP(i).StartDepth >= x Then
                         SL.CP.Add(SL2.CP(i))
                     End If
                 Next
@@ -610,7 +610,7 @@ Module MOD_CPTprofiler
                 SL.CP.AddRange(SL2.CP)
                 Dim x As Double = SL2.CP(SL2.CP.Count - 1).EndDepth
                 For i = 0 To SL1.CP.Count - 1
-                    If SL1.CP(i).StartDepth <= x Then
+                    If SL1.CP(i).StartDepth >= x Then
                         SL.CP.Add(SL1.CP(i))
                     End If
                 Next
@@ -709,7 +709,7 @@ Module MOD_CPTprofiler
                     SuL.Add(Xave)
                 Next
                 'now calculate SuL for the last  n elements
-                For i = k2 To System.Math.Max(k2 - Npoints + 1, 1) Step -1
+                For i = System.Math.Max(k2 - Npoints + 1, 1) To k2
                     Xave = List_FindAverage(SuNoZeroes, Math.Max(i - Npoints, 0), i)
                     If Xave > 0 Then
                         SuL.Add(Xave)
@@ -765,6 +765,7 @@ Module MOD_CPTprofiler
                 CP(i).Copy(NewCPTprof)
                 SL.CP.Add(NewCPTprof)
             Next
+            SL.ResetDepths()
             SL.AverageSL = SL.SetAverageSoilProperties(MyI)
             Return SL
         End Function
@@ -893,7 +894,7 @@ Module MOD_CPTprofiler
 
             If newSL.SoilType = 1 Then
                 newSL.Su = xAtCumulativeDensityFunction(newSL.Su, MySL.VAR_Su, AVE)
-                newSL.Su = System.Math.Max(newSL.Su, newSL.Su / 3)
+                newSL.Su = System.Math.Max(newSL.Su, MySL.Su / 3)
             End If
 
             newSL.E = xAtCumulativeDensityFunction(newSL.E, MySL.VAR_E, AVE)
