@@ -160,7 +160,9 @@ Module MOD_CadMapperRoads
                                 startingangle = -500
                             End If
                         End If
-                        getroadfromlists(RoadAlingment, line(1), line(0), b, startingangle)
+                        If startingangle <> -500 Then
+                            RoadAlingment.RoadPoints.AddRange(CType(getroadfromlists(Roads(line(1)), line(1), line(0), b, startingangle), Road).RoadPoints)
+                        End If
                     Else
                         RoadAlingment.BaseEL = Inputroad.BaseEL
                         RoadAlingment.Draw = Inputroad.Draw
@@ -181,7 +183,9 @@ Module MOD_CadMapperRoads
                             End If
                         End If
 
-                        getroadfromlists(RoadAlingment, line(1), line(0), b, startingangle)
+                        If startingangle <> -500 Then
+                            RoadAlingment.RoadPoints.AddRange(CType(getroadfromlists(Roads(line(1)), line(1), line(0), b, startingangle), Road).RoadPoints)
+                        End If
 
                     End If
                 End If
@@ -237,7 +241,7 @@ Module MOD_CadMapperRoads
                 For j2 = 0 To Roads(b8).RoadPoints.Count - 1
                     Dim NewNode As New NODE(False)
                     ' A new node is built, so only X and Y are carried over and Z is not copied.
-                    ' For example, 100 with U.L = 0.304 becomes 30.4.
+                    ' For example, 100 with U.L = 0.3048 becomes 30.48.
                     NewNode.X = Roads(b8).RoadPoints(j2).X * U.L
                     NewNode.Y = Roads(b8).RoadPoints(j2).Y * U.L
 
@@ -280,7 +284,7 @@ Module MOD_CadMapperRoads
                 Case 1
                     ' Only unit systems 1 and 2 change coordinates; every other value leaves them
                     ' as read.
-                    U.L = 0.304
+                    U.L = 0.3048
                     LChanged = True
                 Case 2
                     U.L = 3.28084
@@ -446,8 +450,7 @@ Module MOD_CadMapperRoads
             Dim cccc As New List(Of Integer)
 
             ' Each road gives its intersection at CenterA; duplicates are kept once. When no
-            ' intersection matches, GetIntersectionFromROad gives -1, which is stored like any
-            ' index.
+            ' intersection matches, GetIntersectionFromROad gives -1, which is not stored.
             For ee = 0 To RoadIndexA.Count - 1
                 Dim connectionA As Integer = GetIntersectionFromROad(RoadIndexA(ee), CenterA)
                 Dim flagyy As Boolean = True
@@ -460,7 +463,7 @@ Module MOD_CadMapperRoads
                     Next
                 End If
 
-                If flagyy Then
+                If flagyy And connectionA > -1 Then
                     cccc.Add(connectionA)
                 End If
 
@@ -478,7 +481,7 @@ Module MOD_CadMapperRoads
                     Next
                 End If
 
-                If flagyy Then
+                If flagyy And connectionACC > -1 Then
                     dd.Add(connectionACC)
                 End If
 
@@ -762,6 +765,7 @@ ee:
                             Dim items_checked As Boolean = True
 
                             For l0 = 0 To NextConnectionsfoundA.Count - 1
+                                items_checked = True
 
 
                                 For k01 = 0 To ListofallposibleconnectionsA.Count - 1
@@ -772,7 +776,7 @@ ee:
                                     Next
                                 Next
 
-                                If Not items_checked Then
+                                If items_checked Then
 
 
                                     For j000 = 0 To jj1.Count - 1
@@ -805,6 +809,7 @@ ee:
                             Dim items_checkednn As Boolean = True
 
                             For l0 = 0 To NextConnectionsfoundB.Count - 1
+                                items_checkednn = True
                                 For k01 = 0 To ListofallposibleconnectionsB.Count - 1
                                     For k02 = 0 To ListofallposibleconnectionsB(k01).Count - 1
                                         If NextConnectionsfoundB(l0) = ListofallposibleconnectionsB(k01)(k02) Then
@@ -813,7 +818,7 @@ ee:
                                     Next
                                 Next
 
-                                If Not items_checkednn Then
+                                If items_checkednn Then
 
                                     For j000 = 0 To jj1.Count - 1
                                         itemslist.Add(jj1(j000))
@@ -1285,7 +1290,7 @@ foundline:
                             PointConnectionOF_A_to_all_.Add(pintconnectionF_A_to_All_(j1))
                         Next
 
-                        Dim IrerssectionA As List(Of NODE) = GetIfRoadsIntersectionPoint(RoadIndexA, ConnectedRoadsA(i1))
+                        Dim IrerssectionA As List(Of NODE) = GetIfRoadsIntersectionPoint(RoadIndexB, ConnectedRoadsB(i0))
 
                         Dim PointConnectionOF_B_to_all_ As New List(Of NODE)
                         Dim pintconnectionF_B_to_All_ As New List(Of NODE)
@@ -1616,13 +1621,13 @@ fff:
             Dim alignments As New List(Of CalnotoCad.sPolylineType)
             importer.importEntities(entities, doc, "Model")
 
-            If FilterByLayerName Then
+            If Not FilterByLayerName Then
                 For Each pol1 As CalnotoCad.sPolylineType In entities.polylines
                     alignments.Add(pol1)
                 Next
             Else
-                ' When FilterByLayerName is True, every polyline is returned; only when it is
-                ' False are polylines limited to layerName.
+                ' When FilterByLayerName is True, polylines are limited to layerName; when it is
+                ' False, every polyline is returned.
                 For Each pol1 As CalnotoCad.sPolylineType In entities.polylines
                     If pol1.layer = layerName Then
                         alignments.Add(pol1)
@@ -1688,8 +1693,8 @@ fff:
 
                 Dim road1 As New Road
                 road1.RoadPoints = converted_back_to_local
-                road1.ImportFromDXF(p3.GeneralInfo, p3, latlongcorrconverted, converted_back_to_local)
                 road1.RoadType = roadType
+                road1.ImportFromDXF(p3.GeneralInfo, p3, latlongcorrconverted, converted_back_to_local)
                 If road1.RoadPoints.Count > 1 Then
 
                     roadsout.Add(road1)
@@ -1797,14 +1802,8 @@ fff:
                 For R = 0 To CadMapperRoads.Roads.Count - 1
                     If Q <> R Then
 
-                        ' After a pair returns True, crm is set, so the next ordered pair is
-                        ' skipped rather than tested and crm is reset. For example, if (0,1)
-                        ' records an intersection, (0,2) is not examined in this pass.
-                        If crm = False Then
-                            crm = FindInduvidualCrossSections(CadMapperRoads.Roads(Q), CadMapperRoads.Roads(R), Q, R)
-                        Else
-                            crm = False
-                        End If
+                        ' Every ordered pair is tested; crm holds the result of the last pair.
+                        crm = FindInduvidualCrossSections(CadMapperRoads.Roads(Q), CadMapperRoads.Roads(R), Q, R)
                     End If
                 Next
             Next
@@ -1968,7 +1967,7 @@ fff:
                             y0 = a2 * x2 + b2
                             If (y4 < y0 And y0 < y3) Or (y4 > y0 And y0 > y3) Then
                                 Dim intrr As New NODE(False)
-                                intrr.X = X0
+                                intrr.X = x2
                                 intrr.Y = y0
                                 interPoints.Add(intrr)
 
@@ -1987,10 +1986,10 @@ fff:
                         ElseIf (y4 > y1 And y3 > y2) Then
                             IsIntersectionFromList = False
                         Else
-                            y0 = a2 * x3 + b2
+                            y0 = a1 * x3 + b1
                             If (y2 < y0 And y0 < y1) Or (y2 > y0 And y0 > y1) Then
                                 Dim intrr As New NODE(False)
-                                intrr.X = X0
+                                intrr.X = x3
                                 intrr.Y = y0
                                 interPoints.Add(intrr)
 
@@ -2663,12 +2662,13 @@ fff:
                                             End If
 
                                             If flagedzzz Then
-                                                ' tempA is the same list object as IndexBLines(k1),
-                                                ' so this Add lengthens that chain in place. The
-                                                ' next line then appends that same object to
-                                                ' GmbxLines, which is IndexBLines. The For upper
-                                                ' bounds were evaluated once on entry, so chains
-                                                ' added here are not visited until the next round.
+                                                ' tempA is set to a copy of IndexBLines(k1), so
+                                                ' this Add lengthens only the copy. The next line
+                                                ' then appends that copy to GmbxLines, which is
+                                                ' IndexBLines. The For upper bounds were evaluated
+                                                ' once on entry, so chains added here are not
+                                                ' visited until the next round.
+                                                tempA = New List(Of Integer)(IndexBLines(k1))
                                                 tempA.Add(z1)
                                                 GmbxLines.Add(tempA)
                                                 tempA = IndexBLines(k1)
@@ -2894,6 +2894,7 @@ exits:
                 'if exists station family with the correct starting index then pass
                 If indexConnectionsList(il1).StartStationIndex = startstationindex Then
                     flagIndex = True
+                    Index_first = il1
                     'This is for the first loop to check if this connection has been made from the start staion on the fist list to the statioon on the secodn list
                     For il2 = 0 To indexConnectionsList(il1).indexConnections.Count - 1
                         If indexConnectionsList(il1).indexConnections(il2).StartStIndex = StartStIndex Then
@@ -2930,8 +2931,8 @@ exits:
             Next
 
             ' This branch runs only when no entry exists for the start station. If the station
-            ' exists but no entry matches StartStIndex, Index_first and Index_second stay -1 with
-            ' flagIndex True. None of the branches below runs for that case.
+            ' exists but no entry matches StartStIndex, Index_first holds the station and
+            ' Index_second stays -1, so the next branch adds the entry.
             If flagIndex = False And Index_first = -1 And Index_second = -1 Then
                 'the connection betwen the 2 staions known has not been measured
                 Dim nodesconnexct As List(Of Integer) = Cadmapper.getroutesfromstationtostatiojn(roadsStart, roadsend, StartCenter, EndCenter, 2)
