@@ -108,7 +108,7 @@ Module MOD_Caver
                 For I = 0 To FX.GetUpperBound(0)
                     Mxpt = PMxTPP
                     Mxpb = PMxTNN
-                    PCapN = PUltP
+                    PCapN = PUltN
                     PCapP = PUltP
                     PultPt = PCapN
                     MxUltPt = Mxpb
@@ -291,6 +291,10 @@ Module MOD_Caver
                             DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(SL, PCabp, MxBppT1, PCabn, MxBnnT1, MyMX, MyPX, False)
 
                         Catch ex As Exception
+                            PCabp = 0.0#
+                            MxBppT1 = 0.0#
+                            PCabn = 0.0#
+                            MxBnnT1 = 0.0#
                         End Try
                     End If
 
@@ -327,8 +331,8 @@ Module MOD_Caver
                     'Make sure the KNOWN moment is never turned off
                     Try
                         If MyPX >= 0.0# Then
-                            Ptemp = MyPX / PCabp
-                            BC(I).Pcap = PCabp
+                            Ptemp = MyPX / (PCabp / MyFS)
+                            BC(I).Pcap = PCabp / MyFS
                         Else
                             Ptemp = MyPX / PxpU
                             BC(I).Pcap = PxpU
