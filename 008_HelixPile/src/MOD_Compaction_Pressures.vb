@@ -441,6 +441,7 @@ Module MOD_Compaction_Pressures
                     End If
                 Loop
             Catch ex As Exception
+                MsgBox("Unable to read compactor data file " & fname & ": " & ex.Message, MsgBoxStyle.Exclamation)
             End Try
             Try
                 FileClose(fn)
