@@ -12,7 +12,10 @@ Partial Module MOD_Concrete
     End Function
     Public Function I_Tbeam(B As Double, Bw As Double, Tf As Double, D As Double) As Double
         'Moment of inerita of a T beam.
-        I_Tbeam = 1 / 12 * B * D ^ 3
+        Dim Af As Double = B * Tf
+        Dim Aw As Double = Bw * (D - Tf)
+        Dim Yc As Double = (Af * (D - Tf / 2) + Aw * (D - Tf) / 2) / (Af + Aw)
+        I_Tbeam = B * Tf ^ 3 / 12 + Af * (D - Tf / 2 - Yc) ^ 2 + Bw * (D - Tf) ^ 3 / 12 + Aw * ((D - Tf) / 2 - Yc) ^ 2
     End Function
     Public Function Mn_Conc_Rect(ByRef SL_1 As MOD_ConcreteSections.ConcreteSection, TopM As Boolean, ByRef PHI_M As Double, ByRef MyU As Integer) As Double
         Dim OptionEffectiveDepth As Boolean = True
@@ -189,7 +192,7 @@ Partial Module MOD_Concrete
             morcha = I_rect(S.Bf, S.H)
             ' Cracking moment is fr*Ig/(h/2), with fr = 7.5 sqrt(f'c psi)/1000 in ksi and Ig taken
             ' from the plain rectangle without steel.
-            Mcr = morcha * Math.Sqrt(S.Fc * 1000) * 7.5 / (1000 * S.H / 2)
+            Mcr = morcha * Math.Sqrt(S.Fc * 1000) * 7.5 / (1000 * S.H / 2) / 12
             If Math.Abs(M) <= Mcr Then
                 Ieff_ConcRect = morcha
             Else
@@ -260,7 +263,7 @@ Partial Module MOD_Concrete
         ' 12 and h = 24 give Yc = 12 and 13824, equal to b h^3/12.
         Ics = b * Yc ^ 3 / 3 + b * (h - Yc) ^ 3 / 3
 
-        I_RectBeamUncracked = m * (Ab * (Yc - yb) ^ 2 + At * (h - yt - Yc) ^ 2) + Ics
+        I_RectBeamUncracked = (m - 1) * (Ab * (Yc - yb) ^ 2 + At * (h - yt - Yc) ^ 2) + Ics
 
     End Function
     Public Function M_CrackedRectBeam(ByRef S As MOD_ConcreteSections.ConcreteSection, Esteel As Double, M As Double) As Double
@@ -341,7 +344,7 @@ Partial Module MOD_Concrete
 
         Yt_top = S.RStop(0).C
         Yt_bot = S.RSbot(0).C
-        Yt = S.H - Yt_bot  'distance to the neutral axis
+        Yt = S.H - Yt_top  'distance to the neutral axis
         b = S.Bf
         ' Roles are mirrored from I_RectCrackBot: At is the bottom layer in compression and Ab the
         ' top layer in tension.
@@ -371,7 +374,7 @@ Partial Module MOD_Concrete
         Dim C3 As Double
 
         C1 = S.RStop(0).Ast * S.Fy 'steel
-        C2 = 0.85 * S.H * S.Bf  'concrete
+        C2 = 0.85 * S.Fc * S.H * S.Bf  'concrete
         C3 = S.RSbot(0).Ast * S.Fy
 
         ' Lever arms are measured from the bottom steel, so the bottom steel force C3 enters only
@@ -449,9 +452,9 @@ Partial Module MOD_Concrete
         Try
             X_PLCentroid_Rect(ConvVar)
             If P <> 0 Then
-                ' M/P in feet times 12 gives inches. When P is zero and M is not, ecc keeps its
+                ' Mx/Px in feet times 12 gives inches. When P is zero and M is not, ecc keeps its
                 ' default of zero.
-                ecc = (M / P) * 12	 'POSITIVE indicates LEFT compression NEGATIVE Indicates RIGHT Compression
+                ecc = (Mx / Px) * 12	 'POSITIVE indicates LEFT compression NEGATIVE Indicates RIGHT Compression
             ElseIf (P = 0 And M = 0) Then
                 ecc = 0
             End If
@@ -671,6 +674,7 @@ Partial Module MOD_Concrete
                         ConvVar.Copy(ccol)
                         'compression and tension are flipped in this comparison (Asteel2,YC_Ps)
                         ccol.RStop(0) = ConvVar.RSbot(0)
+                        ccol.RSbot(0) = ConvVar.RStop(0)
                         Dim temp1 As Double
                         ecc = 0
                         Dim deltaE As Double = 0.1
