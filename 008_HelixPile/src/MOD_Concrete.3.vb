@@ -306,7 +306,7 @@ Partial Module MOD_Concrete
                     For WID = Smin To Smax Step DS
                         For I1 = 0 To R.GetUpperBound(0)
                             TempConc.RSbot(0).R = R(I1)
-                            TempConc.RSbot(0).Ast = (TempConc.RSbot(0).Ast * TempConc.Bf) / WID
+                            TempConc.RSbot(0).Ast = (R(I1).Ast * TempConc.Bf) / WID
                             ' Number of bars across Bf at spacing WID.
                             TempConc.RSbot(0).N = TempConc.Bf / WID
                             ImX = ImX + 1
@@ -407,7 +407,7 @@ Partial Module MOD_Concrete
                             MySP(nSP).PallSTR(ImX) = Round(xP1 / K, 2)
                             MySP(nSP).PultSTR(ImX) = Round(xP1, 2)
                             MySP(nSP).Pall(ImX) = MySP(nSP).PallSTR(ImX)
-                            MySP(nSP).Pult(ImX) = MySP(nSP).PallSTR(ImX)
+                            MySP(nSP).Pult(ImX) = MySP(nSP).PultSTR(ImX)
                             MySP(nSP).PallGEO(ImX) = 0.0
                             MySP(nSP).PultGEO(ImX) = 0.0
                             MySP(nSP).StressCheck(ImX) = xStress
@@ -442,8 +442,11 @@ Partial Module MOD_Concrete
                 Next
                 TempConc.ModifyUnits(UnitConvert(0))
 
+                Moment_xlSTR = SPz(nSP).Fx(jz)
                 If SPz(nSP).UseCustomUnbraced Then
                     Mcr = SPz(nSP).LuV
+                Else
+                    Mcr = SPz(nSP).Lfree
                 End If
 
 334:
@@ -459,7 +462,7 @@ Partial Module MOD_Concrete
                 For WID = Smin To Smax Step DS
                     For I1 = 0 To R.GetUpperBound(0)
                         TempConc.RSbot(0).R = R(I1)
-                        TempConc.RSbot(0).Ast = (TempConc.RSbot(0).Ast * TempConc.Bf) / WID
+                        TempConc.RSbot(0).Ast = (R(I1).Ast * TempConc.Bf) / WID
                         TempConc.RSbot(0).N = TempConc.Bf / WID
                         ImX = ImX + 1
                         ReDim Preserve AsX3(ImX), DCRx(ImX), StressX3(ImX), MallX3(ImX), Rx(ImX)
@@ -541,7 +544,7 @@ Partial Module MOD_Concrete
                             SPz(nSP).PallSTR(ImX) = Round(xP1 / K, 2)
                             SPz(nSP).PultSTR(ImX) = Round(xP1, 2)
                             SPz(nSP).Pall(ImX) = SPz(nSP).PallSTR(ImX)
-                            SPz(nSP).Pult(ImX) = SPz(nSP).PallSTR(ImX)
+                            SPz(nSP).Pult(ImX) = SPz(nSP).PultSTR(ImX)
                             SPz(nSP).PallGEO(ImX) = 0.0
                             SPz(nSP).PultGEO(ImX) = 0.0
                             SPz(nSP).StressCheck(ImX) = xStress
@@ -562,10 +565,12 @@ Partial Module MOD_Concrete
                 End Try
 
                 Try
-                    TempConc.Copy(S)
-                    For ImX = 0 To Nz
-                        MySP(ImX) = SPz(ImX)
-                    Next
+                    If UP_STRESS Then
+                        TempConc.Copy(S)
+                        For ImX = 0 To Nz
+                            MySP(ImX) = SPz(ImX)
+                        Next
+                    End If
                 Catch ex As Exception
                     MsgBox(ex.ToString, 0 + 0, MyProgName + ": ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                 End Try
