@@ -315,8 +315,8 @@ Iterate:
                 'END BD-#20
 
                 Try
-                    ' Sdum is converted back to the project's units before it is copied into S.
-                    ' Errors here and in the copy are only shown to the user, and the function
+                    ' Sdum is converted back to the project's units before a passing layout is
+                    ' copied into S. Errors here and in the copy are only shown to the user, and the function
                     ' still returns CState.
                     UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
                     Sdum.ModifyUnits(UnitC, False)
@@ -325,7 +325,7 @@ Iterate:
                 End Try
 
                 Try
-                    Sdum.Copy(S)
+                    If CState Then Sdum.Copy(S)
                 Catch ex As Exception
                     MsgBox(ex.ToString, , ModMain.MyProgName & ": ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                 End Try
@@ -525,7 +525,7 @@ Iterate:
                         Ps(I) = Sdum.RStop(0).N
                         Rests(I) = Sdum.RStop(0).R
                         Asamin = Concrete_Amin(0, Sdum)
-                        If Sdum.RStop(0).Ast < Asamin Then
+                        If Sdum.RStop(0).Ast < Asamin Or Am < Sdum.RStop(0).R.D * 2.5 Then
                             IntPuMu(I) = False
                         Else
                             Asamax = Concrete_Asmax_Comp(0, Sdum)
@@ -605,7 +605,7 @@ Iterate:
                 End Try
 
                 Try
-                    Sdum.Copy(S)
+                    If CState Then Sdum.Copy(S)
                 Catch ex As Exception
                     MsgBox(ex.ToString, , ModMain.MyProgName & ": ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                 End Try
