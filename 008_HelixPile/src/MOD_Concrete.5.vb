@@ -119,6 +119,7 @@ Partial Module MOD_Concrete
                     Redim preserve SplitBar(0 to IMin)
                     Redim preserve SplitBar_N(0 to IMin)
                     Redim preserve OKadd(0 to IMin)
+                    OKadd(IMin) = False
 
                     SplitBar(IMin) = ReducedSection.RStop(0).R
                     SplitBar_N(IMin) = ReducedSection.RStop(0).N
@@ -290,11 +291,11 @@ Partial Module MOD_Concrete
                 CONV = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
 
                 ResetProjectInfo(ConvInfo, 1)
-                ' Thickness step and limit are divided by the length factor to bring them into the
+                ' Thickness step and limit are multiplied by the length factor to bring them into the
                 ' design units.
-                DSslab_S = DSslab / CONV.D
+                DSslab_S = DSslab * CONV.D
 
-                Dmax_S = Dmax / CONV.D
+                Dmax_S = Dmax * CONV.D
 
                 Pu = Pu * CONV.F
                 M = M * CONV.M
@@ -441,8 +442,8 @@ Partial Module MOD_Concrete
 
             Try
 
-                ' Here ReducedSection is copied to S whether or not a candidate passed.
-                ReducedSection.Copy(S)
+                ' Here ReducedSection is copied to S only when a candidate passed.
+                If OKTEMP = True Then ReducedSection.Copy(S)
             Catch ex As Exception
                 MsgBox(ex.ToString, , ModMain.MyProgName & ": ERROR PASSING PARAMETERS TO PERMANENT SLABS")
             End Try
@@ -687,6 +688,10 @@ Partial Module MOD_Concrete
 
         Next j
 
+        sb.Dispose()
+        p.Dispose()
+        MyGP.Dispose()
+
     End Sub
 
     ''' <summary>
@@ -785,6 +790,9 @@ Partial Module MOD_Concrete
         MyGP.AddLine(p1x, p1y, dx(0), dy(0))
         g.FillPath(sb, MyGP)
         g.DrawPath(p, MyGP)
+        sb.Dispose()
+        p.Dispose()
+        MyGP.Dispose()
 
         For j = 0 To S.RStop.GetUpperBound(0)
 
