@@ -88,6 +88,9 @@ Partial Module MOD_Concrete
         ' Filling before drawing keeps the outline on top of the fill.
         g.FillPath(BRUSH1, myPath) ' Fcolor)
         g.DrawPath(PEN1, myPath)  'concrete outline with tick line
+        BRUSH1.Dispose()
+        PEN1.Dispose()
+        myPath.Dispose()
 
         '------------------------------------------ Rebar -------------------------------------------------------
 
@@ -331,8 +334,8 @@ Partial Module MOD_Concrete
                 NY = Math.Abs(Int(DY0 / S.Tsection_RBspace))
 
 
-                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, -S.Tf / 2 + S.RSbot(0).C, NY)
-                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, S.Tf / 2 - S.RSbot(0).C, NY)
+                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, -S.Tw / 2 + S.RSbot(0).C, NY)
+                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, S.Tw / 2 - S.RSbot(0).C, NY)
 
 
             End If
@@ -352,7 +355,7 @@ Partial Module MOD_Concrete
         If nBar > 0 And Twidth - 2 * RS.C > 0 And nBar < 200 Then
             ' The outer bars sit at the cover on each side. Twidth = 12, C = 2 and nBar = 5 give a
             ' step of 2 and bars at -4, -2, 0, 2 and 4 before Yinit is added.
-            Dim Ystep As Double = (Twidth - 2 * RS.C) / (nBar - 1)
+            Dim Ystep As Double = If(nBar > 1, (Twidth - 2 * RS.C) / (nBar - 1), 0)
             Dim YY0 As Double = -(0.5 * Twidth - RS.C) + Yinit
             Dim YY1, XX1 As Double
             ' Integer assignment rounds to the nearest pixel; this value holds only when THETA is
@@ -385,7 +388,7 @@ Partial Module MOD_Concrete
                                              ByRef Xo As Integer, ByRef Yo As Integer, ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                                              ByRef Yinit As Double, ByRef nBar As Integer)
         If nBar > 0 And Twidth - 2 * RS.c > 0 And nBar < 200 Then
-            Dim Ystep As Double = (Twidth - 2 * RS.c) / (nBar - 1)
+            Dim Ystep As Double = If(nBar > 1, (Twidth - 2 * RS.c) / (nBar - 1), 0)
             Dim YY0 As Double = -(0.5 * Twidth - RS.c) + Yinit
             Dim YY1, XX1 As Double
             Dim X2 As Integer = Xo + xDraw * SCL
@@ -420,7 +423,7 @@ Partial Module MOD_Concrete
             ' Twidth is a signed span along the depth axis, and the bars run from xDraw to xDraw +
             ' Twidth inclusive. For example xDraw = 10, Twidth = -16 and nBar = 4 give a step of
             ' -5.33 and bars at 10, 4.67, -0.67 and -6.
-            Dim Ystep As Double = Twidth / (nBar - 1)
+            Dim Ystep As Double = If(nBar > 1, Twidth / (nBar - 1), 0)
             Dim YY0 As Double = Yinit
             Dim YY1, Xc As Double
             Dim X2 As Integer = Xo + xDraw * SCL
@@ -558,12 +561,12 @@ Partial Module MOD_Concrete
             ' flange by the cover.
             DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange, 0.5 * S.H - S.Tf + S.RSbot(0).C, (S.Bf - S.Tw) / 2 - S.RSbot(0).C,
                                                Xo, Yo, THETA, RAD, SCL, S.Bf / 2 - S.Tw / 2 - S.RSbot(0).C, S.Tsection_InnerFlange.nBars / 2)
-            DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange, 0.5 * S.H - S.Tf + S.RStop(0).C, (S.Bf - S.Tw) / 2 - S.RSbot(0).C,
+            DrawHorizontalReinforcementLayer(g, S.Tsection_InnerFlange, 0.5 * S.H - S.Tf + S.RSbot(0).C, (S.Bf - S.Tw) / 2 - S.RSbot(0).C,
                                           Xo, Yo, THETA, RAD, SCL, -S.Bf / 2 + S.Tw / 2 + S.RSbot(0).C, S.Tsection_InnerFlange.nBars / 2)
         End If
 
 
-        If S.RSbot.GetUpperBound(0) = 0 Then
+        If S.RStop.GetUpperBound(0) = 0 Then
             If S.Tsection_UseWeb2ndLayer = True Then
                 ' Here the second web layer is stacked below the single top layer, offset by Rv.D
                 ' plus both bar diameters.
@@ -577,8 +580,8 @@ Partial Module MOD_Concrete
 
             If S.Tsection_RBspace > 0 Then
                 Dim DY0 As Double = S.H - S.Tf
-                N = S.RSbot.GetUpperBound(0)
-                Dim YY0 As Double = 0.5 * S.H - S.RSbot(N).C
+                N = S.RStop.GetUpperBound(0)
+                Dim YY0 As Double = -0.5 * S.H + S.RStop(N).C
                 If N = 0 Then
                     If S.Tsection_UseWeb2ndLayer = True Then
                         YY0 = -0.5 * S.H + S.RStop(0).C + S.Rv.D + S.RStop(0).R.D + S.Tsection_Web2ndLayer.R.D
@@ -589,8 +592,8 @@ Partial Module MOD_Concrete
                 NY = Math.Abs(Int(DY0 / S.Tsection_RBspace))
 
 
-                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, -S.Tf / 2 + S.RStop(0).C, NY)
-                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, S.Tf / 2 - S.RStop(0).C, NY)
+                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, -S.Tw / 2 + S.RStop(0).C, NY)
+                DrawVerticalReinforcementAtSpace(g, S.Tsection_RBside, YY0, DY0, Xo, Yo, THETA, RAD, SCL, S.Tw / 2 - S.RStop(0).C, NY)
 
 
             End If
@@ -766,6 +769,7 @@ Partial Module MOD_Concrete
 
         ' Bars that round to less than one pixel in radius are skipped rather than drawn as a dot.
         If RAD >= 1 Then g.FillEllipse(BRUSH1, Xo - RAD, Yo - RAD, 2 * RAD, 2 * RAD)
+        BRUSH1.Dispose()
 
 
     End Sub
