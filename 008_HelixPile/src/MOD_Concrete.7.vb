@@ -95,6 +95,7 @@ Partial Module MOD_Concrete
             GRP.AddEllipse(Xo - Rp, Yo - Rp, 2 * Rp, 2 * Rp)
             GRP.CloseFigure()
         End If
+        SB.Dispose()
 
 
     End Sub
@@ -429,13 +430,13 @@ Partial Module MOD_Concrete
             Next
             'FIND THE FORCE IN THE CONCRETE
             'STEP 1: FIND THE ANGLE ALPHA
-            alpha = Math.Acos(RU * Ast / (0.5 * Dc))
+            alpha = Math.Acos((0.5 * Dc - RU * Ast) / (0.5 * Dc))
             SEG = CIRCOL_Aseg(alpha, Dc)
 
             XM = CIRCOL_Xave(alpha, Dc)
 
             'STEP 2: DETERMINE THE RESULTING CRUSHING STRESS
-            FCr = 0.85 * SEG * Mset / Ec
+            FCr = 0.85 * Fc * SEG * Mset / Ec * MyI.ConvAE * MyI.ConvE
             'STEP 3: ADD UP ALL THE MOMENTS
             For n = 0 To XR.GetUpperBound(0)
                 M = M + SR(n) * (XR(n) - pinY)
@@ -570,7 +571,7 @@ END123:
         Convforce = MyI.ConvLD
         Convsec = MyI.ConvE / MyI.ConvEA
 
-        If P = 0 Then
+        If P = 0 And M = 0 Then
             Fc1 = P / AC
             PlainConcrete_McapMinFc = Fc1
         Else
@@ -687,10 +688,10 @@ END123:
             'DETERMINE X AND Y COORDINATE OF REBARS
             Rpipe = (OD - TP) / 2
 
-            CONC_COL_DetRebarXY(XRP, YRP, NRP, Rpipe)
+            CONC_COL_DetRebarXY(XRP, YRP, NRP + 1, Rpipe)
             ' Preserve keeps the section bars at indices 0 to n, with the pipe bars after them.
             ReDim Preserve AR(n + NRP + 1), YR(n + NRP + 1), XR(n + NRP + 1)  'extend rebar vector
-            For i = n + 1 To n + NRP
+            For i = n + 1 To n + NRP + 1
                 ii = i - n - 1
                 XR(i) = XRP(ii)
                 YR(i) = YRP(ii)
