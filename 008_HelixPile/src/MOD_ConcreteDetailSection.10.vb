@@ -338,8 +338,13 @@ Partial Module MOD_ConcreteDetailSection
                     For kk As Integer = 1 To PolyBeams(i).slicedPolygons.Count - 1
                         If PolyBeams(i).slicedPolygons(kk).ResultS.Force <> 0 Then
                             FBeam += PolyBeams(i).slicedPolygons(kk).ResultS.Force
-                            Moment_YC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.x
-                            Moment_XC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.y
+                            If PolyBeams(i).slicedPolygons(kk).ResultS.Force > 0 Then
+                                MomentTens_YC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.x
+                                MomentTens_XC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.y
+                            Else
+                                Moment_YC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.x
+                                Moment_XC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.y
+                            End If
                         End If
                         If PolyBeams(i).slicedPolygons(kk).ResultS.Force >= 0 Then
                             FBeamTens += PolyBeams(i).slicedPolygons(kk).ResultS.Force
@@ -376,8 +381,8 @@ Partial Module MOD_ConcreteDetailSection
                     ResultantPos.x = 0.5 * (Node1.x + Node2.x)
                     ResultantPos.y = 0.5 * (Node1.y + Node2.y)
                 Else
-                    ResultantPos.x = 0.5 * (Node1.x + Node2.x) * Math.Min(concreteResult, Math.Abs(d_c))
-                    ResultantPos.y = 0.5 * (Node1.y + Node2.y) * Math.Min(concreteResult, Math.Abs(d_c))
+                    ResultantPos.x = (Moment_YC + MomentTens_YC) / (FcompResult)
+                    ResultantPos.y = (Moment_XC + MomentTens_XC) / (FcompResult)
                 End If
             End If
             ' With only one force group present, the position is the total first moment divided by
@@ -498,9 +503,9 @@ ErrorHandle:
                     For kt As Integer = 0 To MyRBprestress.GetUpperBound(0)
                         If CS.PRS.PrestressMatType = 0 Then
                             MyRBprestress(kt).Pe = (0.75) * MyRBprestress(kt).Pu_strand
-                        ElseIf CS.PRS.PrestressMatIndex = 1 Then
+                        ElseIf CS.PRS.PrestressMatType = 1 Then
                             MyRBprestress(kt).Pe = (0.65) * MyRBprestress(kt).Pu_strand
-                        ElseIf CS.PRS.PrestressMatIndex = 2 Then
+                        ElseIf CS.PRS.PrestressMatType = 2 Then
                             MyRBprestress(kt).Pe = (0.7) * MyRBprestress(kt).Pu_strand
                         End If
                     Next
