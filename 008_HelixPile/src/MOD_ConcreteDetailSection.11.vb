@@ -114,7 +114,7 @@ Partial Module MOD_ConcreteDetailSection
             If MyRBprestress IsNot Nothing Then
                 For i = 0 To MyRBprestress.GetUpperBound(0)
                     Dim MyRMz As New StructuralMaterial
-                    MyRMz.Fb = MyRBprestress(i).Pu_strand / MyRBprestress(i).RB.Ast
+                    MyRMz.Fb = MyRBprestress(i).Pu_strand / MyI.ConvFY / MyRBprestress(i).RB.Ast
                     MyRMz.E = MyRBprestress(i).Euser
                     MyRMz.eru = 0.1
                     CalculateRebarsStressesAndStrainsPrestress(MyRBprestress(i), MyRMz, RC, CD, eCmax, eTmax, sCmax, sTmax, InclyLine, Beta1, alpha1, EQC_Type, MyI)
@@ -204,6 +204,7 @@ Partial Module MOD_ConcreteDetailSection
                     CalculatePolySliceSteelStressStrain(MyPOL.slicedPolygons(i), RM, CD, eCmax, eTmax, sCmax, sTmax, angNormal)
                 Next
             End If
+            If MyPOL.slicedPolygons Is Nothing Then Exit Sub
             Dim x(0 To MyPOL.slicedPolygons.Count - 1) As Single
             Dim y(0 To MyPOL.slicedPolygons.Count - 1) As Single
             Dim A(0 To MyPOL.slicedPolygons.Count - 1) As Single
