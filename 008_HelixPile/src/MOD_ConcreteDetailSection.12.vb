@@ -111,7 +111,7 @@ Partial Module MOD_ConcreteDetailSection
             Str = Str & ", eud= " & Math.Round(P3.RebarSteel(Me.RebarMatIndex).eru * 1000, 2) & vbNewLine
             Dim MyCOUNT As Integer = -1
             Dim MyRebars() As String, MyCounts() As Integer
-            Str = Str & "Ac= " & Math.Round(MyPoly.polygons(1).area, 2) & " " & Project3D.GeneralInfo.UnitA & vbNewLine
+            Str = Str & "Ac= " & Math.Round(MyPoly.polygons(1).area, 2) & " " & P3.GeneralInfo.UnitA & vbNewLine
             If Not MyRB Is Nothing Then
                 For I As Integer = 0 To Me.MyRB.GetUpperBound(0)
                     ' Bars placed on all sides count for every SEC_POS. Others count only when
