@@ -115,8 +115,8 @@ Partial Module MOD_ConcreteDetailSection
                         ' Dividing a Double by a zero capacity gives infinity or NaN rather
                         ' than an exception, so the 100 fallbacks cover only other errors.
                         If Pu >= 0 Then
-                            Moneway = Pu / PaxialCompYtmp1
-                            BC(i).Pcap = PaxialCompYtmp1
+                            Moneway = Pu / BCaxial
+                            BC(i).Pcap = BCaxial
                         Else
                             Moneway = Pu / BCaxialT
                             BC(i).Pcap = BCaxialT
@@ -304,7 +304,7 @@ Partial Module MOD_ConcreteDetailSection
         ''' True makes each entry a fresh result instead of the maximum with earlier values.
         ''' </summary>
         Public Function GetChecks(ByRef Myl() As BeamLoad, ByVal Fstr1 As Double) As Object
-            Dim BC(0) As Concrete_Check
+            Dim BC(Myl.GetUpperBound(0)) As Concrete_Check
             Calculate_CombinedSTRChecks(Myl, BC, Fstr1, True)
             Return BC
         End Function
@@ -661,7 +661,7 @@ Partial Module MOD_ConcreteDetailSection
             'alpha2 = 0.85-0.0015f′c ≥ 0.67
             Dim MyValue As Double = fc
 
-            If MyI.UnitSystem <> 1 Then MyValue *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
+            If MyI.UnitSystem <> 2 Then MyValue *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
 
             ' For example, fc 40 gives 0.85 - 0.06 = 0.79, and 0.7505 for the listed shapes.
             ' The 0.67 floor is reached at fc 120.
@@ -680,7 +680,7 @@ Partial Module MOD_ConcreteDetailSection
 
             'As per AS3600:2018,5.4.4.2 Equivalent rectangular stress block
             Dim MyValue As Double = fc
-            If MyI.UnitSystem <> 1 Then MyValue *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
+            If MyI.UnitSystem <> 2 Then MyValue *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
 
 
             ' For example, fc 40 gives 0.97 - 0.1 = 0.87. The 0.67 floor is reached at fc 120.
