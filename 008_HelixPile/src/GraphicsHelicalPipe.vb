@@ -52,7 +52,8 @@ Public Class GraphicsHelicalPipe
         'draw helicoidal reinforcement
         If D_RC > 0 Then
             drawFillCircle(pen, Brushes.LightGray, D_RC, Scale, 0, 0)
-            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, dforscale / 2 + (li) * 0.75, dforscale / 2 + (li) * 0.75, Math.Round(D_RC, 2) & DesignSections(0).MyInfo.UnitL, Scale, Scale)
+            Dim yRC As Single = If(Dgrout > 0, -(dforscale / 2 + (li) * 0.75), dforscale / 2 + (li) * 0.75)
+            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, yRC, yRC, Math.Round(D_RC, 2) & DesignSections(0).MyInfo.UnitL, Scale, Scale)
             Dim x, y As Double
             'draw longitudinal bars
             For i = 0 To N_RC_bar - 1
