@@ -193,7 +193,8 @@ Public Class GraphicsHelicalSolidSquare
         ' Drawn after the grout and before the shaft, so the shaft and sleeve stay on top.
         If D_RC > 0 Then
             drawFillCircle(pen, Brushes.LightGray, D_RC, ScaleX, 0, 0)
-            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, dforscale / 2 + ScaleY * 0.75, dforscale / 2 + ScaleY * 0.75, Math.Round(D_RC, 2) & DesignSections(0).MyInfo.UnitL, ScaleX, ScaleX)
+            Dim yRC As Single = If(Dgrout > 0, -(dforscale / 2 + ScaleY * 0.75), dforscale / 2 + ScaleY * 0.75)
+            drawHorizontalDimensions(pen, -D_RC / 2, D_RC / 2, yRC, yRC, Math.Round(D_RC, 2) & DesignSections(0).MyInfo.UnitL, ScaleX, ScaleX)
 
             ' draw bars
             For q = 0 To N_RC_bar - 1
