@@ -467,7 +467,7 @@ esci:
 
 
             S.EA = Math.Round(S.EA, U.rF)
-            S.EI = Math.Round(S.EI, U.rE * U.rI)
+            S.EI = Math.Round(S.EI, U.rE + U.rI)
 
             S.FSP_MAX = Math.Round(S.FSP_MAX, U.rF)
             S.FSP_MIN = Math.Round(S.FSP_MIN, U.rF)
