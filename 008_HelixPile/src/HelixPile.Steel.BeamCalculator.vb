@@ -32,9 +32,8 @@ Partial Module MOD_SteelBeamCalculator
                     PhiC = PhiB
                 Case Is = 2
                     PhiB = 0.6
-                    ' In case 2 a pipe section changes PhiV, which scales both bending capacities
-                    ' below, and leaves PhiB at 0.6.
-                    If MyS.Type = 1 Then PhiV = 0.7
+                    ' In case 2 a pipe section raises PhiB to 0.7, as in the other cases.
+                    If MyS.Type = 1 Then PhiB = 0.7
                     PhiC = PhiB
                 Case Is = 3
                     PhiB = 0.7
@@ -292,7 +291,7 @@ Partial Module MOD_SteelBeamCalculator
                 ' The flat width is taken as the outer width minus 3 wall thicknesses. Example: bf
                 ' = 8 and tP = 0.25 give (8 - 0.75) / 0.25 = 29.
                 Lamda = (MyS.bf - 3 * MyS.tP) / (MyS.tP)
-                Result = "Examine ratio " & GREEK_Lamda & "= (Bf-3 tp)/ tp = " & Math.Round(MyS.D, 3) & "/(" & Math.Round(MyS.tP, 3) & ")= " & Math.Round(Lamda, 3)
+                Result = "Examine ratio " & GREEK_Lamda & "= (Bf-3 tp)/ tp = " & Math.Round(MyS.bf - 3 * MyS.tP, 3) & "/(" & Math.Round(MyS.tP, 3) & ")= " & Math.Round(Lamda, 3)
                 MyXML.Add_SimpleText(Result)
 
                 If MyS.IsColdFormed Then
