@@ -114,7 +114,7 @@ Partial Module MOD_Seismic
             Dim WallBetaRAD As Double = Math.PI / 2
             tempECHO = tempECHO & vbCrLf & MySpaceS & "* " & TEMPSTRMsg2 & vbCrLf
             tempECHO = tempECHO & MySpaceS & "* " & TEMPSTRMsg & vbCrLf
-            tempECHO = tempECHO & MySpaceS & "* Ax= " & Math.Round(EQ_AH, 3) & "g, Az= " & Math.Round(EQ_AZ, 3) & "g, BetaWall= " & Math.Round(WallBetaRAD * 180 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round(AlphaSurface * Math.PI / 180) & "deg" & vbCrLf
+            tempECHO = tempECHO & MySpaceS & "* Ax= " & Math.Round(EQ_AH, 3) & "g, Az= " & Math.Round(EQ_AZ, 3) & "g, BetaWall= " & Math.Round(WallBetaRAD * 180 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round(AlphaSurface * 180 / Math.PI, 1) & "deg" & vbCrLf
             Dim oldSoilIndex As Integer = -1
             Dim YSUR As Double
             If DR_SIDE <= 0 Then
