@@ -223,7 +223,7 @@ Partial Module MOD_Seismic
                 End If
             End If
 
-            tempECHO &= MySpaceS & "* Ax= " & Math.Round(Ax, 3) & "g, Az= " & Math.Round(AY, 3) & "g, BetaWall= " & Math.Round(BetaWall * 180.0 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round(AlphaSurface * Math.PI / 180.0) & "deg" & vbNewLine
+            tempECHO &= MySpaceS & "* Ax= " & Math.Round(Ax, 3) & "g, Az= " & Math.Round(AY, 3) & "g, BetaWall= " & Math.Round(BetaWall * 180.0 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round(AlphaSurface * 180.0 / Math.PI, 1) & "deg" & vbNewLine
 
             ii = -1
 
