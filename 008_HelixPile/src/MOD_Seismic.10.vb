@@ -138,7 +138,7 @@ Partial Module MOD_Seismic
 
             tempECHO = tempECHO & vbNewLine & MySpaceS & "* " & GOstring & vbNewLine
             tempECHO = tempECHO & MySpaceS & "* " & mSTR & vbNewLine
-            tempECHO = tempECHO & MySpaceS & "* Ax= " & Math.Round(SeismicAccelerationR, 3) & "g, Az= " & Math.Round(SeismicVerticalAccelerationR, 3) & "g, BetaWall= " & Math.Round(BetaWall * 180 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round((AlphaSurface * Math.PI / 180)) & "deg" & vbNewLine
+            tempECHO = tempECHO & MySpaceS & "* Ax= " & Math.Round(SeismicAccelerationR, 3) & "g, Az= " & Math.Round(SeismicVerticalAccelerationR, 3) & "g, BetaWall= " & Math.Round(BetaWall * 180 / Math.PI, 1) & "deg, AlphaSurface= " & Math.Round((AlphaSurface * 180 / Math.PI), 1) & "deg" & vbNewLine
 
             Dim iSoil As Integer = -1
 
