@@ -29,7 +29,7 @@ Partial Module MOD_Seismic
                     ' 2.4. The area is (9.6 + 2.4) / 2 x 10 = 60.
                     q_bot = 0.6 * q_top / H
                     tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at surface EQK.top= 1.6 x Feqk x / H = " & "2" & " x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.8 * q_top, 3) & MyI.UnitS & vbCrLf
-                    tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at bottom EQK.bot= 0.4 x Feqk x / H = " & "2" & " x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.8 * q_bot, 3) & MyI.UnitS & vbCrLf
+                    tempECHO = tempECHO & MySpaceS & "*     Soil seismic surcharge at bottom EQK.bot= 0.4 x Feqk x / H = " & "0.4" & " x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.4 * FEQ / H, 3) & MyI.UnitS & vbCrLf
                     If OptRecordXML = True Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid with centroid at 60% of H:")
                         MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "top", "1.6 F", "eqk", "H", "wall", Math.Round(0.8 * q_top, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
