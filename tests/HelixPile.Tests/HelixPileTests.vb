@@ -322,6 +322,15 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub SubmergedPyLayerBottomStressUsesBuoyantWeight()
+        ' Under water the layer's weight is 18 - 10 = 8, so 2 below its top the effective stress is 16.
+        Dim clay As New ClayMatlock
+        clay.UnderWater = True
+        clay.inputClayMatlock(10, 0, -2, 20, 0, 18, 0.5, 0.01, False)
+        Assert.Equal(16.0, CDbl(clay.BottomStress()), 3)
+    End Sub
+
+    <Fact>
     Public Sub PlateSettlementFollowsElasticCircularFooting()
         ' Plate load-settlement (SetPYresponse_Plate): s = (pi/4) (q/E) D (1 - v^2) 0.85.
         ' q 200, E 5000, D 0.5, v 0.5: 0.785398 * 0.04 * 0.5 * 0.75 * 0.85 = 0.0100138.
