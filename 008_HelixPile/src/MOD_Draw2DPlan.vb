@@ -765,6 +765,10 @@ Module MOD_Draw2DPlan
             End If
         Catch
         End Try
+        MyPen.Dispose()
+        MyFontSmall.Dispose()
+        MyFontMedium.Dispose()
+        MyFontLarge.Dispose()
 
 
         '------------------------------------------------------------------------------------
