@@ -2180,7 +2180,7 @@ SkipCalcs:
                 Try
                     For i = 0 To iOriginal.GetUpperBound(0)
                         If iOriginal(i) = Me.N1 Then
-                            Me.N1 = iOriginal(i)
+                            Me.N1 = i
                             ISDELETED = False
                             GoTo JumpNE
                         End If
@@ -2213,7 +2213,7 @@ JumpNE:
                     Try
                         For i = 0 To iOriginal.GetUpperBound(0)
                             If iOriginal(i) = Me.N2 Then
-                                Me.N2 = iOriginal(i)
+                                Me.N2 = i
                                 ISDELETED = False
                                 Exit Try
                             End If
