@@ -469,7 +469,7 @@ Module MOD_Anchors3D
 
 
             iSP = P3.WaleSegments(WS_Index1).SP_Index
-            If iSP >= 0 And DS(iDS).Supports(iSP).Type = 0 Then
+            If iSP >= 0 AndAlso DS(iDS).Supports(iSP).Type = 0 Then
                 s = DS(iDS).Supports(iSP).S
             Else
                 s = 0
@@ -488,7 +488,7 @@ Module MOD_Anchors3D
             iSP = P3.WaleSegments(WS_Index1).SP_Index
             iWP = P3.WaleSegments(WS_Index1).WP_Index
             iDS = P3.WallPerimeters(iWP).DS_Index
-            If iSP >= 0 And DS(iDS).Supports(iSP).Type = 0 Then
+            If iSP >= 0 AndAlso DS(iDS).Supports(iSP).Type = 0 Then
                 s = DS(iDS).Supports(iSP).Angle
             Else
                 s = Me.angleZ
@@ -803,7 +803,7 @@ Module MOD_Anchors3D
 
             Dim iSP As Integer = P3.WaleSegments(WS_Index1).SP_Index
             Dim s As Double
-            If iSP >= 0 And DS(Me.N2).Supports(iSP).Type = 0 Then
+            If iSP >= 0 AndAlso DS(Me.N2).Supports(iSP).Type = 0 Then
                 s = DS(Me.N2).Supports(iSP).S
             Else
                 s = 0
@@ -1250,7 +1250,7 @@ Module MOD_Anchors3D
                     Dim iSP As Integer = WS(WS_Index1).SP_Index
                     Dim s As Double = 0
                     If Not DS(iDS).Supports.Count - 1 < iSP Then
-                        If iSP >= 0 And DS(iDS).Supports(iSP).Type = 0 Then
+                        If iSP >= 0 AndAlso DS(iDS).Supports(iSP).Type = 0 Then
                             s = DS(iDS).Supports(iSP).S
                         Else
                             s = 0
@@ -1411,7 +1411,7 @@ Module MOD_Anchors3D
                                     ' exists at SP_Index and is of Type 0; otherwise the anchor's
                                     ' own angleZ is used.
                                     If Not DS(iDS).Supports.Count - 1 < SP_Index Then
-                                        If SP_Index >= 0 And DS(iDS).Supports(SP_Index).Type = 0 Then
+                                        If SP_Index >= 0 AndAlso DS(iDS).Supports(SP_Index).Type = 0 Then
                                             TempANgle = DS(iDS).Supports(SP_Index).Angle
                                         Else
                                             TempANgle = Me.angleZ
