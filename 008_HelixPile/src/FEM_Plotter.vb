@@ -1265,11 +1265,11 @@ Public Class FEM_Plotter
             If DrawArrowsB Then
                 ' Section length in screen pixels. st is the number of points per DXmin pixels.
                 ' Example: 101 points over 500 pixels with DXmin = 50 give st = 10, an arrow every
-                ' tenth point. With st of 1 or less, no arrows are drawn.
+                ' tenth point. With st of 1 or less, every point gets an arrow.
                 Dim Ld As Double = Math.Sqrt(((xi(j2) - xi(0)) ^ 2) * mtrScaleX ^ 2 + ((zi(j2) - zi(0)) ^ 2) * mtrScaleZ ^ 2)
-                Dim st As Integer = CInt((j2 + 1) * DXmin / Ld)
+                Dim st As Integer = CInt(Math.Max(1.0, (j2 + 1) * DXmin / Ld))
 
-                If st > 1 Then
+                If st >= 1 Then
                     For j = 0 To j2 Step st
                         ydi = Yo + (MyG.Ymax - zi(j)) * mtrScaleZ + VALI(j) * SCLDraw * Math.Sin(FI) + Offset * Math.Sin(FI) * mtrScaleZ
                         xdi = Xo + (xi(j) - MyG.Xmin) * mtrScaleX - VALI(j) * SCLDraw * Math.Cos(FI) - Offset * Math.Cos(FI) * mtrScaleX
