@@ -341,6 +341,13 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub VesicNqSquaresThePassiveTangent()
+        ' Nq = e^(pi tan phi) tan^2(45 + phi/2), the factor of the friction torque method: at 30
+        ' degrees 6.1337 * 3 = 18.401.
+        Assert.Equal(18.401, MOD_BearingCapacityFactors.BearingCapacityFactors.Vesic_Nq(Math.PI / 6), 3)
+    End Sub
+
+    <Fact>
     Public Sub PileCapPunchingStressIsReportedWithItsSteps()
         ' Pile cap punching (SlabStripGenerator.CalculatePunchingCapacitiesAndChecks), ACI 318-19:
         ' phi vc = 0.75 * 4 sqrt(fc psi); fc 4 ksi = 4000 psi -> 3 * 63.2456 = 189.737 psi = 0.189737 ksi.
