@@ -392,6 +392,17 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub En1993BoltCheckReturnsTheShearOnlyRatioWhenItGoverns()
+        ' Fu 800, Ast 245, GammaM2 1.25: Fv,Rd = 0.6 * 800 * 245 / 1.25 = 94080. A shear of 100000
+        ' on a bolt in compression: the combined ratio is below 1, the shear-only ratio 1.063 is not.
+        Dim b As New MOD_Bolts.Bolt With {.Fu = 800, .Ast = 245}
+        Dim sc As New MOD_SteelCodes.Steel_Code With {.GammaM2 = 1.25}
+        Dim info As New MODprojectInfo.ProjectInformation With {.ConvFY = 1}
+        Dim allowT As Double
+        Assert.Equal(100000 / 94080, b.BS_EN1993_Check(info, sc, -50000, 100000, allowT, New MOD_XmlResults.MyXML_Result), 6)
+    End Sub
+
+    <Fact>
     Public Sub StrutWeldsSwitchedOffDoNotCountInTheWeldGroup()
         ' A W12 strut on a wide beam flange: switching off the four inner flange welds gives the
         ' same weld group as leaving them out.
