@@ -73,7 +73,6 @@ Module MOD_Materials
     ''' </summary>
     Sub ModifyUnits_STRMaterial(ByRef M As StructuralMaterial, ByRef U As UnitConversion, ByRef DoROund As Boolean)
         M.E *= U.E
-        M.Fb *= U.fc
         M.Fc *= U.fc
         M.fckcube *= U.fc
         ' When Ft is missing, Ft(0) is seeded from Fb before scaling, so it is converted together
@@ -85,6 +84,7 @@ Module MOD_Materials
             ReDim M.TH(0)
             M.Ft(0) = M.Fb
         End If
+        M.Fb *= U.fc
         Dim i, nx As Integer
         nx = M.Ft.GetUpperBound(0)
         For i = 0 To nx
