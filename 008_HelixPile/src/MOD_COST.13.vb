@@ -354,7 +354,7 @@ Partial Module MOD_COST
 
                 For j As Integer = 0 To MyN
                     Dim D_Stageb As Double
-                    D_Stageb = DS.Staging(1).MyWall.Top - DS.Staging(i).Wres.RES.EL(DS.Staging(i).Wres.RES.iExc(j))
+                    D_Stageb = DS.Staging(i).MyWall.Top - DS.Staging(i).Wres.RES.EL(DS.Staging(i).Wres.RES.iExc(j))
 
                     ' D_ActualB is reset per wall, so each wall is sized with the greatest
                     ' depth found for it.
@@ -365,8 +365,8 @@ Partial Module MOD_COST
 
                     Calculate_Wall_Quantities(DS.GetWallSection(i, P3), DS.Staging(i).S(MyN).Cost_S, _
         C, B, C.Use_Length, MyI, D_ActualB, _
-       DS.Staging(1).RT_Wal, _
-       DS.Staging(1).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
+       DS.Staging(i).RT_Wal, _
+       DS.Staging(i).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
 
 
                 End If
@@ -377,7 +377,7 @@ Partial Module MOD_COST
 
 
                 CostCalc_Wall(MOL1, MOL2, _
-                                        DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(1).RT_Wal, _
+                                        DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
                                         False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
 
@@ -465,7 +465,7 @@ Partial Module MOD_COST
 
                 For j As Integer = 0 To MyN
                     Dim D_Stageb As Double
-                    D_Stageb = DS.Staging(1).MyWall.Top - DS.Staging(i).Wres.RES.EL(DS.Staging(i).Wres.RES.iExc(j))
+                    D_Stageb = DS.Staging(i).MyWall.Top - DS.Staging(i).Wres.RES.EL(DS.Staging(i).Wres.RES.iExc(j))
 
                     D_ActualB = Math.Max(D_ActualB, D_Stageb)
                 Next
@@ -475,13 +475,13 @@ Partial Module MOD_COST
                     If DS.BaseWallIsActive(i, MyN) Then 'in case the other walls have different deformation profile
                         Calculate_Wall_Quantities(WallSec0, DS.Staging(i).S(MyN).Cost_S, _
       C, B, C.Use_Length, MyI, D_ActualB, _
-     DS.Staging(1).RT_Wal, _
-     DS.Staging(1).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
+     DS.Staging(i).RT_Wal, _
+     DS.Staging(i).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
 
                         COST_Add_WallQuantities(DS.Staging(0).S(MyN).Cost_S, DS.Staging(i).S(MyN).Cost_S)
 
                         CostCalc_Wall(MOL1, MOL2, _
-                                            WallSec0, C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(1).RT_Wal, _
+                                            WallSec0, C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
                                             False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
                     End If
@@ -491,13 +491,13 @@ Partial Module MOD_COST
                     If DS.BaseWallIsActive(i, MyN) Then
                         Calculate_Wall_Quantities(DS.GetWallSection(i, P3), DS.Staging(i).S(MyN).Cost_S, _
       C, B, C.Use_Length, MyI, D_ActualB, _
-     DS.Staging(1).RT_Wal, _
-     DS.Staging(1).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
+     DS.Staging(i).RT_Wal, _
+     DS.Staging(i).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(i).MyWall, P3)
 
                         COST_Add_WallQuantities(DS.Staging(0).S(MyN).Cost_S, DS.Staging(i).S(MyN).Cost_S)
 
                         CostCalc_Wall(MOL1, MOL2, _
-                                            DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(1).RT_Wal, _
+                                            DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
                                             False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
                     End If
