@@ -328,7 +328,7 @@ Module MOD_COST3D
             S(24, Nj) = DES_CUR
             S(25, Nj) = DES_A
             S(26, Nj) = DES_CUR
-            S(27, Nj) = DES_CUR
+            S(27, Nj) = DES_A
             S(28, Nj) = DES_CUR
             S(29, Nj) = DES_A
             S(30, Nj) = DES_CUR
@@ -1226,8 +1226,8 @@ WRONG:
             Return Surface3Darea(S3, PER, NN, NV) * HexcL
         End Function
         ''' <summary>
-        ''' Returns plan area times the rock thickness between Zuser(0) and the stage level, floored
-        ''' at 0. Here the stage is clamped to the Zuser upper bound.
+        ''' Returns plan area times the rock thickness between Zuser(0) and the deepest level reached
+        ''' up to the stage, floored at 0. Here the stage is clamped to the Zuser upper bound.
         ''' </summary>
         Public Function VOL_Rock(ByRef MyN1 As Integer, ByRef B As Boring, ByRef S3 As Surface3D, ByRef PER As List(Of Perimeter3D), ByRef NN As List(Of NODE), ByRef NV As List(Of NODE_VAR), ByRef P3 As Project3D_Deep) As Double
             Dim i, MyN As Integer
@@ -1235,7 +1235,7 @@ WRONG:
             MyN = Math.Min(MyN1, S3.Zuser.GetUpperBound(0))
             El = S3.Zuser(MyN)
             For i = 0 To MyN
-                El = Math.Min(El, S3.Zuser(MyN))
+                El = Math.Min(El, S3.Zuser(i))
             Next
             HexcL = LrockToZ(B, S3.Zuser(0), El, P3)
             Return Math.Max(Surface3Darea(S3, PER, NN, NV) * HexcL, 0)
