@@ -68,8 +68,12 @@ Partial Module MOD_COST
             Next
         Catch ex As Exception
             ' An empty file leaves FILE_STRING as Nothing, so .Length throws and lands here too.
-            ' Errors after the first full line show no message.
-            If N1 = 0 Then MsgBox("Cost Database not Found." & FileLocation)
+            ' Errors after the first full line report the error and the line.
+            If N1 = 0 Then
+                MsgBox("Cost Database not Found." & FileLocation)
+            Else
+                MsgBox("Cost Database read error at line " & (N1 + 1) & ". " & FileLocation & vbCrLf & ex.Message)
+            End If
         Finally
             FileClose(FileNum)
         End Try
