@@ -47,18 +47,18 @@ Module MOD_DCP_TRM_MethodN10
         End Function
         Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
             ' PercFromLow arrives held to 10..90, so PercFromAve runs 0..80, and at 0 the result
-            ' is exactly Qave.
-            Dim PercFromAve As Double = PercFromLow - 10 '10% is Ave---
-            '50% is the high
+            ' is exactly Qlow.
+            Dim PercFromAve As Double = PercFromLow - 10 '10% is Low---
+            '50% is the average
             '90% is the maximum
             'see notes page 139
-            If PercFromAve <= 50 Then
-                ' With the granular skin factors (Qlow 18, Qave 29), a percentile of 50 gives 29 +
-                ' 11*40/40 = 40.
-                ReturnValBetweenLowAveHigh = Qave + (Qave - Qlow) * PercFromAve / 40
+            If PercFromAve <= 40 Then
+                ' With the granular skin factors (Qlow 18, Qave 29), a percentile of 50 gives 18 +
+                ' 11*40/40 = 29.
+                ReturnValBetweenLowAveHigh = Qlow + (Qave - Qlow) * PercFromAve / 40
             Else
-                ' With the granular Qhigh of 37, a percentile of 90 gives 29 + 8*80/40 = 45.
-                ReturnValBetweenLowAveHigh = Qave + (Qhigh - Qave) * PercFromAve / 40
+                ' With the granular Qhigh of 37, a percentile of 90 gives 29 + 8*40/40 = 37.
+                ReturnValBetweenLowAveHigh = Qave + (Qhigh - Qave) * (PercFromAve - 40) / 40
             End If
         End Function
 
