@@ -288,6 +288,18 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub DuctileIronPileFactorsRunFromLowToHighWithThePercentile()
+        ' Ductile iron piles (TRM), SI: the factor is the low one at the 10th percentile, the average
+        ' at the 50th and the high one at the 90th. CPT sand: fs = CF sqrt(qc MPa), CF 50/60/70, qc 16 MPa.
+        Dim cpt As New MOD_CPT_DUCTILE_IRON_PILES.CPT_DIP_TRM_Piles
+        Dim si As New ProjectInformation : si.UnitSystem = 2
+        Assert.Equal({200.0, 240.0, 280.0}, {10.0, 50.0, 90.0}.Select(Function(p) cpt.Returnfs(0, 16000, si, p, 0, 0)))
+        ' DCP granular: fs = CF sqrt(N10), CF 18/29/37, N10 16.
+        Dim dcp As New MOD_DCP_TRM_MethodN10.DCP_TRM_DuctileN10
+        Assert.Equal({72.0, 116.0, 148.0}, {10.0, 50.0, 90.0}.Select(Function(p) dcp.Returnfs(1, 16, si, p, 0, 0)))
+    End Sub
+
+    <Fact>
     Public Sub SoftClayPyCurveUltimateResistanceFollowsMatlock()
         ' Lateral p-y (PyPile's ClayMatlock layer): pu = min(9 cu D, cu D (3 + g'z/cu + s/cu + J z/D)).
         ' cu 20, g 18, J 0.5, D 0.5, layer from 0: at 2 below the top 10 * (3 + 1.8 + 0 + 2) = 68 < 90.
