@@ -210,8 +210,8 @@ Iterate1:
                 UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(MyI.UnitSystem - 1), ModMain.UnitConvert(0))
                 ' The thickness step and limit are converted so they match Sdum.H after
                 ' ModifyUnits.
-                Dim DSslabNew As Double = DSslab / UnitC.Dx
-                Dim DmaxNew As Double = Dmax / UnitC.Dx
+                Dim DSslabNew As Double = DSslab * UnitC.Dx
+                Dim DmaxNew As Double = Dmax * UnitC.Dx
                 ' M is passed by value and PuOld is local, so converting them leaves the caller's
                 ' values unchanged.
                 PuOld *= UnitC.F
@@ -503,8 +503,8 @@ Iterate1:
                 'BD-#20
                 UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(MyI.UnitSystem - 1), ModMain.UnitConvert(0))
                 MODprojectInfo.ResetProjectInfo(MyIU, 1)
-                Dim DSslabNew As Double = DSslab / UnitC.Dx
-                Dim DmaxNew As Double = Dmax / UnitC.Dx
+                Dim DSslabNew As Double = DSslab * UnitC.Dx
+                Dim DmaxNew As Double = Dmax * UnitC.Dx
                 PuOld *= UnitC.F
                 M *= UnitC.M
 
