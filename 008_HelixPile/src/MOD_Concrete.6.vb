@@ -256,6 +256,9 @@ Partial Module MOD_Concrete
         myPath.AddLine(X1, Y1, XX(0), YY(0))
         g.FillPath(BRUSH1, myPath) ' Fcolor)
         g.DrawPath(PEN1, myPath)  'concrete outline with tick line
+        BRUSH1.Dispose()
+        PEN1.Dispose()
+        myPath.Dispose()
 
 
         '------------------------------------------ Rebar -------------------------------------------------------
@@ -529,6 +532,9 @@ Partial Module MOD_Concrete
         myPath.AddLine(X1, Y1, XX(0), YY(0))
         g.FillPath(BRUSH1, myPath) ' Fcolor)
         g.DrawPath(PEN1, myPath)  'concrete outline with tick line
+        BRUSH1.Dispose()
+        PEN1.Dispose()
+        myPath.Dispose()
 
         '------------------------------------------ Rebar -------------------------------------------------------
 
