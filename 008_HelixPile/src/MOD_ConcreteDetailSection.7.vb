@@ -50,9 +50,9 @@ Partial Module MOD_ConcreteDetailSection
                     For i As Integer = 0 To MyRBprestress.GetUpperBound(0)
                         If CS.PRS.PrestressMatType = 0 Then
                             MyRBprestress(i).Pe = 0.75 * MyRBprestress(i).Pu_strand
-                        ElseIf CS.PRS.PrestressMatIndex = 1 Then
+                        ElseIf CS.PRS.PrestressMatType = 1 Then
                             MyRBprestress(i).Pe = 0.65 * MyRBprestress(i).Pu_strand
-                        ElseIf CS.PRS.PrestressMatIndex = 2 Then
+                        ElseIf CS.PRS.PrestressMatType = 2 Then
                             MyRBprestress(i).Pe = 0.7 * MyRBprestress(i).Pu_strand
                         End If
                     Next
