@@ -64,9 +64,9 @@ Partial Module MOD_ConcreteDetailSection
                         If CS.PRS.PrestressMatType = ConcreteSection.enumPrestressMat.Strand Then
                             MyRBprestress(J).Pe = 0.75 * MyRBprestress(J).Pu_strand
 
-                        ElseIf CS.PRS.PrestressMatIndex = ConcreteSection.enumPrestressMat.armonico Then
+                        ElseIf CS.PRS.PrestressMatType = ConcreteSection.enumPrestressMat.armonico Then
                             MyRBprestress(J).Pe = 0.65 * MyRBprestress(J).Pu_strand
-                        ElseIf CS.PRS.PrestressMatIndex = ConcreteSection.enumPrestressMat.barra Then
+                        ElseIf CS.PRS.PrestressMatType = ConcreteSection.enumPrestressMat.barra Then
                             MyRBprestress(J).Pe = 0.7 * MyRBprestress(J).Pu_strand
                         End If
                     Next
