@@ -468,9 +468,9 @@ Friend Class ConcreteCirHoSec
     ''' DetailedSection stays Nothing until ParametrizationConcreteDetailedSection has run.
     ''' </summary>
     Function GetChecks(Myl, Fstr1)
-        ' A one-element array passed to the check. The caller gets back whatever
+        ' One entry per load case is passed to the check. The caller gets back whatever
         ' Calculate_CombinedSTRChecks left in it.
-        Dim STRCheck(0) As Concrete_Check
+        Dim STRCheck(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSection.Calculate_CombinedSTRChecks(Myl, STRCheck, Fstr1, True)
         Return STRCheck
     End Function
@@ -478,7 +478,7 @@ Friend Class ConcreteCirHoSec
     ''' DetailedSectionYY stays Nothing until ParametrizationConcreteDetailedSection has run.
     ''' </summary>
     Function GetChecksYY(Myl, Fstr1)
-        Dim STRCheck(0) As Concrete_Check
+        Dim STRCheck(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, STRCheck, Fstr1, True)
 
         Return STRCheck
