@@ -695,15 +695,15 @@ Friend Class ConcreteCirSec
 
     ' GET SLU DESIGN CHECK RATIOS FOR CONCRETE CIRC SECTIONS
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        ' A one-element array is passed in for Calculate_CombinedSTRChecks to fill.
+        ' An array with one entry per load case is passed in for Calculate_CombinedSTRChecks to fill.
         ' DetailedSection must exist, so ParametrizationConcreteDetailedSection has to run first.
-        Dim MyChecks As Concrete_Check() = New Concrete_Check(0) {}
+        Dim MyChecks As Concrete_Check() = New Concrete_Check(Myl.GetUpperBound(0)) {}
         DetailedSection.Calculate_CombinedSTRChecks(Myl, MyChecks, Fstr1, True)
         Return MyChecks
     End Function
 
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim MyChecks As Concrete_Check() = New Concrete_Check(0) {}
+        Dim MyChecks As Concrete_Check() = New Concrete_Check(Myl.GetUpperBound(0)) {}
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, MyChecks, Fstr1, True)
         Return MyChecks
     End Function
