@@ -476,12 +476,12 @@ Friend Class ConcreteOctaSec
     ''' Nothing.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        Dim checks(0) As Concrete_Check
+        Dim checks(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSection.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim checks(0) As Concrete_Check
+        Dim checks(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
         Return checks
     End Function
