@@ -582,12 +582,12 @@ Friend Class ConcreteRecHoSec
     ''' one-element array is handed over to be filled.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        Dim Fcheck(0) As Concrete_Check
+        Dim Fcheck(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSection.Calculate_CombinedSTRChecks(Myl, Fcheck, Fstr1, True)
         Return Fcheck
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim Fcheck(0) As Concrete_Check
+        Dim Fcheck(Myl.GetUpperBound(0)) As Concrete_Check
         DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, Fcheck, Fstr1, True)
         Return Fcheck
     End Function
