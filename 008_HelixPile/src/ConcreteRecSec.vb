@@ -560,13 +560,13 @@ Partial Friend Class ConcreteRecSec
     End Sub
 
     Public Function GetChecks(Myl, Fstr1)
-        Dim mychecks(0) As Concrete_Check
+        Dim mychecks(Myl.GetUpperBound(0)) As Concrete_Check
         Me.DetailedSection.Calculate_CombinedSTRChecks(Myl, mychecks, Fstr1, True)
         Return mychecks
     End Function
 
     Public Function GetChecksYY(Myl, Fstr1)
-        Dim mychecks(0) As Concrete_Check
+        Dim mychecks(Myl.GetUpperBound(0)) As Concrete_Check
         Me.DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, mychecks, Fstr1, True)
         Return mychecks
     End Function
