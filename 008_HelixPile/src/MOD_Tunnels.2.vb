@@ -373,12 +373,12 @@ Partial Module MOD_Tunnels
         ReturnFireAdjustedStiffnessMultiplier = (Csection.H / T1) ^ 3
     End Function
     ''' <summary>
-    ''' This runs the combined strength check for the single load in Myl, using factor Fstr1, and
-    ''' returns a one-element check array.
+    ''' This runs the combined strength check for each load in Myl, using factor Fstr1, and
+    ''' returns one check per load.
     ''' </summary>
     Function GetChecks(ByVal Myl, ByVal Fstr1, ByRef DetailedSection)
 
-        Dim CstressCh1(0) As Concrete_Check
+        Dim CstressCh1(Myl.GetUpperBound(0)) As Concrete_Check
         Call DetailedSection.Calculate_CombinedSTRChecks(Myl, CstressCh1, Fstr1, True)
         Return CstressCh1
     End Function
