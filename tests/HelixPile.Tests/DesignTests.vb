@@ -537,6 +537,18 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub As3600StressBlockOfAUsProjectTakesTheStrengthInMpa()
+        ' AS 3600:2018 5.4.4.2 gives alpha2 = 0.85 - 0.0015 f'c and gamma = 0.97 - 0.0025 f'c in MPa; a US
+        ' project's 5.8 ksi is 40 MPa: 0.79 and 0.87 (taken as 5.8 MPa they came out 0.841 and 0.956).
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Dim US As MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(US, 1)
+        Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+        Assert.Equal(0.79, sec.AS3600_2018_Alpha2(5.8, US, 0), 3)
+        Assert.Equal(0.87, sec.AS3600_2018_gamma(5.8, US), 3)
+    End Sub
+
+    <Fact>
     Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
         ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
         ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
