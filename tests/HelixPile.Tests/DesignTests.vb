@@ -549,6 +549,22 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub ConcreteChecksRateEveryLoadCaseByTheFactoredAxialCapacityAtItsMoment()
+        ' Envelope (M, N) through (0, 1000), (100, 0), (0, -200), (-100, 0): at M = 20 the axial capacities
+        ' are 800 and -160, halved by the factor 2. Each of the two cases gets its own check.
+        Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+        sec.Menv = {0.0, 100.0, 0.0, -100.0, 0.0}
+        sec.Nenv = {1000.0, 0.0, -200.0, 0.0, 1000.0}
+        Dim loads(1) As MOD_Loads.BeamLoad
+        loads(0).P = 500 : loads(0).Mx = 20
+        loads(1).P = -100 : loads(1).Mx = 20
+        Dim checks = CType(sec.GetChecks(loads, 2.0), MOD_Concrete.Concrete_Check())
+        Assert.Equal(2, checks.Length)
+        Assert.Equal(400.0, checks(0).Pcap, 6)
+        Assert.Equal(-80.0, checks(1).Pcap, 6)
+    End Sub
+
+    <Fact>
     Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
         ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
         ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
