@@ -264,6 +264,7 @@ Partial Module MOD_ConcreteDetailSection
                     CalculatePolySliceSteelStressStrainPlastic(MyPOL.slicedPolygons(i), RM, CD, eCmax, eTmax, sCmax, sTmax, angNormal, MyI, nPLASTICCenter)
                 Next
             End If
+            If MyPOL.slicedPolygons Is Nothing Then Exit Sub
             Dim x(0 To MyPOL.slicedPolygons.Count - 1) As Single
             Dim y(0 To MyPOL.slicedPolygons.Count - 1) As Single
             Dim A(0 To MyPOL.slicedPolygons.Count - 1) As Single
