@@ -273,8 +273,8 @@ Partial Module MOD_BasalFS
                             End If
                         Case Is >= 2
                             GR1.Ytitle = "dx (" & MyI.UnitD & ")"
-                            GR1.MajorGridX = 2
-                            GR1.MinorGridX = 0.5
+                            GR1.MajorGridY = 2
+                            GR1.MinorGridY = 0.5
                             If MaxYc > 20 Then
                                 GR1.MajorGridY = 10
                                 GR1.MinorGridY = 2
