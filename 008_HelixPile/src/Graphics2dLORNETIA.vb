@@ -11,7 +11,6 @@ Public Class graphics2dLORNETIA
     Friend Midwidth As Single
     Friend Midheight As Single
     Friend PredefinedBuff As Boolean
-    Private ownedTargetGraphics As Drawing.Graphics
     Sub New()
         ' Buffers are allocated from the application's shared BufferedGraphicsContext.
         currentContext = BufferedGraphicsManager.Current
@@ -24,17 +23,14 @@ Public Class graphics2dLORNETIA
         ' When usePredefinedBuff is true, drawing goes into the caller's BufferedGraphics.
         ' Otherwise a new buffer the size of the control's DisplayRectangle is allocated. The
         ' buffer, sizes and centre keep the values read here until define runs again.
-        If ownedTargetGraphics IsNot Nothing Then
-            myBuffer.Dispose()
-            ownedTargetGraphics.Dispose()
-            ownedTargetGraphics = Nothing
-        End If
+        If myBuffer IsNot Nothing AndAlso Not PredefinedBuff Then myBuffer.Dispose()
         PredefinedBuff = CBool(usePredefinedBuff)
         If PredefinedBuff Then
             myBuffer = CType(PredefinedBuffer, BufferedGraphics)
         Else
-            ownedTargetGraphics = illustrationObject.CreateGraphics
-            myBuffer = currentContext.Allocate(ownedTargetGraphics, illustrationObject.DisplayRectangle)
+            Using targetGraphics As Drawing.Graphics = illustrationObject.CreateGraphics
+                myBuffer = currentContext.Allocate(targetGraphics, illustrationObject.DisplayRectangle)
+            End Using
         End If
         width = illustrationObject.width
         height = illustrationObject.height
