@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports System.Linq
 Imports System.Drawing.Drawing2D
 Public Class LiningSection
     Public name As String = ""
