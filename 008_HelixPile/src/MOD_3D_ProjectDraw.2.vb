@@ -618,7 +618,7 @@ Partial Module MOD_3D_ProjectDraw
             For Each X In P3.GeoSections
                 ' A dashed orange pen is built for each section, and each section has its own Try
                 ' so one failure does not stop the others.
-                Using myPen2 As New Pen(Color.Orange)
+                Dim myPen2 As New Pen(Color.Orange)
                 myPen2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
 
                 Try
@@ -628,7 +628,7 @@ Partial Module MOD_3D_ProjectDraw
                 Catch ex As Exception
 
                 End Try
-                End Using
+                myPen2.Dispose()
 
             Next
 
