@@ -292,7 +292,6 @@ Partial Module MOD_3D_Project
                     ' with an upper bound of 4 reads IsActive(4).
                     n = Math.Min(MyN, WL3(i).IsActive.GetUpperBound(0))
                     If WL3(i).IsActive(n) = True Then
-                        ' Z is taken as is, so fractional levels are kept.
                         tmpD = Math.Min(tmpD, WL3(i).Z)
                     End If
                 Next
