@@ -616,7 +616,7 @@ Partial Module MOD_3D_Project
             End Try
 
             ' Surfaces are examined after perimeters, against the already pruned iPerOriginal.
-            ' This block is separately guarded and still runs if the perimeter pass threw.
+            ' This block still runs if the perimeter pass threw; that error is rethrown after it.
             Try
 
                 If IgnoreSurfaces = False Then
