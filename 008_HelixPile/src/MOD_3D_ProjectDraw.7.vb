@@ -19,7 +19,7 @@ Partial Module MOD_3D_ProjectDraw
             ' Draws one raker in plan for the given stage. Active rakers are drawn as steel
             ' members from the support towards decreasing X, with unbraced-length marks and a
             ' prestress label. Inactive rakers are drawn as a dashed gray line. The loop counter i
-            ' is also used below to step the unbraced-length marks.
+            ' is used below to step the unbraced-length marks.
             Dim i As Integer
 
             ' Beam pens
@@ -287,7 +287,7 @@ Partial Module MOD_3D_ProjectDraw
 
             ' Draws one strut in plan for the given stage. Steel members are drawn for any
             ' direction, while the marks and label are drawn only when THETArad is exactly
-            ' Math.PI. The loop counter i is also used below to step the unbraced-length marks.
+            ' Math.PI. The loop counter i is used below to step the unbraced-length marks.
             Dim i As Integer
 
             ' Beam pens
