@@ -2138,7 +2138,6 @@ Module MOD_BoreholeLog
         Public Sub DrawAtterbergGraphTestOnColumn(ByRef g As Graphics, ByRef s As MOD_GeotechTest.GeotechTest, ByRef c As MOD_BoreholeLogTemplate.BoreholeColumn, ByRef xC As Integer, ByRef yo As Integer, ByRef hStart As Integer, ByRef StartDepth As Double, ByRef EndDepth As Double, ByRef t As MOD_BoreholeLogTemplate.BoreholeLogTemplate, ByRef ax As MOD_BoreholeLogTemplate.BoreholeColumnAxisSetting, ByRef ColWidth As Integer)
             If s.Position.Depth < StartDepth Then Exit Sub
             If s.Position.Depth > EndDepth Then Exit Sub
-            Dim MyFont As Font = c.MyFont
             'We will draw three values, such as MU, LL, PL and IP
 
 
@@ -2509,7 +2508,7 @@ Module MOD_BoreholeLog
 
         End Sub
         ''' <summary>
-        ''' Entries 0 to 4 name marker codes 0 to 4 of DrawSimpleMarkGR, where 0 draws nothing.
+        ''' Entries 0 to 9 name marker codes 0 to 9 of DrawSimpleMarkGR, where 0 draws nothing.
         ''' Code 10 has no entry.
         ''' </summary>
         Public Shared Function SimpleMarkListDescriptions() As List(Of String)
