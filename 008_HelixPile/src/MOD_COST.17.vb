@@ -419,7 +419,8 @@ Partial Module MOD_COST
             Try
                 ' Cost per day, spread evenly across the stage. For example, a stage from day 10
                 ' to day 20 costing 500 gives 50 per day.
-                If ST(j).Stage_EndDate.ToOADate = ST(j).Stage_StartDate.ToOADate Then AC(j) = 0 Else AC(j) = DY(j) / (ST(j).Stage_EndDate.ToOADate - ST(j).Stage_StartDate.ToOADate)
+                Dim Days As Double = ST(j).Stage_EndDate.ToOADate - ST(j).Stage_StartDate.ToOADate
+                If Days = 0 Then AC(j) = 0 Else AC(j) = DY(j) / Days
             Catch ex As Exception
                 AC(j) = 0
             End Try
