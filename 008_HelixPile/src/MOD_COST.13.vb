@@ -597,8 +597,10 @@ Partial Module MOD_COST
 
                 'exc adds
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Back = DS.Staging(0).S(MyN).Cost_S.Vexc_Back + DS.Staging(i).S(MyN).Cost_S.Vexc_Back
-                ' Every excavation volume and cost of wall i, per stage and running, is added into
-                ' wall 0's stage cost. A field left out here drops from the section total.
+                ' Every excavation volume and cost of wall i is added into wall 0's stage cost. A
+                ' running total (...T) takes only wall i's increment over the previous stage, since
+                ' wall 0's running total already holds wall i's earlier stages. A field left out
+                ' here drops from the section total.
                 DS.Staging(0).S(MyN).Cost_S.Vexc_BackT = DS.Staging(0).S(MyN).Cost_S.Vexc_BackT + DS.Staging(i).S(MyN).Cost_S.Vexc_BackT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_BackT, 0.0#)
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Comp = DS.Staging(0).S(MyN).Cost_S.Vexc_Comp + DS.Staging(i).S(MyN).Cost_S.Vexc_Comp
@@ -667,7 +669,8 @@ Partial Module MOD_COST
                 End If
 
                 ' Dewatering results of the extra walls are summed into ST(MyN).Cost_S, while
-                ' excavation results above go into DS.Staging(0).
+                ' excavation results above go into DS.Staging(0). As there, a running total takes
+                ' only wall i's increment over the previous stage.
                 ST(MyN).Cost_S.A_Dewater = ST(MyN).Cost_S.A_Dewater + DS.Staging(i).S(MyN).Cost_S.A_Dewater
 
                 ST(MyN).Cost_S.Cwtr = ST(MyN).Cost_S.Cwtr + DS.Staging(i).S(MyN).Cost_S.Cwtr
