@@ -261,8 +261,9 @@ Partial Module MOD_COST
     End Sub
 
     ''' <summary>
-    ''' C2 is ByRef, so the caller's variable is replaced by C1. The ReDim bounds match the highest
-    ''' indices that the conversion and rounding routines touch.
+    ''' C2 is ByRef, so the caller's variable is replaced by a copy of C1. ReDim Preserve gives C2
+    ''' its own copies of the price arrays, so converting C2 leaves C1's prices as they were. The
+    ''' bounds match the highest indices that the conversion and rounding routines touch.
     ''' </summary>
     Public Sub Copy_Cost(ByRef C1 As COST, ByRef C2 As COST)
         C2 = C1
