@@ -15,7 +15,7 @@ Partial Module MOD_Concrete
         Dim Af As Double = B * Tf
         Dim Aw As Double = Bw * (D - Tf)
         Dim Yc As Double = (Af * (D - Tf / 2) + Aw * (D - Tf) / 2) / (Af + Aw)
-        I_Tbeam = B * Tf ^ 3 / 12 + Af * (D - Tf / 2 - Yc) ^ 2 + Bw * (D - Tf) ^ 3 / 12 + Aw * ((D - Tf) / 2 - Yc) ^ 2
+        I_Tbeam = I_rect(B, Tf) + Af * (D - Tf / 2 - Yc) ^ 2 + I_rect(Bw, D - Tf) + Aw * ((D - Tf) / 2 - Yc) ^ 2
     End Function
     Public Function Mn_Conc_Rect(ByRef SL_1 As MOD_ConcreteSections.ConcreteSection, TopM As Boolean, ByRef PHI_M As Double, ByRef MyU As Integer) As Double
         Dim OptionEffectiveDepth As Boolean = True
@@ -191,7 +191,7 @@ Partial Module MOD_Concrete
             Iuncrack = I_RectBeamUncracked(S, Esteel, tempyc)
             morcha = I_rect(S.Bf, S.H)
             ' Cracking moment is fr*Ig/(h/2), with fr = 7.5 sqrt(f'c psi)/1000 in ksi and Ig taken
-            ' from the plain rectangle without steel.
+            ' from the plain rectangle without steel; /12 turns kip-in into the kip-ft of M.
             Mcr = morcha * Math.Sqrt(S.Fc * 1000) * 7.5 / (1000 * S.H / 2) / 12
             If Math.Abs(M) <= Mcr Then
                 Ieff_ConcRect = morcha
