@@ -578,8 +578,8 @@ Friend Class ConcreteRecHoSec
 
     End Sub
     ''' <summary>
-    ''' ParametrizationConcreteDetailedSection must have run, or DetailedSection is Nothing. A
-    ''' one-element array is handed over to be filled.
+    ''' ParametrizationConcreteDetailedSection must have run, or DetailedSection is Nothing. An
+    ''' array with one entry per load case is handed over to be filled.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
         Dim Fcheck(Myl.GetUpperBound(0)) As Concrete_Check
