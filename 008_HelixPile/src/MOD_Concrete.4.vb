@@ -316,8 +316,8 @@ Iterate:
 
                 Try
                     ' Sdum is converted back to the project's units before a passing layout is
-                    ' copied into S. Errors here and in the copy are only shown to the user, and the function
-                    ' still returns CState.
+                    ' copied into S. Errors here and in the copy are only shown to the user, and
+                    ' the function still returns CState.
                     UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
                     Sdum.ModifyUnits(UnitC, False)
                 Catch ex As Exception
