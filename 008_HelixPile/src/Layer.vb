@@ -56,13 +56,9 @@ Public Class Layer
 
     End Function
     Function BottomStress()
-        If UnderWater = True Then
-            ' Under water, gb already holds the buoyant weight (the input sets it to the bulk weight
-            ' less gw), as the layer's own stress with depth uses.
-            Return stressZ - (zf - zi) * gb
-        Else
-            Return stressZ - (zf - zi) * gb
-        End If
+        ' Under water, gb already holds the buoyant weight (the input sets it to the bulk weight
+        ' less gw), as the layer's own stress with depth uses.
+        Return stressZ - (zf - zi) * gb
     End Function
 
     Public Overridable Sub MaterialRecorder(materialId, ByRef z, D, L, a, Optional ByVal Pmult = 1, Optional ByVal Umult = 1)
