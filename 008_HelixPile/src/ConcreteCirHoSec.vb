@@ -468,20 +468,13 @@ Friend Class ConcreteCirHoSec
     ''' DetailedSection stays Nothing until ParametrizationConcreteDetailedSection has run.
     ''' </summary>
     Function GetChecks(Myl, Fstr1)
-        ' One entry per load case is passed to the check. The caller gets back whatever
-        ' Calculate_CombinedSTRChecks left in it.
-        Dim STRCheck(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSection.Calculate_CombinedSTRChecks(Myl, STRCheck, Fstr1, True)
-        Return STRCheck
+        Return DetailedSection.GetChecks(Myl, Fstr1)
     End Function
     ''' <summary>
     ''' DetailedSectionYY stays Nothing until ParametrizationConcreteDetailedSection has run.
     ''' </summary>
     Function GetChecksYY(Myl, Fstr1)
-        Dim STRCheck(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, STRCheck, Fstr1, True)
-
-        Return STRCheck
+        Return DetailedSectionYY.GetChecks(Myl, Fstr1)
     End Function
     Function getConcreteSection()
         SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
