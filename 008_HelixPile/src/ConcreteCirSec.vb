@@ -695,17 +695,12 @@ Friend Class ConcreteCirSec
 
     ' GET SLU DESIGN CHECK RATIOS FOR CONCRETE CIRC SECTIONS
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        ' An array with one entry per load case is passed in for Calculate_CombinedSTRChecks to fill.
         ' DetailedSection must exist, so ParametrizationConcreteDetailedSection has to run first.
-        Dim MyChecks As Concrete_Check() = New Concrete_Check(Myl.GetUpperBound(0)) {}
-        DetailedSection.Calculate_CombinedSTRChecks(Myl, MyChecks, Fstr1, True)
-        Return MyChecks
+        Return DetailedSection.GetChecks(Myl, Fstr1)
     End Function
 
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim MyChecks As Concrete_Check() = New Concrete_Check(Myl.GetUpperBound(0)) {}
-        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, MyChecks, Fstr1, True)
-        Return MyChecks
+        Return DetailedSectionYY.GetChecks(Myl, Fstr1)
     End Function
 
     'return concrete section for interface call
