@@ -476,14 +476,10 @@ Friend Class ConcreteOctaSec
     ''' Nothing.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        Dim checks(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSection.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
-        Return checks
+        Return DetailedSection.GetChecks(Myl, Fstr1)
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim checks(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, checks, Fstr1, True)
-        Return checks
+        Return DetailedSectionYY.GetChecks(Myl, Fstr1)
     End Function
 
     Public Function getConcreteSection()
