@@ -560,15 +560,11 @@ Partial Friend Class ConcreteRecSec
     End Sub
 
     Public Function GetChecks(Myl, Fstr1)
-        Dim mychecks(Myl.GetUpperBound(0)) As Concrete_Check
-        Me.DetailedSection.Calculate_CombinedSTRChecks(Myl, mychecks, Fstr1, True)
-        Return mychecks
+        Return Me.DetailedSection.GetChecks(Myl, Fstr1)
     End Function
 
     Public Function GetChecksYY(Myl, Fstr1)
-        Dim mychecks(Myl.GetUpperBound(0)) As Concrete_Check
-        Me.DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, mychecks, Fstr1, True)
-        Return mychecks
+        Return Me.DetailedSectionYY.GetChecks(Myl, Fstr1)
     End Function
     Public Function getConcreteSection()
         ' Strengths are refreshed from the current material tables each time the section is
