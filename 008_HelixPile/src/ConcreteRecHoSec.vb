@@ -578,18 +578,13 @@ Friend Class ConcreteRecHoSec
 
     End Sub
     ''' <summary>
-    ''' ParametrizationConcreteDetailedSection must have run, or DetailedSection is Nothing. An
-    ''' array with one entry per load case is handed over to be filled.
+    ''' ParametrizationConcreteDetailedSection must have run, or DetailedSection is Nothing.
     ''' </summary>
     Public Function GetChecks(ByVal Myl, ByVal Fstr1)
-        Dim Fcheck(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSection.Calculate_CombinedSTRChecks(Myl, Fcheck, Fstr1, True)
-        Return Fcheck
+        Return DetailedSection.GetChecks(Myl, Fstr1)
     End Function
     Public Function GetChecksYY(ByVal Myl, ByVal Fstr1)
-        Dim Fcheck(Myl.GetUpperBound(0)) As Concrete_Check
-        DetailedSectionYY.Calculate_CombinedSTRChecks(Myl, Fcheck, Fstr1, True)
-        Return Fcheck
+        Return DetailedSectionYY.GetChecks(Myl, Fstr1)
     End Function
     Public Function getConcreteSection()
         SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
