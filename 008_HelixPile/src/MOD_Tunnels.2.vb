@@ -124,7 +124,7 @@ Partial Module MOD_Tunnels
                     Myl(0).Vx = Math.Max(Math.Abs(TunnelResults.Qi(i, MyN)), Math.Abs(TunnelResults.Qj(i, MyN))) * (Csection.Bf * P3.GeneralInfo.ConvDX)
                     Myl(0).Vy = 0
 
-                    CstressCh = GetChecks(Myl, MyElS, DetailedSection)
+                    CstressCh = DetailedSection.GetChecks(Myl, MyElS)
                     TunnelResults.McapL(i, MyN) = Math.Abs(CstressCh(0).McapXtop) / (Csection.Bf * P3.GeneralInfo.ConvDX)
                     TunnelResults.McapR(i, MyN) = Math.Abs(CstressCh(0).McapXbot) / (Csection.Bf * P3.GeneralInfo.ConvDX)
                     TunnelResults.Pcap(i, MyN) = Math.Abs(CstressCh(0).Pcap) / (Csection.Bf * P3.GeneralInfo.ConvDX)
@@ -371,16 +371,6 @@ Partial Module MOD_Tunnels
         Dim T1 As Double = Csection.H
         Csection = RCS.EC2_Fire_SimplifiedReducedSectionRECT(FireTimeMin, Csection, DS.ProjectInfo, True, MyXfacd)
         ReturnFireAdjustedStiffnessMultiplier = (Csection.H / T1) ^ 3
-    End Function
-    ''' <summary>
-    ''' This runs the combined strength check for each load in Myl, using factor Fstr1, and
-    ''' returns one check per load.
-    ''' </summary>
-    Function GetChecks(ByVal Myl, ByVal Fstr1, ByRef DetailedSection)
-
-        Dim CstressCh1(Myl.GetUpperBound(0)) As Concrete_Check
-        Call DetailedSection.Calculate_CombinedSTRChecks(Myl, CstressCh1, Fstr1, True)
-        Return CstressCh1
     End Function
     ''' <summary>
     ''' This returns the shear capacity of the whole section, not per unit width. UsedGFRP is only
