@@ -1269,18 +1269,16 @@ Public Class FEM_Plotter
                 Dim Ld As Double = Math.Sqrt(((xi(j2) - xi(0)) ^ 2) * mtrScaleX ^ 2 + ((zi(j2) - zi(0)) ^ 2) * mtrScaleZ ^ 2)
                 Dim st As Integer = CInt(Math.Max(1.0, (j2 + 1) * DXmin / Ld))
 
-                If st >= 1 Then
-                    For j = 0 To j2 Step st
-                        ydi = Yo + (MyG.Ymax - zi(j)) * mtrScaleZ + VALI(j) * SCLDraw * Math.Sin(FI) + Offset * Math.Sin(FI) * mtrScaleZ
-                        xdi = Xo + (xi(j) - MyG.Xmin) * mtrScaleX - VALI(j) * SCLDraw * Math.Cos(FI) - Offset * Math.Cos(FI) * mtrScaleX
-                        ydo = Yo + (MyG.Ymax - zi(j)) * mtrScaleZ + (Offset) * Math.Sin(FI) * mtrScaleZ
-                        xdo = Xo + (xi(j) - MyG.Xmin) * mtrScaleX - (Offset) * Math.Cos(FI) * mtrScaleX
-                        If VALI(j) <> 0 Then
-                            MODgraphs.Draw_Arrow_FromToGR(g, 1, 5, xdi, ydi, xdo, ydo, "", False, MyPen.Color, MyFontSmall)
-                        End If
+                For j = 0 To j2 Step st
+                    ydi = Yo + (MyG.Ymax - zi(j)) * mtrScaleZ + VALI(j) * SCLDraw * Math.Sin(FI) + Offset * Math.Sin(FI) * mtrScaleZ
+                    xdi = Xo + (xi(j) - MyG.Xmin) * mtrScaleX - VALI(j) * SCLDraw * Math.Cos(FI) - Offset * Math.Cos(FI) * mtrScaleX
+                    ydo = Yo + (MyG.Ymax - zi(j)) * mtrScaleZ + (Offset) * Math.Sin(FI) * mtrScaleZ
+                    xdo = Xo + (xi(j) - MyG.Xmin) * mtrScaleX - (Offset) * Math.Cos(FI) * mtrScaleX
+                    If VALI(j) <> 0 Then
+                        MODgraphs.Draw_Arrow_FromToGR(g, 1, 5, xdi, ydi, xdo, ydo, "", False, MyPen.Color, MyFontSmall)
+                    End If
 
-                    Next
-                End If
+                Next
 
             End If
 
