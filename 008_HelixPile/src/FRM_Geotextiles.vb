@@ -386,15 +386,6 @@ Public Class FRM_Geotextiles
         MySS1(NSS).J = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_j_Validated(sender As Object, e As EventArgs) Handles TXT_J.Validated
-        Dim Ntext As String
-        Dim NSS As Integer
-        ErrorProvider1.SetError(sender, "")
-        Ntext = sender.text
-        NSS = LST_Geosynthetics.SelectedIndex
-        If NSS < 0 Then Exit Sub
-        MySS1(NSS).J = CDbl(sender.Text)
-    End Sub
     Private Sub TXT_name_Validated(sender As Object, e As EventArgs) Handles TXT_Name.Validated
         Dim Ntext As String
         Dim NSS As Integer
