@@ -365,10 +365,8 @@ Public Class FRM_LoadTest
             If BorTemp(Removei).PY.P.GetUpperBound(0) > 0 Then
                 BorTemp(Removei).DeletePoint(RowRemovei)
                 DGV.Rows.RemoveAt(RowRemovei)
-                e.Cancel = True
-            Else
-                e.Cancel = True
             End If
+            e.Cancel = True
         End If
     End Sub
 
