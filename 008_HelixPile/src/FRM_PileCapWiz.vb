@@ -13,10 +13,6 @@ Public Class FRM_PileCapWiz
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
 
-    ' Setting index 0 on an empty list throws, so it is only set when the list has entries.
-    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
-    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
-
 
 
     ' This fires CheckedChanged, which keeps the pile choice panel disabled until the user
@@ -43,9 +39,6 @@ Public Class FRM_PileCapWiz
     RB_RegularPiles.Checked = True
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
-
-    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
-    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
 
     CHK_UseDSpile.Checked = True
@@ -79,9 +72,6 @@ Public Class FRM_PileCapWiz
     RB_RegularPiles.Checked = True
     CBX_Shape.SelectedIndex = 0
     UpdatePileSecs()
-
-    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
-    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
     CHK_UseDSpile.Checked = True
     Me.ShowDialog()
@@ -199,6 +189,9 @@ Public Class FRM_PileCapWiz
     For Each myStoneC As MOD_StoneColumn.StoneColumn In MOD_3D_Project.Project3D.StoneColumnSections
       CBX_STONEC.Items.Add(myStoneC.Name)
     Next
+    ' Setting index 0 on an empty list throws, so it is only set when the list has entries.
+    If CBX_HelicalPile.Items.Count > 0 Then CBX_HelicalPile.SelectedIndex = 0
+    If CBX_GenPileSec.Items.Count > 0 Then CBX_GenPileSec.SelectedIndex = 0
 
   End Sub
 
