@@ -156,16 +156,12 @@ Partial Public Class FRM_ModSupport
 
         Select Case MyType
 
-            Case 0, 8, 9, 10
-                MySPT.Index = CBX_Index.SelectedIndex
-            Case 1
+            Case 0, 1, 3, 8, 9, 10
                 MySPT.Index = CBX_Index.SelectedIndex
             ' Types 2, 4, 5, 6 and 7 always attach to a single wall, so WallIndexEnd is set to -1.
             Case 2, 7
                 MySPT.Index = CBX_Index.SelectedIndex
                 MySPT.WallIndexEnd = -1
-            Case 3
-                MySPT.Index = CBX_Index.SelectedIndex
             Case 4
                 MySPT.Index = 0
                 MySPT.WallIndexEnd = -1
