@@ -161,7 +161,6 @@ Public Class FRM_LEVEL
         ' Move_All. The boreholes are moved once, after the loop, so a shared set is not shifted
         ' once per section, and only when one of them is checked and a section was moved.
         Dim bMoveBorings As Boolean = cbSOIL Or cbPERF
-        Dim bMoved As Boolean = False
         Dim dBorings As Double = 0
         If (nSECT < 0) Then
             cbSOIL = False
@@ -216,7 +215,6 @@ Public Class FRM_LEVEL
                         & " DO YOU WANT TO PROCEED?", vbOKCancel, "DEEP WARNING: COORDINATE READJUSTMENT"))
                             If nFrom = 1 Then
                                 Call Move_All(0, EL - EL0, Project3D.DesignSections(i1), cbSURF, cbSOIL, cbPERF, cbWALL, cbSTAGE, cbANCH, cbSURC, cbFOOT)
-                                bMoved = True
                                 dBorings = EL - EL0
                             End If
                         End If
@@ -229,7 +227,7 @@ Public Class FRM_LEVEL
         ' lines below.
         i1 = i1 - 1
         If (nSECT < 0) Then
-            If bMoveBorings AndAlso bMoved Then Call Move_Borings(Project3D.Borings, 0, dBorings)
+            If bMoveBorings AndAlso dBorings <> 0 Then Call Move_Borings(Project3D.Borings, 0, dBorings)
             If (Project3D.DesignSections(i1).LayerLines IsNot Nothing) Then
                 For i = 0 To Project3D.DesignSections(i1).LayerLines.Count - 1
                     Project3D.DesignSections(i1).LayerLines(i).Move(0, EL - EL0)
