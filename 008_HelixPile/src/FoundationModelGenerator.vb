@@ -51,6 +51,11 @@ Module FoundationModelGenerator
         Next
         Dim Eindex As Integer = 1
         For layerindex = 0 To Zcoordinates.Count - 2
+            Dim zmid As Double = (Zcoordinates(layerindex) + Zcoordinates(layerindex + 1)) / 2
+            Dim soil As Integer = 0
+            While soil < layers.count - 1 AndAlso Math.Abs(zmid) > Math.Abs(layers(soil).Zf)
+                soil += 1
+            End While
             For elindex = 0 To mesh.Elements.GetUpperBound(0)
                 ' Bottom corners come from the 2D element in order 1,4,3,2 on this level. Nodes
                 ' 5..8 repeat them on the next level.
@@ -70,43 +75,42 @@ Module FoundationModelGenerator
                 ' Despite its name, thisvolume holds a mass: density × area × slice height. Each
                 ' brick uses the rho and material of the layer holding its mid-depth. The signed
                 ' area turns negative when the corners run clockwise.
-                Dim zmid As Double = (Zcoordinates(layerindex) + Zcoordinates(layerindex + 1)) / 2
-                Dim soil As Integer = 0
-                While soil < layers.count - 1 AndAlso Math.Abs(zmid) > Math.Abs(layers(soil).Zf)
-                    soil += 1
-                End While
                 Dim thisvolume As Double = model.ndMaterials(soil).rho * getArea(layer) * Math.Abs(model.Nodes(matrixindex(node4)).z - model.Nodes(matrixindex(node8)).z)
                 model.bricks.Add(New Brick(Eindex, Node1, node2, node3, node4, node5, node6, node7, node8, soil + 1, thisvolume))
                 Eindex += 1
             Next
         Next
+        ' Outer faces after ReadjustMeshQuadratic (±20·bx/2, ±20·by/2) and the bottom level.
+        Dim xEdge As Double = Math.Round(20 * bx / 2, 5)
+        Dim yEdge As Double = Math.Round(20 * by / 2, 5)
+        Dim zBottom As Double = Math.Round(Zcoordinates(Zcoordinates.Count - 1), 5)
         For i = 0 To model.bricks.Count - 1
             ' Compares after rounding to 5 decimals, so floating-point drift in the coordinates
             ' does not miss the edge. ElseIf allows at most one x face per brick; the same holds
             ' for y.
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).x, 5) = -Math.Round(20 * bx / 2, 5) Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).x, 5) = -xEdge Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node4, model.bricks(i).Node1, model.bricks(i).node5, model.bricks(i).node8, layers(0).E, layers(0).G, layers(0).rho, dist, 1, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node4)), model.Nodes(matrixindex(model.bricks(i).Node1)), model.Nodes(matrixindex(model.bricks(i).node5)), model.Nodes(matrixindex(model.bricks(i).node8)), 1))
                 Eindex += 1
-            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).x, 5) = Math.Round(20 * bx / 2, 5) Then
+            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).x, 5) = xEdge Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node7)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node3, model.bricks(i).node2, model.bricks(i).node6, model.bricks(i).node7, layers(0).E, layers(0).G, layers(0).rho, dist, 1, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node3)), model.Nodes(matrixindex(model.bricks(i).node2)), model.Nodes(matrixindex(model.bricks(i).node6)), model.Nodes(matrixindex(model.bricks(i).node7)), 1))
                 Eindex += 1
             End If
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).y, 5) = -Math.Round(20 * by / 2, 5) Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).y, 5) = -yEdge Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).Node1, model.bricks(i).node5, model.bricks(i).node6, model.bricks(i).node2, layers(0).E, layers(0).G, layers(0).rho, dist, 2, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).Node1)), model.Nodes(matrixindex(model.bricks(i).node5)), model.Nodes(matrixindex(model.bricks(i).node6)), model.Nodes(matrixindex(model.bricks(i).node2)), 2))
                 Eindex += 1
-            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).y, 5) = Math.Round(20 * by / 2, 5) Then
+            ElseIf Math.Round(model.Nodes(matrixindex(model.bricks(i).node7)).y, 5) = yEdge Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node7)).y ^ (2))
                 model.boundaryelements.Add(New boundaryelement(Eindex, model.bricks(i).node4, model.bricks(i).node8, model.bricks(i).node7, model.bricks(i).node3, layers(0).E, layers(0).G, layers(0).rho, dist, 2, 1.33, 0.67, True))
                 model.boundaryelements(model.boundaryelements.Count - 1).Area = (getArea(model.Nodes(matrixindex(model.bricks(i).node4)), model.Nodes(matrixindex(model.bricks(i).node8)), model.Nodes(matrixindex(model.bricks(i).node7)), model.Nodes(matrixindex(model.bricks(i).node3)), 2))
                 Eindex += 1
             End If
-            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).z, 5) = Math.Round(Zcoordinates(Zcoordinates.Count - 1), 5) Then
+            If Math.Round(model.Nodes(matrixindex(model.bricks(i).node5)).z, 5) = zBottom Then
                 Dim dist As Double = Math.Sqrt((model.Nodes(matrixindex(model.bricks(i).node5)).z) ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).x ^ 2 + model.Nodes(matrixindex(model.bricks(i).node5)).y ^ (2))
                 ' The bottom face gets absorbing coefficients unless RigidBottom is set, in which
                 ' case other constants and False are passed. Every boundary face uses layers(0)
