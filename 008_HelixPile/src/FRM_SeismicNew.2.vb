@@ -64,8 +64,6 @@ Partial Public Class FRM_SeismicNew
         End If
 
         Update_CalcForm(Project3D.DesignSections(nDS).Stages(MyN), Project3D.DesignSections(nDS))
-        ' As in the DesignSection constructor; an empty box would stop GetCalcData at EQ_Hwall.
-        TXT_Hwall.Text = Project3D.DesignSections(nDS).Stages(MyN).EQ_Hwall
         MyWindex = 0
 
         ' LangNumber 1 gets the Italian title suffix; every other value gets the English one.
@@ -134,9 +132,6 @@ Partial Public Class FRM_SeismicNew
         Update_CalcForm(DS.Stages(MyN), DS)
         MyWindex = 1
         Nst = MyN
-        ' Sets the wall height even when EQ_UseCustomHwall is False, replacing what
-        ' Update_CalcForm left in the box.
-        TXT_Hwall.Text = DS.Stages(MyN).EQ_Hwall
 
         LAB_Amax.Text = Project3D.GeneralInfo.UnitL & "/sec2"
         LAB_Vmax.Text = Project3D.GeneralInfo.UnitL & "/sec"
@@ -266,8 +261,9 @@ Partial Public Class FRM_SeismicNew
         End Try
 
         Try
-            ' Only a custom wall height is copied into the text box.
-            If MyST.EQ_UseCustomHwall Then TXT_Hwall.Text = MyST.EQ_Hwall
+            ' The wall height is copied even when it is not custom; an empty box would stop
+            ' GetCalcData at EQ_Hwall.
+            TXT_Hwall.Text = MyST.EQ_Hwall
             TXT_ITA_aFactor.Text = MyST.EQ_ITA_alpha
             TXT_ITA_bFactor.Text = MyST.EQ_ITA_beta
             TXT_ITA_Us.Text = MyST.EQ_ITA_Us
