@@ -25,16 +25,22 @@ Friend Class Form_PierToDeckConnection
         Me.TabControl1.SizeMode = TabSizeMode.Fixed
         Me.TabControl1.SelectTab(0)
 
-        ' All three combo boxes are filled in the order of bearingcomponents.bearings, so a
-        ' SelectedIndex is the position in that list and is what bearid stores.
+        FillBearingCombos()
+        ' Runs after the combo boxes are filled, because it sets SelectedIndex from bearid, which
+        ' must be -1 or a valid index.
+        loadBearingConnectiontoForm(piertemp)
+    End Sub
+
+    ''' <summary>
+    ''' All three combo boxes are filled in the order of bearingcomponents.bearings, so a
+    ''' SelectedIndex is the position in that list and is what bearid stores.
+    ''' </summary>
+    Private Sub FillBearingCombos()
         For i = 0 To bearingcomponents.bearings.Count - 1
             CBX_bearings.Items.Add(bearingcomponents.bearings(i).name)
             CBX_bearingsLeft.Items.Add(bearingcomponents.bearings(i).name)
             CBX_bearingsright.Items.Add(bearingcomponents.bearings(i).name)
         Next
-        ' Runs after the combo boxes are filled, because it sets SelectedIndex from bearid, which
-        ' must be -1 or a valid index.
-        loadBearingConnectiontoForm(piertemp)
     End Sub
 
     Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
@@ -53,7 +59,7 @@ Friend Class Form_PierToDeckConnection
     ''' Both radio buttons share this logic because each fires on a switch, one unchecking and one
     ''' checking; testing both states lets either event pick the same tab.
     ''' </summary>
-    Private Sub RBTN_singleBearingLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_singleBearingLine.CheckedChanged
+    Private Sub RBTN_singleBearingLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_singleBearingLine.CheckedChanged, RBTN_doubleBearingLine.CheckedChanged
         If RBTN_singleBearingLine.Checked Then
             TabControl1.SelectTab(0)
             piertemp.deckIscontineous = True
@@ -62,16 +68,6 @@ Friend Class Form_PierToDeckConnection
             piertemp.deckIscontineous = False
         End If
 
-    End Sub
-
-    Private Sub RBTN_doubleBearingLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_doubleBearingLine.CheckedChanged
-        If RBTN_singleBearingLine.Checked Then
-            TabControl1.SelectTab(0)
-            piertemp.deckIscontineous = True
-        ElseIf RBTN_doubleBearingLine.Checked Then
-            TabControl1.SelectTab(1)
-            piertemp.deckIscontineous = False
-        End If
     End Sub
 
     Private Sub BTN_editBearings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_editBearings.Click
@@ -87,11 +83,7 @@ Friend Class Form_PierToDeckConnection
         CBX_bearings.Items.Clear()
         CBX_bearingsLeft.Items.Clear()
         CBX_bearingsright.Items.Clear()
-        For i = 0 To bearingcomponents.bearings.Count - 1
-            CBX_bearings.Items.Add(bearingcomponents.bearings(i).name)
-            CBX_bearingsLeft.Items.Add(bearingcomponents.bearings(i).name)
-            CBX_bearingsright.Items.Add(bearingcomponents.bearings(i).name)
-        Next
+        FillBearingCombos()
 
         ' IndexOf gives -1 when the bearing is gone, which also covers an empty list.
         CBX_bearings.SelectedIndex = CBX_bearings.Items.IndexOf(selName)
@@ -419,11 +411,7 @@ Friend Class Form_PierToDeckConnection
     ''' Handles Validated, not SelectedIndexChanged, so the bearing choices reach the
     ''' model only when the combo box loses focus.
     ''' </summary>
-    Private Sub CBX_bearings_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearings.Validated
-        loadBearingConnectiontoModel(piertemp)
-    End Sub
-
-    Private Sub CBX_bearingsright_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearingsright.Validated
+    Private Sub CBX_bearingsright_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearingsright.Validated, CBX_bearings.Validated
         loadBearingConnectiontoModel(piertemp)
     End Sub
 
