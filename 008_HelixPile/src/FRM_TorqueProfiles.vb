@@ -320,10 +320,9 @@ Public Class FRM_TorqueProfiles
             ' refused when only one row remains.
             DGV.Rows.RemoveAt(nrow)
             Call GetBoringFromDG(BorTemp(SELIND), DGV)
-            e.Cancel = True
-        Else
-            e.Cancel = True
         End If
+        ' The grid's own delete is always cancelled: the row is already gone or must stay.
+        e.Cancel = True
     End Sub
 
     Private Sub GetBoringFromDG(ByRef B As TorqueFactorProfile, ByRef DG As DataGridView)
