@@ -387,12 +387,9 @@ Out:
     End Sub
 
     Private Sub DGV2_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles DGV.UserDeletingRow
-        Dim iRec As Integer = BoringList.SelectedIndex
-        If DGV.Rows.Count > 1 Then
-            ' The grid removes the row itself; UserDeletedRow then reads the points back.
-        Else
-            e.Cancel = True
-        End If
+        ' The grid removes the row itself; UserDeletedRow then reads the points back. Deletion is
+        ' refused when the grid has only one row.
+        If DGV.Rows.Count <= 1 Then e.Cancel = True
     End Sub
 
     Private Sub DGV2_UserDeletedRow(sender As Object, e As DataGridViewRowEventArgs) Handles DGV.UserDeletedRow
