@@ -501,14 +501,13 @@ Partial Public Class FRM_SeismicNew
 
             Dim eR As Double
 
-            Try
-                ' aX_DM08 contains the same Ao·S·St·I, so before rounding eR is 1/max(a·b, 0.2),
-                ' which is at most 5. In the example above, 0.3 / 0.06 = 5.
-                If aX_DM08 = 0 Then Throw New System.Exception
-                eR = Math.Round(Ao * S * St * I / aX_DM08, 3)
-            Catch ex As Exception
+            ' aX_DM08 contains the same Ao·S·St·I, so before rounding eR is 1/max(a·b, 0.2),
+            ' which is at most 5. In the example above, 0.3 / 0.06 = 5.
+            If aX_DM08 = 0 Then
                 eR = 1
-            End Try
+            Else
+                eR = Math.Round(Ao * S * St * I / aX_DM08, 3)
+            End If
 
             TXT_EQ_R.Text = eR
             aY_DM08 = Math.Round(aY_DM08, 3)
