@@ -50,11 +50,7 @@ Partial Module MOD_3D_ProjectDraw
             'bring images
             ProjectPlanImage.DrawImages(PlanImages, g, MyG, 150, MyXo, MyYo)
 
-            Dim MyPen As New Pen(System.Drawing.Color.Red)
-
-            Dim MyArrowsFont As New Font("Verdana", 7)
             Dim MyFont As New Font("Verdana", 9)
-            Dim myFontBig As New Font("Verdana", 11)
 
             'call scale
             Dim LowestLevel As Double = Project3D_Deep.Return_3D_LowestLevel(MyN, P3.WaleSegments, MyCurrentLevel, P3)
@@ -107,8 +103,6 @@ Partial Module MOD_3D_ProjectDraw
                 End If
 
                 If P3.SubwayLines.Count > 0 Then
-                    Dim MypenSub As New Pen(Color.Blue, 3)
-                    MypenSub.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
 
                     If OptConsiderZoomExtends Then
 
@@ -133,7 +127,6 @@ Partial Module MOD_3D_ProjectDraw
                         Next
 
                     End If
-                    MypenSub.Dispose()
 
                 End If
 
@@ -657,10 +650,7 @@ Partial Module MOD_3D_ProjectDraw
 
             End Try
 
-            MyPen.Dispose()
-            MyArrowsFont.Dispose()
             MyFont.Dispose()
-            myFontBig.Dispose()
 
         End Sub
 
