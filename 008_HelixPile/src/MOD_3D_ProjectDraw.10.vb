@@ -297,7 +297,6 @@ Partial Module MOD_3D_ProjectDraw
 
             Dim i, x1, y1, x2, y2, x3, y3 As Integer
             Dim PEN As Pen = New Pen(Drawing.Color.DimGray)
-            Dim BR As SolidBrush = New SolidBrush(Drawing.Color.Black)
 
             Dim ScX As Double = MyG.ScaleX
             Dim ScY As Double = MyG.ScaleY
@@ -402,7 +401,6 @@ Partial Module MOD_3D_ProjectDraw
             End If
             Dim HH As Double = Dh * MyG.ScaleX
             PEN.Dispose()
-            BR.Dispose()
 
 
         End Sub
