@@ -154,7 +154,6 @@ Partial Module MOD_3D_ProjectDraw
                 End If
 
                 ' Plot beam
-                Dim GP1 As New Drawing2D.GraphicsPath
                 MyPen.Color = Color.DimGray
                 Dim Xp1 As Integer
                 Dim Xp2 As Integer
@@ -258,7 +257,6 @@ Partial Module MOD_3D_ProjectDraw
                 End If
 
 
-                GP1.Dispose()
             End If
 
             MyPen.Dispose()
@@ -315,8 +313,6 @@ Partial Module MOD_3D_ProjectDraw
             If Not MyG.ReverseX Then AxX = 1 : xG = MyG.Xmin Else AxX = -1 : xG = MyG.Xmax
             If Not MyG.ReverseY Then AxY = 1 : yG = MyG.Ymin Else AxY = -1 : yG = MyG.Ymax
 
-            ' Graphic path
-            Dim GP As New Drawing2D.GraphicsPath
             ' Variables
             Dim DIM_B As Double
             Dim DIM_T As Double
@@ -508,7 +504,6 @@ Partial Module MOD_3D_ProjectDraw
 
             End If
 
-            GP.Dispose()
             MyPen.Dispose()
             MyPenDash.Dispose()
             bAnn.Dispose()
