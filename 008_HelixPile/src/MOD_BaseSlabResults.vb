@@ -119,8 +119,6 @@ Module MOD_BaseSlabResults
                                                Optional ByVal DrawArrowsB As Boolean = False,
                                                Optional ByVal DXmin As Integer = 100)
             '
-            Dim MyFont As New Font("Arial", 8, FontStyle.Regular)
-            Dim MyBrush As New SolidBrush(Color.Black)
             Dim MyFontBrush As New SolidBrush(Color.Black)
             '
             Dim i As Integer
@@ -193,19 +191,17 @@ Module MOD_BaseSlabResults
                     ' arrow.
                     Dim myN As Integer = Math.Max(1.0, (j + 1) * DXmin / length)
 
-                    If myN >= 1 Then
-                        For i = 0 To j Step myN
-                            '
-                            y2 = Yo + (MyG.Ymax - z(i)) * sclY + VALI(i) * SCLDraw * Math.Sin(AngleSec) + offset * Math.Sin(AngleSec) * sclY 'riporto sempre indietro l'asse
-                            x2 = Xo + (x(i) - MyG.Xmin) * sclX - VALI(i) * SCLDraw * Math.Cos(AngleSec) - offset * Math.Cos(AngleSec) * sclX 'riporto sempre indietro l'asse
-                            y1 = Yo + (MyG.Ymax - z(i)) * sclY + offset * Math.Sin(AngleSec) * sclY
-                            x1 = Xo + (x(i) - MyG.Xmin) * sclX - offset * Math.Cos(AngleSec) * sclX
-                            ' Arrows point from the value tip back to the slab axis. Zero values
-                            ' get no arrow.
-                            If VALI(i) <> 0 Then Draw_Arrow_FromToGR(g, 1, 5, x2, y2, x1, y1, "", False, MyPen.Color, MyFontSmall)
-                            '
-                        Next
-                    End If
+                    For i = 0 To j Step myN
+                        '
+                        y2 = Yo + (MyG.Ymax - z(i)) * sclY + VALI(i) * SCLDraw * Math.Sin(AngleSec) + offset * Math.Sin(AngleSec) * sclY 'riporto sempre indietro l'asse
+                        x2 = Xo + (x(i) - MyG.Xmin) * sclX - VALI(i) * SCLDraw * Math.Cos(AngleSec) - offset * Math.Cos(AngleSec) * sclX 'riporto sempre indietro l'asse
+                        y1 = Yo + (MyG.Ymax - z(i)) * sclY + offset * Math.Sin(AngleSec) * sclY
+                        x1 = Xo + (x(i) - MyG.Xmin) * sclX - offset * Math.Cos(AngleSec) * sclX
+                        ' Arrows point from the value tip back to the slab axis. Zero values
+                        ' get no arrow.
+                        If VALI(i) <> 0 Then Draw_Arrow_FromToGR(g, 1, 5, x2, y2, x1, y1, "", False, MyPen.Color, MyFontSmall)
+                        '
+                    Next
                     '
                 End If
                 '
@@ -218,8 +214,6 @@ Module MOD_BaseSlabResults
                 ' Values are always read from VALI, so these labels mark the plotted tips.
                 PlotValuesLocalMaxMin(g, MyG, SCLDraw, Xo, Yo, Offset, VALI, iR, MyUnit)
             End If
-            MyFont.Dispose()
-            MyBrush.Dispose()
             MyFontBrush.Dispose()
             ListPoint1.Dispose()
 
@@ -307,8 +301,6 @@ Module MOD_BaseSlabResults
                                ByRef VALI() As Double,
                                ByRef VALJ() As Double,
                                ByVal iR As Integer, ByVal MyUnit As String, ByRef OptTypeValSwitch As Boolean)
-            Dim MyFont As New Font("Arial", 8, FontStyle.Regular)
-            Dim MyBrush As New SolidBrush(Color.Black)
             Dim MyFontBrush As New SolidBrush(Color.Black)
             '
             Dim i As Integer
@@ -373,8 +365,6 @@ Module MOD_BaseSlabResults
             If Show_MinMax Then
                 PlotValuesLocalMaximaMin(g, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
             End If
-            MyFont.Dispose()
-            MyBrush.Dispose()
             MyFontBrush.Dispose()
             ListPoint1.Dispose()
 
