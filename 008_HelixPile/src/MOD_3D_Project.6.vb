@@ -603,55 +603,47 @@ Partial Module MOD_3D_Project
                                 End If
                             Next jj
                         Next ii
-
-
-                        ' Perimeter positions have shifted, so items re-resolve their perimeter
-                        ' index from tags.
-                        Call SetItemPerimeterIndexesFromTags()
                     End If
                 End If
             Catch ex As Exception
                 perEx = ex
-                If IgnorePerimeters = False AndAlso iCnt >= 0 Then Call SetItemPerimeterIndexesFromTags()
             End Try
+            ' Perimeter positions may have shifted, also when the pass above threw part-way, so
+            ' items re-resolve their perimeter index from tags.
+            If IgnorePerimeters = False AndAlso iCnt >= 0 Then Call SetItemPerimeterIndexesFromTags()
 
             ' Surfaces are examined after perimeters, against the already pruned iPerOriginal.
             ' This block still runs if the perimeter pass threw; that error is rethrown after it.
-            Try
+            If IgnoreSurfaces = False Then
+                iCnt = -1
+                For ii = 0 To SUR3D.Count - 1
+                    If SUR3D(ii).Examine_Surface3D(NN, NV, iOriginal, iOriginalV, iPerOriginal) Then
+                        iCnt = iCnt + 1
 
-                If IgnoreSurfaces = False Then
-                    iCnt = -1
-                    For ii = 0 To SUR3D.Count - 1
-                        If SUR3D(ii).Examine_Surface3D(NN, NV, iOriginal, iOriginalV, iPerOriginal) Then
-                            iCnt = iCnt + 1
-
-                            ' iiToDelete is reused. Its size is set again from iCnt, so entries
-                            ' from the perimeter pass do not survive.
-                            ReDim Preserve iiToDelete(iCnt)
-                            iiToDelete(iCnt) = ii
-                        End If
-
-                    Next ii
-                    If iCnt >= 0 Then
-                        Array.Sort(iiToDelete)
-                        For ii = iiToDelete.GetUpperBound(0) To 0 Step -1
-                            SUR3D.RemoveAt(iiToDelete(ii))
-                        Next ii
-
-                        For ii = iiToDelete.GetUpperBound(0) To 0 Step -1
-                            For jj = 0 To iSurOriginal.GetUpperBound(0)
-                                If iSurOriginal(jj) = iiToDelete(ii) Then
-                                    Call Array_RemoveItem(iSurOriginal, jj)
-                                    Exit For
-                                End If
-                            Next jj
-                        Next ii
-
+                        ' iiToDelete is reused. Its size is set again from iCnt, so entries
+                        ' from the perimeter pass do not survive.
+                        ReDim Preserve iiToDelete(iCnt)
+                        iiToDelete(iCnt) = ii
                     End If
+
+                Next ii
+                If iCnt >= 0 Then
+                    Array.Sort(iiToDelete)
+                    For ii = iiToDelete.GetUpperBound(0) To 0 Step -1
+                        SUR3D.RemoveAt(iiToDelete(ii))
+                    Next ii
+
+                    For ii = iiToDelete.GetUpperBound(0) To 0 Step -1
+                        For jj = 0 To iSurOriginal.GetUpperBound(0)
+                            If iSurOriginal(jj) = iiToDelete(ii) Then
+                                Call Array_RemoveItem(iSurOriginal, jj)
+                                Exit For
+                            End If
+                        Next jj
+                    Next ii
+
                 End If
-            Catch ex As Exception
-                Throw
-            End Try
+            End If
 
             If perEx IsNot Nothing Then System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(perEx).Throw()
 
