@@ -414,11 +414,7 @@ Partial Public Class ProjectPlanDraw
                             If Wi Is Nothing Or ST3 Is Nothing Then Continue For
                             If Wi.ReturnIsActive(MyN) = True And ST3.IsActive(MyN) = True Then
                                 Done = True
-                                Try
-                                    Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
-                                Catch exW As Exception
-                                    System.Diagnostics.Debug.WriteLine(exW.ToString())
-                                End Try
+                                DrawBasePlateWeldsLogged(Ci, Done, g, MyG, Xo, Yo, Draw_Print_Results, MyN, P3)
                             End If
 
                         End If
@@ -434,13 +430,7 @@ Partial Public Class ProjectPlanDraw
                     Dim CI As MOD_SteelConnectionInstance.SteelConnectionInstance = P3.SteelConnections(j)
                     If CI.STRUT_TAG_TYPE = 1 Then
                         Done = True
-                        Try
-                            Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(CI, Done, g, MyG, Xo, Yo,
-                                                                                                    CI.DetectPath.GRP, Draw_Print_Results, MyN,
-                                                                                                    P3.Frame3DisCalculated)
-                        Catch exW As Exception
-                            System.Diagnostics.Debug.WriteLine(exW.ToString())
-                        End Try
+                        DrawBasePlateWeldsLogged(CI, Done, g, MyG, Xo, Yo, Draw_Print_Results, MyN, P3)
                     End If
                 Next
                 Exit Sub
@@ -456,11 +446,7 @@ Partial Public Class ProjectPlanDraw
                         ' Zlowest.
                         If Mod_Math.VAL_IsWithinTolerance(Wi.Z, Zlowest, 0.5) Then
                             Done = True
-                            Try
-                                Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
-                            Catch exW As Exception
-                                System.Diagnostics.Debug.WriteLine(exW.ToString())
-                            End Try
+                            DrawBasePlateWeldsLogged(Ci, Done, g, MyG, Xo, Yo, Draw_Print_Results, MyN, P3)
                         End If
 
                     End If
@@ -469,6 +455,17 @@ Partial Public Class ProjectPlanDraw
             Next
         Catch ex As Exception
             System.Diagnostics.Debug.WriteLine(ex.ToString())
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws one connection's base plate welds. A failure is logged and does not stop the others.
+    ''' </summary>
+    Private Shared Sub DrawBasePlateWeldsLogged(ByRef Ci As MOD_SteelConnectionInstance.SteelConnectionInstance, ByRef Done As Boolean, ByRef g As System.Drawing.Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Double, ByRef Yo As Double, ByRef Draw_Print_Results As Boolean, ByRef MyN As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Try
+            Call MOD_SteelConnectionInstance.SteelConnectionDraw.DrawBasePlateWelds(Ci, Done, g, MyG, Xo, Yo, Ci.DetectPath.GRP, Draw_Print_Results, MyN, P3.Frame3DisCalculated)
+        Catch exW As Exception
+            System.Diagnostics.Debug.WriteLine(exW.ToString())
         End Try
     End Sub
 
