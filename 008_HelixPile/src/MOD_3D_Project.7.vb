@@ -264,21 +264,16 @@ Partial Module MOD_3D_Project
                 End If
             Next
             icount = tDL.Count - 1
-            ' D3_L is overwritten when at least one distinct level exists. With none, D3_LS stays
-            ' Nothing and D3_L is cleared.
+            ' D3_L is overwritten when at least one distinct level exists, and cleared when none does.
             If icount >= 0 Then
                 ReDim D3_LS(icount)
                 For k = 0 To icount
                     D3_LS(k) = tDL(k)
                 Next
-            End If
-
-            If D3_LS IsNot Nothing Then
                 Array_Sort(D3_LS, True)
                 Array_removeDuplicate(D3_LS)
                 Array_Copy(D3_LS, D3_L, -1)
             Else
-                D3_LS = Nothing
                 D3_L = Nothing
             End If
         End Sub
