@@ -60,18 +60,11 @@ Partial Module MOD_NL
         For i = 0 To cnt
 
             'MOET 1X OP RECHTERZIJDE en 1X OP LINKERZIJDE
-            If DR_Side(i) > 0 Then
-                ' The third argument is False for a positive driving side and True for zero or
-                ' negative, so the two slope calls get opposite flags.
-                UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), False)
-            Else
-                UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), True)
-            End If
-            If DR_Side(i) <= 0 Then
-                UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), False)
-            Else
-                UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), True)
-            End If
+            ' LookLeft is False for a positive driving side and True for zero or negative; the
+            ' second slope call gets the opposite flag.
+            Dim LookLeftU As Boolean = DR_Side(i) <= 0
+            UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), LookLeftU)
+            UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), Not LookLeftU)
             'OUTPUT NAAR GEHEUGEN...
             UseSingleAlphaUphill(i) = UseSingleAlphaU
             UseSingleAlphaDownHill(i) = UseSingleALphaD
