@@ -219,8 +219,6 @@ Partial Module MOD_BasalFS
         Dim SLmax As Double = Math.Min(ST.SurfaceL(LayerL).Y, ST.SurfaceR(0).Y)
         Dim Hexc As Double = SLmin - SLmax
 
-        Dim IncreaseFactor As Double = 0.5
-        If DS.ProjectInfo.UnitSystem > 1 Then IncreaseFactor = 0.25
         SoilsInLayer = 0
 
         ' CHANGE 150727
