@@ -664,12 +664,9 @@ NEXTI:
 
                 ' Every unresolved point is removed, last first. The function returns False whether or
                 ' not a point was removed.
-                If iNok >= 0 Then
-
-                    For J = iNok To 0 Step -1
-                        PER.PTS.RemoveAt(index(J))
-                    Next J
-                End If
+                For J = iNok To 0 Step -1
+                    PER.PTS.RemoveAt(index(J))
+                Next J
                 Return False
             Catch ex As Exception
                 Return True
