@@ -268,8 +268,6 @@ Partial Module MOD_Seismic
                 YwaterP = YGWTR
             End If
 
-            NEXC = iEnd
-
             DhActive = Math.Max(YtopA - ELEV_surA, 0.0)
             DhWater = Math.Max(YwaterP - ELEV_surP, 0.0)
 
