@@ -50,7 +50,7 @@ Partial Public Class GraphicsSteelPipe : Inherits Graphics2D
             Me.Dex = CSng(dex)
         End If
 
-        maxDiameter = Math.Max(Me.D, Math.Max(Me.Dpipe, Math.Max(If(Me.externalcasing, Me.Dex, 0.0F), Me.Dpipe)))
+        maxDiameter = Math.Max(Me.D, Math.Max(If(Me.externalcasing, Me.Dex, 0.0F), Me.Dpipe))
 
 
     End Sub
