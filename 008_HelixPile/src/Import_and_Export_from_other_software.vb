@@ -97,7 +97,6 @@ Partial Public Class RCsolver
                 As_design = Return_As_calc(MyCE.Sections(Section_index), TempS, MyI, MyCode,
                                            Calc_resulted, MyXML, MyCE.Load_Min(Section_index).Mxx, IsSagging, False)
                 If Calc_resulted = False Then Exit Sub
-                Calc_resulted = True
 
                 AsMax = 0.08 * MyCE.Sections(Section_index).A
                 As_req = Math.Min(As_design, AsMax)
@@ -122,8 +121,6 @@ Partial Public Class RCsolver
                             Calc_resulted = False
                             Exit Sub
                         End If
-
-                        Calc_resulted = True
 
                         ' Once the AsMax rejection above has passed, Math.Min cannot lower
                         ' As_design. The result is the larger of As_design and AsMin, rounded to 3
@@ -153,7 +150,6 @@ Partial Public Class RCsolver
                     Calc_resulted = False
                     Exit Sub
                 End If
-                Calc_resulted = True
 
                 As_req = Math.Min(As_design, AsMax)
                 As_req = Math.Max(As_req, AsMin)
@@ -217,7 +213,7 @@ Partial Public Class RCsolver
             ' maximum spacing. A non-integer ratio is rounded up to the next whole number.
             ' For example, (30 - 2*5) / 8 = 2.5 becomes 3.
             Dim X2 As Double = ((MyCE.Sections(Section_index).Tw) - 2 * Cmain) / Smax
-            If Int(X2) <> X2 Then X2 = Int(X2) + 1
+            X2 = Math.Ceiling(X2)
             N_bars = Math.Max(N_bars, X2)
         End If
         ' The count never drops below the number of stirrup legs.
@@ -273,7 +269,7 @@ Partial Public Class RCsolver
             End If
 
             Dim X2 As Double = ((MySEC.Tw) - 2 * Cmain) / Smax
-            If Int(X2) <> X2 Then X2 = Int(X2) + 1
+            X2 = Math.Ceiling(X2)
             N_bars = Math.Max(N_bars, X2)
         End If
         If OptCheckStirrupsB = True Then
