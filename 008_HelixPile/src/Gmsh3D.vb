@@ -48,6 +48,7 @@ Public Class Gmsh3D
     Public meshEdgeFields As New List(Of MeshFieldedge3D)
     Public meshFvalFields As New List(Of MeshFieldFval)
     Public meshBoxFields As New List(Of MeshFieldBox3D)
+    Private Shared ReadOnly inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
 
     Public Sub New()
 
@@ -473,7 +474,7 @@ Public Class Gmsh3D
             If IgnoreBox = False Then
                 outputfile.WriteLine("//Create box volume:")
                 ' Box takes a corner and its extents, hence the differences.
-                outputfile.WriteLine("Box(1) = {" & xi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & yi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & zi.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (xf - xi).ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (yf - yi).ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & (zf - zi).ToString(System.Globalization.CultureInfo.InvariantCulture) & "};")
+                outputfile.WriteLine("Box(1) = {" & xi.ToString(inv) & ", " & yi.ToString(inv) & ", " & zi.ToString(inv) & ", " & (xf - xi).ToString(inv) & ", " & (yf - yi).ToString(inv) & ", " & (zf - zi).ToString(inv) & "};")
             End If
 
 
@@ -563,7 +564,7 @@ Public Class Gmsh3D
                 ' With no size fields, or with SuperCoarseMesh set, one constant field equal
                 ' to lsoil gives a uniform size.
                 outputfile.WriteLine(" Field[1] = MathEval;")
-                outputfile.WriteLine("Field[1].F =""" & lsoil.ToString(System.Globalization.CultureInfo.InvariantCulture) & """;")
+                outputfile.WriteLine("Field[1].F =""" & lsoil.ToString(inv) & """;")
                 outputfile.WriteLine("Background Field = " & 1 & ";")
                 outputfile.WriteLine("Mesh.CharacteristicLengthExtendFromBoundary = 0;")
                 outputfile.WriteLine("Mesh.CharacteristicLengthFromPoints = 0;")
@@ -614,7 +615,7 @@ Public Class Gmsh3D
         For ii = 0 To points.Count - 1
             ' The size 4 given to each point has no effect in the scripts written here,
             ' because both set Mesh.CharacteristicLengthFromPoints = 0.
-            outputfile.WriteLine("Point(" & points(ii).id + 1 & ") = {" & points(ii).x.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & points(ii).y.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & points(ii).z.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & 4 & "};")
+            outputfile.WriteLine("Point(" & points(ii).id + 1 & ") = {" & points(ii).x.ToString(inv) & ", " & points(ii).y.ToString(inv) & ", " & points(ii).z.ToString(inv) & ", " & 4 & "};")
         Next
     End Sub
     Public Sub outSurfaces(ByVal outputfile)
@@ -683,7 +684,7 @@ Public Class Gmsh3D
                 ' Elements later fetch nodes as nodes(id - 1), so node ids in the file must
                 ' run 1, 2, 3... without gaps. The scripts written here set
                 ' Mesh.MshFileVersion = 2.2 to get this layout.
-                nodes.Add(New FEnode3D(CInt(chars(0)), Double.Parse(chars(1), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(chars(2), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(chars(3), System.Globalization.CultureInfo.InvariantCulture), 3))
+                nodes.Add(New FEnode3D(CInt(chars(0)), Double.Parse(chars(1), inv), Double.Parse(chars(2), inv), Double.Parse(chars(3), inv), 3))
             ElseIf NodeSection = False And chars.GetUpperBound(0) > 1 Then
                 ' An element line reads id, type, tag count, tags, then node ids. Taking the
                 ' first node from field 5 holds only when there are exactly two tags. Types
