@@ -131,6 +131,7 @@ Public Class GMselection
         Dim sr As New System.IO.StreamReader(fileresults)
         Dim Line() As String = {}
         Dim j As Integer
+        Dim inv = Globalization.CultureInfo.InvariantCulture
 
         ' The first four lines hold names, dt, N and scale. The first token of each is a label and
         ' the last is skipped, so tokens 1 to Count-2 go to GMlist(0) onward. A line with 5 tokens
@@ -143,7 +144,7 @@ Public Class GMselection
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         For j = 1 To Line.Count - 2
-            GMbuckets(PgaIteration).GMlist(j - 1).dt = Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture)
+            GMbuckets(PgaIteration).GMlist(j - 1).dt = Double.Parse(Line(j), inv)
         Next
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
@@ -154,19 +155,19 @@ Public Class GMselection
 
         Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
         For j = 1 To Line.Count - 2
-            GMbuckets(PgaIteration).GMlist(j - 1).scale = Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture)
+            GMbuckets(PgaIteration).GMlist(j - 1).scale = Double.Parse(Line(j), inv)
         Next
 
         While Not sr.EndOfStream
             Line = sr.ReadLine.Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
 
             ' String values are converted to Double using the invariant culture.
-            Dim period As Double = Double.Parse(Line(0), Globalization.CultureInfo.InvariantCulture)
+            Dim period As Double = Double.Parse(Line(0), inv)
             For j = 1 To Line.Count - 2
-                GMbuckets(PgaIteration).GMlist(j - 1).addPoints(period, Double.Parse(Line(j), Globalization.CultureInfo.InvariantCulture))
+                GMbuckets(PgaIteration).GMlist(j - 1).addPoints(period, Double.Parse(Line(j), inv))
             Next
             ' The last column of a spectrum row is the mean over the selected records.
-            GMbuckets(PgaIteration).Mean.addPoints(period, Double.Parse(Line(Line.Count - 1), Globalization.CultureInfo.InvariantCulture))
+            GMbuckets(PgaIteration).Mean.addPoints(period, Double.Parse(Line(Line.Count - 1), inv))
         End While
         sr.Close()
     End Sub
