@@ -76,12 +76,13 @@ Module GLcommandsLornetia
         target.z = target.z + dy
         camera.z = camera.z + dy
         Dim angle = 0.7
+        ' Only the x moves divide by L; the y moves do not depend on it.
         If L <> 0 Then
             target.x -= (-radialvariationx) * angle / L * dx
-            target.y -= angle * dx
             camera.x -= (-radialvariationx) * angle / L * dx
-            camera.y -= angle * dx
         End If
+        target.y -= angle * dx
+        camera.y -= angle * dx
 
     End Sub
     Public Sub printArrowToMouseLornetia(ByVal target, ByVal mousex, ByVal mousey, ByVal size, ByRef point)
