@@ -291,7 +291,6 @@ Partial Module MOD_ConcreteDetailSection
             Dim RebarFc As Double = 0
             Dim FTensResult As Double = 0
             Dim FBeam, FBeamTens, FBeamComp, FcompResult As Double
-            Dim concreteResult As Double
             ' Slices are read from index 1; index 0 is not part of the sum.
             For kk As Integer = 1 To MyPoly.slicedPolygons.Count - 1
                 If MyPoly.slicedPolygons(kk).ResultS.Force <> 0 Then
@@ -336,20 +335,17 @@ Partial Module MOD_ConcreteDetailSection
             If PolyBeams.Count > 0 Then
                 For i As Integer = 0 To PolyBeams.Count - 1
                     For kk As Integer = 1 To PolyBeams(i).slicedPolygons.Count - 1
-                        If PolyBeams(i).slicedPolygons(kk).ResultS.Force <> 0 Then
-                            FBeam += PolyBeams(i).slicedPolygons(kk).ResultS.Force
-                            If PolyBeams(i).slicedPolygons(kk).ResultS.Force > 0 Then
-                                MomentTens_YC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.x
-                                MomentTens_XC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.y
-                            Else
-                                Moment_YC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.x
-                                Moment_XC += PolyBeams(i).slicedPolygons(kk).ResultS.Force * PolyBeams(i).slicedPolygons(kk).centroid.y
-                            End If
-                        End If
-                        If PolyBeams(i).slicedPolygons(kk).ResultS.Force >= 0 Then
-                            FBeamTens += PolyBeams(i).slicedPolygons(kk).ResultS.Force
-                        Else
-                            FBeamComp += PolyBeams(i).slicedPolygons(kk).ResultS.Force
+                        Dim F As Double = PolyBeams(i).slicedPolygons(kk).ResultS.Force
+                        If F > 0 Then
+                            FBeam += F
+                            FBeamTens += F
+                            MomentTens_YC += F * PolyBeams(i).slicedPolygons(kk).centroid.x
+                            MomentTens_XC += F * PolyBeams(i).slicedPolygons(kk).centroid.y
+                        ElseIf F <> 0 Then
+                            FBeam += F
+                            FBeamComp += F
+                            Moment_YC += F * PolyBeams(i).slicedPolygons(kk).centroid.x
+                            Moment_XC += F * PolyBeams(i).slicedPolygons(kk).centroid.y
                         End If
                     Next
                 Next
@@ -372,26 +368,15 @@ Partial Module MOD_ConcreteDetailSection
                 Node1.y = MomentTens_XC / (FTensResult + FBeamTens)
                 Node1.x = MomentTens_YC / (FTensResult + FBeamTens)
                 HasN1 = True
-                concreteResult = FTensResult
             End If
 
 
-            If HasN1 = True And HasN2 = True Then
-                If FcompResult = 0 Then
-                    ResultantPos.x = 0.5 * (Node1.x + Node2.x)
-                    ResultantPos.y = 0.5 * (Node1.y + Node2.y)
-                Else
-                    ResultantPos.x = (Moment_YC + MomentTens_YC) / (FcompResult)
-                    ResultantPos.y = (Moment_XC + MomentTens_XC) / (FcompResult)
-                End If
-            End If
-            ' With only one force group present, the position is the total first moment divided by
-            ' the net force.
-            If HasN1 = False And HasN2 = True Then
-                ResultantPos.x = (Moment_YC + MomentTens_YC) / (FcompResult)
-                ResultantPos.y = (Moment_XC + MomentTens_XC) / (FcompResult)
-            End If
-            If HasN1 = True And HasN2 = False Then
+            ' With both groups present and no net force, the position is midway between the two
+            ' centroids. Otherwise it is the total first moment divided by the net force.
+            If HasN1 = True And HasN2 = True And FcompResult = 0 Then
+                ResultantPos.x = 0.5 * (Node1.x + Node2.x)
+                ResultantPos.y = 0.5 * (Node1.y + Node2.y)
+            ElseIf HasN1 = True Or HasN2 = True Then
                 ResultantPos.x = (Moment_YC + MomentTens_YC) / (FcompResult)
                 ResultantPos.y = (Moment_XC + MomentTens_XC) / (FcompResult)
             End If
