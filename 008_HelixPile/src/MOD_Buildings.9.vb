@@ -64,6 +64,7 @@ Partial Module MOD_Buildings
 
             ' Sizes F2 before any element is assigned. Both bounds are upper bounds taken from F1.
             F2.Redim_ForStages(nST, nSIDES)
+            ' Redim_ForStages does not size Sup_WallIndex, so F1's array (when it has one) is cloned whole.
             If F1.Sup_WallIndex IsNot Nothing Then F2.Sup_WallIndex = CType(F1.Sup_WallIndex.Clone(), Integer(,))
 
             F2.Level_N = F1.Level_N
@@ -87,13 +88,6 @@ Partial Module MOD_Buildings
                     F2.HasWall(j, i) = F1.HasWall(j, i)
                     F2.IsSupportedOnCol(j, i) = F1.IsSupportedOnCol(j, i)
                     F2.IsSupportedOnWall(j, i) = F1.IsSupportedOnWall(j, i)
-                    Try
-                        ' Sup_WallIndex is cloned above; when F1 has none this assignment fails
-                        ' and the Try skips it.
-                        F2.Sup_WallIndex(j, i) = F1.Sup_WallIndex(j, i)
-                    Catch ex As Exception
-
-                    End Try
                     
                 Next j
             Next i
