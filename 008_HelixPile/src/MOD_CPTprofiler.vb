@@ -732,7 +732,6 @@ Module MOD_CPTprofiler
                         Dim SL_P As New CPTprofiler
 
                         SL_P = SetFromExisting(i1, i2, MyI)
-                        SL_P.ResetDepths()
                         ' A run thinner than Hmax is not kept and i1 stays put, so its samples are
                         ' carried into the next candidate run.
                         If SL_P.Thickness >= Hmax Then
