@@ -594,6 +594,8 @@ Partial Module MOD_COST
                     Calc_Exc_COST(Minst, Mmat, MyN, iPrev, DS.Staging(i).S(MyN).Cost_S, C, DS.Staging(i).S, DS.Staging(i).MyWall, B, MyI, True, P3)
 
                 End If
+                ' Wall i's costs at the previous stage; all zero at stage 0.
+                Dim PrevI As StageCost = If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S, New StageCost)
 
                 'exc adds
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Back = DS.Staging(0).S(MyN).Cost_S.Vexc_Back + DS.Staging(i).S(MyN).Cost_S.Vexc_Back
@@ -601,44 +603,44 @@ Partial Module MOD_COST
                 ' running total (...T) takes only wall i's increment over the previous stage, since
                 ' wall 0's running total already holds wall i's earlier stages. A field left out
                 ' here drops from the section total.
-                DS.Staging(0).S(MyN).Cost_S.Vexc_BackT = DS.Staging(0).S(MyN).Cost_S.Vexc_BackT + DS.Staging(i).S(MyN).Cost_S.Vexc_BackT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_BackT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_BackT = DS.Staging(0).S(MyN).Cost_S.Vexc_BackT + DS.Staging(i).S(MyN).Cost_S.Vexc_BackT - PrevI.Vexc_BackT
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Comp = DS.Staging(0).S(MyN).Cost_S.Vexc_Comp + DS.Staging(i).S(MyN).Cost_S.Vexc_Comp
-                DS.Staging(0).S(MyN).Cost_S.Vexc_CompT = DS.Staging(0).S(MyN).Cost_S.Vexc_CompT + DS.Staging(i).S(MyN).Cost_S.Vexc_CompT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_CompT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_CompT = DS.Staging(0).S(MyN).Cost_S.Vexc_CompT + DS.Staging(i).S(MyN).Cost_S.Vexc_CompT - PrevI.Vexc_CompT
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Cont = DS.Staging(0).S(MyN).Cost_S.Vexc_Cont + DS.Staging(i).S(MyN).Cost_S.Vexc_Cont
-                DS.Staging(0).S(MyN).Cost_S.Vexc_ContT = DS.Staging(0).S(MyN).Cost_S.Vexc_ContT + DS.Staging(i).S(MyN).Cost_S.Vexc_ContT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_ContT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_ContT = DS.Staging(0).S(MyN).Cost_S.Vexc_ContT + DS.Staging(i).S(MyN).Cost_S.Vexc_ContT - PrevI.Vexc_ContT
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Haul = DS.Staging(0).S(MyN).Cost_S.Vexc_Haul + DS.Staging(i).S(MyN).Cost_S.Vexc_Haul
-                DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Vexc_HaulT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_HaulT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Vexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Vexc_HaulT - PrevI.Vexc_HaulT
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Rock = DS.Staging(0).S(MyN).Cost_S.Vexc_Rock + DS.Staging(i).S(MyN).Cost_S.Vexc_Rock
-                DS.Staging(0).S(MyN).Cost_S.Vexc_RockT = DS.Staging(0).S(MyN).Cost_S.Vexc_RockT + DS.Staging(i).S(MyN).Cost_S.Vexc_RockT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_RockT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_RockT = DS.Staging(0).S(MyN).Cost_S.Vexc_RockT + DS.Staging(i).S(MyN).Cost_S.Vexc_RockT - PrevI.Vexc_RockT
 
                 DS.Staging(0).S(MyN).Cost_S.Vexc_Soil = DS.Staging(0).S(MyN).Cost_S.Vexc_Soil + DS.Staging(i).S(MyN).Cost_S.Vexc_Soil
-                DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Vexc_SoilT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Vexc_SoilT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Vexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Vexc_SoilT - PrevI.Vexc_SoilT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc = DS.Staging(0).S(MyN).Cost_S.Cexc + DS.Staging(i).S(MyN).Cost_S.Cexc
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Back = DS.Staging(0).S(MyN).Cost_S.Cexc_Back + DS.Staging(i).S(MyN).Cost_S.Cexc_Back
-                DS.Staging(0).S(MyN).Cost_S.Cexc_BackT = DS.Staging(0).S(MyN).Cost_S.Cexc_BackT + DS.Staging(i).S(MyN).Cost_S.Cexc_BackT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_BackT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_BackT = DS.Staging(0).S(MyN).Cost_S.Cexc_BackT + DS.Staging(i).S(MyN).Cost_S.Cexc_BackT - PrevI.Cexc_BackT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Comp = DS.Staging(0).S(MyN).Cost_S.Cexc_Comp + DS.Staging(i).S(MyN).Cost_S.Cexc_Comp
-                DS.Staging(0).S(MyN).Cost_S.Cexc_CompT = DS.Staging(0).S(MyN).Cost_S.Cexc_CompT + DS.Staging(i).S(MyN).Cost_S.Cexc_CompT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_CompT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_CompT = DS.Staging(0).S(MyN).Cost_S.Cexc_CompT + DS.Staging(i).S(MyN).Cost_S.Cexc_CompT - PrevI.Cexc_CompT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Cont = DS.Staging(0).S(MyN).Cost_S.Cexc_Cont + DS.Staging(i).S(MyN).Cost_S.Cexc_Cont
-                DS.Staging(0).S(MyN).Cost_S.Cexc_ContT = DS.Staging(0).S(MyN).Cost_S.Cexc_ContT + DS.Staging(i).S(MyN).Cost_S.Cexc_ContT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_ContT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_ContT = DS.Staging(0).S(MyN).Cost_S.Cexc_ContT + DS.Staging(i).S(MyN).Cost_S.Cexc_ContT - PrevI.Cexc_ContT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Haul = DS.Staging(0).S(MyN).Cost_S.Cexc_Haul + DS.Staging(i).S(MyN).Cost_S.Cexc_Haul
-                DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Cexc_HaulT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_HaulT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT = DS.Staging(0).S(MyN).Cost_S.Cexc_HaulT + DS.Staging(i).S(MyN).Cost_S.Cexc_HaulT - PrevI.Cexc_HaulT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Rock = DS.Staging(0).S(MyN).Cost_S.Cexc_Rock + DS.Staging(i).S(MyN).Cost_S.Cexc_Rock
-                DS.Staging(0).S(MyN).Cost_S.Cexc_RockT = DS.Staging(0).S(MyN).Cost_S.Cexc_RockT + DS.Staging(i).S(MyN).Cost_S.Cexc_RockT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_RockT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_RockT = DS.Staging(0).S(MyN).Cost_S.Cexc_RockT + DS.Staging(i).S(MyN).Cost_S.Cexc_RockT - PrevI.Cexc_RockT
 
                 DS.Staging(0).S(MyN).Cost_S.Cexc_Soil = DS.Staging(0).S(MyN).Cost_S.Cexc_Soil + DS.Staging(i).S(MyN).Cost_S.Cexc_Soil
-                DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Cexc_SoilT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cexc_SoilT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT = DS.Staging(0).S(MyN).Cost_S.Cexc_SoilT + DS.Staging(i).S(MyN).Cost_S.Cexc_SoilT - PrevI.Cexc_SoilT
 
-                DS.Staging(0).S(MyN).Cost_S.CexcT = DS.Staging(0).S(MyN).Cost_S.CexcT + DS.Staging(i).S(MyN).Cost_S.CexcT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.CexcT, 0.0#)
+                DS.Staging(0).S(MyN).Cost_S.CexcT = DS.Staging(0).S(MyN).Cost_S.CexcT + DS.Staging(i).S(MyN).Cost_S.CexcT - PrevI.CexcT
 
             Next
 
@@ -667,6 +669,8 @@ Partial Module MOD_COST
                     Dim iPrev As Integer = MyN - 1
                     Calculate_DewateringCosts(Minst, Mmat, DS.Staging(i).MyWall, MyN, iPrev, DS.Staging(i).S(MyN).Cost_S, C, DS.Staging(i).S, False)
                 End If
+                ' Wall i's costs at the previous stage; all zero at stage 0.
+                Dim PrevI As StageCost = If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S, New StageCost)
 
                 ' Dewatering results of the extra walls are summed into ST(MyN).Cost_S, while
                 ' excavation results above go into DS.Staging(0). As there, a running total takes
@@ -676,8 +680,8 @@ Partial Module MOD_COST
                 ST(MyN).Cost_S.Cwtr = ST(MyN).Cost_S.Cwtr + DS.Staging(i).S(MyN).Cost_S.Cwtr
 
                 ST(MyN).Cost_S.Cwtr_Pumps_I = ST(MyN).Cost_S.Cwtr_Pumps_I + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_I
-                ST(MyN).Cost_S.Cwtr_Pumps_IT = ST(MyN).Cost_S.Cwtr_Pumps_IT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_IT - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cwtr_Pumps_IT, 0.0#)
-                ST(MyN).Cost_S.Cwtr_T = ST(MyN).Cost_S.Cwtr_T + DS.Staging(i).S(MyN).Cost_S.Cwtr_T - If(MyN > 0, DS.Staging(i).S(MyN - 1).Cost_S.Cwtr_T, 0.0#)
+                ST(MyN).Cost_S.Cwtr_Pumps_IT = ST(MyN).Cost_S.Cwtr_Pumps_IT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Pumps_IT - PrevI.Cwtr_Pumps_IT
+                ST(MyN).Cost_S.Cwtr_T = ST(MyN).Cost_S.Cwtr_T + DS.Staging(i).S(MyN).Cost_S.Cwtr_T - PrevI.Cwtr_T
 
                 ST(MyN).Cost_S.Cwtr_Wells_INST = ST(MyN).Cost_S.Cwtr_Wells_INST + DS.Staging(i).S(MyN).Cost_S.Cwtr_Wells_INST
                 ST(MyN).Cost_S.Cwtr_Wells_MAT = ST(MyN).Cost_S.Cwtr_Wells_MAT + DS.Staging(i).S(MyN).Cost_S.Cwtr_Wells_MAT
