@@ -153,16 +153,6 @@ Module MOD_CadMapperRoads
                             ' P0..P3 this gives P2, P1, P0.
                             RoadAlingment.RoadPoints.Add(Inputroad.RoadPoints(Inputroad.RoadPoints.Count - 1 - j0))
                         Next
-                        Dim alingmentangle As Double
-                        If RoadAlingment.RoadPoints.Count > 0 Then
-                            alingmentangle = FindAnglefromX(RoadAlingment.RoadPoints(0), RoadAlingment.RoadPoints(RoadAlingment.RoadPoints.Count - 1))
-                            If Math.Abs(alingmentangle) Mod Math.PI > Math.Abs(startingangle) Mod Math.PI + (2 * 1 / 180 * Math.PI) Then
-                                startingangle = -500
-                            End If
-                        End If
-                        If startingangle <> -500 Then
-                            RoadAlingment.RoadPoints.AddRange(CType(getroadfromlists(Roads(line(1)), line(1), line(0), b, startingangle), Road).RoadPoints)
-                        End If
                     Else
                         RoadAlingment.BaseEL = Inputroad.BaseEL
                         RoadAlingment.Draw = Inputroad.Draw
@@ -175,18 +165,16 @@ Module MOD_CadMapperRoads
                             RoadAlingment.RoadPoints.Add(Inputroad.RoadPoints(j0))
                         Next
 
-                        Dim alingmentangle As Double
-                        If RoadAlingment.RoadPoints.Count > 0 Then
-                            alingmentangle = FindAnglefromX(RoadAlingment.RoadPoints(0), RoadAlingment.RoadPoints(RoadAlingment.RoadPoints.Count - 1))
-                            If Math.Abs(alingmentangle) Mod Math.PI > Math.Abs(startingangle) Mod Math.PI + (2 * 1 / 180 * Math.PI) Then
-                                startingangle = -500
-                            End If
+                    End If
+                    Dim alingmentangle As Double
+                    If RoadAlingment.RoadPoints.Count > 0 Then
+                        alingmentangle = FindAnglefromX(RoadAlingment.RoadPoints(0), RoadAlingment.RoadPoints(RoadAlingment.RoadPoints.Count - 1))
+                        If Math.Abs(alingmentangle) Mod Math.PI > Math.Abs(startingangle) Mod Math.PI + (2 * 1 / 180 * Math.PI) Then
+                            startingangle = -500
                         End If
-
-                        If startingangle <> -500 Then
-                            RoadAlingment.RoadPoints.AddRange(CType(getroadfromlists(Roads(line(1)), line(1), line(0), b, startingangle), Road).RoadPoints)
-                        End If
-
+                    End If
+                    If startingangle <> -500 Then
+                        RoadAlingment.RoadPoints.AddRange(CType(getroadfromlists(Roads(line(1)), line(1), line(0), b, startingangle), Road).RoadPoints)
                     End If
                 End If
             Next
@@ -1795,15 +1783,14 @@ fff:
         ''' existing-pair check in FindInduvidualCrossSections covers the second order.
         ''' </summary>
         Public Sub FindCrossSections(ByRef CadMapperRoads As CadMapperRoads)
-            Dim crm As Boolean = False
 
 
             For Q = 0 To CadMapperRoads.Roads.Count - 1
                 For R = 0 To CadMapperRoads.Roads.Count - 1
                     If Q <> R Then
 
-                        ' Every ordered pair is tested; crm holds the result of the last pair.
-                        crm = FindInduvidualCrossSections(CadMapperRoads.Roads(Q), CadMapperRoads.Roads(R), Q, R)
+                        ' Every ordered pair is tested.
+                        FindInduvidualCrossSections(CadMapperRoads.Roads(Q), CadMapperRoads.Roads(R), Q, R)
                     End If
                 Next
             Next
@@ -2597,7 +2584,6 @@ fff:
                 For z1 = 0 To indexConnectionsList.Count - 1
                     For k1 = 0 To IndexALines.Count - 1
 
-                        Dim tempA As New List(Of Integer)
                         Dim MaxL As Integer = IndexALines(k1)(IndexALines(k1).Count - 1)
                         If indexConnectionsList(IndexALines(k1)(IndexALines(k1).Count - 1)).indexConnections.Count > 0 Then
 
@@ -2638,8 +2624,6 @@ fff:
                     For k1 = 0 To IndexBLines.Count - 1
 
 
-                        Dim tempA As New List(Of Integer)
-                        tempA = IndexBLines(k1)
                         Dim MaxL As Integer = IndexBLines(k1)(IndexBLines(k1).Count - 1)
                         If indexConnectionsList(MaxL).indexConnections.Count > 0 Then
 
@@ -2662,16 +2646,14 @@ fff:
                                             End If
 
                                             If flagedzzz Then
-                                                ' tempA is set to a copy of IndexBLines(k1), so
-                                                ' this Add lengthens only the copy. The next line
-                                                ' then appends that copy to GmbxLines, which is
-                                                ' IndexBLines. The For upper bounds were evaluated
-                                                ' once on entry, so chains added here are not
-                                                ' visited until the next round.
-                                                tempA = New List(Of Integer)(IndexBLines(k1))
+                                                ' A copy of IndexBLines(k1), lengthened by z1, is
+                                                ' appended to GmbxLines, which is IndexBLines. The
+                                                ' For upper bounds were evaluated once on entry, so
+                                                ' chains added here are not visited until the next
+                                                ' round.
+                                                Dim tempA As New List(Of Integer)(IndexBLines(k1))
                                                 tempA.Add(z1)
                                                 GmbxLines.Add(tempA)
-                                                tempA = IndexBLines(k1)
 
                                             End If
                                         End If
@@ -2887,19 +2869,15 @@ exits:
         Sub addIndex(ByRef Cadmapper As CadMapperRoads, ByRef Calc As Integer, ByRef startstationindex As Integer, ByRef EndStationIndex As Integer, ByRef StartStIndex As Integer, ByRef EndStIndex As Integer, ByRef StartCenter As Node3D, ByRef EndCenter As Node3D, ByRef roadsStart As List(Of Integer), ByRef roadsend As List(Of Integer))
             Dim distancevalue As Double = Math.Sqrt((StartCenter.X - EndCenter.X) ^ 2 + (StartCenter.Y - EndCenter.Y) ^ 2)
             'temp index containers
-            Dim flagIndex As Boolean = False
             Dim Index_first As Integer = -1
             Dim Index_second As Integer = -1
             For il1 = 0 To indexConnectionsList.Count - 1
                 'if exists station family with the correct starting index then pass
                 If indexConnectionsList(il1).StartStationIndex = startstationindex Then
-                    flagIndex = True
                     Index_first = il1
                     'This is for the first loop to check if this connection has been made from the start staion on the fist list to the statioon on the secodn list
                     For il2 = 0 To indexConnectionsList(il1).indexConnections.Count - 1
                         If indexConnectionsList(il1).indexConnections(il2).StartStIndex = StartStIndex Then
-                            'Index_first contains the staringstation for the first loop
-                            Index_first = il1
                             For il3 = 0 To indexConnectionsList(il1).indexConnections(il2).endindexes.Count - 1
                                 'Index_second contains the linear connection that defines the way between the two stations
                                 Index_second = il2
@@ -2933,7 +2911,7 @@ exits:
             ' This branch runs only when no entry exists for the start station. If the station
             ' exists but no entry matches StartStIndex, Index_first holds the station and
             ' Index_second stays -1, so the next branch adds the entry.
-            If flagIndex = False And Index_first = -1 And Index_second = -1 Then
+            If Index_first = -1 Then
                 'the connection betwen the 2 staions known has not been measured
                 Dim nodesconnexct As List(Of Integer) = Cadmapper.getroutesfromstationtostatiojn(roadsStart, roadsend, StartCenter, EndCenter, 2)
                 If nodesconnexct Is Nothing Then
