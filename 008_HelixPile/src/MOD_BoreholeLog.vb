@@ -250,7 +250,7 @@ Module MOD_BoreholeLog
                     Case 6 'Sand Vert
                     Case 7 'Soil Strength Graph
                     Case 8 'Pizeometer
-                        DrawPiezometerInstall(g, b.Piezometer, c, xStartDraw, yo, hStart, StartDepth, EndDepth, t)
+                        DrawPiezometerInstall(g, b.Piezometer, c, xStartDraw, yo, hStart, StartDepth, EndDepth, t, PageNo)
                     Case 9 'Graph
                         DrawGraphColumn(b, g, c, xStartDraw, yo, hStart, StartDepth, EndDepth, t, BoringIndex, gb, IsLastColumn, xo, dstep, PageNo)
                 End Select
@@ -1531,7 +1531,7 @@ Module MOD_BoreholeLog
 
 #Region "PiezometerDrawing"
 
-        Public Sub DrawPiezometerInstall(ByRef g As Graphics, ByRef p As MOD_PiezometerInstall.PiezometerInstall, ByRef c As MOD_BoreholeLogTemplate.BoreholeColumn, ByRef xC As Integer, ByRef yo As Integer, ByRef hStart As Integer, ByRef StartDepth As Double, ByRef EndDepth As Double, ByRef t As MOD_BoreholeLogTemplate.BoreholeLogTemplate)
+        Public Sub DrawPiezometerInstall(ByRef g As Graphics, ByRef p As MOD_PiezometerInstall.PiezometerInstall, ByRef c As MOD_BoreholeLogTemplate.BoreholeColumn, ByRef xC As Integer, ByRef yo As Integer, ByRef hStart As Integer, ByRef StartDepth As Double, ByRef EndDepth As Double, ByRef t As MOD_BoreholeLogTemplate.BoreholeLogTemplate, ByRef PageNo As Integer)
             Dim BackSegmentsDrawn As Boolean
             Dim WaterCurtainsDrawn As Boolean
             If p Is Nothing Then Exit Sub
@@ -1600,10 +1600,9 @@ Module MOD_BoreholeLog
             ' Notes come after every graphic so the text is not covered. wNote matches the 60 px
             ' boring width used in DrawPiezometerSegment, so the notes start to the right of it.
             Dim xp As Integer
-            Dim notePage As Integer = ReturnPageNumber(CInt(StartDepth), t.DepthInc)
             For Each s As MOD_PiezometerInstall.PiezometerSeg In p.Segs
                 xp = PiezometerSegmentArrowX(g, s, c, xC, yo, hStart, StartDepth, EndDepth)
-                DrawPiezometerNoteWithArrow(g, s, c, xC, yo, hStart, StartDepth, EndDepth, notePage, wNote, xp, t)
+                DrawPiezometerNoteWithArrow(g, s, c, xC, yo, hStart, StartDepth, EndDepth, PageNo, wNote, xp, t)
             Next
 
         End Sub
@@ -2553,14 +2552,13 @@ Module MOD_BoreholeLog
             Dim newStrig As String
             newStrig = MyPRoj
             ' Long names keep the first 10 characters, then "...", then a tail. For example, 50
-            ' characters with maxCount 35 give endIndex 28 and Cc 22, so characters 28 to 49
+            ' characters with maxCount 35 give endIndex 28, so characters 28 to 49
             ' follow the ellipsis, 35 characters in all.
             If MyPRoj.Length > maxCount Then
                 Dim startIndex As Integer = MyPRoj.Length - maxCount
                 Dim offsetToPoint As Integer = 10
                 Dim endIndex As Integer = startIndex + 3 + offsetToPoint
-                Dim Cc As Integer = MyPRoj.Length - endIndex
-                newStrig = MyPRoj.Substring(0, offsetToPoint) & "..." & MyPRoj.Substring(endIndex, Cc)
+                newStrig = MyPRoj.Substring(0, offsetToPoint) & "..." & MyPRoj.Substring(endIndex)
             End If
 
 
