@@ -7,17 +7,15 @@ Partial Module MOD_Buildings
         Public Sub Draw_Name2D(ByRef MyN As Integer, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef SCLx As Double, ByRef SCLz As Double, ByRef Xo As Integer, ByRef Zo As Integer, ByRef DrawWithinLimits As Boolean, OptForceX As Boolean, ByRef Xuser As Double)
             Dim X As Integer
             Dim Z As Integer
-            Dim printFont As Font = New Font("Arial", 8, FontStyle.Bold)
-            Dim myBrush As New SolidBrush(Color.Red)
             If DrawWithinLimits Then
                 ' Skips drawing when the roof elevation GradeEL + H is outside the vertical plot
                 ' range.
                 If GradeEL + H > MyG.Ymax Or GradeEL + H < MyG.Ymin Then
-                    printFont.Dispose()
-                    myBrush.Dispose()
                     Exit Sub
                 End If
             End If
+            Dim printFont As Font = New Font("Arial", 8, FontStyle.Bold)
+            Dim myBrush As New SolidBrush(Color.Red)
             If OptForceX = True Then
                 X = Xo + (Xuser - MyG.Xmin) * SCLx
             Else
@@ -268,16 +266,10 @@ L0:
                 Me.Reset_BuildingLoads(nST)
             End If
             Dim X As Integer
-            Dim FirstStage As Boolean
             ' Loads are computed for every stage before the mat is built, because the mat sums the
             ' footing loads per stage.
             For X = 0 To nST
-                If X = 0 Then
-                    FirstStage = True
-                Else
-                    FirstStage = False
-                End If
-                Me.CALC_BuildingLoads(X, FirstStage, MyI, P3)
+                Me.CALC_BuildingLoads(X, X = 0, MyI, P3)
             Next
             GenerateBuildingMat(True, P3)
         End Sub
