@@ -1658,7 +1658,7 @@ WRONG:
                 Case 0 : T = C.TimePerStage
                 Case 1 : T = C.TimeTotal / nS
                 Case 2
-                    Dim m As Integer = Math.Min(MyN, ST.Count - 1)
+                    Dim m As Integer = Math.Min(MyN, nS)
                     T = ST(m).Stage_Duration
             End Select
             Dim COSTinst As Double = T * npACT * Minst * C.C_WTR.Pumps_INST
@@ -1722,15 +1722,13 @@ WRONG:
                 Case 0 : T = C.TimePerStage * MyN
                 Case 1 : T = C.TimeTotal / nS
                 Case 2
-                    Dim m As Integer = Math.Min(MyN, ST.Count - 1)
+                    Dim m As Integer = Math.Min(MyN, nS)
                     For i As Integer = 0 To m
                         T += ST(i).Stage_Duration
                     Next
-                    If MyN > m Then
-                        For i As Integer = m + 1 To MyN
-                            T += ST(m).Stage_Duration
-                        Next
-                    End If
+                    For i As Integer = m + 1 To MyN
+                        T += ST(m).Stage_Duration
+                    Next
             End Select
             Dim COSTinst As Double = T * npACT * Minst * C.C_WTR.Pumps_INST
             STC.Time_Dewater += T
@@ -1745,8 +1743,9 @@ WRONG:
             ' running sum.
             STC.Cwtr_Pumps_I = COSTinst
             STC.Cwtr_Pumps_IT += STC.Cwtr_Pumps_I
-            STC.Cwtr += Vinst + Cmat + STC.Cwtr_Pumps_I
-            STC.Cwtr_T += Vinst + Cmat + STC.Cwtr_Pumps_I
+            Dim Cthis As Double = Vinst + Cmat + COSTinst
+            STC.Cwtr += Cthis
+            STC.Cwtr_T += Cthis
         End Sub
 
 #End Region
