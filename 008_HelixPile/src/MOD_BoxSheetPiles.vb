@@ -24,20 +24,16 @@ Module MOD_BoxSheetPiles
         End Sub
 
         Public Sub Draw(ByRef g As System.Drawing.Graphics, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Fcolor As System.Drawing.Color, ByRef FcolorIn As System.Drawing.Color, ByRef THETA As Double, ByRef SCL As Double)
-            Dim GP As New System.Drawing.Drawing2D.GraphicsPath
-            Dim GPin As New System.Drawing.Drawing2D.GraphicsPath
             Dim x1() As Double
             Dim y1() As Double
             Dim MyPEN As New System.Drawing.Pen(System.Drawing.Color.Black)
             Dim MyB As New SolidBrush(Fcolor)
-            Dim MyBin As New SolidBrush(FcolorIn)
             Dim THETAr As Double
             ' THETA is in degrees, so 90 gives 1.5708 radians. THETAr stays 0 when THETA is 0,
             ' which lets every rotation step below be skipped.
             If THETA <> 0.0 Then
                 THETAr = THETA * PI / 180.0
             End If
-            Dim MyFont As New Drawing.Font("Arial", 10)
             ' Only 0 (TYPE_BOX_Z) and 1 (TYPE_DOUBLE_BOX_U) are drawn; any other TYPE draws
             ' nothing.
             Select Case TYPE
@@ -74,7 +70,7 @@ Module MOD_BoxSheetPiles
                     SetSheetBaseCoord(True, MyBaseSheet, x1, y1, -MyBaseSheet.Tf, 0.0, THETAr, False)
                     GenAndDrawSheetPath(g, x1, y1, Xo, Yo, MyPEN, MyB, SCL)
             End Select
-            GP.Dispose() : GPin.Dispose() : MyPEN.Dispose() : MyB.Dispose() : MyBin.Dispose() : MyFont.Dispose()
+            MyPEN.Dispose() : MyB.Dispose()
         End Sub
         Public Sub Draw(ByRef g As System.Drawing.Graphics, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Fcolor As System.Drawing.Color, ByRef FcolorIn As System.Drawing.Color, ByRef THETA As Double, ByRef MyG As MODgraphs.GraphSetting)
             Dim GP As New System.Drawing.Drawing2D.GraphicsPath
