@@ -82,7 +82,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         ''' PercFromLow is taken to lie in 10..90, and every caller here clamps it first. The branch
         ''' switches at lPerc 40, which is PercFromLow 50.
         ''' </summary>
-        Public Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
+        Public Shared Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
             'we are returning the value between Qlow, Qmid, Qhigh based on three sets of values with a linear slope.  Here
             'is a nominal example The value is desired at a value of 65 percent.  The curve is linear on both slopes, however, the
             'slope differs between the mid and high curves.  We desire to know the value on these curves. If the values are
