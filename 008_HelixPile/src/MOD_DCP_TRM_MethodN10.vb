@@ -14,7 +14,7 @@ Module MOD_DCP_TRM_MethodN10
                 Perf = Math.Min(Perf, 90)
                 ' Arguments go in as high, average, low, so dHigh becomes Qlow inside the
                 ' interpolation.
-                Dim cFactor As Double = ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
+                Dim cFactor As Double = CPT_DIP_TRM_Piles.ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
                 Returnfs = ReturnVal(N10, MyI, cFactor, SOIL_TYPE)
             Else
                 Dim dLow As Double = 82
@@ -22,7 +22,7 @@ Module MOD_DCP_TRM_MethodN10
                 Dim dHigh As Double = 38
                 Dim Perf As Double = Math.Max(PercentP, 10)
                 Perf = Math.Min(Perf, 90)
-                Dim cFactor As Double = ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
+                Dim cFactor As Double = CPT_DIP_TRM_Piles.ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
                 Returnfs = ReturnVal(N10, MyI, cFactor, SOIL_TYPE)
             End If
         End Function
@@ -45,22 +45,6 @@ Module MOD_DCP_TRM_MethodN10
             End If
 
         End Function
-        Function ReturnValBetweenLowAveHigh(ByRef Qlow As Double, ByRef Qave As Double, ByRef Qhigh As Double, ByVal PercFromLow As Double) As Double
-            ' PercFromLow arrives held to 10..90, so PercFromAve runs 0..80, and at 0 the result
-            ' is exactly Qlow.
-            Dim PercFromAve As Double = PercFromLow - 10 '10% is Low---
-            '50% is the average
-            '90% is the maximum
-            'see notes page 139
-            If PercFromAve <= 40 Then
-                ' With the granular skin factors (Qlow 18, Qave 29), a percentile of 50 gives 18 +
-                ' 11*40/40 = 29.
-                ReturnValBetweenLowAveHigh = Qlow + (Qave - Qlow) * PercFromAve / 40
-            Else
-                ' With the granular Qhigh of 37, a percentile of 90 gives 29 + 8*40/40 = 37.
-                ReturnValBetweenLowAveHigh = Qave + (Qhigh - Qave) * (PercFromAve - 40) / 40
-            End If
-        End Function
 
         Function ReturnQult(ByRef SOIL_TYPE As Integer, ByRef N10 As Double, ByRef MyI As ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
             'Calculates the value of Q ultimate - variable tip resistance
@@ -72,7 +56,7 @@ Module MOD_DCP_TRM_MethodN10
                 Dim dHigh As Double = 471
                 Dim Perf As Double = Math.Max(PercentP, 10)
                 Perf = Math.Min(Perf, 90)
-                Dim cFactor As Double = ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
+                Dim cFactor As Double = CPT_DIP_TRM_Piles.ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
                 ReturnQult = ReturnVal(N10, MyI, cFactor, SOIL_TYPE)
             Else
                 Dim dLow As Double = 1955
@@ -80,7 +64,7 @@ Module MOD_DCP_TRM_MethodN10
                 Dim dHigh As Double = 895
                 Dim Perf As Double = Math.Max(PercentP, 10)
                 Perf = Math.Min(Perf, 90)
-                Dim cFactor As Double = ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
+                Dim cFactor As Double = CPT_DIP_TRM_Piles.ReturnValBetweenLowAveHigh(dHigh, dAve, dLow, Perf)
                 ReturnQult = ReturnVal(N10, MyI, cFactor, SOIL_TYPE)
             End If
         End Function
