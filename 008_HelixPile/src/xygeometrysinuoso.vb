@@ -106,7 +106,6 @@ Public Class XYdeckGeometry
         Dim delX As Double = getX(x2) - getX(x1)
         Dim delY As Double = getY(x2) - getY(x1)
         Dim drawPen As New Pen(Brushes.Black, 0.1)
-        Dim drawPen2 As New Pen(Brushes.DimGray, 1)
         ' Taking Min keeps the aspect ratio, and 0.9 leaves a margin. On a straight deck delY
         ' is zero, the height ratio becomes infinite, and the width ratio wins.
         Dim factor As Single = 0.9 * Math.Min(sectionGraphics.width / delX, sectionGraphics.height / delY)
@@ -122,7 +121,6 @@ Public Class XYdeckGeometry
         sectionGraphics.drawCartesian(drawPen, Brushes.DarkSlateGray, "X", "Y", -sectionGraphics.Midwidth * 0.9, -sectionGraphics.Midheight * 0.8, 20)
         sectionGraphics.RenderInPicture(graphics)
         drawPen.Dispose()
-        drawPen2.Dispose()
     End Sub
     Function Splinegetx(Li)
         Return XYSpline.SplineXvalue(Li)
@@ -220,12 +218,6 @@ theend:
         ParabolaSectionData.Clear()
         Dim flagConjuntoParabolico As Boolean = False
         If TypeToNext.Count > 1 Then
-            ' A leading parabola starts the first run at section 0.
-            If TypeToNext(1) = "parabola" Then
-                flagConjuntoParabolico = True
-                ParabolaSectionData.Add(New ParabolaSectionData)
-                ParabolaSectionData(0).AddSection(L(0), sectionIds(0))
-            End If
             For i = 1 To sectionIds.Count - 1
                 ' Consecutive "parabola" transitions are collected into one run, and any
                 ' "linear" transition closes the run.
