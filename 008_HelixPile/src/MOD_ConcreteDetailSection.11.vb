@@ -204,17 +204,6 @@ Partial Module MOD_ConcreteDetailSection
                     CalculatePolySliceSteelStressStrain(MyPOL.slicedPolygons(i), RM, CD, eCmax, eTmax, sCmax, sTmax, angNormal)
                 Next
             End If
-            If MyPOL.slicedPolygons Is Nothing Then Exit Sub
-            Dim x(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim y(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim A(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim B(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            For j = 1 To MyPOL.slicedPolygons.Count - 1
-                x(j) = MyPOL.slicedPolygons(j).centroid.y
-                y(j) = MyPOL.slicedPolygons(j).ResultS.strain
-                A(j) = MyPOL.slicedPolygons(j).ResultS.stress
-                B(j) = MyPOL.slicedPolygons(j).area
-            Next
 
         End Sub
         Public Sub CalculatePolySliceSteelStressStrain(ByRef R As sPolygonCl, ByRef RM As StructuralMaterial, ByRef CD As ConcreteCode, ByRef eCmax As Double, ByRef eTmax As Double, ByRef sCmax As sNodeCl, ByRef sTmax As sNodeCl, ByRef angNormal As Double)
@@ -264,17 +253,6 @@ Partial Module MOD_ConcreteDetailSection
                     CalculatePolySliceSteelStressStrainPlastic(MyPOL.slicedPolygons(i), RM, CD, eCmax, eTmax, sCmax, sTmax, angNormal, MyI, nPLASTICCenter)
                 Next
             End If
-            If MyPOL.slicedPolygons Is Nothing Then Exit Sub
-            Dim x(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim y(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim A(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            Dim B(0 To MyPOL.slicedPolygons.Count - 1) As Single
-            For j = 1 To MyPOL.slicedPolygons.Count - 1
-                x(j) = MyPOL.slicedPolygons(j).centroid.y
-                y(j) = MyPOL.slicedPolygons(j).ResultS.strain
-                A(j) = MyPOL.slicedPolygons(j).ResultS.stress
-                B(j) = MyPOL.slicedPolygons(j).area
-            Next
 
         End Sub
         Public Sub CalculatePolySliceSteelStressStrainPlastic(ByRef R As sPolygonCl, ByRef RM As StructuralMaterial, ByRef CD As ConcreteCode, ByRef eCmax As Double, ByRef eTmax As Double, ByRef sCmax As sNodeCl, ByRef sTmax As sNodeCl, ByRef angNormal As Double, ByRef MyI As ProjectInformation, ByRef nPLASTICCenter As sNodeCl)
