@@ -716,7 +716,7 @@ Module MOD_Draw2DPlan
     ''' </summary>
     Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef F As List(Of MOD_Footings.Footing), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyG As MODgraphs.GraphSetting, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim i As Integer
-        Dim MyPen As Pen, MyFontSmall As Font, MyFontMedium As Font, MyFontLarge As Font
+        Dim MyFontMedium As Font
         Dim MyZcolor As Color
         Dim MyWidthPen As Single
         Dim ZNscl As Double 'scale for Structures (u/m)
@@ -733,11 +733,8 @@ Module MOD_Draw2DPlan
         Dim y2 As Double
 
         ZNscl = SCLP
-        MyPen = New Pen(Color.Red)
         Dim SCL As Double
-        MyFontSmall = New Font("Verdana", 7)
         MyFontMedium = New Font("Verdana", 9)
-        MyFontLarge = New Font("Verdana", 11)
 
         Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)
 
@@ -765,10 +762,7 @@ Module MOD_Draw2DPlan
             End If
         Catch
         End Try
-        MyPen.Dispose()
-        MyFontSmall.Dispose()
         MyFontMedium.Dispose()
-        MyFontLarge.Dispose()
 
 
         '------------------------------------------------------------------------------------
