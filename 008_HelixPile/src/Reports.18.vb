@@ -430,14 +430,10 @@ Partial Module Reports
                     XtraReportBuilder.addImage(0, bmp)
                     XtraReportBuilder.addLine(0, "Figure: Pile cap " + pileCap.Name + " Punching Checks", SECTION_TEXT_FONT)
                     Dim ww(tt.GetUpperBound(0)) As Integer
-                    Dim w1(tt.GetUpperBound(0), tt.GetUpperBound(1)) As String
                     For ii = 0 To tt.GetUpperBound(0)
                         ww(ii) = 80
-                        For jj = 0 To tt.GetUpperBound(1)
-                            w1(ii, jj) = tt(ii, jj)
-                        Next
                     Next
-                    XtraReportBuilder.addTable(0, ww, w1, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
+                    XtraReportBuilder.addTable(0, ww, tt, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
 
 
                     Dim tt1 As String(,) = pileCap.PunchingResults.GenerateSummaryTable(ds.ProjectInfo, True)
