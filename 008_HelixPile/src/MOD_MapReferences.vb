@@ -583,14 +583,10 @@ Module MOD_MapReferences
             ' An empty key leaves no file at all, so clearing the key removes it from disk.
             If MyKey <> "" Then
 
-                Try
-                    FileClose(195)
-                    FileOpen(195, MapDirectory & "GoogleAPI.txt", OpenMode.Output)
-                    PrintLine(195, MyKey)
-                    FileClose(195)
-                Catch ex As Exception
-                    Throw
-                End Try
+                FileClose(195)
+                FileOpen(195, MapDirectory & "GoogleAPI.txt", OpenMode.Output)
+                PrintLine(195, MyKey)
+                FileClose(195)
             End If
         End Sub
         Public Function ResolveGoogleMapURL(ByRef myurl As String) As Boolean
