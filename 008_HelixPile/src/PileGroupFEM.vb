@@ -771,9 +771,9 @@ Class PileGroupFEM
         ' The process exit code is checked first, then the status the run leaves in tclSaveDir.
         ' Slab and soil results are read only when both are 0.
         If ExitCode = 0 Then OpenSeesOperator.getExitCode(tclSaveDir, ExitCode)
-        If ExitCode = 0 Then analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
         'post processing
         If ExitCode = 0 Then
+            analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = 1)
             For i = 0 To Pypiles.Count - 1
                 Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
                 Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
@@ -849,10 +849,9 @@ Class PileGroupFEM
         FileClose(1)
         OpenSeesOperator.RunTcl(tclSaveDir, tclfileName, ExitCode)
         If ExitCode = 0 Then OpenSeesOperator.getExitCode(tclSaveDir, ExitCode)
-        If ExitCode = 0 AndAlso latAnalysisType = 1 Then Pypiles(0).GetResultspushover3DfemSingle(tclSaveDir, ppiles(0).MyPile.MyRes.LateralPY(ist).PY, latoptionsst.PushoverDOF)
         'post processing
-
         If ExitCode = 0 Then
+            If latAnalysisType = 1 Then Pypiles(0).GetResultspushover3DfemSingle(tclSaveDir, ppiles(0).MyPile.MyRes.LateralPY(ist).PY, latoptionsst.PushoverDOF)
             For i = 0 To Pypiles.Count - 1
                 Dim stressp As MOD_HelicalPileResults.StressPoint = preparePilemesh(ppiles(i).MyPile.MyRes.StressPoints(ist))
                 Pypiles(i).analysisResultsPilegroupFEM(i, stressp, ppiles(i).MyPile.MyRes.StressPoints(ist), tclSaveDir, ppiles(i).MyPile.MyRes.LateralPY(ist).PY)
