@@ -262,9 +262,8 @@ Partial Module MOD_Wales3D
                                 ' half the wall width instead, and the full width is kept in
                                 ' thkIfcapBeamOrg.
                                 If IsCapBeam Then
-                                    AddOnCapL = 0.0
-                                    ' If the wall lookup throws, AddOnCapL and thkIfcapBeamOrg
-                                    ' stay at 0.
+                                    ' If the wall lookup throws, thkIfcapBeamOrg stays at 0, and so
+                                    ' does AddOnCapL.
                                     ReadWallWidth(P3, MyI, MOD_ENUMS.WallTypeClasses.TimberWall, thkIfcapBeamOrg)
                                     AddOnCapL = thkIfcapBeamOrg / 2
 
