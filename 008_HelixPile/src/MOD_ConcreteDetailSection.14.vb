@@ -219,9 +219,9 @@ Partial Module MOD_ConcreteDetailSection
             Dim ep = ht / 2 'assume the prestressed tendons are at the center of the beam
             Dim et = ht / 2
             Dim e = yt - et
-            ' With perimeter = 4*Sqrt(An), An / perimeter = Sqrt(An)/4, so ks reaches 0 for An of
-            ' about 1990 or more; An = 144 gives a ratio of 3 and ks = 1.06.
-            Dim ks = Max(1.45 - 0.13 * An / perimeter, 0) 'non zero if An / perimeter <= 11.154
+            ' With perimeter = 4*Sqrt(An), An / perimeter = Sqrt(An)/4, so ks is held at 1.0 for An of
+            ' about 192 or more; An = 144 gives a ratio of 3 and ks = 1.06.
+            Dim ks = Max(1.45 - 0.13 * An / perimeter, 1.0) 'at least 1.0; above 1.0 if An / perimeter < 3.46
             ' H = 70 gives kh = 1.0 and ksd = 1.02.
             Dim kh = 1.56 - 0.008 * H
             ' fci = 4 gives kcs = 1.0 and time factors t / (45 + t), e.g. 90 days gives 0.667.
@@ -238,7 +238,7 @@ Partial Module MOD_ConcreteDetailSection
             Dim Fsd_td_ti = 1.9 * ks * kh * kcs * ktd_td_ti * ti ^ (-0.118)
             Dim Fsd_tf_td = 1.9 * ks * kh * kcs * ktd_tf_td * td ^ (-0.118)
 
-            Dim phis_td_ti = ks * ksd * ktd_td_ti * 0.00048
+            Dim phis_td_ti = ks * ksd * kcs * ktd_td_ti * 0.00048
 
             ' e is yt minus half depth, with tendons assumed at mid-depth.
             Dim reduction1 = 1 / (1 + Epsi / Eci * Apstotal / An * (1 + An * e ^ 2 / Ig) * (1 + 0.7 * Fsd_td_ti))
@@ -382,7 +382,7 @@ Partial Module MOD_ConcreteDetailSection
             ' Strain varies linearly with depth, eps(li) = ecpr_Top*(1 - li/H) + ecpr_Bot*li/H, so
             ' P1, P2 and M1, M2 weight the top and bottom strains; these two lines solve force and
             ' moment balance against the prestress. M1 of zero gives a division by zero.
-            ecpr_Bot = -fsrpPr / (P2 - P1 * (Mprestress + M2) / M1)
+            ecpr_Bot = (-fsrpPr + P1 * Mprestress / M1) / (P2 - P1 * M2 / M1)
             ecpr_Top = (-fsrpPr - P2 * ecpr_Bot) / P1
 
         End Sub
