@@ -230,12 +230,12 @@ Partial Module MOD_ConcreteDetailSection
                 '
                 If newM < 0 Then
 
-                    Tmp += 1
                     ' After the first ten steps, a point identical to the previous one means the
                     ' profile no longer changes the result, so the loop stops.
-                    If i > 10 And newM = Menv(Tmp - 1) And Nenv(Tmp - 1) = -NewN Then
+                    If i > 10 And newM = Menv(Tmp) And Nenv(Tmp) = -NewN Then
                         Exit For
                     End If
+                    Tmp += 1
                     ReDim Preserve Menv(Tmp)
                     ReDim Preserve Nenv(Tmp)
                     ReDim Preserve eC(Tmp)
