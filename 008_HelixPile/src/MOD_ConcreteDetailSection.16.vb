@@ -131,9 +131,9 @@ Partial Module MOD_ConcreteDetailSection
 
             Else
 
-                ' Between 0.8·eFD and eFD the factor falls linearly to 0.55 at eT = eFD; for
-                ' example eT = 0.9·eFD gives 1.55 - 0.9 = 0.65.
-                PHI_MAT = 1.55 - eT / eFD
+                ' Between 0.8·eFD and eFD the factor falls linearly from 0.7 to 0.55 at eT = eFD; for
+                ' example eT = 0.9·eFD gives 1.3 - 0.675 = 0.625.
+                PHI_MAT = 1.3 - 0.75 * eT / eFD
 
             End If
 
