@@ -236,7 +236,7 @@ Partial Module MOD_ConcreteDetailSection
 
 
             Dim Ti As Integer = Aex.GetUpperBound(0)
-            Me.MyPoly = New classPolygonSlice(Aex, Aey, Me.Incline, AreaV, OptSetReinforcement)
+            Me.MyPoly = New classPolygonSlice(Aex, Aey, Me.Incline, AreaV, OptReSlice)
 
             If OptSetReinforcement Then
                 Dim NS As Double = 1
@@ -448,7 +448,7 @@ Partial Module MOD_ConcreteDetailSection
 
                 Case 10 ''DOUBLE-H BEAM
                     tempSP1 = 1
-                    Me.SetPolyDoubleHbeam(MyPOL, Me.MyPoly, PB, tempSP1, OptReslice, THETAradBase)
+                    Me.SetPolyDoubleHbeam(MyPOL, GENpol, PB, tempSP1, OptReslice, THETAradBase)
 
             End Select
 
@@ -512,6 +512,7 @@ Partial Module MOD_ConcreteDetailSection
             ' An internal profile cuts its outline out of the concrete polygon, always with
             ' reslicing on, whatever OptReslice says.
             If PB.IsInternal Then GenPOL.addIsland(Xsteel, Ysteel, True)
+            GP.Dispose()
 
 
         End Sub
@@ -573,6 +574,7 @@ Partial Module MOD_ConcreteDetailSection
 
             MyPOL = New classPolygonSlice(Xsteel, Ysteel, Me.Incline, prec_sp1, OptReslice)
             If PB.IsInternal Then GenPOL.addIsland(Xsteel, Ysteel, True)
+            GP.Dispose()
 
 
         End Sub
@@ -634,6 +636,7 @@ Partial Module MOD_ConcreteDetailSection
 
             MyPOL = New classPolygonSlice(Xsteel, Ysteel, Me.Incline, prec_sp1, OptReslice)
             If PB.IsInternal Then GenPOL.addIsland(Xsteel, Ysteel, True)
+            GP.Dispose()
 
 
         End Sub
@@ -674,6 +677,17 @@ Partial Module MOD_ConcreteDetailSection
             Next
 
             MyPOL.addIsland(Asx, Asy, OptReslice)
+            ' An internal pipe cuts only its wall out of the concrete, so the fill stays: the
+            ' island runs round the outer circle, steps in at angle 0 and runs back round the hole.
+            If PB.IsInternal Then
+                Dim Kx(2 * Nang + 1), Ky(2 * Nang + 1) As Double
+                For i = 0 To 2 * Nang + 1
+                    TETAcir = 2 * Math.PI * If(i <= Nang, i, 2 * Nang + 1 - i) / Nang
+                    Kx(i) = PB.x + If(i <= Nang, Ra + PB.BM.tP, Ra) * Math.Cos(TETAcir)
+                    Ky(i) = PB.y + If(i <= Nang, Ra + PB.BM.tP, Ra) * Math.Sin(TETAcir)
+                Next
+                GenPOL.addIsland(Kx, Ky, True)
+            End If
 
 
         End Sub
@@ -713,6 +727,12 @@ Partial Module MOD_ConcreteDetailSection
                 ASY(i) += PB.y
             Next
             MyPOL = New classPolygonSlice(ASx, ASY, Me.Incline, AreaV, OptReslice)
+            ' An internal profile cuts only its wall out of the concrete: the island runs round
+            ' the outline, steps in at the first corner and runs back round the hole.
+            Dim Kx(9), Ky(9) As Double
+            For i = 0 To 4
+                Kx(i) = ASx(i Mod 4) : Ky(i) = ASY(i Mod 4)
+            Next
 
 
             ' The outer arrays are already rotated and moved, so the inner rectangle is rebuilt
@@ -750,6 +770,10 @@ Partial Module MOD_ConcreteDetailSection
                 ASY(i) += PB.y
             Next
             MyPOL.addIsland(ASx, ASY, OptReslice)
+            For i = 5 To 9
+                Kx(i) = ASx((9 - i) Mod 4) : Ky(i) = ASY((9 - i) Mod 4)
+            Next
+            If PB.IsInternal Then GenPOL.addIsland(Kx, Ky, True)
 
 
         End Sub
