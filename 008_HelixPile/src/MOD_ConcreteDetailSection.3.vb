@@ -172,7 +172,8 @@ Partial Module MOD_ConcreteDetailSection
 
             Dim XT(0 To 3) As Double
             Dim YT(0 To 3) As Double
-            ' The island lies between the two webs, centred on the origin. Its half-width is bf/2
+            ' The island lies between the two webs, built about the origin and then turned and
+            ' moved with the outline. Its half-width is bf/2
             ' - tw/2 and its half-height is tx, the web clear height. With bf = 100, tw = 10 it
             ' spans ±45.
             ty = (PB.BM.bf / 2 - PB.BM.tw / 2)
@@ -184,6 +185,14 @@ Partial Module MOD_ConcreteDetailSection
             XT(1) = -ty
             XT(2) = ty
             XT(3) = ty
+
+            If THETArad <> 0 Then
+                Call Rotate_CoordinatesMult(XT, YT, 0.0#, 0.0#, THETArad)
+            End If
+
+            If PB.x <> 0 Or PB.y <> 0 Then
+                Call Move_Coordinates(XT, YT, PB.x, PB.y)
+            End If
 
             MyPOL.addIsland(XT, YT, OptReslice)
 
