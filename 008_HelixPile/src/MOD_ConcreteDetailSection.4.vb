@@ -374,6 +374,7 @@ Partial Module MOD_ConcreteDetailSection
                 End If
                 If NBotRebars > 1 Then
                     If Not OptCountBotRebars Then
+                        dbot = dbot / (NBotRebars + 1)
                         Xtloc = XBOTL + dbot * Math.Max(NBotRebars / 2, 1)
                         Xbloc = XBOTR - dbot * Math.Max(NBotRebars / 2, 1)
                     Else
@@ -480,6 +481,7 @@ Partial Module MOD_ConcreteDetailSection
                 End If
                 If NBotRebars > 1 Then
                     If Not OptCountBotRebars Then
+                        dbot = dbot / (NBotRebars + 1)
                         Xtloc = ymax - dbot * Math.Max(NBotRebars / 2, 1)
                         Xbloc = ymin + dbot * Math.Max(NBotRebars / 2, 1)
                         If Not IsEven(NBotRebars) Then
@@ -514,7 +516,7 @@ Partial Module MOD_ConcreteDetailSection
             DX = 1 * (PMX.x - PMN.x)
             DY = 1 * (PMX.y - PMN.y)
             d = 80
-            SC = Math.Min((H - Xo - d) / DY, (W - Yo - d) / DX)
+            SC = Math.Min((H - Yo - d) / DY, (W - Xo - d) / DX)
             If SC = 0 Then
                 SC = Math.Max(H / DY, W / DX)
             End If
@@ -571,7 +573,7 @@ Partial Module MOD_ConcreteDetailSection
             ' The scale is the smaller of the fits in the two directions after an 80 margin. A box
             ' 400 wide and 600 high, with H 760, W 500 and Xo and Yo at 0, gives min(680/600,
             ' 420/400) = 1.05.
-            SC = Math.Min((H - Xo - d) / DY, (W - Yo - d) / DX)
+            SC = Math.Min((H - Yo - d) / DY, (W - Xo - d) / DX)
             ' The fallbacks only catch an exact 0. A zero extent gives an infinite ratio, which
             ' Min passes over in favour of the other direction.
             If SC = 0 Then
@@ -675,6 +677,7 @@ Partial Module MOD_ConcreteDetailSection
                     Me.PolyBeams(i).drawMe(g, OptDrawSlices, Xo, Yo, SCL, MyG, GRP1, Color.Crimson)
                     GRPD.AddPath(GRP1, True)
                 Next
+                GRP1.Dispose()
             End If
 
             If OptDrawPlastic Then
