@@ -106,6 +106,7 @@ Partial Module MOD_ConcreteDetailSection
                 mypol.sDrawPolygonCustomScaleAtReferencePoint(Pens.Black, g, X1, Y1, SCL, GRPD, ConvDX)
 
             End If
+            GRPD.Dispose()
 
 
         End Sub
@@ -230,6 +231,8 @@ Partial Module MOD_ConcreteDetailSection
             Dim pn As New Pen(Fcolor)
             g.DrawLine(pn, X1, Y1 - 2 * PB_R, X1, Y1 + 2 * PB_R)
             g.DrawLine(pn, X1 - 2 * PB_R, Y1, X1 + 2 * PB_R, Y1)
+            pn.Dispose()
+            bbr.Dispose()
 
         End Sub
         ''' <summary>
@@ -252,6 +255,8 @@ Partial Module MOD_ConcreteDetailSection
             Dim pn As New Pen(Fcolor)
             g.DrawLine(pn, X1, Y1 - 2 * PB_R, X1, Y1 + 2 * PB_R)
             g.DrawLine(pn, X1 - 2 * PB_R, Y1, X1 + 2 * PB_R, Y1)
+            pn.Dispose()
+            bbr.Dispose()
 
 
         End Sub
@@ -341,6 +346,7 @@ Partial Module MOD_ConcreteDetailSection
                 DrawDimension(g, P2, MyPoly.polygons(1).vertex(1), Mysize, 0 - Mysize, MYSTR, Color.Black, MyF1, Xo, Yo, SCL, MyG)
 
             End Select
+            MyF1.Dispose()
 
         End Sub
         ''' <summary>
@@ -440,6 +446,7 @@ Partial Module MOD_ConcreteDetailSection
             ' SCLR 500 gives 6 px.
             ppn.Width = Math.Max(CDbl(1), R.RB.D * SCLR)
             g.DrawPath(ppn, R.GRP)
+            ppn.Dispose()
 
         End Sub
 
