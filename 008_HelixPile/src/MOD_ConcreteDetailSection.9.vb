@@ -158,7 +158,7 @@ Partial Module MOD_ConcreteDetailSection
             ReDim Preserve PHI(CurrentLine)
             Nenv(CurrentLine) = Pmax
             ' The opening row is scaled by the prestress factor only for prestressed ACI sections.
-            ' The closing row below is scaled for every ACI section.
+            ' The closing row below is scaled the same way.
             If CS.PRS.PrestressType <> ConcreteSection.enumPrestress.NONE Then
                 If CD.IsACI = True Then
                     Nenv(CurrentLine) = Pmax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
@@ -277,6 +277,7 @@ Partial Module MOD_ConcreteDetailSection
             ' If the previous row's axial force is zero, the last row is dropped. Otherwise a row
             ' is appended with moment left at zero and the previous axial force copied, which
             ' closes the negative-moment branch on the zero-moment axis.
+            Dim appendRow As Boolean = (Nenv(CurrentLine - 1) <> 0)
             If Nenv(CurrentLine - 1) = 0 Then
                 CurrentLine = CurrentLine - 1
             Else
@@ -288,7 +289,7 @@ Partial Module MOD_ConcreteDetailSection
             ReDim Preserve Nenv(CurrentLine)
 
 
-            Nenv(CurrentLine) = Nenv(CurrentLine - 1)
+            If appendRow Then Nenv(CurrentLine) = Nenv(CurrentLine - 1)
             ReDim Preserve eC(CurrentLine)
             ReDim Preserve eT(CurrentLine)
             ReDim Preserve NAexists(CurrentLine)
@@ -428,7 +429,7 @@ Partial Module MOD_ConcreteDetailSection
             ReDim Preserve sNA(CurrentLine)
             ReDim Preserve PHI(CurrentLine)
             Nenv(CurrentLine) = Pmax
-            If CD.IsACI = True Then
+            If CD.IsACI = True AndAlso CS.PRS.PrestressType <> ConcreteSection.enumPrestress.NONE Then
                 Nenv(CurrentLine) = Pmax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
             End If
 
