@@ -406,7 +406,7 @@ Partial Module MOD_ConcreteDetailSection
                 'space
                 If S.S_y IsNot Nothing Then
                     s1 = S.S_y(0)
-                    If S.S_x.GetUpperBound(0) > 0 Then s1 = S.S_y(1) - S.S_y(0)
+                    If S.S_y.GetUpperBound(0) > 0 Then s1 = S.S_y(1) - S.S_y(0)
                 Else
                     s1 = DefaultCm
                 End If
@@ -418,7 +418,7 @@ Partial Module MOD_ConcreteDetailSection
             Dim SecondSpace As Double = DefaultCm
             If Gx AndAlso S.S_y IsNot Nothing Then
                 SecondSpace = S.S_y(0)
-                If S.S_x.GetUpperBound(0) > 0 Then SecondSpace = S.S_y(1) - S.S_y(0)
+                If S.S_y.GetUpperBound(0) > 0 Then SecondSpace = S.S_y(1) - S.S_y(0)
 
             End If
             If Gy AndAlso S.S_x IsNot Nothing Then
@@ -566,7 +566,7 @@ Partial Module MOD_ConcreteDetailSection
                         ' bar.
                         Dim Nr As Integer = S.RStop(0).N
                         If Nr >= 1 Then
-                            Call Add_ReinforcementLine(-DX, DX, 0, 0, S.RStop(0).R, Nr, "Top", Me.MyRB, 0) 'Istruction to set reinforcement dimension for Rectangular sections 
+                            Call Add_ReinforcementLine(-BX, BX, 0, 0, S.RStop(0).R, Nr, "Top", Me.MyRB, 0) 'Istruction to set reinforcement dimension for Rectangular sections 
                         End If
                     End If
 
