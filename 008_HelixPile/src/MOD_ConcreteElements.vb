@@ -1106,7 +1106,7 @@ Module MOD_ConcreteElements
                 Case SEC_CIRCULAR_SOLID
                     ' For circular sections only the bar count is sized here. The returned bar is
                     ' the section's first top bar.
-                    nRtop = ReturnRequiredBars_NumberCircular(Ast, SC.RSbot(0).R, RB, Standrd, DEFBar, SF1)
+                    nRtop = ReturnRequiredBars_NumberCircular(Ast, SC.RStop(0).R, RB, Standrd, DEFBar, SF1)
                     RS = SC.RStop(0).R
 
             End Select
@@ -1384,6 +1384,8 @@ Module MOD_ConcreteElements
             ' AddNAxisToObjCorrelation.
             C.GraphControl.GraphPane.GraphObjList.Clear()
             DetailSec(indx).Draw(g, False, False, MyCSCL, 0, 0, MyG, Gpath, 0, True, True)
+            g.Dispose()
+            Gpath.Dispose()
             Dim imgobj As New ImageObj(BM, RecImg, CoordType.PaneFraction, AlignH.Right, AlignV.Top)
             imgobj.IsScaled = False
 
@@ -1756,8 +1758,11 @@ Module MOD_ConcreteElements
                     g.DrawLine(LPEN, xL, ytxt, xR, ytxt)
                     g.DrawString(TXT, fNm, Brushes.Black, xPos, ytxt)
                 Next
-
+                LPEN.Dispose()
             End If
+            DottPen.Dispose()
+            SPen.Dispose()
+            fNm.Dispose()
         End Sub
         ''' <summary>
         ''' Column version of the side view: length runs down the screen from the top at L, and
@@ -1916,8 +1921,8 @@ Module MOD_ConcreteElements
                         MODgraphs.DrawDimension(g, xR + 35, yTopcrit, xR + 35, yR, 10, -10, TXT1, Color.Black, fNm)
 
                     End If
-                    If L - (2 * Lcrit_Start) > 0 Then
-                        TXT1 = Math.Round((L - 2 * Lcrit_Start) * GeneralInfo.ConvLD) & " " & GeneralInfo.UnitD
+                    If L - Lcrit_Start - Lcrit_End > 0 Then
+                        TXT1 = Math.Round((L - Lcrit_Start - Lcrit_End) * GeneralInfo.ConvLD) & " " & GeneralInfo.UnitD
                         MODgraphs.DrawDimension(g, xR, yBotCrit, xR, yTopcrit, 10, -10, TXT1, Color.Black, fNm)
                         TXT1 = Sections(j).Rv.Name & "/" & Math.Round(ShearReinfSpacing_NotCritical, Project3D.GeneralInfo.RoundDX) & " " & GeneralInfo.UnitD
                         MODgraphs.DrawDimension(g, xR + 35, yBotCrit, xR + 35, yTopcrit, 10, -10, TXT1, Color.Black, fNm)
@@ -1983,7 +1988,11 @@ Module MOD_ConcreteElements
                     MODgraphs.DrawDimension(g, Xtxt, xR, Xtxt, xL, 0, 0, TXT, Color.Empty, fNm)
 
                 End If
+                LPEN.Dispose()
             End If
+            DottPen.Dispose()
+            SPen.Dispose()
+            fNm.Dispose()
         End Sub
         ''' <summary>
         ''' Column counterpart of SetScaleAndInfoSideView. L fits the vertical space, and the
