@@ -33,7 +33,7 @@ Partial Module MOD_ConcreteSections
                 For i = 0 To FX.GetUpperBound(0)
                     ' Each point starts from the zero-load capacities. A point with FX and MX both
                     ' zero reports those values with ratio 0.
-                    TEMP_MX = CDbl(Mcap2) : EPanel = CDbl(Mcap) : Mut = CDbl(Pcap) : Pul = CDbl(Pcap) : Pact = Mut : MCOMB = EPanel : RAT = 0 : ELB = 0
+                    TEMP_MX = CDbl(Mcap2) : EPanel = CDbl(Mcap) : Mut = CDbl(Pcap2) : Pul = CDbl(Pcap) : Pact = Mut : MCOMB = EPanel : RAT = 0 : ELB = 0
                     If FX(i) <> 0 Or MX(i) <> 0 Then
                         If UseCombinedMethodB = False Then
                             Try
@@ -530,6 +530,8 @@ Partial Module MOD_ConcreteSections
                     ' With a pipe, this is the ring between H and the pipe's outer diameter. H=800
                     ' and D=610 give about 210,400.
                     AE -= (Math.PI * (Me.SteelBMS(0).BM.D ^ 2)) / 4
+                Else
+                    AE = 0
                 End If
             Else
                 AE -= Me.SteelBMS(0).BM.A
