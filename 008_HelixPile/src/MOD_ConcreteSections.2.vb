@@ -85,12 +85,12 @@ Partial Module MOD_ConcreteSections
 
         S2.TreatAsSlab = S1.TreatAsSlab
 
+        If S1.RSleft IsNot Nothing Then i3 = S1.RSleft.GetUpperBound(0) Else i3 = -1
+        If S1.RSright IsNot Nothing Then i4 = S1.RSright.GetUpperBound(0) Else i4 = -1
+
         Try
             i1 = S1.RStop.GetUpperBound(0)
             i2 = S1.RSbot.GetUpperBound(0)
-
-            i3 = S1.RSleft.GetUpperBound(0)
-            i4 = S1.RSright.GetUpperBound(0)
 
         Catch ex As Exception
             i1 = 0
@@ -100,7 +100,7 @@ Partial Module MOD_ConcreteSections
             ConcElResetReinforcementLayers(S1, i0, intTemp)
         End Try
         S1.nLtop = i1
-        S1.nLtop = i2
+        S1.nLbot = i2
 
         S2.ClearanceType = S1.ClearanceType
 
