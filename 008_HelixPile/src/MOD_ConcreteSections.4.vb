@@ -269,7 +269,7 @@ Partial Module MOD_ConcreteSections
                 Tw = 60
                 Bf = 0
                 H = 65
-                H = 6
+                H = 60
                 A = Tw * H
                 N_stirrup_legs = 4
             End If
