@@ -41,8 +41,7 @@ Partial Module MOD_ConcreteSections
                     Case "Section_At_top_of_column" : Section_At_top_of_column = CBool(cN.InnerText)
                     Case "MyColor"
                         ' The colour is stored as one signed ARGB integer.
-                        Dim ARGB As Integer = CInt(cN.InnerText)
-                        MyColor = Color.FromArgb(ARGB)
+                        MyColor = Color.FromArgb(CInt(cN.InnerText))
                     Case "ClearanceType" : ClearanceType = CInt(cN.InnerText)
 
                     Case "E" : E = CDbl(cN.InnerText)
@@ -78,17 +77,13 @@ Partial Module MOD_ConcreteSections
                         ' Old files kept a single clearance per side. It goes into the first set
                         ' of that side and is scaled at once, because the scaling after the loop
                         ' does not cover clearances. For example, 25 becomes 2.5.
-                        RStop(0).c = CDbl(cN.InnerText)
-                        If CONVERT15 Then RStop(0).c *= 0.1
+                        RStop(0).c = CDbl(cN.InnerText) * If(CONVERT15, 0.1, 1.0)
                     Case "Bottom_Clearance"
-                        RSbot(0).c = CDbl(cN.InnerText)
-                        If CONVERT15 Then RSbot(0).c *= 0.1
+                        RSbot(0).c = CDbl(cN.InnerText) * If(CONVERT15, 0.1, 1.0)
                     Case "Left_Clearance"
-                        RSleft(0).c = CDbl(cN.InnerText)
-                        If CONVERT15 Then RSleft(0).c *= 0.1
+                        RSleft(0).c = CDbl(cN.InnerText) * If(CONVERT15, 0.1, 1.0)
                     Case "Right_Clearance"
-                        RSright(0).c = CDbl(cN.InnerText)
-                        If CONVERT15 Then RSright(0).c *= 0.1
+                        RSright(0).c = CDbl(cN.InnerText) * If(CONVERT15, 0.1, 1.0)
 
                     Case "W" : W = CDbl(cN.InnerText)
                     Case "Fc" : Fc = CDbl(cN.InnerText)
