@@ -211,16 +211,23 @@ Partial Module MOD_ConcreteSections
             S2.TreatAsSlab = Me.TreatAsSlab
             Dim nlt As Integer
             Dim nlb As Integer
-            ' GetUpperBound throws when RStop or RSbot is Nothing. In that case both counts fall
-            ' back to 0 and this source section is itself reset to one top and one bottom layer,
-            ' so copying also changes the source.
+            ' GetUpperBound throws when RStop or RSbot is Nothing. When only RSbot is missing, this
+            ' source section gets one empty bottom layer and keeps its top layers; otherwise both
+            ' counts fall back to 0 and it is reset to one top and one bottom layer, so copying
+            ' also changes the source.
             Try
                 nlt = Me.RStop.GetUpperBound(0)
                 nlb = Me.RSbot.GetUpperBound(0)
             Catch ex As Exception
-                nlt = 0
-                nlb = 0
-                ConcElResetReinforcementLayers(Me, 0, 0)
+                If Me.RStop IsNot Nothing Then
+                    nlb = 0
+                    ReDim Me.RSbot(0)
+                    Me.RSbot(0) = New ReinforcementSet
+                Else
+                    nlt = 0
+                    nlb = 0
+                    ConcElResetReinforcementLayers(Me, 0, 0)
+                End If
             End Try
             ' A missing side array gives -1, which later makes S2's matching side array Nothing
             ' instead of an empty one.
@@ -286,6 +293,7 @@ Partial Module MOD_ConcreteSections
 
             End If
             If nright >= 0 Then
+                ReDim S2.RSright(nright)
                 For i = 0 To nright
                     If Me.RSright(i) Is Nothing Then Me.RSright(i) = New ReinforcementSet
                     S2.RSright(i) = Me.RSright(i).clone
