@@ -161,6 +161,7 @@ Partial Module MOD_ConcreteSections
                 ' Uses index 2 when it exists, otherwise the last material. For example, an upper
                 ' bound of 1 gives index 1.
                 CS(I1).RebarMatIndex = Math.Min(2, RebarSteel.GetUpperBound(0))
+                CS(I1).Fy = RebarSteel(CS(I1).RebarMatIndex).Ft(0)
             Next I1
         End Sub
         ''' <summary>
@@ -314,6 +315,7 @@ Partial Module MOD_ConcreteSections
                 Next i
                 ' Overwrites the last vertex with the first so the path ends where it starts. The
                 ' point count stays NV + 1.
+                Xp(NV) = Xp(0)
                 Yp(NV) = Yp(0)
 
                 ' The load vector runs from the origin toward (M, P). Its angle sets the ray that
