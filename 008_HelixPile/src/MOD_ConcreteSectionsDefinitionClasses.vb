@@ -249,18 +249,18 @@ Partial Module MOD_ConcreteSections
 			Dim SsumN As Double = 0
 			For Each LL As ReinforcementSet In Me.RStop
 				Ascp += LL.N * LL.R.Ast
-				SsumP += LL.N * LL.Ast * (aE - 1) * LL.C
+				SsumP += LL.N * LL.R.Ast * (aE - 1) * LL.C
 			Next
 			' Bottom covers are measured from the bottom face, so H - C turns them into depths
 			' from the top, like xU.
 			For Each LL As ReinforcementSet In Me.RSbot
 				Ascn += LL.N * LL.R.Ast
-				SsumN += LL.N * LL.Ast * (aE - 1) * (Me.H - LL.C)
+				SsumN += LL.N * LL.R.Ast * (aE - 1) * (Me.H - LL.C)
 			Next
 			' The transformed area adds (aE - 1) times all top and bottom bars to the gross area.
 			' For Bf=300, H=500, aE=15 and 1200 of steel: Aeq=150000+16800=166800.
 			Aeq = Me.Bf * Me.H + (aE - 1) * (Ascp + Ascn)
-			xU = (Me.Bf * Me.H ^ 2 + SsumN + SsumP) / (Me.Bf * Me.H + Ascp + Ascn)
+			xU = (Me.Bf * Me.H ^ 2 / 2 + SsumN + SsumP) / Aeq
 			Dim SummmP As Double = 0
 			Dim SummmN As Double = 0
 			For Each LL As ReinforcementSet In Me.RStop
