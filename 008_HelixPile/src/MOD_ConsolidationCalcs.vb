@@ -29,7 +29,7 @@ Module MOD_ConsolidationCalcs
             CalculateStrainsAndVoidRatios(c, c.eo)
 
             'final water content
-            If c.Data IsNot Nothing Then
+            If c.Data IsNot Nothing AndAlso c.Data.Count > 0 Then
                 ' The last reading is treated as the end of the test.
                 Dim nn = c.Data.Count - 1
                 Dim e_final As Double = c.Data(nn).e
@@ -42,7 +42,7 @@ Module MOD_ConsolidationCalcs
 
         Public Shared Sub CalculateStrainsAndVoidRatios(ByRef c As ConsolidationRawData, ByRef eo As Object)
             Dim factor As Double = 1
-            If c.DeflectionUnits = 0 Then factor = 0.03937007874015748
+            If c.DeflectionUnits = 0 Then factor = 25.4
             For Each p In c.Data
                 p.Strain = p.Cumulative_Deflection * factor / c.Height_mm
             Next
