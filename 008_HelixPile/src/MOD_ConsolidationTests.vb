@@ -110,21 +110,21 @@ Module MOD_ConsolidationTests
             w.WriteElementString("Dry_Density", Dry_Density)
             w.WriteElementString("Water_Content", Water_Content)
             w.WriteElementString("Wt_Spec_tare", Wt_Spec_tare)
-            w.WriteElementString("Wt_Tare ", Wt_Tare)
+            w.WriteElementString("Wt_Tare", Wt_Tare)
             If WC_Wt_Wet IsNot Nothing Then
-                w.WriteElementString("WC_Wt_Wet ", WC_Wt_Wet)
+                w.WriteElementString("WC_Wt_Wet", WC_Wt_Wet)
             End If
             If WC_Wt_Dry IsNot Nothing Then
-                w.WriteElementString("WC_Wt_Dry ", WC_Wt_Dry)
+                w.WriteElementString("WC_Wt_Dry", WC_Wt_Dry)
             End If
             If Wc_Wt_Tare IsNot Nothing Then
-                w.WriteElementString("Wc_Wt_Tare ", Wc_Wt_Tare)
+                w.WriteElementString("Wc_Wt_Tare", Wc_Wt_Tare)
             End If
 
             w.WriteElementString("Dry_Density_After", Dry_Density_After)
             w.WriteElementString("Water_Content_After", Water_Content_After)
 
-            w.WriteElementString("Gs ", Gs)
+            w.WriteElementString("Gs", Gs)
             If Po IsNot Nothing Then
                 w.WriteElementString("Po", Po)
             End If
@@ -138,17 +138,17 @@ Module MOD_ConsolidationTests
                 w.WriteElementString("Cc", Cc)
             End If
             If Cv50_Typical IsNot Nothing Then
-                w.WriteElementString("Cv50_Typical ", Cv50_Typical)
+                w.WriteElementString("Cv50_Typical", Cv50_Typical)
             End If
             If Cv90_Typical IsNot Nothing Then
-                w.WriteElementString("Cv90_Typical ", Cv90_Typical)
+                w.WriteElementString("Cv90_Typical", Cv90_Typical)
             End If
 
             If Note_Init IsNot Nothing Then
-                w.WriteElementString("Note_Init ", Note_Init)
+                w.WriteElementString("Note_Init", Note_Init)
             End If
             If Note_Final IsNot Nothing Then
-                w.WriteElementString("Note_Final ", Note_Final)
+                w.WriteElementString("Note_Final", Note_Final)
             End If
 
             If eo IsNot Nothing Then
