@@ -219,7 +219,7 @@ Module MOD_CriticalCrackinStrainProfile
             Ref &= "23. G.S. LITTLEJOHN: DiscussionConf. on settlement of structures, Cambridge, 1974, 764-767" & vbCrLf
             Dim I As New DeformationModeBuilding
             I.Mode = ModeDeform_6Tension
-            I.eCrit = 0.0002
+            I.eCrit = 0.00025
             I.eMIN = 0.00025
             I.eMax = 0.0003
             I.Describe = ModeDescribeS(I.Mode)
