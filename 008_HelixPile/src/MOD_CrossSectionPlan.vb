@@ -191,6 +191,7 @@ Module MOD_CrossSectionPlan
             c.FenceDiagramRatio = FenceDiagramRatio
             c.FenceDiagramtoplength = FenceDiagramtoplength
             c.FenceDiagrambottomlength = FenceDiagrambottomlength
+            c.Transparency = Transparency
 
 
             c.Top = Top
@@ -413,6 +414,9 @@ Module MOD_CrossSectionPlan
             DrawLeaderFrom_AddToPath(g, X3, Y3, H, ang, 10, 0, Name, MyPen, MyFontMedium, 0, MyPathN)
             MyPathN.Widen(sketchpen)
             Path.DetectPath.GRP.AddPath(MyPathN, False)
+            MyPath.Dispose()
+            MyPathN.Dispose()
+            sketchpen.Dispose()
         End Sub
         ''' <summary>
         ''' Plan-view version, in which the label is blanked when the plan is zoomed out.
@@ -449,6 +453,9 @@ Module MOD_CrossSectionPlan
             DrawLeaderFrom_AddToPath(g, X3, Y3, H, ang, 10, 0, CPLName, MyPen, MyFontMedium, 0, MyPathN)
             MyPathN.Widen(sketchpen)
             Path.DetectPath.GRP.AddPath(MyPathN, False)
+            MyPath.Dispose()
+            MyPathN.Dispose()
+            sketchpen.Dispose()
         End Sub
 #End Region
 #Region "Generate and Draw CrossSection"
@@ -636,7 +643,9 @@ Module MOD_CrossSectionPlan
                     ' Alpha is ShowTransparentLevel scaled by the Transparency percent and
                     ' converted to Integer; a level of 200 at 40 % gives 80. Color.FromArgb
                     ' accepts only 0 to 255.
-                    t.draw(BL, g, MyG, xo, yo, True, ShowTransparentLevel * Transparency / 100, intTable, xTable, listoffencediagrams, P3)
+                    ' The parentheses pass a copy of the reference, so draw cannot replace the
+                    ' plan's box list.
+                    t.draw(BL, g, MyG, xo, yo, True, ShowTransparentLevel * Transparency / 100, intTable, xTable, (listoffencediagrams), P3)
                 Next
 
             End If
@@ -965,7 +974,7 @@ Module MOD_CrossSectionPlan
                             listoffencediagrams.Item(br).MyPen = mypen
                             listoffencediagrams.Item(br).columnNumber = h
                             listoffencediagrams.Item(br).itemtag = itemtag
-                            listoffencediagrams.Item(br).itemyposition = y1 + lBottom
+                            listoffencediagrams.Item(br).itemyposition = listoffencediagrams.Item(br).PoinTopRight.Y - (listoffencediagrams.Item(br).PoinTopRight.Y - listoffencediagrams.Item(br).PoinBottomRight.Y) / 2
                             listoffencediagrams.Item(br).size = Math.Abs(listoffencediagrams.Item(br).PoinBottomRight.Y - listoffencediagrams.Item(br).PoinTopRight.Y)
                             y = y - lBottom 'EL02
 
@@ -1019,16 +1028,19 @@ Module MOD_CrossSectionPlan
                             Dim o As Integer = connectionTable.Item(bj).ListofLeft.Item(bk)
                             Dim bi As Integer = connectionTable.Item(bj).Leftitem.Item(bk)
                             Dim k As Integer = connectionTable.Item(bj).Rightitem.Item(bk)
+                            Dim sz As Double = connectionTable.Item(bj).size.Item(bk)
                             connectionTable.Item(bj).ListofLeft.Item(bk) = connectionTable.Item(bj).ListofLeft.Item(bl)
                             connectionTable.Item(bj).ListofRight.Item(bk) = connectionTable.Item(bj).ListofRight.Item(bl)
                             connectionTable.Item(bj).Diferrence.Item(bk) = connectionTable.Item(bj).Diferrence.Item(bl)
                             connectionTable.Item(bj).Leftitem.Item(bk) = connectionTable.Item(bj).Leftitem.Item(bl)
                             connectionTable.Item(bj).Rightitem.Item(bk) = connectionTable.Item(bj).Rightitem.Item(bl)
+                            connectionTable.Item(bj).size.Item(bk) = connectionTable.Item(bj).size.Item(bl)
                             connectionTable.Item(bj).ListofLeft.Item(bl) = o
                             connectionTable.Item(bj).ListofRight.Item(bl) = s
                             connectionTable.Item(bj).Diferrence.Item(bl) = b
                             connectionTable.Item(bj).Leftitem.Item(bl) = bi
                             connectionTable.Item(bj).Rightitem.Item(bl) = k
+                            connectionTable.Item(bj).size.Item(bl) = sz
                         End If
                     Next
                 Next
@@ -1097,8 +1109,8 @@ Module MOD_CrossSectionPlan
                                 listOfdrawfenceobject.Add(New DrawFenceObject(Pointfindconnectingrighpoint, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).ItemName, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).MyBrush, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).MyPen, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).SoilDBId, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo))))
                                 listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).isconectedtotheright = True  ' to ektelesterw stoyw eleytheras
 
-                                listoffencediagrams(lefttable.Item(v).Leftitem.Item(jp)).isconectedtotheleft = True
-                                listoffencediagrams(lefttable.Item(v).Rightitem.Item(jo)).isconectedtotheright = True ' giati eimai sthn dedomenh
+                                listoffencediagrams(lefttable.Item(v).Leftitem.Item(jp)).isconectedtotheright = True
+                                listoffencediagrams(lefttable.Item(v).Rightitem.Item(jo)).isconectedtotheleft = True ' giati eimai sthn dedomenh
 
                                 If lefttable.Item(v).Rightitem.Item(jp) = listoffencediagrams.Count - 2 Then
                                     Dim p(2) As PointF
@@ -1182,14 +1194,14 @@ Module MOD_CrossSectionPlan
                             Else
                                 Dim pointfindconnectingleftpoint2(6) As PointF
 
-                                pointfindconnectingleftpoint2 = FindConnectingleftPoint(listoffencediagrams(lefttable.Item(v).Rightitem.Item(jo)), listoffencediagrams(lefttable.Item(v).Rightitem.Item(jp)), listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)))
+                                pointfindconnectingleftpoint2 = FindConnectingleftPoint(listoffencediagrams(lefttable.Item(v).Rightitem.Item(jp)), listoffencediagrams(lefttable.Item(v).Rightitem.Item(jo)), listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)))
                                 listOfdrawfenceobject.Add(New DrawFenceObject(pointfindconnectingleftpoint2, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).ItemName, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).MyBrush, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).MyPen, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).SoilDBId, listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo))))
 
                                 listoffencediagrams(lefttable.Item(v).Rightitem.Item(jo)).isconectedtotheleft = True
                                 listoffencediagrams(lefttable.Item(v).Rightitem.Item(jp)).isconectedtotheleft = True
                                 listoffencediagrams(lefttable.Item(v).Leftitem.Item(jo)).isconectedtotheright = True
 
-                                For k = lefttable.Item(v).Rightitem.Item(jp) + 1 To lefttable.Item(v).Rightitem.Item(jo) - 1 Step 1
+                                For k = lefttable.Item(v).Rightitem.Item(jo) + 1 To lefttable.Item(v).Rightitem.Item(jp) - 1 Step 1
                                     If Not listoffencediagrams(k).ItemName Is "" Then
 
                                         Dim PointofcommonsItems(2) As PointF
@@ -1324,7 +1336,7 @@ Module MOD_CrossSectionPlan
                                 will = 1
                             End If
                         Else
-                            will = 0
+                            will = 1
                         End If
                         Do While will = 1
 
@@ -1387,7 +1399,7 @@ Module MOD_CrossSectionPlan
                                 ' become triangles toward that box's top corner.
                                 For mp = lchar2.Item(el - 1) To lchar2.Item(el) - 1 Step 1
 
-                                    If Not listoffencediagrams(mp).isconectedtotheleft Then
+                                    If Not listoffencediagrams(mp).isconectedtotheright Then
                                         Dim point2(2) As PointF
                                         point2(0) = listoffencediagrams(mp).PointTopLeft
                                         point2(1) = listoffencediagrams(mp).PointBottomLeft
@@ -2221,13 +2233,24 @@ Module MOD_CrossSectionPlan
                 ' The last matching layer over all borings sets the colour. With no match the fill
                 ' stays black.
                 For j = 1 To nlayers
-                    If P3.Soils(lastbor.MyLayers.Item(j).LayerIndx).DatabaseID = SoilDBId Then mysolidbrush = New SolidBrush(P3.Soils(lastbor.MyLayers.Item(j).LayerIndx).Color)
+                    If P3.Soils(lastbor.MyLayers.Item(j).LayerIndx).DatabaseID = SoilDBId Then
+                        mysolidbrush.Dispose()
+                        mysolidbrush = New SolidBrush(P3.Soils(lastbor.MyLayers.Item(j).LayerIndx).Color)
+                    End If
                 Next
             Next
 
-            If Points Is Nothing Then Exit Sub
+            If Points Is Nothing Then
+                mysolidbrush.Dispose()
+                mypen.Dispose()
+                Exit Sub
+            End If
             Dim pmax As Integer = Points.GetUpperBound(0)
-            If pmax < 0 Then Exit Sub
+            If pmax < 0 Then
+                mysolidbrush.Dispose()
+                mypen.Dispose()
+                Exit Sub
+            End If
 
             Dim localpoints(pmax) As PointF
             For m = 0 To pmax
@@ -2247,6 +2270,9 @@ Module MOD_CrossSectionPlan
             myPath.CloseFigure()
             g.FillPath(mysolidbrush, myPath)
             g.DrawPath(mypen, myPath)
+            myPath.Dispose()
+            mypen.Dispose()
+            mysolidbrush.Dispose()
 
         End Sub
         Shared Sub writeListToXml(ByRef w As Xml.XmlWriter, ByRef ID As String, ByRef L As List(Of DrawFenceObject))
