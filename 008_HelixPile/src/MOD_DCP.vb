@@ -104,6 +104,7 @@ Module MOD_DCP
             S2.WaterEL = WaterEL
             S2.nEfficiency = nEfficiency
             S2.TopEL = TopEL
+            S2.TYPE = TYPE
             S2.DP = New List(Of DCP_Point)
             If DP IsNot Nothing Then
                 Dim iUp As Integer = DP.Count - 1
@@ -151,8 +152,9 @@ Module MOD_DCP
                     Case "TYPE" : Me.TYPE = xmlKid.InnerText
 
                     Case "PointData"
-                        ' Points are added to whatever DP already holds, including the seed point
+                        ' Points replace whatever DP already holds, including the seed point
                         ' a new record is built with.
+                        Me.DP.Clear()
                         DCP_Point.ReadXMLlist(xmlKid.ChildNodes, Me.DP)
 
                 End Select
@@ -283,7 +285,7 @@ Module MOD_DCP
                     Dim tempEL As Double = Y_SurfaceGeneral(0, X, DS1)
                     tempEL -= EL
                     tempEL = Math.Max(tempEL, 0)
-                    tempPHI = P3.SPT_Records(DS1.SPTindex).SetElasticityAtElevation(tempEL, MySelectedSoilLayer, qMySelectedSoilLayer, tempUserCode)
+                    tempPHI = SetElasticityAtElevation(tempEL, MySelectedSoilLayer, qMySelectedSoilLayer, tempUserCode)
                 End If
                 ' Shear modulus comes from the modulus held in tempPHI and Poisson's ratio, G = E
                 ' / (2(1 + v)): E 30000 with v 0.3 gives about 11538.
@@ -292,10 +294,11 @@ Module MOD_DCP
                 tempeTsum += tempGammaEff
 
                 arrWeightParameter(i) = SPA.Lamda_Ave(MySelectedSoilLayer.SoilType)
-                ' q is the soil-type weight times N10 times SPA.Lamda: weight 1.2, N10 10 and
-                ' Lamda 0.5 give 6.
-                arrSPTvalues(i) = arrWeightParameter(i) * arrN10(i) * SPA.Lamda 'in KSF
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(arrZ(i), 3), GREEK_Lamda, "soil", "N", "SPT", GREEK_Lamda, "", Math.Round(arrWeightParameter(i), 3), Math.Round(arrN10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(arrSPTvalues(i), 3), Project3D.GeneralInfo.UnitS)
+                ' q is the soil-type weight times the SPT N estimated from N10 times SPA.Lamda:
+                ' weight 1.2, N 10 and Lamda 0.5 give 6.
+                Dim tempNSPT As Double = NSPT_FromDCP(MySelectedSoilLayer.SoilType, arrN10(i))
+                arrSPTvalues(i) = arrWeightParameter(i) * tempNSPT * SPA.Lamda 'in KSF
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(arrZ(i), 3), GREEK_Lamda, "soil", "N", "SPT", GREEK_Lamda, "", Math.Round(arrWeightParameter(i), 3), Math.Round(tempNSPT, 3), Math.Round(SPA.Lamda, 4), Math.Round(arrSPTvalues(i), 3), Project3D.GeneralInfo.UnitS)
                 ' The user cap is applied before the pile type 6 override, so the FHWA value
                 ' replaces a capped one and is not capped itself.
                 If SPA.UseQmax(MySelectedSoilLayer.SoilType) = True Then
@@ -307,7 +310,7 @@ Module MOD_DCP
                 If PILETYPE = 6 Then
                     If MySelectedSoilLayer.SoilType = 0 Or MySelectedSoilLayer.SoilType = 2 Then
                         If MySelectedSoilLayer.PercentFines >= 0 And MySelectedSoilLayer.WellGradedPercent >= 0 Then
-                            arrSPTvalues(i) = MyFHWA_CFA.FHWA_DDpiles_Qbearing_N60_SandsSilts((arrN10(i)), Project3D.GeneralInfo, MySelectedSoilLayer)
+                            arrSPTvalues(i) = MyFHWA_CFA.FHWA_DDpiles_Qbearing_N60_SandsSilts((tempNSPT), Project3D.GeneralInfo, MySelectedSoilLayer)
                             MyXL.Add_SimpleEqual("q", "depth", Math.Round(arrSPTvalues(i), 3), Project3D.GeneralInfo.UnitS & " set according to FHWA GEC8 - Drilled-in-disp. piles")
                         End If
                     End If
@@ -493,9 +496,10 @@ Module MOD_DCP
                 If iYcount = -1 Then
                     tempNcolumns = tempV.Count - 1
                     For i = 1 To tempNcolumns
-                        ' Each new record starts with the constructor's seed point at Z 0.1 and
-                        ' N10 0; imported rows are appended after it.
+                        ' Each new record drops the constructor's seed point at Z 0.1 and N10 0,
+                        ' so it holds only the imported rows.
                         Dim N As New DCP_Record
+                        N.DP.Clear()
                         iCheck = i + iStartRED
                         N.Name = tempV(i)
                         N.nEfficiency = 70.0
