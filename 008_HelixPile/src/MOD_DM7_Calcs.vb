@@ -64,7 +64,7 @@ Module MOD_DM7_Calcs
             Next
 
             Dim sp As New Splines(xval, yval)
-            Return sp.SplineValue(BETAfromVert)
+            Return sp.SplineValue(TT)
         End Function
 
         ''' <summary>
