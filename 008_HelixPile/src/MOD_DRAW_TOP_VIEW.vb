@@ -46,8 +46,8 @@ Module MOD_DRAW_TOP_VIEW
 
             ' Ymax and Ymin are placed symmetrically about the first wall's Y, so that wall sits
             ' on the vertical centre line. They replace the Ymax set above.
-            MyG.Ymax = Yc1 + CDbl(MyHeight - yo) * 0.5# * SCLP
-            MyG.Ymin = Yc1 - CDbl(MyHeight - yo) * 0.5# * SCLP
+            MyG.Ymax = Yc1 + CDbl(MyHeight - yo) * 0.5# / SCLP
+            MyG.Ymin = Yc1 - CDbl(MyHeight - yo) * 0.5# / SCLP
 
             MyG.ScaleX = SCLP
             MyG.ScaleY = SCLP
@@ -92,6 +92,13 @@ Module MOD_DRAW_TOP_VIEW
             Else
                 ProjectPlanDraw.DrawExtrudedStructuresWithAlertStatus(GP, xo, yo, MyG, MyN, P3.ExtrudedStructures, P3, OptConsiderZoomExtends)
             End If
+            GP.Dispose()
+            MyG.MinorGridPenY.Dispose()
+            MyG.MajorGridPenY.Dispose()
+            MyG.MinorGridPenX.Dispose()
+            MyG.MajorGridPenX.Dispose()
+            MyG.XaxisPen.Dispose()
+            MyG.YaxisPen.Dispose()
             Return MyImage
 
         End Function
@@ -818,7 +825,7 @@ Module MOD_DRAW_TOP_VIEW
                 Else
 
                     B1 = (MyWY + OffSet * Math.Sin(HD)) + pendiente * (MyG.Xmin - Winst.X)
-                    If B1 >= MyG.Ymin And B1 <= MyG.Xmax Then
+                    If B1 >= MyG.Ymin And B1 <= MyG.Ymax Then
                         Nmax = (Math.Sqrt((MyG.Xmin - Winst.X) ^ 2.0# + (B1 - MyWY) ^ 2.0#) / Lsheet)
                         Try
                             Nmax = Nmax * (MyG.Xmin - Winst.X) / Math.Abs(MyG.Xmin - Winst.X)
@@ -844,8 +851,8 @@ Module MOD_DRAW_TOP_VIEW
 
                 Else
                     B2 = (MyWY + OffSet * Math.Sin(HD)) + pendiente * (MyG.Xmax - Winst.X)
-                    iii = (Math.Sqrt((MyG.Xmax - Winst.X) ^ 2.0# + (B1 - MyWY) ^ 2.0#) / Lsheet)
-                    If B2 >= MyG.Ymin And B1 <= MyG.Xmax Then
+                    iii = (Math.Sqrt((MyG.Xmax - Winst.X) ^ 2.0# + (B2 - MyWY) ^ 2.0#) / Lsheet)
+                    If B2 >= MyG.Ymin And B2 <= MyG.Ymax Then
                         Try
                             Nc = iii * (MyG.Xmax - Winst.X) / Math.Abs(MyG.Xmax - Winst.X)
                         Catch ex As Exception
@@ -1683,7 +1690,9 @@ Module MOD_DRAW_TOP_VIEW
                         Ya = y1 - (MyW.Beam.D * SCL / 2.0# + SO * SCL / 2.0#)
                         Yb = Ya - MyW.Sheet.b * SCL
                         Xb = Xa
+                        ZTHETA = -THETA * Math.PI / 180.0#
                         Rotate_Coordinates(Xa, Ya, x1, y1, ZTHETA)
+                        Rotate_Coordinates(Xb, Yb, x1, y1, ZTHETA)
 
                         Draw_SheetPileSection(g, MyW.Sheet, SCL, Xa, Ya, False, Colors_Last, Color.Empty, THETA)
                         Draw_SheetPileSection(g, MyW.Sheet, SCL, Xb, Yb, True, Colors_Last, Color.Empty, THETA)
@@ -1963,7 +1972,7 @@ Module MOD_DRAW_TOP_VIEW
             ' i is still 0 here, so the first vertex goes to index 0.
             FiP = 0
             X(i) = CInt(Xo + C1(FiP) * SCL)
-            Y(i) = CInt(Yo + C2(FiP) * SCL)
+            Y(i) = CInt(Yo - C2(FiP) * SCL)
 
             Dim WPX As Integer = CInt(S.W * SCL)
             Dim WPY As Integer = CInt(S.S * SCL)
@@ -1971,7 +1980,7 @@ Module MOD_DRAW_TOP_VIEW
             Dim Yant As Integer = Y(i)
             For FiP = 1 To 3
                 X(FiP) = CInt(Xo + C1(FiP) * SCL)
-                Y(FiP) = CInt(Yo + C2(FiP) * SCL)
+                Y(FiP) = CInt(Yo - C2(FiP) * SCL)
                 PATH.AddLine(Xant, Yant, X(FiP), Y(FiP))
                 Xant = X(FiP)
                 Yant = Y(FiP)
@@ -1998,6 +2007,7 @@ Module MOD_DRAW_TOP_VIEW
 
             ' A surcharge inactive at stage MyN is drawn in grey with pale text.
             If S.IsActive(MyN) = False Then
+                AB.Dispose()
                 AB = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.LightGray, Color.Khaki)
                 B1.Color = Color.Black
                 AC.Color = Color.LightGray
@@ -2027,10 +2037,10 @@ Module MOD_DRAW_TOP_VIEW
                 X(2) = MyG.Xmax
                 X(3) = MyG.Xmin
 
-                Y(0) = Y1 + (MyG.Xmin - XC1) / THETA
-                Y(1) = Y1 + (MyG.Xmax - XC1) / THETA
-                Y(2) = Y2 + (MyG.Xmax - XC2) / THETA
-                Y(3) = Y2 + (MyG.Xmin - XC2) / THETA
+                Y(0) = Y1 - (MyG.Xmin - XC1) / THETA
+                Y(1) = Y1 - (MyG.Xmax - XC1) / THETA
+                Y(2) = Y2 - (MyG.Xmax - XC2) / THETA
+                Y(3) = Y2 - (MyG.Xmin - XC2) / THETA
 
             Else
                 X(0) = XC1 - (MyG.Ymin - Y1) * THETA
@@ -2047,8 +2057,8 @@ Module MOD_DRAW_TOP_VIEW
 
             ' Skipped when both bottom corners lie outside on the same side; only the first two
             ' corners are tested.
-            If X(0) <= MyG.Xmin And X(1) <= MyG.Xmin Then Exit Sub
-            If X(0) >= MyG.Xmax And X(1) >= MyG.Xmax Then Exit Sub
+            If X(0) <= MyG.Xmin And X(1) <= MyG.Xmin Then AB.Dispose() : AC.Dispose() : F1.Dispose() : B1.Dispose() : Exit Sub
+            If X(0) >= MyG.Xmax And X(1) >= MyG.Xmax Then AB.Dispose() : AC.Dispose() : F1.Dispose() : B1.Dispose() : Exit Sub
 
             Dim PATH As New Drawing2D.GraphicsPath
 
@@ -2078,6 +2088,10 @@ Module MOD_DRAW_TOP_VIEW
             S1 = Math.Round(S.Qz(1, MyN), 2) & " " & MyI.UnitS
 
             g.DrawString(S1, F1, B1, XP(2) - 20, YP(2) + 40)
+            AB.Dispose()
+            AC.Dispose()
+            F1.Dispose()
+            B1.Dispose()
 
         End Sub
         ''' <summary>
@@ -2096,6 +2110,7 @@ Module MOD_DRAW_TOP_VIEW
             Dim B1 As New SolidBrush(Color.Black)
 
             If S.IsActive(MyN) = False Then
+                AB.Dispose()
                 AB = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.LightGray, Color.Khaki)
                 B1.Color = Color.Black
                 AC.Color = Color.LightGray
@@ -2121,10 +2136,10 @@ Module MOD_DRAW_TOP_VIEW
                 X(2) = MyG.Xmax
                 X(3) = MyG.Xmin
 
-                Y(0) = Y1 + (MyG.Xmin - XC1) / THETA
-                Y(1) = Y1 + (MyG.Xmax - XC1) / THETA
-                Y(2) = Y2 + (MyG.Xmax - XC2) / THETA
-                Y(3) = Y2 + (MyG.Xmin - XC2) / THETA
+                Y(0) = Y1 - (MyG.Xmin - XC1) / THETA
+                Y(1) = Y1 - (MyG.Xmax - XC1) / THETA
+                Y(2) = Y2 - (MyG.Xmax - XC2) / THETA
+                Y(3) = Y2 - (MyG.Xmin - XC2) / THETA
 
             Else
                 X(0) = XC1 - (MyG.Ymin - Y1) * THETA
@@ -2161,6 +2176,10 @@ Module MOD_DRAW_TOP_VIEW
             ' edge.
             S1 = Math.Round(S.Pz(MyN), 2) & " " & MyI.UnitF & "/" & MyI.UnitL
             g.DrawString(S1, F1, B1, XP(1) - 20, YP(0) - 20)
+            AB.Dispose()
+            AC.Dispose()
+            F1.Dispose()
+            B1.Dispose()
         End Sub
 
     End Class
