@@ -122,7 +122,19 @@ RestartScan:
                 End If
             Else
                 ' Example: y = 2 from x 0 to 10, block x 4..6, gives pieces 0→4 and 6→10.
-                If x1 < R.xLeft And x2 > R.xRight Then
+                If x1 > x2 Then
+                    If x1 > R.xRight And x2 < R.xLeft Then
+                        OUT_LIST(0).x2 = R.xRight
+                        OUT_LIST.Add(Me.Clone)
+                        OUT_LIST(1).x1 = R.xLeft
+                        OUT_LIST(1).x2 = x2
+                        Return OUT_LIST
+                    ElseIf x1 > R.xRight Then
+                        OUT_LIST(0).x2 = R.xRight
+                    Else
+                        OUT_LIST(0).x1 = R.xLeft
+                    End If
+                ElseIf x1 < R.xLeft And x2 > R.xRight Then
                     OUT_LIST(0).x2 = R.xLeft
                     OUT_LIST.Add(Me.Clone)
                     OUT_LIST(1).x1 = R.xRight
