@@ -248,6 +248,7 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpRJ(i).SoilIndex(MyN) = MyB.MyLayers(CurrentZone).LayerIndx
                         MyW.SpRJ(i).LayerIndex(MyN) = CurrentZone
+                        DoNewKS_J = False
 
                         F_c = 1
                         F_Su = 1
@@ -360,6 +361,7 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpRI(i).SoilIndex(MyN) = MyB.MyLayers(CurrentZone).LayerIndx
                         MyW.SpRI(i).LayerIndex(MyN) = CurrentZone
+                        DoNewKS_I = False
 
                         If MySoils(MyB.MyLayers(CurrentZone).LayerIndx).SoilType <> 1 Then
                             MyW.SpRI(i).InitialUndrained(MyN) = False
