@@ -63,7 +63,7 @@ Partial Module MOD_DeepCalculator
                     Dim SVEmaxx As Double
                     Dim Tempres1 As New MOD_XmlResults.MyXML_Result
                     MySP.OCR(MyN) = MySPT.SetOCRatElevation(ydepth, tempSoil1, MySVE, SVEmaxx, MySVEcurrent, MyI)
-                    MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), tempSoil1.Fr, True)
+                    MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(MyN), tempSoil1.Fr, True)
                 End If
             End If
         End Sub
@@ -354,13 +354,13 @@ Partial Module MOD_DeepCalculator
 
 
             Dim LF_Su_SVEstart As Double = MySoils(S.SoilIndex(MyN)).SuStart / LF_Su
-            Dim LF_Su_Final As Double = MySoils(S.SoilIndex(MyN)).Su / LF_Su
+            Dim LF_Su_Final As Double = MySoils(S.SoilIndex(MyN)).Su / LF_Su_Soil
 
             ' Clay strength grows linearly with effective vertical stress. For example, SuStart
             ' 20, fClaySVEslope 0.25, SVE 100, ConvC 1 and factor 1 give 20 + 25 = 45. Soils not
             ' used in variation are not divided by the stage factor.
             S.c(MyN) = (MySoils(S.SoilIndex(MyN)).SuStart * MyI.ConvC + MySoils(S.SoilIndex(MyN)).fClaySVEslope * SVE_0) / LF_Su_Soil
-            ' The result is capped at the soil's final Su over the stage factor. In the example
+            ' The result is capped at the soil's final Su over the same factor. In the example
             ' above, a final Su of 40 caps 45 down to 40.
             S.c(MyN) = Math.Min(S.c(MyN), LF_Su_Final * MyI.ConvC)
             ' A negative SVE or slope could drive c below zero, so it is floored at zero.
