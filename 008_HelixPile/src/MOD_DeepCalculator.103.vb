@@ -69,7 +69,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(I).e50(MyN) = MyW.SpLI(I).e50(MyN)
                             MyW.SpLJ(I).k(MyN) = MyW.SpLI(I).k(MyN)
                             MyW.SpLJ(I).OCR(0) = MyB.MyLayers(iL).OCR
-                            MyW.SpLJ(I).Ko = MyW.SpLI(I).Ko
+                            MyW.SpLJ(I).Ko(MyN) = MyW.SpLI(I).Ko(MyN)
                             MyW.SpLJ(I).Fr(MyN) = MyW.SpLI(I).Fr(MyN)
 
                             ' nPoissonI and nPoissonJ are also written by the right-side setup, so
