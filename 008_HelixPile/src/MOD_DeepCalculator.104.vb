@@ -102,6 +102,8 @@ Partial Module MOD_DeepCalculator
                                         If MySoils(MyB.MyLayers(i).LayerIndx).IsUndrained Then
                                             SuNew = MySoils(MyB.MyLayers(i).LayerIndx).Su / (ConvC * Fsu)
                                             FCost = 0.0
+                                        Else
+                                            SuNew = SuNew / Fs
                                         End If
                                     Case 3
                                         FCost = Atan(Tan(Soils(MyB.MyLayers(i).LayerIndx).FRu * PI / 180) / Fsu)
@@ -167,6 +169,8 @@ Partial Module MOD_DeepCalculator
                             '15.11.2022
                             MyW.SpLI(k).Kx(MyN) = MySoils(MyB.MyLayers(i).LayerIndx).Kx
                             MyW.SpLJ(k).Kx(MyN) = MySoils(MyB.MyLayers(i).LayerIndx).Kx
+                            MyW.SpRI(k).Kx(MyN) = MySoils(MyB.MyLayers(i).LayerIndx).Kx
+                            MyW.SpRJ(k).Kx(MyN) = MySoils(MyB.MyLayers(i).LayerIndx).Kx
                         Next
                     Catch ex As Exception
                         ' A failure ends the node loop at that node. The message is shown and the
@@ -232,6 +236,8 @@ Partial Module MOD_DeepCalculator
                                     If MySoils(MyB.MyLayers(i).LayerIndx).IsUndrained Then
                                         SuNew = MySoils(MyB.MyLayers(i).LayerIndx).Su / (Fsu * ConvC)
                                         FCost = 0.0
+                                    Else
+                                        SuNew = SuNew / Fs
                                     End If
                                 Case 3
                                     FCost = Atan(Tan(Soils(MyB.MyLayers(i).LayerIndx).FRu * PI / 180) / Fsu)
@@ -322,6 +328,8 @@ Partial Module MOD_DeepCalculator
                                     If MySoils(MyB.MyLayers(i).LayerIndx).IsUndrained Then
                                         SuNew = MySoils(MyB.MyLayers(i).LayerIndx).Su / (ConvC * Fsu)
                                         FCost = 0.0
+                                    Else
+                                        SuNew = SuNew / Fs
                                     End If
                                 Case 3
                                     SuNew = MySoils(MyB.MyLayers(i).LayerIndx).Su / (Fsu * ConvC)
