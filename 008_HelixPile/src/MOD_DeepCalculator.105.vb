@@ -720,7 +720,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SpLJ(i).IsActive(index) = False
                 End If
 
-                If MyW.RES.EL(i) = MyST.SurfaceL(UBound).Y Then
+                If MyW.RES.EL(i) = MyZSurface Then
                     MyW.SpLI(i).IsActive(index) = False
                     MyW.SpLJ(i).IsActive(index) = True
                 End If
