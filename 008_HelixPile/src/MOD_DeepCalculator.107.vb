@@ -85,7 +85,7 @@ Partial Module MOD_DeepCalculator
 
                     ' If the lookup fails, the soil comes from BaseBoring layer 1. The layer index
                     ' becomes 1, so the Ko value below is read from TempBoring layer 1.
-                    If iLayerIndexest < 0 Then
+                    If iLayerIndex < 0 Then
                         j = BaseBoring.MyLayers(1).LayerIndx
                         iLayerIndexest = 1
                     Else
@@ -319,14 +319,14 @@ Partial Module MOD_DeepCalculator
                 X2 = X2 + 0.01
                 Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X2, DS, TempBoring, MySoils, P3)
 
-                iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
+                iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
                 j = iLayerIndex
                 iLayerIndexest = j
                 If (iLayerIndexest < 0) Then iLayerIndexest = 1
 
                 For i = 0 To LeftLayers
 
-                    If j < 0 Then
+                    If iLayerIndex < 0 Then
                         j = BaseBoring.MyLayers(1).LayerIndx
                     Else
                         j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
@@ -414,14 +414,14 @@ Partial Module MOD_DeepCalculator
                 Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X2, DS, TempBoring, MySoils, P3)
 
 
-                iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
+                iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
                 j = iLayerIndex
                 iLayerIndexest = j
 
                 If iLayerIndexest < 0 Then iLayerIndexest = 1
 
                 For i = 0 To LeftLayers
-                    If j < 0 Then
+                    If iLayerIndex < 0 Then
                         j = BaseBoring.MyLayers(1).LayerIndx
                     Else
                         j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
@@ -455,7 +455,6 @@ Partial Module MOD_DeepCalculator
 
                     End If
                     If (MySoils(j).SoilType = MODsoils.SoilAndRockType.Soil) Then
-                        MyW.SpLI(LI).SoilType(i) = MySoils(j).SoilType
                         MyW.SpRI(LI).SoilType(i) = MySoils(j).SoilType
                         Select Case MyST(i).UndrainedAnalysis
                             Case DeepEx.UndrainedAnalysisMethod.Alpha
