@@ -683,7 +683,7 @@ Partial Module MOD_DeepCalculator
             ElseIf F < v.FKo(MyN) And F > v.FKact(MyN) Then
 
                 'partially active at rest
-                Dim m As Double = (F - v.FKact(MyN)) / v.FKo(MyN)
+                Dim m As Double = (F - v.FKact(MyN)) / (v.FKo(MyN) - v.FKact(MyN))
                 Drive_KaKo(MyN, w, -1, m)
             ElseIf F = v.FKo(MyN) Then
                 'at rest
@@ -691,7 +691,7 @@ Partial Module MOD_DeepCalculator
                 Drive_Ko(MyN, w, -1)
             ElseIf F > v.FKo(MyN) And F < v.FKpass(MyN) Then
                 'partially at rest passive
-                Dim m As Double = (F - v.FKo(MyN)) / v.FKo(MyN)
+                Dim m As Double = (F - v.FKo(MyN)) / (v.FKpass(MyN) - v.FKo(MyN))
                 Resist_KoKp(MyN, w, -1, m)
 
             Else
