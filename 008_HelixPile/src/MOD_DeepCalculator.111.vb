@@ -157,10 +157,10 @@ Partial Module MOD_DeepCalculator
                                     End If
                                 Next
                             ElseIf QpV < 0 Then 'such can happen in NYS otda regional guide spreadsheet
+                                If OptRecordXML Then
+                                    MyXML.Add_SimpleEqual("Apply surcharge on left side above elevation Z", "sur", Math.Round(d, 3), " ")
+                                End If
                                 For i = 0 To MyW.Nd
-                                    If OptRecordXML Then
-                                        MyXML.Add_SimpleEqual("Apply surcharge on left side above elevation Z", "sur", Math.Round(d, 3), " ")
-                                    End If
                                     If MyW.RES.EL(i) > d Then
                                         MyW.SvL(i, MyN) += QpV
                                         MyW.SvTL(i, MyN) += QpV
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
                             If mElasticApplied <> 1.0 Then
                                 MyXML.Add_SimpleEqual("Factor for elastic loads m", "LF.elastic", mElastic, " (by user to account for wall rigidity)")
                             End If
-                            MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LF * mElastic, 3), " (combined load factor for surcharge)")
+                            MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LF * mElasticApplied, 3), " (combined load factor for surcharge)")
                         End If
                         Dim HFacMax As Double = 0.0#
                         Dim HfacMax_EL As Double = MyW.RES.EL(0)
