@@ -294,7 +294,7 @@ Partial Module MOD_DeepCalculator
                         If m <> 1 Then
                             MyXML.Add_SimpleEqual("Factor for elastic loads m", "LF.elastic", ElasticLoads, " (by user to account for wall rigidity)")
                         End If
-                        MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LoadFactor * ElasticLoads, 3), " (combined load factor for surcharge)") 'v18.4.25.1
+                        MyXML.Add_TwoParameterMultiply("m", "loads", "LF", "", "m", "LF.elastic", Math.Round(LoadFactor * m, 3), " (combined load factor for surcharge)") 'v18.4.25.1
                     End If
                     ' qsh keeps the largest absolute factored pressure on either side, for the
                     ' report only. Zqsh starts at the first node, so it stays there when nothing
