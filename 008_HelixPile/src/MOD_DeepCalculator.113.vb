@@ -201,7 +201,8 @@ Partial Module MOD_DeepCalculator
                             Yr = MOD_SVE.Y_SurfaceGeneral(MyN, PrevPoint.X, DS, P3)
                         End If
 
-                        For CurZ = MyS.z(0, MyN) + StepLen To MyS.z(1, MyN) Step StepLen
+                        For Idx = 1 To NumSteps
+                            CurZ = MyS.z(0, MyN) + StepLen * Idx
                             CurPoint.X = PrevPoint.X
                             CurPoint.Y = CurZ
                             SurfY = MOD_SVE.Y_Surface(MyN, CurPoint.X, MyST, MyWinst, P3, False)
