@@ -215,7 +215,8 @@ Partial Module MOD_DeepCalculator
                             If MyS.IsSurface = False Then ySUR1 = Y_SurfaceNoWalls(MyN, Q1.X, MyST)
                             ' A negative height gives a negative dy, so the loop then walks
                             ' downward.
-                            For y = MyS.z(0, MyN) + dy To MyS.z(1, MyN) Step dy
+                            For k = 1 To Nsteps
+                                Dim y As Double = MyS.z(0, MyN) + k * dy
                                 Q2.X = Q1.X
                                 Q2.Y = y
                                 ySUR = Y_SurfaceNoWalls(MyN, Q2.X, MyST)
@@ -335,14 +336,14 @@ cont2:
                     xm = (P1.X + P2.X) / 2
                 Else
                     'replace the real load by a vertical line load
-                    xm = P1.X + q1.X * dx / qr * dx / 2 + (q2.X - q1.X) * dx / qr * dx / 3
+                    xm = P1.X + q1.X * dx / qr * DB / 2 + (q2.X - q1.X) * dx / qr * DB / 3
                 End If
                 If ql = 0 Then
                     ym = (P1.Y + P2.Y) / 2
                 Else
                     ' Same centroid rule along y for the Qz resultant. For a horizontal segment dy
                     ' = 0, so ym stays at P1.Y.
-                    ym = P1.Y + q1.Y * dy / ql * dy / 2 + (q2.Y - q1.Y) * dy / ql * dy / 3
+                    ym = P1.Y + q1.Y * dy / ql * DB / 2 + (q2.Y - q1.Y) * dy / ql * DB / 3
                 End If
                 h1 = Math.Abs(ym - P.Y)
                 h2 = Math.Abs(P.X - xm)
