@@ -81,6 +81,7 @@ Partial Module MOD_DeepCalculator
                     End If
                 Next
             Catch ex As Exception
+                Throw
             End Try
 
 
@@ -202,9 +203,9 @@ Partial Module MOD_DeepCalculator
                         End Try
 
                         If P.X >= p1.X And P.X <= MyS.x(1) Then
-                            If P.Y = p1.Y + dy * dx * (P.X - p1.X) Then
+                            If P.Y = p1.Y + dy / dx * (P.X - p1.X) Then
                                 ' No need to integrate the constant part of the fixed surcharge.
-                                SZ_Load = qz * (P.X - p1.X) + MyS.Qx(0, MyN)
+                                SZ_Load = qz * (P.X - p1.X) + MyS.Qz(0, MyN)
                                 GoTo pn
                             End If
                         End If
@@ -347,8 +348,8 @@ pn:
                 'qp * Lp* xp = m2*kN/m
                 'qs * Lp* zp = m2*kN/m
 
-                If qp = 0 Then xp = (p1.X + p2.X) / 2 Else xp = p1.X + q1.X / qp * dPX / 2 + (q2.X - q1.X) / qp * dPX / 3
-                If qs = 0 Then zp = (p1.Y + p2.Y) / 2 Else zp = p1.Y + q1.Y / qs * dPZ / 2 + (q2.Y - q1.Y) / qs * dPZ / 3
+                If qp = 0 Then xp = (p1.X + p2.X) / 2 Else xp = p1.X + q1.X * Lp / qp * dPX / 2 + (q2.X - q1.X) * Lp / qp * dPX / 3
+                If qs = 0 Then zp = (p1.Y + p2.Y) / 2 Else zp = p1.Y + q1.Y * Lp / qs * dPZ / 2 + (q2.Y - q1.Y) * Lp / qs * dPZ / 3
 
                 ' Only distance magnitudes are passed on, so which side of the load P lies on is
                 ' not kept.
