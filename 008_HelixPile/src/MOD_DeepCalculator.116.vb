@@ -89,14 +89,14 @@ Partial Module MOD_DeepCalculator
                     'Verify near and far limits of the surcharge
                     If m <= 0.4 Then
                         .Add_SimpleText("m is smaller equal than 0.4, thus:")
-                        s = 0.2 * MyPZ / Hwall * n / (0.16 + n ^ 2) ^ 3
+                        s = 0.2 * MyPZ / Hwall * n / (0.16 + n ^ 2) ^ 2
 
                         Dim MyLines(1), MyFactors(1), MyLines2(1), MyFactors2(1), MyLines3(3), MyFactors3(3), MyLines4(3), MyFactors4(3) As String
                         MyLines(0) = "2 P" : MyFactors(0) = "z"
                         MyLines(1) = "n"
                         MyLines3(0) = "H" : MyFactors3(0) = "wall"
                         MyLines3(1) = "(0.16 +" : MyLines3(2) = "n" : MyLines4(2) = "2"
-                        MyLines3(3) = ")" : MyLines4(3) = "3"
+                        MyLines3(3) = ")" : MyLines4(3) = "2"
                         .Add_FractionGeneric("Produced surcharge q", "h", MyFactors2, MyLines, MyFactors, MyLines2, MyFactors4, MyLines3, MyFactors3, MyLines4, Math.Round(s, 3), MyI.UnitS)
                         GoTo 1000
                     End If
@@ -286,7 +286,7 @@ Partial Module MOD_DeepCalculator
 
             If IsSurface = True Then
                 r2 = (DX ^ 2 + DZ ^ 2) ^ 2
-                XX = XX + 2 * MyPX * DX ^ 3 / (PI * r2)
+                XX = XX + 2 * MyPX * DX * DZ ^ 2 / (PI * r2)
             Else
                 r2 = DX ^ 2 + DZ ^ 2
                 'calculate vertical stresses
@@ -320,12 +320,12 @@ Partial Module MOD_DeepCalculator
                             SetSoilCaseLoadFactors(L.Item(Count).Type, s, LoadFactorQ1, LoadFactorQ2, False, False)
                             If LoadType.IsPermanent(L.Item(Count).Type) Then
                                 Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
-                            Else
-                                Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
                                 ' qPermCalc is only added to here, never reset, and only for loads
-                                ' that LoadType.IsPermanent reports as not permanent. The caller
+                                ' that LoadType.IsPermanent reports as permanent. The caller
                                 ' must initialise it.
                                 qPermCalc += A * LoadFactorQ1
+                            Else
+                                Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
 
                             End If
                         End If
