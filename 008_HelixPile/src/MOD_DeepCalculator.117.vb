@@ -77,7 +77,7 @@ Partial Module MOD_DeepCalculator
 
                             End If
                         End If
-                        If indexL = -1 Or indexR = -1 Then Exit For
+                        If indexL = -1 Or indexR = -1 Then Continue For
                         ' c1 is the point with the higher or equal elevation, and c2 is the other
                         ' one.
                         If DS.Surcharges(i).Z(0, MyN) >= DS.Surcharges(i).Z(1, MyN) Then
