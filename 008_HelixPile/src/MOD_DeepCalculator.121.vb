@@ -143,15 +143,14 @@ ExL0:
                 If OptRecordXML = True Then Call MyXML.Add_TwoParameterFractionExtended("LF", "standardized", "LF", MyIndex, "", "LF", "standard", "", Math.Round(MyLoadFactor, 3), " (due to design approach or load combination)", Math.Round(upB, 3), 1.0#, 1.0#, Math.Round(StandardFactor, 3))
             End If
 
+' Explicit ignored, unfavorable and favorable choices jump here, so they skip standardisation,
+' while their echo text is still added to EchoString.
+ExL1:
             If OptionIgnoreParatieCommentsB = False Then
                 MyStringEcho = MyStringEcho & MySpaceS & "***** END determination of load factors for strip surcharge load " & MyIndex & vbCrLf & vbCrLf
             End If
-            ' Echo text is added only once, at the end, so the early exit at ExL1 leaves
-            ' EchoString unchanged.
+            ' Echo text is added only once, at the end.
             EchoString = EchoString & MyStringEcho
-' Explicit ignored, unfavorable and favorable choices jump here, so they skip standardisation and
-' their echo text is never added to EchoString.
-ExL1:
             Return MyLoadFactor
         End Function
 
@@ -304,8 +303,8 @@ ExL1:
                     If FT.Vx(i) <> 0 Or FT.Vy(i) <> 0 Then
                         Dim THODRAD As Double = RAD(FT.THETA)
                         ' Lateral components are combined with the footing angle. THETA = 0 leaves
-                        ' Vx and Vy as they are, and THETA = 90 swaps them.
-                        Dim vxF As Double = FT.Vx(i) * Cos(THODRAD) + FT.Vy(i) * Sin(THODRAD)
+                        ' Vx and Vy as they are, and THETA = 90 gives vxF = -Vy and vyF = Vx.
+                        Dim vxF As Double = FT.Vx(i) * Cos(THODRAD) - FT.Vy(i) * Sin(THODRAD)
                         Dim vyF As Double = FT.Vx(i) * Sin(THODRAD) + FT.Vy(i) * Cos(THODRAD)
                         ' The surface elevation at XP is taken as the top reference for the
                         ' horizontal point load.
