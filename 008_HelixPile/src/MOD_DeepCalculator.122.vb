@@ -289,13 +289,13 @@ Partial Module MOD_DeepCalculator
             FC_Surface.IsSurface = True
             If ToTheRight Then
                 For nEL = IF_Top To IF_Bot
-                    Qpres(nEL) = Footing_Sz_AtCenter(FC, MyN, MyW.RES.EL(nEL), True)
+                    Qpres(nEL) = Footing_Sz_AtCenter(FC_Surface, MyN, MyW.RES.EL(nEL), True)
                     SDPres(nEL) = Qpres(nEL)
                 Next
                 SDPres(IF_Top) = 0
             Else
                 For nEL = IF_Top To IF_Bot
-                    SDqpres(nEL) = Footing_Sz_AtCenter(FC, MyN, MyW.RES.EL(nEL), True)
+                    SDqpres(nEL) = Footing_Sz_AtCenter(FC_Surface, MyN, MyW.RES.EL(nEL), True)
                     SDspres(nEL) = SDqpres(nEL)
                 Next
                 SDspres(IF_Top) = 0
@@ -458,9 +458,10 @@ Partial Module MOD_DeepCalculator
                         SvWalli += SvWall_i(j)
                     Next
                     SvWall(i) = SvWalli / (SliceCalc + 1)
+                    SvWallJ(i) = SvWall(i)
                     If MyW.nPoissonI(i) <> MyW.nPoissonJ(i) Then
 
-                        SvWall(i) = 0
+                        SvWallJ(i) = 0
                         SvWallJi = 0
                         For j = 0 To SliceCalc
                             Footing_Sx(F, MyN, ST, CDbl(xArray(j)), yARR(j), MyW.RES.EL(i), SvWall_i(j), LeftOrRight, Winst, MyW.nPoissonJ(i), WallAzimuthR, MyLF, Surcharge_To_Be_Ignored, DS, P3, MyW)
@@ -475,10 +476,9 @@ Partial Module MOD_DeepCalculator
                             End If
                             SvWallJi += SvWall_i(j)
                         Next
-                        SvWall(i) = SvWallJi / (SliceCalc + 1)
+                        SvWallJ(i) = SvWallJi / (SliceCalc + 1)
                     End If
 
-                    SvWallJ(i) = SvWall(i)
                 Next
                 ' Both sides carry no load at the bottom node.
                 SvWall(MyW.Nd) = 0
