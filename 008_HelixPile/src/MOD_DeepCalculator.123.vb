@@ -218,8 +218,8 @@ EndSx:
                 Dim myFhorX As Double
                 Dim myFhorY As Double
                 Dim FootThetaRad As Double = RAD(F.THETA)
-                myFhorX = F.Vx(n1) * MyLF * Math.Cos(FootThetaRad)
-                myFhorY = F.Vy(n1) * MyLF * Math.Sin(FootThetaRad)
+                myFhorX = (F.Vx(n1) * Math.Cos(FootThetaRad) - F.Vy(n1) * Math.Sin(FootThetaRad)) * MyLF
+                myFhorY = (F.Vx(n1) * Math.Sin(FootThetaRad) + F.Vy(n1) * Math.Cos(FootThetaRad)) * MyLF
 
                 Dim Elevaz As Double = Y_SurfaceGeneral(MyN1, X, DS, P3)
                 ' Elevaz is never below the footing level, so the Mindlin solution always has the
@@ -581,7 +581,7 @@ EndSz:
                         ElseIf F.z = Y1 Then
                             SumaX += Point_Load_Boussinesq_Sx_3D(qX, Xg, Yg, F.z, X, Y, Z, v, THETArad)
                         ElseIf F.z < Y1 Then
-                            qXtemp(i, j) = Point_Load_Boussinesq_Sx_3D(qX, Xg, Yg, F.z, X, Y, Z, v, THETArad)
+                            qXtemp(i, j) = Point_Load_Mindlin_Sx_3D(qX, Y1, Xg, Yg, F.z, X, Y, Z, v, THETArad)
                             SumaX += qXtemp(i, j)
 
                         End If
