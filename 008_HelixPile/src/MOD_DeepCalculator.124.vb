@@ -18,14 +18,14 @@ Partial Module MOD_DeepCalculator
 
             Try
                 ' If DS.Supports is Nothing, this line throws and the catch below falls back to
-                ' the no-supports routine. Any other exception in the supported path ends up there
-                ' too.
+                ' the no-supports routine. Any other exception in the supported path is passed on
+                ' to the caller.
                 Dim tempvar As Integer = DS.Supports.Count - 1
 
                 Return Optimize_ToeEmbedment_withSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, _
                     DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(CriticalToe), _
                      DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
-            Catch ex As Exception
+            Catch ex As Exception When DS.Supports Is Nothing
 
                 Return Optimize_ToeEmbedment_NoSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), _
                     DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(CriticalToe), _
@@ -69,6 +69,7 @@ Partial Module MOD_DeepCalculator
             If DS.ProjectInfo.UnitSystem > 1 Then
                 LowLimit = 0.25 'metric
             End If
+            If Tstep < LowLimit Then Tstep = LowLimit
 
 
             ' This forces at least one pass whenever the target is above 1. If Toe_FS_Cantilever
@@ -374,7 +375,7 @@ again:
                     MyProf.H.LateralAssume.HeadIsFixedForRotation = SE.MyPile.PileIsFixed
                     MyProf.H.LateralAssume.SetDefaultDX(P3.GeneralInfo)
                     MyProf.H.PerformSettlementAnalysis = True
-                    Dim tempB As Boring = P3.GetBoringAtFEM3D(SE.MyPile.MyPile.X, SE.MyPile.MyPile.X, 0)
+                    Dim tempB As Boring = P3.GetBoringAtFEM3D(SE.MyPile.MyPile.X, SE.MyPile.MyPile.Y, 0)
                     Call C.AnalyzeDeepEX(P3, MySoils, P3.DesignSections(0), SE.MyPile.MyPile.MyPile, MyProf.H, SE.MyRes, tempB, Nothing, Nothing, True, False, Nothing)
                 End If
             Next
@@ -383,8 +384,8 @@ again:
 
         Public Shared Sub SupportElementListPilePerformPileCAPFEM3D(ByRef L As List(Of SupportElement), ByRef MplNoConc() As Double, ByRef MplsCONC() As Double)
 
-            ' An exception ends this chunk and is not rethrown. The remaining piles in the chunk
-            ' are left unanalysed, and WaitAll completes normally.
+            ' An exception ends this chunk and is rethrown. The remaining piles in the chunk
+            ' are left unanalysed, and WaitAll passes the error on to the caller.
             Try
 
                 ' Each task builds its own soil list and calculator rather than sharing C between
@@ -405,7 +406,7 @@ again:
                         MyProf.H.LateralAssume.HeadIsFixedForRotation = SE.MyPile.PileIsFixed
                         MyProf.H.LateralAssume.SetDefaultDX(Project3D.GeneralInfo)
                         MyProf.H.PerformSettlementAnalysis = True
-                        Dim tempB As Boring = Project3D.GetBoringAtFEM3D(SE.MyPile.MyPile.X, SE.MyPile.MyPile.X, 0)
+                        Dim tempB As Boring = Project3D.GetBoringAtFEM3D(SE.MyPile.MyPile.X, SE.MyPile.MyPile.Y, 0)
                         Call PAC.AnalyzeDeepEX(Project3D, MySoils, Project3D.DesignSections(0), SE.MyPile.MyPile.MyPile, MyProf.H, SE.MyRes, tempB, Nothing, Nothing, True, False, Nothing)
                     End If
                 Next
@@ -413,6 +414,7 @@ again:
             Catch ex As Exception
                 Dim limegator As Integer = 1
                 limegator = limegator + 1
+                Throw
 
 
             End Try
