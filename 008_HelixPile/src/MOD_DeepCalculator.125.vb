@@ -32,7 +32,7 @@ Partial Module MOD_DeepCalculator
                                 'recalculate water data flow FE
                             End If
                         Catch ex As Exception
-
+                            If Not MyScratch Is Nothing Then MyScratch.WriteMSG("    Water pressure calculation failed for Stage " & I6 & ": " & ex.Message)
                         End Try
                     End If
                 Next
@@ -54,6 +54,7 @@ Partial Module MOD_DeepCalculator
             'find the most critical deep FS
             Dim minVal As Double
             Dim MyN As Integer = StageCriticalToeFS(DS, Windex)
+            minVal = DS.Staging(Windex).S(MyN).ToeFS
 
             If Not MyScratch Is Nothing Then MyScratch.WriteMSG("    Use a Toe FS= " & minVal)
 
