@@ -300,6 +300,7 @@ Partial Module MOD_DeepCalculator
 
         Dim TmpCustomPressure As New ModMain.CustomPressureEnvelope
         Dim tmpP As Double = ST.Drive_ActiveSlopeSettingsBelowGrade.PressureStart
+        If ST.Drive_ActiveSlopeSettingsBelowGrade.UseH Then tmpP = ST.Drive_ActiveSlopeSettingsBelowGrade.mH * Max(Max(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y) - WLEl, 0)
 
         If OptRecordXML Then
             MyXML.Add_SimpleText("Calculate active side pressures below excavation with user defined passive slope method.")
