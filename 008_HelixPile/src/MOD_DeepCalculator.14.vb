@@ -168,17 +168,17 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(i).R(MyN) = Math.Max(MyW.SpLJ(i).R(MyN), TempN)
                             ' Both limits are already applied at this point; this exit only skips
                             ' the report when this soil was the last one written.
-                            If minSoil = MyW.SpLJ(i).SoilIndex(MyN) Then Exit For
-                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum Pressure for Clays: min sh' = " & Round(MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinSh, 3) & MyI.UnitS & vbCrLf
-                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum ka for Clays: ka = " & Round(MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinK, 3) & vbCrLf
-                            minSoil = MyW.SpLJ(i).SoilIndex(MyN)
+                            If minSoil = MyB.MyLayers(k).LayerIndx Then Exit For
+                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum Pressure for Clays: min sh' = " & Round(MySoils(MyB.MyLayers(k).LayerIndx).MinSh, 3) & MyI.UnitS & vbCrLf
+                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum ka for Clays: ka = " & Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3) & vbCrLf
+                            minSoil = MyB.MyLayers(k).LayerIndx
                             'Xml
                             With MyXML
-                                .Add_SimpleText("Minimum pressures for clays at El. " & Round(MyW.RES.EL(i), 3) & MyI.UnitL & ", soil type: " & MySoils(MyW.SpLJ(i).SoilIndex(MyN)).Name)
-                                .Add_SimpleEqual("Minimum lateral pressure " & GREEK_Sigma, "min", Round(MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinSh, 3), MyI.UnitS)
-                                .Add_SimpleEqual("Minimum lateral pressure K", "a.min", Round(MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinK, 3), " ")
-                                .Add_TwoParameterMultiply("Thus from Ka.min " & GREEK_Sigma, "h.min", "K", "h.min", GREEK_Sigma, "v.eff", TempN, MyI.UnitS, Round(MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinK, 3), Round(MyW.SvL(i, MyN), 3) & MyI.UnitS)
-                                If MyW.SpLJ(i).R(MyN) = TempN Or MyW.SpLJ(i).R(MyN) = MySoils(MyW.SpLJ(i).SoilIndex(MyN)).MinSh Then
+                                .Add_SimpleText("Minimum pressures for clays at El. " & Round(MyW.RES.EL(i), 3) & MyI.UnitL & ", soil type: " & MySoils(MyB.MyLayers(k).LayerIndx).Name)
+                                .Add_SimpleEqual("Minimum lateral pressure " & GREEK_Sigma, "min", Round(MySoils(MyB.MyLayers(k).LayerIndx).MinSh, 3), MyI.UnitS)
+                                .Add_SimpleEqual("Minimum lateral pressure K", "a.min", Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3), " ")
+                                .Add_TwoParameterMultiply("Thus from Ka.min " & GREEK_Sigma, "h.min", "K", "h.min", GREEK_Sigma, "v.eff", TempN, MyI.UnitS, Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3), Round(MyW.SvL(i, MyN), 3) & MyI.UnitS)
+                                If MyW.SpLJ(i).R(MyN) = TempN Or MyW.SpLJ(i).R(MyN) = MySoils(MyB.MyLayers(k).LayerIndx).MinSh Then
                                     .Add_SimpleEqual("Minimum lateral pressure controls " & GREEK_Sigma, "h", Round(MyW.SpLJ(i).R(MyN), 3), MyI.UnitS)
                                 Else
                                     .Add_SimpleEqual("Minimum lateral pressure does not control " & GREEK_Sigma, "h", Round(MyW.SpLJ(i).R(MyN), 3), MyI.UnitS)
@@ -301,17 +301,17 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRJ(i).R(MyN) = Math.Max(MyW.SpRJ(i).R(MyN), MySoils(MyB.MyLayers(k).LayerIndx).MinSh)
                             TempN = MyW.SvR(i, MyN) * MySoils(MyB.MyLayers(k).LayerIndx).MinK
                             MyW.SpRJ(i).R(MyN) = Math.Max(MyW.SpRJ(i).R(MyN), TempN)
-                            If minSoil = MyW.SpRJ(i).SoilIndex(MyN) Then Exit For
-                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum Pressure for Clays: min sh' = " & Round(MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinSh, 3) & MyI.UnitS & vbCrLf
-                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum ka for Clays: ka = " & Round(MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinK, 3) & vbCrLf
-                            minSoil = MyW.SpRJ(i).SoilIndex(MyN)
+                            If minSoil = MyB.MyLayers(k).LayerIndx Then Exit For
+                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum Pressure for Clays: min sh' = " & Round(MySoils(MyB.MyLayers(k).LayerIndx).MinSh, 3) & MyI.UnitS & vbCrLf
+                            TempECHO = TempECHO & MySpaceS & vbTab & "* Minimum ka for Clays: ka = " & Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3) & vbCrLf
+                            minSoil = MyB.MyLayers(k).LayerIndx
                             'add xml
                             With MyXML
-                                .Add_SimpleText("Minimum pressures for clays at El. " & Round(MyW.RES.EL(i), 3) & MyI.UnitL & ", soil type: " & MySoils(MyW.SpRJ(i).SoilIndex(MyN)).Name)
-                                .Add_SimpleEqual("Minimum lateral pressure " & GREEK_Sigma, "min", Round(MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinSh, 3), MyI.UnitS)
-                                .Add_SimpleEqual("Minimum lateral pressure K", "a.min", Round(MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinK, 3), " ")
-                                .Add_TwoParameterMultiply("Thus from Ka.min " & GREEK_Sigma, "h.min", "K", "h.min", GREEK_Sigma, "v.eff", TempN, MyI.UnitS, Round(MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinK, 3), Round(MyW.SvR(i, MyN), 3) & MyI.UnitS)
-                                If MyW.SpRJ(i).R(MyN) = TempN Or MyW.SpRJ(i).R(MyN) = MySoils(MyW.SpRJ(i).SoilIndex(MyN)).MinSh Then
+                                .Add_SimpleText("Minimum pressures for clays at El. " & Round(MyW.RES.EL(i), 3) & MyI.UnitL & ", soil type: " & MySoils(MyB.MyLayers(k).LayerIndx).Name)
+                                .Add_SimpleEqual("Minimum lateral pressure " & GREEK_Sigma, "min", Round(MySoils(MyB.MyLayers(k).LayerIndx).MinSh, 3), MyI.UnitS)
+                                .Add_SimpleEqual("Minimum lateral pressure K", "a.min", Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3), " ")
+                                .Add_TwoParameterMultiply("Thus from Ka.min " & GREEK_Sigma, "h.min", "K", "h.min", GREEK_Sigma, "v.eff", TempN, MyI.UnitS, Round(MySoils(MyB.MyLayers(k).LayerIndx).MinK, 3), Round(MyW.SvR(i, MyN), 3) & MyI.UnitS)
+                                If MyW.SpRJ(i).R(MyN) = TempN Or MyW.SpRJ(i).R(MyN) = MySoils(MyB.MyLayers(k).LayerIndx).MinSh Then
                                     .Add_SimpleEqual("Minimum lateral pressure controls " & GREEK_Sigma, "h", Round(MyW.SpRJ(i).R(MyN), 3), MyI.UnitS)
                                 Else
                                     .Add_SimpleEqual("Minimum lateral pressure does not control " & GREEK_Sigma, "h", Round(MyW.SpRJ(i).R(MyN), 3), MyI.UnitS)
