@@ -38,9 +38,9 @@ Partial Module MOD_DeepCalculator
                         ' and myTemp is 20, So grows by 1.25.
                         MyW.SpLI(i).So(MyN) = MyW.SpLI(i).So(MyN) * MyW.SpLI(i).SaNoFriction(MyN) / myTemp
                         If MyW.SpLI(i).SoilIndex(MyN) <> LastIndex Then
-                            ' The logged factor uses Sa and is rounded to 3 decimals, so a value
+                            ' The logged factor uses SaNoFriction and is rounded to 3 decimals, so a value
                             ' within 0.0005 of 1 is not logged.
-                            mysum = Round(MyW.SpLI(i).Sa(MyN) / myTemp, 3)
+                            mysum = Round(MyW.SpLI(i).SaNoFriction(MyN) / myTemp, 3)
                             If mysum <> 1 Then
                                 tempECHO += MySpaceS & "* El. " & Round(MyW.RES.EL(i), 3) & ", sh.ko adjusted by factor " & Round(mysum, 3) & vbNewLine
                             End If
@@ -56,7 +56,7 @@ Partial Module MOD_DeepCalculator
                     If myTemp > 0 Then
                         MyW.SpLJ(i).So(MyN) = MyW.SpLJ(i).So(MyN) * MyW.SpLJ(i).SaNoFriction(MyN) / myTemp
                         If MyW.SpLJ(i).SoilIndex(MyN) <> LastIndex Then
-                            mysum = Round(MyW.SpLJ(i).Sa(MyN) / myTemp, 3)
+                            mysum = Round(MyW.SpLJ(i).SaNoFriction(MyN) / myTemp, 3)
                             If mysum <> 1 Then
                                 tempECHO += MySpaceS & "* El. " & Round(MyW.RES.EL(i), 3) & ", sh.ko adjusted by factor " & Round(mysum, 3) & vbNewLine
                             End If
@@ -75,7 +75,7 @@ Partial Module MOD_DeepCalculator
                     If myTemp > 0 Then
                         MyW.SpRI(i).So(MyN) = MyW.SpRI(i).So(MyN) * MyW.SpRI(i).SaNoFriction(MyN) / myTemp
                         If MyW.SpRI(i).SoilIndex(MyN) <> LastIndex Then
-                            mysum = Round(MyW.SpRI(i).Sa(MyN) / myTemp, 3)
+                            mysum = Round(MyW.SpRI(i).SaNoFriction(MyN) / myTemp, 3)
                             If mysum <> 1 Then
                                 tempECHO += MySpaceS & "* El. " & Round(MyW.RES.EL(i), 3) & ", sh.ko adjusted by factor " & Round(mysum, 3) & vbNewLine
                             End If
@@ -90,7 +90,7 @@ Partial Module MOD_DeepCalculator
                     If myTemp > 0 Then
                         MyW.SpRJ(i).So(MyN) = MyW.SpRJ(i).So(MyN) * MyW.SpRJ(i).SaNoFriction(MyN) / myTemp
                         If MyW.SpRJ(i).SoilIndex(MyN) <> LastIndex Then
-                            mysum = Round(MyW.SpRJ(i).Sa(MyN) / myTemp, 3)
+                            mysum = Round(MyW.SpRJ(i).SaNoFriction(MyN) / myTemp, 3)
                             If mysum <> 1 Then
                                 tempECHO += MySpaceS & "* El. " & Round(MyW.RES.EL(i), 3) & ", sh.ko adjusted by factor " & Round(mysum, 3) & vbNewLine
                             End If
