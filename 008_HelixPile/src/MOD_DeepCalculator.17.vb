@@ -38,7 +38,7 @@ Partial Module MOD_DeepCalculator
 
                 If tempUserCode.S(0).F_EQ <> 1 Then
                     Call MyXML.Add_TwoParameterMultiply("Vertical acceleration " & GREEK_ALPHA, "y", Round(-MyST.EQ_ay, 3), "", Round(tempUserCode.S(0).F_EQ, 3), "", Round(temp_ay, 3), "g, + downwards.")
-                    Call MyXML.Add_TwoParameterMultiply("Horizontal acceleration " & GREEK_ALPHA, "x", Round(MyST.EQ_ax, 3), "", Round(tempUserCode.S(0).F_EQ, 3), "", Round(temp_ax, 3), "g, + rightwards.")
+                    Call MyXML.Add_TwoParameterMultiply("Horizontal acceleration " & GREEK_ALPHA, "x", Round(-MyST.EQ_ax * DR_Side, 3), "", Round(tempUserCode.S(0).F_EQ, 3), "", Round(temp_ax, 3), "g, + rightwards.")
                 Else
                     Call MyXML.Add_SimpleEqual("Vertical acceleration " & GREEK_ALPHA, "y", Round(temp_ay, 3), "g, + downwards.")
                     Call MyXML.Add_SimpleEqual("Horizontal acceleration " & GREEK_ALPHA, "x", Round(temp_ax, 3), "g, + rightwards.")
