@@ -63,21 +63,25 @@ Partial Module MOD_DeepCalculator
             End If
         ElseIf MyC >= MyETop Then
 
-            MyXML.Add_SimpleText("Water table is at or above starting passive pressure elevation.")
+            If OptRecordXML Then
+                MyXML.Add_SimpleText("Water table is at or above starting passive pressure elevation.")
 
-            MyXML.Add_SimpleEqual("EL", "bottom", CStr(Math.Round(MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
-            MyXML.Add_TwoParameterSubtract("d", "2", "EL", "o", "EL", "bottom", CStr(Math.Round(MyETop - MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
-            MyXML.Add_ThreeParameterMerge("P", "w.El(" & CStr(Math.Round(MyW.RES.EL(iLast), 3)) & ")", "P", "o", "",
-                                              "+", "", "d", "2", "", "", "m", "2", "", "", CStr(Math.Round(HPresContained.P(1), 4)), DS.ProjectInfo.UnitS & ", passive pressure at bottom El.")
+                MyXML.Add_SimpleEqual("EL", "bottom", CStr(Math.Round(MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
+                MyXML.Add_TwoParameterSubtract("d", "2", "EL", "o", "EL", "bottom", CStr(Math.Round(MyETop - MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
+                MyXML.Add_ThreeParameterMerge("P", "w.El(" & CStr(Math.Round(MyW.RES.EL(iLast), 3)) & ")", "P", "o", "",
+                                                  "+", "", "d", "2", "", "", "m", "2", "", "", CStr(Math.Round(HPresContained.P(1), 4)), DS.ProjectInfo.UnitS & ", passive pressure at bottom El.")
+            End If
 
         Else
             'Water table is below wall bottom
-            MyXML.Add_SimpleText("Water table is at or below bottom elevation.")
+            If OptRecordXML Then
+                MyXML.Add_SimpleText("Water table is at or below bottom elevation.")
 
-            MyXML.Add_SimpleEqual("EL", "bottom", CStr(Math.Round(MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
-            MyXML.Add_TwoParameterSubtract("d", "1", "EL", "o", "EL", "bottom", CStr(Math.Round(MyETop - MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
-            MyXML.Add_ThreeParameterMerge("P", "w.El(" & CStr(Math.Round(MyC, 3)) & ")", "P", "o", "",
-                                              "+", "", "d", "1", "", "", "m", "1", "", "", CStr(Math.Round(HPresContained.P(1), 4)), DS.ProjectInfo.UnitS & ", passive pressure at bottom El.")
+                MyXML.Add_SimpleEqual("EL", "bottom", CStr(Math.Round(MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
+                MyXML.Add_TwoParameterSubtract("d", "1", "EL", "o", "EL", "bottom", CStr(Math.Round(MyETop - MyW.RES.EL(iLast), 3)), DS.ProjectInfo.UnitL)
+                MyXML.Add_ThreeParameterMerge("P", "w.El(" & CStr(Math.Round(MyC, 3)) & ")", "P", "o", "",
+                                                  "+", "", "d", "1", "", "", "m", "1", "", "", CStr(Math.Round(HPresContained.P(1), 4)), DS.ProjectInfo.UnitS & ", passive pressure at bottom El.")
+            End If
 
 
         End If
@@ -409,11 +413,11 @@ Partial Module MOD_DeepCalculator
                         MyS = SoilAt_XYZ(MyN, MyW.RES.X, MyW.RES.EL(i), ST, tBoring, Winst, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0.0#)
                         If MyS.SoilType = 1 Then
                             If ST.UndrainedAnalysis = 1 Then
-                                MyW.SpRI(i).R(MyN) = 0.0#
-                                MyW.SpRJ(i).R(MyN) = 0.0#
+                                MyW.SpLI(i).R(MyN) = 0.0#
+                                MyW.SpLJ(i).R(MyN) = 0.0#
                             ElseIf MyS.IsUndrained And ST.UndrainedAnalysis = 2 Then
-                                MyW.SpRI(i).R(MyN) = 0.0#
-                                MyW.SpRJ(i).R(MyN) = 0.0#
+                                MyW.SpLI(i).R(MyN) = 0.0#
+                                MyW.SpLJ(i).R(MyN) = 0.0#
                             End If
                         End If
                     End If
