@@ -154,7 +154,7 @@ Partial Module MOD_DeepCalculator
                         ' The value returned by FS_Toe_MULTI_PAS_TOTAL is replaced by resisting
                         ' over driving. For example, Q2 = 300 and Q1 = 200 give 1.5.
                         Try
-                            ToeFSpas = Q2 / Q1
+                            If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
                         Catch ex As Exception
                             ToeFSpas = 0
                         End Try
@@ -202,7 +202,7 @@ Partial Module MOD_DeepCalculator
                             ReDim NEWQ(.Staging(1).Wres.RES.EL.GetUpperBound(0))
                             Place_LineLoadQ(MyN, NEWQ,
                                             .Staging(1).Wres, .Staging(1).S(MyN), .Water(1, MyN), MyB,
-                                            WallY1, 1, 1, DS, TempUserCode, SoilCase1, UseStandardFactorB, StandardFactor, EchoString, MySpaceS)
+                                            SupportY1, 1, 1, DS, TempUserCode, SoilCase1, UseStandardFactorB, StandardFactor, EchoString, MySpaceS)
 
                             Array_TransferSingleRowToDoubleArray(NEWQ, .Staging(1).Wres.QL, MyN)
                             ' The base-resistance switch is read from the stage 0 record here too,
@@ -226,12 +226,12 @@ Partial Module MOD_DeepCalculator
                             Next
                             Q2 = .Staging(1).S(MyN).ToeFSpas_Fres
                         Else
-                            Q1 = .Staging(0).S(MyN).FS_Active_Theory + .Staging(0).MyWall.S * .Supports(Y0L(0)).Fx(MyN) / .Supports(Y0L(0)).S
-                            Q2 = .Staging(0).S(MyN).ToeFSmob_Fres
+                            Q1 = .Staging(1).S(MyN).FS_Active_Theory + .Staging(1).MyWall.S * .Supports(Y0L(0)).Fx(MyN) / .Supports(Y0L(0)).S
+                            Q2 = .Staging(1).S(MyN).ToeFSmob_Fres
                         End If
 
                         Try
-                            ToeFSpas = Q2 / Q1
+                            If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
                         Catch ex As Exception
                             ToeFSpas = 0
                         End Try
