@@ -600,7 +600,7 @@ Partial Module MOD_DeepCalculator
                         If tx = 0 Then ' one support
                             TrTBot = HPtrB
                             MyHb = 2 * (H - H1) / 3
-                            MyXML.Add_SimpleEqual("Bottom triangular portion percentage H", "tr.bot", "0.666 (H-h1)= " & CStr(Math.Round(TrTBot * H)), DS.ProjectInfo.UnitL)
+                            MyXML.Add_SimpleEqual("Bottom triangular portion percentage H", "tr.bot", "0.666 (H-h1)= " & CStr(Math.Round(TrTBot / 100 * H)), DS.ProjectInfo.UnitL)
                         Else
                             MyXML.Add_SimpleEqual("Bottom triangular portion percentage H", "tr.bot", "0.666 (H-h1)= " & CStr(Math.Round(HPtrB / 150 * H)), DS.ProjectInfo.UnitL)
 
