@@ -139,7 +139,7 @@ Partial Module MOD_DeepCalculator
             STR = APPR & "AASHTO Trapezoidal earth pressure distribution for one support is applied." & vbCrLf
             STR = STR & APPR & "Support elevation ELsp1: " & m1 & vbCrLf
             MyXML.Add_SimpleText("AASHTO Trapezoidal earth pressure distribution for one supports is applied.")
-            MyXML.Add_SimpleEqual("Support elevation EL", "sp1", Math.Round(m1, 3), P3.GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("Support elevation EL", "sp1", Math.Round(m1, 3), P3.GeneralInfo.UnitL)
         Else
             MyXML.Add_SimpleText("AASHTO Trapezoidal earth pressure distribution is assumed by user.")
             MyXML.Add_SimpleText("AASHTO approach though is not applicable because no support is active above excavation level.")
