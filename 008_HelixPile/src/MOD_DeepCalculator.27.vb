@@ -347,7 +347,7 @@ CONTINUE_WORK:
             eq(0) = "K" : mgString(0) = "a.h"
             eq(1) = GREEK_Sigma : mgString(1) = "v.eff"
             eq(2) = "- 2 c (K" : mgString(2) = "a.h"
-            eq(3) = " (1+ " + GREEK_ALPHA : mgString(3) = "KpC"
+            eq(3) = " (1+ " + GREEK_ALPHA : mgString(3) = "KaC"
             eq(4) = "))" : powers(4) = "0.5"
 
             If SPR.SoilType(MyN) = 1 And ST.UndrainedAnalysis = 3 Then
