@@ -58,9 +58,9 @@ Partial Module MOD_DeepCalculator
             jj = LayerIndxL 'xrisi tis jj tou prohgou stage
             For kk = 0 To nST Step 1
                 If jj < 0 Then
-                    ' The fallback uses layer 1 of Bi, a copy of MyB1. Because jj is then set to
-                    ' 1, the later stages read Bw layer 1.
-                    iz = Bi.MyLayers(1).LayerIndx 'Xrisimopoioume tou "AN-TERA" gia na min xalasei mas to programma
+                    ' The fallback uses layer 1 of Bw. Because jj is then set to 1, the later
+                    ' stages read the same Bw layer 1.
+                    iz = Bw.MyLayers(1).LayerIndx 'Xrisimopoioume tou "AN-TERA" gia na min xalasei mas to programma
                     jj = 1
                 Else
                     iz = Bw.MyLayers(jj).LayerIndx  'Xrisimopoioume tou "AN-TERA" gia na min xalasei mas to programma
@@ -268,7 +268,7 @@ Partial Module MOD_DeepCalculator
             Xr = Xr + 0.01
 
             DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xr, DS, Bw, MySoils, P3)
-            iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
+            iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
 
             LayerIndxL = iz
             jj = LayerIndxL
@@ -376,7 +376,7 @@ Partial Module MOD_DeepCalculator
 
             'intercept MyW.Res.EL(ii) at R.X )or near)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xr, DS, Bw, MySoils, P3)
-            iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
+            iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
 
             LayerIndxL = iz
             jj = LayerIndxL
@@ -421,7 +421,6 @@ Partial Module MOD_DeepCalculator
                 End If
 
                 If MySoils(iz).SoilType = ModMain.General_SoilType.COHESIVE_1 Then
-                    MyW.SpLI(ii).SoilType(kk) = ModMain.General_SoilType.COHESIVE_1
                     MyW.SpRI(ii).SoilType(kk) = ModMain.General_SoilType.COHESIVE_1
                     IsUndrSt = MyST(kk).UndrainedAnalysis
 
