@@ -372,6 +372,7 @@ Partial Module MOD_DeepCalculator
                     If MySoils(MyB.MyLayers(ns).LayerIndx).SoilType = 1 Then MyW.SpLJ(i).InitialUndrained(MyN) = MySoils(MyB.MyLayers(ns).LayerIndx).IsUndrained
                     MyW.SpLJ(i).SoilIndex(MyN) = MyB.MyLayers(ns).LayerIndx
                     MyW.SpLJ(i).LayerIndex(MyN) = ns
+                    AdjustBondCUJ = False
 
                     Fc = 1
                     FsuCU = 1
@@ -472,6 +473,7 @@ Partial Module MOD_DeepCalculator
                     ns = Math.Min(ns, nL)
                     MyW.SpLI(i).SoilIndex(MyN) = MyB.MyLayers(ns).LayerIndx
                     MyW.SpLI(i).LayerIndex(MyN) = ns
+                    AdjustBondCUI = False
                     'COMPUTE PARAMETERS FOR POINT SPRING i
                     If MySoils(MyB.MyLayers(ns).LayerIndx).SoilType = 1 Then
                         MyW.SpLI(i).InitialUndrained(MyN) = MySoils(MyB.MyLayers(ns).LayerIndx).IsUndrained
