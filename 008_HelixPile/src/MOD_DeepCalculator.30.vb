@@ -455,7 +455,7 @@ Partial Module MOD_DeepCalculator
 
         ' Returns when there is no log list, no index is chosen, there are no equations, or
         ' CPT_AnalysisMode is 0. Mode 0 switches CPT springs off.
-        If MyCPT Is Nothing OrElse DS.CPTindex < 0 OrElse SL_EQ Is Nothing OrElse
+        If MyCPT Is Nothing OrElse MyCPT.Count = 0 OrElse DS.CPTindex < 0 OrElse SL_EQ Is Nothing OrElse
            SL_EQ.CPT_AnalysisMode = 0 Then Exit Sub
 
         ' Clamps the chosen log to the last entry and stores the clamped index back in DS.
