@@ -51,7 +51,7 @@ Partial Module MOD_DeepCalculator
                 'OCR
                 MySP.OCR(MyN) = MySPT.SetOCRatElevation(MyElevation, SL, MySVE, Nothing, MySVEcurrent, MyI)
                 'Ko
-                MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), SL.FR, True)
+                MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(MyN), SL.FR, True)
             End If
         End If
     End Sub
@@ -162,8 +162,10 @@ Partial Module MOD_DeepCalculator
         ' elevation array leaves the affected springs unchanged.
         On Error Resume Next
         ' The left side uses its last surface point and the right side its first.
-        Dim Yleft As Double = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y
-        Dim Yright As Double = MyST.SurfaceR(0).Y
+        Dim Yleft As Double = Double.NegativeInfinity
+        Dim Yright As Double = Double.NegativeInfinity
+        Yleft = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y
+        Yright = MyST.SurfaceR(0).Y
         For iEL = 0 To MyW.SpLI.GetUpperBound(0)
             ' Springs below the surface are only switched on here, never switched off.
             If MyW.RES.EL(iEL) < Yleft Then
