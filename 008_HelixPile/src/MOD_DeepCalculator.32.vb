@@ -104,7 +104,7 @@ Partial Module MOD_DeepCalculator
                     '*************Links with LayerIndex************************
                     For i = 0 To MyW.Nd
 
-                        ' g only ever moves down, by at most one layer per node, and never back
+                        ' g only ever moves down, past as many layers as a node needs, and never back
                         ' up. The walk therefore relies on EL(i) falling as i rises.
                         If g + 1 <= Nlayers Then
                             If MyW.RES.EL(i) < MyB.MyLayers(g).EL And MyW.RES.EL(i) > MyB.MyLayers(g + 1).EL Then
@@ -112,10 +112,10 @@ Partial Module MOD_DeepCalculator
                             End If
                             ' This loop fills the J springs on both sides. A node exactly on the
                             ' top of the next layer (<=) is placed in that lower layer.
-                            If MyW.RES.EL(i) <= MyB.MyLayers(g + 1).EL Then
+                            Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) <= MyB.MyLayers(g + 1).EL
                                 g = g + 1
 
-                            End If
+                            Loop
                         End If
                         ' Keeps g at or below Nlayers so MyLayers(g) stays in range.
                         g = Math.Min(g, Nlayers)
@@ -164,10 +164,10 @@ Partial Module MOD_DeepCalculator
                                 g = g
                             End If
 
-                            If MyW.RES.EL(i) < MyB.MyLayers(g + 1).EL Then
+                            Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) < MyB.MyLayers(g + 1).EL
                                 g = g + 1
 
-                            End If
+                            Loop
                         End If
                         g = Math.Min(g, Nlayers)
 
