@@ -37,26 +37,26 @@ Partial Module MOD_DeepCalculator
         'Now set surface layers for the wall nodes , left and right
         sc = MyST.Count - 1
         Dim iBor As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False, False)
-        ' The equivalent boring at the wall X is built once from the first layer line, with stage
-        ' 0. The stage loop then applies only the per-stage zone changes.
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, iBor, MySoils, P3)
+        ' The equivalent boring at the wall X is built from the first layer line for each stage.
+        ' The stage loop then applies the per-stage zone changes.
         For i = 0 To MyST.Count - 1
 
+            iBor = New MOD_BoringClass.Boring(False, False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyW.RES.X, DS, iBor, MySoils, P3)
             ' s1 is refilled from iBor at the start of every stage, and only s1 goes to
-            ' AdjustBoringForZones. This gives each stage the same unadjusted boring as input.
+            ' AdjustBoringForZones. This gives each stage its own unadjusted boring as input.
             iBor.CopyTo(s1)
             Call MOD_SoilZone.SoilZone.AdjustBoringForZones(s1, i, MyW.RES.X, MySoils, DS.SoilZones)
             Call Setup_LeftSoilSpringsStandardOneStage(s1, MyW, MySoils, i, DS)
 
         Next i
-        ' The right side uses the X of stage 0's first right surface point for every stage, even
-        ' if later stages move that surface.
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, iBor, MySoils, P3)
+        ' The right side uses the X of each stage's first right surface point.
         For i = 0 To MyST.Count - 1
 
-
+            iBor = New MOD_BoringClass.Boring(False, False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, iBor, MySoils, P3)
             iBor.CopyTo(s1)
-            Call MOD_SoilZone.SoilZone.AdjustBoringForZones(s1, i, MyST(0).SurfaceR(0).X, MySoils, DS.SoilZones)
+            Call MOD_SoilZone.SoilZone.AdjustBoringForZones(s1, i, MyST(i).SurfaceR(0).X, MySoils, DS.SoilZones)
             Call Setup_RightSoilSpringsStandardOneStage(s1, MyW, MySoils, i, DS)
 
 
@@ -202,7 +202,7 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLJ(i).e50(MyN) = MyW.SpLI(i).e50(MyN)
                         MyW.SpLJ(i).k(MyN) = MyW.SpLI(i).k(MyN)
                         MyW.SpLJ(i).OCR(0) = MyB.MyLayers(j).OCR
-                        MyW.SpLJ(i).Ko = MyW.SpLI(i).Ko
+                        MyW.SpLJ(i).Ko(MyN) = MyW.SpLI(i).Ko(MyN)
                         ' nPoissonI and nPoissonJ hold one value per node, not per stage. The
                         ' right-side setup writes the same arrays and runs after all left-side
                         ' calls, so its values are the ones that remain.
