@@ -116,7 +116,7 @@ Partial Module MOD_DeepCalculator
 
         'water if any
         If WaterElevationL > MyST.SurfaceL(ZsiL).Y Then
-            For i = 1 To MyW.RES.EL.GetUpperBound(0)
+            For i = 0 To MyW.RES.EL.GetUpperBound(0)
                 If MyW.RES.EL(i) <= WaterElevationL Then
                     gamma = (WaterElevationL - MyST.SurfaceL(ZsiL).Y) * MyGWT.g / conv
                     For p = i To MyW.Nd()
@@ -219,7 +219,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SvTR(i, MyN) += qL
                 Next i
                 If qL > 0.0 Then MyXML.Add_SimpleEqual("Slab weight at wall bottom on left side added to vertical stress, q", "slabs", Math.Round(qL, 3), DS.ProjectInfo.UnitS)
-                If qR > 0.0 Then MyXML.Add_SimpleEqual("Slab weight at wall bottom on right side added to vertical stress, q", "slabs", Math.Round(qL, 3), DS.ProjectInfo.UnitS)
+                If qL > 0.0 Then MyXML.Add_SimpleEqual("Slab weight at wall bottom on right side added to vertical stress, q", "slabs", Math.Round(qL, 3), DS.ProjectInfo.UnitS)
             End If
 
         End If
