@@ -370,10 +370,10 @@ Partial Module MOD_DeepCalculator
             For I1 = 0 To nw
                 ' y is the vertical distance from the node to the ground surface at x.
                 y = Abs(MyW.RES.EL(I1) - Y_Surface(MyN, x, MyST, Winst, P3, False))
-                R2 = y ^ 2 + al ^ 2
+                R2 = y ^ 2 + x ^ 2
                 If R2 > 0 And qtotal <> 0 Then
                     ' Elastic term with ni 0.25, so (3-2ni)/2 is 1.25 and 2π(1-ni) is 1.5π.
-                    ' Example: qtotal 6, y 4, al 3, x 3 give R2 25 and zeta about 0.2037 × (1.25 -
+                    ' Example: qtotal 6, y 4 and x 3 give R2 25 and zeta about 0.2037 × (1.25 -
                     ' 0.36) ≈ 0.181. R2 is tested so the division never runs with zero.
                     zeta = qtotal * y / (2 * PI * (1 - ni) * R2) * ((3 - 2 * ni) / 2 - (x ^ 2 / R2))
                 Else
@@ -412,7 +412,7 @@ Partial Module MOD_DeepCalculator
             For I1 = 0 To nw
 
                 y = Abs(MyW.RES.EL(I1) - Y_Surface(MyN, x, MyST, Winst, P3, False))
-                R2 = y ^ 2 + al ^ 2
+                R2 = y ^ 2 + x ^ 2
 
                 If R2 > 0 And qtotal <> 0 Then
                     zeta = (qtotal * y / (2 * PI * (1 - ni) * R2)) * ((3 - 2 * ni) / 2 - (x ^ 2 / R2))
@@ -498,11 +498,11 @@ Partial Module MOD_DeepCalculator
         Dim elN As Double
         Dim gammai As Double
         If Zcal <= Zprev Then
-            If L1 > L2 Then
+            If L2 > L1 Then
                 'check exact space between zprev and lowest layer's can be <ac-----------
                 elN = Zprev
                 For I1 = L1 To L2 - 1
-                    gammai = -(elN - MyB.MyLayers(I1 + 1).EL) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
+                    gammai -= (elN - MyB.MyLayers(I1 + 1).EL) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
                     elN = MyB.MyLayers(I1 + 1).EL
                 Next I1
                 gammai -= (elN - Zcal) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
@@ -516,8 +516,8 @@ Partial Module MOD_DeepCalculator
             If L1 > L2 Then
                 'use Zcal as the layer---------
                 elN = Zcal
-                For I1 = L1 To L2 - 1
-                    gammai = (elN - MyB.MyLayers(I1 + 1).EL) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
+                For I1 = L2 To L1 - 1
+                    gammai += (elN - MyB.MyLayers(I1 + 1).EL) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
                     elN = MyB.MyLayers(I1 + 1).EL
                 Next I1
                 gammai += (elN - Zprev) * MySoils(MyB.MyLayers(I1).LayerIndx).gt
