@@ -101,7 +101,7 @@ Partial Module MOD_DeepCalculator
                 'Alpha= ArcTan[ (Y(1)-Y_path) / (X1-X_path) ]
                 EndIndex = XV.GetUpperBound(0)
                 AlphaRad = Math.Atan((yV(0) - yV(EndIndex)) / Math.Abs(XV(EndIndex) - XV(0)))
-                Found = PointsBelongToLine(ST.SurfaceL(0).X, ST.SurfaceL(0).Y, ST.SurfaceL(EndIndex).X, ST.SurfaceL(EndIndex).Y, XV, yV, i)
+                Found = PointsBelongToLine(XV(0), yV(0), XV(EndIndex), yV(EndIndex), XV, yV, i)
             Else
                 EndIndex = ST.SurfaceR.GetUpperBound(0)
 
@@ -123,10 +123,11 @@ Partial Module MOD_DeepCalculator
                 EndIndex = XV.GetUpperBound(0)
                 'переписываем значения ниже точки пересечения (удаляем всю верхнюю часть массива X1)
                 For IndexX = EndIndex To LastPathIndex + 1 Step -1
-                    indexC = IndexX - 1
-                    X1(IndexX) = XV(indexC)
-                    Y1(IndexX) = yV(indexC)
+                    indexC = IndexX - LastPathIndex
+                    X1(indexC) = XV(IndexX)
+                    Y1(indexC) = yV(IndexX)
                 Next
+                EndIndex = X1.GetUpperBound(0)
 
                 'меняем первую координату (заменяем выходом на линию уровня)
                 X1(0) = Xbase
@@ -137,7 +138,7 @@ Partial Module MOD_DeepCalculator
                 'Alpha = ArcTan[(Y(n) - Y1(0)) / (Xn - X1(0))]
                 AlphaRad = Math.Atan((Y1(EndIndex) - Y1(0)) / Math.Abs(X1(EndIndex) - X1(0)))
 
-                Found = PointsBelongToLine(ST.SurfaceR(0).X, ST.SurfaceR(0).Y, ST.SurfaceR(EndIndex).X, ST.SurfaceR(EndIndex).Y, X1, Y1, i)
+                Found = PointsBelongToLine(X1(0), Y1(0), X1(EndIndex), Y1(EndIndex), X1, Y1, i)
             End If
 
         Catch ex As Exception

@@ -503,14 +503,15 @@ L3:
             Dim i As Integer
             Dim xmax As Double
 
-            ' The first segment whose X range contains Xint, ends included, gives Yint, so at a
-            ' shared node the lower-index segment wins.
+            ' The first segment whose X range contains Xint, ends included, gives Yint and, in
+            ' Iint, the index of its first point, so at a shared node the lower-index segment wins.
             For i = 0 To X.GetUpperBound(0) - 1
                 Dim xmin As Double = Math.Min(X(i), X(i + 1))
                 xmax = Math.Max(X(i), X(i + 1))
                 If xmin <= Xint And Xint <= xmax Then
                     Yint = Y(i) + (Y(i + 1) - Y(i)) * (Xint - X(i)) /
                         (X(i + 1) - X(i))
+                    Iint = i
                     Find_Path_surfaceY_at_x = True
                     Exit Function
                 End If
