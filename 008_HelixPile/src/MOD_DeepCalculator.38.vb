@@ -129,7 +129,7 @@ Partial Module MOD_DeepCalculator
             ' A wall top below the surface adds level-ground resistance, applied from the
             ' excavation node down.
             If MyST.WallTopActive < SurfEl Then
-                LevelGroundRp = PassiveP_LevelGround(MyN, MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X, SurfEl, MyST.WallTopActive, 0.25, DS, ELstartX, ELendX, Winst, WaterElR, MyB, MySoils, tempUserCode, UseCustomLineMode, MyST, P3)
+                LevelGroundRp = PassiveP_LevelGround(MyN, MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X, SurfEl, MyST.WallTopActive, 0.25, DS, ELstartX, ELendX, Winst, WaterElL, MyB, MySoils, tempUserCode, UseCustomLineMode, MyST, P3)
             End If
 
             'level ground at the surface next to the wall
@@ -389,16 +389,17 @@ Partial Module MOD_DeepCalculator
             Return Result
         End If
 
-        ' Seeds the running minimum from the first strictly positive resistance. Index 0 stays
-        ' best unless a later valid entry is lower.
+        ' Seeds the running minimum from the first strictly positive resistance. That entry
+        ' stays best unless a later valid entry is lower.
+        iBest = 0
         For idx = 0 To SurfacePts.Count - 1
             If RpList(idx) > 0 Then
                 Rpscrit = RpList(idx)
+                iBest = idx
                 Exit For
             End If
         Next
 
-        iBest = 0
         iNext = iBest + 1
         For idx = iNext To SurfacePts.Count - 1
             If RpList(idx) >= 0 And RpList(idx) < Rpscrit Then
