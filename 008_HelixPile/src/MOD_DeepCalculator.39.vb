@@ -86,7 +86,7 @@ Partial Module MOD_DeepCalculator
             For i = FirstNode To MyW.Nd()
                 MaxSlope = 2 * (Rps(i) - Rps(i - 1)) / (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) - MyW.SpRJ(i - 1).Sa(MyN)
                 If MaxSlope > 0 Then
-                    MyW.SpRI(i).Sa(MyN) = MaxSlope
+                    MyW.SpRI(i).Sp(MyN) = MaxSlope
                     AdjustJsoilSpringActivePressureFromI(MyW.SpRI(i), MyN, MyW.SpRJ(i), tempKPI(i), tempKPJ(i))
                 End If
             Next i
@@ -466,6 +466,9 @@ Ninit:
                     Else
                         MyW.SpRJ(i).Sp(MyN) *= (RPS(i) / RPSF(i))
                     End If
+                Else
+                    MyW.SpRI(i).Sp(MyN) = 0
+                    MyW.SpRJ(i).Sp(MyN) = 0
                 End If
             Next i
 
