@@ -145,7 +145,7 @@ Partial Module MOD_DeepCalculator
                                                               PassToSpringReactions, MyW.SvTR(J, MyN), MyI, FS_PASS)
                                         ElseIf ST.DR_Side = 1 Then
                                             SoilSpringPressuresKp(MyN, MyW.SpLI(J), MyW.SvL(J, MyN), ST, Epsilon, False, Nothing, Val,
-                                                              PassToSpringReactions, MyW.SvTR(J, MyN), MyI, FS_PASS)
+                                                              PassToSpringReactions, MyW.SvTL(J, MyN), MyI, FS_PASS)
                                         End If
                                 End Select
 
@@ -223,7 +223,7 @@ JT_Side:
                                             ByVal PassToSpringReactions As Boolean, ByRef MyWinst As MOD_WallResults.WallInstance,
                                             Optional ByVal FS_DRIVE As Double = 1.0)
 
-        If SL.Count - 1 <> 0 Then Exit Sub
+        If SL.Count = 0 Then Exit Sub
         Dim I, J, HasEpsChanges As Integer
         Dim PropertyHasChanged As Boolean
         Dim isGranI(), isGranJ() As Boolean
@@ -244,7 +244,7 @@ JT_Side:
             Dim isLaterStep As Boolean = False
             I = 0
             While I <= Lspr
-                If SL(I).VAR = 6 Then
+                If SL(I).VAR = 5 Then
                     isLaterStep = True : Exit While
                 End If
                 I += 1
@@ -321,7 +321,7 @@ JT_Side:
                                                                   PassToSpringReactions, MyW.SvTR(J, MyN), MyI, FS_DRIVE)
                                         ElseIf ST.DR_Side = 1 Then
                                             SoilSpringPressuresKa(MyN, MyW.SpLI(J), MyW.SvL(J, MyN), ST, Epsilon, False, Nothing, Val,
-                                                                  PassToSpringReactions, MyW.SvTR(J, MyN), MyI, FS_DRIVE)
+                                                                  PassToSpringReactions, MyW.SvTL(J, MyN), MyI, FS_DRIVE)
                                         End If
                                 End Select
                             End If
