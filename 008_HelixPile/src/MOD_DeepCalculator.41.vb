@@ -194,7 +194,7 @@ Partial Module MOD_DeepCalculator
                     End If
                     ' Seeding Rx at the middle of the window gives the limit check and the next
                     ' node a value even if no trial beats zero.
-                    Rx = myW.RES.X - (L2 + L1) / 2D
+                    Rx = (L2 + L1) / 2D
                     ' The left wedge lies at X less than the wall, so the loop climbs from the far
                     ' point toward the wall.
                     For Xop1 As Double = myW.RES.X - L2 To myW.RES.X - L1 Step IncrL
@@ -393,7 +393,7 @@ Partial Module MOD_DeepCalculator
             If SvE1R([iS]) = 0 And SvE2R([iS] - 1) = 0 And Ps_SoilF([iS]) > 0 Then
                 aiTMP = Max(Ps_SoilF([iS]) - Ps_SoilF([iS] - 1), 0)
                 dEL = myW.RES.EL([iS] - 1) - myW.RES.EL([iS])
-                SvE1R([iS]) = Max(aiTMP * 2 / dEL - SvE2R([iS] - 1), 0)
+                If dEL <> 0 Then SvE1R([iS]) = Max(aiTMP * 2 / dEL - SvE2R([iS] - 1), 0)
                 If DR_Side <= 0 Then
                     If myW.SpLI([iS]).SoilIndex(MyN) = myW.SpLJ([iS]).SoilIndex(MyN) Then
                         SvE2R([iS]) = SvE1R([iS])
