@@ -93,7 +93,7 @@ Partial Module MOD_DeepCalculator
         Soil_Cohesion(N) = MYSOIL(N).c / Transitional_S
         Soil_Friction(N) = MYSOIL(N).FR * PI / 180
         Soil_Surcharge(N) = MODwater.Water_EL(MyN, GWT, X(N), MyW.RES.X, DS.Staging(0).S(MyN))
-        Soil_SVE(N) = MOD_SVE.SVE(P3.Slabs, MyN, X(N), Y_Surface(N), Y_Surface(N), 0, MyST, MyB, MyWinst, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
+        Soil_SVE(N) = MOD_SVE.SVE(P3.Slabs, MyN, X(N), Y_Surface(N), Soil_Surcharge(N), 0, MyST, MyB, MyWinst, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
 
         'find uplift at the wall
         If X1 >= X0 Then
