@@ -409,7 +409,7 @@ Next2:
             Mt = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).Y
             If MyST.WallTopActive < Mt Then
 
-                XTOP = ActiveP_LevelGround(MyN, MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X, Mt, MyST.WallTopActive, 0.25, DS, 0, 0, MyWinst, WL, MyB, MySoils, tempUserCode, UseCustomLineMode, MyST, P3)
+                XTOP = ActiveP_LevelGround(MyN, MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X, Mt, MyST.WallTopActive, 0.25, DS, 0, 0, MyWinst, WA, MyB, MySoils, tempUserCode, UseCustomLineMode, MyST, P3)
 
             End If
 
