@@ -117,6 +117,7 @@ Partial Module MOD_DeepCalculator
             Next
 
             If iMax < myW.Nd Then
+                temp2 = MyST.SurfaceR(0).X
                 For i = iMax + 1 To myW.Nd
                     If UseOptimizationB = False Then
                         Wminim = WminimIN
@@ -136,22 +137,22 @@ Partial Module MOD_DeepCalculator
                     ELevGoodValue = (myW.RES.EL(iMax) - myW.RES.EL(i)) * Wmaxim * Math.Tan(Math.PI * 0.25 - myW.SpRJ(i).Fr(MyN) / 2)
 
 
-                    ' Below node 5, the upper offset is at least 1.4 times temp2, the critical
-                    ' position kept from the previous depth. temp2 is 0 before the first depth is
-                    ' solved.
+                    ' Below node 5, the upper offset is at least 1.4 times the offset of temp2,
+                    ' the critical position kept from the previous depth, from the surface point.
+                    ' temp2 starts at the surface point, an offset of 0.
                     If i > 5 Then
 
-                        ELevGoodValue = Math.Max(ELevGoodValue, temp2 * 1.4)
+                        ELevGoodValue = Math.Max(ELevGoodValue, (temp2 - MyST.SurfaceR(0).X) * 1.4)
                     End If
 
 
                     ' With optimization on, from ten nodes below iMax onward, the bracket is
-                    ' rebuilt around temp2. The lower limit is max(temp2 - 0.025·depth,
-                    ' 0.025·depth) and the upper is temp2 + 0.1·depth. Example: temp2 6 and depth
-                    ' 20 give 5.5 to 8.
+                    ' rebuilt around the offset t of temp2 from the surface point. The lower limit
+                    ' is max(t - 0.025·depth, 0.025·depth) and the upper is t + 0.1·depth.
+                    ' Example: t 6 and depth 20 give 5.5 to 8.
                     If UseOptimizationB And i > (iMax + 10) Then 'check boundaries Kmin and Kmax
-                        LastGoodValue = Math.Max((temp2 - 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i))), 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i)))
-                        ELevGoodValue = temp2 + 0.1 * (myW.RES.EL(iMax) - myW.RES.EL(i))
+                        LastGoodValue = Math.Max(((temp2 - MyST.SurfaceR(0).X) - 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i))), 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i)))
+                        ELevGoodValue = (temp2 - MyST.SurfaceR(0).X) + 0.1 * (myW.RES.EL(iMax) - myW.RES.EL(i))
                     End If
 
 
@@ -168,7 +169,7 @@ Partial Module MOD_DeepCalculator
                     dact = (MyST.SurfaceR(0).X + ELevGoodValue + MyST.SurfaceR(0).X + LastGoodValue) / 2
                     ' The search starts at the W = 1 wedge position measured from the surface
                     ' point; the average on the previous line is replaced.
-                    dact = MyST.SurfaceR(0).X + (myW.RES.EL(iMax) - myW.RES.EL(i)) * Math.Tan(Math.PI * 0.25 - myW.SpLJ(i).Fr(MyN) / 2)
+                    dact = MyST.SurfaceR(0).X + (myW.RES.EL(iMax) - myW.RES.EL(i)) * Math.Tan(Math.PI * 0.25 - myW.SpRJ(i).Fr(MyN) / 2)
 
 
                     ' Two probes straddle the start at one tenth of the bracket width, e.g. a
@@ -300,6 +301,7 @@ Partial Module MOD_DeepCalculator
             Next
 
             If iMax < myW.Nd() Then
+                temp2 = myW.RES.x
                 For i = iMax + 1 To myW.Nd()
                     If UseOptimizationB = False Then
                         Wminim = WminimIN
@@ -315,13 +317,13 @@ Partial Module MOD_DeepCalculator
 
                     If i > 5 Then
                         If UseOptimizationB = True Then
-                            ELevGoodValue = Math.Max(ELevGoodValue, temp2 * 1.4)
+                            ELevGoodValue = Math.Max(ELevGoodValue, (myW.RES.x - temp2) * 1.4)
                         End If
                     End If
                     temp1 = 0
                     If UseOptimizationB And i > (iMax + 10) Then
-                        LastGoodValue = Math.Max((temp2 - 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i))), 0.0025 * (myW.RES.EL(iMax) - myW.RES.EL(i)))
-                        ELevGoodValue = temp2 + 0.1 * (myW.RES.EL(iMax) - myW.RES.EL(i))
+                        LastGoodValue = Math.Max(((myW.RES.x - temp2) - 0.025 * (myW.RES.EL(iMax) - myW.RES.EL(i))), 0.0025 * (myW.RES.EL(iMax) - myW.RES.EL(i)))
+                        ELevGoodValue = (myW.RES.x - temp2) + 0.1 * (myW.RES.EL(iMax) - myW.RES.EL(i))
                     End If
 
 
