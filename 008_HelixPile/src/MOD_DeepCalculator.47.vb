@@ -69,6 +69,7 @@ Partial Module MOD_DeepCalculator
             DZ = ELtop - ELbot
         Else
             nZL = CInt((ELtop - ELbot) / DZ)
+            If nZL = 0 Then nZL = 1
         End If
         Dim tempSoil As Soil
         Dim CoT As Double
@@ -126,6 +127,7 @@ Partial Module MOD_DeepCalculator
             DZ = ELtop - ELbot
         Else
             nZL = CInt((ELtop - ELbot) / DZ)
+            If nZL = 0 Then nZL = 1
         End If
 
         Dim tempSoil As Soil
