@@ -206,7 +206,7 @@ Partial Module MOD_DeepCalculator
             R_s(iSlice) = S_s(iSlice).c / Conv
             Alfa_s(iSlice) = S_s(iSlice).FR * Math.PI / 180
             U_s(iSlice) = SVE(P3.Slabs, MyN, X_s(iSlice), Y_s(iSlice), MySWeitgh(iSlice), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 MyPorePressures(iSlice) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Min(X_s(iSlice), XDesign), Y_s(iSlice), 0, MyU, DS.ProjectInfo, DS, Wres, P3)
             Else
                 MyPorePressures(iSlice) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Max(X_s(iSlice), XDesign), Y_s(iSlice), 0, MyU, DS.ProjectInfo, DS, Wres, P3)
@@ -220,7 +220,7 @@ Partial Module MOD_DeepCalculator
 
             D_s(iSlice) = Y_Surface(MyN, X_s(iSlice), MyST, MyW, P3, False)
 
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 MyUD(iSlice) = Math.Max(0, Water_U(MyN, GWT, Math.Min(X_s(iSlice), XDesign), D_s(iSlice), MyW.X, DS.ProjectInfo, DS))
             Else
                 MyUD(iSlice) = Math.Max(0, Water_U(MyN, GWT, Math.Max(X_s(iSlice), XDesign), D_s(iSlice), MyW.X, DS.ProjectInfo, DS))
@@ -234,7 +234,7 @@ Partial Module MOD_DeepCalculator
 
             MyITA(iSlice - 1) = Math.Atan((Y_s(iSlice) - Y_s(iSlice - 1)) / MyTrueDeltaY)
             MyBeta(iSlice - 1) = Math.Atan((D_s(iSlice) - D_s(iSlice - 1)) / MyTrueDeltaY)
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 MyWaterLine(iSlice) = Water_LineF(MyN, GWT, MyW, MyST, Math.Min(X_s(iSlice), XDesign), Y_s(iSlice), Math.Min(X_s(iSlice), XDesign), D_s(iSlice), 1, MyU, DS.ProjectInfo, DS, Wres, P3, MySTF)
             Else
                 MyWaterLine(iSlice) = Water_LineF(MyN, GWT, MyW, MyST, Math.Max(X_s(iSlice), XDesign), Y_s(iSlice), Math.Max(X_s(iSlice), XDesign), D_s(iSlice), 1, MyU, DS.ProjectInfo, DS, Wres, P3, MySTF)
