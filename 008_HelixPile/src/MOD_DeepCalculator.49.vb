@@ -90,7 +90,7 @@ Partial Module MOD_DeepCalculator
             EQ_qbar0(NPTS) = Water_EL(MyN, GWT, C2(NPTS), MyW.RES.x, DS.Staging(0).S(MyN))
 
             'calculate vertical effective stress at the point
-            Asv(NPTS) = SVE(P3.Slabs, MyN, C2(NPTS), Y2(NPTS), Y2(NPTS), 0, MyST, MyB, MyWinst, False,
+            Asv(NPTS) = SVE(P3.Slabs, MyN, C2(NPTS), Y2(NPTS), EQ_qbar0(NPTS), 0, MyST, MyB, MyWinst, False,
                             roundingDigits, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
 
             'water pressure on the sliding surface
