@@ -159,7 +159,7 @@ ProcessWedge:
             Yo = MyST.SurfaceR(0).Y
 
             NNS = MyST.SurfaceR.GetUpperBound(0)
-            DeltaX = myW.RES.x + myW.RES.x
+            DeltaX = myW.RES.x + Winst.W
             SearchStep = (1 / Amult)
             Yf = myW.RES.EL(myW.Nd)
 
@@ -184,7 +184,7 @@ ProcessWedge:
                 If Y3 <> Yo Or Y4 <> Yo Then
                     If b_INTERSECT = True Then
                         ZSLOPE_FOUND = True
-                    ElseIf (X3 <= DeltaX + myW.RES.L + X4) <= DeltaX + myW.RES.L Then
+                    ElseIf X3 <= DeltaX + myW.RES.L Then
                         ZSLOPE_FOUND = True
                     End If
                 End If
@@ -411,7 +411,7 @@ GET_PASSIVE:
         If DR_Side = 1 Then
             Yo = MyST.SurfaceR(0).Y
             NNS = MyST.SurfaceR.GetUpperBound(0)
-            DeltaX = myW.RES.x + myW.RES.x
+            DeltaX = myW.RES.x + Winst.W
             SearchStep = (1 / Amult)
             Yf = myW.RES.EL(myW.Nd)
 
@@ -433,7 +433,7 @@ GET_PASSIVE:
                 If Y3 <> Yo Or Y4 <> Yo Then
                     If b_INTERSECT = True Then
                         ZSLOPE_FOUND = True
-                    ElseIf (X3 <= DeltaX + myW.RES.L + X4) <= DeltaX + myW.RES.L Then
+                    ElseIf X3 <= DeltaX + myW.RES.L Then
                         ZSLOPE_FOUND = True
                     End If
                 End If
