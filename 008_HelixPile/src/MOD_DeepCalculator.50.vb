@@ -352,7 +352,7 @@ QuitWithoutCalculation:
                         .Add_SimpleText("Sample surcharge calculations at maximum point for this load at El. " & Round(MyW.RES.EL(MaxLoadPointIndex), 3) & " " & DS.ProjectInfo.UnitL)
                         Dim Zix_ = MyL.Z(MyN) - MyW.RES.EL(MaxLoadPointIndex)
                         Dim maxSH As Double
-                        If UseMaxLoadFromIorJ = True Then
+                        If UseMaxLoadFromIorJ = False Then
                             'On Left
                             D1 = MyW.nPoissonI(MaxLoadPointIndex)
                             'CALCULATE Hi ON LEFT I SIDE FIRST
