@@ -85,7 +85,7 @@ DB33:
         ' The 0.4 limit on m chooses between the closed form below and the DB33/T 1008-2014 form.
         If mX <= 0.4 Then
             MyXML.Add_SimpleText("m is smaller equal than 0.4, thus:")
-            MyAlpha = 0.2 * MyPZ / Hwall * nZ / (0.16 + nZ ^ 2) ^ 3
+            MyAlpha = 0.2 * MyPZ / Hwall * nZ / (0.16 + nZ ^ 2) ^ 2
             Dim ST1(1) As String
             Dim ST2(1) As String
             Dim ST3(1) As String
@@ -106,7 +106,7 @@ DB33:
             ST5(2) = "n"
             ST7(2) = "2"
             ST5(3) = ")"
-            ST7(3) = "3"
+            ST7(3) = "2"
             MyXML.Add_FractionGeneric("Produced surcharge q", "h", ST4, ST1, ST2, ST3, ST8, ST5, ST6, ST7, Math.Round(MyAlpha, 3), MyI.UnitS)
             GoTo AddHorizontalLoad
         Else
@@ -368,7 +368,7 @@ AddHorizontalLoad:
 
         If IsSurface Then
             Dim TT As Double = (DX ^ 2 + DZ ^ 2) ^ 2
-            MyAlpha = MyAlpha + 2 * MyPX * DX ^ 3 / (Math.PI * TT)
+            MyAlpha = MyAlpha + 2 * MyPX * DX * DZ ^ 2 / (Math.PI * TT)
         Else
             Dim MyTemp2 As Double = DX ^ 2 + DZ ^ 2
             MyAlpha = MyAlpha + MyPX * Math.Max(DZ / (2 * Math.PI * (1 - v) * MyTemp2) * ((3 - 2 * v) / 2 - DX ^ 2 / MyTemp2), 0)
@@ -392,11 +392,10 @@ AddHorizontalLoad:
             m = (1 - v) / v
             r1 = Math.Sqrt((z - d) ^ 2 + x ^ 2)
             r2 = Math.Sqrt((z + d) ^ 2 + x ^ 2)
-            r2 = 2 * d / (d + z) * r2
             Select Case Type
 
                 Case 0
-                    MyAlphaS = Pz / Math.PI * ((m + 1) / 2 * m * (((z - d) ^ 3 / r1 ^ 4) + ((z + d) * ((z + d) ^ 2 + 2 * d * z)) / r2 ^ 4 - 8 * (d * z * (d + z) * x ^ 2) / r2 ^ 6) + (m - 1) / (4 * m) * ((z - d) / r1 ^ 2 + (3 * z + d) / r2 ^ 2 - 4 * z * x ^ 2 / r2 ^ 4))
+                    MyAlphaS = Pz / Math.PI * ((m + 1) / (2 * m) * (((z - d) ^ 3 / r1 ^ 4) + ((z + d) * ((z + d) ^ 2 + 2 * d * z)) / r2 ^ 4 - 8 * (d * z * (d + z) * x ^ 2) / r2 ^ 6) + (m - 1) / (4 * m) * ((z - d) / r1 ^ 2 + (3 * z + d) / r2 ^ 2 - 4 * z * x ^ 2 / r2 ^ 4))
 
                 Case 1
 
@@ -444,6 +443,9 @@ AddHorizontalLoad:
             ' for stage MyN.
             Dim TempSur As New Surcharge
             DS.Surcharges(S).Copy(TempSur)
+            ' Copy leaves out the wall list and the cut-off flag, which the strip routine reads.
+            TempSur.WallIndexList = DS.Surcharges(S).WallIndexList
+            TempSur.CutOffAboveElevation = DS.Surcharges(S).CutOffAboveElevation
             TempSur.Q(MyN).qZ1 = 0
             TempSur.Q(MyN).qZ2 = 0
             ' Surcharges with no horizontal component at stage MyN are skipped.
@@ -451,7 +453,7 @@ AddHorizontalLoad:
                 Calculate_StripSurcharge(MyN, MyW, MyST, Windex,
                                      DS, TempUserCode, SoilCase1, EchoString,
                                      DR_Side, UseStandardFactorB, StandardFactor, AddFieldSurchargesAsVerticalToWallB, IgnoreFieldSurcargesB, UseRigidityB,
-                                     OptRecordXML, MyXML, OptUseDistributionApproach, MyB, MySoils, MyWinst, DS.Surcharges(S), S, MyST.mElasticLoads, MyScratch, P3)
+                                     OptRecordXML, MyXML, OptUseDistributionApproach, MyB, MySoils, MyWinst, TempSur, S, MyST.mElasticLoads, MyScratch, P3)
 
 
             End If
