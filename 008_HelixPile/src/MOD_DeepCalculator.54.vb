@@ -78,7 +78,7 @@ Partial Module MOD_DeepCalculator
                     Else
                         If Math.Min(MyS.x(0), MyS.x(1)) > P.X Then Return 0
                     End If
-                    If P.X > MyS.x(0) And P.X < MyS.x(1) Then Return 0
+                    If P.X > Math.Min(MyS.x(0), MyS.x(1)) And P.X < Math.Max(MyS.x(0), MyS.x(1)) Then Return 0
                 End If
 
                 If MyS.IsSurface Then
@@ -212,7 +212,7 @@ Partial Module MOD_DeepCalculator
                         If Not MyS.IsSurface Then
                             Hwall = Y_SurfaceGeneral(MyN, C.X, DS, P3)
                         End If
-                        For ydum As Double = MyS.z(0, MyN) + dy1 To MyS.z(1, MyN) Step dy1
+                        For ydum As Double = MyS.z(0, MyN) + dy1 To MyS.z(1, MyN) + dy1 / 2 Step dy1
 
                             NP1.X = C.X
 
@@ -408,7 +408,7 @@ Partial Module MOD_DeepCalculator
                 Else
                     If S(f).IsActive(MyN) And Not (S(f).IsOnWall) AndAlso S(f).IsFieldSurcharge = False Then
                         If S(f).WallIndex <= 0 Then
-                            QXs = SH_StripLoad(S(f), MyN, P, v, S1, ST, MyW, DS, UseRigidityEquations, S(f).CutOffAboveElevation, P3)
+                            QXs = SH_StripLoad(S(f), MyN, P, v, S1, ST, MyW, DS, UseRigidityEquations, S(f).CutOffAboveElevation, P3, IgnoreSide)
                         Else
                             ' A load tied to another wall is evaluated against that wall's stage
                             ' and geometry. IgnoreSide is not applied on this path.
