@@ -112,7 +112,7 @@ Partial Module MOD_DeepCalculator
 
                     ' The strip is split into NSEG pieces of equal width. For example, x from 0 to
                     ' 5 gives DELTAY 0.1, and each piece spans s-0.1 to s.
-                    For s = MyS.x(0) + DELTAY To MyS.x(1) Step DELTAY
+                    For s = MyS.x(0) + DELTAY To MyS.x(1) + DELTAY / 2 Step DELTAY
                         SS.X = s - DELTAY : SS.Y = Y_Surface(MyN, s - DELTAY, MyST, MyW, P3, False)
                         EE.X = s : EE.Y = Y_Surface(MyN, s, MyST, MyW, P3, False)
                         BB.X = MyS.Qx(0, MyN) + s1 * (s - MyS.x(0))
@@ -142,10 +142,10 @@ Partial Module MOD_DeepCalculator
                             ZSS = 0
                         End Try
                         If P.X >= SS.X And P.X <= MyS.x(1) _
-                            AndAlso P.Y = SS.Y + DELTAZ * DELTAX * (P.X - SS.X) Then
-                            Return ZSS * (P.X - SS.X) + MyS.Qx(0, MyN)
+                            AndAlso P.Y = SS.Y + DELTAZ / DELTAX * (P.X - SS.X) Then
+                            Return ZSS * (P.X - SS.X) + MyS.Qz(0, MyN)
                         End If
-                        For s = MyS.x(0) + DELTAY To MyS.x(1) Step DELTAY
+                        For s = MyS.x(0) + DELTAY To MyS.x(1) + DELTAY / 2 Step DELTAY
                             EE.X = s
 
                             Ykup = Y_Surface(MyN, s, MyST, MyW, P3, False)
@@ -186,12 +186,12 @@ Partial Module MOD_DeepCalculator
                             ZSS = 0
                         End Try
 
-                        For s2 = MyS.z(0, MyN) + DELTAY To MyS.z(1, MyN) Step DELTAY
+                        For s2 = MyS.z(0, MyN) + DELTAY To MyS.z(1, MyN) + DELTAY / 2 Step DELTAY
                             EE.X = SS.X : EE.Y = s2
-                            Ykup = Y_Surface(MyN, s, MyST, MyW, P3, False)
+                            Ykup = Y_Surface(MyN, EE.X, MyST, MyW, P3, False)
                             If Not (Ykup < EE.Y) Then
-                                BB.X = MyS.Qz(0, MyN) + s1 * (s2 - MyS.z(0, MyN))
-                                BB.Y = MyS.Qz(0, MyN) + ZSS * (s - MyS.z(0, MyN))
+                                BB.X = MyS.Qx(0, MyN) + s1 * (s2 - MyS.z(0, MyN))
+                                BB.Y = MyS.Qz(0, MyN) + ZSS * (s2 - MyS.z(0, MyN))
                                 dy += DZ_StripLoad(TT, BB, SS, EE, P, v, IsSurface)
                             End If
                             SS = EE : TT = BB
@@ -237,13 +237,13 @@ Partial Module MOD_DeepCalculator
             If XSR = 0 Then
                 XCR = (P1.X + P2.X) / 2  'GEOMETRIC
             Else
-                XCR = P1.X + (q1.X / XSR) * DX / 2 + (q2.X - q1.X) / XSR * DX / 3  'ARIMO
+                XCR = P1.X + (q1.X / XSR) * DL * DX / 2 + (q2.X - q1.X) / XSR * DL * DX / 3  'ARIMO
             End If
 
             If ZSR = 0 Then
                 ZCR = (P1.Y + P2.Y) / 2 'GEOMETRIC
             Else
-                ZCR = P1.Y + (q1.Y / ZSR) * DY / 2 + (q2.Y - q1.Y) / ZSR * DY / 3  'ARIMO
+                ZCR = P1.Y + (q1.Y / ZSR) * DL * DY / 2 + (q2.Y - q1.Y) / ZSR * DL * DY / 3  'ARIMO
             End If
 
             'FIND ELEVATION DIFFERENCE
@@ -291,7 +291,7 @@ Partial Module MOD_DeepCalculator
                 MyXML.Add_SimpleEqual("El.", "1", Math.Round(DS.Surcharges(J).z(0, MyN), 3), DS.ProjectInfo.UnitL)
                 MyXML.Add_SimpleEqual("El.", "2", Math.Round(DS.Surcharges(J).z(1, MyN), 3), DS.ProjectInfo.UnitL)
                 MyXML.Add_SimpleEqual("q", "x.1", Math.Round(DS.Surcharges(J).Qx(0, MyN), 3), DS.ProjectInfo.UnitS & " (unfactored horizontal surcharge on 1st point)")
-                MyXML.Add_SimpleEqual("q", "x.2", Math.Round(DS.Surcharges(J).Qx(1, MyN), 3), DS.ProjectInfo.UnitL & " (unfactored horizontal surcharge on 2nd point)")
+                MyXML.Add_SimpleEqual("q", "x.2", Math.Round(DS.Surcharges(J).Qx(1, MyN), 3), DS.ProjectInfo.UnitS & " (unfactored horizontal surcharge on 2nd point)")
 
             End If
 
@@ -310,7 +310,7 @@ Partial Module MOD_DeepCalculator
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG(TempString & "Load Factor: LF= " & LoadFactorA)
             If LoadFactorA <> 1 Then
                 MyXML.Add_SimpleEqual("q", "u.x.1", Math.Round(DS.Surcharges(J).Qx(0, MyN) * LoadFactorA, 3), DS.ProjectInfo.UnitS & " (factored horizontal surcharge on 1st point)")
-                MyXML.Add_SimpleEqual("q", "u.x.2", Math.Round(DS.Surcharges(J).Qx(1, MyN) * LoadFactorA, 3), DS.ProjectInfo.UnitL & " (factored horizontal surcharge on 2nd point)")
+                MyXML.Add_SimpleEqual("q", "u.x.2", Math.Round(DS.Surcharges(J).Qx(1, MyN) * LoadFactorA, 3), DS.ProjectInfo.UnitS & " (factored horizontal surcharge on 2nd point)")
             End If
             ' Exit Sub, not Continue For, so no later surcharge is added either.
             If ix1 = -1 Or ix2 = -1 Then Exit Sub
@@ -333,7 +333,7 @@ Partial Module MOD_DeepCalculator
             ' elevations decreasing as the index grows.
             PressureSlopeQ = (DS.Surcharges(J).Qx(qx2, MyN) - DS.Surcharges(J).Qx(qx1, MyN)) / (MyW.RES.EL(ix1) - MyW.RES.EL(ix2))
 
-            If MyScratch IsNot Nothing Then MyScratch.WriteMSG(TempString & "Pressure slope for load " & i1 & ": Mq" & i1 & "= " & PressureSlopeQ & vbNewLine)
+            If MyScratch IsNot Nothing Then MyScratch.WriteMSG(TempString & "Pressure slope for load " & J & ": Mq" & J & "= " & PressureSlopeQ & vbNewLine)
 
 
             For i1 = ix1 To ix2
