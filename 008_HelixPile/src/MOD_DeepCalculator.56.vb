@@ -479,9 +479,9 @@ SkipSeismic:
                                 ' It reads EL(I+1), so RES.EL must hold at least Nd+2 entries.
                                 MyW.RES.P(I, MyN) += (MyW.RES.EL(I + 1) - MyW.RES.EL(I)) * (2.0 * q1 + m * (YZ1 - MyW.RES.EL(I))) / 2
                             ElseIf MyW.RES.EL(I) < YZ2 Then
-                                ' Every node below the strip's bottom takes the full lower-end
-                                ' load q2, so axial force carries on down the wall.
-                                MyW.RES.P(I, MyN) += q2
+                                ' Every node below the strip's bottom takes the strip's total
+                                ' resultant, so axial force carries on down the wall.
+                                MyW.RES.P(I, MyN) += (q1 + q2) * (YZ1 - YZ2) / 2
                             End If
                         Next I
                     End If
