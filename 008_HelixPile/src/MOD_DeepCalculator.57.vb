@@ -47,10 +47,10 @@ Partial Module MOD_DeepCalculator
         If S2 < 0 And S1 >= 0 Then
             Dim j As Integer = MyW.RES.EL.GetUpperBound(0)
             If Zbot < MyW.RES.EL(j) Then
-                ' If the load runs below the last wall point, qBot is cut back in proportion to
-                ' the length still on the wall. Example: qBot1 10, Ztop 0, Zbot -10, last EL -5
-                ' gives qBot = 10*5/10 = 5, placed at the last point.
-                qBot = qBot1 * (Ztop - MyW.RES.EL(j)) / (Ztop - Zbot)
+                ' If the load runs below the last wall point, qBot is interpolated between qTop and
+                ' qBot1 at the last point. Example: qTop 0, qBot1 10, Ztop 0, Zbot -10, last EL -5
+                ' gives qBot = 0 + 10*5/10 = 5, placed at the last point.
+                qBot = qTop + (qBot1 - qTop) * (Ztop - MyW.RES.EL(j)) / (Ztop - Zbot)
                 S2 = j
             End If
         End If
