@@ -60,6 +60,8 @@ Partial Module MOD_DeepCalculator
         Dim IsSteppedImpact As Boolean
 
         Dim DriveMSEcoherentMethod As Boolean
+        Dim RestoreDFRP As Boolean = False
+        Dim SavedDFRP As Double
 
 
         If MyScratch IsNot Nothing Then MyScratch.WriteMSG(ControlChars.NewLine & vbTab & Calc_Message)
@@ -461,6 +463,7 @@ No_Wedge_Rep:
                         Drive_Ka_Trap(MyN, MyW, j, 1.4, 20, 0, MyST.UseWallFRA, MyST, MyB, MySoils, tempUserCode, AckACT_RES, EchoString, af, MyXML, DS, Windex, MyWinst, True, P3.Soils) 'Jan 4, 2022
                         ' The 25 percent passive friction cap is stored on the wall's DFRP, not on
                         ' the stage.
+                        SavedDFRP = DS.Staging(Windex).MyWall.DFRP : RestoreDFRP = True
                         DS.Staging(Windex).MyWall.DFRP = Math.Min(DS.Staging(Windex).MyWall.DFRP, 25)
                         MyXML.Add_SimpleText("Passive wall friction percentage limited to 25% of " & GREEK_PHI & ", per CTA-17")
 
@@ -946,8 +949,9 @@ ResisentWallConv_No3D:
 
                 ap = ControlChars.NewLine & vbTab & vbTab & "Base actions for soil are now multiplied by appropriate factors (in this case Code uses ACTIVE factor"
                 ap = ap & af & vbTab & "m drive.earth.Active = " & DriveF & ControlChars.NewLine
-                ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF) & ControlChars.NewLine
+                ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF, 3) & ControlChars.NewLine
                 ap = ap & af & vbTab & "Note: water pressures are multiplied on the net water load within the beam analysis"
+                If MyScratch IsNot Nothing Then MyScratch.WriteMSG(ap)
                 If DriveF <> 1 Then MyXML.Add_SimpleEqual("m", "drive.Earth", Math.Round(DriveF, 3), " (load factor on active driving earth pressures from design approach)")
                 If ResF <> 1 Then _
                     MyXML.Add_TwoParameterFractionExtended("m", "res.Earth", "1", "", "", "Design approach F", "res", "", Math.Round(ResF, 3), " (factor on resisting soil pressures)", 1.0#, 1.0#, 1.0#, Math.Round(tempUserCode.S(0).F_RES, 3))
@@ -958,8 +962,9 @@ ResisentWallConv_No3D:
 
                 ap = ControlChars.NewLine & vbTab & vbTab & "Base actions for soil are now multiplied by appropriate factors (in this case Code uses At-rest factor"
                 ap = ap & af & vbTab & "m drive.earth.Atrest = " & DriveF & ControlChars.NewLine
-                ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF) & ControlChars.NewLine
+                ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF, 3) & ControlChars.NewLine
                 ap = ap & af & vbTab & "Note: water pressures are multiplied on the net water load within the beam analysis"
+                If MyScratch IsNot Nothing Then MyScratch.WriteMSG(ap)
                 If DriveF <> 1 Then MyXML.Add_SimpleEqual("m", "drive.Earth", Math.Round(DriveF, 3), " (load factor on at-rest driving earth pressures from design approach)")
                 If ResF <> 1 Then _
                     MyXML.Add_TwoParameterFractionExtended("m", "res.Earth", "1", "", "", "Design approach F", "res", "", Math.Round(ResF, 3), " (factor on resisting soil pressures)", 1.0#, 1.0#, 1.0#, Math.Round(tempUserCode.S(0).F_RES, 3))
@@ -983,7 +988,7 @@ ResisentWallConv_No3D:
         If DriveF <> 1 Or ResF <> 1 Then
             ap = ControlChars.NewLine & af & "Base actions for soil are now multiplied by appropriate factors"
             ap = ap & af & vbTab & "m drive.earth = " & DriveF & ControlChars.NewLine
-            ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF) & ControlChars.NewLine
+            ap = ap & af & vbTab & "m_Resisting earth= 1/Design approach F_RES = 1/" & tempUserCode.S(0).F_RES & " = " & Math.Round(ResF, 3) & ControlChars.NewLine
             ap = ap & af & vbTab & "Note: water pressures are multiplied on the net water load within the beam analysis"
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG(ap)
         End If
@@ -1346,6 +1351,8 @@ Notansh:    'if fixed beams fail or otherw
             Calculate_RT_WallStress(DS.Staging(Windex).RT_Wal, MyWinst, MyN, MyST, j, MyB, MyGWTY, MyI.UnitSystem, MySoils, DS, Windex, tempUserCode, SoilCase1, False, 1.0#, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), UseCustomLineMode, DS_Index, ImpactFromWallIndex, MyW, MyScratch, P3)
 
         End If
+
+        If RestoreDFRP Then DS.Staging(Windex).MyWall.DFRP = SavedDFRP
 
 
     End Sub
