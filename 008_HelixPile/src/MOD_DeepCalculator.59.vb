@@ -70,9 +70,9 @@ Partial Module MOD_DeepCalculator
         'scan array for each soil
         If MODsoils.Soil.SoilsHaveDiscreteAnisotropy(MySoils) Then
             Dim vd As New List(Of Integer)
-            ' The loop starts at 1, so the soil at index 0 is never added, even when it uses
-            ' discrete strength profiles.
-            For i = 1 To MySoils.Count - 1
+            ' The loop starts at 0, so every soil that uses discrete strength profiles is
+            ' added.
+            For i = 0 To MySoils.Count - 1
                 If MySoils(i).AnisotropyModel = MODsoils.Soil.AnisotropyModels.DiscreteStrengthProfiles Then
                     vd.Add(i)
                 End If
@@ -141,9 +141,8 @@ Partial Module MOD_DeepCalculator
         'scan array for each soil
         If MODsoils.Soil.SoilsHaveDiscreteAnisotropy(MySoils) Then
             Dim vd As New List(Of Integer)
-            ' The loop starts at 1, so the soil at index 0 is never treated as anisotropic here
-            ' either.
-            For i = 1 To MySoils.Count - 1
+            ' The loop starts at 0, so every soil is checked for anisotropy here as well.
+            For i = 0 To MySoils.Count - 1
                 If MySoils(i).AnisotropyModel = MODsoils.Soil.AnisotropyModels.DiscreteStrengthProfiles Then
                     vd.Add(i)
                 End If
