@@ -53,9 +53,9 @@ Partial Module MOD_DeepCalculator
         Dim NX As Integer = Wres1.GetNd
         Dim MyQI(NX) As Double, MyQJ(NX) As Double, MyELs(NX) As Double
         For k As Integer = 0 To NX
-            ' Elevations are stored in reverse node order, MyELs(k) = RES.EL(NX - k), so MyELs(0)
-            ' is the elevation of node NX.
-            MyELs(k) = Wres1.RES.EL(NX - k)
+            ' Elevations follow node order, MyELs(k) = RES.EL(k), so MyELs(0)
+            ' is the elevation of node 0.
+            MyELs(k) = Wres1.RES.EL(k)
         Next
 
 
@@ -253,6 +253,7 @@ Partial Module MOD_DeepCalculator
                     DR_SIDE = 1
                 Else
                     'The GWT are the same on both sides or are higher than the excavation depth
+                    j = MyN
                     If Windex = 0 And MyN < DS.GetNumberOfStages Then
                         ' Later stages are scanned in order, and the first one that decides leaves
                         ' through Exit Try to the Return. If none decides, DR_SIDE stays 0.
@@ -379,6 +380,7 @@ Partial Module MOD_DeepCalculator
         Catch ex As Exception
             ' Any exception in the checks above falls back to comparing the current stage's
             ' surfaces at the wall.
+            Nx = myST.SurfaceL.GetUpperBound(0)
             If myST.SurfaceL(Nx).Y > myST.SurfaceR(0).Y Then
                 DR_SIDE = -1
             ElseIf myST.SurfaceL(Nx).Y < myST.SurfaceR(0).Y Then
