@@ -204,6 +204,7 @@ Partial Module MOD_DeepCalculator
 
 
                 Try
+                    If Temp = 0 Then Throw New DivideByZeroException()
                     PFem = (MyW.RES.EL(MyW.RES.iExc(MyN)) - MyW.RES.EL(MyW.Nd)) / Temp
                     If OptRecordXML Then
                         Call MyXML.Add_SimpleEqual("L", "embedment", Math.Round(MyW.RES.EL(MyW.RES.iExc(MyN)) - MyW.RES.EL(MyW.Nd), 3), DS.ProjectInfo.UnitL & " (available wall embedment)")
