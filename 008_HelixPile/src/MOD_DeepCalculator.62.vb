@@ -359,7 +359,7 @@ Line100:
                 VAx = Area(i5)
                 Set_Value(0.0#, i5, MyW.Nd, Area)
                 Area(i5) = VAx
-                If i5 + 1 < MyW.Nd Then
+                If i5 + 1 <= MyW.Nd Then
                     TotPresJ(i5) = 0.0#
                     For i = i5 + 1 To MyW.Nd
                         TotPresI(i) = 0.0#
