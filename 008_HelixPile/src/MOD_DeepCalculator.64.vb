@@ -167,13 +167,13 @@ Partial Module MOD_DeepCalculator
                 dL = (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) * MyIcos
                 M1(i) = M1(i - 1) - 0.5 * wj(i - 1) * dL ^ 2 - (wi(i) - wj(i - 1)) * dL ^ 2 / 6 - Vj(i - 1) * dL
             Next
-            ' The forward branch returns M1 at node Nd whatever i2 is.
-            Place_MomentFromNodeToNode = M1(MyW.Nd)
+            ' The forward branch returns M1 at node i2.
+            Place_MomentFromNodeToNode = M1(i2)
         Else
             ' The backward walk takes each value from the known M1(i+1). Its shear term uses Vi of
             ' the lower node with a plus sign instead of Vj with a minus.
             For i = i1 - 1 To i2 Step -1
-                dL = (MyW.RES.EL(i) - MyW.RES.EL(i - 1)) * MyIcos
+                dL = (MyW.RES.EL(i) - MyW.RES.EL(i + 1)) * MyIcos
                 'M1(i + 1) il termine precedente è il valore noto
                 M1(i) = M1(i + 1) - 0.5 * wj(i) * dL ^ 2 - (wi(i + 1) - wj(i)) * dL ^ 2 / 6 + Vi(i + 1) * dL
             Next
@@ -284,7 +284,7 @@ Partial Module MOD_DeepCalculator
             ' Slope change of element i from its linear load and from the shear Vi and moment M1
             ' at the lower node, divided by EI of element i in stage MyN. Each node reads TH(i+1),
             ' hence the bottom-up order.
-            dTH = (1.0# / K6) * (K1 * Dy ^ 3 / 6.0# + SlopeL * Dy ^ 4 / 24.0# + K3 * Dy ^ 2 / 2.0# + K4 * Dy)
+            dTH = (1.0# / K6) * (K2 * Dy ^ 3 / 6.0# + SlopeL * Dy ^ 4 / 24.0# + K3 * Dy ^ 2 / 2.0# + K4 * Dy)
             TH(i) = TH(i + 1) + dTH
         Next i
     End Sub
@@ -855,7 +855,7 @@ Partial Module MOD_DeepCalculator
                 'RJ=(( PJA * W- PJP*SJLP)) /SJR
                 'i considered in equilibrium
                 'being silp the modulus of the left j horiz spring
-                MyW.SpRJ(i).R(MyN) = (Abs(wj) + MyW.SpLJ(i).R(MyN) * Xi_Pr) / Xi_Ar
+                MyW.SpRJ(i).R(MyN) = (Abs(wj) + MyW.SpLJ(i).R(MyN) * Xj_Pr) / Xj_Ar
                 MyW.SpRJ(i).R(MyN) = Min(MyW.SpRJ(i).R(MyN), spRJ(i))       '20090819
             Case 1
                 'myWRI and MyWRJ contains final result
@@ -875,7 +875,7 @@ Partial Module MOD_DeepCalculator
                 'RJ=(( PJA * W- PJP*SJLP)) /SJR
                 'i considered in equilibrium
                 'being silp the modulus of the left j horiz spring
-                MyW.SpLJ(i).R(MyN) = (Abs(wj) + MyW.SpRJ(i).R(MyN) * Xi_Ar) / Xi_Pr
+                MyW.SpLJ(i).R(MyN) = (Abs(wj) + MyW.SpRJ(i).R(MyN) * Xj_Ar) / Xj_Pr
                 MyW.SpLJ(i).R(MyN) = Min(MyW.SpLJ(i).R(MyN), spLJ(i))       '20090819
         End Select
     End Sub
