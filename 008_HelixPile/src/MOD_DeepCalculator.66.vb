@@ -323,7 +323,7 @@ Partial Module MOD_DeepCalculator
             Exit Function 'You are the last point nothing below should be examined.
         End If
 
-        For i = iSP To Math.Max(iExc - 1, iSP)
+        For i = iSP To iExc - 1
 
             X1 = MyW.RES.EL(iSP) - MyW.RES.EL(i)
             X2 = MyW.RES.EL(i) - MyW.RES.EL(i + 1)
@@ -626,7 +626,9 @@ Partial Module MOD_DeepCalculator
         ' Scaling comes after the report lines above, so those report the unscaled reaction.
         If FSeffect <> 1.0 And FSeffect > 0 Then
             SupportReaction = SupportReaction * FSeffect
-            MyXML.Add_TwoParameterMultiply("Support reaction F", "support.El(" & Math.Round(MySP.Z, 3) & ")", "F", "original", Math.Round(FSeffect, 3), " ", Math.Round(SupportReaction / MySP.S, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL)
+            If OptRecordXML Then
+                MyXML.Add_TwoParameterMultiply("Support reaction F", "support.El(" & Math.Round(MySP.Z, 3) & ")", "F", "original", Math.Round(FSeffect, 3), " ", Math.Round(SupportReaction / MySP.S, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL)
+            End If
         End If
 
 
