@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
                 ELup = (MyW.RES.EL(i) - MyW.RES.EL(iSP)) * SIN1
                 ELdown = (MyW.RES.EL(i) - MyW.RES.EL(i + 1)) * SIN1
 
-                x2 = (ELup - ELdown)
+                x2 = ELdown
 
 
                 ' This is a uniform part WJ with arm ELup - x2/2, plus a linear part (WI - WJ)
@@ -240,7 +240,7 @@ Partial Module MOD_DeepCalculator
                 ELup = MyW.RES.EL(i) - MyW.RES.EL(iSP)
                 ELdown = MyW.RES.EL(i) - MyW.RES.EL(i + 1)
 
-                x2 = (ELup - ELdown)
+                x2 = ELdown
 
 
                 Mpart = x2 * MyW.WJ(i, MyN) * (ELup - x2 / 2) + 1 / 2 * (MyW.WI(i + 1, MyN) - MyW.WJ(i, MyN)) * x2 * (ELup - 2 * x2 / 3)
