@@ -183,7 +183,8 @@ ANOTHERTRY:
                 If TopFixedStartsAt >= 0 Then
                     Virtual_FIXPOINT = False
                 Else
-                    Virtual_FIXPOINT = True
+                    TopFixedStartsAt = Find_VirtualBaseBelowExcavation(MyW, MyN,
+                           DR_Side, N, w, V, MyXML, OptRecordXML, Virtual_FIXPOINT, DS.ProjectInfo)
                 End If
             Else
                 TopFixedStartsAt = Find_VirtualBaseBelowExcavation(MyW, MyN,
@@ -398,9 +399,9 @@ ANOTHERTRY:
                         ' w = 14, length 0.5 gives 6.
                         CDUMMY19(0) = CDUMMY19(0) + (((V(i) + w(i + 1)) * SC_DY * ((MyW.RES.EL(i) - MyW.RES.EL(i + 1))))) / 2 + QL(i)
                     Next i
-                    ' A line load sitting exactly at the top support node is also counted toward
-                    ' that support.
-                    CDUMMY19(0) = CDUMMY19(0) + QL(SupportIndex(0))   ' addition of the fixed moment at end
+                    ' A line load sitting exactly at the top support node is counted here only when
+                    ' no span below that support takes it.
+                    If Zero_Point = 0 And Virtual_FIXPOINT = False Then CDUMMY19(0) = CDUMMY19(0) + QL(SupportIndex(0))   ' addition of the fixed moment at end
                 Catch ex As Exception
                     CDUMMY19(0) = 0
                     Exit Try
@@ -514,9 +515,9 @@ ANOTHERTRY:
 
                     Place_CantSlope(MyN, MyW, L0, p, X, U, w, V, QL, DS.ProjectInfo, Winst)
                     Place_CantDeflections(MyN, MyW, DX, Ldebug, L0, p, X, U, w, V, QL, DS.ProjectInfo, Winst)
-                    Reallign_DX(MyN, MyW, SupportIndex(Zero_Point), SupportIndex(SP_index0 - 1), DX, 0, 0, False, True, True)
-                    ' Span-by-span realignment here runs only when SP_index0 is 3 or more.
-                    If SP_index0 - 1 > 1 Then
+                    If SP_index0 > 0 Then Reallign_DX(MyN, MyW, SupportIndex(Zero_Point), SupportIndex(SP_index0 - 1), DX, 0, 0, False, True, True)
+                    ' Span-by-span realignment here runs only when SP_index0 is 2 or more.
+                    If SP_index0 - 1 > 0 Then
                         For i = SP_index0 - 1 To 1 Step -1
                             Try
                                 Reallign_DX(MyN, MyW, SupportIndex(i), SupportIndex(i - 1), DX, 0, 0, False, True, False)
@@ -613,11 +614,15 @@ ANOTHERTRY:
                 If SP_index0 > NUM_OF_LEVELS Then
                     'Only similar number of supports are coupled...
                     For m = 0 To NUM_OF_LEVELS
-                        TOE_FS_MB = MyW.RES.EL(SupportIndex(m))
-                        For j = 0 To K_UB(m)
-                            DUMMY18 = MYVi(m) / (K_UB(m) + 1)
-                            Place_SupportReaction(MyN, MySP(CInt(INT_VI(m, j))), MyW.S, DUMMY18, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, Winst, DS.ProjectInfo)
-                        Next j
+                        TOE_FS_MB = MyW.RES.EL(K_FIX(m))
+                        For k = 0 To Zero_Point
+                            If SupportIndex(k) = K_FIX(m) Then
+                                For j = 0 To K_UB(m)
+                                    DUMMY18 = MYVi(k) / (K_UB(m) + 1)
+                                    Place_SupportReaction(MyN, MySP(CInt(INT_VI(m, j))), MyW.S, DUMMY18, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, Winst, DS.ProjectInfo)
+                                Next j
+                            End If
+                        Next k
                     Next m
                 End If
             End If
