@@ -561,11 +561,13 @@ FromBegin:
 
             PasM = Mi(iSupportAtEL(0))
             '' complement of actives
-            Place_MomentFromNodeToNode(MyN, MyW, Mi, Vi, Vj, X_deflect, Y_deflect, qQ, iSupportAtEL(0), iSupportAtEL(1), Winst)
-            ' The lower node of each span is forced to zero as a pin, and the top support moment
-            ' is put back after the next span overwrites it.
-            Mi(iSupportAtEL(1)) = 0.0#
-            Mi(iSupportAtEL(0)) = PasM
+            If iSupportAtEL.GetUpperBound(0) > 0 Then
+                Place_MomentFromNodeToNode(MyN, MyW, Mi, Vi, Vj, X_deflect, Y_deflect, qQ, iSupportAtEL(0), iSupportAtEL(1), Winst)
+                ' The lower node of each span is forced to zero as a pin, and the top support moment
+                ' is put back after the next span overwrites it.
+                Mi(iSupportAtEL(1)) = 0.0#
+                Mi(iSupportAtEL(0)) = PasM
+            End If
             If iSupportAtEL.GetUpperBound(0) > 1 Then
                 For i = 1 To iSupportAtEL.GetUpperBound(0) - 1
                     Place_MomentFromNodeToNode(MyN, MyW, Mi, Vi, Vj, X_deflect, Y_deflect, qQ, iSupportAtEL(i), iSupportAtEL(i + 1), Winst)
@@ -735,10 +737,12 @@ Skipper1:
             ' MK_Total(i). Example: 120 at a node with three supports gives 40 each.
             If nSupportNum > kk Then
                 For i = 0 To kk
-                    MR = MyW.RES.EL(iSupportAtEL(i))
+                    i1 = Array.IndexOf(iSupportAtEL, iTemp3(i))
+                    If i1 < 0 Then Continue For
+                    MR = MyW.RES.EL(iSupportAtEL(i1))
                     jj = iSupportsPerEl(i)
                     For j = 0 To jj
-                        SupportREACT = MK_Total(i) / (iSupportsPerEl(i) + 1)
+                        SupportREACT = MK_Total(i1) / (iSupportsPerEl(i) + 1)
                         Place_SupportReaction(MyN, MySP(CInt(iSupportIndex(i, j))), MyW.S, SupportREACT, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, Winst, DS.ProjectInfo)
                     Next
                 Next
