@@ -128,6 +128,9 @@ Partial Module MOD_DeepCalculator
             Try
                 'Case of bottom trapezoid extends to Tbot, pressure at base: Pbot
                 Pbot = 2.0# * Fx / (2.0# * Hexc - Htr - HtrB)
+                If Double.IsNaN(Pbot) OrElse Double.IsInfinity(Pbot) Then
+                    Throw New DivideByZeroException()
+                End If
                 tempECHO += MySpaceS & vbTab & "* Maximum apparent pressure: Pbot = 2 Fx / (2 x Hexcavation - Htr - HtrB) =" &
                     CStr(Math.Round(Pbot, 3)) & DS.ProjectInfo.UnitS & vbCrLf
                 '   Output to xml file for word printing
