@@ -608,7 +608,7 @@ AB:
                 Place_CantDeflections(MyN, MyW, AXdx, AXFdx, AX5, M, VI, VJ, WLDRlocal, WLRESlocal, QL, DS.ProjectInfo, MyWinst)
 
                 Reallign_DX(MyN, MyW, aa(IndexSupportBot), aa(NumSupports - 1), AXdx, 0.0, 0.0, False, True, True)
-                If NumSupports - 1 > 1 Then
+                If NumSupports - 1 >= 1 Then
                     For J3 = NumSupports - 1 To 1 Step -1
                         Try
                             Reallign_DX(MyN, MyW, aa(J3), aa(J3 - 1), AXdx, 0.0, 0.0, False, True, False)
@@ -696,7 +696,7 @@ AB:
             ih = cc.GetUpperBound(0)
             NumSupports = -1
             For i = 0 To MySP.Count - 1
-                If MySP(i).IsActive(MyN) Then NumSupports = NumSupports + 1
+                If Not (MySP(i).Angle >= 80 And MySP(i).Angle <= 100) AndAlso MySP(i).IsActive(MyN) AndAlso (MySP(i).WallIndex = Windex Or MySP(i).WallIndexEnd = Windex) Then NumSupports = NumSupports + 1
             Next
 
             ' When more supports are active than unique nodes, a shared node's reaction is split
@@ -704,9 +704,11 @@ AB:
             ' each.
             If NumSupports > ih Then
                 For i5 = 0 To ih
-                    btm = MyW.RES.EL(aa(i5))
+                    k = Array.IndexOf(aa, cc(i5))
+                    If k < 0 Then Continue For
+                    btm = MyW.RES.EL(aa(k))
                     For j5 = 0 To dd(i5)
-                        MM = MomentV(i5) / (dd(i5) + 1)
+                        MM = MomentV(k) / (dd(i5) + 1)
                         Place_SupportReaction(MyN, MySP(CInt(rr(i5, j5))), MyW.S, MM, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, MyWinst, DS.ProjectInfo)
                     Next
                 Next
