@@ -63,8 +63,8 @@ Partial Module MOD_DeepCalculator
                         Return i
                     Else ' if net load is greater than the over-consolidation loading (use simple triangular method instead)
                         i = Min(j - 1, n)
-                        zBase = MyW.RES.EL(i)
                         If i < n AndAlso wi(i + 1) = 0 Then i = i + 1 'get below the water table line
+                        zBase = MyW.RES.EL(i)
                         If OptRecordXML = True Then MyXML.Add_SimpleEqual("EL", "base", Math.Round(zBase, 3), MyI.UnitL & " (virtual fixity point)")
                         Return i
                     End If
