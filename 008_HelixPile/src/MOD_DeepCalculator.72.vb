@@ -607,7 +607,7 @@ TOPWLout:
                     If MyST.CALTRANS_Settings.OptModifyWL2 = False Then
                         Dim TPV_M_MOMENT_FOR_BOTH(TopSupRow) As Double
                         Dim TPV_M_Service(TopSupRow + 1) As Double
-                        For i = TopSupRow To 0 Step -1
+                        For i = TopSupRow - BmPoint To 0 Step -1
                             For j = SuppH(i + 1) To SuppH(i) Step -1
                                 TPV_M_MOMENT_FOR_BOTH(i) = System.Math.Max(V_M(j) * DR_Side, TPV_M_MOMENT_FOR_BOTH(i))
                             Next j
@@ -616,7 +616,7 @@ TOPWLout:
                         Next i
                         TPV_M_Service(0) = V_M(SuppH(0))
                         Array_Copy(V_M, M_M_TEMP, -1.0)
-                        For i = TopSupRow To 0 Step -1
+                        For i = TopSupRow - BmPoint To 0 Step -1
                             Reallign_M(MyN, MyW, SuppH(i + 1), SuppH(i), M_M_TEMP, TPV_M_Service(i + 1), TPV_M_Service(i))
                             For j = SuppH(i + 1) To SuppH(i) Step -1
                                 V_M(j) = M_M_TEMP(j)
@@ -634,7 +634,7 @@ TOPWLout:
                         End If
                         MyXML.Add_SimpleEqual("Simple span moments adjusted by val", "m", CStr(Math.Round(VAL, 4)), " ")
                         MyXML.Add_FractionTwoByOne("CALTRANS advanced options M", "span", "w", "", "", "L", "", "2", CStr(Math.Round(MyST.CALTRANS_Settings.WLbyVAL, 3)), "", "", " adjusted simple span bending", "")
-                        For i = TopSupRow To 1 Step -1
+                        For i = TopSupRow - BmPoint To 1 Step -1
                             For j = SuppH(i + 1) To SuppH(i) Step -1
                                 V_M(j) *= VAL
                             Next j
@@ -649,7 +649,7 @@ TOPWLout:
                     Place_CantDeflections(MyN, MyW, M_DX, M_DEF, V_PY1, V_M, V_VI, V_VJ, V_PY2, V_PY3, V_PL, DS.ProjectInfo, MyWinst)
 
                     Reallign_DX(MyN, MyW, SuppH(CB), SuppH(TopSupRow - 1), M_DX, 0.0, 0.0, False, True, True)
-                    If TopSupRow - 1 > 1 Then
+                    If TopSupRow - 1 >= 1 Then
                         For i = TopSupRow - 1 To 1 Step -1
                             Try
                                 Reallign_DX(MyN, MyW, SuppH(i), SuppH(i - 1), M_DX, 0.0, 0.0, False, True, False)
@@ -751,9 +751,11 @@ TOPWLout:
 
                 If TopSupRow > LastActiveSupport Then
                     For i = 0 To LastActiveSupport
-                        MYEL = MyW.RES.EL(SuppH(i))
+                        Dim iSorted As Integer = Array.IndexOf(SuppH, TopSupRowU(i))
+                        If iSorted < 0 Then Continue For
+                        MYEL = MyW.RES.EL(SuppH(iSorted))
                         For j = 0 To SuppIndex(i)
-                            Dim zTotPX = SuppReaction(i) / (SuppIndex(i) + 1)
+                            Dim zTotPX = SuppReaction(iSorted) / (SuppIndex(i) + 1)
                             Place_SupportReaction(MyN, MySP(SuppSP_2(i, j)), MyW.S, zTotPX, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, MyWinst, DS.ProjectInfo)
                         Next j
                     Next i
