@@ -54,7 +54,7 @@ Partial Module MOD_DeepCalculator
         ' Linear correction by elevation. The weight is 1 at iFN, so M1(iFN) becomes FEMbot, and 0
         ' at iST, so the top value is kept. For example, EL(iST)=10, EL(iFN)=0 and EL(i)=4 add
         ' 0.6*MyMb.
-        For i = iFN To Math.Max(iST - 1, 0) Step -1
+        For i = iFN To iST Step -1
             ' The guard avoids a zero denominator when start and end are the same node.
             If iST <> iFN Then M1(i) += MyMb * (MyW.RES.EL(iST) - MyW.RES.EL(i)) / (MyW.RES.EL(iST) - MyW.RES.EL(iFN))
         Next
@@ -219,8 +219,8 @@ Partial Module MOD_DeepCalculator
             If MyL1 <> 0.0# Then
 
                 ' The driving side divides by Mdrive, which includes MtopDR. The resisting side is
-                ' MyL2 only, so the reported Mresist and this FS are built from different terms.
-                C1 = Math.Abs(MyL2 / Mdrive)
+                ' Mresist, which includes AdditionalResistingMoment.
+                C1 = Math.Abs(Mresist / Mdrive)
                 tempECHO = tempECHO + MySpaceS + "*    Moment based wall embedment safety factor FSrotation = Mres/Mdr = " + CStr(Math.Round(C1, 3)) + vbNewLine
 
                 If OptReportXML Then
