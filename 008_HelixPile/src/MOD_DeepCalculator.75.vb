@@ -183,7 +183,7 @@ Partial Module MOD_DeepCalculator
                     SumDRF = 0.0
                     For i = iFXdrive + 1 To iElb4
                         FXRes(i) = FXRes(i - 1) + (dRfpassive(i) + uPass(i - 1)) * KPW * (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) / 2
-                        SumDRF = SumDRF + (dSpassive(i - 1) + uAct(i - 1)) * KPW * (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) / 2 + QL(i)
+                        SumDRF = SumDRF + (dSpassive(i) + uAct(i - 1)) * KPW * (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) / 2 + QL(i)
                         FXTdrive(i) = SumDRF
                     Next
                     ' This guard keeps the ratio from dividing by a zero or negative driving sum.
@@ -359,9 +359,9 @@ Partial Module MOD_DeepCalculator
             ' FXdriveAdded.
             For ic = MyW.RES.iExc(MyN) To iElb4
                 If FXRes(ic) >= FXdrive + FXdriveAdded Then
-                    ' Unlike the lengths computed with KPW, this first estimate is a plain
-                    ' elevation difference. It stands only when no interpolation follows.
-                    ReqToe = MyW.RES.EL(MyW.RES.iExc(MyN)) - MyW.RES.EL(ic)
+                    ' Like the other lengths computed with KPW, this first estimate is a length
+                    ' along the wall. It stands only when no interpolation follows.
+                    ReqToe = KPW * (MyW.RES.EL(MyW.RES.iExc(MyN)) - MyW.RES.EL(ic))
                     ' Interpolation needs a non-zero threshold to divide by, and a node above (ic
                     ' > 0) to interpolate from.
                     If Math.Abs(FXdrive + FXdriveAdded) > 0.0 AndAlso ic > 0 Then
