@@ -358,11 +358,11 @@ Partial Module MOD_DeepCalculator
                     MyXML.Add_SimpleEqual("Loads calculated from " & Math.Round(MyW.RES.EL(iFXdrive), 3) & MyI.UnitL & " to El", "base", Math.Round(MyW.RES.EL(i_Act_Bot), 3), MyI.UnitL)
 
                     If TipResFX <> 0 Then
-                        MyXML.Add_SimpleEqual("F", "h.res.base", Math.Round(FXRresist, MyI.RoundF), MyI.UnitL)
+                        MyXML.Add_SimpleEqual("F", "h.res.base", Math.Round(FXRresist, MyI.RoundF), MyI.UnitF)
                         MyXML.Add_SimpleEqual("F", "tip.res", Math.Round(TipResFX, MyI.RoundF), MyI.UnitF & " available tip resistance")
                         MyXML.Add_TwoParameterAdd("F", "h.resisting", "F", "tip.base", "F", "h.res.base", Math.Round(PRESw_R(i_Act_Bot) + TipResFX, MyI.RoundF), MyI.UnitF)
                     Else
-                        MyXML.Add_SimpleEqual("F", "h.resisting", Math.Round(FXRresist, MyI.RoundF), MyI.UnitL)
+                        MyXML.Add_SimpleEqual("F", "h.resisting", Math.Round(FXRresist, MyI.RoundF), MyI.UnitF)
                     End If
 
                     ' The extended fraction repeats the base resisting force and the driving force
@@ -380,13 +380,13 @@ Partial Module MOD_DeepCalculator
                     MyXML.Add_SimpleEqual("Loads calculated from " & Math.Round(MyW.RES.EL(iFXdrive), 3) & MyI.UnitL & " to El", "base", Math.Round(MyW.RES.EL(i_Act_Bot), 3), MyI.UnitL)
 
                     If TipResFX <> 0 Then
-                        MyXML.Add_SimpleEqual("F", "h.res.base", Math.Round(FXRresist, MyI.RoundF), MyI.UnitL)
+                        MyXML.Add_SimpleEqual("F", "h.res.base", Math.Round(FXRresist, MyI.RoundF), MyI.UnitF)
                         MyXML.Add_SimpleEqual("F", "tip.res", Math.Round(TipResFX, MyI.RoundF), MyI.UnitF & " available tip resistance")
                     Else
-                        MyXML.Add_SimpleEqual("F", "h.resisting", Math.Round(FXRresist, MyI.RoundF), MyI.UnitL)
+                        MyXML.Add_SimpleEqual("F", "h.resisting", Math.Round(FXRresist, MyI.RoundF), MyI.UnitF)
                     End If
 
-                    MyXML.Add_SimpleEqual("F", "h.driving", Math.Round(FXRdrive, MyI.RoundF), MyI.UnitL)
+                    MyXML.Add_SimpleEqual("F", "h.driving", Math.Round(FXRdrive, MyI.RoundF), MyI.UnitF)
                     MyXML.Add_SimpleEqual("Set FS", "passive", "1000", " because horizontal driving force is zero.")
                 End If
 
