@@ -172,6 +172,7 @@ removedoubles:
                 End If
             Next
         Next
+        Array.Sort(ActiveArray)
         Dim UbActive As Int32 = ActiveArray.GetUpperBound(0)
         ' SortedN starts at -1, so after counting it holds the number of extra supports at a node.
         ' For example, three supports at node 4 give 2, and a node with a single support gives 0.
@@ -315,7 +316,7 @@ removedoubles:
                     'if the load is active, and it is on wall, then
                     If MyL(j).IsActive(MyN) And MyL(j).IsOnWall Then
                         If MyL(j).WallIndex = Windex Then 'and if support is lower than top EL of wall and above the bottom EL of wall
-                            If MyL(j).Z(MyN) < MyW.RES.EL(RelevantAreaTOP(i1)) And MyW.RES.L > MyW.RES.EL(RelevantAreaTOP(i1 + 1)) Then
+                            If MyL(j).Z(MyN) < MyW.RES.EL(RelevantAreaTOP(i1)) And MyL(j).Z(MyN) > MyW.RES.EL(RelevantAreaTOP(i1 + 1)) Then
                                 'Added this line to carry out load factors.
                                 FactorTemp = LoadFactor_LineLoad(MyN, MyL(j), j, DS, MyST, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
                                 TempF(i1) += MyL(j).Px(MyN) * (-DR_Side) * FactorTemp
@@ -342,8 +343,8 @@ removedoubles:
                                 'put in loads and multiply also by a factor
                                 'Distribute the force at exactly location equaly between the two supports above and below
                                 FactorTemp = LoadFactor_LineLoad(MyN, MyL(j), j, DS, MyST, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
+                                TempF(i1 - 1) += (-DR_Side) * MyL(j).Px(MyN) / 2 * FactorTemp
                                 TempF(i1) += (-DR_Side) * MyL(j).Px(MyN) / 2 * FactorTemp
-                                TempF(i1 + 1) += (-DR_Side) * MyL(j).Px(MyN) / 2 * FactorTemp
                             End If
                             'case 3 If load is exactly on the bottom support then assign all load to that support
                             If RelevantAreaTOP(i1) > 0 And i1 = ActiveSupports AndAlso MyL(j).Z(MyN) = MyW.RES.EL(RelevantAreaTOP(i1)) Then
@@ -364,7 +365,7 @@ removedoubles:
             For j = 0 To i1
                 If MyL(j).IsActive(MyN) And MyL(j).IsOnWall Then
                     If MyL(j).WallIndex = Windex Then
-                        If MyL(j).Z(MyN) < MyW.RES.EL(RelevantAreaTOP(ActiveSupports)) And MyW.RES.L >= MyW.RES.EL(Init_ArrayI(ActiveSupports)) Then
+                        If MyL(j).Z(MyN) < MyW.RES.EL(RelevantAreaTOP(ActiveSupports)) And MyL(j).Z(MyN) >= MyW.RES.EL(Init_ArrayI(ActiveSupports)) Then
                             Dim TempFactor As Double
                             TempFactor = LoadFactor_LineLoad(MyN, MyL(j), j, DS, MyST, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
                             FMAXwater += MyL(j).Px(MyN) * (-DR_Side) * TempFactor
