@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         If DR_Side = 1 Then
             For i = MyW.RES.iExc(MyN) To N
                 If PRight(i) >= 0 And i < N Then
-                    If Math.Abs(PRight(i)) >= Math.Abs(PLeft(i - 1)) Then
+                    If Math.Abs(PRight(i)) <= Math.Abs(PLeft(i - 1)) Then
                         iExcavation = i
                     Else
                         iExcavation = i - 1
@@ -264,8 +264,7 @@ Partial Module MOD_DeepCalculator
 
         Dim ElToeStems As Double
         If IsCompletelyFail = False Then
-            For i = 0 To N_Supports
-                myelev = MyW.RES.EL(icEl(i))
+            For i = 0 To iBottom - 1
                 ElToeStems = MyW.RES.EL(icEl(i + 1))
 
                 imyM1(i) = FX_M1N(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW)
@@ -335,11 +334,10 @@ Partial Module MOD_DeepCalculator
             ' Runs a fixed 80 carry-over and balance cycles with no convergence test. Afterwards
             ' ic2 and imyM1 hold the final end moments above and below each joint.
             For j = 1 To 80
-                For i = 0 To N_Supports
+                For i = 0 To iBottom - 1
                     ' Half of each distributed moment carries over to the far end of its span.
                     ' ims(0) and iFs(iBottom) are never written, so the end joints get no
-                    ' carry-over from outside. Writing ims(N_Supports + 1) relies on the virtual
-                    ' bottom joint having been appended.
+                    ' carry-over from outside. The last span ends at the bottom joint iBottom.
                     ims(i + 1) = im2(i) / 2
                     iFs(i) = im1(i + 1) / 2
 
@@ -405,12 +403,12 @@ Partial Module MOD_DeepCalculator
 
 
         If IsCompletelyFail = False Then
-            For i = 0 To N_Supports
-                myelev = imyM1(i) + ic2(i + 1)
+            For i = 0 To iBottom - 1
+                Dim spanM As Double = imyM1(i) + ic2(i + 1)
                 ' The end moments of span i add equal and opposite shears at its two supports. A
                 ' sum of 12 on a span of 4 gives -3 at the top support and +3 at the bottom one.
-                msTop(i) = -myelev / ifB(i)
-                msBot(i + 1) = myelev / ifB(i)
+                msTop(i) = -spanM / ifB(i)
+                msBot(i + 1) = spanM / ifB(i)
             Next
         Else
             For i = 0 To N_Supports - 1
@@ -517,7 +515,7 @@ Partial Module MOD_DeepCalculator
             Dim gammaConcType As Double = DF + adhF * RPWwall * DS.ProjectInfo.ConvC
 
             If MyST.Use_FS_ROT = True Then
-                Dim StabilityForce As Double = gammaConcType * MyW.RES.EL(icEl(N_Supports) - MyST.WallBottomActive)
+                Dim StabilityForce As Double = gammaConcType * (MyW.RES.EL(icEl(N_Supports)) - MyST.WallBottomActive)
 
                 MyST.ToeFSrot = FS_Toe_MULTI(MyN, MyW, MyST, DR_Side,
                                              icEl(N_Supports),
