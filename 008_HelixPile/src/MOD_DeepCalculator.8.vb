@@ -168,14 +168,13 @@ Partial Module MOD_DeepCalculator
                         If Use50PerCentLimitModification = True Then
                             'Per Bug Clough .50
                             If Hcur >= (0.875 * H) Then
-                                ' Between 0.875 H and the base the taper is mirrored, so pressure
-                                ' climbs from 0.5 p back to the full p at H and never drops below
-                                ' half of p. With H = 10, p = 30 and Hcur = 9: 30 - 12 x 1 = 18,
-                                ' not the 12 the plain taper gives.
-                                pC = p - (BUG_Limit_Pressure * (H - Hcur))
+                                ' Between 0.875 H and the base the pressure holds at half of p
+                                ' and never drops below it. With H = 10, p = 30 and Hcur = 9:
+                                ' 0.5 x 30 = 15, not the 12 the plain taper gives.
+                                pC = 0.5 * p
                                 If OptRecordXML Then
                                     MyXML.Add_SimpleText("50% minimum apparent earth pressure modification applied.")
-                                    MyXML.Add_OneParameterMergeTwoParameterFraction("p", "c1", "p", "a.1", "-", "(Hexc- Hcur) p", "a.1", "0.25 H", "exc.", Math.Round(pC, 3), MyI.UnitS)
+                                    MyXML.Add_SimpleEqual("p", "c1", Math.Round(pC, 3), MyI.UnitS)
                                 End If
                             End If
                         End If
@@ -302,9 +301,9 @@ Partial Module MOD_DeepCalculator
                     MyXML.Add_TwoParameterMultiply("p", Mod_Math.GREEK_PHI, "0.65 K", "a", "" & Mod_Math.GREEK_GAMMA & " H", "", Math.Round(pF, 3), MyI.UnitS & " Peck pressure due to friction angle.")
                 End If
 
-                If Mangle <> 1.0 And OptRecordXML Then
+                If Mangle <> 1.0 And AlphaSur = 0 And OptRecordXML Then
                     MyXML.Add_SimpleText("Ground surface is sloped, increase apparent pressure:")
-                    MyXML.Add_TwoParameterMultiply("p", "f1", "(1 + sin(" & Math.Round(AlphaSur * 180 / PI, 2) & "deg))", "", "p", "c1", Math.Round(pC, 3), MyI.UnitS)
+                    MyXML.Add_TwoParameterMultiply("p", "f1", "(1 + sin(" & Math.Round(AlphaSur * 180 / PI, 2) & "deg))", "", "p", "f1", Math.Round(Mangle * pF, 3), MyI.UnitS)
                 End If
 
                 ' On sloped ground the Coulomb Ka already includes AlphaSur, so the bench ratio
