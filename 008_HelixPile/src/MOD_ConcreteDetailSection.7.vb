@@ -354,7 +354,7 @@ Partial Module MOD_ConcreteDetailSection
             ' The closing point repeats the starting axial force, so the envelope ends where
             ' it began.
             Nenv(ix) = PaxMax
-            If CD.IsACI Then Nenv(ix) = PaxMax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
+            If CD.IsACI AndAlso CS.PRS.PrestressType <> ConcretePrestress.enumPrestressType.NonPrestress Then Nenv(ix) = PaxMax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
 
             Select Case CD.GeneralType
                 Case 3 'as ACI
@@ -399,10 +399,10 @@ Partial Module MOD_ConcreteDetailSection
             ResultMoment = 0
 
             Dim MyPP As sNodeCl
-            If eT <= 0 Then MyPP = BN.clone Else MyPP = TF.clone
+            If eT <= 0 Then MyPP = BN.clone Else MyPP = BF.clone
 
             Dim b As Boolean
-            LocateNeutralAxis(eCmax, eT, cenP, MyPP, RC.ec2, RC.ec3, RC.eru, cap, ResultAxial, ResultMoment, b, CD, IsSpiral, MyPHI, CS, MyConc)
+            LocateNeutralAxis(eCmax, eT, TN, MyPP, RC.ec2, RC.ec3, RC.eru, cap, ResultAxial, ResultMoment, b, CD, IsSpiral, MyPHI, CS, MyConc)
         End Sub
     End Class
 
