@@ -213,6 +213,7 @@ Partial Module MOD_ConcreteDetailSection
             ' from Menv's real bound. At least two entries must exist here, or Nenv(ix - 1)
             ' fails.
             ix = Menv.GetUpperBound(0)
+            Dim appendRow As Boolean = (Nenv(ix - 1) <> 0)
             If Nenv(ix - 1) = 0 Then
                 ix = ix - 1
             Else
@@ -224,7 +225,7 @@ Partial Module MOD_ConcreteDetailSection
 
             ReDim Preserve Menv(ix)
             ReDim Preserve Nenv(ix)
-            Nenv(ix) = Nenv(ix - 1)
+            If appendRow Then Nenv(ix) = Nenv(ix - 1)
             ReDim Preserve eC(ix)
             ReDim Preserve eT(ix)
             ReDim Preserve NAexists(ix)
