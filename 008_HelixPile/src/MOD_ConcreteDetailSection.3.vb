@@ -195,6 +195,7 @@ Partial Module MOD_ConcreteDetailSection
             End If
 
             MyPOL.addIsland(XT, YT, OptReslice)
+            Grp.Dispose()
 
 
         End Sub
