@@ -565,6 +565,17 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub PrestressLossesOfAThickMemberUseTheLeastSizeFactorOfOne()
+        ' AASHTO LRFD 5.4.2.3.2: ks = 1.45 - 0.13 V/S, not less than 1.0. A 24 in square pile (V/S = 6)
+        ' and the same pile drying on half its faces (V/S = 12) both take ks = 1.0 and lose the same;
+        ' ks fell to 0.67 and to 0, which dropped the creep and shrinkage losses.
+        Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+        Dim loss6 = CDbl(sec.CalculatePrestressLossesLRFDaxial(1, 3, 90, 10000, 0, 2.0, 576, 4000, 3600, 28500, 4, 189, 270, 27648, 70, 96, 24, 12, True))
+        Dim loss12 = CDbl(sec.CalculatePrestressLossesLRFDaxial(1, 3, 90, 10000, 0, 2.0, 576, 4000, 3600, 28500, 4, 189, 270, 27648, 70, 48, 24, 12, True))
+        Assert.Equal(loss6, loss12, 9)
+    End Sub
+
+    <Fact>
     Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
         ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
         ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
