@@ -576,6 +576,20 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub PipeFilledToItsInsideHoldsOnlyItsCoreConcrete()
+        ' A 24 in pipe with a 0.5 in wall, filled with a 24 in concrete diameter: no concrete lies outside
+        ' it, so the concrete area is the 23 in core alone, not the core plus the whole 24 in circle.
+        HelixPileTests.NewProject()
+        Dim cs As New MOD_ConcreteSections.ConcreteSection(1)
+        cs.H = 24
+        Dim pb As New MOD_ConcreteSections.PositionedSteelBeam
+        pb.BM.Type = 1 : pb.BM.D = 24 : pb.BM.tP = 0.5
+        cs.SteelBMS.Add(pb)
+        Assert.Equal(0.0, cs.SteelSection_ExternalConcreteArea(), 9)
+        Assert.Equal(Math.PI * 23 ^ 2 / 4, cs.SteelSection_ExternalConcreteArea() + cs.SteelSection_InternalConcreteArea(), 9)
+    End Sub
+
+    <Fact>
     Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
         ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
         ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
