@@ -590,6 +590,16 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
+        ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
+        ' 0.625 at 0.9 (it was 0.65, and 0.75 just past 0.8, above its own maximum).
+        Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+        Dim cc As MOD_ConcreteCode.ConcreteCode = Nothing
+        Assert.Equal(0.625, sec.ReturnPHI_GFRP(0.009, 0.01, cc), 9)
+        Assert.Equal(0.7, sec.ReturnPHI_GFRP(0.008000001, 0.01, cc), 5)
+    End Sub
+
+    <Fact>
     Public Sub StoneColumnCasingCurvePassesThroughItsThreeStrainPoints()
         ' The typical casing curve (J = 1000) is the cubic through the origin and the points at half
         ' the reference strain, the reference strain and the ultimate strain: (0.05, 62.5), (0.1, 100)
