@@ -93,11 +93,17 @@ Partial Module MOD_ConcreteSections
             i2 = S1.RSbot.GetUpperBound(0)
 
         Catch ex As Exception
-            i1 = 0
-            i2 = 0
-            i0 = 0
-            intTemp = 0
-            ConcElResetReinforcementLayers(S1, i0, intTemp)
+            If S1.RStop IsNot Nothing Then
+                i2 = 0
+                ReDim S1.RSbot(0)
+                S1.RSbot(0) = New ReinforcementSet
+            Else
+                i1 = 0
+                i2 = 0
+                i0 = 0
+                intTemp = 0
+                ConcElResetReinforcementLayers(S1, i0, intTemp)
+            End If
         End Try
         S1.nLtop = i1
         S1.nLbot = i2
