@@ -377,6 +377,24 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub SlabCrackWidthGrossInertiaUsesTheTransformedCentroid()
+        ' Slab crack width (ACI_RectCrackWidth) starts from RECT_IgrossXX: Bf 300, H 500, aE 15, two
+        ' bars of 300 top and bottom at cover 50 (set area 600). Aeq = 150000 + 14 * 1200 = 166800, the
+        ' centroid of the symmetric section is at 250 and Ig = 300 * 500^3 / 12 + 14 * 2 * 600 * 200^2.
+        HelixPileTests.NewProject()
+        Dim sec As New MOD_ConcreteSections.ConcreteSection(0)
+        sec.Bf = 300 : sec.H = 500
+        For Each rs In {sec.RStop(0), sec.RSbot(0)}
+            rs.N = 2 : rs.R.Ast = 300 : rs.Ast = 600 : rs.C = 50
+        Next
+        Dim xU As Double, Aeq As Double
+        Dim Ig As Double = sec.RECT_IgrossXX(15, xU, Aeq)
+        Assert.Equal(166800.0, Aeq, 6)
+        Assert.Equal(250.0, xU, 6)
+        Assert.Equal(3797000000.0, Ig, 0)
+    End Sub
+
+    <Fact>
     Public Sub ReportTableLinesJoinCellsAndEscapeQuotes()
         ' A results table S(column, row) becomes one line per row, cells joined by four spaces,
         ' with an apostrophe turned into a backtick (it would end the v='' attribute).
