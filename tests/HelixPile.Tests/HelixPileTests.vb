@@ -219,6 +219,28 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub DcpRecordSavedToHelxOpensWithOnlyItsPoints()
+        ' A DCP record of readings at 1 and 12 saved and opened again: no point at 0.1 with N10 0 (the
+        ' seed point of a new record) comes before them.
+        NewProject()
+        Project3D.DCP_Records.Clear()
+        Dim rec As New MOD_DCP.DCP_Record
+        rec.DP.Clear()
+        rec.DP.Add(New MOD_DCP.DCP_Point With {.Z = 1, .N10 = 3})
+        rec.DP.Add(New MOD_DCP.DCP_Point With {.Z = 12, .N10 = 25})
+        Project3D.DCP_Records.Add(rec)
+        Dim file = TempFile(".HELX")
+        Try
+            SaveXMLFileProject(file)
+            GetFromXML(file)
+            Assert.Equal({1.0, 12.0}, Project3D.DCP_Records(0).DP.Select(Function(p) p.Z))
+            Assert.Equal({3, 25}, Project3D.DCP_Records(0).DP.Select(Function(p) p.N10))
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NewProjectAnalysisGivesPileCapacities()
         ' Calculate (FRM_Main.PerformAllCalcs): the default pile of File > New in the default fill
         ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
