@@ -134,6 +134,8 @@ Partial Module MOD_DeepCalculator
                                             c_just_above_or_below = (MySoils(MyB.MyLayers(CurrentZone).LayerIndx).Su / (conv_c * F_Su))
                                             FR_just_above_or_below = 0
                                             DoNewKS = True
+                                        Else
+                                            c_just_above_or_below /= F_c
                                         End If
                                     Case 3
                                         'Mixed undrained/drained with different friction/cohesion models
@@ -294,6 +296,8 @@ Partial Module MOD_DeepCalculator
                                         c_just_above_or_below = (MySoils(MyB.MyLayers(CurrentZone).LayerIndx).Su / (F_Su * conv_c))
                                         FR_just_above_or_below = 0
                                         DoNewKS_J = True
+                                    Else
+                                        c_just_above_or_below /= F_c
                                     End If
                                 Case 3
                                     'Mixed undrained/drained with different friction/cohesion models
@@ -411,6 +415,8 @@ Partial Module MOD_DeepCalculator
                                         c_just_above_or_below = (MySoils(MyB.MyLayers(CurrentZone).LayerIndx).Su / (conv_c * F_Su))
                                         FR_just_above_or_below = 0
                                         DoNewKS_I = True
+                                    Else
+                                        c_just_above_or_below /= F_c
                                     End If
                                 Case 3
                                     'Mixed undrained/drained with different friction/cohesion models.
