@@ -136,7 +136,7 @@ Partial Module MOD_DeepCalculator
                         MyW.SpLJ(LI).SoilType(i) = MODsoils.SoilAndRockType.Soil
 
                         ' Only soil layers go through the undrained method. For Undrained_Vars,
-                        ' drained soils keep the friction and cohesion set above.
+                        ' drained soils keep the friction set above; cohesion takes the C factor.
                         Select Case MyST(i).UndrainedAnalysis
                             Case DeepEx.UndrainedAnalysisMethod.Alpha
 
@@ -152,6 +152,8 @@ Partial Module MOD_DeepCalculator
                                 If (MySoils(j).IsUndrained) Then
                                     Cohesion = MySoils(j).Su / (SoilSuFactor * ConvCohesion)
                                     k = 0
+                                Else
+                                    Cohesion = (Cohesion / SoilCFactor)
                                 End If
 
                             Case DeepEx.UndrainedAnalysisMethod.Drained_PLUS_Undrained_Vars
@@ -272,6 +274,8 @@ Partial Module MOD_DeepCalculator
                                 If (MySoils(j).IsUndrained) Then
                                     Cohesion = (MySoils(j).Su / (ConvCohesion * SoilSuFactor))
                                     k = 0
+                                Else
+                                    Cohesion = (Cohesion / SoilCFactor)
                                 End If
                             Case DeepEx.UndrainedAnalysisMethod.Drained_PLUS_Undrained_Vars
                                 k = Math.Atan(Math.Tan(Soils(j).FRu * Math.PI / 180) / SoilSuFactor)
@@ -379,6 +383,8 @@ Partial Module MOD_DeepCalculator
                                 If (MySoils(j).IsUndrained) Then
                                     Cohesion = MySoils(j).Su / (SoilSuFactor * ConvCohesion)
                                     k = 0
+                                Else
+                                    Cohesion = (Cohesion / SoilCFactor)
                                 End If
                             Case DeepEx.UndrainedAnalysisMethod.Drained_PLUS_Undrained_Vars
                                 k = Math.Atan(Math.Tan(Soils(j).FRu * Math.PI / 180) / SoilSuFactor)
@@ -471,6 +477,8 @@ Partial Module MOD_DeepCalculator
                                 If (MySoils(j).IsUndrained) Then
                                     Cohesion = MySoils(j).Su / (ConvCohesion * SoilSuFactor)
                                     k = 0
+                                Else
+                                    Cohesion = (Cohesion / SoilCFactor)
                                 End If
                             Case DeepEx.UndrainedAnalysisMethod.Drained_PLUS_Undrained_Vars
                                 k = Math.Atan(Math.Tan(Soils(j).FRu * Math.PI / 180) / SoilSuFactor)
