@@ -102,6 +102,8 @@ Partial Module MOD_DeepCalculator
                                             Cohez = MySoils(MyB.MyLayers(mInd).LayerIndx).Su / (OrderOfMagnitude * Fs)
                                             Fr = 0.0
                                             isUndrained = True
+                                        Else
+                                            Cohez /= Fc
                                         End If
                                     ' Case 3 does not set the undrained flag, so on its own it
                                     ' never triggers the Su profile adjustment below.
@@ -152,12 +154,12 @@ Partial Module MOD_DeepCalculator
                             End If
 
                             MyW.SpLJ(n).SoilIndex(MyN) = MyB.MyLayers(mInd).LayerIndx
-                            MyW.SpLJ(n).gT = MyW.SpLI(n).gT
-                            MyW.SpLJ(n).gD = MyW.SpLI(n).gD
-                            MyW.SpLJ(n).e50 = MyW.SpLI(n).e50
-                            MyW.SpLJ(n).k = MyW.SpLI(n).k
+                            MyW.SpLJ(n).gT(MyN) = MyW.SpLI(n).gT(MyN)
+                            MyW.SpLJ(n).gD(MyN) = MyW.SpLI(n).gD(MyN)
+                            MyW.SpLJ(n).e50(MyN) = MyW.SpLI(n).e50(MyN)
+                            MyW.SpLJ(n).k(MyN) = MyW.SpLI(n).k(MyN)
                             MyW.SpLJ(n).OCR(0) = MyB.MyLayers(mInd).OCR
-                            MyW.SpLJ(n).Ko = MyW.SpLI(n).Ko
+                            MyW.SpLJ(n).Ko(MyN) = MyW.SpLI(n).Ko(MyN)
                             MyW.nPoissonI(n) = MySoils(MyB.MyLayers(mInd).LayerIndx).v
                             MyW.nPoissonJ(n) = MySoils(MyB.MyLayers(mInd).LayerIndx).v
 
@@ -206,6 +208,7 @@ Partial Module MOD_DeepCalculator
                         End If
                         MyW.SpLJ(n).SoilIndex(MyN) = MyB.MyLayers(mInd).LayerIndx
                         MyW.SpLJ(n).LayerIndex(MyN) = mInd
+                        isUndrainedJ = False
                         Dim Fc = 1.0
                         Dim Fs = 1.0
                         Dim Ffr = 1.0
@@ -245,6 +248,8 @@ Partial Module MOD_DeepCalculator
                                         Cohez = MySoils(MyB.MyLayers(mInd).LayerIndx).Su / (Fs * OrderOfMagnitude)
                                         Fr = 0.0
                                         isUndrainedJ = True
+                                    Else
+                                        Cohez /= Fc
                                     End If
                                 Case 3
                                     Fr = (Atan(Tan(Soils(MyB.MyLayers(mInd).LayerIndx).FRu * PI / 180) / Fs))
@@ -303,6 +308,7 @@ Partial Module MOD_DeepCalculator
                         mInd = Min(mInd, Nlayers)
                         MyW.SpLI(n).SoilIndex(MyN) = MyB.MyLayers(mInd).LayerIndx
                         MyW.SpLI(n).LayerIndex(MyN) = mInd
+                        isUndrainedI = False
                         If MySoils(MyB.MyLayers(mInd).LayerIndx).SoilType <> SoilType.Cohesive Then
                             MyW.SpLI(n).InitialUndrained(MyN) = False
                         Else
@@ -348,6 +354,8 @@ Partial Module MOD_DeepCalculator
                                         Cohez = MySoils(MyB.MyLayers(mInd).LayerIndx).Su / (OrderOfMagnitude * Fs)
                                         Fr = 0.0
                                         isUndrainedI = True
+                                    Else
+                                        Cohez /= Fc
                                     End If
                                 Case 3
                                     Fr = (Atan(Tan(Soils(MyB.MyLayers(mInd).LayerIndx).FRu * PI / 180) / Fs))
