@@ -382,6 +382,14 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub InclinedWallPassiveFactorStopsAtTheSteepestCurve()
+        ' DM7.2 inclined-wall correction, phi 30: a face 50 degrees from vertical takes the 40 degree
+        ' curve, the last one, over the vertical one: 1.98205 / 6.47475 = 0.3061.
+        Dim kp As Double = 1, fr As Double = 30, beta As Double = 40, isRad As Boolean = False
+        Assert.Equal(0.3061, New MOD_DM7_Calcs.DM72_Calculations().Adjust_Kp_InclinedWall(kp, fr, beta, isRad), 4)
+    End Sub
+
+    <Fact>
     Public Sub PileCapPunchingStressIsReportedWithItsSteps()
         ' Pile cap punching (SlabStripGenerator.CalculatePunchingCapacitiesAndChecks), ACI 318-19:
         ' phi vc = 0.75 * 4 sqrt(fc psi); fc 4 ksi = 4000 psi -> 3 * 63.2456 = 189.737 psi = 0.189737 ksi.
