@@ -390,6 +390,21 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub ClaySuFromStressIsCappedAtTheUnfactoredSuOutsideVariation()
+        ' A clay left out of the variation, Su from stress: 20 + 0.25 x 100 = 45, capped at its Su of
+        ' 40; the stage's Su factor 1.25 divides neither.
+        Dim clay As New MODsoils.Soil(False)
+        clay.SoilType = 1 : clay.UseClaySVEslope = True : clay.UseInVariation = False
+        clay.SuStart = 20 : clay.fClaySVEslope = 0.25 : clay.Su = 40 : clay.IsDrained = False
+        Dim sp As New MOD_SoilSpringDeepEX.SoilSpring
+        sp.IsActive = {True} : sp.SoilIndex = {0} : sp.c = {0.0}
+        Dim si As New ProjectInformation : si.ConvC = 1
+        Dim n As Integer = 0, lfSu As Double = 1.25, sve As Double = 100
+        MOD_DeepCalculator.DeepCalculatorSimple.SetUpClaySoilSpringC_ForSuSVE(sp, n, lfSu, sve, New List(Of MODsoils.Soil) From {clay}, New MOD_StageClass.Stage, si)
+        Assert.Equal(40.0, sp.c(0), 6)
+    End Sub
+
+    <Fact>
     Public Sub PileCapPunchingStressIsReportedWithItsSteps()
         ' Pile cap punching (SlabStripGenerator.CalculatePunchingCapacitiesAndChecks), ACI 318-19:
         ' phi vc = 0.75 * 4 sqrt(fc psi); fc 4 ksi = 4000 psi -> 3 * 63.2456 = 189.737 psi = 0.189737 ksi.
