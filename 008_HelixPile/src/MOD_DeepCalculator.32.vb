@@ -65,12 +65,12 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLJ(i).OCR(0) = MyB.MyLayers(g).OCR
                             MyW.SpLJ(i).Ko(iStage) = MyW.SpLI(i).Ko(iStage)
                             MyW.SpRJ(i).SoilIndex(iStage) = MyB.MyLayers(g).LayerIndx
-                            MyW.SpRJ(i).gT = MyW.SpLI(i).gT
-                            MyW.SpRJ(i).gD = MyW.SpLI(i).gD
-                            MyW.SpRJ(i).e50 = MyW.SpLI(i).e50
-                            MyW.SpRJ(i).k = MyW.SpLI(i).k
+                            MyW.SpRJ(i).gT(iStage) = MyW.SpLI(i).gT(iStage)
+                            MyW.SpRJ(i).gD(iStage) = MyW.SpLI(i).gD(iStage)
+                            MyW.SpRJ(i).e50(iStage) = MyW.SpLI(i).e50(iStage)
+                            MyW.SpRJ(i).k(iStage) = MyW.SpLI(i).k(iStage)
                             MyW.SpRJ(i).OCR(0) = MyB.MyLayers(g).OCR
-                            MyW.SpRJ(i).Ko = MyW.SpLI(i).Ko
+                            MyW.SpRJ(i).Ko(iStage) = MyW.SpLI(i).Ko(iStage)
                             MyW.SpRI(i).Kx(iStage) = MySoils(MyB.MyLayers(g).LayerIndx).Kz
                             MyW.SpRJ(i).Kx(iStage) = MySoils(MyB.MyLayers(g).LayerIndx).Kz
 
@@ -81,7 +81,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpRI(i).e50(iStage) = MyW.SpLI(i).e50(iStage)
                             MyW.SpRI(i).k(iStage) = MyW.SpLI(i).k(iStage)
                             MyW.SpRI(i).OCR(0) = MyB.MyLayers(g).OCR
-                            MyW.SpRI(i).Ko = MyW.SpLI(i).Ko
+                            MyW.SpRI(i).Ko(iStage) = MyW.SpLI(i).Ko(iStage)
                             MyW.nPoissonI(i) = MySoils(MyB.MyLayers(g).LayerIndx).v
                             MyW.nPoissonJ(i) = MySoils(MyB.MyLayers(g).LayerIndx).v
                             MyW.SpRI(i).fDM7 = MySoils(MyB.MyLayers(g).LayerIndx).f
@@ -325,8 +325,8 @@ Partial Module MOD_DeepCalculator
         For iStage As Integer = 0 To MyST.Count - 1
 
             MyB1.CopyTo(B1, False, False)
-            ' The right side is adjusted at stage 0's first right-surface point for every stage.
-            MOD_SoilZone.SoilZone.AdjustBoringForZones(B1, iStage, MyST(0).SurfaceR(0).X, MySoils, DS.SoilZones)
+            ' The right side is adjusted at each stage's first right-surface point.
+            MOD_SoilZone.SoilZone.AdjustBoringForZones(B1, iStage, MyST(iStage).SurfaceR(0).X, MySoils, DS.SoilZones)
 
             Setup_RightSoilSpringsStandardOneStage(B1, MyW, MySoils, iStage, DS)
 
@@ -400,9 +400,8 @@ Partial Module MOD_DeepCalculator
 
     End Sub
     ''' <summary>
-    ''' Layers come from layer lines turned into an equivalent boring, once at the wall x for the
-    ''' left side and once at the first right-surface point for the right side. The same boring
-    ''' serves every stage.
+    ''' Layers come from layer lines turned into an equivalent boring for each stage, at the wall x
+    ''' for the left side and at that stage's first right-surface point for the right side.
     ''' </summary>
     Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
         Dim g_STi As Integer
@@ -421,8 +420,8 @@ Partial Module MOD_DeepCalculator
         Nlayers = B2eq.Nlayers
 
         ubstage = MyST.Count - 1
-        Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, B2eq, MySoils, P3)
         For iStage As Integer = 0 To MyST.Count - 1
+            Call DS.LayerLines(0).GenerateEquivalentBoringAtX(iStage, MyW.RES.x, DS, B2eq, MySoils, P3)
 
 
             Setup_LeftSoilSpringsStandardOneStage(B2eq, MyW, MySoils, iStage, DS)
@@ -431,14 +430,12 @@ Partial Module MOD_DeepCalculator
 
         Next
 
-        ' This overwrites B2eq, so all left-side stages must be filled before this call. It uses
-        ' stage 0's right surface for every stage.
-        Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, B2eq, MySoils, P3)
-
+        ' This overwrites B2eq, so all left-side stages must be filled first. It uses each
+        ' stage's own right surface.
         Nlayers = B2eq.Nlayers
 
         For iStage As Integer = 0 To MyST.Count - 1
-
+            Call DS.LayerLines(0).GenerateEquivalentBoringAtX(iStage, MyST(iStage).SurfaceR(0).X, DS, B2eq, MySoils, P3)
 
             Setup_RightSoilSpringsStandardOneStage(B2eq, MyW, MySoils, iStage, DS)
 
