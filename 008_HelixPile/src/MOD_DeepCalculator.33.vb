@@ -227,7 +227,9 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) > MyB.MyLayers(j + 1).EL Then j = j
                         ' A J node lying exactly on the top of the next layer (<=) is assigned to
                         ' that lower layer.
-                        If MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL Then j = j + 1
+                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
+                            j = j + 1
+                        Loop
                     End If
 
                     ' Min keeps j within the last layer, so nodes below the bottom layer take the
@@ -261,9 +263,9 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) >= MyB.MyLayers(j + 1).EL Then
                             j = j
                         End If
-                        If MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL Then
+                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
                             j = j + 1
-                        End If
+                        Loop
                     End If
                     j = Min(j, l)
 
@@ -350,7 +352,9 @@ Partial Module MOD_DeepCalculator
                 For i = 0 To MyW.Nd
                     If j + 1 <= l Then
                         If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) > MyB.MyLayers(j + 1).EL Then j = j
-                        If MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL Then j = j + 1
+                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
+                            j = j + 1
+                        Loop
                     End If
 
                     j = Min(j, l)
@@ -381,9 +385,9 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) >= MyB.MyLayers(j + 1).EL Then
                             j = j
                         End If
-                        If MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL Then
+                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
                             j = j + 1
-                        End If
+                        Loop
                     End If
                     j = Min(j, l)
 
