@@ -99,9 +99,11 @@ Partial Module MOD_DeepCalculator
         ElseIf MyB.Nlayers > 1 Then
             k = 1
             For i = 1 To MyW.SvTL.GetUpperBound(0)
-                ' k is a 1-based layer index and moves down at most one layer per node, once the
-                ' node lies below the top of the next layer.
-                If k + 1 <= MyB.Nlayers() AndAlso MyW.RES.EL(i) < MyB.MyLayers.Item(k + 1).EL Then k = k + 1
+                ' k is a 1-based layer index and moves down past every layer top that the node
+                ' lies below.
+                Do While k + 1 <= MyB.Nlayers() AndAlso MyW.RES.EL(i) < MyB.MyLayers.Item(k + 1).EL
+                    k = k + 1
+                Loop
                 k = Math.Min(k, MyB.Nlayers())
                 If MyW.RES.EL(i) <= WaterElevationL Then
                     gamma = MySoils(MyB.MyLayers.Item(k).LayerIndx).gt / conv
@@ -163,7 +165,9 @@ Partial Module MOD_DeepCalculator
                 k = 1
                 For i = 1 To MyW.Nd
                     MyW.SvTR(i, MyN) = 0
-                    If k + 1 <= MyB.Nlayers() AndAlso MyW.RES.EL(i) < MyB.MyLayers.Item(k + 1).EL Then k = k + 1
+                    Do While k + 1 <= MyB.Nlayers() AndAlso MyW.RES.EL(i) < MyB.MyLayers.Item(k + 1).EL
+                        k = k + 1
+                    Loop
                     k = Math.Min(k, MyB.Nlayers())
                     If MyW.RES.EL(i) <= WaterElevationR Then
                         gamma = MySoils(MyB.MyLayers.Item(k).LayerIndx).gt / conv
