@@ -282,7 +282,7 @@ Start2:             ACTPX(K) = 0
                         If ACT_XLmax = myW.RES.x Then ACT_XLmax = myW.RES.x - 0.01
                         If ACT_Xlmin = myW.RES.x Then ACT_XLmax = myW.RES.x - 0.05 * myW.RES.L
                     End If
-                    YK = myW.RES.x - (ACT_XLmax + ACT_Xlmin) / 2
+                    YK = (ACT_XLmax + ACT_Xlmin) / 2
                     If Math.Round(myW.RES.EL(K), 1) = 47 Then
                         K = K
                     End If
