@@ -134,7 +134,7 @@ Partial Module MOD_DeepCalculator
         R_s(II) = S_s(II).c / Conv
         Alfa_s(II) = S_s(II).FR * Math.PI / 180
         MySWeitgh(II) = Water_EL(MyN, GWT, X_s(II), MyW.X, DS.Staging(0).S(MyN))
-        U_s(II) = SVE(P3.Slabs, MyN, X_s(II), Y_s(II), Y_s(II), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
+        U_s(II) = SVE(P3.Slabs, MyN, X_s(II), Y_s(II), MySWeitgh(II), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True, P3)
 
         ' XDesign is the last point of the surface profile on the wedge side; pore pressures are
         ' read with X clamped to it so no lookup goes past the profile.
