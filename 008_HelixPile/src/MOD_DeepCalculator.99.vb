@@ -190,16 +190,16 @@ Partial Module MOD_DeepCalculator
                     ' undrained SpLJ node does not send SpLI nodes through the Su profile
                     ' adjustment.
                     For n = 0 To MyW.Nd
-                        ' mInd only moves down, by at most one layer per node. The search
+                        ' mInd only moves down, past every layer top the node lies below. The search
                         ' therefore expects node elevations in descending order, and it starts
                         ' again from layer 1 in each pass.
                         If mInd + 1 <= Nlayers Then
                             If MyW.RES.EL(n) < MyB.MyLayers(mInd).EL And MyW.RES.EL(n) > MyB.MyLayers(mInd + 1).EL Then
                                 mInd = mInd
                             End If
-                            If MyW.RES.EL(n) <= MyB.MyLayers(mInd + 1).EL Then
+                            Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) <= MyB.MyLayers(mInd + 1).EL
                                 mInd = mInd + 1
-                            End If
+                            Loop
                         End If
                         ' Nodes below the top of the last layer stay in the last layer.
                         mInd = Min(mInd, Nlayers)
@@ -301,9 +301,9 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(n) < MyB.MyLayers(mInd).EL And MyW.RES.EL(n) >= MyB.MyLayers(mInd + 1).EL Then
                                 mInd = mInd
                             End If
-                            If MyW.RES.EL(n) < MyB.MyLayers(mInd + 1).EL Then
+                            Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) < MyB.MyLayers(mInd + 1).EL
                                 mInd = mInd + 1
-                            End If
+                            Loop
                         End If
                         mInd = Min(mInd, Nlayers)
                         MyW.SpLI(n).SoilIndex(MyN) = MyB.MyLayers(mInd).LayerIndx
