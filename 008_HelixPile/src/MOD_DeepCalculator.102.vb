@@ -93,12 +93,12 @@ Partial Module MOD_DeepCalculator
                                 MyW.SpLJ(i).Ko(StW) = MyW.SpLI(i).Ko(StW)
 
                                 MyW.SpRJ(i).SoilIndex(StW) = MyB.MyLayers(Lay).LayerIndx
-                                MyW.SpRJ(i).gT = MyW.SpLI(i).gT
-                                MyW.SpRJ(i).gD = MyW.SpLI(i).gD
-                                MyW.SpRJ(i).e50 = MyW.SpLI(i).e50
-                                MyW.SpRJ(i).k = MyW.SpLI(i).k
+                                MyW.SpRJ(i).gT(StW) = MyW.SpLI(i).gT(StW)
+                                MyW.SpRJ(i).gD(StW) = MyW.SpLI(i).gD(StW)
+                                MyW.SpRJ(i).e50(StW) = MyW.SpLI(i).e50(StW)
+                                MyW.SpRJ(i).k(StW) = MyW.SpLI(i).k(StW)
                                 MyW.SpRJ(i).OCR(0) = MyB.MyLayers(Lay).OCR
-                                MyW.SpRJ(i).Ko = MyW.SpLI(i).Ko
+                                MyW.SpRJ(i).Ko(StW) = MyW.SpLI(i).Ko(StW)
 
                                 MyW.SpRI(i).Kx(StW) = MySoils(MyB.MyLayers(Lay).LayerIndx).Kz
                                 MyW.SpRJ(i).Kx(StW) = MySoils(MyB.MyLayers(Lay).LayerIndx).Kz
@@ -109,7 +109,7 @@ Partial Module MOD_DeepCalculator
                                 MyW.SpRI(i).e50(StW) = MyW.SpLI(i).e50(StW)
                                 MyW.SpRI(i).k(StW) = MyW.SpLI(i).k(StW)
                                 MyW.SpRI(i).OCR(0) = MyB.MyLayers(Lay).OCR
-                                MyW.SpRI(i).Ko = MyW.SpLI(i).Ko
+                                MyW.SpRI(i).Ko(StW) = MyW.SpLI(i).Ko(StW)
 
                                 MyW.nPoissonI(i) = MySoils(MyB.MyLayers(Lay).LayerIndx).v
                                 MyW.nPoissonJ(i) = MySoils(MyB.MyLayers(Lay).LayerIndx).v
@@ -136,18 +136,17 @@ Partial Module MOD_DeepCalculator
                         Lay = 1
                         j = MyW.Nd
 
-                        ' The layer pointer only moves down, and by at most one layer per node.
-                        ' Nodes must therefore run from top to bottom, and layer tops must fall as
-                        ' the index rises. When one node lies below several layer tops, the
-                        ' pointer catches up over the following nodes.
+                        ' The layer pointer only moves down, past every layer top the node lies
+                        ' below. Nodes must therefore run from top to bottom, and layer tops must
+                        ' fall as the index rises.
                         For i = 0 To j
                             If Lay + 1 <= NL Then
                                 If MyW.RES.EL(i) < MyB.MyLayers(Lay).EL And MyW.RES.EL(i) > MyB.MyLayers(Lay + 1).EL Then
                                     Lay = Lay
                                 End If
-                                If MyW.RES.EL(i) <= MyB.MyLayers(Lay + 1).EL Then
+                                Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(Lay + 1).EL
                                     Lay = Lay + 1
-                                End If
+                                Loop
                             End If
                             ' Keeps Lay within 1..NL, since layers are indexed from 1.
                             Lay = Math.Min(Lay, NL)
@@ -190,9 +189,9 @@ Partial Module MOD_DeepCalculator
                                 If MyW.RES.EL(i) < MyB.MyLayers(Lay).EL And MyW.RES.EL(i) >= MyB.MyLayers(Lay + 1).EL Then
                                     Lay = Lay
                                 End If
-                                If MyW.RES.EL(i) < MyB.MyLayers(Lay + 1).EL Then
+                                Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) < MyB.MyLayers(Lay + 1).EL
                                     Lay = Lay + 1
-                                End If
+                                Loop
                             End If
                             Lay = Math.Min(Lay, NL)
                             MyW.SpLI(i).SoilIndex(StW) = MyB.MyLayers(Lay).LayerIndx
