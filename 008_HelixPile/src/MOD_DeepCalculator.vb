@@ -57,14 +57,14 @@ Partial Module MOD_DeepCalculator
                 For idx = 0 To Nd
                     'update the layer index
                     If lyidx + 1 <= ILayer Then
-                        ' The layer index only moves down, at most one layer per node, so EL is
-                        ' expected to fall as idx rises.
+                        ' The layer index only moves down, past every layer top the node lies
+                        ' below, so EL is expected to fall as idx rises.
                         If MyW.RES.EL(idx) < MyB.MyLayers(lyidx).EL And MyW.RES.EL(idx) > MyB.MyLayers(lyidx + 1).EL Then
                             lyidx = lyidx
                         End If
-                        If MyW.RES.EL(idx) <= MyB.MyLayers(lyidx + 1).EL Then
+                        Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) <= MyB.MyLayers(lyidx + 1).EL
                             lyidx = lyidx + 1
-                        End If
+                        Loop
                     End If
                     ' Keeps the index within 1 to ILayer.
                     lyidx = Math.Min(lyidx, ILayer)
@@ -78,9 +78,9 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(idx) < MyB.MyLayers(lyidx).EL And MyW.RES.EL(idx) >= MyB.MyLayers(lyidx + 1).EL Then
                             lyidx = lyidx
                         End If
-                        If MyW.RES.EL(idx) < MyB.MyLayers(lyidx + 1).EL Then
+                        Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) < MyB.MyLayers(lyidx + 1).EL
                             lyidx = lyidx + 1
-                        End If
+                        Loop
                     End If
                     lyidx = Math.Min(lyidx, ILayer)
                     'set up the poisson value
