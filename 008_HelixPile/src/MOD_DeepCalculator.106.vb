@@ -261,29 +261,21 @@ Partial Module MOD_DeepCalculator
             Dim conv1 As Double = 1.0 / DS.ProjectInfo.ConvC
             Dim convLD2 As Double = DS.ProjectInfo.ConvLD ^ 2.0
 
-            '"""' generate custom line boring
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB, MySoils, P3)
-            MyB.Nlayers()
-
             '**********************************************************************************************************************************
             'initialize all springs
             '**********************************************************************************************************************************
             For si = 0 To Nst
 
                 ' Left springs must be set while MyB still holds the boring generated at the wall
-                ' x. It is rebuilt for the excavation side right after.
+                ' x for this stage. It is rebuilt for the excavation side right after.
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(si, MyW.RES.x, DS, MyB, MySoils, P3)
                 Call SetLeftSideSprings(MyB, si, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
 
             Next
 
-            '"""' generate custom line boring
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, MyB, MySoils, P3)
-            MyB.Nlayers()
-
-            ' MyB now holds the boring at the first right-surface point of stage 0. Every stage's
-            ' right springs use that one location, even if later stages move the excavation
-            ' surface.
+            ' MyB is rebuilt for each stage at that stage's first right-surface point.
             For si = 0 To Nst
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(si, MyST(si).SurfaceR(0).X, DS, MyB, MySoils, P3)
 
                 Call SetRightSideSprings(MyB, si, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
 
