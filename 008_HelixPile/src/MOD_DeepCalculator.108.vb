@@ -152,8 +152,8 @@ Partial Module MOD_DeepCalculator
 
         ''' <summary>
         ''' Same as the base version, but the borings are equivalent borings built from the first
-        ''' layer line. The left one is taken at the wall X and the right one at the first
-        ''' right-surface X of stage 0.
+        ''' layer line for each stage. The left one is taken at the wall X and the right one at the
+        ''' stage's first right-surface X.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(
                                               ByVal MyB1 As Boring,
@@ -183,20 +183,19 @@ Partial Module MOD_DeepCalculator
             Dim multiplier As Double = 1.0 / DS.ProjectInfo.ConvC
             Dim areaconversion As Double = Math.Pow(DS.ProjectInfo.ConvLD, 2)
 
-            ' BRIGTH is only a template here. Each stage copies it into BLEFT before zoning, so
-            ' the template stays unchanged.
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, BRIGTH, MySoils, P3)
-
+            ' BRIGTH is only a template here, generated for each stage. Each stage copies it into
+            ' BLEFT before zoning, so the template stays unchanged.
             For i = 0 To N_i_MAX
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyW.RES.X, DS, BRIGTH, MySoils, P3)
                 BRIGTH.CopyTo(BLEFT, False, False)
                 SoilZone.AdjustBoringForZones(BLEFT, i, Winst.X, MySoils, DS.SoilZones)
                 SetLeftSideSprings(BLEFT, i, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
             Next i
-            ' Regenerated once, from stage 0. Every stage below uses this same right-side X.
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, BRIGTH, MySoils, P3)
+            ' Regenerated for each stage at that stage's right-side X.
             For i = 0 To N_i_MAX
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BRIGTH, MySoils, P3)
                 BRIGTH.CopyTo(BLEFT, False, False)
-                SoilZone.AdjustBoringForZones(BLEFT, i, MyST(0).SurfaceR(0).X, MySoils, DS.SoilZones)
+                SoilZone.AdjustBoringForZones(BLEFT, i, MyST(i).SurfaceR(0).X, MySoils, DS.SoilZones)
                 SetRightSideSprings(BLEFT, i, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
             Next i
 
