@@ -267,6 +267,7 @@ EndL:           Next
                 tempPA(iEL) = 0
             Next
             If i < myW.Nd Then
+                TX = myW.RES.x
                 For iEL = i + 1 To myW.Nd
                     If UseOptimizationB = False Then
                         mL1 = m1W : mL2 = m2W
@@ -276,11 +277,11 @@ reset1:
                     WW = Math.Min(0.25, 0.02 * (myW.RES.EL(i) - myW.RES.EL(iEL)))
                     Ww1 = (myW.RES.EL(i) - myW.RES.EL(iEL)) * mL1 * Math.Tan(Math.PI / 4 - myW.SpLJ(iEL).Fr(MyN) / 2)
                     TXT = (myW.RES.EL(i) - myW.RES.EL(iEL)) * mL2 * Math.Tan(Math.PI / 4 - myW.SpLJ(iEL).Fr(MyN) / 2)
-                    If iEL > 5 Then If UseOptimizationB = True Then TXT = Math.Max(TXT, TX * 1.4)
+                    If iEL > 5 Then If UseOptimizationB = True Then TXT = Math.Max(TXT, (myW.RES.x - TX) * 1.4)
                     tempi = 0
                     If UseOptimizationB = True And iEL > i + 10 Then
-                        Ww1 = Math.Max(TX - 0.025 * (myW.RES.EL(i) - myW.RES.EL(iEL)), 0.0025 * (myW.RES.EL(i) - myW.RES.EL(iEL)))
-                        TXT = TX + 0.1 * (myW.RES.EL(i) - myW.RES.EL(iEL))
+                        Ww1 = Math.Max((myW.RES.x - TX) - 0.025 * (myW.RES.EL(i) - myW.RES.EL(iEL)), 0.0025 * (myW.RES.EL(i) - myW.RES.EL(iEL)))
+                        TXT = (myW.RES.x - TX) + 0.1 * (myW.RES.EL(i) - myW.RES.EL(iEL))
                     End If
                     If WW = 0 Then WW = 0.025 * myW.RES.L
                     ' This fallback applies only when both limits coincide with the wall x.
