@@ -338,8 +338,8 @@ Partial Module MOD_DeepCalculator
             Call Set_Value(0, iZmFree, MyW.Nd, V1)
             V1(iZmFree) = Ld
 
-            ' Pressures are cleared only when at least two nodes lie below the point.
-            If iZmFree + 1 < MyW.Nd Then
+            ' Pressures are cleared whenever at least one node lies below the point.
+            If iZmFree + 1 <= MyW.Nd Then
 
                 QSR(iZmFree) = 0
                 For i = iZmFree + 1 To MyW.Nd
