@@ -85,13 +85,12 @@ Partial Module MOD_DeepCalculator
                                 End If
                                 If Use50PerCentLimitModification = True Then
                                     ' This overrides the bottom triangle value when Hcur is within
-                                    ' HtrTOP / 2 of H. It reuses the slope pA1 / HtrBOT, measured
-                                    ' from H instead of from the start of the triangle.
+                                    ' HtrTOP / 2 of H: the pressure holds at half of pA1 there.
                                     If Hcur >= H - HtrTOP / 2 Then
-                                        PpeckFHWA = MyParam - SoilCohesion * (H - Hcur)
+                                        PpeckFHWA = 0.5 * MyParam
                                         If OptRecordXML = True Then
                                             MyXML.Add_SimpleText("50% minimum apparent earth pressure modification applied.")
-                                            MyXML.Add_OneParameterMergeTwoParameterFraction("p", "c1", "p", "a.1", "-", "(Hexc- Hcur) p", "a.1", "H", "triangle.bot", Math.Round(PpeckFHWA, 3), MyI.UnitS)
+                                            MyXML.Add_SimpleEqual("p", "c1", Math.Round(PpeckFHWA, 3), MyI.UnitS)
                                         End If
                                     End If
                                 End If
