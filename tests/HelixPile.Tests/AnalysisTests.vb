@@ -350,4 +350,40 @@ Public Class AnalysisTests
         Dim sv As Double = 1, method As Integer = 0, igm As Boolean
         Assert.Equal(0.26, MOD_Tiebacks.Tieback.TB_AdhesionTB(tb, c, mat, lbyd, New MODsoils.Soil(False), depth, sv, method, igm), 3)
     End Sub
+
+    <Fact>
+    Public Sub WallMomentAboutTheSupportTakesEachSegmentOverItsOwnLength()
+        ' A pressure of 10 on the 2 of wall above a support at EL 8 (nodes at EL 10, 9.5 and 8)
+        ' turns about the support with 10 x 2 x 1 = 20, whatever the node spacing.
+        Dim w As New WallResults
+        w.RES.EL = {10.0, 9.5, 8.0}
+        w.WI = New Double(2, 0) {} : w.WJ = New Double(2, 0) {} : w.QL = New Double(2, 0) {}
+        For i = 0 To 2
+            w.WI(i, 0) = 10 : w.WJ(i, 0) = 10
+        Next
+        Assert.Equal(20, MOD_DeepCalculator.Mtop_about_i_WallResults(2, 0, w, 0, -1, New WallInstance, 0), 6)
+    End Sub
+
+    <Fact>
+    Public Sub FixedEndMomentCorrectionLeavesTheWallAboveTheSpan()
+        ' The span from node 1 (EL 9) to node 3 (EL 7) takes its bottom end moment 6 along a
+        ' straight line: 0 at the top, 3 in the middle, 6 at the bottom. Node 0 above keeps 0.
+        Dim w As New WallResults
+        w.RES.EL = {10.0, 9.0, 8.0, 7.0}
+        Dim m(3) As Double
+        MOD_DeepCalculator.Recorrect_Fixed_FEM_M(m, w, 1, 3, 0.0, 6.0)
+        Assert.Equal({0.0, 0.0, 3.0, 6.0}, m)
+    End Sub
+
+    <Fact>
+    Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
+        ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
+        ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
+        HelixPileTests.NewProject()
+        Dim s As New MOD_SoilSpringDeepEX.SoilSpring
+        s.c = {50.0} : s.Fr = {0.0}
+        Dim m As Double = 0.3, limit As Boolean = True, echo As String = "", space As String = ""
+        Dim mangle As Double = 1, alpha As Double = 0, xml As Boolean = False, ghTot As Double = 100, soft As Integer = 0
+        Assert.Equal(15, MOD_DeepCalculator.Ppeck(s, 0, 100, 9.5, 10, 0, m, limit, echo, space, mangle, alpha, xml, New MOD_XmlResults.MyXML_Result, GeneralInfo(), ghTot, soft), 6)
+    End Sub
 End Class
