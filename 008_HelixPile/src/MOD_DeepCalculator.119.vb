@@ -71,7 +71,7 @@ Partial Module MOD_DeepCalculator
                     ELj = EL(nEL)
                     Qsv = S1.Qz(0, MyN) * LF + (L1 - S1.x(0)) * d
 
-                    i = NullOrNegative
+                    i = NullOrNegative - 1
                     L3 = ZZ(i) + AlphaAngle * (x - XX(i))
                     L = S1.Qz(0, MyN) * LF + (XX(i) - S1.x(0)) * d
                     ' Find_iAtEL gives a negative Un when no index is found. Un < iEL takes only
@@ -135,7 +135,7 @@ Partial Module MOD_DeepCalculator
                     For iEL = 0 To k
                         If XX(iEL) >= L1 Then NullOrNegative = iEL + 1 : Exit For
                     Next
-                    iEL = NullOrNegative
+                    iEL = nEL
                     ELj = EL(nEL)
                     Qsv = S1.Qz(0, MyN) * LF + (L1 - S1.x(0)) * d
 
