@@ -107,7 +107,7 @@ Partial Module MOD_DeepCalculator
                     'surcharge on right side is usually in suction and leads to increased passive pressure both on anchors and pressures
                     'This should be the default behavior in general case
                     MyW.QpresI([iS], MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI([iS]), MyN, SVRI([iS]), MyWi)
-                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRI([iS]), MyN, SVR([iS]), MyWi)
+                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKoSV(MyW.SpRJ([iS]), MyN, SVR([iS]), MyWi)
                 Next
 
             ElseIf MyST.Drive_PressureMethod = 8 Then
@@ -118,7 +118,7 @@ Partial Module MOD_DeepCalculator
                     'surcharge on right side is usually in suction and leads to increased passive pressure both on anchors and pressures
                     'This should be the default behavior in general case
                     MyW.QpresI([iS], MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI([iS]), MyN, SVRI([iS]), MyWi, MyST)
-                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRI([iS]), MyN, SVR([iS]), MyWi, MyST)
+                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKaKoSV(MyW.SpRJ([iS]), MyN, SVR([iS]), MyWi, MyST)
                 Next
             Else
                 For [iS] = iST To n
@@ -127,7 +127,7 @@ Partial Module MOD_DeepCalculator
                     'surcharge on right side is usually in suction and leads to increased passive pressure both on anchors and pressures
                     'This should be the default behavior in general case
                     MyW.QpresI([iS], MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI([iS]), MyN, SVRI([iS]), MyWi)
-                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRI([iS]), MyN, SVR([iS]), MyWi)
+                    MyW.QpresJ([iS], MyN) += -SurchargeOnSpringFromKaSV(MyW.SpRJ([iS]), MyN, SVR([iS]), MyWi)
                 Next
             End If
 
