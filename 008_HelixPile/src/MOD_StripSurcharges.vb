@@ -1304,7 +1304,7 @@ FinishUP:
                         End If
                     Next i1
                     i2 = nEL : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) * LF + (X1 - S1.x(0)) * Lseg
-                    i = C1 : Z = Za(i) + m * (x - xa(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
+                    i = C1 - 1 : Z = Za(i) + m * (x - xa(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
                     ' A negative index is treated as off the wall. A band is applied only when its
                     ' top node is above its bottom node.
                     i1 = Find_iAtEL(EL, Z)
@@ -1353,7 +1353,7 @@ FinishUP:
                             C1 = i1 + 1 : Exit For
                         End If
                     Next i1
-                    i2 = C1 : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) * LF + (X1 - S1.x(0)) * Lseg
+                    i2 = nEL : Z2 = EL(nEL) : q2 = S1.Qz(0, MyN) * LF + (X1 - S1.x(0)) * Lseg
                     i = C1 - 1 : Z = Za(i) - m * (x - xa(i)) : q1 = S1.Qz(0, MyN) * LF + (xa(i) - S1.x(0)) * Lseg
                     i1 = Find_iAtEL(EL, Z)
                     If i1 >= 0 And i1 < i2 Then
