@@ -267,7 +267,8 @@ Partial Module MOD_DeepCalculator
                             qz = 0
                         End Try
 
-                        For z = MyS.z(0, MyN) + extrax To MyS.z(1, MyN) Step extrax
+                        For k As Integer = 1 To Dist
+                            z = MyS.z(0, MyN) + extrax * k
                             p2.X = p1.X
                             p2.Y = z
 
