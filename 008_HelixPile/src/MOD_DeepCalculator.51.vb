@@ -214,7 +214,7 @@ Partial Module MOD_DeepCalculator
 
     ''' <summary>
     ''' Sums the vertical stress from active line loads that are not on the wall, each multiplied by
-    ''' its soil-case load factor. Returns 0 for an empty list. Non-permanent loads are also added
+    ''' its soil-case load factor. Returns 0 for an empty list. Permanent loads are also added
     ''' onto the caller's qPermCalc, which is not reset here. Any exception ends the loop, and the
     ''' sum gathered so far is returned.
     ''' </summary>
@@ -241,9 +241,9 @@ Partial Module MOD_DeepCalculator
                         SetSoilCaseLoadFactors(L(i).Type, s, TempLoadFactor, TempLoadFactorEx, False, False)
                         If LoadType.IsPermanent(L(i).Type) Then
                             Z1 += Tempsz * TempLoadFactor
+                            qPermCalc += Tempsz * TempLoadFactor
                         Else
                             Z1 += Tempsz * TempLoadFactor
-                            qPermCalc += Tempsz * TempLoadFactor
                         End If
                     End If
                 Next
