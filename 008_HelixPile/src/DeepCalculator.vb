@@ -551,8 +551,8 @@ Done:
             Dim LoadR As Double
             Dim LoadA As Double
             Dim theta As Double = RAD(F.THETA)
-            LoadR = F.Vx(myNF) * MyLF * Math.Cos(theta)
-            LoadA = F.Vy(myNF) * MyLF * Math.Sin(theta)
+            LoadR = (F.Vx(myNF) * Math.Cos(theta) - F.Vy(myNF) * Math.Sin(theta)) * MyLF
+            LoadA = (F.Vx(myNF) * Math.Sin(theta) + F.Vy(myNF) * Math.Cos(theta)) * MyLF
             Dim MyYsurface1 As Double = Y_SurfaceGeneral(MyN1, X, DS, Project3D)
             'Dec2023
             MyYsurface1 = Math.Max(MyYsurface1, F.z)
