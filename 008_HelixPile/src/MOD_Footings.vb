@@ -437,8 +437,8 @@ Hell:
             If F.Vx(MyIndex) <> 0 Or F.Vy(MyIndex) <> 0 Then
                 Dim Vcos, Vsin As Double
                 Dim CorrectedTHETA As Double = RAD(F.THETA)
-                Vcos = F.Vx(MyIndex) * MyLF * Math.Cos(CorrectedTHETA)
-                Vsin = F.Vy(MyIndex) * MyLF * Math.Sin(CorrectedTHETA)
+                Vcos = (F.Vx(MyIndex) * Math.Cos(CorrectedTHETA) - F.Vy(MyIndex) * Math.Sin(CorrectedTHETA)) * MyLF
+                Vsin = (F.Vx(MyIndex) * Math.Sin(CorrectedTHETA) + F.Vy(MyIndex) * Math.Cos(CorrectedTHETA)) * MyLF
                 Dim myY1 As Double = Y_SurfaceGeneral(MyN1, X, DS, P3)
                 myY1 = Math.Max(myY1, F.z)
                 Dim A As Double = Point_Load_Mindlin_Sx_3D_HorLoadXY(Vcos, Vsin, myY1, F.x, F.y, F.z, X, Y, Z, v, THETArad)
