@@ -228,9 +228,9 @@ Partial Module MOD_DeepCalculator
                                 Sum_s1 += Point_Load_Boussinesq_Sx_3D(Py, x_temp, y_temp, F.z, X, Y, Z, v, THETArad)
                             End If
                             If F.z < Z_temp Then
-                                ' Below the surface this function still uses the Boussinesq
-                                ' solution. Each cell's value is also kept in TEMP_ArrayEntries.
-                                TEMP_ArrayEntries(i, j) = Point_Load_Boussinesq_Sx_3D(Py, x_temp, y_temp, F.z, X, Y, Z, v, THETArad)
+                                ' Below the surface the Mindlin solution is used, with Z_temp as the
+                                ' free surface. Each cell's value is also kept in TEMP_ArrayEntries.
+                                TEMP_ArrayEntries(i, j) = Point_Load_Mindlin_Sx_3D(Py, Z_temp, x_temp, y_temp, F.z, X, Y, Z, v, THETArad)
                                 Sum_s1 += TEMP_ArrayEntries(i, j)
                             End If
                         End If
