@@ -596,7 +596,7 @@ Partial Module MOD_Footings
 
                     ElseIf F.z < zground Then
 
-                        Pxyz(ix, iy) = Point_Load_Boussinesq_Sx_3D(Pc, x1, y1, F.z, X, Y, Z, v, THETArad)
+                        Pxyz(ix, iy) = Point_Load_Mindlin_Sx_3D(Pc, zground, x1, y1, F.z, X, Y, Z, v, THETArad)
                         sumP = sumP + Pxyz(ix, iy)
 
 
