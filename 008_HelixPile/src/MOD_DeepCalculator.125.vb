@@ -45,8 +45,8 @@ Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculationManager
 
         ''' <summary>
-        ''' Uses the stage with the lowest toe FS. Any exception from the with-supports routine
-        ''' falls back to the no-supports routine.
+        ''' Uses the stage with the lowest toe FS. A section without a supports list falls back to
+        ''' the no-supports routine.
         ''' </summary>
         Public Function Optimize_ToeEmbedment(ByRef MyB As Boring, ByRef MyR As DEEP_Redesign, ByVal Windex As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef TXT_Up As TextBox, ByVal ImpactIndex As Integer, ByRef DSindex As Integer, ByRef TXT_MSG As TextBox, ByRef PBAR As ProgressBar, ByRef PBARbase As Integer, ByRef UseCustomLineMode As Boolean, ByRef MyFRM As FormMainNew, ByRef ImpactFromWindex() As Integer, ByRef tempsoils As List(Of Soil), ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep) As Boolean
             Dim MyI = DS.ProjectInfo
@@ -61,7 +61,7 @@ Partial Module MOD_DeepCalculator
             Try
                 Dim lastSupport As Integer = DS.Supports.Count - 1
                 Return Optimize_ToeEmbedment_withSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
-            Catch ex As Exception
+            Catch ex As Exception When DS.Supports Is Nothing
                 Return Optimize_ToeEmbedment_NoSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, DS.UseCustomLineMode, TXT_MSG, PBAR, PBARbase, MyFRM, MyScratch, P3)
             End Try
 
@@ -103,6 +103,7 @@ Partial Module MOD_DeepCalculator
             If DS.ProjectInfo.UnitSystem > 1 Then
                 Div = 0.25
             End If
+            If dshort < Div Then dshort = Div
 
             ST(MyN).ToeFS = 1
 
