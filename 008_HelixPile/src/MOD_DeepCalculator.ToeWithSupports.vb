@@ -24,7 +24,7 @@ Partial Module MOD_DeepCalculator
             Do
                 Iter += 1
                 If Iter > 100 Then Exit Do
-                Bot = Math.Round(Bot - MyR.Toe_DL, 2)
+                Bot = Math.Round(Bot - Math.Max(MyR.Toe_DL, Div), 2)
                 MyW.RES.L = Math.Round(Int(Math.Round(MyW.RES.Top - Bot, 3) / Div) * Div, 3)
                 Bot = MyW.RES.Top - MyW.RES.L
                 ST(MyN).WallBottomActive = Bot
