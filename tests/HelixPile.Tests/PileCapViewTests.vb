@@ -376,6 +376,13 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub HorizontalSurfaceLineLoadGivesFlamantVerticalStress()
+        ' A horizontal surface line load Px = 10 at 1 to the side of the point and 2 above it:
+        ' sz = 2 Px x z^2 / (pi r^4) = 2 * 10 * 1 * 4 / (pi * 25) = 1.0186.
+        Assert.Equal(1.018592, MOD_DeepCalculator.DeepCalculatorSimple.SZ_LineLoad(10, 0, 0.3, 2, 1, True), 6)
+    End Sub
+
+    <Fact>
     Public Sub GodaWavePressureOnThePileTakesTheDepthFiveWaveHeightsOffThePile()
         ' Stage 0 with water at 3 over the pile's flat ground (0), the ground falling to -6 at the
         ' section's left end, Goda waves (Hs 1, L 100) from the left and the pile top at 2: the
