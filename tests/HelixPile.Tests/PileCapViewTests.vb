@@ -383,6 +383,18 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub StripPieceLoadActsAtItsCentroid()
+        ' A 0.1 long vertical piece of a strip from 0 down to -0.1 with qz = 10 at both ends is a
+        ' line load of 1 at its middle, -0.05; the point (1, -1) is 0.95 below it. Melan with v =
+        ' 0.5: sz = P z x^2 / (pi r^4) = 0.95 / (pi * 1.9025^2) = 0.08355.
+        Dim top As New MODgraphs.Dpoint With {.X = 0, .Y = 0}
+        Dim bottom As New MODgraphs.Dpoint With {.X = 0, .Y = -0.1}
+        Dim q As New MODgraphs.Dpoint With {.X = 0, .Y = 10}
+        Dim p As New MODgraphs.Dpoint With {.X = 1, .Y = -1}
+        Assert.Equal(0.083546, MOD_DeepCalculator.DeepCalculatorSimple.DZ_StripLoad(q, q, top, bottom, p, 0.5, False), 6)
+    End Sub
+
+    <Fact>
     Public Sub GodaWavePressureOnThePileTakesTheDepthFiveWaveHeightsOffThePile()
         ' Stage 0 with water at 3 over the pile's flat ground (0), the ground falling to -6 at the
         ' section's left end, Goda waves (Hs 1, L 100) from the left and the pile top at 2: the
