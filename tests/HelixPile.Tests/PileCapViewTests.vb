@@ -395,6 +395,15 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub LineLoadNearTheWallTakesTerzaghisWallHeightPressure()
+        ' Terzaghi, m = x / H <= 0.4: qh = 0.2 P / H * n / (0.16 + n^2)^2. P = 10 at x = 1 and 2
+        ' above the point on a wall 10 high: m = 0.1, n = 0.2, qh = 0.2 * 0.2 / 0.04 = 1.
+        Dim report As New MOD_XmlResults.MyXML_Result
+        Dim us As New MODprojectInfo.ProjectInformation
+        Assert.Equal(1.0, MOD_DeepCalculator.DeepCalculatorSimple.SH_LineLoad(0, 10, 0.3, 2, 1, True, 0, 10, True, 0, report, us), 6)
+    End Sub
+
+    <Fact>
     Public Sub GodaWavePressureOnThePileTakesTheDepthFiveWaveHeightsOffThePile()
         ' Stage 0 with water at 3 over the pile's flat ground (0), the ground falling to -6 at the
         ' section's left end, Goda waves (Hs 1, L 100) from the left and the pile top at 2: the
