@@ -71,18 +71,15 @@ Partial Module MOD_DeepCalculator
                 If (LI >= 11) Then
                     LI = LI
                 End If
-                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X1, DS, TempBoring, MySoils, P3)
-
-                ' The layer index is found once per node and reused for every stage. Only the code
-                ' factors and undrained method vary by stage.
-                iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, MySoils, P3)
-                j = iLayerIndex
-                iLayerIndexest = j
-
 
                 ' LeftLayers is MyST.Count - 1, so this covers every stage.
                 For i = 0 To LeftLayers
 
+                    ' The boring and layer index are found for each stage, from that stage's
+                    ' layer lines and ground.
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X1, DS, TempBoring, MySoils, P3)
+                    iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, MySoils, P3)
+                    iLayerIndexest = iLayerIndex
                     ' If the lookup fails, the soil comes from BaseBoring layer 1. The layer index
                     ' becomes 1, so the Ko value below is read from TempBoring layer 1.
                     If iLayerIndex < 0 Then
@@ -186,8 +183,9 @@ Partial Module MOD_DeepCalculator
                 Next i
 
                 ' OCR uses the boring's own elevation lookup, separate from LayerAt_XYZ. It fills
-                ' only slot 0, so OCR is the same for all stages. A failed lookup falls back to
-                ' layer 1.
+                ' only slot 0, from stage 0's boring, so OCR is the same for all stages. A failed
+                ' lookup falls back to layer 1.
+                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X1, DS, TempBoring, MySoils, P3)
                 i = TempBoring.LayerIndexAtEL(MyW.RES.EL(LI))
                 If i < 0 Then i = 1
                 MyW.SpLJ(LI).OCR(0) = TempBoring.MyLayers(i).OCR
@@ -207,18 +205,14 @@ Partial Module MOD_DeepCalculator
 
                 Call Find_RT_Xlimits_AtEL(R, MyW.RES.EL(LI), X1, X2)
                 X1 = X1 - 0.01
-                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X1, DS, TempBoring, MySoils, P3)
-
-                iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
-                j = iLayerIndex
-
-
-                iLayerIndexest = j
-                ' A failed lookup is forced to layer 1 before the stage loop, so Ko and the soil
-                ' index both come from TempBoring layer 1.
-                If iLayerIndexest < 0 Then iLayerIndexest = 1
 
                 For i = 0 To LeftLayers
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X1, DS, TempBoring, MySoils, P3)
+                    iLayerIndex = LayerAt_XYZ(X1, X1, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, Soils, P3)
+                    iLayerIndexest = iLayerIndex
+                    ' A failed lookup is forced to layer 1, so Ko and the soil index both come
+                    ' from TempBoring layer 1.
+                    If iLayerIndexest < 0 Then iLayerIndexest = 1
 
                     If (iLayerIndexest < 0) Then
                         j = BaseBoring.MyLayers(1).LayerIndx
@@ -305,12 +299,6 @@ Partial Module MOD_DeepCalculator
                 'end trial left
             Next LI
 
-            ' BaseBoring is regenerated at the first right surface point of stage 0, so the
-            ' right-side passes fall back to right-side soil. The left passes used the boring
-            ' taken from MyB1.
-            Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
-            BaseBoring.Nlayers()
-
             'Trial right wall
 
             j = 1
@@ -321,14 +309,16 @@ Partial Module MOD_DeepCalculator
                 Call Find_RT_Xlimits_AtEL(R, MyW.RES.EL(LI), X2, X2)
                 ' The right-side boring is sampled 0.01 right of the returned limit.
                 X2 = X2 + 0.01
-                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X2, DS, TempBoring, MySoils, P3)
-
-                iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
-                j = iLayerIndex
-                iLayerIndexest = j
-                If (iLayerIndexest < 0) Then iLayerIndexest = 1
 
                 For i = 0 To LeftLayers
+                    ' BaseBoring is regenerated at the first right surface point of this stage, so
+                    ' the right-side passes fall back to right-side soil. The left passes used the
+                    ' boring taken from MyB1.
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X2, DS, TempBoring, MySoils, P3)
+                    iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, Soils, P3)
+                    iLayerIndexest = iLayerIndex
+                    If (iLayerIndexest < 0) Then iLayerIndexest = 1
 
                     If iLayerIndex < 0 Then
                         j = BaseBoring.MyLayers(1).LayerIndx
@@ -417,16 +407,14 @@ Partial Module MOD_DeepCalculator
             For LI = 0 To MyW.Nd
                 Call Find_RT_Xlimits_AtEL(R, MyW.RES.EL(LI), X2, X2)
                 X2 = X2 + 0.01
-                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X2, DS, TempBoring, MySoils, P3)
-
-
-                iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(0), TempBoring, Winst, DS, False, Soils, P3)
-                j = iLayerIndex
-                iLayerIndexest = j
-
-                If iLayerIndexest < 0 Then iLayerIndexest = 1
 
                 For i = 0 To LeftLayers
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
+                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X2, DS, TempBoring, MySoils, P3)
+                    iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, Soils, P3)
+                    iLayerIndexest = iLayerIndex
+                    If iLayerIndexest < 0 Then iLayerIndexest = 1
+
                     If iLayerIndex < 0 Then
                         j = BaseBoring.MyLayers(1).LayerIndx
                     Else
@@ -500,6 +488,7 @@ Partial Module MOD_DeepCalculator
                     MyW.SpRI(LI).Ko(i) = TempBoring.MyLayers(iLayerIndexest).Ko
                     MyW.SpRI(LI).Kx(i) = MySoils(j).Kz
                 Next i
+                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(0, X2, DS, TempBoring, MySoils, P3)
                 i = TempBoring.LayerIndexAtEL(MyW.RES.EL(LI))
                 If (i < 0) Then i = 1
                 MyW.SpRI(LI).OCR(0) = TempBoring.MyLayers(i).OCR
