@@ -225,8 +225,8 @@ Partial Module MOD_DeepCalculator
                     'Look for zone boundaries for the Right Spring J End
                     For i = 0 To MyW.Nd
 
-                        ' This pass fills the J end. The walk only moves down and advances by at
-                        ' most one layer per node. It relies on RES.EL falling as i grows and on
+                        ' This pass fills the J end. The walk only moves down, past every layer
+                        ' top the node lies below. It relies on RES.EL falling as i grows and on
                         ' MyLayers being ordered top to bottom from index 1.
                         If CurrentZone + 1 <= NZones Then
                             'Check to see if there is another zone below
@@ -235,9 +235,9 @@ Partial Module MOD_DeepCalculator
                                 CurrentZone = CurrentZone
                             End If
                             'Change zones condition
-                            If MyW.RES.EL(i) <= MyB.MyLayers(CurrentZone + 1).EL Then
+                            Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) <= MyB.MyLayers(CurrentZone + 1).EL
                                 CurrentZone = CurrentZone + 1
-                            End If
+                            Loop
                         End If
 
                         ' Keeps the zone index within the layer count.
@@ -356,9 +356,9 @@ Partial Module MOD_DeepCalculator
                                 CurrentZone = CurrentZone
                             End If
                             'Change zones condition
-                            If MyW.RES.EL(i) < MyB.MyLayers(CurrentZone + 1).EL Then
+                            Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) < MyB.MyLayers(CurrentZone + 1).EL
                                 CurrentZone = CurrentZone + 1
-                            End If
+                            Loop
                         End If
 
                         CurrentZone = Math.Min(CurrentZone, NZones)
