@@ -126,9 +126,9 @@ Partial Module MOD_DeepCalculator
                             End If
                             ' The J side uses <=, so a node exactly on a boundary takes the lower
                             ' layer. With layer ELs of 0 and -5, a node at -5 gets layer 2.
-                            If MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL Then
+                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
                                 iL = iL + 1
-                            End If
+                            Loop
                         End If
                         ' Keeps iL within 1..n, so MyLayers is never indexed past the last layer.
                         iL = Math.Min(iL, n)
@@ -155,9 +155,9 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) >= MyB.MyLayers(iL + 1).EL Then
                                 iL = iL
                             End If
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL Then
+                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
                                 iL = iL + 1
-                            End If
+                            Loop
                         End If
                         iL = Math.Min(iL, n)
                         MyW.SpLI(I).SoilIndex(MyN) = MyB.MyLayers(iL).LayerIndx
@@ -255,9 +255,9 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) > MyB.MyLayers(iL + 1).EL Then
                                 iL = iL
                             End If
-                            If MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL Then
+                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
                                 iL = iL + 1
-                            End If
+                            Loop
                         End If
                         iL = Math.Min(iL, n)
                         If MySoils(MyB.MyLayers(iL).LayerIndx).SoilType = 1 Then MyW.SpRJ(I).InitialUndrained(MyN) = MySoils(MyB.MyLayers(iL).LayerIndx).IsUndrained
@@ -283,9 +283,9 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) >= MyB.MyLayers(iL + 1).EL Then
                                 iL = iL
                             End If
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL Then
+                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
                                 iL = iL + 1
-                            End If
+                            Loop
                         End If
                         ' Same clamp as on the J side, keeping iL within 1..n.
                         iL = Math.Min(iL, n)
