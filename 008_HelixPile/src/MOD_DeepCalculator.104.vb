@@ -183,17 +183,17 @@ Partial Module MOD_DeepCalculator
                     i = 1
                     For k = 0 To MyW.Nd()
                         ' This first pass fills only the J springs (LJ, RJ). The layer index
-                        ' starts at 1, never moves back and moves at most one layer per node, so
-                        ' nodes must run from top to bottom in EL.
+                        ' starts at 1, never moves back and moves past every layer top the node
+                        ' lies below, so nodes must run from top to bottom in EL.
                         If i + 1 <= Ly Then
                             If MyW.RES.EL(k) < MyB.MyLayers(i).EL And MyW.RES.EL(k) > MyB.MyLayers(i + 1).EL Then
                                 i = i
                             End If
                             ' Uses <=, so for the J springs a node exactly at the next layer's EL
                             ' already belongs to the lower layer.
-                            If MyW.RES.EL(k) <= MyB.MyLayers(i + 1).EL Then
+                            Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) <= MyB.MyLayers(i + 1).EL
                                 i = i + 1
-                            End If
+                            Loop
                         End If
                         ' Keeps i within the layer count for nodes below the last layer's EL.
                         i = Min(i, Ly)
@@ -284,9 +284,9 @@ Partial Module MOD_DeepCalculator
                             If MyW.RES.EL(k) < MyB.MyLayers(i).EL And MyW.RES.EL(k) >= MyB.MyLayers(i + 1).EL Then
                                 i = i
                             End If
-                            If MyW.RES.EL(k) < MyB.MyLayers(i + 1).EL Then
+                            Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) < MyB.MyLayers(i + 1).EL
                                 i = i + 1
-                            End If
+                            Loop
                         End If
                         i = Min(i, Ly)
                         Fs = 1.0
