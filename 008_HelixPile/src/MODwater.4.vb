@@ -429,13 +429,12 @@ Partial Module MODwater
                 ' sets the direction.
                 If HWL >= HWR Then DhSign = -1 Else DhSign = 1
 
-                ' Node elevations must fall as i rises. iTmp follows the layer holding node i but
-                ' moves at most one layer per node, so a node step that crosses two layer tops
-                ' leaves it one layer behind.
+                ' Node elevations must fall as i rises. iTmp follows the layer holding node i and
+                ' moves past every layer top the node lies below.
                 For i = 1 To MyW.nd
-                    If iTmp + 1 <= NplyL Then
-                        If MyW.RES.EL(i) < MyBL.MyLayers(iTmp + 1).EL Then iTmp = iTmp + 1
-                    End If
+                    Do While iTmp + 1 <= NplyL AndAlso MyW.RES.EL(i) < MyBL.MyLayers(iTmp + 1).EL
+                        iTmp = iTmp + 1
+                    Loop
                     If iTmp > NplyL Then iTmp = NplyL
                     If HWL <= MyW.RES.EL(i) Then
                         MyW.WpresL(i, MyN) = 0.0
@@ -488,9 +487,9 @@ Partial Module MODwater
                 If HWR >= HWL Then DhSign = -1 Else DhSign = 1
 
                 For i = 1 To MyW.nd
-                    If iTmp + 1 <= NplyR Then
-                        If MyW.RES.EL(i) < MyBR.MyLayers(iTmp + 1).EL Then iTmp = iTmp + 1
-                    End If
+                    Do While iTmp + 1 <= NplyR AndAlso MyW.RES.EL(i) < MyBR.MyLayers(iTmp + 1).EL
+                        iTmp = iTmp + 1
+                    Loop
                     If iTmp > NplyR Then iTmp = NplyR
                     If HWR <= MyW.RES.EL(i) Then
                         MyW.WpresR(i, MyN) = 0.0
