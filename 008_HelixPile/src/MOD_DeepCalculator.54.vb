@@ -353,13 +353,13 @@ Partial Module MOD_DeepCalculator
                 ' This is the trapezoid centroid. For a horizontal segment with q1 = 0, q2 = 10
                 ' and b1 = 1: Qx = 5, so x1 = P1.X + 10 * 1 / 5 * 1 / 3 = P1.X + 2/3. A zero
                 ' resultant falls back to the midpoint.
-                x1 = P1.X + q1.X * b1 / Qx * b1 / 2 + (q2.X - q1.X) * b1 / Qx * b1 / 3
+                x1 = P1.X + q1.X * S / Qx * b1 / 2 + (q2.X - q1.X) * S / Qx * b1 / 3
             End If
 
             If Qz = 0 Then
                 z1 = (P1.Y + P2.Y) / 2
             Else
-                z1 = P1.Y + q1.Y * h1 / Qz * h1 / 2 + (q2.Y - q1.Y) * h1 / Qz * h1 / 3
+                z1 = P1.Y + q1.Y * S / Qz * h1 / 2 + (q2.Y - q1.Y) * S / Qz * h1 / 3
             End If
             Dim Brc, Rcr As Double
 
