@@ -312,8 +312,7 @@ Partial Module MOD_DeepCalculator
                 MyXML.Add_SimpleEqual("q", "u.x.1", Math.Round(DS.Surcharges(J).Qx(0, MyN) * LoadFactorA, 3), DS.ProjectInfo.UnitS & " (factored horizontal surcharge on 1st point)")
                 MyXML.Add_SimpleEqual("q", "u.x.2", Math.Round(DS.Surcharges(J).Qx(1, MyN) * LoadFactorA, 3), DS.ProjectInfo.UnitS & " (factored horizontal surcharge on 2nd point)")
             End If
-            ' Exit Sub, not Continue For, so no later surcharge is added either.
-            If ix1 = -1 Or ix2 = -1 Then Exit Sub
+            If ix1 = -1 Or ix2 = -1 Then Continue For
 
             'DEFINE SURCHARGE LOADING STRIP
             If DS.Surcharges(J).z(0, MyN) >= DS.Surcharges(J).z(1, MyN) Then
