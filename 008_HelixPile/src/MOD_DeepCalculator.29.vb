@@ -38,9 +38,8 @@ Partial Module MOD_DeepCalculator
         CONVLD = DS.ProjectInfo.ConvLD ^ 2
 
         'Bring it to ELEVATION = 0 CORRESPONDIGN TO THE TOP OF THE WALL AND THEN APPLY EACH ONE OF THE CUSTOM LAYER LINES:
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, MyB0, MySoils, P3)
-
         For n = 0 To nStages 'LEFT SIDE SPRINGS
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(n, MyW.RES.x, DS, MyB0, MySoils, P3)
             'ADJUST LAYERS TO ZERO ELEVATION (FOR ALL LAYERS)
 
             'ADJUST LAYERS TO ELEVATIONS REFERRED TO TOP OF WALL (THERE IS NO CUSTOM TOPOGRAPHY ON LEFT SIDE):
@@ -50,13 +49,12 @@ Partial Module MOD_DeepCalculator
             Call SetLeftSideSprings(MyB, n, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
         Next
         'RIGHT SIDE SPRINGS
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, MyB0, MySoils, P3)
-
         For n = 0 To nStages
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(n, MyST(n).SurfaceR(0).X, DS, MyB0, MySoils, P3)
             MyB0.CopyTo(MyB)
-            ' Right-side zones are applied at the first point of stage 0's right surface, the same
-            ' x the right boring was built at.
-            SoilZone.AdjustBoringForZones(MyB, n, MyST(0).SurfaceR(0).X, MySoils, DS.SoilZones)
+            ' Right-side zones are applied at the first point of this stage's right surface, the
+            ' same x the right boring was built at.
+            SoilZone.AdjustBoringForZones(MyB, n, MyST(n).SurfaceR(0).X, MySoils, DS.SoilZones)
             Call SetRightSideSprings(MyB, n, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
         Next
 
@@ -277,6 +275,8 @@ Partial Module MOD_DeepCalculator
                                         c = MySoils(MyB.MyLayers(ns).LayerIndx).Su / (CONVC * FsuCU)
                                         Fr = 0
                                         AdjustBondCU = True
+                                    Else
+                                        c = c / (Fc)
                                     End If
                                 Case 3 'UNDRAINED (WITH REDUCED PHI)
                                     ' Option 3 reduces the undrained friction angle FRu with the
@@ -329,12 +329,12 @@ Partial Module MOD_DeepCalculator
 
 
                         MyW.SpLJ(i).SoilIndex(MyN) = MyB.MyLayers(ns).LayerIndx
-                        MyW.SpLJ(i).gT = MyW.SpLI(i).gT
-                        MyW.SpLJ(i).gD = MyW.SpLI(i).gD
-                        MyW.SpLJ(i).e50 = MyW.SpLI(i).e50
-                        MyW.SpLJ(i).k = MyW.SpLI(i).k
+                        MyW.SpLJ(i).gT(MyN) = MyW.SpLI(i).gT(MyN)
+                        MyW.SpLJ(i).gD(MyN) = MyW.SpLI(i).gD(MyN)
+                        MyW.SpLJ(i).e50(MyN) = MyW.SpLI(i).e50(MyN)
+                        MyW.SpLJ(i).k(MyN) = MyW.SpLI(i).k(MyN)
                         MyW.SpLJ(i).OCR(0) = MyB.MyLayers(ns).OCR
-                        MyW.SpLJ(i).Ko = MyW.SpLI(i).Ko
+                        MyW.SpLJ(i).Ko(MyN) = MyW.SpLI(i).Ko(MyN)
                         'THESE VARIABLES LATER ON HAVE BEEN ADDED FOR DESIGN CHECKS
 
                         MyW.nPoissonI(i) = MySoils(MyB.MyLayers(ns).LayerIndx).v
@@ -354,17 +354,17 @@ Partial Module MOD_DeepCalculator
             Case Is > 1
                 'MORE THAN ONE SOIL LAYER
                 ns = 1
-                ' Layers are 1-based and are walked top-down, with ns only moving forward and by
-                ' at most one layer per spring. This assumes both the layers and the nodes run
-                ' from high to low elevation.
+                ' Layers are 1-based and are walked top-down, with ns only moving forward, past
+                ' every layer top the spring lies below. This assumes both the layers and the
+                ' nodes run from high to low elevation.
                 For i = 0 To MyW.Nd  'LOOP OVER ALL (LEFT) SOIL SPRINGS
                     If ns + 1 <= nL Then
                         If MyW.RES.EL(i) < MyB.MyLayers(ns).EL And MyW.RES.EL(i) > MyB.MyLayers(ns + 1).EL Then
                             ns = ns
                         End If
-                        If MyW.RES.EL(i) <= MyB.MyLayers(ns + 1).EL Then
+                        Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(ns + 1).EL
                             ns = ns + 1
-                        End If
+                        Loop
 
                     End If
                     ' This keeps ns within the layer count for nodes below the deepest layer top.
@@ -421,7 +421,8 @@ Partial Module MOD_DeepCalculator
                                     c = MySoils(MyB.MyLayers(ns).LayerIndx).Su / (FsuCU * CONVC)
                                     Fr = 0
                                     AdjustBondCUJ = True
-
+                                Else
+                                    c = c / (Fc)
                                 End If
                             Case 3 'UNDRAINED (WITH REDUCED PHI)
                                 Fr = Math.Atan(Math.Tan(Soils(MyB.MyLayers(ns).LayerIndx).FRu * Math.PI / 180) / FsuCU)
@@ -466,9 +467,9 @@ Partial Module MOD_DeepCalculator
                         If MyW.RES.EL(i) < MyB.MyLayers(ns).EL And MyW.RES.EL(i) >= MyB.MyLayers(ns + 1).EL Then
                             ns = ns
                         End If
-                        If MyW.RES.EL(i) < MyB.MyLayers(ns + 1).EL Then
+                        Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) < MyB.MyLayers(ns + 1).EL
                             ns = ns + 1
-                        End If
+                        Loop
                     End If
                     ns = Math.Min(ns, nL)
                     MyW.SpLI(i).SoilIndex(MyN) = MyB.MyLayers(ns).LayerIndx
@@ -526,6 +527,8 @@ Partial Module MOD_DeepCalculator
                                     c = MySoils(MyB.MyLayers(ns).LayerIndx).Su / (CONVC * FsuCU)
                                     Fr = 0
                                     AdjustBondCUI = True
+                                Else
+                                    c = c / (Fc)
                                 End If
                             Case 3 'UNDRAINED (WITH REDUCED PHI)
                                 Fr = Math.Atan(Math.Tan(Soils(MyB.MyLayers(ns).LayerIndx).FRu * Math.PI / 180) / FsuCU)
