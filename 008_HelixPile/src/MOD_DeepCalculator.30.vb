@@ -102,8 +102,9 @@ Partial Module MOD_DeepCalculator
 
                             ' Only clays (SoilType 1) go through this switch. Case 0 factors the
                             ' drained cohesion, cases 1 and 3 use Su for every clay, and case 2
-                            ' uses Su only for layers flagged IsUndrained. For any other value the
-                            ' cohesion stays c / LA without fCoh.
+                            ' uses Su only for layers flagged IsUndrained and factors the drained
+                            ' cohesion of the others. For any other value the cohesion stays c / LA
+                            ' without fCoh.
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case 0
                                     CurrentCoh = CurrentCoh / fCoh
@@ -120,6 +121,8 @@ Partial Module MOD_DeepCalculator
                                         CurrentCoh = MySoils(MyB.MyLayers(LayerCounter1).LayerIndx).Su / (LA * fCu)
                                         CurrentNPHI = 0
                                         DrainedUsingSuProfile = True
+                                    Else
+                                        CurrentCoh = CurrentCoh / fCoh
                                     End If
 
                                 Case 3
@@ -200,9 +203,9 @@ Partial Module MOD_DeepCalculator
                 End Try
             Case Is > 1
                 LayerCounter1 = 1
-                ' MyLayers is 1-based and walked from the top. The pointer moves down at most one
-                ' layer per node and never moves back, so this relies on RES.EL falling as i
-                ' grows.
+                ' MyLayers is 1-based and walked from the top. The pointer moves down past every
+                ' layer top the node lies below and never moves back, so this relies on RES.EL
+                ' falling as i grows.
                 For i = 0 To MyW.Nd
                     If LayerCounter1 + 1 <= Nsp Then
                         ' For the J springs a node at or below the top of the next layer moves to
@@ -210,9 +213,10 @@ Partial Module MOD_DeepCalculator
                         ' properties.
                         If MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1).EL And MyW.RES.EL(i) > MyB.MyLayers(LayerCounter1 + 1).EL Then
                             LayerCounter1 = LayerCounter1
-                        ElseIf MyW.RES.EL(i) <= MyB.MyLayers(LayerCounter1 + 1).EL Then
-                            LayerCounter1 = LayerCounter1 + 1
                         End If
+                        Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) <= MyB.MyLayers(LayerCounter1 + 1).EL
+                            LayerCounter1 = LayerCounter1 + 1
+                        Loop
                     End If
                     ' Keeps the pointer within 1 to Nsp.
                     LayerCounter1 = Math.Min(LayerCounter1, Nsp)
@@ -223,6 +227,7 @@ Partial Module MOD_DeepCalculator
 
                     MyW.SpRJ(i).SoilIndex(MyN) = MyB.MyLayers(LayerCounter1).LayerIndx
                     MyW.SpRJ(i).LayerIndex(MyN) = LayerCounter1
+                    DrainedUsingSuProfileJ = False
 
                     fCu = 1.0
                     fKpC = 1.0
@@ -259,6 +264,8 @@ Partial Module MOD_DeepCalculator
                                     CurrentCoh = MySoils(MyB.MyLayers(LayerCounter1).LayerIndx).Su / (fCu * LA)
                                     CurrentNPHI = 0
                                     DrainedUsingSuProfileJ = True
+                                Else
+                                    CurrentCoh = CurrentCoh / fCoh
                                 End If
 
                             Case 3
@@ -304,15 +311,17 @@ Partial Module MOD_DeepCalculator
                     If LayerCounter1 + 1 <= Nsp Then
                         If MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1).EL And MyW.RES.EL(i) >= MyB.MyLayers(LayerCounter1 + 1).EL Then
                             LayerCounter1 = LayerCounter1
-                        ElseIf MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1 + 1).EL Then
-                            LayerCounter1 = LayerCounter1 + 1
                         End If
+                        Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1 + 1).EL
+                            LayerCounter1 = LayerCounter1 + 1
+                        Loop
                     End If
 
                     LayerCounter1 = Math.Min(LayerCounter1, Nsp)
 
                     MyW.SpRI(i).SoilIndex(MyN) = MyB.MyLayers(LayerCounter1).LayerIndx
                     MyW.SpRI(i).LayerIndex(MyN) = LayerCounter1
+                    DrainedUsingSuProfile = False
                     If MySoils(MyB.MyLayers(LayerCounter1).LayerIndx).SoilType = 1 Then
                         MyW.SpRI(i).InitialUndrained(MyN) = MySoils(MyB.MyLayers(LayerCounter1).LayerIndx).IsUndrained
                     Else
@@ -355,6 +364,8 @@ Partial Module MOD_DeepCalculator
                                     CurrentCoh = MySoils(MyB.MyLayers(LayerCounter1).LayerIndx).Su / (LA * fCu)
                                     CurrentNPHI = 0
                                     DrainedUsingSuProfile = True
+                                Else
+                                    CurrentCoh = CurrentCoh / fCoh
                                 End If
 
                             Case 3
