@@ -256,11 +256,10 @@ ESCisOK:
         End If
         'Spring Sue is a correlation of SVE (based on calculated delta sigma vs depth)
         Dim f_SVE As Double = LF_Su
-        ' Soils with UseInVariation off keep the unfactored Su line, but the cap below is still
-        ' divided by LF_Su.
+        ' Soils with UseInVariation off keep the unfactored Su line and the unfactored cap below.
         If MySoils(S.SoilIndex(MyN)).UseInVariation = False Then f_SVE = 1.0#
         Dim MySuStart As Double = MySoils(S.SoilIndex(MyN)).SuStart / LF_Su
-        Dim MySuMAX As Double = MySoils(S.SoilIndex(MyN)).Su / LF_Su
+        Dim MySuMAX As Double = MySoils(S.SoilIndex(MyN)).Su / f_SVE
         'SVE current
         'SVE current current stage (N) and stage (No) will be adjusted in analysis or the operation function
         S.c(MyN) = (MySoils(S.SoilIndex(MyN)).SuStart * MyI.ConvC + MySoils(S.SoilIndex(MyN)).fClaySVEslope * SVE_0) / f_SVE
