@@ -558,27 +558,22 @@ CONTINUE_WORK:
         '===============================================
 
         'Only One line is inputed at this time.
-        'assign the boring to the left
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, MyB, MySoils, P3)
-
         'REV 3 MORE - June 7, 2008
         'this idea to make the spring diapear abruptly - instead of 1 inch at depth (giving a variation in prssure) resulted in the non symetric distribution of the soil pressure
         'before the code introduces multiple effective stresses at the same leevel...
         'and linear interpolation to multiple effective street is not done in the code.
-        MyB.Nlayers()
-        ' MyB holds the boring generated at the wall X here. It is regenerated at the right
-        ' surface X before the right side loop, so the two loops must stay in this order.
+        ' MyB is generated for each stage, at the wall X for the left side and at that stage's
+        ' first right-surface X for the right side.
         For StageInx = 0 To Nseg
             '** 22 g
-
+            'assign the boring to the left
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(StageInx, MyW.RES.X, DS, MyB, MySoils, P3)
             SetLeftSideSprings(MyB, StageInx, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
         Next
 
-        'assign the boring to the right
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, MyB, MySoils, P3)
-        MyB.Nlayers()
-
         For StageInx = 0 To Nseg
+            'assign the boring to the right
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(StageInx, MyST(StageInx).SurfaceR(0).X, DS, MyB, MySoils, P3)
             'Rev2.0 - 06/17/13  - clean code revision - the entire stage settings are passed
             SetRightSideSprings(MyB, StageInx, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, P3.SuProfiles)
         Next
