@@ -49,17 +49,15 @@ Partial Module MOD_DeepCalculator
             End If
 
             'MyW.RES.EL(ii) is elevation 
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xl, DS, Bw, MySoils, P3)
-            ' The layer is located with stage 0 geometry only, and the same jj is reused for every
-            ' stage kk. A negative result means no layer was found.
-            iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, MySoils, P3)
-
-            LayerIndxL = iz
-            jj = LayerIndxL 'xrisi tis jj tou prohgou stage
             For kk = 0 To nST Step 1
+                ' The boring and the layer are found for each stage kk, from that stage's layer
+                ' lines and ground. A negative result means no layer was found.
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xl, DS, Bw, MySoils, P3)
+                iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, MySoils, P3)
+                LayerIndxL = iz
+                jj = LayerIndxL 'xrisi tis jj tou prohgou stage
                 If jj < 0 Then
-                    ' The fallback uses layer 1 of Bw. Because jj is then set to 1, the later
-                    ' stages read the same Bw layer 1.
+                    ' The fallback uses layer 1 of this stage's Bw, and jj is then set to 1.
                     iz = Bw.MyLayers(1).LayerIndx 'Xrisimopoioume tou "AN-TERA" gia na min xalasei mas to programma
                     jj = 1
                 Else
@@ -115,11 +113,12 @@ Partial Module MOD_DeepCalculator
                             su = MySoils(iz).Su / (fsu * gStemp)
                         Case ModMain.UndrainedAnalysisSelected.KEEP_CL_SR_MENTION_UNDRAINED
                             ' Only soils flagged undrained switch to Su with zero friction.
-                            ' Unflagged soils keep su as the converted c, without the F_C division
-                            ' used in the other branches.
+                            ' Unflagged soils keep the converted c divided by F_C.
                             If MySoils(iz).IsUndrained = True Then
                                 su = MySoils(iz).Su / (fsu * gStemp)
                                 FiU = 0
+                            Else
+                                su = su / fcu
                             End If
                         Case ModMain.UndrainedAnalysisSelected.USER_CINI_IGNORE_PHI_RED_FIU
                             ' In this mode, the undrained friction FRu is reduced by F_Su, not
@@ -149,6 +148,7 @@ Partial Module MOD_DeepCalculator
 
             ' OCR is taken from the layer at this node's elevation and is stored only for stage 0.
             ' A node outside every layer falls back to layer 1.
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xl, DS, Bw, MySoils, P3)
             Dim LayJ As Integer = Bw.LayerIndexAtEL(MyW.RES.EL(ii))
             If LayJ < 0 Then LayJ = 1
             MyW.SpLJ(ii).OCR(0) = Bw.MyLayers(LayJ).OCR
@@ -166,15 +166,14 @@ Partial Module MOD_DeepCalculator
         For ii = 0 To MyW.Nd Step 1
             MOD_RT_WALL.Find_RT_Xlimits_AtEL(R, MyW.RES.EL(ii), Xl, Xr) 'find xr only for this depth
             Xl = Xl - 0.01  'xr+ Not enough in some cases must increse Scale from 20 to 100 m!!!!!!!!!!!!!!!!!!!!!!!!
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xl, DS, Bw, MySoils, P3)
-            iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
-            'assigns layer for force point and checkbyIspangi
-            LayerIndxL = iz
-            jj = LayerIndxL 'xrisi tis jj tou prohgou stage
-            ' The fallback to layer 1 is applied once, before the stage loop, so all stages share
-            ' it.
-            If jj < 0 Then jj = 1
             For kk = 0 To nST Step 1
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xl, DS, Bw, MySoils, P3)
+                iz = ModMain.LayerAt_XYZ(Xl, Xl, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, Soils, P3)
+                'assigns layer for force point and checkbyIspangi
+                LayerIndxL = iz
+                jj = LayerIndxL 'xrisi tis jj tou prohgou stage
+                ' A failed lookup falls back to layer 1 before the branch below.
+                If jj < 0 Then jj = 1
                 If jj < 0 Then
                     iz = Bi.MyLayers(1).LayerIndx
                 Else
@@ -223,6 +222,8 @@ Partial Module MOD_DeepCalculator
                             If MySoils(iz).IsUndrained = True Then
                                 su = MySoils(iz).Su / (gStemp * fsu)
                                 FiU = 0
+                            Else
+                                su = su / fcu
                             End If
                         Case ModMain.UndrainedAnalysisSelected.USER_CINI_IGNORE_PHI_RED_FIU
                             FiU = Math.Atan(Math.Tan(Soils(iz).FRu * Math.PI / 180) / fsu)
@@ -252,10 +253,6 @@ Partial Module MOD_DeepCalculator
         Next
 
 
-        ' Bi is rebuilt at the first point of stage 0's right surface. The right-side fallbacks
-        ' therefore read layer 1 of the ground on that side.
-        DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyST(0).SurfaceR(0).X, DS, Bi, MySoils, P3)
-        Bi.Nlayers()
         iz = 1
 
 
@@ -267,16 +264,16 @@ Partial Module MOD_DeepCalculator
             MOD_RT_WALL.Find_RT_Xlimits_AtEL(R, MyW.RES.EL(ii), Xr, Xr) 'find xr only for this depth
             Xr = Xr + 0.01
 
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xr, DS, Bw, MySoils, P3)
-            iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
-
-            LayerIndxL = iz
-            jj = LayerIndxL
-
-            If jj < 0 Then jj = 1
-
-
             For kk = 0 To nST Step 1
+                ' Bi is rebuilt at the first point of this stage's right surface, so the right-side
+                ' fallbacks read layer 1 of the ground on that side. Bw and the layer are found
+                ' for this stage at Xr.
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, MyST(kk).SurfaceR(0).X, DS, Bi, MySoils, P3)
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xr, DS, Bw, MySoils, P3)
+                iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, Soils, P3)
+                LayerIndxL = iz
+                jj = LayerIndxL
+                If jj < 0 Then jj = 1
 
                 ' This fallback tests iz, the layer returned above, and jj has already been mapped
                 ' to 1.
@@ -331,6 +328,8 @@ Partial Module MOD_DeepCalculator
                             If MySoils(iz).IsUndrained = True Then
                                 su = MySoils(iz).Su / (fsu * gStemp)
                                 FiU = 0
+                            Else
+                                su = su / fcu
                             End If
                         Case ModMain.UndrainedAnalysisSelected.USER_CINI_IGNORE_PHI_RED_FIU
                             FiU = Math.Atan(Math.Tan(Soils(iz).FRu * Math.PI / 180) / fsu)
@@ -374,14 +373,14 @@ Partial Module MOD_DeepCalculator
             MOD_RT_WALL.Find_RT_Xlimits_AtEL(R, MyW.RES.EL(ii), Xr, Xr) 'find xr only for this depth
             Xr = Xr + 0.01
 
-            'intercept MyW.Res.EL(ii) at R.X )or near)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xr, DS, Bw, MySoils, P3)
-            iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(0), Bw, Winst, DS, False, Soils, P3)
-
-            LayerIndxL = iz
-            jj = LayerIndxL
-            If jj < 0 Then jj = 1
             For kk = 0 To nST Step 1
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, MyST(kk).SurfaceR(0).X, DS, Bi, MySoils, P3)
+                'intercept MyW.Res.EL(ii) at R.X )or near)
+                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xr, DS, Bw, MySoils, P3)
+                iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, Soils, P3)
+                LayerIndxL = iz
+                jj = LayerIndxL
+                If jj < 0 Then jj = 1
                 If iz < 0 Then
                     iz = Bi.MyLayers(1).LayerIndx
                 Else
@@ -435,6 +434,8 @@ Partial Module MOD_DeepCalculator
                             If MySoils(iz).IsUndrained = True Then
                                 su = MySoils(iz).Su / (fsu * gStemp)
                                 FiU = 0
+                            Else
+                                su = su / fcu
                             End If
                         Case ModMain.UndrainedAnalysisSelected.USER_CINI_IGNORE_PHI_RED_FIU
                             FiU = Math.Atan(Math.Tan(Soils(iz).FRu * Math.PI / 180) / fsu)
@@ -456,6 +457,7 @@ Partial Module MOD_DeepCalculator
 
             Next
 
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, Xr, DS, Bw, MySoils, P3)
             Dim LayJ As Integer = Bw.LayerIndexAtEL(MyW.RES.EL(ii))
             If LayJ < 0 Then LayJ = 1
 
