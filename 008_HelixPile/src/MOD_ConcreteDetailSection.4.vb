@@ -373,12 +373,11 @@ Partial Module MOD_ConcreteDetailSection
                     OptCountBotRebars = True
                 End If
                 If NBotRebars > 1 Then
+                    dbot = dbot / (NBotRebars + 1)
                     If Not OptCountBotRebars Then
-                        dbot = dbot / (NBotRebars + 1)
                         Xtloc = XBOTL + dbot * Math.Max(NBotRebars / 2, 1)
                         Xbloc = XBOTR - dbot * Math.Max(NBotRebars / 2, 1)
                     Else
-                        dbot = dbot / (NBotRebars + 1)
                         ' When both rows have inner bars, Max on the left leg and Min on the right
                         ' leg keep the narrower of the two results.
                         Xtloc = Math.Max(XBOTL + dbot * Math.Max(NBotRebars / 2, 1), Xtloc)
@@ -480,8 +479,8 @@ Partial Module MOD_ConcreteDetailSection
                     OptCountBotRebars = True
                 End If
                 If NBotRebars > 1 Then
+                    dbot = dbot / (NBotRebars + 1)
                     If Not OptCountBotRebars Then
-                        dbot = dbot / (NBotRebars + 1)
                         Xtloc = ymax - dbot * Math.Max(NBotRebars / 2, 1)
                         Xbloc = ymin + dbot * Math.Max(NBotRebars / 2, 1)
                         If Not IsEven(NBotRebars) Then
@@ -489,7 +488,6 @@ Partial Module MOD_ConcreteDetailSection
                             Xbloc += -dbot / 2
                         End If
                     Else
-                        dbot = dbot / (NBotRebars + 1)
                         Xtloc = Math.Max(ymax - dbot * Math.Max(NBotRebars / 2, 1), Xtloc)
                         Xbloc = Math.Min(ymin + dbot * Math.Max(NBotRebars / 2, 1), Xbloc)
                     End If
