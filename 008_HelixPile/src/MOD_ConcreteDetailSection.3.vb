@@ -173,9 +173,8 @@ Partial Module MOD_ConcreteDetailSection
             Dim XT(0 To 3) As Double
             Dim YT(0 To 3) As Double
             ' The island lies between the two webs, built about the origin and then turned and
-            ' moved with the outline. Its half-width is bf/2
-            ' - tw/2 and its half-height is tx, the web clear height. With bf = 100, tw = 10 it
-            ' spans ±45.
+            ' moved with the outline. Its half-width is bf/2 - tw/2 and its half-height is tx,
+            ' the web clear height. With bf = 100, tw = 10 it spans ±45.
             ty = (PB.BM.bf / 2 - PB.BM.tw / 2)
             YT(0) = -tx
             YT(1) = tx
