@@ -376,7 +376,6 @@ Partial Module MOD_ConcreteDetailSection
             Dim BN As New sNodeCl
             Dim TF As New sNodeCl
             Dim BF As New sNodeCl
-            Dim cenP As New sNodeCl
             Dim ExtremeFlag1 As Boolean
             Dim ExtremeFlag2 As Boolean
 
