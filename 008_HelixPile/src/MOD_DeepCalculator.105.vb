@@ -689,9 +689,6 @@ Partial Module MOD_DeepCalculator
 
             End Try
 
-            Dim UBound As Integer 'upper bound of Surface line vector
-            ' UBound is the last index of the stage surface line.
-            UBound = MyST.SurfaceL.GetUpperBound(0)
             'get water elevation at wall running point:
             MyZWT = MyST.Water.Z
             ' MyZWT_EXC is the water level for the right springs and MyZWT the level for the left
