@@ -461,7 +461,6 @@ Partial Module MOD_DeepCalculator
                     SvWallJ(i) = SvWall(i)
                     If MyW.nPoissonI(i) <> MyW.nPoissonJ(i) Then
 
-                        SvWallJ(i) = 0
                         SvWallJi = 0
                         For j = 0 To SliceCalc
                             Footing_Sx(F, MyN, ST, CDbl(xArray(j)), yARR(j), MyW.RES.EL(i), SvWall_i(j), LeftOrRight, Winst, MyW.nPoissonJ(i), WallAzimuthR, MyLF, Surcharge_To_Be_Ignored, DS, P3, MyW)
@@ -478,7 +477,6 @@ Partial Module MOD_DeepCalculator
                         Next
                         SvWallJ(i) = SvWallJi / (SliceCalc + 1)
                     End If
-
                 Next
                 ' Both sides carry no load at the bottom node.
                 SvWall(MyW.Nd) = 0
