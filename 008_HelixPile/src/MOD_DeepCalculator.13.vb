@@ -315,7 +315,6 @@ Partial Module MOD_DeepCalculator
                 ' 0.5 gives a start pressure of 3.
                 H1elR = Max(H1elR, 0)
 
-                tmpP = ST.Drive_ActiveSlopeSettingsBelowGrade.mH * H1elR
                 MyXML.Add_TwoParameterMultiply("P", "ao", "m", "", "H", "exc", Round(tmpP, 4) & DS.ProjectInfo.UnitS,
                                                " ", Round(ST.Drive_ActiveSlopeSettingsBelowGrade.mH, 4), Round(H1elR, 3))
                 MyXML.Add_SimpleEqual("P", "ao", Round(ST.Drive_ActiveSlopeSettingsBelowGrade.PressureStart, 4), DS.ProjectInfo.UnitS & " assumed starting passive pressure at")
