@@ -52,9 +52,8 @@ Partial Module MOD_DeepCalculator
             Dim MyI = DS.ProjectInfo
 
             'find the most critical deep FS
-            Dim minVal As Double
             Dim MyN As Integer = StageCriticalToeFS(DS, Windex)
-            minVal = DS.Staging(Windex).S(MyN).ToeFS
+            Dim minVal As Double = DS.Staging(Windex).S(MyN).ToeFS
 
             If Not MyScratch Is Nothing Then MyScratch.WriteMSG("    Use a Toe FS= " & minVal)
 
