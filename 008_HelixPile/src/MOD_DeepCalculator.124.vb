@@ -12,8 +12,8 @@ Partial Module MOD_DeepCalculator
                         ByVal ImpactIndex As Integer, ByRef DSindex As Integer, ByRef TXT_MSG As TextBox, ByRef PBAR As ProgressBar, ByRef PBARbase As Integer, _
                                                    ByRef UseCustomLineMode As Boolean, ByRef MyFRM As FormMainNew, ByRef ImpactFromWindex() As Integer, ByRef tempsoils As List(Of Soil), ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep) As Boolean
             Dim MyI As ProjectInformation = DS.ProjectInfo
-            Dim tempToeFS As Double
             Dim CriticalToe As Integer = StageCriticalToeFS(DS, Windex)
+            Dim tempToeFS As Double = DS.Staging(Windex).S(CriticalToe).ToeFS
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    Use a Toe FS= " & tempToeFS)
 
             Try
