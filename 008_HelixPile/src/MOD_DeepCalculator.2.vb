@@ -153,11 +153,7 @@ Partial Module MOD_DeepCalculator
                         End If
                         ' The value returned by FS_Toe_MULTI_PAS_TOTAL is replaced by resisting
                         ' over driving. For example, Q2 = 300 and Q1 = 200 give 1.5.
-                        Try
-                            If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
-                        Catch ex As Exception
-                            ToeFSpas = 0
-                        End Try
+                        If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
                         ' Every toe factor on this stage is set to the same passive ratio, so
                         ' later readers see one value whichever field they use.
                         .Staging(0).S(MyN).ToeFSpas_Fdr = Q1
@@ -230,11 +226,7 @@ Partial Module MOD_DeepCalculator
                             Q2 = .Staging(1).S(MyN).ToeFSmob_Fres
                         End If
 
-                        Try
-                            If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
-                        Catch ex As Exception
-                            ToeFSpas = 0
-                        End Try
+                        If Q1 <> 0 Then ToeFSpas = Q2 / Q1 Else ToeFSpas = 0
 
                         .Staging(1).S(MyN).ToeFSpas_Fdr = Q1
                         .Staging(1).S(MyN).ToeFSpas = ToeFSpas
