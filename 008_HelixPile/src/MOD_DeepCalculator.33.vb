@@ -41,7 +41,6 @@ Partial Module MOD_DeepCalculator
         ' The stage loop then applies the per-stage zone changes.
         For i = 0 To MyST.Count - 1
 
-            iBor = New MOD_BoringClass.Boring(False, False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyW.RES.X, DS, iBor, MySoils, P3)
             ' s1 is refilled from iBor at the start of every stage, and only s1 goes to
             ' AdjustBoringForZones. This gives each stage its own unadjusted boring as input.
@@ -53,7 +52,6 @@ Partial Module MOD_DeepCalculator
         ' The right side uses the X of each stage's first right surface point.
         For i = 0 To MyST.Count - 1
 
-            iBor = New MOD_BoringClass.Boring(False, False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, iBor, MySoils, P3)
             iBor.CopyTo(s1)
             Call MOD_SoilZone.SoilZone.AdjustBoringForZones(s1, i, MyST(i).SurfaceR(0).X, MySoils, DS.SoilZones)
