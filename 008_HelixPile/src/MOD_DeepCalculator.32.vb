@@ -430,11 +430,11 @@ Partial Module MOD_DeepCalculator
 
         Next
 
-        ' This overwrites B2eq, so all left-side stages must be filled first. It uses each
-        ' stage's own right surface.
         Nlayers = B2eq.Nlayers
 
         For iStage As Integer = 0 To MyST.Count - 1
+            ' This overwrites B2eq, so all left-side stages must be filled first. It uses each
+            ' stage's own right surface.
             Call DS.LayerLines(0).GenerateEquivalentBoringAtX(iStage, MyST(iStage).SurfaceR(0).X, DS, B2eq, MySoils, P3)
 
             Setup_RightSoilSpringsStandardOneStage(B2eq, MyW, MySoils, iStage, DS)
