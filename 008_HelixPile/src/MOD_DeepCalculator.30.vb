@@ -464,7 +464,7 @@ Partial Module MOD_DeepCalculator
                                                ByRef MySoils As List(Of Soil),
                                                ByRef Borings As List(Of Boring))
 
-        ' Returns when there is no log list, no index is chosen, there are no equations, or
+        ' Returns when there are no logs, no index is chosen, there are no equations, or
         ' CPT_AnalysisMode is 0. Mode 0 switches CPT springs off.
         If MyCPT Is Nothing OrElse MyCPT.Count = 0 OrElse DS.CPTindex < 0 OrElse SL_EQ Is Nothing OrElse
            SL_EQ.CPT_AnalysisMode = 0 Then Exit Sub
