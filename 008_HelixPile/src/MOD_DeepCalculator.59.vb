@@ -70,8 +70,6 @@ Partial Module MOD_DeepCalculator
         'scan array for each soil
         If MODsoils.Soil.SoilsHaveDiscreteAnisotropy(MySoils) Then
             Dim vd As New List(Of Integer)
-            ' The loop starts at 0, so every soil that uses discrete strength profiles is
-            ' added.
             For i = 0 To MySoils.Count - 1
                 If MySoils(i).AnisotropyModel = MODsoils.Soil.AnisotropyModels.DiscreteStrengthProfiles Then
                     vd.Add(i)
@@ -141,7 +139,6 @@ Partial Module MOD_DeepCalculator
         'scan array for each soil
         If MODsoils.Soil.SoilsHaveDiscreteAnisotropy(MySoils) Then
             Dim vd As New List(Of Integer)
-            ' The loop starts at 0, so every soil is checked for anisotropy here as well.
             For i = 0 To MySoils.Count - 1
                 If MySoils(i).AnisotropyModel = MODsoils.Soil.AnisotropyModels.DiscreteStrengthProfiles Then
                     vd.Add(i)
