@@ -53,8 +53,6 @@ Partial Module MOD_DeepCalculator
         Dim NX As Integer = Wres1.GetNd
         Dim MyQI(NX) As Double, MyQJ(NX) As Double, MyELs(NX) As Double
         For k As Integer = 0 To NX
-            ' Elevations follow node order, MyELs(k) = RES.EL(k), so MyELs(0)
-            ' is the elevation of node 0.
             MyELs(k) = Wres1.RES.EL(k)
         Next
 
