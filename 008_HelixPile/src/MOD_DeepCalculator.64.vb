@@ -167,8 +167,6 @@ Partial Module MOD_DeepCalculator
                 dL = (MyW.RES.EL(i - 1) - MyW.RES.EL(i)) * MyIcos
                 M1(i) = M1(i - 1) - 0.5 * wj(i - 1) * dL ^ 2 - (wi(i) - wj(i - 1)) * dL ^ 2 / 6 - Vj(i - 1) * dL
             Next
-            ' The forward branch returns M1 at node i2.
-            Place_MomentFromNodeToNode = M1(i2)
         Else
             ' The backward walk takes each value from the known M1(i+1). Its shear term uses Vi of
             ' the lower node with a plus sign instead of Vj with a minus.
@@ -177,8 +175,8 @@ Partial Module MOD_DeepCalculator
                 'M1(i + 1) il termine precedente è il valore noto
                 M1(i) = M1(i + 1) - 0.5 * wj(i) * dL ^ 2 - (wi(i + 1) - wj(i)) * dL ^ 2 / 6 + Vi(i + 1) * dL
             Next
-            Place_MomentFromNodeToNode = M1(i2)
         End If
+        Place_MomentFromNodeToNode = M1(i2)
     End Function
     ''' <summary>
     ''' Returns the first index in i1..i2 where M1 changes sign relative to M1(i1), or the first
