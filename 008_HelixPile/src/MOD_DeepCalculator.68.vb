@@ -615,14 +615,12 @@ ANOTHERTRY:
                     'Only similar number of supports are coupled...
                     For m = 0 To NUM_OF_LEVELS
                         TOE_FS_MB = MyW.RES.EL(K_FIX(m))
-                        For k = 0 To Zero_Point
-                            If SupportIndex(k) = K_FIX(m) Then
-                                For j = 0 To K_UB(m)
-                                    DUMMY18 = MYVi(k) / (K_UB(m) + 1)
-                                    Place_SupportReaction(MyN, MySP(CInt(INT_VI(m, j))), MyW.S, DUMMY18, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, Winst, DS.ProjectInfo)
-                                Next j
-                            End If
-                        Next k
+                        k = Array.IndexOf(SupportIndex, K_FIX(m))
+                        If k < 0 Then Continue For
+                        For j = 0 To K_UB(m)
+                            DUMMY18 = MYVi(k) / (K_UB(m) + 1)
+                            Place_SupportReaction(MyN, MySP(CInt(INT_VI(m, j))), MyW.S, DUMMY18, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, Winst, DS.ProjectInfo)
+                        Next j
                     Next m
                 End If
             End If
