@@ -301,11 +301,6 @@ Partial Module MOD_DeepCalculator
                     MyXML.Add_TwoParameterMultiply("p", Mod_Math.GREEK_PHI, "0.65 K", "a", "" & Mod_Math.GREEK_GAMMA & " H", "", Math.Round(pF, 3), MyI.UnitS & " Peck pressure due to friction angle.")
                 End If
 
-                If Mangle <> 1.0 And AlphaSur = 0 And OptRecordXML Then
-                    MyXML.Add_SimpleText("Ground surface is sloped, increase apparent pressure:")
-                    MyXML.Add_TwoParameterMultiply("p", "f1", "(1 + sin(" & Math.Round(AlphaSur * 180 / PI, 2) & "deg))", "", "p", "f1", Math.Round(Mangle * pF, 3), MyI.UnitS)
-                End If
-
                 ' On sloped ground the Coulomb Ka already includes AlphaSur, so the bench ratio
                 ' Mangle scales pF only when the surface is level. Clay pressures, by contrast,
                 ' are scaled by Mangle whatever AlphaSur is.
