@@ -539,45 +539,9 @@ Public Class FEhelix3D
         End If
     End Function
 
-    'determines if a point lays within the perimeter of the rotated internal surface
+    'determines if a point lays within the perimeter of the rotated internal surface; same test as withinperimeterRot_Internal
     Function withinperimeterRotInternal(ByVal xo As Double, ByVal yo As Double) As Boolean
-        Dim maxmyx As Double = -1 * 10 ^ 6
-        Dim maxmyy As Double = -1 * 10 ^ 6
-        Dim countIntersections As Integer
-        Dim minx As Double
-        Dim miny As Double
-        For i = 0 To xpRot_internal.Count - 1 'find minimum and maximum coordinates to construct the rectangle.
-            maxmyx = Math.Max(maxmyx, xpRot_internal(i))
-            maxmyy = Math.Max(maxmyy, ypRot_internal(i))
-        Next
-        countIntersections = 0
-        minx = maxmyx + Math.Abs(0.17 * maxmyx)
-        If minx = 0 Then minx = 1
-        miny = maxmyy + Math.Abs(0.063 * maxmyy)
-        If miny = 0 Then miny = 1
-
-        For i = 0 To xpRot_internal.Count - 2
-            Dim check = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal(i), ypRot_internal(i), 0), New dpNode(0, xpRot_internal(i + 1), ypRot_internal(i + 1), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-
-            Dim hit As Integer = RayHit(check, xpRot_internal(i), ypRot_internal(i), xpRot_internal(i + 1), ypRot_internal(i + 1), xo, yo, minx, miny)
-            If hit < 0 Then
-                Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-            End If
-            countIntersections += hit
-        Next
-
-        Dim check2 = SegmentsIntersecting(New dpSegment(New dpNode(0, xpRot_internal.Last, ypRot_internal.Last, 0), New dpNode(0, xpRot_internal(0), ypRot_internal(0), 0)), New dpSegment(New dpNode(0, minx, miny, 0), New dpNode(0, xo, yo, 0)))
-        Dim hit2 As Integer = RayHit(check2, xpRot_internal.Last, ypRot_internal.Last, xpRot_internal(0), ypRot_internal(0), xo, yo, minx, miny)
-        If hit2 < 0 Then
-            Return True 'the point lays on the boundary perimeter of the slab or is equal to the vertices of the slab
-        End If
-        countIntersections += hit2
-
-        If countIntersections Mod 2 = 0 Then
-            Return False
-        Else
-            Return True
-        End If
+        Return withinperimeterRot_Internal(xo, yo)
     End Function
     ''' <summary>
     ''' Classifies how two segments meet, using only x and y. The first array entry is the code: 0
