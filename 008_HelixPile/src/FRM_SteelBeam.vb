@@ -131,20 +131,14 @@ Public Class FRM_SteelBeam
         If RB_DoubleBeam.Checked = True Then
             BM.Type = 10
         End If
-        ' Rotation is 90 when flat, 0 when vertical and 90 for a custom choice. TXT_AngleB is not
-        ' read.
+        ' Rotation is 0 only when not flat and vertical is checked; flat or a custom choice gives 90.
+        ' TXT_AngleB is not read.
         If RB_IsFlat.Checked = True Then
             BM.IsFlat = True
         Else
             BM.IsFlat = False
         End If
-        If BM.IsFlat = True Then
-            BM.Rotation = 90.0
-        ElseIf RB_IsVertical.Checked = True Then
-            BM.Rotation = 0.0
-        Else
-            BM.Rotation = 90.0
-        End If
+        BM.Rotation = If(RB_IsVertical.Checked AndAlso Not BM.IsFlat, 0.0, 90.0)
     End Sub
 
     ''' <summary>
