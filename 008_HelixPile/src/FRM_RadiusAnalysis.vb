@@ -784,13 +784,9 @@ Public Class FRM_RadiusAnalysis
                                 Dim NodeI As Node3D = subwayalignmentA.Points(i).Point.Clone
 
 
-                                Dim Aligment1 As New List(Of Node3D)
+                                Dim Aligment1 As List(Of Node3D) = Nothing
                                 Dim Aligment2 As New List(Of Node3D)
-                                If i >= 2 Then
-                                    Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
-                                Else
-                                    Aligment1 = Nothing
-                                End If
+                                If i >= 2 Then Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
                                 If Aligment1 IsNot Nothing Then
                                     Aligment2 = SubwayAlignment.ArcPoints(Aligment1(Aligment1.Count - 3), NodeX2, subwayalignmentA.Points(i).Point, 1, 20)
                                     Dim angle1stsmoothed As Double = GetDet2(Aligment1(Aligment1.Count - 3), subwayalignmentA.Points(i).Point)
@@ -1201,16 +1197,12 @@ Public Class FRM_RadiusAnalysis
                                 Dim NodeI As Node3D = subwayalignmentA.Points(i).Point.Clone
 
 
-                                Dim Aligment1 As New List(Of Node3D)
+                                Dim Aligment1 As List(Of Node3D) = Nothing
                                 Dim Aligment2 As New List(Of Node3D)
                                 ' Points(i - 2) is read here, so the arc is sampled only from i of
                                 ' 2; below that the point is copied. Aligment1 samples the arc
                                 ' ending at this point, and Count - 3 needs at least three samples.
-                                If i >= 2 Then
-                                    Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
-                                Else
-                                    Aligment1 = Nothing
-                                End If
+                                If i >= 2 Then Aligment1 = SubwayAlignment.ArcPoints(subwayalignmentA.Points(i - 2).Point, subwayalignmentA.Points(i).Point, subwayalignmentA.Points(i - 1).Point, 1, 20)
                                 If Aligment1 IsNot Nothing Then
                                     Aligment2 = SubwayAlignment.ArcPoints(Aligment1(Aligment1.Count - 3), NodeX2, subwayalignmentA.Points(i).Point, 1, 20)
                                     ' These four values are distances, not angles.
