@@ -371,9 +371,9 @@ Out:
                 BorTemp(iRec).DP(UB).SPT = BorTemp(iRec).DP(UB - 1).SPT
                 BorTemp(iRec).DP(UB).Z = BorTemp(iRec).DP(UB - 1).Z + Dz
                 BorTemp(iRec).DP(UB).REC = BorTemp(iRec).DP(UB - 1).REC
-                DGV.Item(0, UB).Value = BorTemp(iRec).DP(UB - 1).Z + Dz
-                DGV.Item(1, UB).Value = BorTemp(iRec).DP(UB - 1).SPT
-                DGV.Item(4, UB).Value = BorTemp(iRec).DP(UB - 1).REC
+                DGV.Item(0, UB).Value = BorTemp(iRec).DP(UB).Z
+                DGV.Item(1, UB).Value = BorTemp(iRec).DP(UB).SPT
+                DGV.Item(4, UB).Value = BorTemp(iRec).DP(UB).REC
             Catch ex As Exception
 
             End Try
