@@ -1020,35 +1020,9 @@ FinishColoring:
     'transfers data into clipboard
     Private Sub BTN_CopyTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_CopyTable.Click
         Try
-            ' TabControl1 only ever holds the one page the toggles put there, so SelectedIndex is
-            ' 0. The real index into tabPages comes from matching the page title below. Example:
-            ' with plate results shown, SelectedIndex is 0 but the title matches tabPages(3), so
-            ' iT becomes 3.
-            Dim iT As Integer = TabControl1.SelectedIndex
-            Dim MytabName As String = TabControl1.SelectedTab.Text
-            Dim i As Integer
-            For i = 0 To tabPages.GetUpperBound(0)
-                If MytabName = tabPages(i).Text Then
-                    iT = i
-                    Exit For
-                End If
-            Next
-            Select Case iT
-                Case 0
-                    Call CopyDataGridToClipBoard(DGV_ExtendedSummary)
-                Case 1
-                    Call CopyDataGridToClipBoard(DGV_ExtendedOneDS)
-                Case 2
-                    Call CopyDataGridToClipBoard(DGV_PY_Response)
-                Case 3
-                    Call CopyDataGridToClipBoard(DGV_Plates)
-                Case 4
-                    Call CopyDataGridToClipBoard(DGV_PileCapResults)
-                Case 5
-                    Call CopyDataGridToClipBoard(DGV_PILE_CAP_REINFORCEMENT)
-                Case 6
-                    Call CopyDataGridToClipBoard(DGV_PUNCHING)
-            End Select
+            ' TabControl1 only ever holds the one page the toggles put there, and each page holds
+            ' exactly one grid, directly.
+            Call CopyDataGridToClipBoard(TabControl1.SelectedTab.Controls.OfType(Of DataGridView)().First())
             MessageBox.Show("Data copied to clipboard.", "Note: Table Copied", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             MsgBox("Data not copied to clipboard." & vbCrLf & ex.ToString, vbOKOnly, "Warning: Error or Table Empty")
