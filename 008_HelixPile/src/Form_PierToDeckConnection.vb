@@ -153,28 +153,14 @@ Friend Class Form_PierToDeckConnection
             ' The radio button is set before the checkboxes so that, when a checkbox event writes
             ' back to the model, the bearing-line mode is already right.
             RBTN_singleBearingLine.Checked = True
-            If pier.MonolithicConnection Then
-                ' Changing Checked raises CHB_monolithic_CheckedChanged, which writes the form
-                ' back into piertemp, so the fields above are filled first.
-                CHB_monolithic.Checked = True
-            Else
-                CHB_monolithic.Checked = False
-            End If
+            ' Changing Checked raises CHB_monolithic_CheckedChanged, which writes the form
+            ' back into piertemp, so the fields above are filled first.
+            CHB_monolithic.Checked = pier.MonolithicConnection
 
         Else
             RBTN_doubleBearingLine.Checked = True
-
-            If pier.MonolithicConnectionL Then
-                CHB_monolithicLeft.Checked = True
-            Else
-                CHB_monolithicLeft.Checked = False
-            End If
-
-            If pier.MonolithicConnectionR Then
-                CHB_monolithicRight.Checked = True
-            Else
-                CHB_monolithicRight.Checked = False
-            End If
+            CHB_monolithicLeft.Checked = pier.MonolithicConnectionL
+            CHB_monolithicRight.Checked = pier.MonolithicConnectionR
         End If
     End Sub
 
@@ -411,11 +397,7 @@ Friend Class Form_PierToDeckConnection
     ''' Handles Validated, not SelectedIndexChanged, so the bearing choices reach the
     ''' model only when the combo box loses focus.
     ''' </summary>
-    Private Sub CBX_bearingsright_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearingsright.Validated, CBX_bearings.Validated
-        loadBearingConnectiontoModel(piertemp)
-    End Sub
-
-    Private Sub CBX_bearingsLeft_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearingsLeft.Validated
+    Private Sub CBX_bearing_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_bearings.Validated, CBX_bearingsLeft.Validated, CBX_bearingsright.Validated
         loadBearingConnectiontoModel(piertemp)
     End Sub
 End Class
