@@ -300,11 +300,12 @@ Partial Module MOD_Seismic
 
             Dim yp_Base As Integer = R.yp.GetUpperBound(0)
 
+            ' With or without EQ_Hexc the height runs to nBase, the bottom used for the thrust.
+            iBot = iSUR
+            H = R.yp(iSUR) - R.yp(nBase)
+
             If ST.EQ_UseCustomTrapezoid = False Then
                 If ST.EQ_Hexc = False Then
-                    iBot = iSUR
-                    ' Without EQ_Hexc the height runs to nBase, the bottom used for the thrust.
-                    H = R.yp(iBot) - R.yp(nBase)
                     ' The top value is 0.8*meqmax = 1.6*F/H, the slope is 1.2*F/H^2 and the
                     ' bottom value is 0.4*F/H. The area equals F and the resultant sits 0.6*H
                     ' above the base. For example, F=100 and H=10 give 16 at the top and 4 at
@@ -333,9 +334,6 @@ Partial Module MOD_Seismic
                     EQ_J(yp_Base) = 0
                 Else
 
-                    iBot = iSUR
-                    ' With EQ_Hexc the height runs only to nBase.
-                    H = R.yp(iBot) - R.yp(nBase)
                     meqmax = 2 * FEQ / H
                     ddEQ = 0.6 * meqmax / H
 
@@ -370,8 +368,6 @@ Partial Module MOD_Seismic
                 tempECHO = tempECHO & MySpaceS & "*     User defined trapezoidal distribution for Mononobe Okabe, top percent= " & Math.Round(ST.EQ_TrapTopPercent, 2) & "%" & vbNewLine
                 Dim TopPercent As Double = ST.EQ_TrapTopPercent
                 If ST.EQ_Hexc = False Then
-                    iBot = iSUR
-                    H = (R.yp(iSUR) - R.yp(nBase))
                     ' meqmax is the top value as a percent of 2F/H. In this branch ddEQ is the
                     ' bottom value, not a slope. For example, F=100, H=10 and 60% give 12 at
                     ' the top and 8 at the bottom, area 100. At 100% the shape is a triangle
@@ -394,8 +390,6 @@ Partial Module MOD_Seismic
                     EQ_I(iSUR) = 0
                     EQ_J(yp_Base) = 0
                 Else
-                    iBot = iSUR
-                    H = (R.yp(iBot) - R.yp(nBase))
                     meqmax = 2 * FEQ * (TopPercent / 100) / H
                     ddEQ = 0
                     If TopPercent < 100 Then ddEQ = Math.Max((FEQ * 2 / H) - meqmax, 0)
