@@ -129,15 +129,15 @@ Public Class JSONCleanupUtility
     Private Shared Function ShouldHaveOpeningBrace(line As String, index As Integer, lines As String()) As Boolean
         ' Check if this line is a field that should be inside an object but might be missing its opening brace
         If line.Contains(":") AndAlso line.StartsWith("""") Then
+            ' Only the first field straight after the array's "[" can be missing its brace.
+            ' This cheap test runs first, so the backward walk of GetArrayContext is rare.
+            Dim prevIndex As Integer = index - 1
+            While prevIndex >= 0 AndAlso String.IsNullOrWhiteSpace(lines(prevIndex))
+                prevIndex -= 1
+            End While
+            If Not (prevIndex >= 0 AndAlso lines(prevIndex).Trim().EndsWith("[")) Then Return False
             Dim sectionType As String = GetArrayContext(index, lines)
-            If sectionType = "piles" OrElse sectionType = "stages" OrElse sectionType = "design_sections" Then
-                ' Only the first field straight after the array's "[" can be missing its brace
-                Dim prevIndex As Integer = index - 1
-                While prevIndex >= 0 AndAlso String.IsNullOrWhiteSpace(lines(prevIndex))
-                    prevIndex -= 1
-                End While
-                Return prevIndex >= 0 AndAlso lines(prevIndex).Trim().EndsWith("[")
-            End If
+            Return sectionType = "piles" OrElse sectionType = "stages" OrElse sectionType = "design_sections"
         End If
         Return False
     End Function
