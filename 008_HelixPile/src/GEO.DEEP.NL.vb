@@ -15,7 +15,7 @@ Partial Module MOD_NL
     ''' ST.Count entries, and DS.Staging(Windex) must exist.
     ''' </summary>
     Public Function PARATIE_DetermineDrivingSidesAndSurfaceAnglesStage(ByRef ST As List(Of MOD_StageClass.Stage), ByRef STF As List(Of MOD_StageClass.Stage), ByRef MyW As MOD_WallResults.WallResults, ByRef GWT As MODwater.GroundWater, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyB As MOD_BoringClass.Boring, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef UseSingleAlphaUphill() As Boolean, ByRef AlphaUphill() As Double, ByRef UseSingleAlphaDownHill() As Boolean, ByRef AlphaDownHill() As Double, ByRef DR_Side() As Integer, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef DR_SideFinal As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep)
-        Dim DR_SideMin As Integer, AlphaU As Double, AlphaD As Double, UseSingleAlphaU As Boolean, UseSingleALphaD As Boolean
+        Dim DR_SideMin As Integer
         Dim j As Integer, i As Integer, cnt As Integer
         ' cnt is the last stage index. With no stages it is -1, ReDim gives empty arrays and every
         ' loop is skipped.
@@ -27,12 +27,6 @@ Partial Module MOD_NL
         ReDim AlphaDownHill(cnt)
         ReDim DR_Side(cnt)
         For i = 0 To cnt
-            UseSingleAlphaU = True
-            UseSingleALphaD = True
-            DR_SideMin = 0
-            AlphaU = 0R
-            AlphaD = 0R
-
             'D E T E R M I N E   D R I V I N G   S I D E   -   - - - - - - - - - - - -
             DR_SideMin = DrivingSide(i, MyW, ST(i), STF(i), ST(i).Water, MyB, MyI.UnitSystem, MySoils, tempUserCode, DS, Windex, UseCustomLineMode, DS.Staging(Windex).MyWall, P3)
             ' A zero result is treated below as no driving side found for this stage.
@@ -63,13 +57,8 @@ Partial Module MOD_NL
             ' LookLeft is False for a positive driving side and True for zero or negative; the
             ' second slope call gets the opposite flag.
             Dim LookLeftU As Boolean = DR_Side(i) <= 0
-            UseSingleAlphaU = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaD, ST(i), LookLeftU)
-            UseSingleALphaD = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaU, ST(i), Not LookLeftU)
-            'OUTPUT NAAR GEHEUGEN...
-            UseSingleAlphaUphill(i) = UseSingleAlphaU
-            UseSingleAlphaDownHill(i) = UseSingleALphaD
-            AlphaUphill(i) = AlphaD
-            AlphaDownHill(i) = AlphaU
+            UseSingleAlphaUphill(i) = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaUphill(i), ST(i), LookLeftU)
+            UseSingleAlphaDownHill(i) = MOD_DeepCalculator.SingleStageSurfaceAlpha(AlphaDownHill(i), ST(i), Not LookLeftU)
 
         Next i
 
