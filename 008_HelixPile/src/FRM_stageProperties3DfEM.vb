@@ -130,26 +130,10 @@ Public Class FRM_stageProperties3DfEM
     End Sub
 
     Private Sub CBX_AnalysisType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_AnalysisType.SelectedIndexChanged
-        If Me.CBX_AnalysisType.SelectedIndex = 0 Then
-            Pnl_consolidation.Visible = False
-            Pnl_dynamic.Visible = False
-            Exit Sub
-        End If
-        If Me.CBX_AnalysisType.SelectedIndex = 1 Then
-            Pnl_consolidation.Visible = True
-            Pnl_dynamic.Visible = False
-            Exit Sub
-        End If
-        If Me.CBX_AnalysisType.SelectedIndex = 2 Then
-            Pnl_consolidation.Visible = False
-            Pnl_dynamic.Visible = False
-            Exit Sub
-        End If
-        If Me.CBX_AnalysisType.SelectedIndex = 3 Then
-            Pnl_consolidation.Visible = False
-            Pnl_dynamic.Visible = True
-            Exit Sub
-        End If
+        ' The combo holds 4 items; with none selected (-1) the panels are left as they are.
+        If Me.CBX_AnalysisType.SelectedIndex < 0 Then Exit Sub
+        Pnl_consolidation.Visible = (Me.CBX_AnalysisType.SelectedIndex = 1)
+        Pnl_dynamic.Visible = (Me.CBX_AnalysisType.SelectedIndex = 3)
     End Sub
 
     Friend Sub CBX_substepmethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBX_substepmethod.SelectedIndexChanged
