@@ -281,7 +281,6 @@ Partial Module MOD_3D_ProjectDraw
                                                     B = Min(B, kount)
                                                 End If
                                             Else
-                                                If SP_INDEX >= 0 Then S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                 A = 0
                                                 B = 0
                                             End If
@@ -359,7 +358,6 @@ Partial Module MOD_3D_ProjectDraw
                                                             B = Min(B, kount)
                                                         End If
                                                     Else
-                                                        If SP_INDEX >= 0 Then S = DS(DS_INDEX).Supports(SP_INDEX).S
                                                         A = 0
                                                         B = 0
                                                     End If
