@@ -363,8 +363,6 @@ Partial Module MOD_3D_Project
         ''' Index 0 of Borings is never a candidate.
         ''' </summary>
         Public Function GetBoringListClosest(ByRef x As Double, ByRef y As Double, Optional ByRef LimitSize As Integer = 3) As List(Of Integer)
-            Dim di As Double
-
             Dim ListClosest As New List(Of Integer)
 
             Dim ListDouble As New List(Of Double)
@@ -375,9 +373,6 @@ Partial Module MOD_3D_Project
                 ListClosest.Add(i)
             Next
 
-            ' With no candidate, that is Borings.Count < 2, the list stays empty and is returned
-            ' as it is.
-            If ListClosest.Count > 0 Then di = ListClosest(0)
             For i = 0 To ListClosest.Count - 2
                 For j = i + 1 To ListClosest.Count - 1
                     ' Exchange sort, ascending by distance. Both lists are swapped together so
