@@ -393,10 +393,9 @@ Partial Module MOD_BasalFS
 
             Dim BoldFont As Drawing.Font = Nothing
             Try
-                ' MyFont is passed ByVal, so the bold font replaces only the local reference, not
-                ' the caller's font.
                 BoldFont = New Drawing.Font("Arial", 10, Drawing.FontStyle.Bold)
-                MyFont = BoldFont
+                MyBrush.Dispose()
+                MyBrush = New Drawing.SolidBrush(Drawing.Color.Red)
                 For CountS = 0 To CountM
                     TitleText = "FS= 2.0"
                     ' Each stage label sits 80 px left of and 10 px above its point. It is drawn
@@ -408,11 +407,9 @@ Partial Module MOD_BasalFS
                         MyYtemp = MyDXPmax(CountS)
                     End If
                     TitleText = "FS= " & Math.Round(MyFSmax(CountS), 3)
-                    MyBrush.Dispose()
-                    MyBrush = New Drawing.SolidBrush(Drawing.Color.Red)
                     MyYpos = CInt(MyYo + (GR1.Ymax - MyYtemp) * ScaleYp - 10)
                     If MyYtemp <= GR1.Ymax And MyYtemp >= GR1.Ymin Then
-                        g.DrawString(TitleText, MyFont, MyBrush, CSng(MyXtemp), CSng(MyYpos))
+                        g.DrawString(TitleText, BoldFont, MyBrush, CSng(MyXtemp), CSng(MyYpos))
                     End If
                 Next
             Catch ex As Exception
