@@ -608,12 +608,11 @@ Partial Module MOD_3D_ProjectDraw
 
 
             'draw gecross sections
+            ' One dashed orange pen serves all sections, and each section has its own Try so one
+            ' failure does not stop the others.
+            Dim myPen2 As New Pen(Color.Orange)
+            myPen2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
             For Each X In P3.GeoSections
-                ' A dashed orange pen is built for each section, and each section has its own Try
-                ' so one failure does not stop the others.
-                Dim myPen2 As New Pen(Color.Orange)
-                myPen2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
-
                 Try
 
                     X.DrawPlan(myPen2, g, MyG, MyXo, MyYo)
@@ -621,9 +620,9 @@ Partial Module MOD_3D_ProjectDraw
                 Catch ex As Exception
 
                 End Try
-                myPen2.Dispose()
 
             Next
+            myPen2.Dispose()
 
 
             If Show_Dimensions = True Then
