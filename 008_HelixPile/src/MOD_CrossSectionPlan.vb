@@ -643,9 +643,7 @@ Module MOD_CrossSectionPlan
                     ' Alpha is ShowTransparentLevel scaled by the Transparency percent and
                     ' converted to Integer; a level of 200 at 40 % gives 80. Color.FromArgb
                     ' accepts only 0 to 255.
-                    ' The parentheses pass a copy of the reference, so draw cannot replace the
-                    ' plan's box list.
-                    t.draw(BL, g, MyG, xo, yo, True, ShowTransparentLevel * Transparency / 100, intTable, xTable, (listoffencediagrams), P3)
+                    t.draw(BL, g, MyG, xo, yo, True, ShowTransparentLevel * Transparency / 100, intTable, xTable, P3)
                 Next
 
             End If
@@ -2207,11 +2205,10 @@ Module MOD_CrossSectionPlan
         ''' Draws one polygon with its own black pen and a fill found by SoilDBId among the soils of
         ''' the listed borings. The stored Brush and Pen are not used.
         ''' </summary>
-        Sub draw(ByRef MyBl As List(Of Boring), ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef inttable As List(Of Integer), ByVal Xotable As List(Of Double), ByRef listoffencediagrams As List(Of FenceDiagramObject), ByRef P3 As Project3D_Deep)
+        Sub draw(ByRef MyBl As List(Of Boring), ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef inttable As List(Of Integer), ByVal Xotable As List(Of Double), ByRef P3 As Project3D_Deep)
             Dim mysolidbrush As New SolidBrush(Color.Black)
             Dim mypen As New Pen(Color.Black)
             Dim lastbor As New Boring(False, False)
-            listoffencediagrams = New List(Of FenceDiagramObject)
 
             For i = 0 To Xotable.Count - 1
                 For j = 1 To Xotable.Count - 1
