@@ -354,8 +354,7 @@ Partial Module MOD_ConcreteDetailSection
 
             ' The closing point repeats the starting axial force, so the envelope ends where
             ' it began.
-            Nenv(ix) = PaxMax
-            If CD.IsACI AndAlso CS.PRS.PrestressType <> ConcretePrestress.enumPrestressType.NonPrestress Then Nenv(ix) = PaxMax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
+            Nenv(ix) = Nenv(0)
 
             Select Case CD.GeneralType
                 Case 3 'as ACI
