@@ -158,7 +158,7 @@ Partial Module MOD_ConcreteDetailSection
             ReDim Preserve PHI(CurrentLine)
             Nenv(CurrentLine) = Pmax
             ' The opening row is scaled by the prestress factor only for prestressed ACI sections.
-            ' The closing row below is scaled the same way.
+            ' The closing row below repeats this value.
             If CS.PRS.PrestressType <> ConcreteSection.enumPrestress.NONE Then
                 If CD.IsACI = True Then
                     Nenv(CurrentLine) = Pmax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
@@ -428,10 +428,7 @@ Partial Module MOD_ConcreteDetailSection
             ReDim Preserve NAexists(CurrentLine)
             ReDim Preserve sNA(CurrentLine)
             ReDim Preserve PHI(CurrentLine)
-            Nenv(CurrentLine) = Pmax
-            If CD.IsACI = True AndAlso CS.PRS.PrestressType <> ConcreteSection.enumPrestress.NONE Then
-                Nenv(CurrentLine) = Pmax * LRFD_ReturnPHIprestress(Type, -0.02, -0.02, 0.005)
-            End If
+            Nenv(CurrentLine) = Nenv(0)
 
 
             ' Strength-factor adjustment for AS3600 runs only after the whole envelope exists.
