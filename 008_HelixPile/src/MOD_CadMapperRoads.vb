@@ -1816,6 +1816,16 @@ fff:
 
             Dim newIntersectionPoints As New List(Of NODE)
 
+            ' A pair already recorded, in either order, is not scanned again.
+            For j0 = 0 To RoadInterSectionList.Count - 1
+                If RoadInterSectionList(j0).RoadsIndicator(0) = elementoftheintersection(0) And RoadInterSectionList(j0).RoadsIndicator(1) = elementoftheintersection(1) Then
+                    Existing = True
+                ElseIf RoadInterSectionList(j0).RoadsIndicator(1) = elementoftheintersection(0) And RoadInterSectionList(j0).RoadsIndicator(0) = elementoftheintersection(1) Then
+                    Existing = True
+                End If
+            Next
+            If Existing Then Return False
+
             'find temporary routepoints and crossection angles
             temprispoint =
                     GetCrossRoads(RoadA, roadb, elementoftheintersection)
@@ -1830,76 +1840,60 @@ fff:
             If Not newIntersectionPoints Is Nothing Then
 
 
-                If RoadInterSectionList.Count > 0 Then
-                    For j0 = 0 To RoadInterSectionList.Count - 1
-
-                        If RoadInterSectionList(j0).RoadsIndicator(0) = elementoftheintersection(0) And RoadInterSectionList(j0).RoadsIndicator(1) = elementoftheintersection(1) Then
-                            Existing = True
-                            newItersection = False
-                        ElseIf RoadInterSectionList(j0).RoadsIndicator(1) = elementoftheintersection(0) And RoadInterSectionList(j0).RoadsIndicator(0) = elementoftheintersection(1) Then
-                            Existing = True
-                            newItersection = False
-                        End If
+                For Each RoadinterSection1 In RoadInterSectionList
+                    Dim CenterCrossSection As New NODE(False)
+                    Dim Centervector As New NODE(False)
+                    For Each Nodevector1 As NODE In newIntersectionPoints
+                        Centervector.X += Nodevector1.X
+                        Centervector.Y += Nodevector1.Y
                     Next
-                End If
+
+                    CenterCrossSection.X = Centervector.X / newIntersectionPoints.Count
+                    CenterCrossSection.Y = Centervector.Y / newIntersectionPoints.Count
+
+                    ' A crossing whose centroid lies within 1 unit on both axes of an existing
+                    ' intersection center is merged into it rather than added. Roads not yet
+                    ' listed there are appended together with their angles. Every existing
+                    ' intersection within range is merged into, not only the first.
+                    If Math.Abs(RoadinterSection1.center.X - CenterCrossSection.X) < 1 And Math.Abs(RoadinterSection1.center.Y - CenterCrossSection.Y) < 1 Then
+                        newItersection = False
 
 
-                If Not Existing Then
-                    For Each RoadinterSection1 In RoadInterSectionList
-                        Dim CenterCrossSection As New NODE(False)
-                        Dim Centervector As New NODE(False)
-                        For Each Nodevector1 As NODE In newIntersectionPoints
-                            Centervector.X += Nodevector1.X
-                            Centervector.Y += Nodevector1.Y
+                        Dim flag34 As New List(Of Boolean)
+                        For kk = 0 To temprispoint.RoadsAngles.Count - 1
+                            flag34.Add(True)
                         Next
-
-                        CenterCrossSection.X = Centervector.X / newIntersectionPoints.Count
-                        CenterCrossSection.Y = Centervector.Y / newIntersectionPoints.Count
-
-                        ' A crossing whose centroid lies within 1 unit on both axes of an existing
-                        ' intersection center is merged into it rather than added. Roads not yet
-                        ' listed there are appended together with their angles. Every existing
-                        ' intersection within range is merged into, not only the first.
-                        If Math.Abs(RoadinterSection1.center.X - CenterCrossSection.X) < 1 And Math.Abs(RoadinterSection1.center.Y - CenterCrossSection.Y) < 1 Then
-                            newItersection = False
-
-
-                            Dim flag34 As New List(Of Boolean)
-                            For kk = 0 To temprispoint.RoadsAngles.Count - 1
-                                flag34.Add(True)
-                            Next
-                            For iu = 0 To temprispoint.RoadsAngles.Count - 1
-                                For kl = 0 To RoadinterSection1.RoadsAngles.Count - 1
-                                    ' RoadsIndicator and RoadsAngles are parallel lists; the loop
-                                    ' bound uses RoadsAngles.Count but indexes RoadsIndicator, so
-                                    ' the two must stay the same length.
-                                    If RoadinterSection1.RoadsIndicator(kl) = temprispoint.RoadsIndicator(iu) Then
-                                        flag34(iu) = False
-                                    End If
-                                Next
-                            Next
-                            For gg = 0 To temprispoint.RoadsAngles.Count - 1
-                                If flag34(gg) Then
-                                    RoadinterSection1.RoadsAngles.Add(temprispoint.RoadsAngles(gg))
-                                    RoadinterSection1.RoadsIndicator.Add(temprispoint.RoadsIndicator(gg))
+                        For iu = 0 To temprispoint.RoadsAngles.Count - 1
+                            For kl = 0 To RoadinterSection1.RoadsAngles.Count - 1
+                                ' RoadsIndicator and RoadsAngles are parallel lists; the loop
+                                ' bound uses RoadsAngles.Count but indexes RoadsIndicator, so
+                                ' the two must stay the same length.
+                                If RoadinterSection1.RoadsIndicator(kl) = temprispoint.RoadsIndicator(iu) Then
+                                    flag34(iu) = False
                                 End If
                             Next
-                        End If
-                    Next
-
-
-                    If newItersection Then
-
-
-                        ' The list elementoftheintersection is stored by reference as
-                        ' RoadsIndicator, and GetCrossRoads stored the same list in temprispoint.
-                        RoadInterSectionList.Add(New RoadInterSection(elementoftheintersection,
-                                                                      Intersectiontype,
-                                                                      newIntersectionPoints, temprispoint.RoadsAngles))
+                        Next
+                        For gg = 0 To temprispoint.RoadsAngles.Count - 1
+                            If flag34(gg) Then
+                                RoadinterSection1.RoadsAngles.Add(temprispoint.RoadsAngles(gg))
+                                RoadinterSection1.RoadsIndicator.Add(temprispoint.RoadsIndicator(gg))
+                            End If
+                        Next
                     End If
+                Next
 
-                    Return True
+
+                If newItersection Then
+
+
+                    ' The list elementoftheintersection is stored by reference as
+                    ' RoadsIndicator, and GetCrossRoads stored the same list in temprispoint.
+                    RoadInterSectionList.Add(New RoadInterSection(elementoftheintersection,
+                                                                  Intersectiontype,
+                                                                  newIntersectionPoints, temprispoint.RoadsAngles))
                 End If
+
+                Return True
             End If
             Return False
 
