@@ -213,12 +213,7 @@ Partial Module MOD_DeepCalculator
                     ' A failed lookup is forced to layer 1, so Ko and the soil index both come
                     ' from TempBoring layer 1.
                     If iLayerIndexest < 0 Then iLayerIndexest = 1
-
-                    If (iLayerIndexest < 0) Then
-                        j = BaseBoring.MyLayers(1).LayerIndx
-                    Else
-                        j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
-                    End If
+                    j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
 
                     MyW.SpLI(LI).SoilIndex(i) = j
                     MyW.SpLI(LI).LayerIndex(i) = iLayerIndexest
@@ -299,6 +294,15 @@ Partial Module MOD_DeepCalculator
                 'end trial left
             Next LI
 
+            ' BaseBoring is regenerated at the first right surface point of each stage, so the
+            ' right-side passes fall back to right-side soil. The left passes used the boring
+            ' taken from MyB1. Only its layer 1 soil is read, so it is kept per stage.
+            Dim RightFallbackSoil(LeftLayers) As Integer
+            For i = 0 To LeftLayers
+                Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
+                RightFallbackSoil(i) = BaseBoring.MyLayers(1).LayerIndx
+            Next
+
             'Trial right wall
 
             j = 1
@@ -311,23 +315,19 @@ Partial Module MOD_DeepCalculator
                 X2 = X2 + 0.01
 
                 For i = 0 To LeftLayers
-                    ' BaseBoring is regenerated at the first right surface point of this stage, so
-                    ' the right-side passes fall back to right-side soil. The left passes used the
-                    ' boring taken from MyB1.
-                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
                     Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X2, DS, TempBoring, MySoils, P3)
                     iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, Soils, P3)
                     iLayerIndexest = iLayerIndex
                     If (iLayerIndexest < 0) Then iLayerIndexest = 1
 
                     If iLayerIndex < 0 Then
-                        j = BaseBoring.MyLayers(1).LayerIndx
+                        j = RightFallbackSoil(i)
                     Else
                         j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
                     End If
                     ' This is a second guard, for when the layer found in TempBoring carries a
                     ' negative soil index.
-                    If j < 0 Then j = BaseBoring.MyLayers(1).LayerIndx
+                    If j < 0 Then j = RightFallbackSoil(i)
                     If (MySoils(j).SoilType = MODsoils.SoilAndRockType.Soil) Then
                         MyW.SpRJ(LI).InitialUndrained(i) = MySoils(j).IsUndrained
                     End If
@@ -409,14 +409,13 @@ Partial Module MOD_DeepCalculator
                 X2 = X2 + 0.01
 
                 For i = 0 To LeftLayers
-                    Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, MyST(i).SurfaceR(0).X, DS, BaseBoring, MySoils, P3)
                     Call DS.LayerLines(0).GenerateEquivalentBoringAtX(i, X2, DS, TempBoring, MySoils, P3)
                     iLayerIndex = LayerAt_XYZ(X2, X2, MyW.RES.EL(LI), MyST(i), TempBoring, Winst, DS, False, Soils, P3)
                     iLayerIndexest = iLayerIndex
                     If iLayerIndexest < 0 Then iLayerIndexest = 1
 
                     If iLayerIndex < 0 Then
-                        j = BaseBoring.MyLayers(1).LayerIndx
+                        j = RightFallbackSoil(i)
                     Else
                         j = TempBoring.MyLayers(iLayerIndexest).LayerIndx
                     End If
