@@ -172,13 +172,9 @@ Partial Module MOD_DeepCalculator
                 'assigns layer for force point and checkbyIspangi
                 LayerIndxL = iz
                 jj = LayerIndxL 'xrisi tis jj tou prohgou stage
-                ' A failed lookup falls back to layer 1 before the branch below.
+                ' A failed lookup falls back to layer 1.
                 If jj < 0 Then jj = 1
-                If jj < 0 Then
-                    iz = Bi.MyLayers(1).LayerIndx
-                Else
-                    iz = Bw.MyLayers(jj).LayerIndx
-                End If
+                iz = Bw.MyLayers(jj).LayerIndx
                 MyW.SpLI(ii).SoilIndex(kk) = iz
                 MyW.SpLI(ii).LayerIndex(kk) = jj
 
@@ -253,6 +249,14 @@ Partial Module MOD_DeepCalculator
         Next
 
 
+        ' Bi is rebuilt at the first point of each stage's right surface, so the right-side
+        ' fallbacks read layer 1 of the ground on that side. Only its soil index is read, so it is
+        ' kept per stage.
+        Dim RightFallbackSoil(nST) As Integer
+        For kk = 0 To nST
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, MyST(kk).SurfaceR(0).X, DS, Bi, MySoils, P3)
+            RightFallbackSoil(kk) = Bi.MyLayers(1).LayerIndx
+        Next
         iz = 1
 
 
@@ -265,10 +269,7 @@ Partial Module MOD_DeepCalculator
             Xr = Xr + 0.01
 
             For kk = 0 To nST Step 1
-                ' Bi is rebuilt at the first point of this stage's right surface, so the right-side
-                ' fallbacks read layer 1 of the ground on that side. Bw and the layer are found
-                ' for this stage at Xr.
-                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, MyST(kk).SurfaceR(0).X, DS, Bi, MySoils, P3)
+                ' Bw and the layer are found for this stage at Xr.
                 DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xr, DS, Bw, MySoils, P3)
                 iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, Soils, P3)
                 LayerIndxL = iz
@@ -278,14 +279,14 @@ Partial Module MOD_DeepCalculator
                 ' This fallback tests iz, the layer returned above, and jj has already been mapped
                 ' to 1.
                 If iz < 0 Then
-                    iz = Bi.MyLayers(1).LayerIndx
+                    iz = RightFallbackSoil(kk)
                 Else
                     iz = Bw.MyLayers(jj).LayerIndx
                 End If
 
                 ' A layer whose LayerIndx is itself negative also falls back to Bi layer 1, so iz
                 ' is never negative when used as an index into MySoils.
-                If iz < 0 Then iz = Bi.MyLayers(1).LayerIndx
+                If iz < 0 Then iz = RightFallbackSoil(kk)
 
 
                 If MySoils(iz).SoilType = ModMain.General_SoilType.COHESIVE_1 Then MyW.SpRJ(ii).InitialUndrained(kk) = MySoils(iz).IsUndrained
@@ -374,7 +375,6 @@ Partial Module MOD_DeepCalculator
             Xr = Xr + 0.01
 
             For kk = 0 To nST Step 1
-                DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, MyST(kk).SurfaceR(0).X, DS, Bi, MySoils, P3)
                 'intercept MyW.Res.EL(ii) at R.X )or near)
                 DS.LayerLines(0).GenerateEquivalentBoringAtX(kk, Xr, DS, Bw, MySoils, P3)
                 iz = ModMain.LayerAt_XYZ(Xr, Xr, MyW.RES.EL(ii), MyST(kk), Bw, Winst, DS, False, Soils, P3)
@@ -382,7 +382,7 @@ Partial Module MOD_DeepCalculator
                 jj = LayerIndxL
                 If jj < 0 Then jj = 1
                 If iz < 0 Then
-                    iz = Bi.MyLayers(1).LayerIndx
+                    iz = RightFallbackSoil(kk)
                 Else
                     iz = Bw.MyLayers(jj).LayerIndx
                 End If
