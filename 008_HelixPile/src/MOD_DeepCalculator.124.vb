@@ -16,21 +16,14 @@ Partial Module MOD_DeepCalculator
             Dim tempToeFS As Double = DS.Staging(Windex).S(CriticalToe).ToeFS
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    Use a Toe FS= " & tempToeFS)
 
-            Try
-                ' If DS.Supports is Nothing, this line throws and the catch below falls back to
-                ' the no-supports routine. Any other exception in the supported path is passed on
-                ' to the caller.
-                Dim tempvar As Integer = DS.Supports.Count - 1
-
-                Return Optimize_ToeEmbedment_withSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, _
-                    DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(CriticalToe), _
-                     DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
-            Catch ex As Exception When DS.Supports Is Nothing
-
-                Return Optimize_ToeEmbedment_NoSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), _
+            ' Without a supports list the no-supports routine is used.
+            If DS.Supports Is Nothing Then Return Optimize_ToeEmbedment_NoSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), _
                     DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(CriticalToe), _
                                    DSindex, DS.UseCustomLineMode, TXT_MSG, PBAR, PBARbase, MyFRM, MyScratch, P3)
-            End Try
+
+            Return Optimize_ToeEmbedment_withSupports(CriticalToe, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, _
+                DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(CriticalToe), _
+                 DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
         End Function
 
         Private Shared Function Optimize_ToeEmbedment_NoSupports(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef ST As List(Of Stage), ByRef GWT As GroundWater, ByRef MyB As Boring, _

@@ -57,12 +57,8 @@ Partial Module MOD_DeepCalculator
 
             If Not MyScratch Is Nothing Then MyScratch.WriteMSG("    Use a Toe FS= " & minVal)
 
-            Try
-                Dim lastSupport As Integer = DS.Supports.Count - 1
-                Return Optimize_ToeEmbedment_withSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
-            Catch ex As Exception When DS.Supports Is Nothing
-                Return Optimize_ToeEmbedment_NoSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, DS.UseCustomLineMode, TXT_MSG, PBAR, PBARbase, MyFRM, MyScratch, P3)
-            End Try
+            If DS.Supports Is Nothing Then Return Optimize_ToeEmbedment_NoSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, DS.UseCustomLineMode, TXT_MSG, PBAR, PBARbase, MyFRM, MyScratch, P3)
+            Return Optimize_ToeEmbedment_withSupports(MyN, DS.Staging(Windex).Wres, DS.Staging(Windex).S, DS.Staging(Windex).Water, P3.Borings(DS.BoringIndex), DS.Supports, DS.DEEP_RED, MyI, Windex, tempsoils, tempUserCode, DS, TXT_Up, ImpactFromWindex(MyN), DSindex, TXT_MSG, PBAR, PBARbase, DS.UseCustomLineMode, MyFRM, MyScratch, P3)
 
 
         End Function
