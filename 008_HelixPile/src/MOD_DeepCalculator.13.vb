@@ -300,7 +300,14 @@ Partial Module MOD_DeepCalculator
 
         Dim TmpCustomPressure As New ModMain.CustomPressureEnvelope
         Dim tmpP As Double = ST.Drive_ActiveSlopeSettingsBelowGrade.PressureStart
-        If ST.Drive_ActiveSlopeSettingsBelowGrade.UseH Then tmpP = ST.Drive_ActiveSlopeSettingsBelowGrade.mH * Max(Max(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y) - WLEl, 0)
+        ' H is how far the higher surface sits above the start elevation, and it is never
+        ' negative. Example: surfaces at 10 and 4 with the start at 4 give H = 6, and mH = 0.5
+        ' gives a start pressure of 3.
+        Dim H1elR As Double
+        If ST.Drive_ActiveSlopeSettingsBelowGrade.UseH Then
+            H1elR = Max(Max(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y) - WLEl, 0)
+            tmpP = ST.Drive_ActiveSlopeSettingsBelowGrade.mH * H1elR
+        End If
 
         If OptRecordXML Then
             MyXML.Add_SimpleText("Calculate active side pressures below excavation with user defined passive slope method.")
@@ -309,12 +316,6 @@ Partial Module MOD_DeepCalculator
             Else
                 ' Wall will potentially develop active pressure higher above EXC. surface
                 ' This will allow to consider soil arching effect.
-                Dim H1elR As Double = Max(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y) - WLEl
-                ' H is how far the higher surface sits above the start elevation, and it is never
-                ' negative. Example: surfaces at 10 and 4 with the start at 4 give H = 6, and mH =
-                ' 0.5 gives a start pressure of 3.
-                H1elR = Max(H1elR, 0)
-
                 MyXML.Add_TwoParameterMultiply("P", "ao", "m", "", "H", "exc", Round(tmpP, 4) & DS.ProjectInfo.UnitS,
                                                " ", Round(ST.Drive_ActiveSlopeSettingsBelowGrade.mH, 4), Round(H1elR, 3))
                 MyXML.Add_SimpleEqual("P", "ao", Round(ST.Drive_ActiveSlopeSettingsBelowGrade.PressureStart, 4), DS.ProjectInfo.UnitS & " assumed starting passive pressure at")
