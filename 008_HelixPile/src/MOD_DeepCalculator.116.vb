@@ -318,16 +318,11 @@ Partial Module MOD_DeepCalculator
                             A = SZ_LineLoad(L.Item(Count).Px(MyN), L.Item(Count).Pz(MyN), v, DZ, DX, L.Item(Count).IsSurface)
 
                             SetSoilCaseLoadFactors(L.Item(Count).Type, s, LoadFactorQ1, LoadFactorQ2, False, False)
-                            If LoadType.IsPermanent(L.Item(Count).Type) Then
-                                Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
-                                ' qPermCalc is only added to here, never reset, and only for loads
-                                ' that LoadType.IsPermanent reports as permanent. The caller
-                                ' must initialise it.
-                                qPermCalc += A * LoadFactorQ1
-                            Else
-                                Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
-
-                            End If
+                            Calculate_SZ_LineLoads_AtPoint = Calculate_SZ_LineLoads_AtPoint + A * LoadFactorQ1
+                            ' qPermCalc is only added to here, never reset, and only for loads
+                            ' that LoadType.IsPermanent reports as permanent. The caller must
+                            ' initialise it.
+                            If LoadType.IsPermanent(L.Item(Count).Type) Then qPermCalc += A * LoadFactorQ1
                         End If
                     Next
                 Catch ex As Exception

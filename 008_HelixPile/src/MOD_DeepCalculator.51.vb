@@ -239,12 +239,8 @@ Partial Module MOD_DeepCalculator
                         dx = L(i).X - x
                         Tempsz = SZ_LineLoad(L(i).Px(MyN), L(i).Pz(MyN), v, dy, dx, L(i).IsSurface)
                         SetSoilCaseLoadFactors(L(i).Type, s, TempLoadFactor, TempLoadFactorEx, False, False)
-                        If LoadType.IsPermanent(L(i).Type) Then
-                            Z1 += Tempsz * TempLoadFactor
-                            qPermCalc += Tempsz * TempLoadFactor
-                        Else
-                            Z1 += Tempsz * TempLoadFactor
-                        End If
+                        Z1 += Tempsz * TempLoadFactor
+                        If LoadType.IsPermanent(L(i).Type) Then qPermCalc += Tempsz * TempLoadFactor
                     End If
                 Next
             Catch ex As Exception
