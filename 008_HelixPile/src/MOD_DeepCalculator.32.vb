@@ -408,7 +408,6 @@ Partial Module MOD_DeepCalculator
         Dim l_last As Integer
         Dim l As Integer
         Dim I As Integer = 0
-        Dim Nlayers As Integer
         Dim ubstage As Integer
         Dim g_stwaterleft As Double
         Dim g_stwaterleftcont As Double
@@ -417,7 +416,6 @@ Partial Module MOD_DeepCalculator
 
         ' Copied so the equivalent boring is built on B2eq rather than on MyB1.
         MyB1.CopyTo(B2eq, False, False)
-        Nlayers = B2eq.Nlayers
 
         ubstage = MyST.Count - 1
         For iStage As Integer = 0 To MyST.Count - 1
@@ -430,7 +428,6 @@ Partial Module MOD_DeepCalculator
 
         Next
 
-        Nlayers = B2eq.Nlayers
 
         For iStage As Integer = 0 To MyST.Count - 1
             ' This overwrites B2eq, so all left-side stages must be filled first. It uses each
