@@ -263,19 +263,10 @@ Partial Module MOD_DeepCalculator
         End Try
 
         Dim ElToeStems As Double
-        If IsCompletelyFail = False Then
-            For i = 0 To iBottom - 1
-                ElToeStems = MyW.RES.EL(icEl(i + 1))
-
-                imyM1(i) = FX_M1N(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW)
-                FX_M1(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW, MyWi)
-            Next
-        Else
-            For i = 0 To N_Supports - 1
-                imyM1(i) = FX_M1N(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW)
-                FX_M1(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW, MyWi)
-            Next
-        End If
+        For i = 0 To iBottom - 1
+            imyM1(i) = FX_M1N(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW)
+            FX_M1(MyN, PLeft, PRight, LineLoadPerSq, icEl(i), icEl(i + 1), MyW, MyWi)
+        Next
 
         If IsCompletelyFail = False Then
             ' The bottom joint has no span below it.
@@ -402,21 +393,13 @@ Partial Module MOD_DeepCalculator
         Next
 
 
-        If IsCompletelyFail = False Then
-            For i = 0 To iBottom - 1
-                Dim spanM As Double = imyM1(i) + ic2(i + 1)
-                ' The end moments of span i add equal and opposite shears at its two supports. A
-                ' sum of 12 on a span of 4 gives -3 at the top support and +3 at the bottom one.
-                msTop(i) = -spanM / ifB(i)
-                msBot(i + 1) = spanM / ifB(i)
-            Next
-        Else
-            For i = 0 To N_Supports - 1
-                myelev = imyM1(i) + ic2(i + 1)
-                msTop(i) = -myelev / ifB(i)
-                msBot(i + 1) = myelev / ifB(i)
-            Next
-        End If
+        For i = 0 To iBottom - 1
+            Dim spanM As Double = imyM1(i) + ic2(i + 1)
+            ' The end moments of span i add equal and opposite shears at its two supports. A
+            ' sum of 12 on a span of 4 gives -3 at the top support and +3 at the bottom one.
+            msTop(i) = -spanM / ifB(i)
+            msBot(i + 1) = spanM / ifB(i)
+        Next
 
         For i = 0 To iBottom
             RvB(i) = M1(i) + M2(i) + msTop(i) + msBot(i)
