@@ -84,6 +84,7 @@ Partial Module MOD_DeepCalculator
             End If
         Next
         MyST.ToeFS_CALC_TYPE = NumSupports + 1
+        Dim nActiveSupports As Integer = NumSupports
 
 
         '###############################################################
@@ -608,15 +609,13 @@ AB:
                 Place_CantDeflections(MyN, MyW, AXdx, AXFdx, AX5, M, VI, VJ, WLDRlocal, WLRESlocal, QL, DS.ProjectInfo, MyWinst)
 
                 Reallign_DX(MyN, MyW, aa(IndexSupportBot), aa(NumSupports - 1), AXdx, 0.0, 0.0, False, True, True)
-                If NumSupports - 1 >= 1 Then
-                    For J3 = NumSupports - 1 To 1 Step -1
-                        Try
-                            Reallign_DX(MyN, MyW, aa(J3), aa(J3 - 1), AXdx, 0.0, 0.0, False, True, False)
-                        Catch ex As Exception
-                            MsgBox(ex.ToString)
-                        End Try
-                    Next
-                End If
+                For J3 = NumSupports - 1 To 1 Step -1
+                    Try
+                        Reallign_DX(MyN, MyW, aa(J3), aa(J3 - 1), AXdx, 0.0, 0.0, False, True, False)
+                    Catch ex As Exception
+                        MsgBox(ex.ToString)
+                    End Try
+                Next
 
             End If
 
@@ -693,20 +692,13 @@ AB:
                 MyW.dx(J3, MyN) = AXdx(J3)
             Next J3
 
-            ih = cc.GetUpperBound(0)
-            NumSupports = -1
-            For i = 0 To MySP.Count - 1
-                If Not (MySP(i).Angle >= 80 And MySP(i).Angle <= 100) AndAlso MySP(i).IsActive(MyN) AndAlso (MySP(i).WallIndex = Windex Or MySP(i).WallIndexEnd = Windex) Then NumSupports = NumSupports + 1
-            Next
-
             ' When more supports are active than unique nodes, a shared node's reaction is split
             ' evenly among its dd + 1 supports, so 90 on a node with three supports places 30 on
             ' each.
-            If NumSupports > ih Then
+            If nActiveSupports > ih Then
                 For i5 = 0 To ih
                     k = Array.IndexOf(aa, cc(i5))
                     If k < 0 Then Continue For
-                    btm = MyW.RES.EL(aa(k))
                     For j5 = 0 To dd(i5)
                         MM = MomentV(k) / (dd(i5) + 1)
                         Place_SupportReaction(MyN, MySP(CInt(rr(i5, j5))), MyW.S, MM, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, MyWinst, DS.ProjectInfo)
