@@ -649,15 +649,13 @@ TOPWLout:
                     Place_CantDeflections(MyN, MyW, M_DX, M_DEF, V_PY1, V_M, V_VI, V_VJ, V_PY2, V_PY3, V_PL, DS.ProjectInfo, MyWinst)
 
                     Reallign_DX(MyN, MyW, SuppH(CB), SuppH(TopSupRow - 1), M_DX, 0.0, 0.0, False, True, True)
-                    If TopSupRow - 1 >= 1 Then
-                        For i = TopSupRow - 1 To 1 Step -1
-                            Try
-                                Reallign_DX(MyN, MyW, SuppH(i), SuppH(i - 1), M_DX, 0.0, 0.0, False, True, False)
-                            Catch Ex As Exception
-                                MsgBox(Ex.ToString)
-                            End Try
-                        Next i
-                    End If
+                    For i = TopSupRow - 1 To 1 Step -1
+                        Try
+                            Reallign_DX(MyN, MyW, SuppH(i), SuppH(i - 1), M_DX, 0.0, 0.0, False, True, False)
+                        Catch Ex As Exception
+                            MsgBox(Ex.ToString)
+                        End Try
+                    Next i
                 End If
 
 
@@ -753,7 +751,6 @@ TOPWLout:
                     For i = 0 To LastActiveSupport
                         Dim iSorted As Integer = Array.IndexOf(SuppH, TopSupRowU(i))
                         If iSorted < 0 Then Continue For
-                        MYEL = MyW.RES.EL(SuppH(iSorted))
                         For j = 0 To SuppIndex(i)
                             Dim zTotPX = SuppReaction(iSorted) / (SuppIndex(i) + 1)
                             Place_SupportReaction(MyN, MySP(SuppSP_2(i, j)), MyW.S, zTotPX, DR_Side, Windex, OptRecordXML, MyXML, FSeffectActions, MyWinst, DS.ProjectInfo)
