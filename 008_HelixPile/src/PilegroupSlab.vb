@@ -493,10 +493,7 @@ Class PilegroupSlab
         ' still contains triangles is rewritten with factor 0.95. The loop stops on exit code 0
         ' with a mesh that has no triangles.
         For i = 1 To 20
-            Dim myProcess As Process = System.Diagnostics.Process.Start(New ProcessStartInfo With {.FileName = meshDir + "\gmsh.exe", .Arguments = "MeshInput.geo -2 -o MeshOutput.msh -2", .WorkingDirectory = meshDir, .WindowStyle = ProcessWindowStyle.Normal})
-            myProcess.WaitForExit()
-            ExitCode = myProcess.ExitCode
-            myProcess.Dispose()
+            ExitCode = rungmsh(meshDir)
             If ExitCode = 0 AndAlso CheckIfTriangle(meshDir) = False Then Exit For
 
             If ExitCode <> 0 Then
