@@ -56,16 +56,11 @@ Partial Module MOD_DeepCalculator
                 ' so a node exactly on a boundary takes the lower layer's ratio.
                 For idx = 0 To Nd
                     'update the layer index
-                    If lyidx + 1 <= ILayer Then
-                        ' The layer index only moves down, past every layer top the node lies
-                        ' below, so EL is expected to fall as idx rises.
-                        If MyW.RES.EL(idx) < MyB.MyLayers(lyidx).EL And MyW.RES.EL(idx) > MyB.MyLayers(lyidx + 1).EL Then
-                            lyidx = lyidx
-                        End If
-                        Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) <= MyB.MyLayers(lyidx + 1).EL
-                            lyidx = lyidx + 1
-                        Loop
-                    End If
+                    ' The layer index only moves down, past every layer top the node lies
+                    ' below, so EL is expected to fall as idx rises.
+                    Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) <= MyB.MyLayers(lyidx + 1).EL
+                        lyidx = lyidx + 1
+                    Loop
                     ' Keeps the index within 1 to ILayer.
                     lyidx = Math.Min(lyidx, ILayer)
                     'set up the poisson value
@@ -74,14 +69,9 @@ Partial Module MOD_DeepCalculator
                 lyidx = 1
                 For idx = 0 To Nd
                     'update the layer index
-                    If lyidx + 1 <= ILayer Then
-                        If MyW.RES.EL(idx) < MyB.MyLayers(lyidx).EL And MyW.RES.EL(idx) >= MyB.MyLayers(lyidx + 1).EL Then
-                            lyidx = lyidx
-                        End If
-                        Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) < MyB.MyLayers(lyidx + 1).EL
-                            lyidx = lyidx + 1
-                        Loop
-                    End If
+                    Do While lyidx + 1 <= ILayer AndAlso MyW.RES.EL(idx) < MyB.MyLayers(lyidx + 1).EL
+                        lyidx = lyidx + 1
+                    Loop
                     lyidx = Math.Min(lyidx, ILayer)
                     'set up the poisson value
                     MyW.nPoissonI(idx) = MySoils(MyB.MyLayers(lyidx).LayerIndx).v
