@@ -358,15 +358,9 @@ Partial Module MOD_DeepCalculator
                 ' every layer top the spring lies below. This assumes both the layers and the
                 ' nodes run from high to low elevation.
                 For i = 0 To MyW.Nd  'LOOP OVER ALL (LEFT) SOIL SPRINGS
-                    If ns + 1 <= nL Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(ns).EL And MyW.RES.EL(i) > MyB.MyLayers(ns + 1).EL Then
-                            ns = ns
-                        End If
-                        Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(ns + 1).EL
-                            ns = ns + 1
-                        Loop
-
-                    End If
+                    Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(ns + 1).EL
+                        ns = ns + 1
+                    Loop
                     ' This keeps ns within the layer count for nodes below the deepest layer top.
                     ns = Math.Min(ns, nL)
                     If MySoils(MyB.MyLayers(ns).LayerIndx).SoilType = 1 Then MyW.SpLJ(i).InitialUndrained(MyN) = MySoils(MyB.MyLayers(ns).LayerIndx).IsUndrained
@@ -463,14 +457,9 @@ Partial Module MOD_DeepCalculator
 
                 For i = 0 To MyW.Nd  'LOOP OVER ALL (LEFT) SOIL SPRINGS
                     'LAYER ASSIGNMENT BEGIN
-                    If ns + 1 <= nL Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(ns).EL And MyW.RES.EL(i) >= MyB.MyLayers(ns + 1).EL Then
-                            ns = ns
-                        End If
-                        Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) < MyB.MyLayers(ns + 1).EL
-                            ns = ns + 1
-                        Loop
-                    End If
+                    Do While ns + 1 <= nL AndAlso MyW.RES.EL(i) < MyB.MyLayers(ns + 1).EL
+                        ns = ns + 1
+                    Loop
                     ns = Math.Min(ns, nL)
                     MyW.SpLI(i).SoilIndex(MyN) = MyB.MyLayers(ns).LayerIndx
                     MyW.SpLI(i).LayerIndex(MyN) = ns
