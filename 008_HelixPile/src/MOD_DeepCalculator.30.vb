@@ -207,17 +207,12 @@ Partial Module MOD_DeepCalculator
                 ' layer top the node lies below and never moves back, so this relies on RES.EL
                 ' falling as i grows.
                 For i = 0 To MyW.Nd
-                    If LayerCounter1 + 1 <= Nsp Then
-                        ' For the J springs a node at or below the top of the next layer moves to
-                        ' that layer, so a node exactly on the boundary takes the lower layer's
-                        ' properties.
-                        If MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1).EL And MyW.RES.EL(i) > MyB.MyLayers(LayerCounter1 + 1).EL Then
-                            LayerCounter1 = LayerCounter1
-                        End If
-                        Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) <= MyB.MyLayers(LayerCounter1 + 1).EL
-                            LayerCounter1 = LayerCounter1 + 1
-                        Loop
-                    End If
+                    ' For the J springs a node at or below the top of the next layer moves to
+                    ' that layer, so a node exactly on the boundary takes the lower layer's
+                    ' properties.
+                    Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) <= MyB.MyLayers(LayerCounter1 + 1).EL
+                        LayerCounter1 = LayerCounter1 + 1
+                    Loop
                     ' Keeps the pointer within 1 to Nsp.
                     LayerCounter1 = Math.Min(LayerCounter1, Nsp)
 
@@ -308,14 +303,9 @@ Partial Module MOD_DeepCalculator
                 Next i
                 LayerCounter1 = 1
                 For i = 0 To MyW.Nd
-                    If LayerCounter1 + 1 <= Nsp Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1).EL And MyW.RES.EL(i) >= MyB.MyLayers(LayerCounter1 + 1).EL Then
-                            LayerCounter1 = LayerCounter1
-                        End If
-                        Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1 + 1).EL
-                            LayerCounter1 = LayerCounter1 + 1
-                        Loop
-                    End If
+                    Do While LayerCounter1 + 1 <= Nsp AndAlso MyW.RES.EL(i) < MyB.MyLayers(LayerCounter1 + 1).EL
+                        LayerCounter1 = LayerCounter1 + 1
+                    Loop
 
                     LayerCounter1 = Math.Min(LayerCounter1, Nsp)
 
