@@ -106,17 +106,11 @@ Partial Module MOD_DeepCalculator
 
                         ' g only ever moves down, past as many layers as a node needs, and never back
                         ' up. The walk therefore relies on EL(i) falling as i rises.
-                        If g + 1 <= Nlayers Then
-                            If MyW.RES.EL(i) < MyB.MyLayers(g).EL And MyW.RES.EL(i) > MyB.MyLayers(g + 1).EL Then
-                                g = g
-                            End If
-                            ' This loop fills the J springs on both sides. A node exactly on the
-                            ' top of the next layer (<=) is placed in that lower layer.
-                            Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) <= MyB.MyLayers(g + 1).EL
-                                g = g + 1
-
-                            Loop
-                        End If
+                        ' This loop fills the J springs on both sides. A node exactly on the
+                        ' top of the next layer (<=) is placed in that lower layer.
+                        Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) <= MyB.MyLayers(g + 1).EL
+                            g = g + 1
+                        Loop
                         ' Keeps g at or below Nlayers so MyLayers(g) stays in range.
                         g = Math.Min(g, Nlayers)
 
@@ -159,16 +153,9 @@ Partial Module MOD_DeepCalculator
                     '*************Links with LayerIndex************************
                     For i = 0 To MyW.Nd
 
-                        If g + 1 <= Nlayers Then
-                            If MyW.RES.EL(i) < MyB.MyLayers(g).EL And MyW.RES.EL(i) >= MyB.MyLayers(g + 1).EL Then
-                                g = g
-                            End If
-
-                            Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) < MyB.MyLayers(g + 1).EL
-                                g = g + 1
-
-                            Loop
-                        End If
+                        Do While g + 1 <= Nlayers AndAlso MyW.RES.EL(i) < MyB.MyLayers(g + 1).EL
+                            g = g + 1
+                        Loop
                         g = Math.Min(g, Nlayers)
 
                         MyW.SpLI(i).SoilIndex(iStage) = MyB.MyLayers(g).LayerIndx
