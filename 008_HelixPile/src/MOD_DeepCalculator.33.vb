@@ -221,14 +221,11 @@ Partial Module MOD_DeepCalculator
                 j = 1
 
                 For i = 0 To MyW.Nd
-                    If j + 1 <= l Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) > MyB.MyLayers(j + 1).EL Then j = j
-                        ' A J node lying exactly on the top of the next layer (<=) is assigned to
-                        ' that lower layer.
-                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
-                            j = j + 1
-                        Loop
-                    End If
+                    ' A J node lying exactly on the top of the next layer (<=) is assigned to
+                    ' that lower layer.
+                    Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
+                        j = j + 1
+                    Loop
 
                     ' Min keeps j within the last layer, so nodes below the bottom layer take the
                     ' bottom layer's properties.
@@ -257,14 +254,9 @@ Partial Module MOD_DeepCalculator
                 j = 1
                 For i = 0 To MyW.Nd
 
-                    If j + 1 <= l Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) >= MyB.MyLayers(j + 1).EL Then
-                            j = j
-                        End If
-                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
-                            j = j + 1
-                        Loop
-                    End If
+                    Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
+                        j = j + 1
+                    Loop
                     j = Min(j, l)
 
                     MyW.SpLI(i).SoilIndex(MyN) = MyB.MyLayers(j).LayerIndx
@@ -348,12 +340,9 @@ Partial Module MOD_DeepCalculator
                 j = 1
 
                 For i = 0 To MyW.Nd
-                    If j + 1 <= l Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) > MyB.MyLayers(j + 1).EL Then j = j
-                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
-                            j = j + 1
-                        Loop
-                    End If
+                    Do While j + 1 <= l AndAlso MyW.RES.EL(i) <= MyB.MyLayers(j + 1).EL
+                        j = j + 1
+                    Loop
 
                     j = Min(j, l)
                     'right spring soil props
@@ -379,14 +368,9 @@ Partial Module MOD_DeepCalculator
                 j = 1
                 For i = 0 To MyW.Nd
 
-                    If j + 1 <= l Then
-                        If MyW.RES.EL(i) < MyB.MyLayers(j).EL And MyW.RES.EL(i) >= MyB.MyLayers(j + 1).EL Then
-                            j = j
-                        End If
-                        Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
-                            j = j + 1
-                        Loop
-                    End If
+                    Do While j + 1 <= l AndAlso MyW.RES.EL(i) < MyB.MyLayers(j + 1).EL
+                        j = j + 1
+                    Loop
                     j = Min(j, l)
 
                     MyW.SpRI(i).SoilIndex(MyN) = MyB.MyLayers(j).LayerIndx
