@@ -193,14 +193,9 @@ Partial Module MOD_DeepCalculator
                         ' mInd only moves down, past every layer top the node lies below. The search
                         ' therefore expects node elevations in descending order, and it starts
                         ' again from layer 1 in each pass.
-                        If mInd + 1 <= Nlayers Then
-                            If MyW.RES.EL(n) < MyB.MyLayers(mInd).EL And MyW.RES.EL(n) > MyB.MyLayers(mInd + 1).EL Then
-                                mInd = mInd
-                            End If
-                            Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) <= MyB.MyLayers(mInd + 1).EL
-                                mInd = mInd + 1
-                            Loop
-                        End If
+                        Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) <= MyB.MyLayers(mInd + 1).EL
+                            mInd = mInd + 1
+                        Loop
                         ' Nodes below the top of the last layer stay in the last layer.
                         mInd = Min(mInd, Nlayers)
                         If MySoils(MyB.MyLayers(mInd).LayerIndx).SoilType = SoilType.Cohesive Then
@@ -292,19 +287,14 @@ Partial Module MOD_DeepCalculator
                     mInd = 1
 
                     For n = 0 To MyW.Nd
-                        If mInd + 1 <= Nlayers Then
-                            ' This pass uses a strict "<" where the first pass uses "<=". So a
-                            ' node exactly on a layer top stays in the upper layer for SpLI but
-                            ' moves to the lower layer for SpLJ. Example: layer 2 starts at EL
-                            ' -3.0 and a node sits at -3.0; SpLJ gets layer 2 and SpLI keeps layer
-                            ' 1.
-                            If MyW.RES.EL(n) < MyB.MyLayers(mInd).EL And MyW.RES.EL(n) >= MyB.MyLayers(mInd + 1).EL Then
-                                mInd = mInd
-                            End If
-                            Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) < MyB.MyLayers(mInd + 1).EL
-                                mInd = mInd + 1
-                            Loop
-                        End If
+                        ' This pass uses a strict "<" where the first pass uses "<=". So a
+                        ' node exactly on a layer top stays in the upper layer for SpLI but
+                        ' moves to the lower layer for SpLJ. Example: layer 2 starts at EL
+                        ' -3.0 and a node sits at -3.0; SpLJ gets layer 2 and SpLI keeps layer
+                        ' 1.
+                        Do While mInd + 1 <= Nlayers AndAlso MyW.RES.EL(n) < MyB.MyLayers(mInd + 1).EL
+                            mInd = mInd + 1
+                        Loop
                         mInd = Min(mInd, Nlayers)
                         MyW.SpLI(n).SoilIndex(MyN) = MyB.MyLayers(mInd).LayerIndx
                         MyW.SpLI(n).LayerIndex(MyN) = mInd
