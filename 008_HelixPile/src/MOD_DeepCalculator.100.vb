@@ -228,17 +228,10 @@ Partial Module MOD_DeepCalculator
                         ' This pass fills the J end. The walk only moves down, past every layer
                         ' top the node lies below. It relies on RES.EL falling as i grows and on
                         ' MyLayers being ordered top to bottom from index 1.
-                        If CurrentZone + 1 <= NZones Then
-                            'Check to see if there is another zone below
-                            'Zone boundary condition
-                            If MyW.RES.EL(i) < MyB.MyLayers(CurrentZone).EL And MyW.RES.EL(i) > MyB.MyLayers(CurrentZone + 1).EL Then 'Z2000
-                                CurrentZone = CurrentZone
-                            End If
-                            'Change zones condition
-                            Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) <= MyB.MyLayers(CurrentZone + 1).EL
-                                CurrentZone = CurrentZone + 1
-                            Loop
-                        End If
+                        'Change zones condition
+                        Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) <= MyB.MyLayers(CurrentZone + 1).EL
+                            CurrentZone = CurrentZone + 1
+                        Loop
 
                         ' Keeps the zone index within the layer count.
                         CurrentZone = Math.Min(CurrentZone, NZones)
@@ -349,17 +342,10 @@ Partial Module MOD_DeepCalculator
                     'Look for zone boundaries for the Right Spring Soil Strengths
                     For i = 0 To MyW.Nd
 
-                        If CurrentZone + 1 <= NZones Then
-                            'Check to see if there is another zone below
-                            'Zone boundary condition
-                            If MyW.RES.EL(i) < MyB.MyLayers(CurrentZone).EL And MyW.RES.EL(i) >= MyB.MyLayers(CurrentZone + 1).EL Then 'Z2000
-                                CurrentZone = CurrentZone
-                            End If
-                            'Change zones condition
-                            Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) < MyB.MyLayers(CurrentZone + 1).EL
-                                CurrentZone = CurrentZone + 1
-                            Loop
-                        End If
+                        'Change zones condition
+                        Do While CurrentZone + 1 <= NZones AndAlso MyW.RES.EL(i) < MyB.MyLayers(CurrentZone + 1).EL
+                            CurrentZone = CurrentZone + 1
+                        Loop
 
                         CurrentZone = Math.Min(CurrentZone, NZones)
 
