@@ -140,14 +140,9 @@ Partial Module MOD_DeepCalculator
                         ' below. Nodes must therefore run from top to bottom, and layer tops must
                         ' fall as the index rises.
                         For i = 0 To j
-                            If Lay + 1 <= NL Then
-                                If MyW.RES.EL(i) < MyB.MyLayers(Lay).EL And MyW.RES.EL(i) > MyB.MyLayers(Lay + 1).EL Then
-                                    Lay = Lay
-                                End If
-                                Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(Lay + 1).EL
-                                    Lay = Lay + 1
-                                Loop
-                            End If
+                            Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) <= MyB.MyLayers(Lay + 1).EL
+                                Lay = Lay + 1
+                            Loop
                             ' Keeps Lay within 1..NL, since layers are indexed from 1.
                             Lay = Math.Min(Lay, NL)
                             NSt = MySoils(MyB.MyLayers(Lay).LayerIndx).SoilType
@@ -185,14 +180,9 @@ Partial Module MOD_DeepCalculator
 
                         j = MyW.Nd
                         For i = 0 To j
-                            If Lay + 1 <= NL Then
-                                If MyW.RES.EL(i) < MyB.MyLayers(Lay).EL And MyW.RES.EL(i) >= MyB.MyLayers(Lay + 1).EL Then
-                                    Lay = Lay
-                                End If
-                                Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) < MyB.MyLayers(Lay + 1).EL
-                                    Lay = Lay + 1
-                                Loop
-                            End If
+                            Do While Lay + 1 <= NL AndAlso MyW.RES.EL(i) < MyB.MyLayers(Lay + 1).EL
+                                Lay = Lay + 1
+                            Loop
                             Lay = Math.Min(Lay, NL)
                             MyW.SpLI(i).SoilIndex(StW) = MyB.MyLayers(Lay).LayerIndx
                             MyW.SpRI(i).SoilIndex(StW) = MyB.MyLayers(Lay).LayerIndx
