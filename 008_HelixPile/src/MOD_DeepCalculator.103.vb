@@ -120,16 +120,11 @@ Partial Module MOD_DeepCalculator
                     iL = 1
                     'left side Load and Stiffness diagrams J-side
                     For I = 0 To MyW.Nd
-                        If iL + 1 <= n Then
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) > MyB.MyLayers(iL + 1).EL Then
-                                iL = iL
-                            End If
-                            ' The J side uses <=, so a node exactly on a boundary takes the lower
-                            ' layer. With layer ELs of 0 and -5, a node at -5 gets layer 2.
-                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
-                                iL = iL + 1
-                            Loop
-                        End If
+                        ' The J side uses <=, so a node exactly on a boundary takes the lower
+                        ' layer. With layer ELs of 0 and -5, a node at -5 gets layer 2.
+                        Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
+                            iL = iL + 1
+                        Loop
                         ' Keeps iL within 1..n, so MyLayers is never indexed past the last layer.
                         iL = Math.Min(iL, n)
                         If MySoils(MyB.MyLayers(iL).LayerIndx).SoilType = 1 Then MyW.SpLJ(I).InitialUndrained(MyN) = MySoils(MyB.MyLayers(iL).LayerIndx).IsUndrained
@@ -151,14 +146,9 @@ Partial Module MOD_DeepCalculator
                     iL = 1
                     'Left side Load and Stiffness diagrams I-side
                     For I = 0 To MyW.Nd
-                        If iL + 1 <= n Then
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) >= MyB.MyLayers(iL + 1).EL Then
-                                iL = iL
-                            End If
-                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
-                                iL = iL + 1
-                            Loop
-                        End If
+                        Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
+                            iL = iL + 1
+                        Loop
                         iL = Math.Min(iL, n)
                         MyW.SpLI(I).SoilIndex(MyN) = MyB.MyLayers(iL).LayerIndx
                         MyW.SpLI(I).LayerIndex(MyN) = iL
@@ -251,14 +241,9 @@ Partial Module MOD_DeepCalculator
                     iL = 1
                     'Right Load and  Stiffness diagrams J-side
                     For I = 0 To MyW.Nd
-                        If iL + 1 <= n Then
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) > MyB.MyLayers(iL + 1).EL Then
-                                iL = iL
-                            End If
-                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
-                                iL = iL + 1
-                            Loop
-                        End If
+                        Do While iL + 1 <= n AndAlso MyW.RES.EL(I) <= MyB.MyLayers(iL + 1).EL
+                            iL = iL + 1
+                        Loop
                         iL = Math.Min(iL, n)
                         If MySoils(MyB.MyLayers(iL).LayerIndx).SoilType = 1 Then MyW.SpRJ(I).InitialUndrained(MyN) = MySoils(MyB.MyLayers(iL).LayerIndx).IsUndrained
                         MyW.SpRJ(I).SoilIndex(MyN) = MyB.MyLayers(iL).LayerIndx
@@ -279,14 +264,9 @@ Partial Module MOD_DeepCalculator
                     iL = 1
                     'Right Load and Stiffness diagrams I-side
                     For I = 0 To MyW.Nd
-                        If iL + 1 <= n Then
-                            If MyW.RES.EL(I) < MyB.MyLayers(iL).EL And MyW.RES.EL(I) >= MyB.MyLayers(iL + 1).EL Then
-                                iL = iL
-                            End If
-                            Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
-                                iL = iL + 1
-                            Loop
-                        End If
+                        Do While iL + 1 <= n AndAlso MyW.RES.EL(I) < MyB.MyLayers(iL + 1).EL
+                            iL = iL + 1
+                        Loop
                         ' Same clamp as on the J side, keeping iL within 1..n.
                         iL = Math.Min(iL, n)
                         MyW.SpRI(I).SoilIndex(MyN) = MyB.MyLayers(iL).LayerIndx
