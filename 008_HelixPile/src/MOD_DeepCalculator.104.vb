@@ -185,16 +185,11 @@ Partial Module MOD_DeepCalculator
                         ' This first pass fills only the J springs (LJ, RJ). The layer index
                         ' starts at 1, never moves back and moves past every layer top the node
                         ' lies below, so nodes must run from top to bottom in EL.
-                        If i + 1 <= Ly Then
-                            If MyW.RES.EL(k) < MyB.MyLayers(i).EL And MyW.RES.EL(k) > MyB.MyLayers(i + 1).EL Then
-                                i = i
-                            End If
-                            ' Uses <=, so for the J springs a node exactly at the next layer's EL
-                            ' already belongs to the lower layer.
-                            Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) <= MyB.MyLayers(i + 1).EL
-                                i = i + 1
-                            Loop
-                        End If
+                        ' Uses <=, so for the J springs a node exactly at the next layer's EL
+                        ' already belongs to the lower layer.
+                        Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) <= MyB.MyLayers(i + 1).EL
+                            i = i + 1
+                        Loop
                         ' Keeps i within the layer count for nodes below the last layer's EL.
                         i = Min(i, Ly)
                         Fs = 1.0
@@ -280,14 +275,9 @@ Partial Module MOD_DeepCalculator
                     ' The layer search restarts from the top for the I-spring pass.
                     i = 1
                     For k = 0 To MyW.Nd()
-                        If i + 1 <= Ly Then
-                            If MyW.RES.EL(k) < MyB.MyLayers(i).EL And MyW.RES.EL(k) >= MyB.MyLayers(i + 1).EL Then
-                                i = i
-                            End If
-                            Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) < MyB.MyLayers(i + 1).EL
-                                i = i + 1
-                            Loop
-                        End If
+                        Do While i + 1 <= Ly AndAlso MyW.RES.EL(k) < MyB.MyLayers(i + 1).EL
+                            i = i + 1
+                        Loop
                         i = Min(i, Ly)
                         Fs = 1.0
                         Fsu = 1.0
