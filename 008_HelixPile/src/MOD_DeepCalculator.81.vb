@@ -275,6 +275,7 @@ Partial Module MOD_DeepCalculator
             UB = 0 : MyDB = 0
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dmin = UB
+            If ST.SETTL_Calc And ST.SETTL_Calculated Then
             countActive = -1
             countFailed = 0
             For i = 0 To tCount
@@ -289,6 +290,7 @@ Partial Module MOD_DeepCalculator
             UB = 0 : MyDB = 0
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dvmax = MyDB
+            End If
             If ST.Use_FS_Embed Then
                 countActive = -1
                 countFailed = 0
@@ -402,6 +404,7 @@ Partial Module MOD_DeepCalculator
             UB = 0 : MyDB = 0
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dmin = UB
+            If ST.SETTL_Calc And ST.SETTL_Calculated Then
             countActive = -1
             countFailed = 0
             For i = 0 To tCount
@@ -416,6 +419,7 @@ Partial Module MOD_DeepCalculator
             UB = 0 : MyDB = 0
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dvmax = MyDB
+            End If
             If ST.Use_FS_Embed Then
                 countActive = -1
                 countFailed = 0
