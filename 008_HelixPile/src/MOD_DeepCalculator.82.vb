@@ -372,6 +372,8 @@ Partial Module MOD_DeepCalculator
         ' The note is placed 20 pixels per table row plus 30 below MyYo. With 13 rows that is MyYo
         ' + 290.
         g.DrawString(strtemp, myFont, SolidBrush1, MyXo, MyYo + (CellText.GetUpperBound(1) + 1) * 20 + 30)
+        myFont.Dispose()
+        SolidBrush1.Dispose()
     End Sub
 
     ''' <summary>
@@ -692,6 +694,8 @@ Partial Module MOD_DeepCalculator
         End If
         ' The note uses the same offset as the all-stages table: 13 rows at 20 pixels plus 30.
         g.DrawString(strtemp, myFont, SolidBrush1, MyXo, MyYo + (CellText.GetUpperBound(1) + 1) * 20 + 30)
+        myFont.Dispose()
+        SolidBrush1.Dispose()
     End Sub
 
 End Module
