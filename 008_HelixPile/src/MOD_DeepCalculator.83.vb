@@ -264,6 +264,9 @@ Partial Module MOD_DeepCalculator
                                                                       ConcreteCodes(ConcreteCodeIndex), P3.WallSections, P3)
                             End If
                         Catch ex As Exception
+                            Calc_Message = "Wall element " + CStr(StageIndex) + " capacity calculation failed: " + ex.Message + vbCrLf
+                            Update_TXTbox(TXT_UP, Calc_Message)
+                            If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        " & Calc_Message)
                         End Try
 
                     Next StageIndex
@@ -285,7 +288,7 @@ Partial Module MOD_DeepCalculator
     End Sub
     ''' <summary>
     ''' Updates tunnel design for every stage with that stage's code. A failure in one stage is
-    ''' swallowed and the next stage still runs.
+    ''' reported and the next stage still runs.
     ''' </summary>
     Sub UpdatetunnelChecks(ByRef DS As DesignSection, ByRef TXT_UP As TextBox, ByRef Windex As Integer,
                                ByRef UserSoilCodeIndex1 As Integer, ByRef tempCode1 As General_SoilCode,
@@ -304,7 +307,9 @@ Partial Module MOD_DeepCalculator
                                              P3.Soils, tempCode1, DS, DSindex, UseCustomLineMode, False, tempECHO, MySpaceS, P3)
 
                 Catch ex As Exception
-
+                    Calc_Message = "Tunnel capacity checks failed, stage: " + CStr(Stageindex) + ": " + ex.Message + vbCrLf
+                    Update_TXTbox(TXT_UP, Calc_Message)
+                    If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        " & Calc_Message)
                 End Try
             ElseIf DS.Staging(0).S(Stageindex).UseMultipleCodes = True Then
                 Try
@@ -319,6 +324,9 @@ Partial Module MOD_DeepCalculator
                                               DSindex, UseCustomLineMode, False, tempECHO, MySpaceS, P3)
 
                 Catch ex As Exception
+                    Calc_Message = "Tunnel capacity checks failed, stage: " + CStr(Stageindex) + ": " + ex.Message + vbCrLf
+                    Update_TXTbox(TXT_UP, Calc_Message)
+                    If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        " & Calc_Message)
                 End Try
             End If
         Next Stageindex
@@ -345,7 +353,9 @@ Partial Module MOD_DeepCalculator
                                                DSindex, UseCustomLineMode, False, tempECHO, MySpaceS, P3)
 
                 Catch ex As Exception
-
+                    Calc_Message = "Support capacity checks failed for wall " + CStr(Windex) + ", stage: " + CStr(Stageindex) + ": " + ex.Message + vbCrLf
+                    Update_TXTbox(TXT_UP, Calc_Message)
+                    If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        " & Calc_Message)
                 End Try
             ElseIf DS.Staging(0).S(Stageindex).UseMultipleCodes = True Then
                 Try
@@ -360,6 +370,9 @@ Partial Module MOD_DeepCalculator
                                                  UseCustomLineMode, False, tempECHO, MySpaceS, P3)
 
                 Catch ex As Exception
+                    Calc_Message = "Support capacity checks failed for wall " + CStr(Windex) + ", stage: " + CStr(Stageindex) + ": " + ex.Message + vbCrLf
+                    Update_TXTbox(TXT_UP, Calc_Message)
+                    If MyScratch IsNot Nothing Then MyScratch.WriteMSG("        " & Calc_Message)
                 End Try
             End If
         Next Stageindex
