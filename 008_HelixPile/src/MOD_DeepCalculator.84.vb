@@ -386,6 +386,7 @@ RightWallDesign:
             Next
 
 
+            n = 0
             For i = 0 To Nbed - 1
 
                 ' The last interval is skipped, so the bottom node keeps Top - L. Ties here go to
