@@ -364,12 +364,12 @@ Code_Calc_Loop:
 
 
                 If DS.Staging(0).S(0).UseMultipleCodes Then
-                    ' Takes the first code in CODE_LIST_TEMP whose Mult_Codes flag is still set.
+                    ' Takes the next code in CODE_LIST_TEMP after the CODENUMBER + 1 already run.
                     ' CODENUMBER1 holds the user code index, while CODENUMBER counts passes. When
                     ' no flag is set, control goes straight to END_REDESIGN_LOOP and no composite
                     ' envelopes are built.
                     For Each j In CODE_LIST_TEMP
-                        If DS.Staging(0).S(0).Mult_Codes(j) Then
+                        If DS.Staging(0).S(0).Mult_Codes(j) AndAlso CODE_LIST_TEMP.IndexOf(j) > CODENUMBER Then
                             TEMPSOILCODE1.S(0) = UserSoilCodes(j).S(0).Clone()
                             TEMPSOILCODE1.ConsequenceFactors = ConsequenceFactor.CloneList(UserSoilCodes(j).ConsequenceFactors)
                             CODENUMBER += 1
@@ -949,7 +949,6 @@ STATISTICEND:
                     ' CODE_LIST_TEMP. Only then does END_CODE_LOOP copy the composite results into
                     ' the walls.
                     If CODENUMBER >= CODE_LIST_TEMP.Count - 1 Then GoTo END_CODE_LOOP
-                    CODENUMBER += 1
 
                     If DS.UseSprings Then
                         For j = 0 To DS.GetNumberOfWalls
