@@ -338,7 +338,7 @@ Partial Module MOD_DeepCalculator
 			' The first wall has nothing to its left and the last wall nothing to its right, so
 			' those cases return before any list is built.
 			If Windex = 0 And DR_Side <= 0 Then Exit Sub 'we do not ask right of left wall
-			If Windex = DS.GetNumberOfWalls And DR_Side >= 0 Then Exit Sub 'we do not ask left of right wall
+			If Windex = DS.GetNumberOfWalls And DR_Side > 0 Then Exit Sub 'we do not ask left of right wall
 
 			'if no wall below then we do not ask for the impact on 
 			'regardless whether it exceeds the slip surface
@@ -391,15 +391,15 @@ Partial Module MOD_DeepCalculator
 						SurcharSurfID.Add(Xsurf)
 					Next
 				Next
-				' Only wall 0 is checked, since istart is always 0 on this side.
-				If DS.Staging(istart).MyWall.UseRT_Wall = True Then
-					If DS.Staging(istart).S(MyN).BaseWallIsActive = True Then
+				' Only the neighbouring wall iend is checked on this side.
+				If DS.Staging(iend).MyWall.UseRT_Wall = True Then
+					If DS.Staging(iend).S(MyN).BaseWallIsActive = True Then
 						Dim pindex As Integer
 						' Trims trailing points whose X lies past the base's first x. It stops at
 						' the first point that does not, so an earlier point past x(0) is kept.
 						Do
 							pindex = SurcharSurfID.Count - 1
-							If SurcharSurfID(pindex).X > DS.Staging(istart).RT_Wal.x(0) Then 'you set the base below the slope
+							If SurcharSurfID(pindex).X > DS.Staging(iend).RT_Wal.x(0) Then 'you set the base below the slope
 								SurcharSurfID.RemoveAt(pindex)
 							Else
 								Exit Do
@@ -409,9 +409,9 @@ Partial Module MOD_DeepCalculator
 						pindex = SurcharSurfID.Count - 1
 						' Closes the surface exactly at the base edge with a point on the general
 						' surface. Nothing is added when the last point already sits at x(0).
-						If DS.Staging(istart).RT_Wal.x(0) > SurcharSurfID(pindex).X Then
+						If DS.Staging(iend).RT_Wal.x(0) > SurcharSurfID(pindex).X Then
 							Dim ynew As Double
-							Xsurf.X = DS.Staging(istart).RT_Wal.x(0)
+							Xsurf.X = DS.Staging(iend).RT_Wal.x(0)
 							ynew = Y_SurfaceGeneral(MyN, Xsurf.X, DS, P3)
 							Xsurf.Y = ynew
 							SurcharSurfID.Add(Xsurf)
