@@ -66,8 +66,8 @@ Partial Module MOD_DeepCalculator
 
             For StageIndex = 0 To StageMax
                 For Windex = 0 To WallMax
-                    ' Reset on every pass, so a wall whose calculation throws gets driving side 0
-                    ' rather than the previous wall's value.
+                    ' Reset on every pass, so no wall starts from the previous wall's value; a
+                    ' calculation that throws is passed on to the caller.
                     DrivingSideN = 0
                     MyBoring = New Boring(False, False)
                     Try
@@ -96,6 +96,7 @@ Partial Module MOD_DeepCalculator
                                 P3)
 
                     Catch ex As Exception
+                        Throw
                     End Try
                     DS.Staging(Windex).S(StageIndex).DR_Side = CInt(DrivingSideN)
                 Next
