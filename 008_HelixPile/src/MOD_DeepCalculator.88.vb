@@ -204,7 +204,7 @@ Partial Module MOD_DeepCalculator
                     Dim SourFRinit As Double = 0.0#
                     If DS.Supports(locI).WallIndex = Windex Then
                         Call MSE_SetSupportKoV1svb(MyW, MyN, DS.Supports(locI), ixMSEstage, sigv1, sigVeff, Kj, DS.ProjectInfo, MyXML)
-                        SourFRinit = MyW.SpLJ(ixMSEstage).Fr(MyN)
+                        If tempWBindex <= 0 Then SourFRinit = MyW.SpLJ(ixMSEstage).Fr(MyN) Else SourFRinit = MyW.SpRJ(ixMSEstage).Fr(MyN)
                         If tempWBindex <= 0 Then 'for left excavation
                             ALPHa0 = MyW.BL(ixMSEstage)
                             ' BAcT1 is the wall-side x of the surface polyline: the last point of
@@ -216,7 +216,7 @@ Partial Module MOD_DeepCalculator
                         End If
                     Else
                         Wall_IX = Find_iAtEL(DS.WallResult(DS.Supports(locI).WallIndex).RES.EL, DS.Supports(locI).Z)
-                        SourFRinit = MyW.SpLJ(Wall_IX).Fr(MyN)
+                        If tempWBindex <= 0 Then SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpLJ(Wall_IX).Fr(MyN) Else SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpRJ(Wall_IX).Fr(MyN)
                         Call MSE_SetSupportKoV1svb(DS.WallResult(DS.Supports(locI).WallIndex), MyN, DS.Supports(locI), Wall_IX, sigv1, sigVeff, Kj, DS.ProjectInfo, MyXML)
                         If tempWBindex <= 0 Then 'for left excavation
                             ALPHa0 = DS.WallResult(DS.Supports(locI).WallIndex).BL(Wall_IX)
@@ -730,11 +730,11 @@ Partial Module MOD_DeepCalculator
                                 SBhT2 = (Math.Cos(DRsurFHI + Si) ^ 2.0#) / ((Math.Cos(Si) ^ 3.0#) * ((1.0# + (Math.Sin(DRsurFHI) / Math.Cos(Si))) ^ 2.0#))
 
                                 MyXML.Add_FractionOneByTwo("K", "abh", "[cos(" & GREEK_PHI & " + " & GREEK_omega & ")]", "", "2", "[cos(" & GREEK_omega & ")]", "", "3", "[1 + sin(" & GREEK_PHI & ") / cos(" & GREEK_omega & ")]", "", "2", Math.Round(SBhT2, 3), " from Allen 2018")
-                                ' With PhA = 0.3 and SBhT2 = 0.25, the batter factor is 1.2^0.4 =
-                                ' 1.076. A vertical wall keeps 1.0, so the zb adjustment below is
+                                ' With Kai = 0.3 and SBhT2 = 0.25, the batter factor is (0.25/0.3)^0.4 =
+                                ' 0.930. A vertical wall keeps 1.0, so the zb adjustment below is
                                 ' skipped.
-                                FaceBatterBETA = (PhA / SBhT2) ^ (0.4)
-                                MyXML.Add_FractionSimple(GREEK_PHI, "fb", "", "K", "a.rankine", "", "", "K", "abh", "", "0.4", Math.Round(FaceBatterBETA, 3), " batter face factor")
+                                FaceBatterBETA = (SBhT2 / Kai) ^ (0.4)
+                                MyXML.Add_FractionSimple(GREEK_PHI, "fb", "", "K", "abh", "", "", "K", "a.rankine", "", "0.4", Math.Round(FaceBatterBETA, 3), " batter face factor")
                             End If
 
                             Dim AASHTOZ As Double
@@ -843,7 +843,7 @@ Partial Module MOD_DeepCalculator
                             MyXML.Add_OneParameterMergeTwoParameterFractionWithExponent(GREEK_PHI, "fs", "0.57", "", "", "s.global F", "f", "p", "atm", Math.Round(SPACE, 3), " per Allen 2018", "0.15")
 
 
-                            intT = MSE_Tmax_StiffnessSimpleExtended(Ko, SigVave, DTmax, PhA, 1.0#, AVE_PHIg, Href, hD, MyXML, FaceBatterBETA, CFAC, SPACE)
+                            intT = MSE_Tmax_StiffnessSimpleExtended(Ko, SigVave, DTmax, PhA, RSviaLOCs, AVE_PHIg, Href, hD, MyXML, FaceBatterBETA, CFAC, SPACE)
 
                         Case Else
 
@@ -863,8 +863,9 @@ Partial Module MOD_DeepCalculator
                         Dim TWallMAG As Double
                         ' The soil reaction over the zone is scaled so that its total matches the
                         ' reinforcement force. With intT = 18, S = 1 and an initial force of 12,
-                        ' the factor is 1.5. A zero initial force gives Infinity.
-                        TWallMAG = intT * MyW.S / InitialSupportPressure
+                        ' the factor is 1.5. A zero initial force leaves the factor at 1.
+                        TWallMAG = 1.0#
+                        If InitialSupportPressure <> 0.0# Then TWallMAG = intT * MyW.S / InitialSupportPressure
                         MyXML.Add_SimpleEqual("Hor. Wall Spacing", "h", Math.Round(MyW.S, 3), MyI.UnitL)
                         MyXML.Add_FractionTwoByOne("m", "", "T", "max.1." & locI, "", "Wall Spacing", "h", "", "T", "soil.H0." & locI, "", Math.Round(TWallMAG, 3), " mult. factor for original pressures")
                         ' This changes MyW's soil reaction between iA and ib. The stiffness
@@ -907,7 +908,7 @@ Partial Module MOD_DeepCalculator
                             End If
                             If counT < lastCountV1 Then
                                 ShowLoadBelow = True
-                                EL_LineLoadAbove = DS.Supports(MSEreinfListLOWEST(counT + 1)).Z
+                                EL_LineLoadBelow = DS.Supports(MSEreinfListLOWEST(counT + 1)).Z
                             End If
                             For Each Rongx As LineLoad In DS.LineLoads
                                 tempCountLL = tempCountLL + 1
