@@ -91,14 +91,14 @@ Partial Module MOD_DeepCalculator
                 ' With a single support, jbot stays at the wall bottom, because the midpoint needs
                 ' a next support.
                 If jtop = 0 Then
-                    ' jTopW is set only here, so every layer's height below is measured from
-                    ' EL(0).
-                    jTopW = 0
+                    ' The first layer is measured from ELtop; each later layer starts at the
+                    ' bottom of the layer above.
+                    jTopW = Find_iAtEL(MyW.RES.EL, ELtop)
                     If jLastSupport > 0 Then
                         ' The layer bottom is the mid-level between this support and the next one
                         ' in iSP.
                         H_i = (Zsup + DS.Supports(iSP(jtop + 1)).Z) * 0.5  ' first layer, deepest level is for 2layers  ' this is default for multiple layer supports, for the first one
-                        jbot = Find_iAtEL(W.RES.EL, H_i)
+                        jbot = Find_iAtEL(MyW.RES.EL, H_i)
                     End If
                 ElseIf jtop = jLastSupport Then
 
@@ -107,10 +107,11 @@ Partial Module MOD_DeepCalculator
 
                 Else
                     H_i = (Zsup + DS.Supports(iSP(jtop + 1)).Z) * 0.5  ' first layer, deepest level is for 2layers
-                    jbot = Find_iAtEL(W.RES.EL, H_i)
+                    jbot = Find_iAtEL(MyW.RES.EL, H_i)
                 End If
 
                 Dim Hi = MyW.RES.EL(jTopW) - MyW.RES.EL(jbot)
+                jTopW = jbot
 
                 Dim MSEstiffness = MSE_Stiffness(DS.Supports(i), P3, MyXML, i)
                 ' The return variable holds the current layer's value until it is replaced by the
@@ -150,7 +151,7 @@ Partial Module MOD_DeepCalculator
                     ' Axial stiffness spread over the horizontal spacing and the total strip
                     ' length Lfix + Lfree.
                     J = P3.SteelStrips(i).E * P3.SteelStrips(i).GetArea() * P3.GeneralInfo.ConvFY / SP.S / (SP.Lfix + SP.Lfree)
-                    If Not MyXML Is Nothing Then MyXML.Add_FractionTwoByTwo("s", "stiff." & iSP, "E", "", "", "A", "", "", "S", "hor", "", "L", "tot", "", "v1", " steel strip stiffness")
+                    If Not MyXML Is Nothing Then MyXML.Add_FractionTwoByTwo("s", "stiff." & iSP, "E", "", "", "A", "", "", "S", "hor", "", "L", "tot", "", Math.Round(J, 3), " steel strip stiffness")
                     MSE_Stiffness = J
                 Case 9 ' geogrids
                     J = P3.GeoGrids(i).J * Width / SP.S
@@ -201,7 +202,7 @@ Partial Module MOD_DeepCalculator
 
             'for either geotextiles or geogrids
             If zByH < 0.3 Then
-                MSE_DTmax_AllenDiagramGeosynthetics = Find_VALinBetweenX(zByH, 0, 0.2, 1, 0.3)
+                MSE_DTmax_AllenDiagramGeosynthetics = Find_VALinBetweenX(zByH, 0, 0.2, 0.3, 1)
                 If Not MyXML Is Nothing Then MyXML.Add_SimpleEqual("D", "tmax", "0.2 + 0.75 *[(z+s)/(h+s)]/0.3=" & Math.Round(MSE_DTmax_AllenDiagramGeosynthetics, 3), " from original Allen original diagrams for geogrids-geotextiles z+s/h+s smaller than 0.3")
             ElseIf zByH > 0.8 Then
                 MSE_DTmax_AllenDiagramGeosynthetics = Find_VALinBetweenX(zByH, 0.8, 1, 1, 0.5)
@@ -215,7 +216,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Function MSE_DTmax_AllenDiagramSteelStrips(ByRef zByH As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
             ' Steel uses wider limits than geosynthetics: 0.7 and 0.9, with 1 in between.
             If zByH < 0.7 Then
-                MSE_DTmax_AllenDiagramSteelStrips = Find_VALinBetweenX(zByH, 0, 0.2, 1, 0.7)
+                MSE_DTmax_AllenDiagramSteelStrips = Find_VALinBetweenX(zByH, 0, 0.2, 0.7, 1)
                 If Not MyXML Is Nothing Then MyXML.Add_SimpleEqual("D", "tmax", "0.2 + 0.8 *[(z+s)/(h+s)]/0.7=" & Math.Round(MSE_DTmax_AllenDiagramSteelStrips, 3), " from original Allen original diagrams for steel reinf z+s/h+s smaller than 0.7")
             ElseIf zByH > 0.9 Then
                 MSE_DTmax_AllenDiagramSteelStrips = Find_VALinBetweenX(zByH, 0.9, 1, 1, 0.8)
