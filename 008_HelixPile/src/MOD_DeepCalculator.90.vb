@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
                     SIGMA_si(i, MyN) = LN.sxi(i, MyN) * Math.Cos(LN.an(i) - FIEi(i)) / Math.Sin(LN.an(i) - FIEi(i))
                 End If
                 If FIEj(i) <> 0 Then
-                    SIGMA_sj(i, MyN) = LN.sxj(i, MyN) * Math.Cos(LN.an(i) - FIEj(i)) / Math.Sin(LN.an(i) - FIEj(i))
+                    SIGMA_sj(i, MyN) = LN.sxj(i, MyN) * Math.Cos(LN.an(iplus1) - FIEj(i)) / Math.Sin(LN.an(iplus1) - FIEj(i))
                 End If
                 'Surcharges
                 Dim stageindex As Integer = Windex
