@@ -11,9 +11,9 @@ Partial Module MOD_DeepCalculator
             If SupType = 0 AndAlso SP.WallIndexEnd < 0 Then
                 Dim EndPt As MOD_RC_Slab.Node3D = SP.GetEndPoint()
                 If Not PointIsWithinMSElines(EndPt.X, EndPt.Z, r, rb, ST, DR_SIDE) Then
-                    Dim IntPt As MOD_RC_Slab.Node3D = MOD_RT_WALL.RT_Line_IntersectsLineSegment(r, SP.X, SP.Z, EndPt.X, EndPt.Y)
+                    Dim IntPt As MOD_RC_Slab.Node3D = MOD_RT_WALL.RT_Line_IntersectsLineSegment(r, SP.X, SP.Z, EndPt.X, EndPt.Z)
                     If IntPt Is Nothing Then
-                        IntPt = MOD_RT_WALL.RT_Line_IntersectsLineSegment(rb, SP.X, SP.Z, EndPt.X, EndPt.Y)
+                        IntPt = MOD_RT_WALL.RT_Line_IntersectsLineSegment(rb, SP.X, SP.Z, EndPt.X, EndPt.Z)
                     End If
                     If IntPt IsNot Nothing Then
                         Dim Pdesign, Pult, Pall As Double
@@ -365,7 +365,7 @@ Partial Module MOD_DeepCalculator
                     ' against node i_top+1.
                     r.EQx(i_top, MyN) = Find_VALinBetweenX(yT, r.yp(i_top + 1), r.EQx(i_top + 1, MyN), r.yp(i_top), r.EQx(i_top, MyN))
                     r.yp(i_top) = yT
-                ElseIf yT > r.yp(i_top) Then
+                ElseIf yT > r.yp(i_top) AndAlso i_top > 0 Then
                     r.EQx(i_top - 1, MyN) = Find_VALinBetweenX(yT, r.yp(i_top), r.EQx(i_top, MyN), r.yp(i_top - 1), r.EQx(i_top - 1, MyN))
                     r.yp(i_top - 1) = yT
                     i_top = i_top - 1
