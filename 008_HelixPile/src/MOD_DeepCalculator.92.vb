@@ -145,7 +145,7 @@ Partial Module MOD_DeepCalculator
                     ' with an interpolated value.
                     val(iyT, MyN) = Find_VALinBetweenX(yT, r.yp(iyT + 1), val(iyT + 1, MyN), r.yp(iyT), val(iyT, MyN))
                     r.yp(iyT) = yT
-                ElseIf yT > r.yp(iyT) Then 'there is space to add a new point
+                ElseIf yT > r.yp(iyT) AndAlso iyT > 0 Then 'there is space to add a new point
                     ' yT lies above point iyT, so the previous point is moved down to yT. iyT is
                     ' decremented so the loop starts from that moved point.
                     val(iyT - 1, MyN) = Find_VALinBetweenX(yT, r.yp(iyT), val(iyT, MyN), r.yp(iyT - 1), val(iyT - 1, MyN))
@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
                     iyT -= 1
                 End If
                 'modifies iy0 line
-                If yb < r.yp(iy0) Then
+                If yb < r.yp(iy0) AndAlso iy0 < iyMAX Then
                     ' The bottom is trimmed after the top. Both write into the same val and yp
                     ' arrays, so when they share a segment this interpolation uses the trimmed top
                     ' point.
