@@ -128,7 +128,7 @@ Partial Module MOD_DeepCalculator
                 ' with delta = 20° gives about 5.46. When delta is 0 the entry keeps the array
                 ' default of 0.
                 If DeldxList(ip) <> 0 Then UiSVE(ip, MyN) = d.sxi(ip, MyN) * Math.Cos(d.an(ip) - DeldxList(ip)) / Math.Sin(d.an(ip) - DeldxList(ip))
-                If DeldxjList(ip) <> 0 Then UjSVE(ip, MyN) = d.sxj(ip, MyN) * Math.Cos(d.an(ip) - DeldxjList(ip)) / Math.Sin(d.an(ip) - DeldxjList(ip))
+                If DeldxjList(ip) <> 0 Then UjSVE(ip, MyN) = d.sxj(ip, MyN) * Math.Cos(d.an(ipP1) - DeldxjList(ip)) / Math.Sin(d.an(ipP1) - DeldxjList(ip))
 
                 Dim nex As Integer
                 nex = Windex
@@ -210,7 +210,7 @@ Partial Module MOD_DeepCalculator
                     ' toward DR_SIDE. A height of 6 with DR_SIDE = -1 gives xp(0) - 3.96.
                     xave = d.xp(0) + DR_SIDE * 0.66 * Math.Abs(d.yp(0) - d.yp(d.np))
                     Dim D_X As Double
-                    D_X = 2 * xave / d.np
+                    D_X = 2 * Math.Abs(xave - d.xp(0)) / d.np
                     Dim aveAVEangle As Double
                     aveAVEangle = AverageSurfaceAngle_X1X2(MyN, d.xp(0), xave, ST, DS.Staging(Windex).MyWall, P3, D_X)
                     EQx = SeismicWallResultCalculator.CALC_EQ_R_MononobeEC8_RT_LINE(MyN, DR_SIDE, d, ST, DS.Staging(Windex).Water, DS.ProjectInfo,
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
                             "water.net", "", "+", GREEK_Sigma_CAP & ".F", "h.surch", "", "+", "LF.eq F", "h.eq", "", Math.Round(UXT, RoundF), MyI.UnitWL)
 
             MyXML.Add_FourParameterAdd(GREEK_Sigma_CAP & ".M", "x", "LF.soil " & GREEK_Sigma_CAP & ".M", "h.soil", "", "+",
-            "LF.water " & GREEK_Sigma_CAP & ".M", "water.net", "", "+", GREEK_Sigma_CAP & ".M", "h.surch", "", "+", "LF.eq M", "h.eq", "", Math.Round(UXT, RoundF), MyI.UnitWL)
+            "LF.water " & GREEK_Sigma_CAP & ".M", "water.net", "", "+", GREEK_Sigma_CAP & ".M", "h.surch", "", "+", "LF.eq M", "h.eq", "", Math.Round(mxt, RoundF), MyI.UnitM)
 
             'CALCULATE RESISTING FRICTION SIDES
             Dim iAtSupport As Integer
@@ -344,7 +344,7 @@ Partial Module MOD_DeepCalculator
                 'adding required factors
 
                 MyXML.Add_TwoParameterMultiply("F", "h.eq.mass", "LF", "EQ", "F", "h.eq.mass.sls", Math.Round(EQDeltaHorizontalDrivingForce, RoundF), MyI.UnitWL)
-                MyXML.Add_TwoParameterMultiply("t", "h.red.eq.mass", "LF", "EQ", "t", "h.red.eq.mass.sls", Math.Round(EQDeltaHorizontalDrivingForce, RoundF), MyI.UnitWL)
+                MyXML.Add_TwoParameterMultiply("t", "h.red.eq.mass", "LF", "EQ", "t", "h.red.eq.mass.sls", Math.Round(EQDeltaVerticalResistingForce, RoundF), MyI.UnitWL)
                 UXT += EQDeltaHorizontalDrivingForce
                 MyXML.Add_TwoParameterAdd(GREEK_Sigma_CAP & ".F", "x", GREEK_Sigma_CAP & ".F", "x", "F", "h.eq.mass", Math.Round(UXT, RoundF), MyI.UnitWL)
                 Dim Xbase As Double
@@ -499,7 +499,7 @@ Partial Module MOD_DeepCalculator
 
                             If DS.LineLoads(i).Pz(MyN) >= 0 Then
                                 dm_ = DS.LineLoads(i).Pz(MyN) * Math.Abs(DS.LineLoads(i).X - d.xp(0))
-                                MyXML.Add_ThreeParameterMerge("M", "res.LL." & i, "1", "", "", "", "(", Math.Round(DS.LineLoads(i).Px(MyN), RoundF) & MyI.UnitWL & ")", "",
+                                MyXML.Add_ThreeParameterMerge("M", "res.LL." & i, "1", "", "", "", "(", Math.Round(DS.LineLoads(i).Pz(MyN), RoundF) & MyI.UnitWL & ")", "",
                                                     "", "", "(" & Math.Round(DS.LineLoads(i).X, 3) & MyI.UnitL & "-" & Math.Round(d.xp(0), 3) & MyI.UnitL & ")",
                                                     "", "", "", Math.Round(dm_, RoundF), MyI.UnitM & " due to vertical resisting load in MSE mass (LF=1)")
 
@@ -508,7 +508,7 @@ Partial Module MOD_DeepCalculator
                                 dm_ = factor * DS.LineLoads(i).Pz(MyN) * Math.Abs(DS.LineLoads(i).X - d.xp(0))
 
                                 Qdriving_LINE_Mom += factor * DS.LineLoads(i).Pz(MyN) * Math.Abs(DS.LineLoads(i).X - d.xp(0))
-                                MyXML.Add_ThreeParameterMerge("M", "res.LL." & i, Math.Round(factor, 3), "", "", "", "(", Math.Round(DS.LineLoads(i).Px(MyN), RoundF) & MyI.UnitWL & ")", "", "", "",
+                                MyXML.Add_ThreeParameterMerge("M", "res.LL." & i, Math.Round(factor, 3), "", "", "", "(", Math.Round(DS.LineLoads(i).Pz(MyN), RoundF) & MyI.UnitWL & ")", "", "", "",
                                                     "(" & Math.Round(DS.LineLoads(i).X, 3) & MyI.UnitL & "-" & Math.Round(d.xp(0), 3) & MyI.UnitL & ")", "", "", "", Math.Round(dm_, RoundF), MyI.UnitM & " due to vertical overturning load in MSE mass (LF=1)")
 
                                 'OVERTURNING FORCE INSIDE
@@ -598,7 +598,7 @@ Partial Module MOD_DeepCalculator
             Dim z_tot As Double = Nothing
             ' VresB already includes the edge line at this point.
             z_tot = (VresB + Ufric + EQDeltaVerticalResistingForce + ZLYREs)
-            MyXML.Add_FourParameterAdd(GREEK_Sigma_CAP & "F", "z.tot", GREEK_Sigma_CAP & "M", "w.net", "", "+", GREEK_Sigma_CAP & ".F", "v.res.friction", "", "+", GREEK_Sigma_CAP & ".F", "EQ.z", "", "+", "F", "QLy", "", Math.Round(miresv, RoundF), z_tot & " total vertical resisting force")
+            MyXML.Add_FourParameterAdd(GREEK_Sigma_CAP & "F", "z.tot", GREEK_Sigma_CAP & "M", "w.net", "", "+", GREEK_Sigma_CAP & ".F", "v.res.friction", "", "+", GREEK_Sigma_CAP & ".F", "EQ.z", "", "+", "F", "QLy", "", Math.Round(z_tot, RoundF), MyI.UnitWDL & " total vertical resisting force")
 
             'add line load and footing moments
             mxt += Qdriving_LINE_Mom
@@ -710,7 +710,7 @@ Partial Module MOD_DeepCalculator
             'change bearing capacity results with load factor
             If tempUserCode.S(0).F_BearingMSE <> 1 Then
                 ' The divisor is clamped to at least 1, so this can only lower qu.
-                Dim LFbearing As Double = Math.Max(tempUserCode.S(0).F_Bearing, 1)
+                Dim LFbearing As Double = Math.Max(tempUserCode.S(0).F_BearingMSE, 1)
                 Resultqu *= 1 / LFbearing
                 MyXML.Add_SimpleEqual("FS", "bearing.MSE", Math.Round(LFbearing, 3), " factor for bearing capacity")
                 MyXML.Add_FractionSimple("q", "u.max", "", "q", "u.max", "", "", "FS", "bearing", "", "", Math.Round(Resultqu, MyI.RoundF + 1), MyI.UnitS)
