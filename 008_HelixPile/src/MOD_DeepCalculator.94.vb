@@ -16,6 +16,10 @@ Partial Module MOD_DeepCalculator
             Dim iSP As New List(Of Integer)
             iSP = DS.ReturnSupportList(Windex, SearchTypes, MyN, True, True, DR_SIDE)
             If iSP.Count = 0 Then Return False
+            Dim Lfix0 As New List(Of Double)
+            For ii As Integer = 0 To iSP.Count - 1
+                Lfix0.Add(DS.Supports(iSP(ii)).Lfix)
+            Next
 
             'Lfix
 
@@ -100,10 +104,9 @@ Partial Module MOD_DeepCalculator
                 If DS.SoilZones IsNot Nothing AndAlso DS.SoilZones.Count > 0 AndAlso iSP.Count > 1 AndAlso SZindexes IsNot Nothing Then
                     Dim i1 As Integer = iSP.Count - 1
 
-                    'last SUP
-                    B = DS.Supports(iSP(i1)).X - (DS.Supports(iSP(i1)).Lfix + DS.Supports(iSP(i1)).Lfree) * Math.Cos(RAD(DS.Supports(iSP(i1)).Angle))
-
                     For Each SZi As Integer In SZindexes
+                        'last SUP
+                        B = DS.Supports(iSP(i1)).X - (DS.Supports(iSP(i1)).Lfix + DS.Supports(iSP(i1)).Lfree) * Math.Cos(RAD(DS.Supports(iSP(i1)).Angle))
                         Dim SZ As SoilZone = DS.SoilZones(SZi)
                         SZ.SetMinMaxXY()
 
@@ -112,10 +115,10 @@ Partial Module MOD_DeepCalculator
                         ' the top point taken from the ground surface.
                         If Math.Round(B, 3) = Math.Round(Y, 3) Then
                             If SZ.PT.Count = 4 Then
-                                Y += 0.01
-                                Z = Y_SurfaceGeneral(MyN, Y, DS, P3)
-                                SZ.PT(0) = New Dpoint With {.X = Y, .Y = Z}
-                                SZ.PT(3) = New Dpoint With {.X = Y, .Y = SZ.PT(3).Y}
+                                Dim Yz As Double = Y + 0.01
+                                Z = Y_SurfaceGeneral(MyN, Yz, DS, P3)
+                                SZ.PT(0) = New Dpoint With {.X = Yz, .Y = Z}
+                                SZ.PT(3) = New Dpoint With {.X = Yz, .Y = SZ.PT(3).Y}
 
                             Else
 
@@ -206,11 +209,15 @@ Partial Module MOD_DeepCalculator
                     DS.SoilZones(SZindexes(ii)) = SZ0(ii).Clone
                 Next
                 If StripSur IsNot Nothing Then
-                    For ii As Integer = 0 To StripSur.Count - 1
-                        StripSur(ii) = StripSur0(ii).Clone
+                    For ii As Integer = 0 To StripSur0.Count - 1
+                        DS.Surcharges(StripSurIndexes(ii)).X1 = StripSur0(ii).X1
+                        DS.Surcharges(StripSurIndexes(ii)).X2 = StripSur0(ii).X2
                     Next
                 End If
             End If
+            For ii As Integer = 0 To iSP.Count - 1
+                DS.Supports(iSP(ii)).Lfix = Lfix0(ii)
+            Next
             Return False
         End Function
 
