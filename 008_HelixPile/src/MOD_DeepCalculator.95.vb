@@ -290,6 +290,7 @@ Partial Module MOD_DeepCalculator
 					Lembed1 = DPassMax
 					PassiveStress = (2 * PassiveForce / Lembed1) * ImpactF
 					ElevFactor = PassiveStress / Lembed1
+					TopElev1 = If(DR_SIDE = 1, Math.Min(ST.WallTopActive, ST.SurfaceR(0).Y), Math.Min(ST.WallTopActive, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y))
 
 					tempECHO = tempECHO & vbNewLine & MySpaceS & "* Embedment depth For upper wall      D1= " & Math.Round(DPassMax, 3) & MyI.UnitL & vbNewLine
 					tempECHO = tempECHO & MySpaceS & "* Total resisting force On upper wall F1= " & Math.Round(PassiveForce, 3) & MyI.UnitF & "/" & MyI.UnitL & vbNewLine
@@ -338,7 +339,7 @@ Partial Module MOD_DeepCalculator
 										DIST = ElevFactor * (TopElev1 - W2.RES.EL(k1))
 										W2.SpLI(k1).R(MyN) += DIST
 
-									ElseIf k1 < i And MyW.RES.EL(k1) >= (TopElev1 - (Lembed1)) And W2.RES.EL(k1 + 1) < (TopElev1 - (Lembed1)) Then
+									ElseIf k1 < i And W2.RES.EL(k1) >= (TopElev1 - (Lembed1)) And W2.RES.EL(k1 + 1) < (TopElev1 - (Lembed1)) Then
 										DIST = ElevFactor * (TopElev1 - W2.RES.EL(k1))
 										W2.SpLI(k1).R(MyN) += DIST
 										Exit For
@@ -376,7 +377,7 @@ Partial Module MOD_DeepCalculator
 										' LOADING IS ON RIGHT SIDE, SO ONLY SPR(0) CONTAINS R CORRESPONDING TO LOAD
 										W2.SpRI(k1).R(MyN) += DIST
 
-									ElseIf k1 < i And MyW.RES.EL(k1) >= (TopElev1 - (Lembed1)) And W2.RES.EL(k1 + 1) < (TopElev1 - (Lembed1)) Then
+									ElseIf k1 < i And W2.RES.EL(k1) >= (TopElev1 - (Lembed1)) And W2.RES.EL(k1 + 1) < (TopElev1 - (Lembed1)) Then
 										DIST = ElevFactor * (TopElev1 - W2.RES.EL(k1))
 										'********************************************
 										' LOADING IS ON RIGHT SIDE, SO ONLY SPR(0) CONTAINS R CORRESPONDING TO LOAD
