@@ -251,7 +251,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLI(I).IsActive(Stage) = False
                             MyW.SpLJ(I).IsActive(Stage) = False
                         End If
-                        If MyW.RES.EL(I) = MyST(Stage).SurfaceL(N1).Y Then
+                        If MyW.RES.EL(I) = Y_surf Then
                             MyW.SpLI(I).IsActive(Stage) = False
                             MyW.SpLJ(I).IsActive(Stage) = True 'Interface point
                         End If
@@ -320,6 +320,8 @@ Partial Module MOD_DeepCalculator
                 MyB.Nlayers()
                 'Left Springs
                 SetLeftSideSprings(MyB, Stage, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, SUPROFS)
+                'Right Springs
+                SetRightSideSprings(MyB, Stage, MyW, MySoils, MyST, UserSoilCode1, DS, Soils, SUPROFS)
             Next
 
             'Check if springs are under surface line
