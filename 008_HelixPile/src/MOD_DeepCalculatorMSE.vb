@@ -306,7 +306,7 @@ Partial Module MOD_DeepCalculator
                 Dim ff = Math.Max(VP_l(VP_l.Count - 1), VP_r(VP_r.Count - 1)) * f
 
                 ' qx accumulates, so distributing the same surcharge twice doubles it.
-                r.qx(ii, II1) += ff
+                r.qx(ii, MyN1) += ff
             Next
         End Sub
 
