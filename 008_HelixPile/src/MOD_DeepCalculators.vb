@@ -101,9 +101,9 @@ Partial Module MOD_DeepCalculator
                             MyTOTALpw = MyTOTALpw * WaterFRES
                         End If
 
-                        wi(i) += SIwater * (MyTOTALpw)
-                        wj(i) += SJwater * (MyTOTALpw)
                     End If
+                    wi(i) += SIwater * (MyTOTALpw)
+                    wj(i) += SJwater * (MyTOTALpw)
                 End If
 
             Else
@@ -446,9 +446,9 @@ Partial Module MOD_DeepCalculator
                             MyTOTALpw = MyTOTALpw * WaterFRES
                         End If
 
-                        wi(i) += SIwater * (MyTOTALpw)
-                        wj(i) += SJwater * (MyTOTALpw)
                     End If
+                    wi(i) += SIwater * (MyTOTALpw)
+                    wj(i) += SJwater * (MyTOTALpw)
                 End If
 
             Else
@@ -634,7 +634,7 @@ Partial Module MOD_DeepCalculator
                 ' For example, with MactIact = 80, MtopDR = 20 and MwPassIact = 150, Mdrive = 100
                 ' and FStoe = 1.5. The moment above the pivot lowers the factor, but it does not
                 ' enter the MactIact <> 0 test.
-                FStoe = Math.Abs(MwPassIact / Mdrive)
+                FStoe = Math.Abs(Mresist / Mdrive)
                 tempECHO &= MySpaceS & "*    " & "Moment based wall embedment safety factor FSrot.net = Mres/Mdr = " & Math.Round(FStoe, 3) & vbCrLf
                 If OptReportXML = True Then MyXML.Add_TwoParameterFraction("FS", "rot.net", "M", "res", "M", "drive", Math.Round(FStoe, 3), " (rotational safety factor)")
             ElseIf MactIact = 0 And (MwPassIact <> 0) Then
