@@ -208,9 +208,9 @@ Partial Module MOD_DeepCommandCenter
                                             ByRef P3 As MOD_3D_Project.Project3D_Deep) As MODsoils.Soil
             Dim NUEVO As New MODsoils.Soil(False)
             NUEVO.SoilType = SoilType
-            ' Depth is measured from the top of the boring's first layer, e.g. a layer top of 100
+            ' Depth is measured below the general ground surface at B.X, e.g. a surface at 100
             ' and MyEL 92 gives 8.
-            Dim MySPTel As Double = B.MyLayers(1).EL - MyEL
+            Dim MySPTel As Double = Y_SurfaceGeneral(0, B.X, DS, P3) - MyEL
             SOILinit.CopyTo(NUEVO, False, False)
             NUEVO.Model = 1
             Dim SOILINIT_CODE = New MOD_SoilCodes.General_SoilCode()
@@ -253,17 +253,21 @@ Partial Module MOD_DeepCommandCenter
                     NUEVO.FRpeak = Math.Round(Math.Atan(Math.Tan(NUEVO.FRcv * Math.PI / 180) / 1.5) * 180 / Math.PI, 1)
                 End If
             End If
+            Dim OCRfromSPT As Boolean = False
             If SL_EQ.EstimateKoOCR_FromSPT Then
                 If SoilType = SoilClass.Soil_Sand Or
                         SoilType = SoilClass.Soil_Silt Or SoilType = SoilClass.SoilClay Then
                     Dim XMLres As New MOD_XmlResults.MyXML_Result
                     Dim Ko0_ref As Double
                     NUEVO.OCR = DP_REC.SetOCRatElevation(MySPTel, NUEVO, y_StraightLine, Ko0_ref, y_StraightLine, P3.GeneralInfo)
+                    OCRfromSPT = True
                     Ko_MayneKullhawy_1982_Sands(NUEVO.OCR, NUEVO.FR, False)
                 End If
             End If
             If SL_EQ.EstimateE_FromSPT Then
+                Dim OCRsave As Double = NUEVO.OCR
                 EstimateSoilE_GTfromSPT(NUEVO, SPTval, DS.ProjectInfo.UnitSystem)
+                If OCRfromSPT Then NUEVO.OCR = OCRsave
                 ' This tests NUEVO.SoilType after the Su branch may have changed it to
                 ' Soil_Clay_Alluvium. A converted soil never gets the loess reduction.
                 If NUEVO.SoilType = SoilClass.SoilClay AndAlso NUEVO.Description.ToLower.Contains("loess") Then
@@ -361,8 +365,8 @@ Partial Module MOD_DeepCommandCenter
                     SL.gd = SL.gt
             End Select
             SL.rEur = 3.0
-            ' When EstimateSoilFromSPT runs this with its E option on, this replaces any OCR it
-            ' set earlier from the SPT with 1.0.
+            ' When EstimateSoilFromSPT runs this with its E option on, it puts back any OCR it
+            ' set earlier from the SPT after this call.
             SL.OCR = 1.0
         End Sub
         Public Function EstimateSoilLayerFromSPT(ByRef MySLinitial As MODsoils.Soil,
@@ -386,9 +390,9 @@ Partial Module MOD_DeepCommandCenter
                 ' next layer.
                 If SPT_REC.DP(N).Z >= yS - EL1 And SPT_REC.DP(N).Z < yS - EL2 Then
                     Dim SL1 As New MODsoils.Soil(False)
-                    ' The elevation is rebuilt as yS minus the record depth, but
-                    ' EstimateSoilFromSPT measures depth below B.MyLayers(1).EL, not below yS. If
-                    ' those two differ, the depth used in the estimate shifts by the difference.
+                    ' The elevation is rebuilt as yS minus the record depth, and
+                    ' EstimateSoilFromSPT measures depth below the same general surface, so the
+                    ' record depth is kept.
                     SL1 = EstimateSoilFromSPT(DS, B, SoilType, SL_EQ, SPT_REC.DP(N).SPT, yS - SPT_REC.DP(N).Z, MySLinitial, MySoils, Slabs, P3)
                     SL.Add(SL1)
                 End If
@@ -450,7 +454,7 @@ Partial Module MOD_DeepCommandCenter
                 ' the plain mean.
                 If SOILTYPE = SoilClass.Soil_Clay_Alluvium Then
                     SetAverageSoilFromList.Su = CDbl(MOD_Statistics.xAtCumulativeDensityFunction(SetAverageSoilFromList.Su, std_S, CDF))
-                    SetAverageSoilFromList.Su = Math.Max(SetAverageSoilFromList.Su, SetAverageSoilFromList.Su / 3)
+                    SetAverageSoilFromList.Su = Math.Max(SetAverageSoilFromList.Su, MOD_Statistics.GetAverage(S) / 3)
                 End If
                 SetAverageSoilFromList.E = CDbl(MOD_Statistics.xAtCumulativeDensityFunction(SetAverageSoilFromList.E, std_E, CDF))
                 SetAverageSoilFromList.E = Math.Max(0.0, SetAverageSoilFromList.E)
