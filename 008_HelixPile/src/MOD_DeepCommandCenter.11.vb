@@ -139,7 +139,7 @@ Partial Module MOD_DeepCommandCenter
                 If AskApplyToAllStages And ChangeStageB Then ForceApplyToAllStages = True
                 '----------------------------------------------------------
             Catch ex As Exception
-
+                MsgBox(ex.Message, vbExclamation, TitleS)
             End Try
 
         End Sub
@@ -429,7 +429,7 @@ skip:
                     ' The ask flags are passed as False so the prompts appear only once.
                     ' OptApplyToAllWalls and OptApplyToAllStages still carry a Yes from the first
                     ' call, because that call received these locals ByRef.
-                    ApplyWallCondition(DS(DSdim), Windex, iST, MyCondition, False, OptApplyToAllStages, OptApplyToAllWalls, False)
+                    ApplyWallCondition(DS(i), Windex, iST, MyCondition, False, OptApplyToAllStages, OptApplyToAllWalls, False)
                     'RESET CALCULATED
                     ResetCalculatedDesignSection(DS(i), False)
 
