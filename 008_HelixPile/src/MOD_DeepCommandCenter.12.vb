@@ -234,8 +234,9 @@ Partial Module MOD_DeepCommandCenter
                 ' The parent is looked up from nDesignSection, not from DS.
                 Dim MyDSP = GetMyDSparent(P3.DesignSections, nDesignSection)
 
-                If Not P3.DesignSections(MyDSP).Staging(0).S Is Nothing Then
-                    If P3.DesignSections(MyDSP).GetNumberOfStages() >= 0 Then
+                If DS.Staging(0).S Is Nothing Then DS.Staging(0).S = New List(Of Stage)
+                If NeedStage0 Then
+                    If P3.DesignSections(MyDSP).Staging(0).S IsNot Nothing AndAlso P3.DesignSections(MyDSP).GetNumberOfStages() >= 0 Then
 
                         P3.DesignSections(MyDSP).Staging(0).S(0).Copy(MyS0, True, True, True, True)
 
