@@ -101,9 +101,9 @@ Partial Module MOD_DeepCommandCenter
             End Select
             Dim numIndex As Integer = 1  ' active Wall
             Dim Olds As Double = DS.Staging(numIndex).MyWall.X
-            ' The spoken width becomes wall 1's X directly. The old X is passed so its items can
+            ' The spoken width is measured from wall 0 to give wall 1's X. The old X is passed so its items can
             ' follow the change.
-            DS.Staging(numIndex).MyWall.X = [neW]
+            DS.Staging(numIndex).MyWall.X = DS.Staging(0).MyWall.X + [neW]
             DS.ExamineWallItems(DS.Staging(numIndex).MyWall, numIndex, Olds, False, True, P3, DSindex)
             If numIndex > 0 Then
                 Dim iiN As Integer = numIndex - 1
@@ -142,6 +142,7 @@ Partial Module MOD_DeepCommandCenter
             End Select
         End Sub
         Public Sub ChangeWallSpacing(ByRef DSindex As Integer, ByRef Windex As Integer, ByRef P3 As Project3D_Deep, ByRef MyVC As MyVoiceCommandActionResult)
+            If MyVC.MyNumber Is Nothing OrElse MyVC.MyNumber.Count = 0 Then Exit Sub
             Dim DSi As Integer = GetMyDSparent(P3.DesignSections, DSindex)
             Dim DS As DesignSection = P3.DesignSections(DSi)
             Dim iw As Integer = Math.Max(Windex, 0)
@@ -189,9 +190,9 @@ Partial Module MOD_DeepCommandCenter
                 Dim iWP3 As Integer = P3.DesignSections(DSindex).Staging(Math.Max(iw, 0)).MyWall.MyWallIndex
                 Dim WTC As WallTypeClass = WallTypeClasses(P3.WallSections(iWP3).WallTypeClassIndex)
                 If Not WTC.UsesRebarMAT Then
-                    ' This is Exit For, not Continue, so the first wall without a rebar mat also
-                    ' stops all later walls in the range.
-                    Exit For
+                    ' Walls without a rebar mat are skipped, and later walls in the range are
+                    ' still processed.
+                    Continue For
                 End If
                 Dim w As Wall = P3.WallSections(iWP3)
                 Dim doTop As Boolean = True
@@ -271,6 +272,7 @@ Partial Module MOD_DeepCommandCenter
 
         End Sub
         Public Sub ChangeInitialModelElevation(ByRef DSindex As Integer, ByRef P3 As Project3D_Deep, ByRef MyVC As MyVoiceCommandActionResult)
+            If MyVC.MyNumber Is Nothing OrElse MyVC.MyNumber.Count = 0 Then Exit Sub
             Dim DSi As Integer = GetMyDSparent(P3.DesignSections, DSindex)
             Dim DS As DesignSection = P3.DesignSections(DSi)
             Dim newV As Double = MyVC.MyNumber(0)
@@ -322,7 +324,7 @@ Partial Module MOD_DeepCommandCenter
                 Else
                     If Windex < 0 Then
                         For Each sp As Support In DS.Supports
-                            If (sp.WallIndex = 0 Or sp.WallIndexEnd = 0) AndAlso (SupportTypeCode < 0 Or sp.Type = SupportTypeCode) Then
+                            If (SupportTypeCode < 0 Or sp.Type = SupportTypeCode) Then
                                 sp.S = [neW]
                             End If
                         Next
