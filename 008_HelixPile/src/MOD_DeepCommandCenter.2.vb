@@ -316,7 +316,7 @@ Partial Module MOD_DeepCommandCenter
                     DS.Staging(nW).S(iSL).Water.UseCustomSurface = DS.Staging(iW).S(iSL).Water.UseCustomSurface
                     Try
                         DS.Staging(nW).S(iSL).Water.CustomSurface = New ModBorings.SurfaceLine
-                        DS.Staging(nW).S(iSL).Water.CustomSurface.Copy(DS.Staging(0).S(iSL).Water.CustomSurface, DS.Staging(nW).S(iSL).Water.CustomSurface)
+                        DS.Staging(nW).S(iSL).Water.CustomSurface.Copy(DS.Staging(iW).S(iSL).Water.CustomSurface, DS.Staging(nW).S(iSL).Water.CustomSurface)
                     Catch
                     End Try
 
@@ -336,13 +336,10 @@ Partial Module MOD_DeepCommandCenter
         ''' wall.
         ''' </summary>
         Public Shared Sub AddPointsFor2ndWall(ByRef DS As DesignSection)
-            Dim R1 As Double
+            Dim R1 As Double = DS.Staging(1).S(0).SurfaceR(DS.Staging(1).S(0).SurfaceR.GetUpperBound(0)).X
 
             If DS.UseCustomLineMode Then
                 If DS.LayerLines IsNot Nothing Then
-                    ' R1 is only set in custom line mode with layer lines. Otherwise it stays 0
-                    ' for the water loop below.
-                    R1 = DS.Staging(1).S(0).SurfaceR(DS.Staging(1).S(0).SurfaceR.GetUpperBound(0)).X
                     Dim NL = DS.LayerLines.Count - 1
                     Dim iL As Integer
                     For iL = 0 To NL
@@ -449,11 +446,19 @@ Partial Module MOD_DeepCommandCenter
                 Next
             End If
 
+            Dim ml As MOD_MomentLoads.MomentLoad
+            If DS.MomentLoads IsNot Nothing Then
+                For Each ml In DS.MomentLoads
+                    If ml.WallIndex >= 0 Then ml.WallIndex += 1
+                Next
+            End If
+
             DS.Staging.Insert(0, DSS)
             DS.UseRightWall = True
 
             DS.ProjectInfo.Left = LX
             DS.MyInfo.Left = LX
+            DS.GlobalXY.Xmin = LX
 
         End Sub
 
