@@ -151,7 +151,7 @@ Partial Module MOD_DeepCommandCenter
             If DesignSectionTagManager.ItemTypeFromTag(ItemTagConnectList(1)) = eItemType.Manhole Then 
 
                 Dim MySup As Support = DS.TagManager.ReturnSupportFromTag(DS, ItemTagConnectList(1))
-                If MySup IsNot Nothing Then
+                If MySup IsNot Nothing AndAlso MySn IsNot Nothing Then
                     If Not (MySup.Type = eSupportType.Pile Or MySup.Type = eSupportType.Manhole) Then Exit Sub
                     MySn.EndNode.X = x(1)
                     'Ask to make element vertical if slightly inclined
@@ -262,6 +262,7 @@ Partial Module MOD_DeepCommandCenter
 
             End Select
 
+            If MySn Is Nothing Then Exit Sub
             'end Node
             Select Case DesignSectionTagManager.ItemTypeFromTag(ItemTagConnectList(1))
                 ' When the end is Null or Tunnel, no element is added to MySP.
@@ -275,7 +276,7 @@ Partial Module MOD_DeepCommandCenter
                         If OptAskMakeVertical Then
                             If MsgBox("Would you like to make the slab element vertical?",
                                                                  vbYesNo, MyProgName & ":  Option") = vbYes Then
-                                MySn.EndNode.X = x(0)
+                                MySn.EndNode.X = MySn.StartNode.X
                             End If
                         End If
                         MySn.Type = eBeamType.Beam
@@ -337,13 +338,13 @@ Partial Module MOD_DeepCommandCenter
                         If Math.Abs(Math.Sin(RAD(MySn.Angle))) < 0.3 Then
                             If MsgBox("Would you like to make the slab element horizontal?",
                                                                   vbYesNo, MyProgName & ":  Option") = vbYes Then
-                                MySn.EndNode.Z = y(0)
+                                MySn.EndNode.Z = MySn.StartNode.Z
                             End If
                         End If
                         If Math.Abs(Math.Sin(RAD(MySn.Angle))) > 0.7 Then
                             If MsgBox("Would you like to make the slab element vertical?",
                                                                   vbYesNo, MyProgName & ":  Option") = vbYes Then
-                                MySn.EndNode.X = x(0)
+                                MySn.EndNode.X = MySn.StartNode.X
                             End If
                         End If
                     End If
