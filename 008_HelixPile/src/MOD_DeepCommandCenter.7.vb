@@ -170,7 +170,7 @@ Partial Module MOD_DeepCommandCenter
                         If DS(DSindex).Supports.Count = 0 Then
                             Exit Sub
                         End If
-                        Dim isdec As Integer = -1
+                        Dim isdec As Integer = 0
                         If MyVC.MyOrder.Count > 0 Then
                             ' MyOrder counts from 1 as spoken, so the first support becomes index
                             ' 0.
@@ -513,7 +513,7 @@ Partial Module MOD_DeepCommandCenter
             ' This overload puts the track level right on the ground at MyX1.
             Dim myEL As Double = Y_SurfaceGeneral(StageCur, MyX1, DS, P3) + factors
             mtl.EL = myEL
-            mtl.HasEmbankment = True
+            mtl.HasEmbankment = False
             mtl.SetTracksForNumberTracksSymmetrical(DS.ProjectInfo, nTracks)
             Dim NST As Integer = DS.GetNumberOfStages
             mtl.SetNumberOfStages(NST, False)
