@@ -280,7 +280,7 @@ Partial Module MOD_DeepCommandCenter
 
                     If nB = mnu.MnuEngChoice.RESIST_ESP_UNDRAIND_STRENGTH_OPTION Then
                         DS.Staging(0).S(i).UseWallFRP = VALID
-                        If VALID = False Then DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 0
+                        If VALID = False Then DS.Staging(0).S(i).RESIST_KP_EQUATION_DFR = 0
                     End If
 
                     ' The grouping works as at the drive pressure test: the
@@ -377,16 +377,16 @@ Partial Module MOD_DeepCommandCenter
                     ' option stores 0.
                     If nB = mnu.MnuEngChoice.RELAX_RESIST_Kp_FULL_MOVEMENT Then
                         If VALID = True Then
-                            DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 1
+                            DS.Staging(0).S(i).RESIST_KP_EQUATION_DFR = 1
                         Else
-                            DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 0
+                            DS.Staging(0).S(i).RESIST_KP_EQUATION_DFR = 0
                         End If
                     End If
                     If nB = mnu.MnuEngChoice.RELAX_RESIST_Kp_PARTIAL_MOVEMENT Then
                         If VALID = True Then
-                            DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 3
+                            DS.Staging(0).S(i).RESIST_KP_EQUATION_DFR = 3
                         Else
-                            DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 0
+                            DS.Staging(0).S(i).RESIST_KP_EQUATION_DFR = 0
                         End If
                     End If
                     If nB = mnu.MnuEngChoice.USE_PREDEFINED_SOIL_TBS Then
@@ -559,9 +559,9 @@ Partial Module MOD_DeepCommandCenter
                         End If
                         If nB = mnu.MnuEngChoice.RESIST_ESP_UNDRAIND_STRENGTH_OPTION Then
                             DS.Staging(1).S(i).UseWallFRP = VALID
-                            If VALID = False Then DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 0
+                            If VALID = False Then DS.Staging(1).S(i).RESIST_KP_EQUATION_DFR = 0
                         End If
-                        If nB >= mnu.MnuEngChoice.WATER_hw_CONSTANT And nB <= mnu.MnuEngChoice.WATER_hw_LAMBDA Or nB = mnu.MnuEngChoice.Ramp_to_DekaBON Or nB = mnu.MnuEngChoice.WATER_hw_FromFN Then
+                        If nB >= mnu.MnuEngChoice.WATER_hw_CONSTANT And nB <= mnu.MnuEngChoice.WATER_hw_LAMBDA Or nB = mnu.MnuEngChoice.Ramp_to_DekaBON Or nB = mnu.MnuEngChoice.WATER_hw_FromFN Or nB = mnu.MnuEngChoice.WATER_hw_MULTI_POINTS_MN Then
                             Select Case nB
                                 Case mnu.MnuEngChoice.WATER_hw_CONSTANT
                                     DS.Water(0, i).Mode = ExcavModelType.Constant
@@ -575,6 +575,8 @@ Partial Module MOD_DeepCommandCenter
                                     DS.Water(0, i).Mode = ExcavModelType.Ramp
                                 Case mnu.MnuEngChoice.WATER_hw_FromFN
                                     DS.Water(0, i).Mode = ExcavModelType.hwFROMFN
+                                Case mnu.MnuEngChoice.WATER_hw_MULTI_POINTS_MN
+                                    DS.Water(0, i).Mode = ExcavModelType.MULTI_POINTS
                             End Select
                             If DS.UseRightWall And DS.GetNumberOfWalls() > 0 Then
                                 DS.Water(1, i).Mode = DS.Water(0, i).Mode
@@ -637,16 +639,16 @@ Partial Module MOD_DeepCommandCenter
 
                         If nB = mnu.MnuEngChoice.RELAX_RESIST_Kp_FULL_MOVEMENT Then
                             If VALID = True Then
-                                DS.Staging(1).S(j).RESIST_KP_EQUATION_DFR = 1
+                                DS.Staging(1).S(i).RESIST_KP_EQUATION_DFR = 1
                             Else
-                                DS.Staging(1).S(j).RESIST_KP_EQUATION_DFR = 0
+                                DS.Staging(1).S(i).RESIST_KP_EQUATION_DFR = 0
                             End If
                         End If
                         If nB = mnu.MnuEngChoice.RELAX_RESIST_Kp_PARTIAL_MOVEMENT Then
                             If VALID = True Then
-                                DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 3
+                                DS.Staging(1).S(i).RESIST_KP_EQUATION_DFR = 3
                             Else
-                                DS.Staging(0).S(j).RESIST_KP_EQUATION_DFR = 0
+                                DS.Staging(1).S(i).RESIST_KP_EQUATION_DFR = 0
                             End If
                         End If
 
