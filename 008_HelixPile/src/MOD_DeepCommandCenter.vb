@@ -278,9 +278,9 @@ Partial Module MOD_DeepCommandCenter
 
                 Dim LastSurfL, DIF As Double, iT As Integer
                 LastSurfL = DS.Staging(0).S(MyN).SurfaceR(top).Y
-                DS.Staging(0).S(MyN).SurfaceR(top).Y = VAL
                 DIF = VAL - LastSurfL
                 Call MoveSurfaceEL(DS.Staging(0).S(MyN).SurfaceR, DIF)
+                DS.Staging(0).S(MyN).SurfaceR(top).Y = VAL
 
 
                 If DS.UseRightWall = True Then
@@ -449,9 +449,8 @@ Partial Module MOD_DeepCommandCenter
 
                 ''change one node only
                 If iW < nW Then
-                    ' The node index comes from wall iW's left surface but is applied to wall
-                    ' iW+1's left surface, so that surface needs at least as many nodes.
-                    i = DS.Staging(iW).S(MyN).SurfaceL.GetUpperBound(0)
+                    ' The node index is the last node of wall iW+1's left surface.
+                    i = DS.Staging(iW + 1).S(MyN).SurfaceL.GetUpperBound(0)
                     DS.Staging(iW + 1).S(MyN).SurfaceL(i).Y = VAL
                 End If
 
@@ -459,8 +458,11 @@ Partial Module MOD_DeepCommandCenter
             End If
 
 
-            ' Only wall iW is rechecked, even when wall iW+1 was also changed.
+            ' Wall iW is rechecked, and wall iW+1 too when it was also changed.
             Call Recheck_StagesAndItems(DS, iW, P3)
+            If iW < nW Then
+                Call Recheck_StagesAndItems(DS, iW + 1, P3)
+            End If
 
         End Sub
         ''' <summary>
