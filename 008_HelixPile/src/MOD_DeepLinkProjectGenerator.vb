@@ -187,7 +187,7 @@ Module MOD_DeepLinkProjectGenerator
 
         ''' <summary>
         ''' Exports struts, anchors and slabs as supports. Only anchors are wrapped in Try: a
-        ''' failing anchor is skipped without notice, while an exception from a strut or slab stops
+        ''' failing anchor is skipped and reported on the console, while an exception from a strut or slab stops
         ''' the whole export.
         ''' </summary>
         Public Shared Sub ExportSupportsToModel(ByRef currentModel As MitaRen.SiteModelDx, ByRef P3 As MOD_3D_Project.Project3D_Deep)
@@ -218,7 +218,7 @@ Module MOD_DeepLinkProjectGenerator
                         cnt += 1
                     End If
                 Catch ex As Exception
-
+                    Console.WriteLine("Anchor " & asd.Tag & " not exported: " & ex.Message)
                 End Try
 
             Next
@@ -634,17 +634,18 @@ Module MOD_DeepLinkProjectGenerator
         ''' <summary>
         ''' Builds the terrain surfaces: one initial surface for the ground outside the excavation
         ''' and one surface per stage. Existing surfaces are reset first, so a repeated export does
-        ''' not duplicate them. Surfaces3D must hold at least one entry.
+        ''' not duplicate them. Without any 3D surface only the reset is done.
         ''' </summary>
         Public Shared Sub ExportSimple3dSurfacesToModel(ByRef prj As MitaRen.DeepExProject, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim currentModel As MitaRen.SiteModelDx = prj.CurrentModel
             prj.GlobalProjectDB.ResetSurfaces()
             prj.CurrentModel.ClearAllSurfaces()
+            If P3.Surfaces3D.Count = 0 Then Return
 
             Dim initialPerimeter As DeepExToHololensConverter.SimpleSurfacePerimeter = Extract3dSurfaceOuterPerimeter(P3.Surfaces3D(0), P3.Perimeters3D)
             Dim innerPerimeters As New List(Of DeepExToHololensConverter.SimpleSurfacePerimeter)
-            ' innerPerimeters is filled stage by stage, one entry per type 1 surface. With a
-            ' single type 1 surface, entry iii belongs to stage iii, which is how the stage loop
+            ' innerPerimeters is filled stage by stage, one entry from the first type 1 surface.
+            ' Entry iii belongs to stage iii, which is how the stage loop
             ' below reads it.
             If P3.Surfaces3D.Count > 1 Then
                 For iii As Integer = 0 To currentModel.StagesList.Count - 1
@@ -652,6 +653,7 @@ Module MOD_DeepLinkProjectGenerator
                         If P3.Surfaces3D(ii).Type = 1 Then
                             Dim newPerim As DeepExToHololensConverter.SimpleSurfacePerimeter = Extract3dSurfaceInnerPerimeterAtStage(P3.Surfaces3D(ii), P3.Perimeters3D, iii)
                             innerPerimeters.Add(newPerim)
+                            Exit For
                         End If
                     Next
                 Next
@@ -1592,7 +1594,7 @@ Module MOD_DeepLinkProjectGenerator
                     clipLag = PM.x + d / 2 - tf - thick
                     vertOff.x = PM.x + d / 2 - tf - thick / 2
                 Case = 2
-                    If cc And (Not (W.WallTypeClassIndex = 1 Or W.WallTypeClassIndex = 2 Or W.WallTypeClassIndex = 4 Or W.WallTypeClassIndex = 5)) Then
+                    If cc And (Not (W.WallTypeClassIndex = 1 Or W.WallTypeClassIndex = 2 Or W.WallTypeClassIndex = 4 Or W.WallTypeClassIndex = 43 Or W.WallTypeClassIndex = 5)) Then
                         vertOff.x = PM.x + W.W / 2 + thick / 2
                         clipLag = PM.x + W.W / 2
                     Else
@@ -2096,7 +2098,7 @@ Module MOD_DeepLinkProjectGenerator
             End If
             Dim pileDiam = W.W
             If Wclass.UsesSteelMAT Then
-                If Math.Round(W.W, 3) <= Math.Round(W.Beam.D * MyI.ConvDX) Then
+                If Math.Round(W.W, 3) <= Math.Round(W.Beam.D * MyI.ConvDX, 3) Then
                     Return Nothing
                 End If
             End If
