@@ -157,7 +157,7 @@ Partial Module MOD_DesignSection
                     r += 1
                     ' Al divides the first wall's totals to per-length values; an RT wall is not
                     ' divided. Example: MmaxN -300, MmaxP 240, S 2 gives 300 / 2 = 150. Walls 1
-                    ' and up always divide by their own MyWall.S.
+                    ' and up divide by their own MyWall.S in the same way.
                     Al = DS(j).Staging(0).MyWall.S
                     If DS(j).Staging(0).MyWall.UseRT_Wall Then
                         Al = 1.0#
@@ -182,7 +182,7 @@ Partial Module MOD_DesignSection
                     If DS(j).GetNumberOfWalls > 0 Then
                         For K = 1 To DS(j).GetNumberOfWalls() 'first wall
                             HhereM = Math.Max(Math.Abs(DS(j).Staging(K).Wres.RES.MmaxN), Math.Abs(DS(j).Staging(K).Wres.RES.MmaxP))
-                            HhereM = HhereM / DS(j).Staging(K).MyWall.S
+                            HhereM = HhereM / If(DS(j).Staging(K).MyWall.UseRT_Wall, 1.0#, DS(j).Staging(K).MyWall.S)
 
                             MMA = Math.Max(MMA, HhereM)
                             If OptionIncludeWallElementsB Then
@@ -246,7 +246,7 @@ Partial Module MOD_DesignSection
                     If DS(j).GetNumberOfWalls > 0 Then
                         For K = 1 To DS(j).GetNumberOfWalls() 'first wall
                             HhereM = Math.Max(Math.Abs(DS(j).Staging(K).Wres.RES.VmaxN), Math.Abs(DS(j).Staging(K).Wres.RES.VmaxP))
-                            HhereM = HhereM / DS(j).Staging(K).MyWall.S
+                            HhereM = HhereM / If(DS(j).Staging(K).MyWall.UseRT_Wall, 1.0#, DS(j).Staging(K).MyWall.S)
                             VV = Math.Max(VV, HhereM)
                             If OptionIncludeWallElementsB Then
 
@@ -1018,7 +1018,7 @@ Partial Module MOD_DesignSection
 
                         End If
 
-                        S(r, j) = Math.Round(DS(j).Staging(0).Wres.RES.HoopMinAll, P3.GeneralInfo.RoundF)
+                        S(r, j) = Math.Round(MMA, P3.GeneralInfo.RoundF)
                         r += 1
                         S(r, j) = Math.Round(DS(j).Staging(0).Wres.RES.HoopMinSigmaAll, P3.GeneralInfo.RoundF + 2)
 
