@@ -536,6 +536,7 @@ Partial Module MOD_DesignSection
                             If DS.Staging(0).S(iC).SpringIsCalculated Then
                                 If DS.Staging(0).S(iC).Use_Zcut Then 'both OK.
                                     Temp = Math.Max(Temp, DS.Staging(0).S(iC).Zcut)
+                                    ZcutB = True
                                 End If
                             End If
                         End If
@@ -597,7 +598,7 @@ Partial Module MOD_DesignSection
                     iR = iR + 1
                     S(iR, iC) = "N/A"
                     If DS.Staging(iW).S(iC).FShydIsCalculated Then
-                        If Not Double.IsNaN(DS.Staging(iW).S(iC).FShyd) Then Temp = Math.Min(Temp, DS.Staging(0).S(iC).FShyd)
+                        If Not Double.IsNaN(DS.Staging(0).S(iC).FShyd) Then Temp = Math.Min(Temp, DS.Staging(0).S(iC).FShyd)
                         'DO NOT CONSIDER RIGHT WALL, ONLY BASE SINCE LAST ANALYTICAL WALL WOULD DOMINATE!
                         If Temp <> 1001.101 Then S(iR, iC) = Math.Round(Temp, 3)
                     End If
