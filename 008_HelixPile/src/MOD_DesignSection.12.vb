@@ -55,7 +55,8 @@ Partial Module MOD_DesignSection
             ' Vertical cut segments are skipped here and in the clamp pass, so they add no points
             ' and move none.
             If Xini1 <> Xfin1 Then
-                For iP = 0 To nNew - 1
+                iP = 0
+                Do While iP < nNew
                     XX1 = MyST.SurfaceL(iP).X
                     YY1 = MyST.SurfaceL(iP).Y
 
@@ -64,7 +65,7 @@ Partial Module MOD_DesignSection
 
                     If LineSegmentsIntesect(XX1, YY1, XX2, YY2, Xini1, Yini1, Xfin1, Yfin1, Xin, YIN) = True Then
                         ' Crossings at a cut endpoint (compared to 3 decimals) are not added here.
-                        ' The vertex pass below adds a cut vertex only where it lies strictly
+                        ' The vertex pass below adds a cut vertex only where it lies on or
                         ' below the surface.
                         If Math.Round(Xin, 3) <> Math.Round(Xini1, 3) AndAlso Math.Round(Xin, 3) <> Math.Round(Xfin1, 3) Then
 
@@ -82,11 +83,14 @@ Partial Module MOD_DesignSection
 
                             MyST.SurfaceL(iP + 1).X = Xin
                             MyST.SurfaceL(iP + 1).Y = YIN
+                            ' Steps over the segment that starts at the point just added.
+                            iP = iP + 1
 
                         End If
                     End If
 
-                Next iP
+                    iP = iP + 1
+                Loop
             End If
         Next i
 ' Removes repeated points and restarts the scan after each removal, because the array has shrunk
@@ -134,9 +138,9 @@ check_elev:
                 ' The clamp pass handles that point.
                 If Xini1 > XX1 And Xini1 < XX2 Then
                     VC = Find_VALinBetweenX(Xini1, XX1, YY1, XX2, YY2)
-                    ' Only cut vertices below the current surface are added; a vertex on or above
+                    ' Only cut vertices on or below the current surface are added; a vertex above
                     ' it would add no new corner to the dug profile.
-                    If VC > Yini1 Then
+                    If VC >= Yini1 Then
                         nNew = nNew + 1
                         ReDim Preserve MyST.SurfaceL(nNew)
                         For nS = nNew To j + 1 Step -1
@@ -281,8 +285,8 @@ check_elev:
                 If Xini1 > XX1 And Xini1 < XX2 Then
                     VC = Find_VALinBetweenX(Xini1, XX1, YY1, XX2, YY2)
 
-                    ' Only fill vertices above the current surface are added.
-                    If VC < Yini1 Then
+                    ' Only fill vertices on or above the current surface are added.
+                    If VC <= Yini1 Then
                         nNew = nNew + 1
                         ReDim Preserve MyST.SurfaceL(nNew)
                         For nS = nNew To j + 1 Step -1
@@ -367,12 +371,13 @@ check_elev:
         Try
             Dim NP As Integer = DS.PorePressureLines.Count - 1
             Dim nS As Integer
-            Dim DashPen As New Pen(Color.Blue)
-            DashPen.DashStyle = Drawing2D.DashStyle.Dash
+            Using DashPen As New Pen(Color.Blue)
+                DashPen.DashStyle = Drawing2D.DashStyle.Dash
 
-            For nS = 0 To NP
-                DS.PorePressureLines(nS).Draw(g, Xo, Yo, MyG, DashPen)
-            Next nS
+                For nS = 0 To NP
+                    DS.PorePressureLines(nS).Draw(g, Xo, Yo, MyG, DashPen)
+                Next nS
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -569,6 +574,7 @@ check_elev:
         NewSur.IsElastic = True
         NewSur.IsOnWall = False
         NewSur.KeepBehindWall = False
+        NewSur.CreateStages(NST)
         For nS = 0 To NST
             Dim Q As New SurchargeStageParameters
             Q.qX1 = MyQx
@@ -576,6 +582,7 @@ check_elev:
             Q.qZ1 = MyQz
             Q.qZ2 = MyQz
             Q.IsActive = False
+            NewSur.Q(nS) = Q
             AdjustSurfaceSurcharge(NewSur, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur))
         Next nS
         ActivateSurcharge(NewSur, True, SCur, NST)
