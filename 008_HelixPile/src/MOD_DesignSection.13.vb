@@ -51,7 +51,7 @@ Partial Module MOD_DesignSection
                     ' This reads Lfree and Lfix from the Pile itself, not from MyPile set just
                     ' above.
                     .Lf = SP(i).Lfree + SP(i).Lfix
-                    .dL = (.Lf = SP(i).Lfree + SP(i).Lfix)
+                    .dL = .Lf - .Li
                     .NonHelicalIndex = 0
                 End With
                 SP(i).MyPile.Li.Add(NewSection)
@@ -197,6 +197,10 @@ Partial Module MOD_DesignSection
         Catch expEp As Exception
 
         End Try
+        MyPen.Dispose()
+        myfont.Dispose()
+        myBrushColor.Dispose()
+        myTUTF8BrushColor.Dispose()
     End Sub
 
 
