@@ -104,6 +104,9 @@ Partial Module MOD_DesignSection
 
         If UseScreenFontsB Then
 
+            FontMain.Dispose()
+            FontDim.Dispose()
+            FontLargeText.Dispose()
             FontMain = ModMain.MyFontSmall
             FontDim = ModMain.MyFontMedium
             FontLargeText = ModMain.MyFontLarge
@@ -301,7 +304,7 @@ Partial Module MOD_DesignSection
         Try
 
             If DS.UseCustomLineMode Then
-                DrawCustomSoilLayers(g, MyG, DS.StageCur, DS, Xo, Zo, HOLEY, Intensity)
+                DrawCustomSoilLayers(g, MyG, MyN, DS, Xo, Zo, HOLEY, Intensity)
 
                 DrawCustomLayerLines(g, DS, MyG, Xo, Zo, MyFontSmall)
             End If
@@ -803,6 +806,12 @@ Partial Module MOD_DesignSection
             End If
         Catch ex As Exception
         End Try
+
+        If Not UseScreenFontsB Then
+            FontMain.Dispose()
+            FontDim.Dispose()
+            FontLargeText.Dispose()
+        End If
 
     End Sub
 End Module
