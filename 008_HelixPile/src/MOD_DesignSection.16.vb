@@ -28,6 +28,9 @@ Partial Module MOD_DesignSection
         tmpZ = Zo + 30
         TempS = "Stage : " & MyN
         MyF.Graphics.DrawString(TempS, MyFont, MyBrush, tmpX, tmpZ)
+        MyFont.Dispose()
+        MyPen.Dispose()
+        MyBrush.Dispose()
         ' Zo is ByRef, so the caller's Zo also moves down 20 on return. Z2 and the top edge b are
         ' computed from the shifted value, which leaves the title above the sketch.
         Zo += 20
@@ -124,7 +127,7 @@ Partial Module MOD_DesignSection
             X0 = X1
             Y0 = Y1
 
-            Dim MyPath1 As New System.Drawing.Drawing2D.GraphicsPath()
+            Using MyPath1 As New System.Drawing.Drawing2D.GraphicsPath()
             ' nData is the last index, not the count, so Xval and Yval need at least nData+1
             ' elements. If nData is 0, only a zero-length closing line is added and nothing is
             ' filled.
@@ -145,9 +148,12 @@ Partial Module MOD_DesignSection
             ' The path is filled only after every point is mapped. An exception while mapping
             ' therefore fills nothing and only shows the message box.
             g.FillPath(Brush1, MyPath1)
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+        Finally
+            Brush1.Dispose()
         End Try
     End Sub
 
@@ -165,6 +171,7 @@ Partial Module MOD_DesignSection
         tmpX = (myXo - 20) + (MyWidth / 2) - (tmpSize.Width / 2)
 
         g.DrawString(TempS, MyFont, myBrush, tmpX, tmpY)
+        myBrush.Dispose()
     End Sub
 
 
