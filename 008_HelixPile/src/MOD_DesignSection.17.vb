@@ -100,7 +100,6 @@ Partial Module MOD_DesignSection
             Else
                 MyPIL.MyPile.drawdimensionsNH(g, MOD_3D_Project.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, TmpTrans, ShowStressCheckB, ResultOptionB, MyFont)
             End If
-            MyPIL.MyPile.DrawDimensions(g, MOD_3D_Project.HelicalAnchors(MyPIL.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, TmpTrans, ShowStressCheckB, ResultOptionB, MyFont)
         End If
 
 esci:
@@ -277,6 +276,8 @@ esci:
 
         End If
 
+        Myp.Dispose()
+        myBR.Dispose()
 
     End Sub
 
