@@ -42,6 +42,9 @@ Partial Module MOD_DesignSection
         Dim MyFont2 As Font = New Font("Calibri", 10)
 
         If UseScreenFontsB Then
+            MyText.Dispose()
+            MyFont.Dispose()
+            MyFont2.Dispose()
             MyText = MyFontSmall
             MyFont = MyFontMedium
             MyFont2 = MyFontLarge
@@ -326,6 +329,11 @@ Partial Module MOD_DesignSection
             DrawSectionName(g, MyWidth, MyHeight, Xo, Zo + 40, AddDescribe & DS.Stages(MyN).Name, MyFont2)
         Catch ex As Exception
         End Try
+        If Not UseScreenFontsB Then
+            MyText.Dispose()
+            MyFont.Dispose()
+            MyFont2.Dispose()
+        End If
     End Sub
 
     ''' <summary>
