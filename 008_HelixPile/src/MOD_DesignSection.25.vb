@@ -116,7 +116,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS(IC1).Staging(IC2).MyWall.UseRT_Wall = True Then
                     If IC1 <> ID1 Then
-                        OptimizeReinforcementBasedOnPoint(DS(IC1).Staging(ID2).Wres, DS(IC1), DS(IC1).Staging(iW).RT_Wal, Nothing, ElIndexV(0), IndexV(0), ElIndexM(0), IndexM(0), DS(IC1).DEEP_RED, P3, P3.RT_WallSections(DS(iD).Staging(iW).MyWall.MyRT_WallIndex))
+                        OptimizeReinforcementBasedOnPoint(DS(IC1).Staging(IC2).Wres, DS(IC1), DS(IC1).Staging(IC2).RT_Wal, Nothing, ElIndexV(0), IndexV(0), ElIndexM(0), IndexM(0), DS(IC1).DEEP_RED, P3, P3.RT_WallSections(DS(iD).Staging(iW).MyWall.MyRT_WallIndex))
                     End If
                 Else
                     Redesign_Wall_DetCriticalFull(DS(IC1).Staging(IC2).Wres, DS(IC1), RealM, RealM2, RealP, RealP2, ElIndexM2, ElIndexM, IndexM2, IndexM, RecMaxInt, IC2, DS(IC1).GetWallSection(IC2, P3), P3.GeneralInfo)
@@ -164,7 +164,7 @@ Partial Module MOD_DesignSection
                         .Vy = 0.0#
                     End With
                     MyF = 1.0
-                    If DS(IC1).Staging(0).S(IndexM(0)).UseWallFS = True Then MyF = DS(ID1).Staging(0).S(IndexM(0)).FS_STR_Wall
+                    If DS(IC1).Staging(0).S(IndexM(0)).UseWallFS = True Then MyF = DS(IC1).Staging(0).S(IndexM(0)).FS_STR_Wall
                     ' The temporary user code is read after the stage factor, so its F_Wall
                     ' overrides the stage FS_STR_Wall when the code has UseWallFS set.
                     DS(IC1).Return_TempUserCode(IndexM(0), LL, ConcCodeI)
@@ -398,7 +398,7 @@ Partial Module MOD_DesignSection
                                 DS(jj).Staging(0).S(IndexV(0)).SheetPileCorrosionSettings.AdjustSheetBeamProperties(New SteelBeam, DS(jj).Staging(StID2).Wres.RES.EL(ElIndexV(0)), DS(jj).Staging(StID2).S(IndexV(0)), IndexV(0), DS(jj).GetWallSection(StID2, P3).Sheet, CorrAdjust, DS(jj).Staging(StID2).MyWall.X, PT, DS(jj).ProjectInfo)
                             End If
                         ElseIf DS(jj).Staging(StID2).S(IndexM(0)).SheetPileCorrosionSettings.ExamineCorrosion = True Then
-                            DS(jj).Staging(StID2).S(IndexV(0)).SheetPileCorrosionSettings.AdjustSheetBeamProperties(New SteelBeam, DS(jj).Staging(StID2).Wres.RES.EL(ElIndexM(0)), DS(jj).Staging(StID2).S(IndexM(0)), IndexM(0), DS(jj).GetWallSection(StID2, P3).Sheet, CorrAdjust, DS(jj).Staging(StID2).MyWall.X, PT, DS(jj).ProjectInfo)
+                            DS(jj).Staging(StID2).S(IndexM(0)).SheetPileCorrosionSettings.AdjustSheetBeamProperties(New SteelBeam, DS(jj).Staging(StID2).Wres.RES.EL(ElIndexM(0)), DS(jj).Staging(StID2).S(IndexM(0)), IndexM(0), DS(jj).GetWallSection(StID2, P3).Sheet, CorrAdjust, DS(jj).Staging(StID2).MyWall.X, PT, DS(jj).ProjectInfo)
                         End If
 
                         ' With an empty SheetPileList the optimizer receives
