@@ -252,10 +252,10 @@ Partial Module MOD_DesignSection
 
                 DetermineCriticalWallOrWallement(iW, iD, IsWallElementB, MyN, DS, IWc, IDc, IsCriticalWall, StCritdist, StID1, StID2, StSummaryBoolean)
 
-                ' Forces and unbraced lengths are recomputed only when IsWallElementB is
-                ' False. Otherwise the arrays from the first call are kept, and Lx and Ly stay
+                ' Forces and unbraced lengths are recomputed only when the critical item is a
+                ' wall. Otherwise the arrays from the first call are kept, and Lx and Ly stay
                 ' 0.
-                If IsWallElementB = False Then
+                If StSummaryBoolean = False Then
                     Redesign_Wall_DetCriticalFull(DS(StID1).Staging(StID2).Wres, DS(StID1), RealM, RealM_V, RealP, RealP_V, ElIndexV, ElIndexM, IndexV, IndexM, RecMaxInt, StID2, DS(StID1).GetWallSection(StID2, P3), P3.GeneralInfo)
                     Call DetermineUnbracedLengthsAtWallElevation(DS(StID1), StID2, IndexV(0), IndexM(0), ElIndexV(0), ElIndexM(0), Lx, Ly, P3)
                 End If

@@ -43,13 +43,13 @@ Partial Module MOD_DesignSection
                     If DS(i).Staging(ii).Wres.RES.STRmax > STRmax Then
                         iDSmax = i
                         iWmax = ii
-                        IsWallElementB = False
+                        isWallElementBmax = False
                         STRmax = DS(i).Staging(ii).Wres.RES.STRmax
                     End If
                     If DS(i).Staging(ii).Wres.RES.STRmaxM > STRmax Then
                         iDSmax = i
                         iWmax = ii
-                        IsWallElementB = False
+                        isWallElementBmax = False
                         STRmax = DS(i).Staging(ii).Wres.RES.STRmaxM
                     End If
                 End If
@@ -72,13 +72,13 @@ Partial Module MOD_DesignSection
                         If DS(i).WallElements(ii).STRmaxST(S) > STRmax Then
                             iDSmax = i
                             iWmax = ii
-                            IsWallElementB = True
+                            isWallElementBmax = True
                             STRmax = DS(i).WallElements(ii).STRmaxST(S)
                         End If
                         If DS(i).WallElements(ii).STRmaxMST(S) > STRmax Then
                             iDSmax = i
                             iWmax = ii
-                            IsWallElementB = True
+                            isWallElementBmax = True
                             STRmax = DS(i).WallElements(ii).STRmaxMST(S)
                         End If
                     End If
@@ -190,7 +190,7 @@ LREND:
             Next ii
             If DS(i).WallElements.Count = 0 Then Continue For 'staging loop
             For ii = 0 To DS(i).WallElements.Count - 1
-                If DS(i).WallElements(ii).WallProperty(iM) = iWallIndex Then
+                If DS(i).WallElements(ii).WallProperty(MyN) = iWallIndex Then
                     'add the entry:
                     k += 1
                     ReDim Preserve Item_Index(k)
