@@ -167,9 +167,9 @@ jmp:
         For k = 0 To DS.GetUpperBound(0)
 
             Try
-                ' ThrustModeAuto is also passed as THmodeUser. False converts to 0, so from here
-                ' the manual path always takes Case 0.
-                ThrustMode_ApplySettingsToDS(DS(k), ThrustModeAuto, ThrustModeAuto, Global_KaMethod, Global_KpMethod)
+                ' ThrustUserMode is passed as THmodeUser, so the manual path follows the loaded
+                ' user mode.
+                ThrustMode_ApplySettingsToDS(DS(k), ThrustModeAuto, ThrustUserMode, Global_KaMethod, Global_KpMethod)
             Catch ex As Exception
 
             End Try
