@@ -43,7 +43,7 @@ Partial Module MOD_DesignSection
             DS2.BoringIndex = DS1.BoringIndex ' IT IS THE SAME ANYWAY!
             DS2.ConcCodeIndex = DS1.ConcCodeIndex
             DS2.MySupportConcCodeALL = DS1.MySupportConcCodeALL
-            DS2.MySupportSteelCodeULT = DS1.MySupportConcCodeULT
+            DS2.MySupportConcCodeULT = DS1.MySupportConcCodeULT
             DS2.MySteelCode = DS1.MySteelCode
             DS2.TimberCodeIndex = DS1.TimberCodeIndex
             ' ANALYSIS OPTIONS
@@ -97,6 +97,7 @@ Partial Module MOD_DesignSection
                 If DS1.LayerLines Is Nothing Then
                     DS2.LayerLines.Clear()
                 Else
+                    DS2.LayerLines.Clear()
                     For i = 0 To DS1.LayerLines.Count - 1
                         DS2.LayerLines.Add(New SurfaceLine())
                         DS1.LayerLines(i).Copy(DS1.LayerLines(i), DS2.LayerLines(i))
@@ -110,9 +111,12 @@ Partial Module MOD_DesignSection
             ' When soil code options are not copied, DS2's options for each stage are read first
             ' so they can be put back. The arrays cover both stage counts. For example, if DS2 has
             ' 3 stages (n2 = 2) and DS1 has 5 (n1 = 4), the arrays hold 5 entries.
+            Dim n2 As Integer = -1
+            Dim SoilCodeIndex() As Integer = Nothing
+            Dim SoilCodeCase() As Integer = Nothing
+            Dim SoilCodeUse() As Boolean = Nothing
             If CopySoilCodeOptionsB = False Then
                 ' REMEMBER SOILCODE OPTIONS OF EACH STAGE TO DS2
-                Dim n2 As Integer
                 Try
                     ' n2 becomes -1 if DS2 has no readable stage list. Nothing is then captured or
                     ' restored.
@@ -121,9 +125,9 @@ Partial Module MOD_DesignSection
                     n2 = -1
                 End Try
                 Dim nmax = Math.Max(n2, n1)
-                Dim SoilCodeIndex(nmax) As Integer
-                Dim SoilCodeCase(nmax) As Integer
-                Dim SoilCodeUse(nmax) As Boolean
+                ReDim SoilCodeIndex(nmax)
+                ReDim SoilCodeCase(nmax)
+                ReDim SoilCodeUse(nmax)
                 If n2 >= 0 Then
                     For i = 0 To n2
                         ' A missing stage is created and takes the previous stage's soil code
@@ -143,24 +147,6 @@ Partial Module MOD_DesignSection
                         SoilCodeCase(i) = DS2.Stages(i).SoilCode_Case
                         SoilCodeUse(i) = DS2.Stages(i).SoilCode_Use
                     Next i
-                End If
-                If n2 >= 0 Then
-                    ' Apply to DS2 the old options
-                    For i = 0 To Math.Min(n2, n1)
-                        If DS2.Stages(i) Is Nothing Then DS2.Staging(0).S(i) = New Stage
-                        DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
-                        DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
-                        DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
-                    Next i
-                    ' Stages beyond DS2's old count take the values of DS2's last stage. In the
-                    ' example above, stages 3 and 4 receive stage 2's options.
-                    If n1 > n2 Then
-                        For i = n2 + 1 To nmax
-                            DS2.Stages(i).SoilCode_Index = SoilCodeIndex(n2)
-                            DS2.Stages(i).SoilCode_Case = SoilCodeCase(n2)
-                            DS2.Stages(i).SoilCode_Use = SoilCodeUse(n2)
-                        Next i
-                    End If
                 End If
             End If
             ' END SOILCODE OPTIONS CASE ------------------------
@@ -188,6 +174,25 @@ Partial Module MOD_DesignSection
                     DS1.Staging(j).S(i).Water.CopyTo(DS2.Staging(j).S(i).Water, True, True)
                 Next i
             Next
+
+            If CopySoilCodeOptionsB = False AndAlso n2 >= 0 Then
+                ' Apply to DS2 the old options
+                For i = 0 To Math.Min(n2, n1)
+                    If DS2.Stages(i) Is Nothing Then DS2.Staging(0).S(i) = New Stage
+                    DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
+                    DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
+                    DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
+                Next i
+                ' Stages beyond DS2's old count take the values of DS2's last stage. In the
+                ' example above, stages 3 and 4 receive stage 2's options.
+                If n1 > n2 Then
+                    For i = n2 + 1 To n1
+                        DS2.Stages(i).SoilCode_Index = SoilCodeIndex(n2)
+                        DS2.Stages(i).SoilCode_Case = SoilCodeCase(n2)
+                        DS2.Stages(i).SoilCode_Use = SoilCodeUse(n2)
+                    Next i
+                End If
+            End If
 
             Try
                 ' If DS1 has no settings array, GetUpperBound throws before DS2's array is
