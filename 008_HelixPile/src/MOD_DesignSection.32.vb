@@ -567,7 +567,7 @@ Partial Module MOD_DesignSection
 
             Dim NO As Integer = L.Count - 1
             Dim III As Integer, I2 As Integer
-            If MyN >= nST Then Exit Sub
+            If MyN > nST Then Exit Sub
             For III = 0 To NO
                 ' Entries after the deleted stage move down one place. Example: nST = 4 and MyN =
                 ' 1 moves entries 2..4 to 1..3, and the arrays are then trimmed to an upper bound
