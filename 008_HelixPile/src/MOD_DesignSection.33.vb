@@ -162,14 +162,6 @@ Partial Module MOD_DesignSection
                 End Try
 
                 Try
-                    Dim SE As SupportElement
-                    For Each SE In DS.SupportElements
-                        SE.DeleteStage(MyN, KMAX)
-                    Next
-                Catch ex As Exception
-                End Try
-
-                Try
                     For j = 0 To DS.SoilNails.Count - 1
                         DS.SoilNails(j).DeleteStage(MyN)
                     Next j
@@ -257,11 +249,6 @@ Partial Module MOD_DesignSection
                 End Try
                 Try
                     Set_GroundWaterEL(DS.Staging(0).Water, MyN, KMAX, DS, 0)
-                Catch ex As Exception
-
-                End Try
-                Try
-                    Delete_StageForCrews(TEAM, MyN)
                 Catch ex As Exception
 
                 End Try
@@ -518,7 +505,7 @@ Partial Module MOD_DesignSection
                         CopyStage_LineLoads(DS.LineLoads, N1, N2)
                     Catch ex As Exception : End Try
                     Try
-                        CopyStage_Water(N1, N2)
+                        DS.Stages(N1).Water.CopyTo(DS.Stages(N2).Water, True, True)
                     Catch ex As Exception : End Try
                 Catch ex As Exception
                 End Try
