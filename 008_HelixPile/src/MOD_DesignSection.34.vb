@@ -175,6 +175,7 @@ Partial Module MOD_DesignSection
                 End Try
 
                 tempUserCode.ConsequenceFactors = ConsequenceFactor.CloneList(UserSoilCodes(SoilCodeIndex1).ConsequenceFactors)
+                tempUserCode.ConsequenceFactorType = UserSoilCodes(SoilCodeIndex1).ConsequenceFactorType
             End If
             'apply consequence factors
             'be sure that they have been read properly
