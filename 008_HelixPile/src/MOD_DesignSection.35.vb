@@ -108,10 +108,9 @@ Partial Module MOD_DesignSection
                             If ic <> 2 Then
                                 GoTo 564
                             Else
-                                ' With three points, jumping to 565 leaves the loop over stages
-                                ' altogether. Later stages then get no per-stage scan here, only
-                                ' the global count below.
-                                GoTo 565
+                                ' With three points, the scan stops after one removal instead
+                                ' of restarting.
+                                Exit For
                             End If
                         End If
                     Next jj
