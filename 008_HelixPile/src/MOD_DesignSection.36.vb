@@ -91,7 +91,7 @@ Partial Module MOD_DesignSection
 
                         'RIGHT SIDE
                         ELcheck = Water(iWall, iStage).Zexc
-                        WallOK = ExamineCustomWaterInt(Me.Staging(iWall).S(iStage).UPRESSL, ELcheck)
+                        WallOK = ExamineCustomWaterInt(Me.Staging(iWall).S(iStage).UPRESSR, ELcheck)
 
                         'show warning is zero pressure is applied above EITHER the water table OR the drilling water elevation
                         If WallOK Then
@@ -212,10 +212,12 @@ Partial Module MOD_DesignSection
                                 DeleteWaleBeam(WaleBeams, i, False, Me, P3)
                             End If
                         Next
+                        END_index = WaleBeams.Count - 1
                         For i = 0 To END_index
                             WaleBeams(i).PassSupportCoordinates(Me, 0, P3.WaleSections, i, P3.HydraulicWalers, P3.TimberWalerSections, P3)
                         Next i
                     Catch ex As Exception
+                        outS &= "* Wale beams could not be updated: " & ex.Message & vbCrLf
                     End Try
                 End If
 
@@ -380,9 +382,13 @@ standar1:
                             vertical1X = Surcharges(si).Qx(1, pi)
                             vertical2X = Surcharges(si).Qx(0, pi)
                             SwapValues(vertical1X, vertical2X)
+                            Surcharges(si).Q(pi).qX2 = vertical1X
+                            Surcharges(si).Q(pi).qX1 = vertical2X
                             vertical2X = Surcharges(si).Qz(1, pi)
                             vertical1X = Surcharges(si).Qz(0, pi)
                             SwapValues(vertical2X, vertical1X)
+                            Surcharges(si).Q(pi).qZ2 = vertical2X
+                            Surcharges(si).Q(pi).qZ1 = vertical1X
                         Next
                         s &= "*Surface surcharge " & si & " coordinate points reversed. Issue fixed." & vbCrLf
                     End If
