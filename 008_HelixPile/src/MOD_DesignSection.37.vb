@@ -24,8 +24,8 @@ Partial Module MOD_DesignSection
                 ' degrees. For example, Z = 0, MaxDepth = 40 and Angle = 90 give a tip at -40.
                 ' With the starting value -25, the snap gives Int(-40 / 5) * 5 - 5 = -45.
                 MyBottom = Math.Min(p.MyPile.Z - Stages(0).HelicalSettings.MaxDepth * Math.Sin(p.MyPile.Angle * Math.PI / 180), MyBottom)
-                MyBottom = Int(MyBottom / DepthIncrement) * DepthIncrement - DepthIncrement
             Next
+            MyBottom = Int(MyBottom / DepthIncrement) * DepthIncrement - DepthIncrement
             ' The bottom is only ever lowered here. ProjectInfo and MyInfo are both set so they
             ' keep the same bottom.
             If MyBottom < ProjectInfo.Bottom Then
@@ -86,7 +86,7 @@ Partial Module MOD_DesignSection
                 Soil_Equation.EstimateE_FromSPT = True
             End If
             If Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT Then
-                Soil_Equation.EstimateE_FromSPT = True
+                Soil_Equation.EstimateSu_FromSPT = True
             End If
             If Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT Then
                 Soil_Equation.EstimateKoOCR_FromSPT = True
