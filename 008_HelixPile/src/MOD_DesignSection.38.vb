@@ -129,6 +129,8 @@ Partial Module MOD_DesignSection
       PileCapPileSummary.Dmax = 0
       PileCapPileSummary.Pmax = 0.0#
       PileCapPileSummary.Pmin = 0.0#
+      PileCapPileSummary.MxMaxCap = 0
+      PileCapPileSummary.MyMaxCap = 0
       For Each FTG As Footing In Footings
         FTG.RES.CalculatePileCapSummary(FTG)
         PileCapPileSummary.Dxmax = Math.Max(PileCapPileSummary.Dxmax, FTG.RES.PileCapPileSummary.Dxmax)
@@ -238,7 +240,7 @@ Partial Module MOD_DesignSection
               EL_At_Limit = Me.AutoTiebackZuser
             Case 4
               Dim EQ_axmax As Double = 0.0#
-              For j = 0 To Staging.Count - 1
+              For j = 0 To GetNumberOfStages()
                 If Staging(0).S(j).EQ_Use Then
                   EQ_axmax = Math.Max(EQ_axmax, Math.Abs(Staging(0).S(j).EQ_ax))
                 End If
@@ -251,6 +253,7 @@ Partial Module MOD_DesignSection
               PYmin = 0.1
           End Select
           For K As Integer = 0 To GetNumberOfWalls()
+            max_Hwth = 0.0#
             For j = 0 To GetNumberOfStages()
               LL = Staging(K).S(j).SurfaceL.GetUpperBound(0)
               EL1 = Math.Max(Staging(K).S(j).SurfaceL(LL).Y, Staging(K).S(j).SurfaceR(0).Y)
@@ -401,7 +404,7 @@ Partial Module MOD_DesignSection
             ' The right wall gets its own deepest stage n, bottom elevation and tip height. Only
             ' WallIndex 0 and 1 are handled here.
             If UseRightWall Then
-              LL2 = Staging(0).S(j).SurfaceR.GetUpperBound(0)
+              LL2 = Staging(1).S(j).SurfaceL.GetUpperBound(0)
               EL1 = Math.Max(Staging(1).S(j).SurfaceL(LL2).Y, Staging(1).S(j).SurfaceR(0).Y)
               EL2 = Math.Min(Staging(1).S(j).SurfaceL(LL2).Y, Staging(1).S(j).SurfaceR(0).Y)
               Hwth2 = EL1 - EL2
