@@ -122,7 +122,7 @@ Partial Module MOD_DesignSection
             ' Only surface points with X between X1 and X2, inclusive, become stations. They keep
             ' SurfaceL order, which is the order the outline joins them, and their Z follows the
             ' ground rather than the strip's Z1 or Z2.
-            For I = 0 To NumP - 1
+            For I = 0 To NumP
                 X = ST(MyStage).SurfaceL(I).X
                 Z = ST(MyStage).SurfaceL(I).Y
 
@@ -209,7 +209,7 @@ Partial Module MOD_DesignSection
 
             Dim EndD As Double = System.Math.Abs(0.5 * MinSU / ScaleX)
             For I = 0 To LOADS - 1
-                If (X1(I + 1) - X1(I)) * dirX * ScaleX > MinSU Then
+                If System.Math.Abs((X1(I + 1) - X1(I)) * dirX * ScaleX) > MinSU Then
                     ' Ground slope of this segment, so each fill arrow sits on the straight line
                     ' between the two stations.
                     Dim PendX As Double = (Y1(I + 1) - Y1(I)) / (X1(I + 1) - X1(I))
@@ -240,6 +240,8 @@ Partial Module MOD_DesignSection
 
         End If
 
+        PenA.Dispose()
+        RED.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the General Arbitrary Load Block 
@@ -409,7 +411,8 @@ Partial Module MOD_DesignSection
 
         End If
 
-
+        PenA.Dispose()
+        RED.Dispose()
     End Sub
     Public Sub DrawWallSurcharge(ByRef G As Graphics, ByRef MySU As MOD_StripSurcharges.Surcharge, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByVal SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
 
@@ -551,7 +554,8 @@ Partial Module MOD_DesignSection
 
         End If
 
-
+        PenA.Dispose()
+        RED.Dispose()
     End Sub
     ''' <summary>
     ''' Draws all Line Loads at the selected MyStage
@@ -682,7 +686,8 @@ Partial Module MOD_DesignSection
         ' The mark is drawn after the leader so it sits on top at the load point.
         DrawMark(g, Xa, Ya, MySer)
 
-
+        PenA.Dispose()
+        RED.Dispose()
     End Sub
 
 End Module
