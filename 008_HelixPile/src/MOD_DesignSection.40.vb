@@ -93,7 +93,7 @@ Partial Module MOD_DesignSection
                     Case "CopyParatieDirectory" : CopyParatieDirectory = xn.InnerText
 
                     Case "StackDiagramsTypeL" : StackDiagramsTypeL = xn.InnerText
-                    Case "StackDiagramsTypeR" : StackDiagramsTypeL = xn.InnerText
+                    Case "StackDiagramsTypeR" : StackDiagramsTypeR = xn.InnerText
                     Case "LinkToDesignSection" : LinkToDesignSection = xn.InnerText
                     Case "LinkIndex" : LinkIndex = xn.InnerText
                     Case "IncludeInReport" : IncludeInReport = xn.InnerText
