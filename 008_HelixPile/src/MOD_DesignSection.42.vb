@@ -72,6 +72,7 @@ Partial Module MOD_DesignSection
         Public Function ReturnActiveWallBottom(ByRef Windex As Integer) As Double
             Dim tempVal As Double
             Dim tempOK As Boolean
+            Dim anyOK As Boolean = False
             ' 1e9 is a start value that lets Math.Min take the first real bottom. Only stages that
             ' report tempOK lower it.
             ReturnActiveWallBottom = 1000000000.0
@@ -80,11 +81,12 @@ Partial Module MOD_DesignSection
                 tempVal = ReturnActiveWallBottom(Staging(Windex).MyWall, i, Windex, tempOK)
                 If tempOK Then
                     ReturnActiveWallBottom = Math.Min(tempVal, ReturnActiveWallBottom)
+                    anyOK = True
                 End If
             Next
-            ' At this point tempOK holds only the last stage's result. When it is false, the
+            ' At this point anyOK tells whether any stage reported a bottom. When it is false, the
             ' bottom is Top minus L; for example, Top 2.0 and L 12.0 give -10.0.
-            If Not tempOK Then
+            If Not anyOK Then
                 ReturnActiveWallBottom = Staging(Windex).MyWall.Top - Staging(Windex).MyWall.L
             End If
         End Function
@@ -244,6 +246,7 @@ Partial Module MOD_DesignSection
                         Else
                             ReturnCriticalDS_FStipWedge = tempVal2
                         End If
+                        tempVal = ReturnCriticalDS_FStipWedge
 
                     End If
                 Next
@@ -596,7 +599,9 @@ Partial Module MOD_DesignSection
 
             If Not My.Computer.FileSystem.FileExists(resFile) Then Return
             ' File number 233 is fixed, so it must not be open elsewhere while this runs.
+            Err.Clear()
             FileOpen(233, resFile, OpenMode.Input)
+            If Err.Number <> 0 Then Return
             If Not (MyScratch Is Nothing) Then MyScratch.WriteMSG("Finite element engine output")
 
             Do Until EOF(233)
