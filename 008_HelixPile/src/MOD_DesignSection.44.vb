@@ -576,6 +576,8 @@ errorhandler:
                         Else
                             Exit Function
                         End If
+                    Else
+                        fSU_DSS = SoilCodes(DS.SlopeSR(0).SoilCode_Index).S(DS.SlopeSR(0).SoilCode_Case).F_Su
                     End If
                     ' Non-clay soils keep F_Su = 1 on this path, so their value is unchanged by
                     ' the division.
@@ -612,7 +614,7 @@ errorhandler:
                                     End If
                             End Select
                         Else
-                            F_Su = fSUDnvrd
+                            F_Su = 1
                         End If
                         SoilSuAt_XYZ = SoilSuAt_XYZ / F_Su
                     End If
@@ -711,9 +713,9 @@ errorhandler:
         Public Sub AddPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer)
             ' Existing footings are never replaced.
             If Footings.Count > 0 Then Exit Sub
-            ' The cap is always 3 by 3, with 3 passed in the SpaceFactor position as in the call
-            ' above, whatever nX and ny hold.
-            Dim tempF As Footing = GenRectPileCapIfNotExists(3, 3, 3, Me.PileSupports(0).MyPile)
+            ' The cap uses nX by ny piles, with 3 passed in the SpaceFactor position as in the call
+            ' above.
+            Dim tempF As Footing = GenRectPileCapIfNotExists(nX, ny, 3, Me.PileSupports(0).MyPile)
             Footings.Add(tempF)
         End Sub
 
