@@ -244,8 +244,9 @@ Partial Module MOD_DesignSection
             ' When the angle is 90 degrees to four decimals, x1 is returned unchanged.
             If Math.Round(System.Math.Cos(Ainner), 4) = 0 Then Return x1
             If FindProjectionPointToLine(Staging(0).MyWall.Y, Staging(0).MyWall.X, Ainner, x1, y1, xp, yp) Then
-                ' The result is wall 0's X plus the distance to the projected point.
-                Return Staging(0).MyWall.X + Math.Sqrt((xp - Staging(0).MyWall.X) ^ 2 + (yp - Staging(0).MyWall.Y) ^ 2)
+                ' The result is wall 0's X plus the signed distance to the projected point.
+                Dim dSign As Double = If(TransformGlobalToLocalCoordinates(xp, yp).X < Staging(0).MyWall.X, -1.0, 1.0)
+                Return Staging(0).MyWall.X + dSign * Math.Sqrt((xp - Staging(0).MyWall.X) ^ 2 + (yp - Staging(0).MyWall.Y) ^ 2)
             Else
                 Return x1
             End If
