@@ -138,7 +138,6 @@ Partial Module MOD_DesignSection
                         output(2, C) = Math.Round(Me.Staging(Windex).S(i).FS_Bearing_MSE, 3)
                         output(3, C) = Math.Round(Me.Staging(Windex).S(i).FS_ROT_MSE, 3)
                     Else
-                        output(1, C) = "-"
                         output(2, C) = "-"
                         output(3, C) = "-"
                     End If
@@ -146,6 +145,7 @@ Partial Module MOD_DesignSection
                 Else
                     output(1, C) = "-"
                     output(2, C) = "-"
+                    output(3, C) = "-"
                 End If
             Next
             GenerateMSEtableSummary = output
@@ -575,7 +575,7 @@ Partial Module MOD_DesignSection
         Public Function ReturnWallStatisticalResultsMoment(ByRef iW As Integer, ByRef MyN As Integer, ByRef MyTitle As String) As Double()
             'this subroutine accepts the index of the wall and the stage
             'and then returns statistical results as calculated from Stage_Stat
-            If Me.Staging(iW).S(Me.StageCur).AnyWallIsActive = False Then
+            If Me.Staging(iW).S(MyN).AnyWallIsActive = False Then
                 ' The message box appears only outside silent mode, and either way Nothing is
                 ' returned.
                 If RunInSilentMode = False Then
@@ -585,15 +585,15 @@ Partial Module MOD_DesignSection
                 Return Nothing
             End If
 
-            MyTitle = "Wall" & Staging(iW).MyWall.Name & ": Stage: " & StageCur & ": Moments"
+            MyTitle = "Wall" & Staging(iW).MyWall.Name & ": Stage: " & MyN & ": Moments"
             MyTitle &= " (" & ProjectInfo.UnitM & "/" & ProjectInfo.UnitL & ")"
 
             ' nST is taken before the springs check and is used by both branches.
-            Dim nST As Integer = Me.Staging(iW).S(Me.StageCur).STAT.GetUpperBound(0), j As Integer
+            Dim nST As Integer = Me.Staging(iW).S(MyN).STAT.GetUpperBound(0), j As Integer
             Dim L As Integer = -1, NoResults As Integer = 0
             If Me.UseSprings = True Or UseFE() Then
-                j = StageCur
-                If Me.Staging(iW).S(Me.StageCur).AnyWallIsActive = True Then
+                j = MyN
+                If Me.Staging(iW).S(MyN).AnyWallIsActive = True Then
 
                     Dim Output() As Double
                     ' Failure flags come from Stages while values come from Staging(iW), and the
@@ -622,7 +622,7 @@ Partial Module MOD_DesignSection
                 End If
 
             Else
-                j = StageCur
+                j = MyN
                 Dim Output(nST) As Double
                 For i = 0 To nST
 
@@ -642,9 +642,9 @@ Partial Module MOD_DesignSection
             MyTitle &= " (" & ProjectInfo.UnitM & "/" & ProjectInfo.UnitL & ")"
 
             Dim output() As Double
-            ' Each result that is not Nothing is copied over the start of output. Output only
-            ' grows, so entries past a shorter result keep values from an earlier one. It stays
-            ' Nothing if no call returns values.
+            ' Each result that is not Nothing is combined into output by keeping the larger value
+            ' at each index. Output only grows, so entries past a shorter result keep values from
+            ' earlier ones. It stays Nothing if no call returns values.
             For Istage = 0 To Me.GetNumberOfStages
                 Dim StageTitle As String = ""
                 Dim O2() As Double = ReturnWallStatisticalResultsMoment(iW, Istage, StageTitle)
@@ -658,7 +658,7 @@ Partial Module MOD_DesignSection
 
                     ReDim Preserve output(Math.Max(L1, L2))
                     For j = 0 To L2
-                        output(j) = O2(j)
+                        output(j) = Math.Max(output(j), O2(j))
                     Next
                 End If
             Next
