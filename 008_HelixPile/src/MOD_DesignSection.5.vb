@@ -147,7 +147,7 @@ Partial Module MOD_DesignSection
         Dim MyLanguage As String = "Sxx= "
         Dim BStr As String = "Zxx"
         If LangNumber = 1 Then
-            MyLanguage = "Wel"
+            MyLanguage = "Wel= "
             BStr = "Wpl"
         End If
         ' This second Select adds the size, spacing and material-strength lines for the same wall
@@ -250,7 +250,7 @@ Partial Module MOD_DesignSection
                     ' A negative UnreinforcedConcMatIndex means there is no separate concrete for
                     ' the unreinforced piles, and the line is skipped.
                     If MyWL.UnreinforcedConcMatIndex >= 0 Then
-                        TypeString = TypeString & ControlChars.NewLine & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & PS
+                        TypeString = TypeString & ControlChars.NewLine & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & StrengthMat
 
                     End If
                 Else
@@ -269,7 +269,7 @@ Partial Module MOD_DesignSection
                         End If
 
                         If MyWL.UnreinforcedConcMatIndex >= 0 Then
-                            TypeString = TypeString & ControlChars.NewLine & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & PS
+                            TypeString = TypeString & ControlChars.NewLine & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & StrengthMat
 
                         End If
                         If MyWL.Diaphragm(0).UseFiberReinforcement = True Then
@@ -530,7 +530,7 @@ Partial Module MOD_DesignSection
                 ' FreeEarth flag, unlike the negative (cantilever) path above.
                 If SupportNum = 0 Then SupportSection = "Free earth"
                 If DS.Staging(Windex).S(MyN).CALTRANS_Settings.UseCantileverDeflectionMethod = True And SupportNum = 0 Then
-                    OnSupportType = ": CALTRANS - D_Fix=" & Math.Round(DS.Staging(Windex).S(MyN).CALTRANS_Settings.DoFixDepthPercent, 1) & "%)"
+                    OnSupportType = " (CALTRANS - D_Fix=" & Math.Round(DS.Staging(Windex).S(MyN).CALTRANS_Settings.DoFixDepthPercent, 1) & "%)"
                 End If
                 SupportSection = SupportSection & OnSupportType & ControlChars.NewLine
             End If
