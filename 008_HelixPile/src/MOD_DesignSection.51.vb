@@ -176,14 +176,14 @@ Partial Module MOD_DesignSection
                     For j = 0 To DS_NEW.GetNumberOfStages()
                         Dim iLAST As Integer = DS_NEW.Staging(NoWalls).S(j).SurfaceR.GetUpperBound(0)
                         Dim slope As Double = (DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST).Y - DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST - 1).Y) / (DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X - DS_NEW.Staging(0).S(j).SurfaceR(iLAST - 1).X)
-                        Dim y As Double = DS_NEW.Staging(NoWalls).S(j).SurfaceR(0).Y + slope * (xRIGHT - DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X)
+                        Dim y As Double = DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST).Y + slope * (xRIGHT - DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X)
                         DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST) = New Dpoint With {.X = xRIGHT, .Y = y}
                     Next
                 Else
                     For j = 0 To DS_NEW.GetNumberOfStages()
                         Dim iLAST As Integer = DS_NEW.Staging(NoWalls).S(j).SurfaceR.GetUpperBound(0)
                         Dim slope As Double = (DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST).Y - DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST - 1).Y) / (DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X - DS_NEW.Staging(0).S(j).SurfaceR(iLAST - 1).X)
-                        Dim y As Double = DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST - 1).Y + slope * (xRIGHT - DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X)
+                        Dim y As Double = DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST).Y + slope * (xRIGHT - DS_NEW.Staging(0).S(j).SurfaceR(iLAST).X)
                         DS_NEW.Staging(NoWalls).S(j).SurfaceR(iLAST) = New Dpoint With {.X = xRIGHT, .Y = y}
                         ' For a revetment the extended right point is also kept in BSS, so the
                         ' restored stage 0 ground reaches xRIGHT.
@@ -506,7 +506,7 @@ Partial Module MOD_DesignSection
 
 
                                     DS_NEW.Staging(0).MyWall.Top = embT.WallTopEL
-                                    DS_NEW.Staging(0).MyWall.L = rt.H
+                                    DS_NEW.Staging(0).MyWall.L = DS_NEW.Staging(0).RT_Wal.H
                                     DS_NEW.Staging(0).MyWall.MyRT_WallIndex = rIndex
                                     Set_RT_WallPath(DS_NEW.Staging(0).RT_Wal, DS_NEW.Staging(0).MyWall, DS_NEW.ProjectInfo, P3)
                                 End If
@@ -563,7 +563,7 @@ Partial Module MOD_DesignSection
                                             wSL.PT(1).X = Find_xVALinBetweenY(ELwaterLeft, PointsBreakWaterBaseLine(0), PointsBreakWaterBaseLine(1))
                                             wSL.PT(1).Y = ELwaterLeft
 
-                                            If ELwaterRight <= PointsBreakWaterBaseLine(2).Y And ELwaterLeft >= PointsBreakWaterBaseLine(3).Y Then
+                                            If ELwaterRight <= PointsBreakWaterBaseLine(2).Y And ELwaterRight >= PointsBreakWaterBaseLine(3).Y Then
 
                                                 wSL.PT(2).X = Find_xVALinBetweenY(ELwaterRight, PointsBreakWaterBaseLine(2), PointsBreakWaterBaseLine(3))
                                                 wSL.PT(2).Y = ELwaterRight
@@ -593,7 +593,7 @@ Partial Module MOD_DesignSection
                                     Else
 
 
-                                        If ELwaterRight <= PointsBreakWaterBaseLine(2).Y And ELwaterLeft >= PointsBreakWaterBaseLine(3).Y Then
+                                        If ELwaterRight <= PointsBreakWaterBaseLine(2).Y And ELwaterRight >= PointsBreakWaterBaseLine(3).Y Then
 
                                             Dim wSL As New SurfaceLine
                                             ReDim wSL.PT(3)
