@@ -176,6 +176,7 @@ Partial Module MOD_DesignSection
                 If Not T.IsRevetment Then LPTS.Add(CrestHrSideInside)
 
                 names.Add("SURFACE_PT_LEFT_LIMIT")
+                names.Add("SURFACE_PT_TOP_LEFT")
                 names.Add("SURFACE_PT_TOP_AT_WALL")
                 names.Add("SURFACE_PT_RIGHT_OF_WALL")
                 names.Add("SURFACE_PT_TOP_RIGHT")
@@ -684,6 +685,8 @@ Partial Module MOD_DesignSection
             Else
                 ' No intersection found - use simplified rectangle
                 toePts.Add(toeLeftBottom)
+                names.Add("CORE_TOP_LEFT")
+                toePts.Add(toeRightBottom)
                 names.Add("TOE_BERM_START")
                 toePts.Add(toeBermTopRight)
                 names.Add("TOE_BERM_TOP_LEFT")
