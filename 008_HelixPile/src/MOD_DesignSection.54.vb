@@ -29,7 +29,7 @@ Partial Module MOD_DesignSection
             Dim soilZones As New List(Of SoilZone)
 
             ' Determine Bounds
-            Dim idxTopR = -1, idxTopS = -1
+            Dim idxTopR = 0, idxTopS = -1
             If zoneTOE IsNot Nothing Then
                 idxTopR = valPOS.IndexOf("TOE_BERM_TOP_RIGHT")
                 ' Without this marker the section cannot be built, and Nothing is returned
@@ -154,7 +154,7 @@ Partial Module MOD_DesignSection
                         End If
 
                         Dim surListOFF As List(Of Dpoint) = Offset_Path_DPoint(surlist, -ar.Thickness, True)
-                        If surListR Is Nothing Then Continue For
+                        If surListOFF Is Nothing OrElse surListR Is Nothing Then Continue For
                         If surListR.Count > 0 Then
                             ' Join with SurfaceR
                             If PointsMatch(surListR(0), surListOFF(surListOFF.Count - 1), 5) Then surListR.RemoveAt(0)
