@@ -672,6 +672,18 @@ Partial Module MOD_DesignSection
                     For iW = 0 To Me.GetNumberOfWalls()
                         Dim ST As MOD_StageClass.Stage = Me.Staging(iW).S(MyN)
 
+                        ' Check left surface for points in reverse X range
+                        For jST = 0 To ST.SurfaceL.GetUpperBound(0)
+
+                            If ST.SurfaceL(jST).X < s.PT(0).X And ST.SurfaceL(jST).X > s.PT(lastIndex).X Then
+                                If Not PointsMatch(ST.SurfaceL(jST), s.PT(lastIndex), iROUND) Then
+                                    s.PT.Add(New MODgraphs.Dpoint With {.X = ST.SurfaceL(jST).X, .Y = ST.SurfaceL(jST).Y})
+                                    lastIndex = s.PT.Count - 1 ' Update lastIndex after addition
+                                End If
+
+                            End If
+                        Next
+
                         ' Check right surface for points in reverse X range
                         For jST = 0 To ST.SurfaceR.GetUpperBound(0)
                             ' In this direction the appended X values must rise strictly. Each
@@ -680,18 +692,6 @@ Partial Module MOD_DesignSection
                             If ST.SurfaceR(jST).X < s.PT(0).X And ST.SurfaceR(jST).X > s.PT(lastIndex).X Then
                                 If Not PointsMatch(ST.SurfaceR(jST), s.PT(lastIndex), iROUND) Then
                                     s.PT.Add(New MODgraphs.Dpoint With {.X = ST.SurfaceR(jST).X, .Y = ST.SurfaceR(jST).Y})
-                                    lastIndex = s.PT.Count - 1 ' Update lastIndex after addition
-                                End If
-
-                            End If
-                        Next
-
-                        ' Check left surface for points in reverse X range
-                        For jST = 0 To ST.SurfaceL.GetUpperBound(0)
-
-                            If ST.SurfaceL(jST).X < s.PT(0).X And ST.SurfaceL(jST).X > s.PT(lastIndex).X Then
-                                If Not PointsMatch(ST.SurfaceL(jST), s.PT(lastIndex), iROUND) Then
-                                    s.PT.Add(New MODgraphs.Dpoint With {.X = ST.SurfaceL(jST).X, .Y = ST.SurfaceL(jST).Y})
                                     lastIndex = s.PT.Count - 1 ' Update lastIndex after addition
                                 End If
 
