@@ -196,7 +196,7 @@ Partial Public Class DesignSection
         For i = 0 To 0
             DS1.Staging(i).MyWall.X = xvals(NN + 1)
             DS1.Staging(i).MyWall.MyWallIndex = 0
-            DS1.Staging(i).MyWall.Y = DS1.Staging(i).MyWall.L = 0.5
+            DS1.Staging(i).MyWall.L = 0.5
 
             ' The bound is inclusive for the same reason, so stage 0 is covered.
             For j = 0 To DS1.GetNumberOfStages
@@ -425,7 +425,7 @@ Partial Public Class DesignSection
                                                 SL.PT(1).X = Find_xVALinBetweenY(ELwaterLeft, PLines(0), PLines(1))
                                             Else
                                                 SL.PT(0).Y = Math.Max(ELwaterLeft, PLines(0).Y)
-                                                SL.PT(1).X = PLines(1).X
+                                                SL.PT(1).X = PLines(0).X
                                                 SL.PT(1).Y = Math.Max(ELwaterLeft, PLines(0).Y)
 
                                             End If
