@@ -255,6 +255,7 @@ Partial Module MOD_DesignSection
 				End If
 			Next
 		Catch ex As Exception
+			Throw
 		End Try
 
 
@@ -520,8 +521,8 @@ Partial Module MOD_DesignSection
 				' placed for every wall.
 				If Me.Staging(0).S(i1).IsCalculated Then
 					Call Place_NetWaterPressuresToWall(i1, Me.Staging(i2).Wres, Me.Staging(i2).S(i1).DR_Side, 1, 1, True)
-					' The gradient uses wall 0's MyWall for every wall.
-					HydraulicGradient_Calculate(Me.Staging(i2).Wres, i1, Me.Staging(i2).S(i1).Water, ProjectInfo, Me.Staging(0).MyWall, Me.Staging(i2).S(i1), Me)
+					' The gradient uses each wall's own MyWall.
+					HydraulicGradient_Calculate(Me.Staging(i2).Wres, i1, Me.Staging(i2).S(i1).Water, ProjectInfo, Me.Staging(i2).MyWall, Me.Staging(i2).S(i1), Me)
 				End If
 			Next
 		Next
