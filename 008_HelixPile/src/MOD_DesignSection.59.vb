@@ -679,7 +679,7 @@ Partial Module MOD_DesignSection
 
                         For i = 0 To je
 
-                            DS2.MAT_Changes(i) = MAT_Changes(i)
+                            DS2.MAT_Changes.Add(New MOD_Materials.MaterialChange(MAT_Changes(i).ID, MAT_Changes(i).ActStage, MAT_Changes(i).MatType, MAT_Changes(i).MatIndex, MAT_Changes(i).Enew))
 
                         Next i
 
