@@ -251,7 +251,7 @@ Partial Module MOD_DesignSection
             Case Is = 10
                 ' Thickness converts W through ConvLD and rounds to RoundDX places. Fb is looked
                 ' up by TimberMatIndex, which must be a valid index into P3.Timber.
-                Mystr = Mystr + "Thick: " & Math.Round(MyWL.W * MyI.ConvLD, MyI.RoundDX) & " " & UnitL & ", " & Math.Round(MyWL.Diaphragm(0).RStop(0).N, 2) & " L-Rebars " & MyWL.Diaphragm(0).RStop(0).R.Name & ", " & Math.Round(MyWL.Diaphragm(0).RSbot(0).N, 2) & " f'b= " & Math.Round(P3.Timber(MyWL.TimberMatIndex).Fb, MyI.RoundF + 1) & MyI.UnitFy
+                Mystr = Mystr + "Thick: " & Math.Round(MyWL.W * MyI.ConvLD, MyI.RoundDX) & " " & UnitL & ", " & Math.Round(MyWL.Diaphragm(0).RStop(0).N, 2) & " L-Rebars " & MyWL.Diaphragm(0).RStop(0).R.Name & ", " & Math.Round(MyWL.Diaphragm(0).RSbot(0).N, 2) & " R-Rebars " & MyWL.Diaphragm(0).RSbot(0).R.Name & ", f'b= " & Math.Round(P3.Timber(MyWL.TimberMatIndex).Fb, MyI.RoundF + 1) & MyI.UnitFy
 
         End Select
         Return MyStr
