@@ -365,7 +365,6 @@ L1:
             Catch ex As Exception
 
             End Try
-            SetDefaultGlobal(GlobalXY, MyInfo)
             ' Keeps only the first surface series and gives it the default style.
             ReDim Preserve SurfaceSettings(0)
             SurfaceSettings(0).AutoLine = True
