@@ -609,7 +609,7 @@ Partial Module MOD_DesignSection
                 Dim FirstStage = SU.ReturnFirstActiveStage
 0014:           If FirstStage >= 0 Then
                     Dim StagingText As String = SU.GetDescription(True) & " active from stage " & CStr(FirstStage) & SU.ReturnDeactivatedAfterInteger(FirstStage)
-
+                    LResults.Add(StagingText)
                 End If
 
             Next
