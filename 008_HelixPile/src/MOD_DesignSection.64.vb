@@ -73,6 +73,7 @@ Partial Module MOD_DesignSection
                 ' component to extT, so arrow lengths are comparable across combinations.
                 PI = Math.Max(PI, Math.Max(Math.Max(Math.Max(Math.Abs(Combinations(k).Qxf(ik)), Math.Abs(Combinations(k).Qxs(ik))), Math.Abs(Combinations(k).Qzf(ik))), Math.Abs(Combinations(k).Qzs(ik))))
             Next
+            If PI = 0 Then PI = 1
 
             For k = 0 To Combinations.Count - 1
                 Dim ik As Integer
@@ -151,8 +152,11 @@ Partial Module MOD_DesignSection
                     wT = g.MeasureString(myText, MyFont).Width
                     hT = g.MeasureString(myText, MyFont).Height
                     g.DrawString(myText, MyFont, myB2, New RectangleF(CSng(ptR2.X - 1.3 * wT), CSng(ptR2.Y - hT / 2), CSng(wT), CSng(hT)))
+                    myB2.Dispose()
                 End If
             Next
+            MyPen.Dispose()
+            MyB.Dispose()
         End Sub
         Public Sub drawTrapLoad(ByRef g As Graphics, ByRef p1 As Point, ByRef p2 As Point, ByRef p3 As Point, ByRef p4 As Point, ByVal MyPen As Pen, ByRef MyFont As Font)
             Dim pArrow As New Pen(Color.Red, 2)
@@ -160,7 +164,8 @@ Partial Module MOD_DesignSection
             arrowCap.AddLine(0, 0, 2, -2)
             arrowCap.AddLine(0, 0, -2, -2)
             arrowCap.AddLine(-2, -2, 2, -2)
-            pArrow.CustomEndCap = New CustomLineCap(arrowCap, Nothing)
+            Dim endCap As New CustomLineCap(arrowCap, Nothing)
+            pArrow.CustomEndCap = endCap
             Dim MyB As New SolidBrush(Color.FromArgb(128, 200, 200, 0))
             ' The vertex order load start, shaft start, shaft end, load end walks around the
             ' trapezoid. Using p1, p2, p3, p4 instead would cross the edges and make a bow-tie.
@@ -172,6 +177,10 @@ Partial Module MOD_DesignSection
             g.DrawLine(MyPen, p2, p4)
             g.DrawLine(pArrow, p3, p4)
             g.DrawLine(MyPen, p1, p3)
+            pArrow.Dispose()
+            endCap.Dispose()
+            arrowCap.Dispose()
+            MyB.Dispose()
         End Sub
         Public Sub WriteToXML(ByRef x As Xml.XmlWriter, ByRef ID As String)
             x.WriteStartElement("LoadGroup")
