@@ -496,6 +496,9 @@ Partial Module MOD_DesignSection
                 End If
             Next
         End If
+        MyPath.Dispose()
+        BrushN.Dispose()
+        RedPen.Dispose()
 
     End Sub
     '
@@ -791,6 +794,9 @@ Partial Module MOD_DesignSection
             '
 
         Next
+        MyPath.Dispose()
+        BrushN.Dispose()
+        RedPen.Dispose()
     End Sub
 
 End Module
