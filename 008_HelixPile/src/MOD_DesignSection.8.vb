@@ -209,10 +209,7 @@ Partial Module MOD_DesignSection
                             If IncludeIntegerDS Then Temp = CStr(IndexDS) & ": " & Temp
                             S(0, cRow) = Temp
                             S(1, cRow) = CStr(i) & ": " & .Stages(i).Name
-                            CodeIndex = True
-                            If (.Stages(i).SoilCode_Use) Then
-                                CodeIndex = CBool(.Stages(i).SoilCode_Index)
-                            End If
+                            CodeIndex = .Stages(i).UseWallFS
                             If CInt(CodeIndex) >= 0 Then
                                 S(2, cRow) = SoilCodes(CInt(CodeIndex)).Name
                             Else
@@ -366,6 +363,7 @@ Partial Module MOD_DesignSection
 
         g.DrawString(ST2, MyFont, myBrush, Xa, Ya) : Ya = Ya - 20
         If ST1 <> "" Then g.DrawString(ST1, MyFont, myBrush, Xa, Ya)
+        myBrush.Dispose()
 
     End Sub
 
@@ -407,6 +405,7 @@ Partial Module MOD_DesignSection
 
             g.DrawString(ST2, MyFont, myBrush, Xa, Ya)
         End If
+        myBrush.Dispose()
 
     End Sub
     Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As Stage, ByRef MyG As GraphSetting,
@@ -531,6 +530,7 @@ Partial Module MOD_DesignSection
         ST1 = "ELwater= " & CStr(Math.Round(GWT.Z, 3))
         ST2 = ST2 & ST1
         g.DrawString(ST2, MyFont, myBrush, Xa, Ya)
+        myBrush.Dispose()
 
     End Sub
 
