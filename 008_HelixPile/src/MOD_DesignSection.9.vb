@@ -94,6 +94,7 @@ Partial Module MOD_DesignSection
             ' Mode 0 reports the first pile support. Other modes use the critical pile of the
             ' critical footing when both indices are non-negative, or else the first pile of the
             ' first footing if one exists.
+            PPP = Nothing
             If DS(i).DaldaDexanalysisMode = 0 Then
                 PPP = DS(i).PileSupports(0)
             Else
@@ -112,7 +113,7 @@ Partial Module MOD_DesignSection
             ' Install method -1 also maps to "Helical".
             If DS(i).PileSupports(0).IsHelical Then
                 MT = "Helical"
-            Else
+            ElseIf Not PPP Is Nothing Then
                 Select Case PPP.MyPile.PileInstallMethod
                     Case -1
                         MT = "Helical"
@@ -162,7 +163,7 @@ Partial Module MOD_DesignSection
                 End If
 
                 ' Reported length is the fixed plus the free length.
-                s(8, k) = Round(PPP.Lfix + PPP.Lfree, 3)
+                If Not PPP Is Nothing Then s(8, k) = Round(PPP.Lfix + PPP.Lfree, 3) Else s(8, k) = " "
 
                 If Not PPP Is Nothing Then
                     If DS(i).PileSupports(0).IsHelical Then
@@ -200,10 +201,14 @@ Partial Module MOD_DesignSection
                     s(15, k) = Round(PPP.MyRes.LateralCritical.DX, Project3D.GeneralInfo.RoundDX)
                     s(16, k) = Round(PPP.MyRes.LateralCritical.Fx, Project3D.GeneralInfo.RoundF)
                     s(17, k) = Round(PPP.MyRes.LateralCritical.M, Project3D.GeneralInfo.RoundM)
-                Else
+                ElseIf Not PPP Is Nothing Then
                     s(15, k) = Round(PPP.MyRes.LateralCritical_COMB.DX, Project3D.GeneralInfo.RoundDX)
                     s(16, k) = Round(PPP.MyRes.LateralCritical_COMB.Fx, Project3D.GeneralInfo.RoundF)
                     s(17, k) = Round(PPP.MyRes.LateralCritical_COMB.M, Project3D.GeneralInfo.RoundM)
+                Else
+                    s(15, k) = " "
+                    s(16, k) = " "
+                    s(17, k) = " "
                 End If
 
             Else
