@@ -764,17 +764,17 @@ NextLine438A:
                     GoTo NextLine87
                 End If
 
-                'THE PARENT DESIGN SECTION MUST NOT BE LINKED TO ANYTHING ELSE.
-                If DS(DSindex2).LinkToDesignSection = True Then
-                    DS(DSindex).LinkToDesignSection = False
-                    DS(DSindex).LinkIndex = -1
-                    GoTo NextLine87
-                End If
-
                 'ALSO, THE PARENT DESIGN SECTION MUST FALL WITHIN THE BOUNDS OF THE CURRENT DESIGN SECTIONS.
                 If DSindex2 > DS.GetUpperBound(0) Or DSindex2 < 0 Then
                     DS(DSindex).LinkToDesignSection = False
                     DS(DSindex).LinkIndex = 0
+                    GoTo NextLine87
+                End If
+
+                'THE PARENT DESIGN SECTION MUST NOT BE LINKED TO ANYTHING ELSE.
+                If DS(DSindex2).LinkToDesignSection = True Then
+                    DS(DSindex).LinkToDesignSection = False
+                    DS(DSindex).LinkIndex = -1
                     GoTo NextLine87
                 End If
 
