@@ -107,8 +107,8 @@ Module MOD_DesignSectionTagManager
                 Dim NewTag As String = TAG
                 ' Keeps incrementing until the candidate label is not already in the list.
                 While TagList.Contains(NewTag)
-                    Me.NextTagSupportElement += 1
-                    NewTag = "SUP_" & Me.NextTagSupportElement
+                    Me.NextTagSupport += 1
+                    NewTag = "SUP_" & Me.NextTagSupport
                 End While
                 TAG = NewTag
             End If
