@@ -186,8 +186,8 @@ Partial Module MOD_DesignSection
     End Function
     ''' <summary>
     ''' Builds a separate legend mask (Mya) from the diagram flags in DRB, so a series can be listed
-    ''' without its own flag, or hidden despite it. DRB must reach index 48. A shorter array, or a
-    ''' DS with no pile supports, throws inside the Try and no legend is drawn.
+    ''' without its own flag, or hidden despite it. DRB must reach index 48. A shorter array
+    ''' throws inside the Try and no legend is drawn.
     ''' </summary>
     Sub DrawDesignSectionResultLegend(ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyWidth As Integer, _
                                 ByRef DRB() As Boolean, ByRef MyDS() As MODgraphs.DataSeriesSettings, ByRef AllignToBottom As Boolean, ByRef MyFont As Font, ByRef DoNotDrawOnRightB As Boolean, ByRef Xaddition As Integer,
@@ -323,7 +323,7 @@ Partial Module MOD_DesignSection
 
             ' Series 39 and 40 apply only when the first pile support is helical. Series 40 is
             ' listed only together with 39.
-            If DS.PileSupports(0).IsHelical Then
+            If DS.PileSupports IsNot Nothing AndAlso DS.PileSupports.Count > 0 AndAlso DS.PileSupports(0).IsHelical Then
 
                 If DRB(39) Then
                     Mya(39) = True
