@@ -44,6 +44,7 @@ Module MOD_DetectItems
                 Xs2 = Xs1 - Lx * Math.Cos(Alpha)
                 Ys2 = Ys1 - Lx * Math.Sin(Alpha)
                 Dtol = 0.5
+                If DS.MyInfo.UnitSystem = unit_system.BritishGravitational Then Dtol = 0.15
                 Select Case DS.PileSupports(i).MyPile.Type
                     ' Tie types are drawn as fixed-size symbols, so their box is set in screen
                     ' pixels divided by the scale, not by the support length.
@@ -192,7 +193,7 @@ Module MOD_DetectItems
                 Dim Xp, Zp As Double
                 SX(0) = MySU.X1
                 SZ(0) = MySU.Q(MyStage).Z1
-                For i = 0 To DS.Stages(MyStage).SurfaceL.GetUpperBound(0) - 1
+                For i = 0 To DS.Stages(MyStage).SurfaceL.GetUpperBound(0)
                     Xp = DS.Stages(MyStage).SurfaceL(i).X
                     Zp = DS.Stages(MyStage).SurfaceL(i).Y
                     If Xp >= MySU.X1 And Xp <= MySU.X2 Then
@@ -260,7 +261,8 @@ Module MOD_DetectItems
                 i = 0
 
                 Try
-                    M = (SZ(i + 1) - SZ(i)) / (SX(i + 1) - SX(i))
+                    M = 0.0
+                    If SX(i + 1) <> SX(i) Then M = (SZ(i + 1) - SZ(i)) / (SX(i + 1) - SX(i))
                 Catch ex As Exception
                     M = 0.0
                 End Try
