@@ -75,16 +75,17 @@ Public Class MeshFieldedge
     Public Sub recordFieldOpenCascade(ByVal outputfile)
         ' The script must define eps before this line. Widening the box by eps also catches curves
         ' lying on its faces.
-        outputfile.WriteLine("c" & id & "() = Curve In BoundingBox{" & xi & "-eps, " & yi & "-eps, " & zi & "-eps," & xf & "+eps, " & yf & "+eps, " & zf & "+eps};")
+        Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        outputfile.WriteLine("c" & id & "() = Curve In BoundingBox{" & xi.ToString(inv) & "-eps, " & yi.ToString(inv) & "-eps, " & zi.ToString(inv) & "-eps," & xf.ToString(inv) & "+eps, " & yf.ToString(inv) & "+eps, " & zf.ToString(inv) & "+eps};")
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 1) & "] = Distance;")
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 1) & "].NNodesByEdge = 100;")
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 1) & "].EdgesList = { c" & id & "()};")
 
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "] = Threshold;")
         outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].IField = " & (2 * (id - 1) + 1) & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMin = " & meshSizeNear & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMax = " & meshSizeFar & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMin = " & Lnear & ";")
-        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMax = " & Lfar & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMin = " & meshSizeNear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].LcMax = " & meshSizeFar.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMin = " & Lnear.ToString(inv) & ";")
+        outputfile.WriteLine("Field[" & (2 * (id - 1) + 2) & "].DistMax = " & Lfar.ToString(inv) & ";")
     End Sub
 End Class
