@@ -399,9 +399,11 @@ Module MOD_DownDrag
                 ' analysis.
                 If TEMP_DDRAG_LOADS Is Nothing Then
                     Depth += MyStepChange
+                    IZ = FindIatDepth(HRES.StressPoints(MyN), Depth)
 
                 ElseIf TEMP_DDRAG_LOADS.myLoads.Count = 0 Then
                     Depth += MyStepChange
+                    IZ = FindIatDepth(HRES.StressPoints(MyN), Depth)
                 Else
                     PA.PerformLateralAnalysisOneStage(MyN, 0, True, DS, SP, HA, HRES, MyAxLoads, MyTrapLoads, tempUserCode.S(0).F_RES, TEMP_DDRAG_LOADS, IZ, False, Nothing, P3, True, 0)
                     ' Pile compression between the trial plane and the tip node nz.
@@ -448,11 +450,20 @@ Module MOD_DownDrag
                         End If
 
                     Else
+                        'Restore shaft springs
+                        For ij As Integer = 0 To nz
+                            MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpring(ij), HRES.StressPoints(MyN).AxialSpring(ij))
+                            MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpringTension(ij), HRES.StressPoints(MyN).AxialSpringTension(ij))
+                        Next
                         Return (-1)
                     End If
                 End If
             Next
             '//Not Converegd---
+            For ij As Integer = 0 To nz
+                MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpring(ij), HRES.StressPoints(MyN).AxialSpring(ij))
+                MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpringTension(ij), HRES.StressPoints(MyN).AxialSpringTension(ij))
+            Next
             Return (-1)
 
 
