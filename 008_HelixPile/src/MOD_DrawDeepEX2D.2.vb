@@ -376,6 +376,9 @@ ShowTransparentB, TranLevel, ShowStressCheckB, ResultOptionB, MyFont, OptShowTie
 
             End If
 
+            LineColor.Dispose()
+            MyBrush.Dispose()
+
 
         End Sub
 
@@ -419,12 +422,11 @@ ShowTransparentB, TranLevel, ShowStressCheckB, ResultOptionB, MyFont, OptShowTie
                 Dim OFFSET As Integer = 20
 
                 'Create points that define line.
-                MyPoint(0).X = MyXo + (MySP1.X - MyG.Xmin) * MyG.ScaleX
-                ' This mapping ignores ReverseX and ReverseY. X is measured from Xmin, and Y is
-                ' measured down from Ymax, so a higher Z sits higher on screen.
-                MyPoint(0).Y = MyYo + (MyG.Ymax - MySP1.Z) * MyG.ScaleY
-                MyPoint(3).X = MyXo + (MySP2.X - MyG.Xmin) * MyG.ScaleX
-                MyPoint(3).Y = MyYo + (MyG.Ymax - MySP2.Z) * MyG.ScaleY
+                MyPoint(0).X = MyXo + (MySP1.X - If(MyG.ReverseX, MyG.Xmax, MyG.Xmin)) * If(MyG.ReverseX, -1, 1) * MyG.ScaleX
+                ' This mapping follows ReverseX and ReverseY in the same way as the supports.
+                MyPoint(0).Y = MyYo + (MySP1.Z - If(MyG.ReverseY, MyG.Ymax, MyG.Ymin)) * If(MyG.ReverseY, -1, 1) * MyG.ScaleY
+                MyPoint(3).X = MyXo + (MySP2.X - If(MyG.ReverseX, MyG.Xmax, MyG.Xmin)) * If(MyG.ReverseX, -1, 1) * MyG.ScaleX
+                MyPoint(3).Y = MyYo + (MySP2.Z - If(MyG.ReverseY, MyG.Ymax, MyG.Ymin)) * If(MyG.ReverseY, -1, 1) * MyG.ScaleY
                 ' The path starts at the first support, steps 20 px sideways, runs vertically to
                 ' the second support's height, then runs across to it. With DIRsupportX = -1 and
                 ' MyPoint(0) = (300, 100), the corner points are (280, 100) and (280,
@@ -438,6 +440,8 @@ ShowTransparentB, TranLevel, ShowStressCheckB, ResultOptionB, MyFont, OptShowTie
                 Dim myPath As GraphicsPath = New GraphicsPath()
                 myPath.AddLines(MyPoint)
                 g.DrawPath(LineColor, myPath)
+                myPath.Dispose()
+                LineColor.Dispose()
 
             End If
 
