@@ -228,6 +228,9 @@ Partial Module MOD_DrawDeepEX2D
 
             End If
 
+            MyPen.Dispose()
+            MyB.Dispose()
+
         End Sub
 
         ''' <summary>
@@ -509,8 +512,8 @@ Partial Module MOD_DrawDeepEX2D
                         LuHp = Math.Max(MySP.LuH, 1) * ScaleX
 
                     Else
-                        LuVp = -MySP.LuV * ScaleX
-                        LuHp = -MySP.LuH * ScaleX
+                        LuVp = -Math.Max(MySP.LuV, 1) * ScaleX
+                        LuHp = -Math.Max(MySP.LuH, 1) * ScaleX
                     End If
 
 
@@ -532,14 +535,14 @@ Partial Module MOD_DrawDeepEX2D
                     'V2
                     '--------------------------------
 
-                    For I As Integer = X1Grider To X2Grider Step CInt(Math.Max(LuVp, 1))
+                    For I As Integer = X1Grider To X2Grider Step CInt(If(LuVp > 0, Math.Max(LuVp, 1), Math.Min(LuVp, -1)))
                         g.DrawEllipse(MyPen, CSng(I - 3), Y2GriderN, 6, 6)
                         g.DrawLine(MyPen, CSng(I - 5), Y3GriderN, CSng(I + 5), Y3GriderN)
                     Next
 
                     '-------------------------------------
 
-                    For I As Integer = X1Grider To X2Grider Step CInt(Math.Max(LuHp, 1))
+                    For I As Integer = X1Grider To X2Grider Step CInt(If(LuHp > 0, Math.Max(LuHp, 1), Math.Min(LuHp, -1)))
                         ' H markers are 4 px circles on the strut axis.
                         g.DrawEllipse(MyPen, CInt(I - 2), Y1Grider - 2, 4, 4)
                     Next
@@ -581,6 +584,9 @@ Partial Module MOD_DrawDeepEX2D
                 Dim TopofBeam As Single = CSng((Y2Grider + Y1Grider) / 2 - MyPw / 2 - 2 - g.MeasureString(sText, MyFont, 150).ToSize.Height)
                 g.DrawString(sText, MyFont, MyB, OffsetPrestress, TopofBeam)
             End If
+
+            MyPen.Dispose()
+            MyB.Dispose()
 
         End Sub
 
