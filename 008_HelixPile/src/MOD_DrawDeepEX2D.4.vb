@@ -188,6 +188,7 @@ Partial Module MOD_DrawDeepEX2D
 
 
                 G.DrawString(SL, MyFont, SB, Xp, Yp)
+                SB.Dispose()
 
             End If
             If ShowStressCheckB = True And MySP.IsActive(MyStage) = True Then
@@ -207,8 +208,10 @@ Partial Module MOD_DrawDeepEX2D
 
 
                 G.DrawString(SL, MyFont, SB, Xp, Yp)
+                SB.Dispose()
 
             End If
+            Pn1.Dispose()
 
         End Sub
 
@@ -422,6 +425,9 @@ Partial Module MOD_DrawDeepEX2D
                 G.DrawString(SL, MyFont, Br1, Xp, Yp)
 
             End If
+            graphicsPath1.Dispose()
+            Br1.Dispose()
+            Pn1.Dispose()
         End Sub
 
         Public Shared Sub DrawFloorSlabMoments(ByRef g As Graphics, ByRef S As ConcreteSection, ByRef SP As Support, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef OptionShowMoments As Boolean, ByRef OptionShowShears As Boolean, ByRef SCLshear As Double)
@@ -505,15 +511,15 @@ Partial Module MOD_DrawDeepEX2D
                         ' start, which is where the span moment peaks. For example, VL 6, VR 4
                         ' and L 5 give 3.
                         Xp2 = VL / (VL + VR) * SP.Lfree
-                        Xp2 = SP.X + Xp2 * Math.Cos(-SP.Angle * Math.PI / 180)
+                        Xp2 = SP.X - Xp2 * Math.Cos(SP.Angle * Math.PI / 180)
                         'insert it
                         For IN0 = 0 To IN2 - 1
                             ' The peak replaces the following station instead of being
                             ' inserted, so the arrays keep IN2 + 1 entries and M there becomes
-                            ' SP.M(MyN).
-                            If Xp2 > X(IN0) And Xp2 <= X(IN0 + 1) Then
+                            ' MC.
+                            If (Xp2 - X(IN0)) * Math.Sign(Xp0) > 0 And (Xp2 - X(IN0 + 1)) * Math.Sign(Xp0) <= 0 Then
                                 X(IN0 + 1) = Xp2
-                                M(IN0 + 1) = SP.M(MyN)
+                                M(IN0 + 1) = MC
                                 Exit For
                             End If
                         Next
@@ -653,6 +659,10 @@ Partial Module MOD_DrawDeepEX2D
                 End If
 
             End If
+            SB.Dispose()
+            SBr.Dispose()
+            MyPenM.Dispose()
+            MyPenV.Dispose()
         End Sub
 
     End Class
