@@ -131,6 +131,7 @@ Partial Module MOD_DrawDeepEX2D
                     MyP.AddLine(CSng(XP1), CSng(YP1), CSng(SupProfu_d), CSng(maxD))
                     MyP.AddLine(SupProfu_d, maxD, SupProfu, Ysoil2)
                 Else
+                    SupProfu_d = SupProfu
                     MyP.AddLine(CSng(SupProfu), CSng(maxD), CSng(SupProfd), CSng(YP1))
                     MyP.AddLine(SupProfd, YP2 - strw, SupProfd, YP2 + strw)
                     MyP.AddLine(SupProfd, YP2 + strw, SupProfu, Ysoil2 + strw)
@@ -211,6 +212,10 @@ Partial Module MOD_DrawDeepEX2D
             Catch ex As Exception
 
             End Try
+
+            MyP.Dispose()
+            MyBrush.Dispose()
+            MyPen.Dispose()
         End Sub
 
         Public Shared Sub DrawWaleSupport(ByRef g As Graphics, ByRef MySP As Support, ByVal MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DS As DesignSection,
@@ -488,6 +493,9 @@ L0:
                 Next j
             End If
 
+            MyBrush.Dispose()
+            MyBrushWhite.Dispose()
+            MyPen.Dispose()
         End Sub
 
     End Class
