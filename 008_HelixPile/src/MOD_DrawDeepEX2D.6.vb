@@ -148,7 +148,7 @@ Partial Module MOD_DrawDeepEX2D
                     End If
                     ' CellW is the widest measured text in pixels. The Single result is converted
                     ' to Integer on assignment.
-                    CellW = Math.Max(CellW, g.MeasureString(Soils(MyB.MyLayers(li).LayerIndx).Name, MyFont).Width)
+                    CellW = Math.Max(CellW, g.MeasureString(Soils(MyB.MyLayers(li).LayerIndx).Name & contains(li), MyFont).Width)
                     CellW = Math.Max(CellW, g.MeasureString(mydatas2(li), MyFontC).Width)
                     If Soils(MyB.MyLayers(li).LayerIndx).SoilType = 5 Then
                         If Soils(MyB.MyLayers(li).LayerIndx).RockStrengthModel >= 1 Then
@@ -252,7 +252,7 @@ Partial Module MOD_DrawDeepEX2D
                         ' Clamping the height at 0 keeps a layer listed below a lower elevation
                         ' from getting a negative height.
                         LayH = Math.Max(0, ((MyB.MyLayers(li).EL - MyB.MyLayers(li + 1).EL)) * (ScaleY))
-                        If MyB.MyLayers(li).EL > MyG.Ymin And MyB.MyLayers(li + 1).EL < MyG.Ymin Then LayH = Math.Max(0, ((MyB.MyLayers(li).EL) - MyG.Ymin))
+                        If MyB.MyLayers(li).EL > MyG.Ymin And MyB.MyLayers(li + 1).EL < MyG.Ymin Then LayH = Math.Max(0, ((MyB.MyLayers(li).EL) - MyG.Ymin) * (ScaleY))
                     Else
                         LayH = Math.Max(0, (L1 - y12))
                     End If
@@ -310,7 +310,7 @@ Partial Module MOD_DrawDeepEX2D
                             If DrawOtherInfo Then
                                 If cy(li) > 0 Then
                                     g.DrawString(mydatas(li), MyFontC, mysb2, i + CellW / 2 - 0.5 * g.MeasureString(mydatas(li), MyFontC).Width, jj)
-                                    jj = jj + DYFontC
+                                    jj = jj + DYFontC * mydatas(li).Split(ControlChars.Lf).Length
                                 End If
 
                                 If frsr(li) > 0 Then
@@ -318,11 +318,11 @@ Partial Module MOD_DrawDeepEX2D
                                     jj = jj + DYFontC
                                 End If
                             End If
-                            ' The stiffness text can hold two or three lines, but jj always
-                            ' advances by two text lines.
+                            ' The stiffness text can hold two or three lines, and jj advances
+                            ' by at least two text lines.
                             If FE_SettlementAnalysis Then
-                                g.DrawString(soilsMydatas(li), MyFontC, mysb2, i - 10 + CellW / 2 - 0.5 * g.MeasureString(mydatas3(li), MyFontC).Width, jj)
-                                jj = jj + 2 * DYFontC
+                                g.DrawString(soilsMydatas(li), MyFontC, mysb2, i - 10 + CellW / 2 - 0.5 * g.MeasureString(soilsMydatas(li), MyFontC).Width, jj)
+                                jj = jj + Math.Max(2, If(soilsMydatas(li), "").Split(ControlChars.Lf).Length) * DYFontC
                             End If
                             ' Soil change notes go at a fixed 100 px from the column's left edge,
                             ' just below the layer top. Any exception while building them is
@@ -352,6 +352,9 @@ Partial Module MOD_DrawDeepEX2D
                     g.DrawString(ss, MyFont, mysb2, i + CellW / 2 - ss.Length * 2.8, y2 - 15)
                 End If
             End If
+            myPen.Dispose()
+            mysb.Dispose()
+            mysb2.Dispose()
         End Sub
 
         ''' <summary>
@@ -394,7 +397,7 @@ Partial Module MOD_DrawDeepEX2D
                 If ShowTransparentB Then mysb.Color = System.Drawing.Color.FromArgb(TranLevel, mysb.Color.R, mysb.Color.G, mysb.Color.B)
                 If li < NLayers Then
                     LayH = Math.Max(0, ((MyB.MyLayers(li).EL - MyB.MyLayers(li + 1).EL)) * (ScaleY))
-                    If MyB.MyLayers(li).EL > MyG.Ymin And MyB.MyLayers(li + 1).EL < MyG.Ymin Then LayH = Math.Max(0, ((MyB.MyLayers(li).EL) - MyG.Ymin))
+                    If MyB.MyLayers(li).EL > MyG.Ymin And MyB.MyLayers(li + 1).EL < MyG.Ymin Then LayH = Math.Max(0, ((MyB.MyLayers(li).EL) - MyG.Ymin) * (ScaleY))
                 Else
                     LayH = Math.Max(0, (L1 - y12))
                 End If
@@ -418,6 +421,9 @@ Partial Module MOD_DrawDeepEX2D
                 y2 = Yo + (MyG.Ymax - MyG.Ymin) * (ScaleY)
                 g.DrawString(ss, MyFont, mysb2, i + CellW / 2 - ss.Length * 2.8, y2 - 15)
             End If
+            myPen.Dispose()
+            mysb.Dispose()
+            mysb2.Dispose()
         End Sub
     End Class
 End Module
