@@ -103,11 +103,11 @@ Partial Module MOD_DrawDeepEX2D
                         g.DrawString(MyDepthLabel, MyFontC, MyBrushTitle, CInt(Xp + MyWidth + 2), Yp - MyFontC.Size)
                     End If
 
+                    MyLabel = P3.Soils(MyB.MyLayers(lay).LayerIndx).Name
                     MyDxInsertName = CInt(Yp + (Hp - FirstDepth(lay)) * 0.5 - 0.5 * g.MeasureString(MyLabel, MyFont).Height)
                     ' Keeps the soil name from rising above the layer's top edge.
                     MyDxInsertName = Math.Max(MyDxInsertName, Yp)
                     ' Draw the Soil Name or the boring name
-                    MyLabel = P3.Soils(MyB.MyLayers(lay).LayerIndx).Name
                     g.DrawString(MyLabel, MyFont, MyBrushTitle, Xp + MyWidth / 2 - 0.5 * g.MeasureString(MyLabel, MyFont).Width, MyDxInsertName)
                     MyDxInsertName = MyDxInsertName + MyDxName
                 End If
@@ -127,6 +127,9 @@ Partial Module MOD_DrawDeepEX2D
                 Lp = CInt(g.MeasureString(MyB.Name, MyFont).Height * 1.1)
                 g.DrawString(MyLabel, MyFont, MyBrushTitle, Xo + (MyBoringTableWidth - MyWidth) / 2, CInt(Yp - Lp))
             End If
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyBrushTitle.Dispose()
         End Sub
 
         Public Shared Sub DrawPlanBoringsLatLong(ByRef B As List(Of MOD_BoringClass.Boring), ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef ShowTransp As Boolean, ByRef TransLevel As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef gmp As GMap.NET.WindowsForms.GMapControl, ByRef Xo As Integer, ByRef Yo As Integer)
