@@ -162,6 +162,7 @@ Partial Module MOD_DrawDeepEX2D
                     y1 = y2 'EKSACRIBOSI
                 Next i
             End If
+            MyPen.Dispose()
 
         End Sub
 
@@ -283,6 +284,12 @@ Partial Module MOD_DrawDeepEX2D
             Next
 
 EndSub:
+            If MyBr IsNot Nothing Then MyBr.Dispose()
+            If MyGi.XaxisPen IsNot Nothing Then MyGi.XaxisPen.Dispose()
+            If MyGi.MajorGridPenX IsNot Nothing Then MyGi.MajorGridPenX.Dispose()
+            If MyGi.MajorGridPenY IsNot Nothing Then MyGi.MajorGridPenY.Dispose()
+            If MyGi.MinorGridPenX IsNot Nothing Then MyGi.MinorGridPenX.Dispose()
+            If MyGi.MinorGridPenY IsNot Nothing Then MyGi.MinorGridPenY.Dispose()
         End Sub
         ''' <summary>
         ''' Draws the elevation outline of one corrugated sheet. The depth b runs down the screen
@@ -360,11 +367,11 @@ EndSub:
                         points(4).Y = points(0).Y + (c.SideFlangeH) * SCLYdx
 
                         points(5).X = points(1).X
-                        points(5).Y = points(2).Y + dxt * SCLYdx
+                        points(5).Y = points(4).Y + dxt * SCLYdx
                         points(6).X = points(3).X
-                        points(6).Y = points(2).Y + 2 * dxt * SCLYdx
+                        points(6).Y = points(4).Y + 2 * dxt * SCLYdx
                         points(7).X = points(1).X
-                        points(7).Y = points(2).Y + 3 * dxt * SCLYdx
+                        points(7).Y = points(4).Y + 3 * dxt * SCLYdx
 
                         points(8).X = points(3).X
                         points(8).Y = MyY1 + (c.b - c.SideFlangeH) * SCLYdx
@@ -404,11 +411,11 @@ EndSub:
                         points(4).Y = points(0).Y + (c.SideFlangeH) * SCLYdx
 
                         points(5).X = points(1).X
-                        points(5).Y = points(2).Y + dxt * SCLYdx
+                        points(5).Y = points(4).Y + dxt * SCLYdx
                         points(6).X = points(3).X
-                        points(6).Y = points(2).Y + 2 * dxt * SCLYdx
+                        points(6).Y = points(4).Y + 2 * dxt * SCLYdx
                         points(7).X = points(1).X
-                        points(7).Y = points(2).Y + 3 * dxt * SCLYdx
+                        points(7).Y = points(4).Y + 3 * dxt * SCLYdx
 
                         points(8).X = points(3).X
                         points(8).Y = MyY1 + (c.b - c.SideFlangeH) * SCLYdx
@@ -457,7 +464,7 @@ EndSub:
                                 ' BoltDist from the outer edge.
                                 x = points(0).X + (c.BoltDist - c.MyBolt.Diam * 0.5) * SCLXdx
                             Else
-                                x = points(0).X - (c.BoltDist - c.MyBolt.Diam * 0.5) * SCLXdx
+                                x = points(0).X - (c.BoltDist + c.MyBolt.Diam * 0.5) * SCLXdx
                             End If
                             ' One hole sits just under the top skin; the other sits just above the
                             ' bottom flange.
@@ -468,6 +475,7 @@ EndSub:
 
                 End If
             End If
+            MyF.Dispose()
 
         End Sub
 
@@ -492,9 +500,9 @@ EndSub:
                     ReDim Y(8 - 1)
 
                     X(0) = 0
-                    X(1) = c.SideFlangeH * MyI.ConvDX
+                    X(1) = m * c.SideFlangeH * MyI.ConvDX
                     X(2) = X(1)
-                    X(3) = c.tSkin * MyI.ConvDX
+                    X(3) = m * c.tSkin * MyI.ConvDX
                     X(4) = X(3)
                     X(5) = X(1)
                     X(6) = X(1)
@@ -514,7 +522,7 @@ EndSub:
             ' X(0), Y(0).
             If THETA <> 0 Then
                 Dim myPHI As Double = THETA * PI / 180
-                Rotate_CoordinatesMult(X, Y, 0, 0, RAD(myPHI))
+                Rotate_CoordinatesMult(X, Y, 0, 0, myPHI)
             End If
             Dim xc1 As Integer = MyX1 + X(0) * SCL
             Dim yc1 As Integer = MyY1 - Y(0) * SCL
@@ -526,6 +534,7 @@ EndSub:
                 pointsInt(i).Y = MyY1 - Y(i) * SCL
             Next
             MyF.AddLines(pointsInt)
+            MyF.CloseFigure()
 
             g.FillPath(MyB, MyF)
             g.DrawPath(MyPEN, MyF)
