@@ -230,7 +230,7 @@ Module MOD_DrawGeotests
                 ' Test names sit in a 50-pixel box to the left of the plot origin, one row per
                 ' test, 20 pixels apart.
                 Dim x0 As Integer = Xo - 50
-                For Each test As GeotechTest In gt
+                For Each test As GeotechTest In If(gt, New List(Of GeotechTest))
                     yloc = yloc + 20
                     ntest = ntest + 1
                     DrawRectTextBox(g, test.name, MyFontMedium, Brushes.Black, Pens.Black, G1, x0, yloc, 50, 20)
@@ -376,13 +376,13 @@ Module MOD_DrawGeotests
             End With
 
 
-            ' Index 0 keeps the array default (0, 0), so the polyline runs (0, 0), (4, 4), (22.5,
+            ' Index 0 keeps the array default (0, 0), so the polyline runs (0, 0), (4, 4), (25.5,
             ' 4), (102.2, 60).
             Dim Px_i(3) As Double
             Dim Py_i(3) As Double
             Px_i(1) = 4.0
             Py_i(1) = 4.0
-            Px_i(2) = 22.5
+            Px_i(2) = 25.5
             Py_i(2) = 4.0
             Px_i(3) = 102.2
             Py_i(3) = 60.0
@@ -1124,6 +1124,7 @@ Module MOD_DrawGeotests
                     End If
 
 
+                    MyPen.Dispose()
                     MyPen = MyD1.MyPen
 
 
@@ -1155,6 +1156,10 @@ Module MOD_DrawGeotests
 
                 End Try
             End If
+
+            Myfont.Dispose()
+            MyBrush.Dispose()
+            If Not MyPen Is MyD1.MyPen Then MyPen.Dispose()
 
         End Sub
         ''' <summary>
