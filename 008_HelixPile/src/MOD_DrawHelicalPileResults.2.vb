@@ -128,7 +128,7 @@ Partial Module MOD_DrawHelicalPileResults
                 End If
 
                 Call Draw_Pile_LateralFlowLoads(g, MyN, RES.StressPoints(MyN), MyG, HReacX, MyXo, MyYo,
-                                           DrawResultsSettings(51).MyFillBrush, zeroXshift,
+                                           DrawResultsSettings(52).MyFillBrush, zeroXshift,
                                            OptAxisType)
                 zeroXshift += -(Math.Abs(RHmin2) * HReacX) / MyG.ScaleX + SpacingX
                 SpacingX = 10 * 2 / MyG.ScaleX
@@ -144,9 +144,9 @@ Partial Module MOD_DrawHelicalPileResults
                     MomentX = -1.0
                 End If
 
-                ' When the soil reaction comes first, shift right by the width of the positive
-                ' moment side so the two diagrams do not overlap.
-                If MyDrawResults(0) Then
+                ' When the soil reaction, wave or flow comes first, shift right by the width of the
+                ' positive moment side so the two diagrams do not overlap.
+                If MyDrawResults(0) Or MyDrawResults(51) Or MyDrawResults(52) Then
                     zeroXshift += Math.Abs(MMAX * MomentX / MyG.ScaleX)
                 End If
 
@@ -193,6 +193,7 @@ Partial Module MOD_DrawHelicalPileResults
                                       OptAxisType)
                 zeroXshift += (VMIN * ShearX) / MyG.ScaleX
                 SpacingX = 10 * 2 / MyG.ScaleX
+                addLateralLoadSpacing = 1
             End If
             If MyDrawResults(10) Then
                 Dim YYmin, YYmax As Double
@@ -275,6 +276,7 @@ Partial Module MOD_DrawHelicalPileResults
                 Call Draw_Pile_AxialLoadDistribution(g, MyN, RES.StressPoints(MyN), MyG, AxialLoadX, MyXo, MyYo,
                                                      DrawResultsSettings(42).MyFillBrush, zeroXshift,
                                                      MyDrawResults(37))
+                zeroXshift += (AxMin * AxialLoadX) / MyG.ScaleX
                 SpacingX = 10.0 * 2 / MyG.ScaleX
                 addLateralLoadSpacing = 1
 
@@ -407,8 +409,6 @@ Partial Module MOD_DrawHelicalPileResults
                     Call MySP.MyPile.drawdimensionsNH(g, MOD_3D_Project.NonHelicalSections(), StageCur, MyXo, MyYo, MyG, MyI,
                                                       ShowTransparentB, LL1, ShowStressCheckB, ResultOptionB, MyFont)
                 End If
-                Call MySP.MyPile.DrawDimensions(g, MOD_3D_Project.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI,
-                                                ShowTransparentB, LL1, ShowStressCheckB, ResultOptionB, MyFont)
             End If
 
         End Sub
