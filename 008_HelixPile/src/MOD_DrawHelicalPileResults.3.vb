@@ -202,7 +202,11 @@ Continue_NextPart:
 
             ' A two-point vertical line from the pile head down to the deepest computed point.
             YdepthCAP(0) = HP.Z  'SET A NEGATIVE UP FOR GRAPHING
-            YdepthCAP(1) = Ydepth(Ydepth.GetUpperBound(0))
+            If Ydepth Is Nothing Then
+                YdepthCAP(1) = HP.Z - (HP.Lfree + HP.Lfix) * Math.Sin(HP.Angle * Math.PI / 180.0)
+            Else
+                YdepthCAP(1) = Ydepth(Ydepth.GetUpperBound(0))
+            End If
 
             If DrawMyResults(26) Then   'PUSHOUT GEO STRENGTH
                 ' Abs puts tension loads on the positive axis along with compression loads.
