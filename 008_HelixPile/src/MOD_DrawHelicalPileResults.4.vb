@@ -328,6 +328,7 @@ L0:
 
 
 L0:
+            MyPen.Dispose()
         End Sub
 
         ''' <summary>
@@ -449,6 +450,7 @@ L0:
             End If
 
 L0:
+            MyPen.Dispose()
         End Sub
         ''' <summary>
         ''' Soil reactions have a single value per segment, so top and bottom are equal.
@@ -515,6 +517,7 @@ L0:
 
                 Dim MyPen As Pen = New Pen(Color.Red, 2)
                 Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, Brushes.Orange, MyPen, Offset, Myx, Myy, MOD_3D_Project.GeneralInfo.RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
+                MyPen.Dispose()
 
             End If
 
