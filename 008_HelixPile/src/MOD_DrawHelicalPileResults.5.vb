@@ -150,6 +150,11 @@ err_:
 
             End Try
 
+            Path.Dispose()
+            TeMyBrush2.Dispose()
+            TeMyBrush.Dispose()
+            TeMyFont.Dispose()
+
             ' Labels are drawn even if the diagram above failed, because they sit outside the Try.
             ' They recompute the same positions inside their own Try.
             If Show_MinMaxB = True Then
@@ -219,6 +224,11 @@ err_:
             Catch ex As Exception
 
             End Try
+
+            Path.Dispose()
+            TeMyBrush2.Dispose()
+            TeMyBrush.Dispose()
+            TeMyFont.Dispose()
 
             If Show_MinMaxB = True Then
                 PlotValuesLocalMaximaMin_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
@@ -295,6 +305,11 @@ err_:
             Catch ex As Exception
 
             End Try
+
+            Path.Dispose()
+            TeMyBrush2.Dispose()
+            TeMyBrush.Dispose()
+            TeMyFont.Dispose()
 
             If Show_MinMaxB = True Then
                 PlotValuesLocalMaximaMin(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
