@@ -386,4 +386,37 @@ Public Class AnalysisTests
         Dim mangle As Double = 1, alpha As Double = 0, xml As Boolean = False, ghTot As Double = 100, soft As Integer = 0
         Assert.Equal(15, MOD_DeepCalculator.Ppeck(s, 0, 100, 9.5, 10, 0, m, limit, echo, space, mangle, alpha, xml, New MOD_XmlResults.MyXML_Result, GeneralInfo(), ghTot, soft), 6)
     End Sub
+
+    <Fact>
+    Public Sub SpringConfidenceLeavesDvmaxWhenSettlementsAreNotCalculated()
+        ' Springs, three runs with Dmin -10, -20 and -30 and no settlements calculated: at 90% the
+        ' Dmin pass gives -10, which Dvmax must not take; Dvmax stays 0.
+        Dim ds As New MOD_DesignSection.DesignSection With {.UseSprings = True}
+        Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
+        ReDim st.STAT(2)
+        For i = 0 To 2
+            st.STAT(i).Dmin = -10 * (i + 1)
+        Next
+        MOD_DeepCalculator.CALC_StageConfidenceLevels(0, st, New WallResults, New List(Of MOD_Supports.Support), 90, ds)
+        Assert.Equal(0, st.STAT_ConfidenceParameters.Dvmax)
+    End Sub
+
+    <Fact>
+    Public Sub FEConfidenceLeavesDvmaxWhenSettlementsAreNotCalculated()
+        ' The same three runs by the FE method: Dvmax stays 0, not the Dmin pass's -10.
+        Dim ds As New MOD_DesignSection.DesignSection With {.ModelType = MOD_DesignSection.DesignSection.ModelType_FEM}
+        Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
+        ReDim st.STAT(2)
+        For i = 0 To 2
+            st.STAT(i).Dmin = -10 * (i + 1)
+        Next
+        Dim fem = ModMain.Enable_FEM
+        ModMain.Enable_FEM = True
+        Try
+            MOD_DeepCalculator.CALC_StageConfidenceLevels(0, st, New WallResults, New List(Of MOD_Supports.Support), 90, ds)
+        Finally
+            ModMain.Enable_FEM = fem
+        End Try
+        Assert.Equal(0, st.STAT_ConfidenceParameters.Dvmax)
+    End Sub
 End Class
