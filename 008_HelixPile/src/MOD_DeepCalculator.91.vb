@@ -371,7 +371,7 @@ Partial Module MOD_DeepCalculator
                     i_top = i_top - 1
                 End If
 
-                If yb < r.yp(i_end) Then
+                If yb < r.yp(i_end) AndAlso i_end < MaxI Then
                     r.EQx(i_end + 1, MyN) = Find_VALinBetweenX(yb, r.yp(i_end + 1), r.EQx(i_end + 1, MyN), r.yp(i_end), r.EQx(i_end, MyN))
                     r.yp(i_end + 1) = yb
 
