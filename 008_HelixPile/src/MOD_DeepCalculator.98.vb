@@ -448,7 +448,7 @@ Partial Module MOD_DeepCalculator
                             MyW.SpLI(I).IsActive(Stage) = False
                             MyW.SpLJ(I).IsActive(Stage) = False
                         End If
-                        If MyW.RES.EL(I) = MyST(Stage).SurfaceL(N1).Y Then
+                        If MyW.RES.EL(I) = Y_surf Then
                             MyW.SpLI(I).IsActive(Stage) = False
                             MyW.SpLJ(I).IsActive(Stage) = True 'Interface point
                         End If
