@@ -167,7 +167,7 @@ Partial Module MOD_RT_WALL
                     SupSDA(cCG, MyN) = RLm.sxi(cCG, MyN) * Math.Cos(RLm.an(cCG) - FriVer(cCG)) / Math.Sin(RLm.an(cCG) - FriVer(cCG))
                 End If
                 If FriHor(cCG) <> 0 Then
-                    SupSDP(cCG, MyN) = RLm.sxj(cCG, MyN) * Math.Cos(RLm.an(cCG) - FriHor(cCG)) / Math.Sin(RLm.an(cCG) - FriHor(cCG))
+                    SupSDP(cCG, MyN) = RLm.sxj(cCG, MyN) * Math.Cos(RLm.an(indx) - FriHor(cCG)) / Math.Sin(RLm.an(indx) - FriHor(cCG))
                 End If
             Next
 #Region "Surcharge"
