@@ -459,4 +459,13 @@ Public Class HelixPileTests
         lines.Clear() : report.AddToListOfString(lines)
         Assert.Equal(3, lines.Count)
     End Sub
+
+    <Fact>
+    Public Sub MseAllenDtmaxRisesToOneThroughTheTopZone()
+        ' MSE Allen stiffness method, Dtmax from the original Allen diagrams (MSE_DTmax_AllenDiagram*):
+        ' geosynthetics go from 0.2 at z/H = 0 to 1 at 0.3, so z/H = 0.15 gives 0.2 + 0.8 * 0.5 = 0.6;
+        ' steel strips go from 0.2 at 0 to 1 at 0.7, so z/H = 0.35 gives 0.6 too.
+        Assert.Equal(0.6, MOD_DeepCalculator.DeepCalculatorSimple.MSE_DTmax_AllenDiagramGeosynthetics(0.15, Nothing), 6)
+        Assert.Equal(0.6, MOD_DeepCalculator.DeepCalculatorSimple.MSE_DTmax_AllenDiagramSteelStrips(0.35, Nothing), 6)
+    End Sub
 End Class
