@@ -485,4 +485,31 @@ Public Class HelixPileTests
         Dim m As Double
         Assert.Equal(14.0, MOD_DeepCalculator.DeepCalculatorSimple.MSE_RTline_FX_MEQ_Exact(lineOf(), 0, 12.0, 3.0, m, 0.0), 6)
     End Sub
+
+    <Fact>
+    Public Sub WallNodesSnapToEveryLayerBoundaryWhateverTheStageCount()
+        ' Wall nodes (SetUpSideWallElevations): top 0, length 10, 20 elements give nodes every 0.5;
+        ' a section with two stages (both surfaces at EL 0) and a boring whose layers start at 0,
+        ' -3.2 and -7.7. The nodes nearest the boundaries move onto them: node 6 to -3.2 and
+        ' node 15 to -7.7.
+        Dim ds As New MOD_DesignSection.DesignSection
+        Dim holder As New MOD_StageHolders.StageHolder
+        ds.Staging.Add(holder)
+        For k = 0 To 1
+            Dim st As New MOD_StageClass.Stage
+            st.SurfaceL = {New MODgraphs.Dpoint With {.X = -10, .Y = 0}, New MODgraphs.Dpoint With {.X = 0, .Y = 0}}
+            holder.S.Add(st)
+        Next
+        Dim b As New MOD_BoringClass.Boring(True)
+        For Each el In {0.0, 0.0, -3.2, -7.7}
+            b.MyLayers.Add(New MOD_BoringClass.SoilLayer With {.EL = el})
+        Next
+        Dim w As New MOD_WallBeamResults.WallBeamResults
+        w.Top = 0 : w.L = 10
+        ReDim w.EL(20)
+        MOD_DeepCalculator.DeepCalculatorSimple.SetUpSideWallElevations(b, ds, w)
+        Assert.Equal(-3.2, w.EL(6), 6)
+        Assert.Equal(-7.7, w.EL(15), 6)
+        Assert.Equal(-10.0, w.EL(20), 6)
+    End Sub
 End Class
