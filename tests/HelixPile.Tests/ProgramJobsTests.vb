@@ -656,4 +656,24 @@ Public Class ProgramJobsTests
         Assert.Contains("License Error", said.First())
         Assert.Contains("License not found", said.Last())
     End Sub
+    <Fact>
+    Public Sub NetWaterOnTheDrivingLeftSideIsAddedToThePressure()
+        ' One node above the passive level, spacing 1, no soil or surface load; net water method with
+        ' water 30 on the left and 10 on the right, left side driving with factor 1.2: the left side
+        ' carries (30 - 10) x 1.2 = 24 in both the effective and the total pressure routines.
+        Dim w As New WallResults
+        w.RedimWallResults(0, 0)
+        w.RES.EL(0) = 5.0
+        w.S = 1.0 : w.Sact = 1.0 : w.Spass = 1.0 : w.Swater = 1.0
+        w.WpresL(0, 0) = 30.0 : w.WpresR(0, 0) = 10.0
+        Dim wi(0) As Double, wj(0) As Double
+        MOD_DeepCalculator.Place_SidePresRES_Effective(0, w, wi, wj, 0.0, -1, -1, 1.2, 1.0, True)
+        Assert.Equal(24.0, wi(0), 9)
+        Assert.Equal(24.0, wj(0), 9)
+        Dim ti(0) As Double, tj(0) As Double
+        MOD_DeepCalculator.Place_SidePresRES_TOTAL(0, w, ti, tj, 0.0, -1, -1, 1.2, 1.0, True)
+        Assert.Equal(24.0, ti(0), 9)
+        Assert.Equal(24.0, tj(0), 9)
+    End Sub
+
 End Class
