@@ -676,4 +676,30 @@ Public Class ProgramJobsTests
         Assert.Equal(24.0, tj(0), 9)
     End Sub
 
+    <Fact>
+    Public Sub NetPressureRotationSafetyFactorCountsTheExtraResistingMoment()
+        ' Wall nodes at EL 10, 5 and 0 below a support at the top, a net driving pressure of 10 on
+        ' the left side all the way down and no resisting pressure: the driving moment about the
+        ' support is 10 x 10 x 10 / 2 = 500. An extra resisting moment of 750 (as the caller passes
+        ' a stability force) gives FSrot = 750 / 500 = 1.5.
+        Dim w As New WallResults
+        w.RedimWallResults(0, 2)
+        w.RES.EL = {10.0, 5.0, 0.0}
+        For i = 0 To 2
+            w.WI(i, 0) = 10.0 : w.WJ(i, 0) = 10.0
+        Next
+        Dim st As New MOD_StageClass.Stage
+        st.Use_FS_ROT_NETMETHOD = True
+        st.WallBottomActive = 0.0
+        Dim ql(2) As Double
+        Dim reqToe As Double, fdr As Double = 1.0, fres As Double = 1.0, net As Boolean = True
+        Dim mdr As Double, mres As Double, mtop As Double, echo As String = "", space As String = ""
+        Dim xml As Boolean = False, total As Boolean = False
+        Dim fs = MOD_DeepCalculator.FS_Toe_MULTI(0, w, st, -1, 0, ql, 10.0, reqToe, fdr, fres, net, mdr, mres, mtop, echo, space,
+                                                 xml, New MOD_XmlResults.MyXML_Result, total, New WallInstance, New MODprojectInfo.ProjectInformation, 750.0)
+        Assert.Equal(500.0, mdr, 6)
+        Assert.Equal(750.0, mres, 6)
+        Assert.Equal(1.5, fs, 6)
+    End Sub
+
 End Class
