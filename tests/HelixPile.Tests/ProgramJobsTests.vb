@@ -702,4 +702,17 @@ Public Class ProgramJobsTests
         Assert.Equal(1.5, fs, 6)
     End Sub
 
+    <Fact>
+    Public Sub SptAveragedClayAlluviumSuIsFlooredAtAThirdOfTheMean()
+        ' Two SPT estimates of a clay alluvium with Su 10 and 110 (mean 60, deviation 50) taken at
+        ' the 5% level fall below zero (60 - 1.645 x 50); the layer's Su is held at 60 / 3 = 20.
+        Dim a As New MODsoils.Soil(False), b As New MODsoils.Soil(False)
+        a.Su = 10.0 : b.Su = 110.0
+        Dim eq As New MOD_Soil_Equations.Soil_Equations
+        eq.RANGE_PERCENT = 5.0
+        Dim list As New List(Of MODsoils.Soil) From {a, b}
+        Dim clay As Integer = SoilClass.Soil_Clay_Alluvium
+        Dim result = New MOD_DeepCommandCenter.DeepCommandCenters().SetAverageSoilFromList(list, eq, clay, New MODsoils.Soil(False))
+        Assert.Equal(20.0, result.Su, 6)
+    End Sub
 End Class
