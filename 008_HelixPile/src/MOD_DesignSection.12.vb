@@ -224,7 +224,8 @@ check_elev:
             If Xini1 > Xfin1 Then Xfin1 = Xini1 : Yfin1 = Yini1 : Xini1 = Xcut(i + 1) : Yini1 = Ycut(i + 1)
             nNew = MyST.SurfaceL.GetUpperBound(0)
             If Xini1 <> Xfin1 Then
-                For iP = 0 To nNew - 1
+                iP = 0
+                Do While iP < nNew
                     XX1 = MyST.SurfaceL(iP).X
                     YY1 = MyST.SurfaceL(iP).Y
 
@@ -244,10 +245,12 @@ check_elev:
 
                             MyST.SurfaceL(iP + 1).X = Xin
                             MyST.SurfaceL(iP + 1).Y = YIN
+                            iP = iP + 1
                         End If
                     End If
 
-                Next iP
+                    iP = iP + 1
+                Loop
             End If
         Next i
 check_elev:
