@@ -317,7 +317,7 @@ Partial Module MOD_DesignSection
                     Else
                         If DS.Staging(MyMaxStaging).S(jL_H(0)).SheetPileCorrosionSettings.ExamineCorrosion = True Then
                             Dim dummyBeam As New MOD_SteelBeams.SteelBeam
-                            DS.Staging(MyMaxStaging).S(iL_H(0)).SheetPileCorrosionSettings.AdjustSheetBeamProperties(dummyBeam,
+                            DS.Staging(MyMaxStaging).S(jL_H(0)).SheetPileCorrosionSettings.AdjustSheetBeamProperties(dummyBeam,
                                                                      DS.Staging(MyMaxStaging).Wres.RES.EL(jL_C(0)),
                                                                      DS.Staging(MyMaxStaging).S(jL_H(0)), jL_H(0), TempWall.Sheet, EL1, DS.Staging(MyMaxStaging).MyWall.X, DUMMY, DS.ProjectInfo)
 
