@@ -219,4 +219,26 @@ Public Class FollowUpTests
         Assert.Equal(CDbl(shown), saved.DIAM.Last())
         Assert.Equal(0.5, saved.FACTOR.Last())
     End Sub
+
+    Private Shared Function Excavated(ground As Double(,), cutX As Double(), cutY As Double()) As String
+        Dim st As New MOD_StageClass.Stage
+        st.SurfaceL = Enumerable.Range(0, ground.GetLength(0)).Select(Function(i) New MODgraphs.Dpoint With {.X = ground(i, 0), .Y = ground(i, 1)}).ToArray()
+        MOD_DesignSection.PerformExcavation(0, st, cutX, cutY)
+        Return String.Join(" ", st.SurfaceL.Select(Function(p) "(" & p.X & "," & p.Y & ")"))
+    End Function
+
+    <Fact>
+    Public Sub ExcavationStartingOnTheGroundKeepsItsCorner()
+        ' Level ground from (-8, 0) to (8, 0), dug along (0, 0), (1, -4), (8, -4): the cut starts on
+        ' the ground, so the dug profile keeps its corner (0, 0) and the ground left of it stays at
+        ' 0 (not a slope from (-8, 0) down to (1, -4)).
+        Assert.Equal("(-8,0) (0,0) (1,-4) (8,-4)", Excavated({{-8, 0}, {8, 0}}, {0, 1, 8}, {0, -4, -4}))
+    End Sub
+
+    <Fact>
+    Public Sub ExcavationFindsEveryCrossingOfTheGround()
+        ' Ground (0, 0), (8, -2), (16, 0) dug level at -1 from 0 to 16: the cut crosses the ground
+        ' at 4 and at 12, so the ground at 12 stays at -1 (not -1.5 on a line to (16, -1)).
+        Assert.Equal("(0,-1) (4,-1) (8,-2) (12,-1) (16,-1)", Excavated({{0, 0}, {8, -2}, {16, 0}}, {0, 16}, {-1, -1}))
+    End Sub
 End Class
