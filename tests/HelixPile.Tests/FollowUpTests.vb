@@ -241,4 +241,24 @@ Public Class FollowUpTests
         ' at 4 and at 12, so the ground at 12 stays at -1 (not -1.5 on a line to (16, -1)).
         Assert.Equal("(0,-1) (4,-1) (8,-2) (12,-1) (16,-1)", Excavated({{0, 0}, {8, -2}, {16, 0}}, {0, 16}, {-1, -1}))
     End Sub
+
+    <Fact>
+    Public Sub NewSurfaceSurchargeGetsItsLoadAtEveryStage()
+        ' A surface strip of qz 1 picked from -10 to -5 on the new project's section: it is added
+        ' with one entry per stage, each qz 1 at the ground of that stage, active from the current
+        ' stage on.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim n = ds.Surcharges.Count
+        MOD_DesignSection.AddNewSurfaceSurcharge(ds.Surcharges, -10, 0, -5, 0, 1, 0, 0)
+        Assert.Equal(n + 1, ds.Surcharges.Count)
+        Dim q = ds.Surcharges(n).Q
+        Assert.Equal(ds.Stages.Count, q.Count)
+        For i = 0 To q.Count - 1
+            Assert.Equal(1.0, q(i).qZ1)
+            Assert.Equal(1.0, q(i).qZ2)
+            Assert.Equal(MOD_DesignSection.SurfaceElevationAtX(ds.Stages(i).SurfaceL, -10), q(i).Z1)
+            Assert.Equal(i >= ds.StageCur, q(i).IsActive)
+        Next
+    End Sub
 End Class
