@@ -21,9 +21,9 @@ Partial Module MOD_DesignSection
         Public Sub Del_Stage_Surcharges(ByRef S As List(Of Surcharge), ByVal MyN As Integer, ByVal nST As Integer)
 
             Dim nS As Integer = S.Count - 1
-            ' If MyN is not below nST, nothing is removed. Otherwise each surcharge's Q loses
+            ' If MyN is above nST, nothing is removed. Otherwise each surcharge's Q loses
             ' entry MyN, and later entries move down by one.
-            If MyN >= nST Then Exit Sub
+            If MyN > nST Then Exit Sub
             For i = 0 To nS
                 S(i).Q.RemoveAt(MyN)
             Next i
