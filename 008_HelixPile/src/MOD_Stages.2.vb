@@ -84,14 +84,6 @@ Partial Module MOD_Stages
             End Try
 
             Try
-                For Each SE In DS.SupportElements
-                    SE.DeleteStage(MyN, nST)
-                Next
-            Catch ex As Exception
-
-            End Try
-
-            Try
                 For ST = 0 To DS.SoilNails.Count - 1
                     Call DS.SoilNails(ST).DeleteStage(MyN)
                 Next
@@ -186,11 +178,6 @@ Partial Module MOD_Stages
             End Try
             Try
                 Call Set_GroundWaterEL(DS.Staging(0).Water, MyN, nST, DS, 0)
-            Catch ex As Exception
-
-            End Try
-            Try
-                Call Delete_StageForCrews(TEAM, MyN)
             Catch ex As Exception
 
             End Try
