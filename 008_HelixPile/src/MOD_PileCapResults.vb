@@ -41,6 +41,8 @@ Partial Module MOD_PileCapResults
             PileCapPileSummary.Dmax = 0.0#
             PileCapPileSummary.Pmax = 0.0#
             PileCapPileSummary.Pmin = 0.0#
+            PileCapPileSummary.MxMaxCap = 0.0#
+            PileCapPileSummary.MyMaxCap = 0.0#
 
             ' The stage count comes from IsActive. SlabResults and each pile's StressPoints must
             ' have at least UB + 1 entries.
