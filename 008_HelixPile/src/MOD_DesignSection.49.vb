@@ -27,7 +27,7 @@ Partial Module MOD_DesignSection
                     ' Nothing if no stage returned values.
                     ReDim Preserve Res(System.Math.Max(UB2, UB))
                     For j = 0 To UB
-                        Res(j) = tempSR(j)
+                        Res(j) = System.Math.Max(Res(j), tempSR(j))
                     Next
                 End If
             Next i
@@ -102,7 +102,7 @@ Partial Module MOD_DesignSection
                     Dim UB As Integer = tempSR.GetUpperBound(0)
                     ReDim Preserve Res(System.Math.Max(UB2, UB))
                     For j = 0 To UB
-                        Res(j) = System.Math.Abs(tempSR(j))
+                        Res(j) = System.Math.Max(Res(j), System.Math.Abs(tempSR(j)))
                     Next
                 End If
             Next i
