@@ -204,7 +204,7 @@ Partial Module MOD_DesignSection
                 DS_NEW.Staging(j).MyWall.MyWallIndex = 0
 
 
-                DS_NEW.Staging(j).MyWall.Y = CInt(DS_NEW.Staging(j).MyWall.L = 0.5)
+                DS_NEW.Staging(j).MyWall.L = 0.5
 
 
                 If embT.SubGradeElevationMode = 1 Then
@@ -609,7 +609,7 @@ Partial Module MOD_DesignSection
                                             Else
 
                                                 wSL.PT(0).Y = Math.Max(ELwaterLeft, PointsBreakWaterBaseLine(0).Y)
-                                                wSL.PT(1).X = PointsBreakWaterBaseLine(1).X
+                                                wSL.PT(1).X = PointsBreakWaterBaseLine(0).X
                                                 wSL.PT(1).Y = Math.Max(ELwaterLeft, PointsBreakWaterBaseLine(0).Y)
                                             End If
 
