@@ -516,7 +516,7 @@ Partial Module MOD_DesignSection
                                                                     NC.PT(1).X = Find_xVALinBetweenY(ELwaterLeft, NLB(0), NLB(1))
                                                                 Else
                                                                     NC.PT(0).Y = Math.Max(ELwaterLeft, NLB(0).Y)
-                                                                    NC.PT(1).X = NLB(1).X
+                                                                    NC.PT(1).X = NLB(0).X
                                                                     NC.PT(1).Y = Math.Max(ELwaterLeft, NLB(0).Y)
                                                                 End If
 
