@@ -111,7 +111,7 @@ Partial Module MOD_DesignSection
         TMPSize &= vbCrLf
         Dim SX As String = "Sxx= "
         If LangNumber = 1 Then
-            SX = "Wel"
+            SX = "Wel= "
         End If
         Select Case MyWL.WallType
             Case 0
@@ -140,13 +140,13 @@ Partial Module MOD_DesignSection
                     If MyWL.UnreinforcedConcMatIndex >= 0 Then
                         ' A negative UnreinforcedConcMatIndex means no unreinforced material, so
                         ' this line is skipped. A non-negative value indexes P3.Concrete.
-                        TMPSize &= vbCrLf & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & kip 's13
+                        TMPSize &= vbCrLf & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & FyU 's13
                     End If
                 ElseIf Not MyWL.UsePlainConcrete Then
                     TMPSize &= "Pile Diam: " & Math.Round(MyWL.Diaphragm(0).H, 2) & " " & Lu & ", " & Math.Round(MyWL.Diaphragm(0).RStop(0).N, 2) & " Rebars " & MyWL.Diaphragm(0).RStop(0).R.Name & ", @" & Math.Round(MyWL.S, 2) & " " & Ld & " O.C." & vbCrLf 's13
                     TMPSize &= "Fy" & kip & "Rebars = " & Math.Round(MyWL.FyRebar, 2) & " " & FyU & ", Fc" & kip & "= " & Math.Round(MyWL.Fc, 2) & FyU
                     If MyWL.UnreinforcedConcMatIndex >= 0 Then
-                        TMPSize &= vbCrLf & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & kip 's13
+                        TMPSize &= vbCrLf & "Unreinforced piles Fc' = " & Math.Round(P3.Concrete(MyWL.UnreinforcedConcMatIndex).Fc, 2) & FyU 's13
                     End If
                 Else
                     TMPSize &= "Pile Diam: " & Math.Round(MyWL.Diaphragm(0).H, 2) & " " & Lu & ", @" & Math.Round(MyWL.S, 2) & " " & Ld & " O.C." & vbCrLf 's13
@@ -256,7 +256,7 @@ Partial Module MOD_DesignSection
                 End If
                 ' For NS = 0 this replaces any earlier text with "Free earth".
                 If NS = 0 Then WitemSTG = "Free earth"
-                If DS.Staging(Windex).S(MyN).CALTRANS_Settings.UseCantileverDeflectionMethod = True And NS = 0 Then MyNote = ": CALTRANS - D_Fix=" & Math.Round(DS.Staging(Windex).S(MyN).CALTRANS_Settings.DoFixDepthPercent, 1) & "%)"
+                If DS.Staging(Windex).S(MyN).CALTRANS_Settings.UseCantileverDeflectionMethod = True And NS = 0 Then MyNote = " (CALTRANS - D_Fix=" & Math.Round(DS.Staging(Windex).S(MyN).CALTRANS_Settings.DoFixDepthPercent, 1) & "%)"
                 ' When NS > 0, MyNote is still empty, so this adds only a line break.
                 WitemSTG &= MyNote & vbCrLf
             End If
