@@ -422,4 +422,26 @@ Public Class PileCapViewTests
         Assert.Contains(rows, Function(w) w.Contains("<s v='1.max'/><x v='= 0.164 ksf"))
     End Sub
 
+    <Fact>
+    Public Sub SummaryTableLeavesThePileRowsBlankForACapSectionWithoutPiles()
+        ' Two calculated sections; the second put in pile-cap mode with no footings, so it has no
+        ' pile: its pile length and lateral rows are blank (" "), not the first section's pile
+        ' (Lfix + Lfree), and the table is built.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(frm.MNU_Sections_AddAsNew)
+        nDesignSection = 0
+        frm.PerformAllCalcs(True)
+        Dim ds1 = Project3D.DesignSections(1)
+        ds1.DaldaDexanalysisMode = 1
+        ds1.Footings.Clear()
+        ds1.iCritFoot = -1
+        Dim s(,) As String = Nothing
+        GenerateSummaryTableAllDS(Project3D.DesignSections, s, True)
+        Dim p0 = Project3D.DesignSections(0).PileSupports(0)
+        Assert.Equal(CStr(Math.Round(p0.Lfix + p0.Lfree, 3)), s(8, 1))
+        Assert.Equal(" ", s(8, 2))
+        Assert.Equal(" ", s(9, 2))
+        Assert.Equal(" ", s(15, 2))
+    End Sub
+
 End Class
