@@ -444,4 +444,19 @@ Public Class PileCapViewTests
         Assert.Equal(" ", s(15, 2))
     End Sub
 
+    <Fact>
+    Public Sub TrapezoidLoadsWithAllLoadsZeroAreDrawn()
+        ' One trapezoidal load combination with every component 0, as a load just added: the
+        ' largest component is 0, and the pile's load drawing must not divide 0 by 0 (NaN, then an
+        ' overflow converting it to a pixel).
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim loads As New TrapLoadGroup
+        loads.Combinations.Add(New MOD_LoadGroup.BasicLoadTrap(1))
+        Dim graph As New MODgraphs.GraphSetting With {.ScaleX = 10, .ScaleY = 10}
+        Using bmp As New Bitmap(300, 300), g = Graphics.FromImage(bmp), font As New Font("Arial", 8)
+            loads.Draw(g, 0, 40, 40, graph, ds.MyInfo, 1, False, 255, font, ds.PileSupports(0).MyPile, False, False)
+        End Using
+    End Sub
+
 End Class
