@@ -171,9 +171,10 @@ Module MOD_Draw2DPlan
                 ' subtracted from the centre.
                 dx = CInt(Xc - Off * CONVD * SCLP)
                 dy = CInt(Yc - Off * CONVD * SCLP)
-                Di = CInt(Di * CONVD * SCLP)
+                Di = CInt(2.0# * Off * CONVD * SCLP)
 
                 g.DrawArc(MyPen, dx, dy, Di, Di, 0, 360)
+                MyPen.Dispose()
 
 
             End If
@@ -837,6 +838,7 @@ Module MOD_Draw2DPlan
         ALPHA2 = THETA2 * Math.PI / 180
 
         'check beta
+        MyPen.Dispose()
         MyPen = New Pen(Color.Black)
         If MyBM.Type = SteelBeam.enumType.W Or MyBM.Type = SteelBeam.enumType.I Or MyBM.Type = SteelBeam.enumType.WPL Then
             ' BETA is compared exactly, so only exactly 0 or 90 take the axis-specific widths. Any
@@ -968,6 +970,8 @@ Module MOD_Draw2DPlan
             g.DrawLine(MyPen, X1D(7), Y1D(7), X1D(6), Y1D(6))
             g.DrawLine(MyPen, X1D(4), Y1D(4), X1D(5), Y1D(5))
         End If
+        MyPen.Dispose()
+        MyBrush.Dispose()
 
         ' With ResetPath False, successive beams accumulate in GRPD; otherwise GRPD holds only
         ' this beam.
@@ -1089,10 +1093,12 @@ Module MOD_Draw2DPlan
         MyBrush = New SolidBrush(MyColor)
         Try
             Perimeter3D_GenerateGraphicsPath(PER, NN, NV, MyG, MyI, Xo, Yo, SCLP, PlanGRP, MyOffset)
-            g.DrawPath(Pens.Black, PlanGRP)
             g.FillPath(MyBrush, PlanGRP)
+            g.DrawPath(Pens.Black, PlanGRP)
         Catch ex As Exception
         End Try
+        MyBrush.Dispose()
+        PlanGRP.Dispose()
     End Sub
 
     Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN As List(Of MOD_NodeClass.NODE), ByRef NV As List(Of Mod_Math.NODE_VAR), ByRef MyG As MODgraphs.GraphSetting, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
@@ -1105,10 +1111,12 @@ Module MOD_Draw2DPlan
         MyBrush = New SolidBrush(MyColor)
         Try
             Perimeter3D_GenerateGraphicsPath(PER, NN, NV, MyG, MyI, Xo, Yo, SCLP, PlanGRP, MyOffset)
-            g.DrawPath(Pens.Black, PlanGRP)
             g.FillPath(MyBrush, PlanGRP)
+            g.DrawPath(Pens.Black, PlanGRP)
         Catch ex As Exception
         End Try
+        MyBrush.Dispose()
+        PlanGRP.Dispose()
     End Sub
     ''' <summary>
     ''' Draws a perimeter as a dashed outline and stores a widened copy as its detect path.
@@ -1123,16 +1131,22 @@ Module MOD_Draw2DPlan
         MyBrush = New SolidBrush(MyColor)
         Try
             PER.GenerateGraphicsPath(NN, NV, MyG, MyI, Xo, Yo, SCLP, PlanGRP, MyOffset)
-            g.DrawPath(New Pen(MyColor) With {.DashStyle = Drawing2D.DashStyle.Dash}, PlanGRP)
+            Using DashPen As New Pen(MyColor) With {.DashStyle = Drawing2D.DashStyle.Dash}
+                g.DrawPath(DashPen, PlanGRP)
+            End Using
             PER.DetectPath.GRP = New Drawing2D.GraphicsPath
             ' Widen runs after drawing because it changes PlanGRP in place; the stored path is a 2
             ' px band around the outline, so clicks near the edge select it and clicks in the
             ' interior do not.
-            PlanGRP.Widen(New Pen(Color.Blue, 2))
+            Using WidenPen As New Pen(Color.Blue, 2)
+                PlanGRP.Widen(WidenPen)
+            End Using
             PER.DetectPath.GRP.AddPath(PlanGRP, True)
 
         Catch ex As Exception
         End Try
+        MyBrush.Dispose()
+        PlanGRP.Dispose()
     End Sub
 
     ''' <summary>
@@ -1275,6 +1289,7 @@ Module MOD_Draw2DPlan
         Dim i As Integer
         Dim UB As Integer
         Dim x1 As Double, y1 As Double, x2 As Double, y2 As Double
+        Dim x0 As Double, y0 As Double
         Dim IsClockwise As Boolean = True
         Dim ii As Integer
         UB = PER.PTS.Count - 1
@@ -1292,7 +1307,9 @@ Module MOD_Draw2DPlan
             x1 = NV(PER.N1(i)).X
             y1 = NV(PER.N1(i)).Y
         End If
-        For i = 1 To UB - 1
+        x0 = x1
+        y0 = y1
+        For i = 1 To UB
             If PER.IsVAR(i) = False Then
                 x2 = NN(PER.N1(i)).X
                 y2 = NN(PER.N1(i)).Y
@@ -1304,10 +1321,13 @@ Module MOD_Draw2DPlan
             x1 = x2
             y1 = y2
         Next
+        MyArea += AreaUnderLineSegment(x1, y1, x0, y0)
 
         'check area
         If MyArea >= 0.0# Then
             IsClockwise = True
+        Else
+            IsClockwise = False
         End If
 
         Return IsClockwise
@@ -1462,18 +1482,19 @@ L0:
         Dim ZoomY As Double
         Dim BorderSpacing As Double
         ' Bounds start from perimeter 1 when there is more than one; perimeter 0 counts only when
-        ' it is the only one. Points are looked up in NODES regardless of IsVAR.
+        ' it is the only one. Points are looked up in NODES or NODES_VAR according to IsVAR.
+        Dim Px As Double, Py As Double
         i = Math.Min(1, PER.GetUpperBound(0))
-        XMin = NODES(PER(i).N1(0)).X
-        XMax = NODES(PER(i).N1(0)).X
-        YMin = NODES(PER(i).N1(0)).Y
-        YMax = NODES(PER(i).N1(0)).Y
-        For i = 1 To PER.GetUpperBound(0)
+        PerimeterPoint_XY(PER(i), 0, XMin, YMin)
+        XMax = XMin
+        YMax = YMin
+        For i = Math.Min(1, PER.GetUpperBound(0)) To PER.GetUpperBound(0)
             For j = 0 To PER(i).PTS.Count - 1
-                XMin = Math.Min(XMin, NODES(PER(i).N1(j)).X)
-                XMax = Math.Max(XMax, NODES(PER(i).N1(j)).X)
-                YMin = Math.Min(YMin, NODES(PER(i).N1(j)).Y)
-                YMax = Math.Max(YMax, NODES(PER(i).N1(j)).Y)
+                PerimeterPoint_XY(PER(i), j, Px, Py)
+                XMin = Math.Min(XMin, Px)
+                XMax = Math.Max(XMax, Px)
+                YMin = Math.Min(YMin, Py)
+                YMax = Math.Max(YMax, Py)
             Next j
         Next i
         ' The border is 10 units, or 3 when the unit system is greater than 1.
@@ -1508,6 +1529,16 @@ L0:
             MyG.Ymin = YMin
             MyG.Xmax = X0 + 0.5 * (MyWidth - MyXo) / ZoomY
             MyG.Xmin = X0 - 0.5 * (MyWidth - MyXo) / ZoomY
+        End If
+    End Sub
+
+    Private Sub PerimeterPoint_XY(ByRef P As Perimeter3D, ByVal k As Integer, ByRef x As Double, ByRef y As Double)
+        If P.IsVAR(k) Then
+            x = NODES_VAR(P.N1(k)).X
+            y = NODES_VAR(P.N1(k)).Y
+        Else
+            x = NODES(P.N1(k)).X
+            y = NODES(P.N1(k)).Y
         End If
     End Sub
     ''' <summary>
