@@ -997,6 +997,7 @@ Module MOD_Draw2DPlan
         BETArad = BETA * Math.PI / 180
 
         'check beta
+        MyPen.Dispose()
         MyPen = New Pen(Color.Black)
 
         If BETA = 90.0# Then                        'weak axis
@@ -1080,6 +1081,8 @@ Module MOD_Draw2DPlan
         End If
         MyGRP.Reset()
         MyGRP.AddPath(GRProof, False)
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
 
     'Perimeters
