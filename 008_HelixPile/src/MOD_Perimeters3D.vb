@@ -428,7 +428,7 @@ Module MOD_Perimeters3D
                     y0 = NV(Me.N1(i)).Y
                 End If
 
-                For i = 1 To N1 - 1
+                For i = 1 To N1
                     If IsVAR(i) = False Then
                         x1 = NN(Me.N1(i)).X
                         y1 = NN(Me.N1(i)).Y
