@@ -332,6 +332,9 @@ Partial Module MOD_DrawDeepEX2D
 
             End If
 
+            MyPen.Dispose()
+            MyB.Dispose()
+
         End Sub
 
 
