@@ -139,8 +139,8 @@ Partial Module MOD_DrawDeepEX2D
                         XpU = Math.Max(MySP.LuV, 1.0R) * SCLX
                         XpB = Math.Max(MySP.LuH, 1.0R) * SCLX
                     Else
-                        XpU = -MySP.LuV * SCLX
-                        XpB = -MySP.LuH * SCLX
+                        XpU = -Math.Max(MySP.LuV, 1.0R) * SCLX
+                        XpB = -Math.Max(MySP.LuH, 1.0R) * SCLX
                     End If
                     Yp1 = Y1 - 6
                     Dim Yp01 As Single, Yp11 As Single, Yp10 As Single
@@ -153,7 +153,7 @@ Partial Module MOD_DrawDeepEX2D
                     ' The step is floored at 1 px because a zero step would never end the
                     ' loop. The loop variable is Integer, so the step is rounded to whole
                     ' pixels.
-                    For Xpa = X1 To X2 Step Math.Max(XpU, 1)
+                    For Xpa = X1 To X2 Step If(XpU > 0, Math.Max(XpU, 1), Math.Min(XpU, -1))
                         ' A circle with a bar below the bottom edge marks each vertical
                         ' unbraced length. Small circles on the centreline, drawn in the next
                         ' loop, mark horizontal ones.
@@ -162,7 +162,7 @@ Partial Module MOD_DrawDeepEX2D
 
                     Next
 
-                    For Xpa = X1 To X2 Step Math.Max(XpB, 1)
+                    For Xpa = X1 To X2 Step If(XpB > 0, Math.Max(XpB, 1), Math.Min(XpB, -1))
                         G.DrawEllipse(Pn1, Xpa - 2, Y1 - 2, 4, 4)
 
                     Next
@@ -380,7 +380,7 @@ Partial Module MOD_DrawDeepEX2D
                     If X2 > X1 Then
                         XpU = Math.Max(MySP.LuV, 1.0R) * SCLX
                     Else
-                        XpU = -MySP.LuV * SCLX
+                        XpU = -Math.Max(MySP.LuV, 1.0R) * SCLX
                     End If
                     Yp1 = Y1 - 6
                     Yp01 = Y1 - 2
@@ -390,7 +390,7 @@ Partial Module MOD_DrawDeepEX2D
                     ' hold Y positions here.
                     Xp11 = Y1 + Hf
                     Xp10 = Xp11 + 6
-                    For Xp01 = X1 To X2 Step Math.Max(XpU, 1)
+                    For Xp01 = X1 To X2 Step If(XpU > 0, Math.Max(XpU, 1), Math.Min(XpU, -1))
                         G.DrawEllipse(Pn1, Xp01 - 3, Xp11, 6, 6)
                         G.DrawLine(Pn1, Xp01 - 5, Xp10, Xp01 + 5, Xp10)
 
