@@ -346,4 +346,20 @@ Public Class PropertiesTests
             Assert.Equal(0 + 2.2 * 3 + ho, crest, 3)
         End With
     End Sub
+
+    <Fact>
+    Public Sub DuplicateSupportTagIsRenamedFromTheSupportCounter()
+        ' Two supports tagged SUP_0, the support counter at 0 (SUP_0 handed out) and no support
+        ' element yet: the adjust renames the duplicate SUP_1 and moves the support counter on, so the
+        ' next support made gets SUP_2, and the first support element still gets SUPE_0.
+        Dim DS As New DesignSection
+        DS.TagManager.NextTagSupport = 0
+        DS.Supports.Add(New MOD_Supports.Support With {.Tag = "SUP_0"})
+        DS.Supports.Add(New MOD_Supports.Support With {.Tag = "SUP_0"})
+        DS.TagManager.AdjustSupportTagAndCounterIfNotUnique(DS, DS.Supports(1).Tag)
+        Assert.Equal({"SUP_0", "SUP_1"}, DS.Supports.Select(Function(s) s.Tag))
+        DS.TagManager.SetNextTagSupport()
+        Assert.Equal("SUP_2", DS.TagManager.ReturnCurrentSupportTag())
+        Assert.Equal("SUPE_0", DS.TagManager.ReturnSetNextSupportElementTag())
+    End Sub
 End Class
