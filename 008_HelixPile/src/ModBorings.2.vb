@@ -120,7 +120,7 @@ Partial Module ModBorings
                 End If
                 ' The column width is the widest layer text, starting from a 10 px minimum. The 20
                 ' px padding is added after the loop.
-                LineX1 = CInt(Math.Max(LineX1, (g.MeasureString(Soils(MyB.MyLayers(I).LayerIndx).Name, MyFont).Width)))
+                LineX1 = CInt(Math.Max(LineX1, (g.MeasureString(Soils(MyB.MyLayers(I).LayerIndx).Name & MyCF1(I), MyFont).Width)))
                 LineX1 = CInt(Math.Max(LineX1, (g.MeasureString(MyCname1(I), MyFontC).Width)))
                 MyC2(I) = myc
                 MyPhi2(I) = myphi
