@@ -779,6 +779,7 @@ L0:
             MyFillBrush = New SolidBrush(MyG.ColorRange(MyN))
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, MyMTOP, MyMBOT, MOD_3D_Project.GeneralInfo().RoundM, Project3D.GeneralInfo.UnitM, False, True, False)
 L0:
+            MyPen.Dispose()
         End Sub
 
         ''' <summary>
