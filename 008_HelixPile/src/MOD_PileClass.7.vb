@@ -73,6 +73,7 @@ Partial Module MOD_PileClass
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, READI, READJ, GeneralInfo.RoundF, Project3D.GeneralInfo.UnitF, False, True, False)
 
 err_:
+            MyPen.Dispose()
 
         End Sub
 
@@ -137,7 +138,7 @@ err_:
                 Dim MyPen As Pen = New Pen(Color.Red, 2)
 
                 Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, Brushes.Orange, MyPen, Offset, READI, READJ, GeneralInfo.RoundF, Project3D.GeneralInfo.UnitF, False, True)
-
+                MyPen.Dispose()
 
             End If
 
@@ -466,6 +467,11 @@ err_:
                 g.DrawPath(MyPen, MyPath)
             Catch ex As Exception
             End Try
+
+            MyPath.Dispose()
+            MyTextBrush.Dispose()
+            MyBrush.Dispose()
+            MyFont.Dispose()
 
             If Show_MinMaxB Then
                 PlotValuesLocalMaximaMin(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
