@@ -70,6 +70,10 @@ Module MOD_PileClass
             Catch ex As Exception
 
             End Try
+            gPath.Dispose()
+            MyBrushSmall.Dispose()
+            myBrush.Dispose()
+            MyFont.Dispose()
             ' Labels are drawn after the fill and outline so they sit on top.
             If Show_MinMaxB Then
                 PlotValuesLocalMaximaMin_Perp(g, W, MyG, SCLDraw,
@@ -161,6 +165,10 @@ Module MOD_PileClass
             Catch ex As Exception
 
             End Try
+            gPath.Dispose()
+            MyBrushSmall.Dispose()
+            myBrush.Dispose()
+            MyFont.Dispose()
 
             If Show_MinMaxB Then
                 PlotValuesLocalMaximaMin(g, W, MyG, SCLDraw,
