@@ -405,6 +405,10 @@ L0:
 
             Catch ex As Exception
             End Try
+            MygPath.Dispose()
+            MyBrushNeg.Dispose()
+            Mybrush.Dispose()
+            MyFont.Dispose()
 
             If Show_MinMaxB Then PlotValuesLocalMaximaMin(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VALI, VALJ, iR, MyUnit, OptTypeValSwitch)
 
