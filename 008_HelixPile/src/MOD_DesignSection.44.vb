@@ -130,9 +130,9 @@ Partial Module MOD_DesignSection
                 Else
                     ScaleDx = -1
                 End If
-                ' Next to a reaction diagram, the offset is first pushed right by the positive
-                ' moment extent so the two plots do not overlap.
-                If MyDrawResults(PileResultsSelect.Hreact) Then tempOffX = tempOffX + Math.Abs(XmaxM * ScaleDx / MyG.ScaleX)
+                ' Next to a reaction, wave or flow diagram, the offset is first pushed right by the
+                ' positive moment extent so the two plots do not overlap.
+                If MyDrawResults(PileResultsSelect.Hreact) Or MyDrawResults(PileResultsSelect.UWave) Or MyDrawResults(PileResultsSelect.UFlow) Then tempOffX = tempOffX + Math.Abs(XmaxM * ScaleDx / MyG.ScaleX)
                 SP.Draw_Pile_Moments(g, MyN, RES.StressPoints(MyN),
                                      MyG, ScaleDx, MyXo, MyYo,
                                      DrawResultsSettings(PileResultsSelect.Moment).MyFillBrush, tempOffX, OptShowAxisType)
@@ -250,6 +250,7 @@ Partial Module MOD_DesignSection
                 SP.Draw_Pile_AxialLoadDistribution(g, MyN, RES.StressPoints(MyN),
                                                    MyG, ScaleDxSide, MyXo, MyYo,
                                                    DrawResultsSettings(PileResultsSelect.Axial).MyFillBrush, tempOffX, MyDrawResults(PileResultsSelect.DesignCoeff))
+                tempOffX = tempOffX + XminP * ScaleDxSide / MyG.ScaleX
             End If
 
             'draw pile group side share distribution
