@@ -177,7 +177,11 @@ L0:
             ' The bars run from the pile top to the deepest evaluated elevation. Equal x values at
             ' both ends give a vertical line.
             Yaxis(0) = MyPile.Z
-            Yaxis(1) = ZCo(DepthEvaluationCount)
+            If ZCo Is Nothing Then
+                Yaxis(1) = MyPile.Z - (MyPile.Lfree + MyPile.Lfix) * Math.Sin(MyPile.Angle * Math.PI / 180)
+            Else
+                Yaxis(1) = ZCo(DepthEvaluationCount)
+            End If
             If DrawMyResults(26) Then
                 MyYaxisData(0) = Math.Abs(MyRes.Fx(MyN)) 'added abs to avoid negative values if a weird column is used
                 MyYaxisData(1) = MyYaxisData(0)
