@@ -53,8 +53,9 @@ Partial Module MOD_DeepCalculator
         End Function
 
         ''' <summary>
-        ''' iSP is taken to run from the top support down. The first layer is measured from the top
-        ''' result level and the last down to the active wall bottom.
+        ''' iSP is taken to run from the top support down. The first layer is measured from ELtop,
+        ''' each later one from the bottom of the layer above, and the last down to the active wall
+        ''' bottom.
         ''' </summary>
         Public Shared Function MSE_ReturnAverageLocalStiffness(ByRef iSP As List(Of Integer), ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef H As Double, ByRef P3 As Project3D_Deep, ByRef Windex As Integer, ByRef DRside As Integer, ByRef ST As Stage, ByRef ELtop As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
 
@@ -91,9 +92,6 @@ Partial Module MOD_DeepCalculator
                 ' With a single support, jbot stays at the wall bottom, because the midpoint needs
                 ' a next support.
                 If jtop = 0 Then
-                    ' The first layer is measured from ELtop; each later layer starts at the
-                    ' bottom of the layer above.
-                    jTopW = Find_iAtEL(MyW.RES.EL, ELtop)
                     If jLastSupport > 0 Then
                         ' The layer bottom is the mid-level between this support and the next one
                         ' in iSP.
