@@ -101,8 +101,8 @@ Partial Module MOD_DeepCommandCenter
             End Select
             Dim numIndex As Integer = 1  ' active Wall
             Dim Olds As Double = DS.Staging(numIndex).MyWall.X
-            ' The spoken width is measured from wall 0 to give wall 1's X. The old X is passed so its items can
-            ' follow the change.
+            ' The spoken width is measured from wall 0 to give wall 1's X. The old X is passed so
+            ' its items can follow the change.
             DS.Staging(numIndex).MyWall.X = DS.Staging(0).MyWall.X + [neW]
             DS.ExamineWallItems(DS.Staging(numIndex).MyWall, numIndex, Olds, False, True, P3, DSindex)
             If numIndex > 0 Then
