@@ -447,11 +447,9 @@ Partial Module MOD_DeepCommandCenter
             End If
 
             Dim ml As MOD_MomentLoads.MomentLoad
-            If DS.MomentLoads IsNot Nothing Then
-                For Each ml In DS.MomentLoads
-                    If ml.WallIndex >= 0 Then ml.WallIndex += 1
-                Next
-            End If
+            For Each ml In DS.MomentLoads
+                If ml.WallIndex >= 0 Then ml.WallIndex += 1
+            Next
 
             DS.Staging.Insert(0, DSS)
             DS.UseRightWall = True
