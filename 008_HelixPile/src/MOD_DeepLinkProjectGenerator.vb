@@ -645,8 +645,7 @@ Module MOD_DeepLinkProjectGenerator
             Dim initialPerimeter As DeepExToHololensConverter.SimpleSurfacePerimeter = Extract3dSurfaceOuterPerimeter(P3.Surfaces3D(0), P3.Perimeters3D)
             Dim innerPerimeters As New List(Of DeepExToHololensConverter.SimpleSurfacePerimeter)
             ' innerPerimeters is filled stage by stage, one entry from the first type 1 surface.
-            ' Entry iii belongs to stage iii, which is how the stage loop
-            ' below reads it.
+            ' Entry iii belongs to stage iii, which is how the stage loop below reads it.
             If P3.Surfaces3D.Count > 1 Then
                 For iii As Integer = 0 To currentModel.StagesList.Count - 1
                     For ii As Integer = 1 To P3.Surfaces3D.Count - 1
