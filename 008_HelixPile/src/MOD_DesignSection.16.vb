@@ -127,7 +127,7 @@ Partial Module MOD_DesignSection
             X0 = X1
             Y0 = Y1
 
-            Using MyPath1 As New System.Drawing.Drawing2D.GraphicsPath()
+            Dim MyPath1 As New System.Drawing.Drawing2D.GraphicsPath()
             ' nData is the last index, not the count, so Xval and Yval need at least nData+1
             ' elements. If nData is 0, only a zero-length closing line is added and nothing is
             ' filled.
@@ -148,13 +148,12 @@ Partial Module MOD_DesignSection
             ' The path is filled only after every point is mapped. An exception while mapping
             ' therefore fills nothing and only shows the message box.
             g.FillPath(Brush1, MyPath1)
-            End Using
+            MyPath1.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.ToString)
-        Finally
-            Brush1.Dispose()
         End Try
+        Brush1.Dispose()
     End Sub
 
     Public Sub DrawSectionName(ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByVal myXo As Integer, ByVal MyYo As Integer, ByRef TempS As String, ByRef MyFont As Font)
