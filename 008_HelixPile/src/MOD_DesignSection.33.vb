@@ -505,7 +505,7 @@ Partial Module MOD_DesignSection
                         CopyStage_LineLoads(DS.LineLoads, N1, N2)
                     Catch ex As Exception : End Try
                     Try
-                        DS.Stages(N1).Water.CopyTo(DS.Stages(N2).Water, True, True)
+                        DS.CopyStage_Water(N1, N2)
                     Catch ex As Exception : End Try
                 Catch ex As Exception
                 End Try
