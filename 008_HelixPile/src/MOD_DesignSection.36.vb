@@ -222,7 +222,7 @@ Partial Module MOD_DesignSection
                 End If
 
             End If
-            ' Returns Nothing when nothing was removed.
+            ' Returns Nothing when nothing was removed or failed.
             If outS <> "" Then Return outS
             Return Nothing
         End Function
@@ -377,18 +377,9 @@ standar1:
                     ElseIf w < 0 Then
                         'reverse a surcharge where end less than start (not possible to define without code
                         SwapValues(Surcharges(si).X2, Surcharges(si).X1)
-                        Dim vertical1X, vertical2X As Double
                         For pi As Integer = 0 To Surcharges(si).Q.Count - 1
-                            vertical1X = Surcharges(si).Qx(1, pi)
-                            vertical2X = Surcharges(si).Qx(0, pi)
-                            SwapValues(vertical1X, vertical2X)
-                            Surcharges(si).Q(pi).qX2 = vertical1X
-                            Surcharges(si).Q(pi).qX1 = vertical2X
-                            vertical2X = Surcharges(si).Qz(1, pi)
-                            vertical1X = Surcharges(si).Qz(0, pi)
-                            SwapValues(vertical2X, vertical1X)
-                            Surcharges(si).Q(pi).qZ2 = vertical2X
-                            Surcharges(si).Q(pi).qZ1 = vertical1X
+                            SwapValues(Surcharges(si).Q(pi).qX1, Surcharges(si).Q(pi).qX2)
+                            SwapValues(Surcharges(si).Q(pi).qZ1, Surcharges(si).Q(pi).qZ2)
                         Next
                         s &= "*Surface surcharge " & si & " coordinate points reversed. Issue fixed." & vbCrLf
                     End If
