@@ -614,8 +614,6 @@ errorhandler:
                                         F_Su = fSU_DSS
                                     End If
                             End Select
-                        Else
-                            F_Su = 1
                         End If
                         SoilSuAt_XYZ = SoilSuAt_XYZ / F_Su
                     End If
