@@ -495,7 +495,6 @@ Partial Module MOD_DesignSection
                                     Copy_RT_Wall(rw, DS_NEW.Staging(0).RT_Wal)
                                     Set_RT_WallPath(DS_NEW.Staging(0).RT_Wal, DS_NEW.Staging(0).MyWall, DS_NEW.ProjectInfo, P3)
                                 Else
-                                    Dim rt As New RT_Wall
                                     ' Clamps the requested index to the last existing crown wall
                                     ' section.
                                     Dim rIndex As Integer = Math.Min(P3.RT_WallSections.Count - 1, embT.RT_WallIndex)
