@@ -450,12 +450,7 @@ Module MOD_DownDrag
                         End If
 
                     Else
-                        'Restore shaft springs
-                        For ij As Integer = 0 To nz
-                            MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpring(ij), HRES.StressPoints(MyN).AxialSpring(ij))
-                            MOD_HelicalPileResults.CopyPYresponse(STRP.AxialSpringTension(ij), HRES.StressPoints(MyN).AxialSpringTension(ij))
-                        Next
-                        Return (-1)
+                        Exit For
                     End If
                 End If
             Next
