@@ -164,7 +164,6 @@ Module MOD_Draw2DPlan
                 ' Radius of the ring centreline. Example: H 24, cover 2, bar 1, tie 0.5 gives (24
                 ' - 4 + 1 + 0.5) / 2 = 10.75.
                 Off = (S.H - 2.0# * S.RStop(0).C + S.RStop(0).R.D + S.Rv.D) / 2.0#
-                Di = CInt(S.H - 2.0# * S.RStop(0).C + S.RStop(0).R.D + S.Rv.D)
                 MyPen = New Pen(Color.DarkGray, PenWidth)
 
                 ' DrawArc takes the top-left corner of the bounding square, so the pixel radius is
