@@ -829,7 +829,6 @@ Module MOD_Draw2DPlan
         Dim X1D() As Integer, Y1D() As Integer
         Dim B As Double, TW As Double
         If GRPD Is Nothing Then GRPD = New Drawing2D.GraphicsPath
-        MyPen = New Pen(Color.DimGray)
         MyBrush = New System.Drawing.SolidBrush(Color.LightGray)
 
         BETArad = BETA * Math.PI / 180
@@ -837,7 +836,6 @@ Module MOD_Draw2DPlan
         ALPHA2 = THETA2 * Math.PI / 180
 
         'check beta
-        MyPen.Dispose()
         MyPen = New Pen(Color.Black)
         If MyBM.Type = SteelBeam.enumType.W Or MyBM.Type = SteelBeam.enumType.I Or MyBM.Type = SteelBeam.enumType.WPL Then
             ' BETA is compared exactly, so only exactly 0 or 90 take the axis-specific widths. Any
@@ -990,13 +988,11 @@ Module MOD_Draw2DPlan
         Dim L As Double, X() As Double, Y() As Double, TAN As Double, DELTAC As Double
         Dim X1D() As Integer, Y1D() As Integer
         Dim B As Double, TW As Double
-        MyPen = New Pen(Color.DimGray)
         MyBrush = New System.Drawing.SolidBrush(Color.LightGray)
 
         BETArad = BETA * Math.PI / 180
 
         'check beta
-        MyPen.Dispose()
         MyPen = New Pen(Color.Black)
 
         If BETA = 90.0# Then                        'weak axis
