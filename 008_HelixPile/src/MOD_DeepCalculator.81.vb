@@ -276,20 +276,15 @@ Partial Module MOD_DeepCalculator
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dmin = UB
             If ST.SETTL_Calc And ST.SETTL_Calculated Then
-            countActive = -1
-            countFailed = 0
-            For i = 0 To tCount
-                If Not ST.STAT(i).SpringHasFailed Then
-                    If ST.SETTL_Calc And ST.SETTL_Calculated Then
-                        countActive += 1 : ReDim Preserve MyT(countActive) : MyT(countActive) = ST.STAT(i).Dvmax
-                    End If
-                Else
-                    countFailed += 1
-                End If
-            Next i
-            UB = 0 : MyDB = 0
-            Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
-            ST.STAT_ConfidenceParameters.Dvmax = MyDB
+                countActive = -1
+                countFailed = 0
+                For i = 0 To tCount
+                    If Not ST.STAT(i).SpringHasFailed Then countActive += 1 : ReDim Preserve MyT(countActive) : MyT(countActive) = ST.STAT(i).Dvmax _
+                    Else countFailed += 1
+                Next i
+                UB = 0 : MyDB = 0
+                Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
+                ST.STAT_ConfidenceParameters.Dvmax = MyDB
             End If
             If ST.Use_FS_Embed Then
                 countActive = -1
@@ -405,20 +400,15 @@ Partial Module MOD_DeepCalculator
             Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
             ST.STAT_ConfidenceParameters.Dmin = UB
             If ST.SETTL_Calc And ST.SETTL_Calculated Then
-            countActive = -1
-            countFailed = 0
-            For i = 0 To tCount
-                If Not ST.STAT(i).SpringHasFailed Then
-                    If ST.SETTL_Calc And ST.SETTL_Calculated Then
-                        countActive += 1 : ReDim Preserve MyT(countActive) : MyT(countActive) = ST.STAT(i).Dvmax
-                    End If
-                Else
-                    countFailed += 1
-                End If
-            Next i
-            UB = 0 : MyDB = 0
-            Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
-            ST.STAT_ConfidenceParameters.Dvmax = MyDB
+                countActive = -1
+                countFailed = 0
+                For i = 0 To tCount
+                    If Not ST.STAT(i).SpringHasFailed Then countActive += 1 : ReDim Preserve MyT(countActive) : MyT(countActive) = ST.STAT(i).Dvmax _
+                    Else countFailed += 1
+                Next i
+                UB = 0 : MyDB = 0
+                Calculate_ConfidenceLevels(MyT, countFailed, MyConf, MyDB, UB)
+                ST.STAT_ConfidenceParameters.Dvmax = MyDB
             End If
             If ST.Use_FS_Embed Then
                 countActive = -1
