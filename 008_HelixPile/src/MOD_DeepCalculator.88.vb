@@ -730,9 +730,9 @@ Partial Module MOD_DeepCalculator
                                 SBhT2 = (Math.Cos(DRsurFHI + Si) ^ 2.0#) / ((Math.Cos(Si) ^ 3.0#) * ((1.0# + (Math.Sin(DRsurFHI) / Math.Cos(Si))) ^ 2.0#))
 
                                 MyXML.Add_FractionOneByTwo("K", "abh", "[cos(" & GREEK_PHI & " + " & GREEK_omega & ")]", "", "2", "[cos(" & GREEK_omega & ")]", "", "3", "[1 + sin(" & GREEK_PHI & ") / cos(" & GREEK_omega & ")]", "", "2", Math.Round(SBhT2, 3), " from Allen 2018")
-                                ' With Kai = 0.3 and SBhT2 = 0.25, the batter factor is (0.25/0.3)^0.4 =
-                                ' 0.930. A vertical wall keeps 1.0, so the zb adjustment below is
-                                ' skipped.
+                                ' With Kai = 0.3 and SBhT2 = 0.25, the batter factor is
+                                ' (0.25/0.3)^0.4 = 0.930. A vertical wall keeps 1.0, so the zb
+                                ' adjustment below is skipped.
                                 FaceBatterBETA = (SBhT2 / Kai) ^ (0.4)
                                 MyXML.Add_FractionSimple(GREEK_PHI, "fb", "", "K", "abh", "", "", "K", "a.rankine", "", "0.4", Math.Round(FaceBatterBETA, 3), " batter face factor")
                             End If
