@@ -66,7 +66,6 @@ Partial Module MOD_DeepCalculator
             Dim jBotW As Integer = Find_iAtEL(MyW.RES.EL, ST.WallBottomActive)
             Dim jLastSupport As Integer = iSP.Count - 1
             Dim Zsup As Double
-            Dim W As WallResults
 
             Dim H_i As Double ' mean height for this support
 
@@ -75,11 +74,6 @@ Partial Module MOD_DeepCalculator
             For Each i In iSP
                 jtop = jtop + 1
                 Zsup = DS.Supports(i).Z
-                If DS.Supports(i).WallIndex = Windex Then
-                    W = MyW
-                Else
-                    W = DS.WallResult(DS.Supports(i).WallIndex)
-                End If
                 Dim yW As Double = DS.Staging(DS.Supports(i).WallIndex).S(MyN).WallTopActive
 
 
