@@ -290,6 +290,9 @@ Partial Module MOD_DeepCalculator
 					Lembed1 = DPassMax
 					PassiveStress = (2 * PassiveForce / Lembed1) * ImpactF
 					ElevFactor = PassiveStress / Lembed1
+					' For a left-side load the top is the last point of the left surface. For a
+					' right-side load it is the first point of the right surface. Both are capped at
+					' the active wall top.
 					TopElev1 = If(DR_SIDE = 1, Math.Min(ST.WallTopActive, ST.SurfaceR(0).Y), Math.Min(ST.WallTopActive, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y))
 
 					tempECHO = tempECHO & vbNewLine & MySpaceS & "* Embedment depth For upper wall      D1= " & Math.Round(DPassMax, 3) & MyI.UnitL & vbNewLine
@@ -311,10 +314,6 @@ Partial Module MOD_DeepCalculator
 					Select Case DR_SIDE
 
 						Case -1
-							' For a left-side load the top is the last point of the left surface.
-							' For a right-side load it is the first point of the right surface.
-							' Both are capped at the active wall top.
-							TopElev1 = Math.Min(ST.WallTopActive, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y)
 							i = Find_iAtEL(W2, ST.WallBottomActive)
 							Dim i0 As Integer = Find_iAtEL(W2, TopElev1)
 							For k1 = i0 To i
@@ -350,7 +349,6 @@ Partial Module MOD_DeepCalculator
 
 
 						Case 1
-							TopElev1 = Math.Min(ST.WallTopActive, ST.SurfaceR(0).Y)
 							i = Find_iAtEL(W2, ST.WallBottomActive)
 							Dim i0 As Integer = Find_iAtEL(W2, TopElev1)
 							For k1 = i0 To i
