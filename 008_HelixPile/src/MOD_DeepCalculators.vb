@@ -100,7 +100,6 @@ Partial Module MOD_DeepCalculator
                         ElseIf MyTOTALpw > 0 Then
                             MyTOTALpw = MyTOTALpw * WaterFRES
                         End If
-
                     End If
                     wi(i) += SIwater * (MyTOTALpw)
                     wj(i) += SJwater * (MyTOTALpw)
@@ -445,7 +444,6 @@ Partial Module MOD_DeepCalculator
                         ElseIf MyTOTALpw > 0 Then
                             MyTOTALpw = MyTOTALpw * WaterFRES
                         End If
-
                     End If
                     wi(i) += SIwater * (MyTOTALpw)
                     wj(i) += SJwater * (MyTOTALpw)
