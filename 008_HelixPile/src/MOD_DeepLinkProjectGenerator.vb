@@ -187,8 +187,8 @@ Module MOD_DeepLinkProjectGenerator
 
         ''' <summary>
         ''' Exports struts, anchors and slabs as supports. Only anchors are wrapped in Try: a
-        ''' failing anchor is skipped and reported on the console, while an exception from a strut or slab stops
-        ''' the whole export.
+        ''' failing anchor is skipped and reported on the console, while an exception from a
+        ''' strut or slab stops the whole export.
         ''' </summary>
         Public Shared Sub ExportSupportsToModel(ByRef currentModel As MitaRen.SiteModelDx, ByRef P3 As MOD_3D_Project.Project3D_Deep)
             Dim WP As List(Of MOD_WallPerimeters.WallPerimeter) = P3.WallPerimeters
