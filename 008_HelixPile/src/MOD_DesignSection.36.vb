@@ -376,11 +376,7 @@ standar1:
 
                     ElseIf w < 0 Then
                         'reverse a surcharge where end less than start (not possible to define without code
-                        SwapValues(Surcharges(si).X2, Surcharges(si).X1)
-                        For pi As Integer = 0 To Surcharges(si).Q.Count - 1
-                            SwapValues(Surcharges(si).Q(pi).qX1, Surcharges(si).Q(pi).qX2)
-                            SwapValues(Surcharges(si).Q(pi).qZ1, Surcharges(si).Q(pi).qZ2)
-                        Next
+                        Surcharges(si).Swap_Surcharge_Points()
                         s &= "*Surface surcharge " & si & " coordinate points reversed. Issue fixed." & vbCrLf
                     End If
 
