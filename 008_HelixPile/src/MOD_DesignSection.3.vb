@@ -178,7 +178,6 @@ Partial Module MOD_DesignSection
             If CopySoilCodeOptionsB = False AndAlso n2 >= 0 Then
                 ' Apply to DS2 the old options
                 For i = 0 To Math.Min(n2, n1)
-                    If DS2.Stages(i) Is Nothing Then DS2.Staging(0).S(i) = New Stage
                     DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
                     DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
                     DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
