@@ -167,8 +167,6 @@ jmp:
         For k = 0 To DS.GetUpperBound(0)
 
             Try
-                ' ThrustUserMode is passed as THmodeUser, so the manual path follows the loaded
-                ' user mode.
                 ThrustMode_ApplySettingsToDS(DS(k), ThrustModeAuto, ThrustUserMode, Global_KaMethod, Global_KpMethod)
             Catch ex As Exception
 
