@@ -117,7 +117,6 @@ Partial Module MOD_DesignSection
                 End If
 
             Next i
-565:
             ' ii adds the point removals counted above to the count returned for double points,
             ' and all of them go into one log line.
             ii = ii + ExamineDoublePointsInSurfaces()
