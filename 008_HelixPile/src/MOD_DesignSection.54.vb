@@ -154,6 +154,8 @@ Partial Module MOD_DesignSection
                         End If
 
                         Dim surListOFF As List(Of Dpoint) = Offset_Path_DPoint(surlist, -ar.Thickness, True)
+                        ' An offset that could not be built drops the layer. Its counter
+                        ' was already increased.
                         If surListOFF Is Nothing OrElse surListR Is Nothing Then Continue For
                         If surListR.Count > 0 Then
                             ' Join with SurfaceR
@@ -236,9 +238,6 @@ Partial Module MOD_DesignSection
                             End If
 
 
-                            ' An offset that could not be built drops the layer. Its counter
-                            ' was already increased.
-                            If surListOFF Is Nothing Then Continue For
                             Dim armorzone As New SoilZone
                             If PointsMatch(surListOFF3(0), surListOFF(surListOFF.Count - 1), 5) Then _
                                 surListOFF3.RemoveAt(0)
@@ -304,7 +303,6 @@ Partial Module MOD_DesignSection
                             surListR = DpointListCopy(surListOFF3)
 
                         Else
-                            If surListOFF Is Nothing Then Continue For
                             Dim armorzone As New SoilZone
                             surListOFF(surListOFF.Count - 1) =
                                 New Dpoint With {.X = surfacePTS(iSURL).X, .Y = surListOFF(surListOFF.Count - 1).Y}
