@@ -323,7 +323,7 @@ Partial Module MOD_DesignSection
 
             ' Series 39 and 40 apply only when the first pile support is helical. Series 40 is
             ' listed only together with 39.
-            If DS.PileSupports IsNot Nothing AndAlso DS.PileSupports.Count > 0 AndAlso DS.PileSupports(0).IsHelical Then
+            If DS.PileSupports.Count > 0 AndAlso DS.PileSupports(0).IsHelical Then
 
                 If DRB(39) Then
                     Mya(39) = True
