@@ -29,8 +29,6 @@ Module MOD_DetectItems
         If (DS.PileSupports.Count - 1) < 0 Then Return n
         Dim i As Integer
         Dim Alpha, M, Lx, Xs1, Ys1, Xs2, Ys2, Dtol As Double
-        Dtol = 1.0 / 2.0
-        If DS.MyInfo.UnitSystem = unit_system.BritishGravitational Then Dtol = 0.15
 
         With GLXY
             For i = 0 To (DS.PileSupports.Count - 1)
