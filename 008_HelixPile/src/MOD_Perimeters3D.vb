@@ -440,17 +440,15 @@ Module MOD_Perimeters3D
                     x0 = x1
                     y0 = y1
                 Next
-                If N1 > 1 Then
-                    i = 0
-                    If IsVAR(i) = False Then
-                        x1 = NN(Me.N1(i)).X
-                        y1 = NN(Me.N1(i)).Y
-                    Else
-                        x1 = NV(Me.N1(i)).X
-                        y1 = NV(Me.N1(i)).Y
-                    End If
-                    Area += AreaUnderLineSegment(x0, y0, x1, y1)
+                i = 0
+                If IsVAR(i) = False Then
+                    x1 = NN(Me.N1(i)).X
+                    y1 = NN(Me.N1(i)).Y
+                Else
+                    x1 = NV(Me.N1(i)).X
+                    y1 = NV(Me.N1(i)).Y
                 End If
+                Area += AreaUnderLineSegment(x0, y0, x1, y1)
                 If Area >= 0 Then
                     DefaultReturnValue = True
                 End If
