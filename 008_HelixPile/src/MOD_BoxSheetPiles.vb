@@ -73,18 +73,14 @@ Module MOD_BoxSheetPiles
             MyPEN.Dispose() : MyB.Dispose()
         End Sub
         Public Sub Draw(ByRef g As System.Drawing.Graphics, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Fcolor As System.Drawing.Color, ByRef FcolorIn As System.Drawing.Color, ByRef THETA As Double, ByRef MyG As MODgraphs.GraphSetting)
-            Dim GP As New System.Drawing.Drawing2D.GraphicsPath
-            Dim GPin As New System.Drawing.Drawing2D.GraphicsPath
             Dim x1() As Double
             Dim y1() As Double
             Dim MyPEN As New System.Drawing.Pen(System.Drawing.Color.Black)
             Dim MyB As New SolidBrush(Fcolor)
-            Dim MyBin As New SolidBrush(FcolorIn)
             Dim THETAr As Double
             If THETA <> 0.0 Then
                 THETAr = THETA * PI / 180.0
             End If
-            Dim MyFont As New Drawing.Font("Arial", 10)
             Select Case TYPE
                 Case 0
                     SetSheetBaseCoord(False, MyBaseSheet, x1, y1, -MyBaseSheet.Tf, 0.0, THETAr, True)
