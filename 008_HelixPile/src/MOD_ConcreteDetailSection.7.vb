@@ -214,7 +214,7 @@ Partial Module MOD_ConcreteDetailSection
             ' fails.
             ix = Menv.GetUpperBound(0)
             Dim appendRow As Boolean = (Nenv(ix - 1) <> 0)
-            If Nenv(ix - 1) = 0 Then
+            If Not appendRow Then
                 ix = ix - 1
             Else
                 ' The added slot has a moment of zero (the default) and repeats the previous
