@@ -278,7 +278,7 @@ Partial Module MOD_ConcreteDetailSection
             ' is appended with moment left at zero and the previous axial force copied, which
             ' closes the negative-moment branch on the zero-moment axis.
             Dim appendRow As Boolean = (Nenv(CurrentLine - 1) <> 0)
-            If Nenv(CurrentLine - 1) = 0 Then
+            If Not appendRow Then
                 CurrentLine = CurrentLine - 1
             Else
 
