@@ -2237,12 +2237,7 @@ Module MOD_CrossSectionPlan
                 Next
             Next
 
-            If Points Is Nothing Then
-                mysolidbrush.Dispose()
-                mypen.Dispose()
-                Exit Sub
-            End If
-            Dim pmax As Integer = Points.GetUpperBound(0)
+            Dim pmax As Integer = If(Points Is Nothing, -1, Points.GetUpperBound(0))
             If pmax < 0 Then
                 mysolidbrush.Dispose()
                 mypen.Dispose()
