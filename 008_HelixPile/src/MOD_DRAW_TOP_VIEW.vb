@@ -2057,8 +2057,13 @@ Module MOD_DRAW_TOP_VIEW
 
             ' Skipped when both bottom corners lie outside on the same side; only the first two
             ' corners are tested.
-            If X(0) <= MyG.Xmin And X(1) <= MyG.Xmin Then AB.Dispose() : AC.Dispose() : F1.Dispose() : B1.Dispose() : Exit Sub
-            If X(0) >= MyG.Xmax And X(1) >= MyG.Xmax Then AB.Dispose() : AC.Dispose() : F1.Dispose() : B1.Dispose() : Exit Sub
+            If (X(0) <= MyG.Xmin And X(1) <= MyG.Xmin) Or (X(0) >= MyG.Xmax And X(1) >= MyG.Xmax) Then
+                AB.Dispose()
+                AC.Dispose()
+                F1.Dispose()
+                B1.Dispose()
+                Exit Sub
+            End If
 
             Dim PATH As New Drawing2D.GraphicsPath
 
