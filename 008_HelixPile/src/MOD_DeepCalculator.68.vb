@@ -175,17 +175,12 @@ ANOTHERTRY:
                 w(i) = Math.Round(w(i), 4)
                 V(i) = Math.Round(V(i), 4)
             Next i
-            Dim TopFixedStartsAt As Integer
+            Dim TopFixedStartsAt As Integer = -1
             ' If no node is found at TLS (index below 0), the analysis falls back to the virtual
             ' fixity logic.
-            If FixAtBaseWMATAapproach = True Then
-                TopFixedStartsAt = MOD_Walls.Find_iAtEL(MyW.RES.EL, TLS)
-                If TopFixedStartsAt >= 0 Then
-                    Virtual_FIXPOINT = False
-                Else
-                    TopFixedStartsAt = Find_VirtualBaseBelowExcavation(MyW, MyN,
-                           DR_Side, N, w, V, MyXML, OptRecordXML, Virtual_FIXPOINT, DS.ProjectInfo)
-                End If
+            If FixAtBaseWMATAapproach = True Then TopFixedStartsAt = MOD_Walls.Find_iAtEL(MyW.RES.EL, TLS)
+            If TopFixedStartsAt >= 0 Then
+                Virtual_FIXPOINT = False
             Else
                 TopFixedStartsAt = Find_VirtualBaseBelowExcavation(MyW, MyN,
                            DR_Side, N, w, V, MyXML, OptRecordXML, Virtual_FIXPOINT, DS.ProjectInfo)
