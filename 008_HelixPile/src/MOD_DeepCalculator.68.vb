@@ -18,7 +18,7 @@ Partial Module MOD_DeepCalculator
             Dim m, j, L, iteration As Integer
             Dim AID2() As Double
             Dim X(), U(), w(), p(), QL(), L0(), V(), Ldebug() As Double
-            Dim SUM_FIX, TOE_FS_MB, DUMMY18, DUMMY2 As Double
+            Dim SUM_FIX, DUMMY18, DUMMY2 As Double
             Dim dI, dI2, dIEX As Double
             Dim MomentAtToeByPAS, MomentAtToeByROT As Double
             Dim MomentBeforeSupport, MomentAfterSupport As Double
@@ -609,7 +609,6 @@ ANOTHERTRY:
                 If SP_index0 > NUM_OF_LEVELS Then
                     'Only similar number of supports are coupled...
                     For m = 0 To NUM_OF_LEVELS
-                        TOE_FS_MB = MyW.RES.EL(K_FIX(m))
                         k = Array.IndexOf(SupportIndex, K_FIX(m))
                         If k < 0 Then Continue For
                         For j = 0 To K_UB(m)
