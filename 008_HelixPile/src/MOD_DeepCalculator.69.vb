@@ -739,7 +739,6 @@ Skipper1:
                 For i = 0 To kk
                     i1 = Array.IndexOf(iSupportAtEL, iTemp3(i))
                     If i1 < 0 Then Continue For
-                    MR = MyW.RES.EL(iSupportAtEL(i1))
                     jj = iSupportsPerEl(i)
                     For j = 0 To jj
                         SupportREACT = MK_Total(i1) / (iSupportsPerEl(i) + 1)
