@@ -204,24 +204,26 @@ Partial Module MOD_DeepCalculator
                     Dim SourFRinit As Double = 0.0#
                     If DS.Supports(locI).WallIndex = Windex Then
                         Call MSE_SetSupportKoV1svb(MyW, MyN, DS.Supports(locI), ixMSEstage, sigv1, sigVeff, Kj, DS.ProjectInfo, MyXML)
-                        If tempWBindex <= 0 Then SourFRinit = MyW.SpLJ(ixMSEstage).Fr(MyN) Else SourFRinit = MyW.SpRJ(ixMSEstage).Fr(MyN)
                         If tempWBindex <= 0 Then 'for left excavation
+                            SourFRinit = MyW.SpLJ(ixMSEstage).Fr(MyN)
                             ALPHa0 = MyW.BL(ixMSEstage)
                             ' BAcT1 is the wall-side x of the surface polyline: the last point of
                             ' SurfaceL, or the first point of SurfaceR.
                             BAcT1 = DS.Staging(Windex).S(MyN).SurfaceL(DS.Staging(Windex).S(MyN).SurfaceL.GetUpperBound(0)).X
                         Else
+                            SourFRinit = MyW.SpRJ(ixMSEstage).Fr(MyN)
                             ALPHa0 = MyW.BR(ixMSEstage)
                             BAcT1 = DS.Staging(Windex).S(MyN).SurfaceR(0).X 'use zero leg!
                         End If
                     Else
                         Wall_IX = Find_iAtEL(DS.WallResult(DS.Supports(locI).WallIndex).RES.EL, DS.Supports(locI).Z)
-                        If tempWBindex <= 0 Then SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpLJ(Wall_IX).Fr(MyN) Else SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpRJ(Wall_IX).Fr(MyN)
                         Call MSE_SetSupportKoV1svb(DS.WallResult(DS.Supports(locI).WallIndex), MyN, DS.Supports(locI), Wall_IX, sigv1, sigVeff, Kj, DS.ProjectInfo, MyXML)
                         If tempWBindex <= 0 Then 'for left excavation
+                            SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpLJ(Wall_IX).Fr(MyN)
                             ALPHa0 = DS.WallResult(DS.Supports(locI).WallIndex).BL(Wall_IX)
                             BAcT1 = DS.Staging(DS.Supports(locI).WallIndex).S(MyN).SurfaceL(DS.Staging(DS.Supports(locI).WallIndex).S(MyN).SurfaceL.GetUpperBound(0)).X
                         Else
+                            SourFRinit = DS.WallResult(DS.Supports(locI).WallIndex).SpRJ(Wall_IX).Fr(MyN)
                             ALPHa0 = DS.WallResult(DS.Supports(locI).WallIndex).BR(Wall_IX)
                             BAcT1 = DS.Staging(DS.Supports(locI).WallIndex).S(MyN).SurfaceR(0).X
                         End If
