@@ -94,10 +94,8 @@ Partial Module MOD_DesignSection
 
                 DS2.UseCustomLineMode = DS1.UseCustomLineMode
 
-                If DS1.LayerLines Is Nothing Then
-                    DS2.LayerLines.Clear()
-                Else
-                    DS2.LayerLines.Clear()
+                DS2.LayerLines.Clear()
+                If DS1.LayerLines IsNot Nothing Then
                     For i = 0 To DS1.LayerLines.Count - 1
                         DS2.LayerLines.Add(New SurfaceLine())
                         DS1.LayerLines(i).Copy(DS1.LayerLines(i), DS2.LayerLines(i))
