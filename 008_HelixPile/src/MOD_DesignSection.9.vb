@@ -162,10 +162,9 @@ Partial Module MOD_DesignSection
                     End If
                 End If
 
-                ' Reported length is the fixed plus the free length.
-                If Not PPP Is Nothing Then s(8, k) = Round(PPP.Lfix + PPP.Lfree, 3) Else s(8, k) = " "
-
                 If Not PPP Is Nothing Then
+                    ' Reported length is the fixed plus the free length.
+                    s(8, k) = Round(PPP.Lfix + PPP.Lfree, 3)
                     If DS(i).PileSupports(0).IsHelical Then
                         ' Helical diameter and helix summary come from the project's helical
                         ' anchor list, indexed by the pile's Index.
@@ -178,6 +177,7 @@ Partial Module MOD_DesignSection
                         s(10, k) = "Atip=" & " " & Round(PPP.MyPile.MyTipPlate.Ah, DS(i).ProjectInfo.RoundA) & " " & DS(i).ProjectInfo.UnitL & "2"
                     End If
                 Else
+                    s(8, k) = " "
                     s(9, k) = " "
                     s(10, k) = " "
                 End If
