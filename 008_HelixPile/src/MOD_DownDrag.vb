@@ -397,11 +397,7 @@ Module MOD_DownDrag
 
                 ' No loads above the trial depth, so the plane is moved deeper without running an
                 ' analysis.
-                If TEMP_DDRAG_LOADS Is Nothing Then
-                    Depth += MyStepChange
-                    IZ = FindIatDepth(HRES.StressPoints(MyN), Depth)
-
-                ElseIf TEMP_DDRAG_LOADS.myLoads.Count = 0 Then
+                If TEMP_DDRAG_LOADS Is Nothing OrElse TEMP_DDRAG_LOADS.myLoads.Count = 0 Then
                     Depth += MyStepChange
                     IZ = FindIatDepth(HRES.StressPoints(MyN), Depth)
                 Else
