@@ -176,6 +176,7 @@ err_:
 
                     End If
                 Next
+                MyP.Dispose()
             End With
 
         End Sub
@@ -275,7 +276,11 @@ err_:
                     g.DrawString(Math.Round(maxV, 3), MyFont, MyBrush, X1, Yi)
                 End If
 
+                PP.Dispose()
             End If
+            MyBrush.Dispose()
+            MyBrs.Dispose()
+            brSTR.Dispose()
 
         End Sub
         '// <summary⁄>
@@ -310,9 +315,9 @@ err_:
                 Dim Y(3) As Double
                 Dim AngleRA As Double = MySP.Angle - 90
                 Dim Angle As Double
-                ' Unlike the bending plot, this tilt is not projected through the plan angle; it
-                ' uses MySP.Angle alone.
+                ' As in the bending plot, this tilt is projected through the plan angle.
                 Angle = RAD(AngleRA)
+                Angle = Asin(Sin(Angle) * Cos(RAD(MySP.AnglePlan)))
 
                 Dim X1 As Integer = CInt(Xo + (RES.StressPoints(MyN).X(0) - MyG.Xmin) * SCLX)
                 Dim DPP As Double
@@ -362,7 +367,11 @@ err_:
                     g.DrawString(Math.Round(maxV, 3), MyFont, MyBrush, X1, Yi)
                 End If
 
+                PP.Dispose()
             End If
+            MyBrush.Dispose()
+            MyBrs.Dispose()
+            brSTR.Dispose()
 
         End Sub
         '// <summary⁄>
