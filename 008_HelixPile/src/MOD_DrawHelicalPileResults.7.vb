@@ -164,6 +164,7 @@ Partial Module MOD_DrawHelicalPileResults
                 Dim MyPen1 As Pen = New Pen(Color.DarkCyan)
                 MyPen1.DashStyle = Drawing2D.DashStyle.Dash
                 DrawLeaderFrom(g, myX, myY, 30, myAngLocal, 10, 0, Math.Round(F.MyPile.MyPile.AnglePlan) & "x-x", MyPen1, MyFontMedium)
+                MyPen1.Dispose()
             End If
 
         End Sub
@@ -279,6 +280,7 @@ Partial Module MOD_DrawHelicalPileResults
                 MyPen1.DashStyle = Drawing2D.DashStyle.Dash
 
                 DrawLeaderFrom(g, myX, myY, 30, Mom, 10, 0, Math.Round(0) & "x-x", MyPen1, MyFontMedium)
+                MyPen1.Dispose()
             End If
 
         End Sub
