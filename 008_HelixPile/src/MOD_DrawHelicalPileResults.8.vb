@@ -102,10 +102,10 @@ Partial Module MOD_DrawHelicalPileResults
 
 
                         iC = JJ
-                        YY = Yo + (MyG.Ymax - W.y(iC)) * ScaleY + VALJ(iC) * SCLDraw * MATH.Sin(angle) + Offset * MATH.Sin(angle) * ScaleY
-                        XX = Xo + (W.x(iC) - MyG.Xmin) * ScaleX - VALJ(iC) * SCLDraw * MATH.Cos(angle) - Offset * MATH.Cos(angle) * ScaleX
-                        If VALJ(iC) <> 0 Then
-                            MyLabel = MATH.Round(VALJ(iC), iR) & MyUnit
+                        YY = Yo + (MyG.Ymax - W.y(iC)) * ScaleY + VALI(iC) * SCLDraw * MATH.Sin(angle) + Offset * MATH.Sin(angle) * ScaleY
+                        XX = Xo + (W.x(iC) - MyG.Xmin) * ScaleX - VALI(iC) * SCLDraw * MATH.Cos(angle) - Offset * MATH.Cos(angle) * ScaleX
+                        If VALI(iC) <> 0 Then
+                            MyLabel = MATH.Round(VALI(iC), iR) & MyUnit
                             g.DrawString(MyLabel, ModMain.MyFontSmall, Brushes.Black, XX, YY)
                         End If
 
