@@ -151,6 +151,7 @@ Module MOD_DrawWallResults
                                             myHost.Q(0).Z2 = F.z
 
                                             DrawSurcharge(g, myHost, 0, MyXo, MyYo, MyG, DS.ProjectInfo, scalePressureResults, False, ShowTransparentLevel, MyFontSmall, Color.Blue)
+                                            lista.Add(IlPrimo.x1)
 
                                         End If
                                     End If
@@ -749,27 +750,28 @@ Module MOD_DrawWallResults
                             yL1 = DS.Stages(0).GetRightXLimit()
                             xN = (yL1 - Wres(n3).RES.x) * xmin - colX
                             minN = Math.Min(minN, xN)
-                            xN = (Wres(1).RES.x - Wres(Windex).RES.x) * xmin - colX
+                            xN = (Wres(1).RES.x - Wres(0).RES.x) * xmin - colX
                             minN = Math.Min(minN, xN)
                         Next
                         Xostart = Math.Max(minN, 80)
-                        cX = Xo + (0.5 * (Wres(1).RES.x - Wres(Windex).RES.x) - DS.ProjectInfo.Left) * xmin
+                        cX = Xo + (0.5 * (Wres(1).RES.x - Wres(0).RES.x) - DS.ProjectInfo.Left) * xmin
                         ' deltaS is subtracted from Xs when the scale is fitted. For wall 1 it
                         ' equals the pixel distance between wall 0 and wall 1.
-                        If (Windex = 1) Then deltaS = (Wres(1).RES.x - Wres(Windex).RES.x) * xmin
+                        If (Windex = 1) Then deltaS = (Wres(1).RES.x - Wres(0).RES.x) * xmin
 
                     End If
 
 
                 ' Right stacking measures the room the same way, then subtracts the boring table.
                 Case 1
+                    yL1 = DS.Stages(0).GetRightXLimit()
                     minN = (yL1 - Wres(Windex).RES.x) * xmin - colX
                     If (n2 > 0) Then
                         yL2 = DS.Stages(MyN).SurfaceL(0).X
                         minN = (Wres(Windex).RES.x - yL2) * xmin - colX
                         For n3 = 1 To n2
                             yL1 = DS.Stages(0).GetRightXLimit()
-                            xN = (yL1 - Wres(1).RES.x) * xmin - colX
+                            xN = (yL1 - Wres(n3).RES.x) * xmin - colX
                             minN = Math.Min(minN, xN)
                         Next
                     End If
