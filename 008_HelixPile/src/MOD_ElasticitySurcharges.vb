@@ -56,7 +56,7 @@ Module MOD_ElasticitySurcharges
                 ' At the load point F and D are both zero, so G is zero. Double division then
                 ' gives Infinity or NaN instead of throwing, so the Catch does not return 0 in
                 ' that case. v = 1 likewise divides by zero.
-                stresszM = -(Py / (8 * Math.PI * (1 - v))) * (-(1 - 2 * v) * (C - E) / (G) ^ 3 + ((1 - 2 * v) * (C - E) / (r2) ^ 2) - (3 * (C - E) ^ 3) / (G) ^ 5 - (3 * (3 - 4 * v) * C * (C + E) ^ 2 - 3 * E * (C + E) * (5 * C - E)) / (r2 ^ 5) - 30 * E * C * (C + E) ^ 3 / r2 ^ 7)
+                stresszM = -(Py / (8 * Math.PI * (1 - v))) * (-(1 - 2 * v) * (C - E) / (G) ^ 3 + ((1 - 2 * v) * (C - E) / (r2) ^ 3) - (3 * (C - E) ^ 3) / (G) ^ 5 - (3 * (3 - 4 * v) * C * (C + E) ^ 2 - 3 * E * (C + E) * (5 * C - E)) / (r2 ^ 5) - 30 * E * C * (C + E) ^ 3 / r2 ^ 7)
 
             Catch ex As Exception
             End Try
