@@ -152,6 +152,10 @@ Module MOD_EmbankmentTemplate
             TT.UseGeotextiles = UseGeotextiles
 
             TT.SoilReinfSpacingV = SoilReinfSpacingV
+            TT.SoilReinf.Type = SoilReinf.Type
+            TT.SoilReinf.S = SoilReinf.S
+            TT.SoilReinf.IsContinuous = SoilReinf.IsContinuous
+            TT.IncludeAllSoilRstages = IncludeAllSoilRstages
 
             ' Surcharge Input
             TT.SurchargeType = SurchargeType
