@@ -448,7 +448,7 @@ Module MOD_ExternalLoadImporter
                                 MY_NUM_STAGES = Math.Max(MY_NUM_STAGES, MY_NUM_STAGES_1)
                                 Dim XXX As New Node3D
                                 XXX = v.PT.Clone
-                                If o.ImportToSingleMat AndAlso minXY Is Nothing Then XXX = DIFF.Clone
+                                If o.ImportToSingleMat AndAlso minXY IsNot Nothing Then XXX = DIFF.Clone
                                 bb.SetDefault(XXX.X, XXX.Z, 0, 0, DSM.Staging(0), DSM.ProjectInfo.UnitSystem, MY_NUM_STAGES)
                                 ' The mat dimensions are positive only in single-mat mode with
                                 ' joints, so otherwise the footing keeps its default size.
@@ -546,6 +546,7 @@ Module MOD_ExternalLoadImporter
                     Dim b As Footing = DS.Footings(o.ItemIndex)
                     b.LoadingMode = 1
                     Dim FLAG As Boolean = False
+                    o.MyLoad.ExternalLoadConnectionTag = o.TAG
                     ' Tagged loads matching this connection are overwritten in every load group of
                     ' the footing. FLAG records whether any match was found.
                     For ib = 0 To b.MyLoads.Count - 1
@@ -715,6 +716,7 @@ Module MOD_ExternalLoadImporter
             Dim cases() As String = Nothing
             ' The application starts in kip_in_F, but the conversion factors come from the units
             ' present after the file is opened.
+            Try
             mySapObject.ApplicationStart(SAP2000v1.eUnits.kip_in_F)
             Dim mySapModel As SAP2000v1.cSapModel = mySapObject.SapModel
             mySapModel.InitializeNewModel(SAP2000v1.eUnits.kip_in_F)
@@ -764,7 +766,7 @@ Module MOD_ExternalLoadImporter
                 For Each vvv In finMASS
                     Dim ret As Long = mySapModel.Results.JointReact(vvv.Name, SAP2000v1.eItemTypeElm.ObjectElm, NumberResults, Obj, Elm, LoadCase,
                                                                        StepType, StepNum, FX, FY, FZ, MX, MYY, MZ)
-                    If FX Is Nothing Then
+                    If ret <> 0 OrElse NumberResults < 1 OrElse FX Is Nothing Then
                     Else
                         Dim xv As New JointResultsSap
                         xv.LoadCase = xLoadCase
@@ -790,6 +792,13 @@ Module MOD_ExternalLoadImporter
             mySapObject.ApplicationExit(True)
             mySapModel = Nothing
             mySapObject = Nothing
+            Catch ex As Exception
+                If mySapObject IsNot Nothing Then
+                    Try : mySapObject.ApplicationExit(False) : Catch ex2 As Exception : End Try
+                    mySapObject = Nothing
+                End If
+                Throw
+            End Try
             ' The loop runs backwards so that RemoveAt does not shift entries that have not been
             ' checked yet.
             For i As Integer = finMASS.Count - 1 To 0 Step -1
@@ -820,6 +829,7 @@ Module MOD_ExternalLoadImporter
             '	3507	-29.	5.71	8012.	-36.87	-572.4	0.	NonlinearStatic	DLL-Short	Step By Step	1
             Dim fhandle As Integer = 159 'file handle
             FileOpen(fhandle, fname, OpenMode.Input)
+            Try
             Dim words() As String
             LineInput(fhandle) 'this is the first line of junk
             words = LineInput(fhandle).Split(Chr(9)) 'this is the actual header
@@ -832,6 +842,7 @@ Module MOD_ExternalLoadImporter
             Dim id_m3 As Integer = System.Array.IndexOf(words, "M3")
             Dim id_OutputCase As Integer = System.Array.IndexOf(words, "OutputCase")
             Dim id_CaseType As Integer = System.Array.IndexOf(words, "CaseType")
+            If id_CaseType < 0 Then id_CaseType = System.Array.IndexOf(words, "LoadCaseType")
             Dim id_StepType As Integer = System.Array.IndexOf(words, "StepType")
             LineInput(fhandle) 'this is the unit of measure line
             Dim JointNames As String = ""
@@ -869,6 +880,10 @@ Module MOD_ExternalLoadImporter
             End While
             FileClose(fhandle)
             Return jointRes
+            Catch ex As Exception
+                FileClose(fhandle)
+                Throw
+            End Try
         End Function
 
         ''' <summary>
@@ -1212,6 +1227,7 @@ Module MOD_ExternalLoadImporter
             'joint force results
             Dim fhandle As Integer = 159 'file handle
             FileOpen(fhandle, fname, OpenMode.Input)
+            Try
 
             LineInput(fhandle)
             Dim words() As String = LineInput(fhandle).Split(Chr(9))
@@ -1267,6 +1283,10 @@ Module MOD_ExternalLoadImporter
             End While
             FileClose(fhandle)
             Return jointRes
+            Catch ex As Exception
+                FileClose(fhandle)
+                Throw
+            End Try
         End Function
         Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInformation)
             Dim d() As String = u.ToString.Split("_")
@@ -1359,6 +1379,7 @@ Module MOD_ExternalLoadImporter
             'joint force results
             Dim fhandle As Integer = 159 'file handle
             FileOpen(fhandle, fname, OpenMode.Input)
+            Try
             Dim words() As String = LineInput(fhandle).Split(Chr(9))
             Dim coordX As Integer = -1
             Dim coordY As Integer = -1
@@ -1420,6 +1441,10 @@ Module MOD_ExternalLoadImporter
             End While
             FileClose(fhandle)
             Return jointRes
+            Catch ex As Exception
+                FileClose(fhandle)
+                Throw
+            End Try
         End Function
         Public Shared Sub ImportFromRobot(ByRef P3 As Project3D_Deep, ByRef fname As String, ByRef o As ExternalLoadImporter)
             Dim RES As List(Of JointReactionDataSAP) = RobotGetBaseReactionsNew(fname)
