@@ -370,6 +370,8 @@ Partial Module MOD_ExtrudedStructure
             Dim myBrush2 As New SolidBrush(GetTransparentColor(100, Color.Yellow))
             MyDetect.GRP = New System.Drawing.Drawing2D.GraphicsPath
             DrawTriangleLatitude(gmp, MyPen, g, myBrush2, MyMeshType)
+            myBrush2.Dispose()
+            myBrush.Dispose()
 
 
 
