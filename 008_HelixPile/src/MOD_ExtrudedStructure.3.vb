@@ -47,6 +47,7 @@ Partial Module MOD_ExtrudedStructure
                 Dim scy2 As Integer = Yo + (MyG.Ymax - w.NN2.Y) * MyG.ScaleY
                 g.DrawLine(ph, scx1, scy1, scx2, scy2)
             Next
+            ph.Dispose()
 
 
         End Sub
@@ -108,7 +109,7 @@ Partial Module MOD_ExtrudedStructure
             ' Any exception ends drawing of this triangle only. The remaining triangles are still
             ' drawn by the caller's loop.
             Try
-                Dim MyPath As New Drawing2D.GraphicsPath
+                Using MyPath As New Drawing2D.GraphicsPath
                 Dim MPointf(2) As PointF
                 Dim LL As GMap.NET.GPoint
                 ' PointLatLng takes latitude first, so the node's Y is latitude and X is
@@ -139,6 +140,7 @@ Partial Module MOD_ExtrudedStructure
 
                     g.DrawString(MyText, MyFontMedium, Brushes.Red, MyTextPoint)
                 End If
+                End Using
 
 
             Catch ex As Exception
@@ -247,7 +249,7 @@ Partial Module MOD_ExtrudedStructure
 SKIP_WALL_CREATION:
                     If BNewWall Then
                         W = New MOD_ExtrudedStructure.ExtrudedWall
-                        W.Name = CStr(WTriangles.Count + 1)
+                        W.Name = CStr(Me.Walls.Count + 1)
                         W.TLIST.Add(WTriangles(i))
                     End If
                 End If
@@ -364,6 +366,8 @@ SKIP_WALL_CREATION:
                                 Dim ab As Double = Math.Max(a2, a1)
                                 Dim ll As Double = Math.Min(a2, a1)
                                 If ab - ll <= TOLRNC Then
+                                    ReturnListOfMatchingWallTriangles.Add(WL(i))
+                                ElseIf 2 * Math.PI - (ab - ll) <= TOLRNC Then
                                     ReturnListOfMatchingWallTriangles.Add(WL(i))
                                 ElseIf Math.Abs(ab - Math.PI - ll) <= TOLRNC Then
                                     'this can happen with an inverted triangle on top or below
@@ -489,6 +493,7 @@ SKIP_WALL_CREATION:
             ' trigs must also be a different list from Me.Triangles, because this Clear empties
             ' Me.Triangles before trigs is read.
             Me.Triangles.Clear()
+            Me.ListOfBaseTriangles.Clear()
             For i As Integer = 0 To trigs.Count - 1
                 Dim T1 As MeshTriangle = trigs(i)
                 ' CloneTriangle does not carry Normal or U, so normals have to be calculated again
