@@ -204,6 +204,7 @@ Partial Module MOD_ExtrudedStructure
             End If
 
             'DRAW FOOTING 
+            MyPen.Dispose()
             Dim WallCenterStart As New NODE(False) With {.X = Xint, .Y = Yint}
             Dim WallCenterend As New NODE(False)
             If CheckStructure Then
