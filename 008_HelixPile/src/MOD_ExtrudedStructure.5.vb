@@ -151,6 +151,9 @@ Partial Module MOD_ExtrudedStructure
                     End Try
                 End If
             Next
+            If ERRlist.Count > 0 Then
+                Throw New Exception(String.Join(Environment.NewLine, ERRlist))
+            End If
         End Sub
 
         Public Sub FEM_PLace_2D_Loads_AllStages(ByRef DS As DesignSection, ByRef Extrudedloads As ExtrudedBuildingLoad)
