@@ -56,6 +56,7 @@ Partial Module MOD_ExtrudedStructure
                     ' The totals box is centred horizontally on the plot. yT1 is ByRef and grows
                     ' by 60, so the caller's next text goes below it.
                     MODgraphs.DrawCenterTextAt(g, MYsTRING, MyFontLarge, Brushes.Black, XX, 60 + yT1, myWhiteB)
+                    myWhiteB.Dispose()
                     yT1 += 60
                 End If
             End If
@@ -145,7 +146,7 @@ PLOTMstring:
                     End If
                 End If
             End If
-            If Not bTopo Then
+            If Not bTopo AndAlso P3.Surfaces3D IsNot Nothing Then
                 ' Without topo points, every building is set on the flat elevation Zuser(0) of the
                 ' first surface.
                 Dim ELgr As Double = P3.Surfaces3D(0).Zuser(0)
@@ -202,6 +203,7 @@ PLOTMstring:
                         End If
                     End If
                 Next
+                If Not BFIND Then Return
                 ' DZ must be taken from the old BaseEL before BaseEL is overwritten, otherwise the
                 ' shift would be zero.
                 Dim DZ As Double = TFmin - BaseEL
@@ -377,7 +379,7 @@ PLOTMstring:
                 For IW = 0 To Walls.Count - 2
                     If iConnectedWalls.Contains(IW) Then Continue For
                     For JW = IW + 1 To Walls.Count - 1
-                        If iConnectedWalls.Contains(JW) Then Exit For
+                        If iConnectedWalls.Contains(JW) Then Continue For
                         If NodesMatchPlan(Nodes(0), Walls(JW).NN2, False) Then
                             Dim PerimNode As New MitaRen.Vertex() With {.x = Walls(JW).NN1.X, .y = Walls(JW).NN1.Y, .z = Walls(JW).NN1.Z}
                             If Not Nodes.Contains(PerimNode) Then iConnectedWalls.Add(JW) : Nodes.Insert(0, PerimNode) : Exit For
