@@ -206,6 +206,7 @@ Label1:
             ' The points form an open polyline, not a closed shape.
             MyPath.AddLines(p)
             g.DrawPath(MyPen, MyPath)
+            MyPath.Dispose()
         End Sub
         'checks whether the current mesh triangle intersects a BEAM/SLAB/FOOTING section zone
         'VP are all problem nodes
