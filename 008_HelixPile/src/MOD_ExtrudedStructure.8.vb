@@ -130,7 +130,7 @@ Partial Module MOD_ExtrudedStructure
                 x = Foot.x
                 y = Foot.y
 
-                If DS.AngleFromY = 0 Then
+                If DS.AngleFromY <> 0 Then
                     Rotate_Coordinates(x, y, DS.Staging(0).MyWall.X, DS.Staging(0).MyWall.Y, -RAD(DS.AngleFromY))
                 End If
 
@@ -147,7 +147,7 @@ Partial Module MOD_ExtrudedStructure
             X = Foot.x
             Y = Foot.y
 
-            If DS.AngleFromY = 0 Then
+            If DS.AngleFromY <> 0 Then
                 Rotate_Coordinates(X, Y, DS.Staging(0).MyWall.X, DS.Staging(0).MyWall.Y, -RAD(DS.AngleFromY))
             End If
 
