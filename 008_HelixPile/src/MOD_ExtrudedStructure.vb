@@ -114,20 +114,20 @@ Partial Module MOD_ExtrudedStructure
                 AveLocation.Y = AveLocation.Y / VV.Count
                 ConsolidateMesh(VV, LL, T2)
 
-                Dim K = MarkDuplicateTriangles(UnUsedTriangles)
+                Dim K = MarkDuplicateTriangles(Triangles)
                 Dim UnUsedTriangles1 As New List(Of MeshTriangle)
-                For i = 0 To UnUsedTriangles.Count - 1
-                    If K(i) <= 0 Then UnUsedTriangles1.Add(UnUsedTriangles(i))
+                For i = 0 To Triangles.Count - 1
+                    If K(i) <= 0 Then UnUsedTriangles1.Add(Triangles(i))
                 Next
-                UnUsedTriangles = UnUsedTriangles1
+                Triangles = UnUsedTriangles1
 
+                ' BaseEL and TopEL are taken from the projected vertices.
+                SetBaseAndTopElevations()
                 'Suggest the slab thickness
                 If OptSmartGenBasementAndSlab = True Then
                     BasementH = SuggestedBasementHeight(MyI)
                     Tslab = SuggestedSlabThickness(MyI)
                 End If
-                ' BaseEL and TopEL are taken from the projected vertices.
-                SetBaseAndTopElevations()
                 CalculateNormals()
                 GenerateTriangleClearHeights()
                 ' Slab pressure is thickness times the unit weight of the first concrete material,
@@ -154,7 +154,7 @@ Partial Module MOD_ExtrudedStructure
             Name = baseFILE.Substring(K + 1, L - K - 2)
             K = L
             L = baseFILE.LastIndexOf(")")
-            GoogleID = baseFILE.Substring(K, L - K - 1)
+            GoogleID = baseFILE.Substring(K + 1, L - K - 1)
 
             ' The footprint file is optional. If it is absent, the default footprint from the
             ' constructor stays.
