@@ -307,7 +307,7 @@ Partial Module MOD_FitSettlementAnalysis
                 If soilIdx >= 0 AndAlso Not criticalSoilIndexes.Contains(MyB.MyLayers(soilIdx).LayerIndx) Then criticalSoilIndexes.Add(MyB.MyLayers(soilIdx).LayerIndx)
                 ' Above pile tip
                 For i = 1 To MyB.MyLayers.Count - 1
-                    If MyB.MyLayers(i).EL >= Zpile And MyB.MyLayers(i).EL < Zpile Then
+                    If MyB.MyLayers(i).EL >= bottomTipElevation And MyB.MyLayers(i).EL < Zpile Then
                         If Not criticalSoilIndexes.Contains(MyB.MyLayers(i).LayerIndx) Then
                             criticalSoilIndexes.Add(MyB.MyLayers(i).LayerIndx)
                         End If
@@ -319,7 +319,7 @@ Partial Module MOD_FitSettlementAnalysis
             For Each soilIdx In criticalSoilIndexes
                 ' A soil is skipped once mutated, so duplicate indexes do not apply a second step.
                 ' A duplicate whose roll failed gets another roll.
-                If soilIdx > 0 AndAlso soilIdx < soils.Count AndAlso soils(soilIdx).UseInVariation AndAlso Not soilsMutated.Contains(soilIdx) Then
+                If soilIdx >= 0 AndAlso soilIdx < soils.Count AndAlso soils(soilIdx).UseInVariation AndAlso Not soilsMutated.Contains(soilIdx) Then
                     ' Assign default rEur if not set (standard 1D pile SSI model)
                     If soils(soilIdx).rEur = 0 Then soils(soilIdx).rEur = 3
                     Dim curSoil = soils(soilIdx)
@@ -618,7 +618,7 @@ Partial Module MOD_FitSettlementAnalysis
                 End If
 
                 For i = 1 To MyB.MyLayers.Count - 1
-                    If MyB.MyLayers(i).EL >= Zpile And MyB.MyLayers(i).EL < Zpile Then
+                    If MyB.MyLayers(i).EL >= bottomTipElevation And MyB.MyLayers(i).EL < Zpile Then
                         If Not criticalSoilIndexes.Contains(MyB.MyLayers(i).LayerIndx) Then
                             criticalSoilIndexes.Add(MyB.MyLayers(i).LayerIndx)
                         End If
@@ -626,7 +626,7 @@ Partial Module MOD_FitSettlementAnalysis
                 Next
             End If
             For Each soilIdx In criticalSoilIndexes
-                If soilIdx > 0 AndAlso soilIdx < soils.Count AndAlso soils(soilIdx).UseInVariation AndAlso Not soilsMutated.Contains(soilIdx) Then
+                If soilIdx >= 0 AndAlso soilIdx < soils.Count AndAlso soils(soilIdx).UseInVariation AndAlso Not soilsMutated.Contains(soilIdx) Then
                     ' Assign default rEur if not set (standard 1D pile SSI model)
                     If soils(soilIdx).rEur = 0 Then soils(soilIdx).rEur = 3
                     Dim curSoil = soils(soilIdx)
@@ -741,6 +741,9 @@ Partial Module MOD_FitSettlementAnalysis
                 ' Copy PHI_SIDE array
                 For i = 0 To PHI_SIDE.Length - 1
                     cloned.PHI_SIDE(i) = Me.PHI_SIDE(i)
+                Next
+                For Each adj In Me.SoilAdjustments
+                    cloned.SoilAdjustments.Add(adj.Clone(False, False))
                 Next
                 Return cloned
             End Function
