@@ -241,6 +241,7 @@ Partial Module MOD_FitSettlementAnalysis
             Try
                 Return FitSoilsToSettlementCurve(zEstimate, PYsettlement, myCalc, P3, P, DS, DS.PileSupports(0).MyPile, MySTs, currentSoils, RES, MyN, g.EnableResidualStrengths, False, g)
             Catch ex As Exception
+                Console.WriteLine("Soil fitting failed: " & ex.Message)
                 zmin = zmin
             End Try
             Return Nothing
