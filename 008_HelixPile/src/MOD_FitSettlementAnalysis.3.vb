@@ -228,7 +228,10 @@ Partial Module MOD_FitSettlementAnalysis
                                           ", R²=" & rSquares(i).ToString("0.000") &
                                           " [" & If(acceptableIndices.Contains(i), "Acceptable", "Out of range") & "]")
                         Catch ex As Exception
-                            ' Continue with next individual, keeping the current values for this one
+                            ' Continue with next individual, marking this one as the worst so it is not selected
+                            fitness(i) = Double.MaxValue
+                            ratios(i) = -1
+                            rSquares(i) = -1
                         End Try
                     Next
 
