@@ -52,22 +52,22 @@ Partial Module MOD_FitSettlementAnalysis
             Dim rangeWidth As Double = 0.0
             ' When ratINIT is 0 or less (the default is -1), there is no bias: multiplier 1 and
             ' range 0.15. Below 0.5, 1/ratINIT is always above 2, so the multiplier becomes 1.2
-            ' (ratINIT 0.4 gives min(1.2, 2.5) = 1.2). Above 2, the multiplier is ratINIT itself,
-            ' for example 3. Between 0.5 and 2, only the range widens.
+            ' (ratINIT 0.4 gives min(1.2, 2.5) = 1.2). Above 2, the multiplier is 1/ratINIT
+            ' floored at 0.7, so ratINIT 3 gives 0.7. Between 0.5 and 2, only the range widens.
             If ratINIT > 0 Then
                 If ratINIT < 0.5 Then
                     multiplier = Math.Min(1.2, (1 / ratINIT))
                     rangeWidth = 0.4
                 ElseIf ratINIT > 2 Then
-                    multiplier = Math.Max(0.7, ratINIT)
+                    multiplier = Math.Max(0.7, (1 / ratINIT))
                     rangeWidth = 0.4
                 Else
                     rangeWidth = 0.1
                 End If
             End If
 
-            ' The multiplier is clamped to 0.6..1.5, so ratINIT 3 ends as 1.5. The only values
-            ' reached are 1, 1.2 and 1.5.
+            ' The multiplier is clamped to 0.6..1.5, so ratINIT 3 stays at 0.7. The only values
+            ' reached are 1, 1.2 and 0.7.
             multiplier = Math.Max(0.6, Math.Min(multiplier, 1.5))
 
             ' SECOND RUN: SET OTHER DATA IN LAYER BASED ON THE MODEL OCR (RAW, NOT USED IN MODSOILS.PYEQUATIONS) 
