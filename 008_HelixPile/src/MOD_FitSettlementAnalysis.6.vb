@@ -593,11 +593,11 @@ Partial Module MOD_FitSettlementAnalysis
                 End If
             Next
 
-            ' A target outside the data range falls back to the first segment when its magnitude
-            ' is no larger than the first sorted value, and to the last segment otherwise.
+            ' A target outside the data range falls back to the first segment when it lies at or
+            ' below the first sorted value, and to the last segment otherwise.
             If idx1 < 0 Then
                 ' Target outside range - use endpoints
-                If Math.Abs(targetSettlement) <= Math.Abs(sorted(0).Y) Then
+                If targetSettlement <= sorted(0).Y Then
                     idx1 = 0
                     idx2 = 1
                 Else
