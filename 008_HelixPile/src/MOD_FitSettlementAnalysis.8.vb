@@ -293,7 +293,7 @@ Partial Module MOD_FitSettlementAnalysis
             End If
 
             ' Define point indices for 80% and 100% stiffness calculation
-            Dim index80 As Integer = Math.Max(0, CInt(totalPoints * 0.8)) ' 80% index
+            Dim index80 As Integer = Math.Max(0, Math.Min(totalPoints - 2, CInt(totalPoints * 0.8))) ' 80% index
             Dim index100 As Integer = totalPoints - 1 ' Last point (100% load)
 
             ' Ensure index80 points to a point before index100
