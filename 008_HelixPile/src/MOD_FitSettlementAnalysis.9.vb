@@ -756,6 +756,9 @@ Partial Module MOD_FitSettlementAnalysis
 
                   Dim foundImprovementThisGen As Boolean = False
 
+                  ' Copies of the individuals as they are scored, kept apart from the in-place mutations below
+                  Dim scoredPopulation As List(Of List(Of Soil)) = basePopulation.Select(Function(ind) ind.Select(Function(s) s.Clone(False, False)).ToList()).ToList()
+
                   ' --- Evaluate all individuals in the current generation ---
                   For individualCounter As Integer = 0 To populationSize - 1
                      Try
@@ -878,8 +881,8 @@ Partial Module MOD_FitSettlementAnalysis
 
                         ' From here on, mutations change basePopulation(individualCounter) in
                         ' place, after it has been scored. The elites copied into the next
-                        ' generation are these mutated lists, while their recorded errors describe
-                        ' them as they were before mutation.
+                        ' generation come from scoredPopulation, so they match their recorded
+                        ' errors.
                         If optimizeCapacityOnly Then
                            ' Phase 1: strength mutation, larger when capacity is very far off
                            Dim MutationMultiplier As Double = If(aggressiveCapacityMode, 2.0, 1.5)
@@ -1042,7 +1045,7 @@ Partial Module MOD_FitSettlementAnalysis
                         ' Strictly cap the number of elites and only keep the BEST elites
                         ' This prevents a large number of elites from killing diversity
                         For i As Integer = 0 To numElitesToKeep - 1
-                           newPopulation.Add(basePopulation(multiObjectiveImprovements(i)).Select(Function(s) s.Clone(False, False)).ToList())
+                           newPopulation.Add(scoredPopulation(multiObjectiveImprovements(i)).Select(Function(s) s.Clone(False, False)).ToList())
                         Next
 
                         ' If there are fewer improvers than elite slots, add elites that are not already kept
@@ -1052,7 +1055,7 @@ Partial Module MOD_FitSettlementAnalysis
                            For Each eliteIdx In eliteIndices
                               ' Skip this elite if it's already in the improvers list (to avoid duplication)
                               If Not multiObjectiveImprovements.Take(numElitesToKeep).Contains(eliteIdx) Then
-                                 newPopulation.Add(basePopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
+                                 newPopulation.Add(scoredPopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
                                  If newPopulation.Count >= eliteCount Then Exit For
                               End If
                            Next
@@ -1060,7 +1063,7 @@ Partial Module MOD_FitSettlementAnalysis
                      Else ' if we have no improvers, then start from the elites
                         Dim eliteIndices As List(Of Integer) = GetEliteIndices(popFitnesses, eliteCount)
                         For Each eliteIdx In eliteIndices
-                           newPopulation.Add(basePopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
+                           newPopulation.Add(scoredPopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
                         Next
 
                      End If
