@@ -110,12 +110,12 @@ Partial Module MOD_FitSettlementAnalysis
                                 Console.WriteLine("  DIAGNOSIS: Settlement error positive → TOO SOFT, increase E")
                             End If
                         Else
-                            If result.SettlementError > 0 Then
+                            If result.SettlementError < 0 Then
                                 result.NeedsStiffer = True ' Model too soft → NEEDS STIFFER
-                                Console.WriteLine("  DIAGNOSIS: Settlement error positive → TOO SOFT, increase E")
+                                Console.WriteLine("  DIAGNOSIS: Settlement error negative → TOO SOFT, increase E")
                             Else
                                 result.NeedsSofter = True ' Model too stiff → NEEDS SOFTER
-                                Console.WriteLine("  DIAGNOSIS: Settlement error negative → TOO STIFF, decrease E")
+                                Console.WriteLine("  DIAGNOSIS: Settlement error positive → TOO STIFF, decrease E")
                             End If
                         End If
                     End If
