@@ -277,7 +277,7 @@ Partial Module MOD_FootingSettlements
 
                     MySC.svPast = MySC.svo * B.OCR(iL)
 
-                    MySC.u = Water_UatXYZ(MyN, DS, x, MySC.z, MySC.y, DS.ProjectInfo)
+                    MySC.u = Water_UatXYZ(MyN, DS, x, MySC.z, y, DS.ProjectInfo)
                     MySC.sv = SVE_BASE(MyN, x, MySC.z, WE, MySC.u, DS.Stages(MyN), B, True, DS.ProjectInfo.UnitSystem, MySoils, DS, True)
 
                     'Set soil correlations
@@ -496,7 +496,7 @@ Partial Module MOD_FootingSettlements
                                 If LayerI < 1 Then Continue For
                                 Dim MyL As Integer = B.MyLayers(LayerI).LayerIndx
                                 Dim Nu As Double = MySoils(MyL).v
-                                Dim SX As Double = ElasticityEquations.Rect_Load_Sx3D(MyPL.P, MyPL.z - z, MyPL.DX, MyPL.DY, MyPL.x, MyPL.y,
+                                Dim SX As Double = ElasticityEquations.Rect_Load_Sy3D(MyPL.P, MyPL.z - z, MyPL.DX, MyPL.DY, MyPL.x, MyPL.y,
                                                                                          x, y, True)
                                 Sum += SX
                             End If
@@ -652,7 +652,7 @@ Partial Module MOD_FootingSettlements
                         ' Beyond the bearing-limited stress the modulus drops to 1%, so that part
                         ' settles 100 times more.
                         dZ = DeltaElastic(C, C.Eur, C.sv + C.dsv_qBearingCap - C.sv, MyI) +
-                        DeltaElastic(C, C.Eur * 0.01, DQZ - (C.sv + C.dsv_qBearingCap), MyI)
+                        DeltaElastic(C, C.Eur * 0.01, DQZ - C.dsv_qBearingCap, MyI)
                     End If
                 End If
                 dZ *= ElasticMC_poissonCalibration(C.v)
@@ -667,7 +667,7 @@ Partial Module MOD_FootingSettlements
                     If OptUseBearingLim Then
                         If sv > C.sv + C.dsv_qBearingCap Then
                             dZe = DeltaElastic(C, C.E, C.sv + C.dsv_qBearingCap - C.svPast, MyI) +
-                            DeltaElastic(C, C.E * 0.01, dZVp - (C.sv + C.dsv_qBearingCap), MyI)
+                            DeltaElastic(C, C.E * 0.01, sv - (C.sv + C.dsv_qBearingCap), MyI)
                         End If
                     End If
                     dZe *= ElasticMC_poissonCalibration(C.v)
@@ -759,8 +759,8 @@ Partial Module MOD_FootingSettlements
             Qxz = CircleAtYzeroXcenter(C.sv + C.dSv, tzy, C.sh0 + Math.Abs(C.dSx), txz)
             Qyz = CircleAtYzeroXcenter(C.sv + C.dSv, tzy, C.sh0 + Math.Abs(C.dSy), tyz)
             Dim RQxz As Double, RQyz As Double
-            RQxz = Math.Sqrt((C.sv + C.dSv) ^ 2 + Math.Abs(C.sh0 + Math.Abs(C.dSx) - Qxz) ^ 0.5)
-            RQyz = Math.Sqrt((C.sv + C.dSv) ^ 2 + Math.Abs(C.sh0 + Math.Abs(C.dSy) - Qyz) ^ 0.5)
+            RQxz = Math.Sqrt((C.sv + C.dSv - Qxz) ^ 2 + tzy ^ 2)
+            RQyz = Math.Sqrt((C.sv + C.dSv - Qyz) ^ 2 + tzy ^ 2)
             If RQxz >= RQyz Then
                 C.p = Qxz
                 C.q = RQxz
