@@ -28,6 +28,7 @@ Partial Module MOD_Footings
             MyLoads.Clear()
             MyAreaLoads.Clear()
             MyLinearLoads.Clear()
+            RestrainSlabSprings.Clear()
 
 
             ' A fresh outline, so a file with no UserPerimeter element does not keep the outline
@@ -119,8 +120,8 @@ Partial Module MOD_Footings
                             End Select
                         Next
 
-                    ' This list is not cleared in this method, so springs are appended to whatever
-                    ' it already holds.
+                    ' This list is cleared at the start of this method, so springs keep their file
+                    ' order.
                     Case "RestrainSlabSprings" 'Added for version 9
                         Dim xNode2 As XmlNode
                         For Each xNode2 In xN.ChildNodes
