@@ -64,7 +64,7 @@ Partial Module MOD_Footings
             'is MyCase= myLOADCASE_EQ6_ULS or MyLOADCASE_EQ6_SLS -->(n+1) check will be performed
             'BC_EQUATION = 0 for n check, BC_EQUATION = 1 for (n+1) check
 
-            Dim Adhesion As Double = a_c_cotPHI * Tan(FR)
+            Dim Adhesion As Double = a_c_cotPHI * Tan(FR * PI / 180)
             ' Theta is the load inclination from the normal, in radians, with a·c·cotφ added to
             ' the normal load. Example: Fx = 30, Nres = 100 and a_c_cotPHI = 20 give Atan(30/120)
             ' = 0.245 rad (14.0 deg). If Fx, Nres and a_c_cotPHI are all zero, the ratio is 0/0
@@ -476,7 +476,7 @@ Partial Module MOD_Footings
                         ' this formula is a modification proposed by L.D.Wesley(1977)
                         ' eliminating the abrupt change at FR=10 deg
                         Fcs = 1 + 0.2 * B / L
-                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", "B", "", "L", "", Round(Fcs, 3), " Meyerhof 1963 for friction angle smaller than 10 deg")
+                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", "0.2 B", "", "L", "", Round(Fcs, 3), " Meyerhof 1963 for friction angle smaller than 10 deg")
 
                         Return Fcs
                     End If
@@ -485,7 +485,7 @@ Partial Module MOD_Footings
                     FRrad = FRrad * (PI / 180)
                     Fcs = 1 + 0.2 * (B / L) * (Tan(FRrad)) ^ 2
 
-                    MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", " 0.2 B tan(45/2 +" & GREEK_PHI & ")^2", "", "L", "", Round(Fcs, 3), " Meyerhof 1963 for friction 10 deg+")
+                    MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", " 0.2 B tan(45 + " & GREEK_PHI & "/2)^2", "", "L", "", Round(Fcs, 3), " Meyerhof 1963 for friction 10 deg+")
                     Return Fcs
 
                 Case 3
@@ -614,7 +614,7 @@ Partial Module MOD_Footings
                     FRrad = FRrad * (PI / 180)
                     Fqs = 1 + 0.1 * (B / L) * (Tan(FRrad)) ^ 2
 
-                    MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", " 0.1 B tan(45/2 +" & GREEK_PHI & ")^2", "", "L", "", Round(Fqs, 3), " Meyerhof 1963 for friction 10 deg+")
+                    MyXML.Add_OneParameterMergeTwoParameterFraction("F", "qs", "1", "", "+", " 0.1 B tan(45 + " & GREEK_PHI & "/2)^2", "", "L", "", Round(Fqs, 3), " Meyerhof 1963 for friction 10 deg+")
                     Return Fqs
 
 
@@ -652,10 +652,10 @@ Partial Module MOD_Footings
 
             Select Case MyCase
 
-                ' With B = L this gives 0, which removes the gamma term from Qu.
+                ' With B = L this gives 0.6.
                 Case 7
                     'De Beer (1970)
-                    Fgs = 1 - B / L
+                    Fgs = 1 - 0.4 * B / L
                     Return Fgs
 
                 Case 1
