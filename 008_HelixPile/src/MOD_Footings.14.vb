@@ -17,9 +17,9 @@ Partial Module MOD_Footings
                 Select Case MyCase
                     Case 7 'EN1997
 
-                        ' Example: B=2, L=4 give 0.5.
-                        FOOT_Fgs = 1 - B / L
-                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cs", "1", "", "+", "B", "", "L", "c", Math.Round(FOOT_Fgs, 3), " De Beer 1970")
+                        ' Example: B=2, L=4 give 0.8.
+                        FOOT_Fgs = 1 - 0.4 * B / L
+                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "-", "0.4 B", "", "L", "", Math.Round(FOOT_Fgs, 3), " De Beer 1970")
 
                     Case 1
                         If FR < 10 Then
@@ -303,9 +303,9 @@ Partial Module MOD_Footings
             If PHI = 0 Then
                 Select Case MyCase
                     Case 0, 2, 3
-                        ' Nq must not be 1, or this divides by zero. Example: Fqi=0.8, Nq=18.4
-                        ' give (14.72-1)/17.4 = 0.789.
-                        FOOT_Fci = (Fqi * Nq - 1) / (Nq - 1)
+                        ' Nq is 1 here, so the Nq form (Fqi Nq - 1) / (Nq - 1) is taken at its
+                        ' limit: 1 for a vertical load (Fqi = 1), 0 for any inclination.
+                        FOOT_Fci = If(Fqi < 1, 0, 1)
                     Case 1
                         FOOT_Fci = (1 - Bdeg / 90) ^ 2
                 End Select
@@ -317,6 +317,7 @@ Partial Module MOD_Footings
                         FOOT_Fci = (1 - Bdeg / 90) ^ 2
                 End Select
             End If
+            FOOT_Fci = Math.Max(FOOT_Fci, 0)
         End Function
         Public Function FOOT_Fci(ByVal MyCase As Integer, ByRef Bdeg As Double _
                                  , ByRef Fqi As Double _
@@ -326,18 +327,19 @@ Partial Module MOD_Footings
                                  , ByRef Fx As Double _
                                  , ByRef B As Double, ByRef L As Double, ByRef Nc As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
             FOOT_Fci = 1
-            ' With zero friction the XML overload uses a separate formula for each method. The
-            ' overload without logging always uses the Nq form for 0, 2 and 3.
+            ' With zero friction this overload has its own Vesic and Hansen formulas. For EC7, and
+            ' in the overload without logging for 0, 2 and 3, the Nq form is taken at its limit.
             If PHI = 0 Then
                 MyXML.Add_SimpleText("For zero friction angle Fci:")
                 Select Case MyCase
                     Case 3
-                        FOOT_Fci = (Fqi * Nq - 1) / (Nq - 1)
+                        FOOT_Fci = If(Fqi < 1, 0, 1)
                         MyXML.Add_FractionTwoByTwo("F", "ci", "Fqi N", "q", "", "-1", "", "N", "q", "", "", "-1", "", "", Math.Round(FOOT_Fci, 3), "  EC7 1996")
                     Case 2
 
                         Try
                             FOOT_Fci = 0.5 - Math.Sqrt(1 - (Fx / FXc))
+                            If Double.IsNaN(FOOT_Fci) Then Throw New ArithmeticException()
                             MyXML.Add_SimpleEqual("F", "ci", "0.5 - (1-Fx/Fxc)^0.5=" & Math.Round(FOOT_Fci, 3), " Hansen 1970 factor error")
                         Catch ex As Exception
                             FOOT_Fci = 0
