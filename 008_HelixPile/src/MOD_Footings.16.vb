@@ -265,7 +265,7 @@ Partial Module MOD_Footings
 
             Path_Segment_Intersect_List(X1, Y1, VectralLineX1, VectralLineY1, VectralLineX2, VectralLineY2, TempList)
             If TempList.Count > 1 Then
-                For i = TempList.Count - 2 To 1 Step -1
+                For i = TempList.Count - 1 To 1 Step -1
                     ' Consecutive crossings equal to 3 decimals are merged, so a vertex hit counts
                     ' once.
                     If Math.Round(TempList(i).X, 3) = Math.Round(TempList(i - 1).X, 3) AndAlso Math.Round(TempList(i).Y, 3) = Math.Round(TempList(i - 1).Y, 3) Then
@@ -312,9 +312,9 @@ Partial Module MOD_Footings
                 Dim YoN As Integer = Yo + (MyG.Ymax - (z + T)) * MyG.ScaleY
                 Dim YoN1 As Integer = Yo + (MyG.Ymax - (z)) * MyG.ScaleY
                 Dim G1 As New System.Drawing.Drawing2D.GraphicsPath
-                ' Entries are taken in pairs as entry and exit x, so the list must hold an even
-                ' count.
-                For i = 0 To ListX.Count - 1 Step 2
+                ' Entries are taken in pairs as entry and exit x; an unpaired last entry is
+                ' skipped.
+                For i = 0 To ListX.Count - 2 Step 2
                     Dim g2 As New System.Drawing.Drawing2D.GraphicsPath
                     Dim TempX As Integer = Xo + (ListX(i) - MyG.Xmin) * MyG.ScaleX
                     Dim TempX2 As Integer = Xo + (ListX(i + 1) - MyG.Xmin) * MyG.ScaleX
@@ -324,8 +324,10 @@ Partial Module MOD_Footings
                     ' CloseFigure draws the fourth, left edge back to the start.
                     g2.CloseFigure()
                     G1.AddPath(g2, False)
+                    g2.Dispose()
                 Next
                 DetectPath.GRP.AddPath(G1, False)
+                G1.Dispose()
 
                 Dim indexP As Integer = -1
                 For Each P As MOD_Footings.FootingPile In Piles
@@ -377,6 +379,7 @@ Partial Module MOD_Footings
                 Next
                 TempGrPath.CloseFigure()
                 DetectPathPlan.GRP.AddPath(TempGrPath, False)
+                TempGrPath.Dispose()
                 Dim indexP As Integer = -1
                 For Each P As MOD_Footings.FootingPile In Piles
                     indexP += 1
@@ -447,7 +450,7 @@ Partial Module MOD_Footings
             I_MOD_ITEMS.Add(PT(MaxIndex2).Clone)
             Dim ANTI_AngRAD As Double
             If AngREF <> 0 Then
-                ANTI_AngRAD = -AngREF
+                ANTI_AngRAD = -ANGRAD
                 Rotate_CoordinatesMult(I_MOD_ITEMS, Me.x, Me.y, ANTI_AngRAD)
             End If
 
