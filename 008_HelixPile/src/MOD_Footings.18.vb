@@ -101,10 +101,10 @@ Partial Module MOD_Footings
                 s.X = lstPilesInternalX(iX)
                 ' The top vertex keeps the largest matching Y, and the bottom vertex keeps the
                 ' smallest. A vertex is added only when at least one pile matched.
-                Dim bFirstMax As Boolean
+                Dim bFirstMax As Boolean = False
                 For Each ptPileXY In lstPilesInternalDS
                     'check to see if there are two or more piles at the same x-coordinate
-                    If Math.Round(x, 3) = Math.Round(lstPilesInternalX(iX), 3) Then
+                    If Math.Round(ptPileXY.X, 3) = Math.Round(lstPilesInternalX(iX), 3) Then
                         If bFirstMax = True Then
                             s.Y = Math.Max(s.Y, ptPileXY.Y)
                         Else
@@ -118,10 +118,10 @@ Partial Module MOD_Footings
             For iX = 0 To lstPilesInternalX.Count - 1
                 Dim s As Dpoint
                 s.X = lstPilesInternalX(iX)
-                Dim bFirstMin As Boolean
+                Dim bFirstMin As Boolean = False
                 For Each ptPileXY In lstPilesInternalDS
                     'check to see if there are two or more piles at the same x-coordinate
-                    If Math.Round(x, 3) = Math.Round(lstPilesInternalX(iX), 3) Then
+                    If Math.Round(ptPileXY.X, 3) = Math.Round(lstPilesInternalX(iX), 3) Then
 
                         If bFirstMin = True Then
                             s.Y = Math.Min(s.Y, ptPileXY.Y)
@@ -133,6 +133,9 @@ Partial Module MOD_Footings
                 Next
                 If bFirstMin = True Then VertexDN.Add(s)
             Next
+            VertexDN.Reverse()
+            VertexTOP.AddRange(VertexDN)
+            Return VertexTOP
 
         End Function
         Public Function PointIsWithinOffset(ByRef xP As Double, ByRef yP As Double, ByRef dOff As Double) As Boolean
