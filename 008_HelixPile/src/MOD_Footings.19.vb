@@ -330,6 +330,10 @@ Partial Module MOD_Footings
                     g.DrawString(Mstr, MyFontSmall, System.Drawing.Brushes.Black, iXpixel, iYpixel)
                 End If
             End If
+            MyFont.Dispose()
+            PixelREF.Dispose()
+            MyPen1.Dispose()
+            gPDF.Dispose()
         End Sub
 
         Public Function ReturnListOfPileStripMatch(ByVal IsPileStripToMatch As Boolean) As List(Of SlabStrip)
