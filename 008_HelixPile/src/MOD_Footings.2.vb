@@ -438,7 +438,7 @@ Partial Module MOD_Footings
 
             ' The prefactor divides by 1 - v, so v = 1 is excluded.
             littlesigbar = -Py / (8 * PI * (1 - v)) * (-(1 - 2 * v) * (RoundZ1 - RoundZS) / RoundR2 ^ 3 + _
-                                                                (1 - 2 * v) * (RoundZ1 - RoundZS) / RoundR3 ^ 2 - _
+                                                                (1 - 2 * v) * (RoundZ1 - RoundZS) / RoundR3 ^ 3 - _
                                                                 3 * (RoundZ1 - RoundZS) ^ 3 / RoundR2 ^ 5 - _
                                                                 (3 * (3 - 4 * v) * RoundZ1 * (RoundZ1 + RoundZS) ^ 2 - 3 * RoundZS * (RoundZ1 + RoundZS) * (5 * RoundZ1 - RoundZS)) / RoundR3 ^ 5 - _
                                                                 30 * RoundZS * RoundZ1 * (RoundZ1 + RoundZS) ^ 3 / RoundR3 ^ 7)
