@@ -493,13 +493,16 @@ Partial Module MOD_Footings
             ' The plate outline is drawn only when a positive width is set.
             If UseHeaderPlate AndAlso PlateB > 0 Then
                 Dim Anchor1 = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
-                Dim P As New Pen(Brushes.Black)
-                P.DashStyle = Drawing2D.DashStyle.Dash
-                DrawClosedNodePathPlan(Anchor1, g, Xo, Yo, MyG, P)
+                Using P As New Pen(Brushes.Black)
+                    P.DashStyle = Drawing2D.DashStyle.Dash
+                    DrawClosedNodePathPlan(Anchor1, g, Xo, Yo, MyG, P)
+                End Using
 
             End If
 
-            g.DrawString(MyPile.MyPile.Name, New Font("Arial", 8, FontStyle.Regular), Brushes.Black, xPile - 4, yPile - 4)
+            Using F As New Font("Arial", 8, FontStyle.Regular)
+                g.DrawString(MyPile.MyPile.Name, F, Brushes.Black, xPile - 4, yPile - 4)
+            End Using
 
         End Sub
         Public Sub DrawSide(ByRef g As Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, Optional FootingTHETA As Double = 0, Optional DrawNameAtBottom As Boolean = False)
