@@ -236,7 +236,13 @@ Partial Module MOD_Footings
             arr = Me.ReturnListOfIntersectsAtY(Ylat)
 
             ' If the cut misses the footing outline, nothing is drawn, not even the name or loads.
-            If arr.Count = 0 Then Exit Sub
+            If arr.Count = 0 Then
+                pen.Dispose()
+                pfont.Dispose()
+                brush.Dispose()
+                brush2.Dispose()
+                Exit Sub
+            End If
 
             ' Screen y grows downward, so elevation is subtracted from Ymax. For example, Yo=0,
             ' Ymax=10, z+T=2, ScaleY=5 gives y1=40. y1 is the slab top and y2 the slab bottom.
@@ -294,6 +300,7 @@ Partial Module MOD_Footings
                     ' Passing False keeps each span a separate figure, so spans on either side of
                     ' an opening are not joined by a connecting edge.
                     footingPath.AddPath(footingPathSolid, False)
+                    footingPathSolid.Dispose()
 
                 Next
             ElseIf Me.Hwalls >= 0 Then
@@ -330,6 +337,7 @@ Partial Module MOD_Footings
                     footingPathSolid.CloseFigure()
 
                     footingPath.AddPath(footingPathSolid, False)
+                    footingPathSolid.Dispose()
 
                 Next
             Else
@@ -367,6 +375,7 @@ Partial Module MOD_Footings
                     footingPathSolid.CloseFigure()
 
                     footingPath.AddPath(footingPathSolid, False)
+                    footingPathSolid.Dispose()
 
 
                 Next
@@ -428,7 +437,7 @@ Partial Module MOD_Footings
                         ltxt = ltxt & " Mx= " & Math.Round(Me.Mx(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo.UnitM
                     End If
                     If Me.Vx(MyN) <> 0 Then
-                        ltxt = ltxt & " Vx= " & Math.Round(Me.Vx(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo.UnitF
+                        ltxt = ltxt & " Vx= " & Math.Round(Me.Vx(MyN), MyI.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                     End If
                     ' My and Vy go on a second line only when one of them is nonzero.
                     If Me.Myy(MyN) <> 0 Or Me.Vy(MyN) <> 0 Then
@@ -438,7 +447,7 @@ Partial Module MOD_Footings
                         ltxt = ltxt & " My= " & Math.Round(Me.Myy(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo.UnitM
                     End If
                     If Me.Vy(MyN) <> 0 Then
-                        ltxt = ltxt & " Vy= " & Math.Round(Me.Vy(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo.UnitF
+                        ltxt = ltxt & " Vy= " & Math.Round(Me.Vy(MyN), MyI.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                     End If
                 Catch ex As Exception
 
@@ -448,6 +457,12 @@ Partial Module MOD_Footings
             End If
 
             DrawFullAreaLoads(g, MyN, Xo, CInt(Yo), MyG, MyI, False, ShowTransparentLevel, pfont, DS, True, y1Max, y1Min)
+
+            footingPath.Dispose()
+            pen.Dispose()
+            pfont.Dispose()
+            brush.Dispose()
+            brush2.Dispose()
 
 
 
@@ -566,6 +581,12 @@ Partial Module MOD_Footings
 
                 End Try
             End If
+
+            footingPathSolid.Dispose()
+            pen.Dispose()
+            pfont.Dispose()
+            brush.Dispose()
+            brush2.Dispose()
 
         End Sub
         ''' <summary>
