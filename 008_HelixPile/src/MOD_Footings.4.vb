@@ -228,6 +228,7 @@ Partial Module MOD_Footings
                 Dim ReactPen As New Pen(Brushes.Black, 2)
 
                 DrawAllPlanReactions(g, MyN, MyG, MyXo, MyYo, LAT_RES, ReactPen, MySCLRF, MyI, DrawHelicalPileResults.ShowLocalReactions)
+                ReactPen.Dispose()
             End If
 
             If OptShowStrips Then
@@ -247,6 +248,11 @@ Partial Module MOD_Footings
                 End If
             End If
             If Footing.ShowPunchingChecks = True Then DrawPunchingShearLines(g, MyG, MyXo, MyYo, Drawing.Color.Red, MyN, Footing.ShowPunchingChecksTensionOnly)
+
+            Fnt.Dispose()
+            MyPath.Dispose()
+            dPen.Dispose()
+            brush.Dispose()
 
         End Sub
 
@@ -303,6 +309,8 @@ Partial Module MOD_Footings
 
                 g.FillPath(hatchB, MyPath)
                 g.DrawPath(Pens.Red, MyPath)
+                hatchB.Dispose()
+                MyPath.Dispose()
 
                 ' Label sits at the average of the perimeter vertices, which can differ from the
                 ' area centroid for irregular shapes.
@@ -393,7 +401,7 @@ Partial Module MOD_Footings
                 ' and Y extremes. For example, Dxmin=-0.02, Dymin=-0.01, Dxmax=0.005 and
                 ' Dymax=0.015 give 1/0.02 = 50. If all four are zero, the division gives infinity
                 ' in Double.
-                Dim mysclf As Double = 1 / Math.Max(Math.Abs(Math.Min(CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dymin)), Math.Max(CapMeshResults(MyN).Dxmax, CapMeshResults(MyN).Dymax))
+                Dim mysclf As Double = If(IsNothing(Me.CapMeshResults(MyN)), 0.0, 1 / Math.Max(Math.Abs(Math.Min(CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dymin)), Math.Max(CapMeshResults(MyN).Dxmax, CapMeshResults(MyN).Dymax)))
                 Dim MyMin, MyMax As Double
                 Dim MySTR As String
 
