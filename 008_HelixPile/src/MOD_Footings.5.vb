@@ -283,6 +283,7 @@ Partial Module MOD_Footings
                 Reset_SoilCode(aUcode)
                 For Each myLoad In MyAreaLoads
                     q = myLoad.ReturnDesignPressure(MyN, aUcode, 1)
+                    If q <> 0 Then alambda = 1.5 * T * MyG.ScaleY / Math.Abs(q)
                     For I = 0 To MyXintersects.Count - 1 Step 2
                         zw = z + T
                         If q < 0 Then zw = z
@@ -420,7 +421,7 @@ Partial Module MOD_Footings
         Public Function ReturnPlanReactScale(ByRef MyN As Integer) As Double
             Dim MyMaxV As Double
             For Each aPile In Piles
-                MyMaxV = Math.Max(MyMaxV, Math.Sqrt(aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_XX ^ 2 + aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_YY ^ 2)) + 0.25 * Math.Abs(Math.Cos(RAD(aPile.MyPile.MyPile.Angle)) * aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).Paxial)
+                MyMaxV = Math.Max(MyMaxV, Math.Sqrt(aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_XX ^ 2 + aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_YY ^ 2) + 0.25 * Math.Abs(Math.Cos(RAD(aPile.MyPile.MyPile.Angle)) * aPile.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).Paxial))
             Next
             For Each aRestrainSlabSpring In RestrainSlabSprings
                 ' Springs add only their horizontal resultant; Rz does not enter the scale.
@@ -445,7 +446,7 @@ Partial Module MOD_Footings
                     ' found are kept and the next footing is still scanned.
                     Try
                         For Each aPile In aFoot.Piles
-                            MyMaxV = Math.Max(MyMaxV, Math.Sqrt(aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).VBOT_XX ^ 2 + aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).VBOT_YY ^ 2)) + 0.25 * Math.Abs(Math.Cos(RAD(aPile.MyPile.MyPile.Angle)) * aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).Paxial)
+                            MyMaxV = Math.Max(MyMaxV, Math.Sqrt(aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).VBOT_XX ^ 2 + aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).VBOT_YY ^ 2) + 0.25 * Math.Abs(Math.Cos(RAD(aPile.MyPile.MyPile.Angle)) * aPile.MyPile.MyRes.StressPoints(nj).PYpileRES(0).Paxial))
                         Next
                     Catch ex As Exception
 
