@@ -121,6 +121,8 @@ Partial Module MOD_Footings
             Dim myPath As New Drawing2D.GraphicsPath
             myPath.AddLines(p)
             g.DrawPath(curPen, myPath)
+            myPath.Dispose()
+            curPen.Dispose()
         End Sub
         Public Sub DrawRebar3Dname(ByRef R3 As Rebar3D, ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As Brush, ByVal offset As Integer)
             'prints top number
@@ -202,6 +204,7 @@ Partial Module MOD_Footings
                 End With
             Catch ex As Exception
             End Try
+            myPEN.Dispose()
             ' Stops the normal branch from running on into the tension-only block.
             Exit Sub
 
@@ -225,6 +228,7 @@ TensionOnly:
                 End With
             Catch ex As Exception
             End Try
+            myPEN.Dispose()
             Exit Sub
 
         End Sub
@@ -242,6 +246,7 @@ TensionOnly:
             Dim myPath As New Drawing2D.GraphicsPath
             myPath.AddLines(p)
             g.DrawPath(MyPEN, myPath)
+            myPath.Dispose()
         End Sub
         Public Sub renderSlabGraphics(ByVal currentDS, ByVal currentstg)
 
