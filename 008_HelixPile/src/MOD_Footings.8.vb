@@ -161,8 +161,9 @@ Partial Module MOD_Footings
         End Sub
 
         Public Sub Move(ByRef DX As Double, ByRef DZ As Double)
-            ' Only the vertical position changes. z is updated before ResetPileXYZ so the piles
-            ' are placed from the new level.
+            ' x and z are updated before ResetPileXYZ so the piles
+            ' are placed from the new position.
+            x += DX
             z += DZ
             ResetPileXYZ(Project3D)
         End Sub
@@ -406,9 +407,8 @@ Partial Module MOD_Footings
 
             ' y0 and y1 repeat the x edges x0 and xt, while y2 and y3 are the y edges. Each branch
             ' below sets the sign pattern for one of nine plan regions around the footing. Points
-            ' with X exactly at x0 and Y outside y2..y3, or with X < x0 and Y exactly at y2 or y3,
-            ' match no branch; XI, YI and ZI then stay 0 and every corner term gets zero sizes and
-            ' depth.
+            ' exactly on an edge line fall into a neighbouring branch, where the corner terms at
+            ' that edge get zero size.
             xt = Me.x + Me.Bx / 2
             x0 = Me.x - Me.Bx / 2
             y0 = x0
@@ -530,7 +530,7 @@ Partial Module MOD_Footings
                 YI(3) = Math.Abs(y3 - Y)
                 ZI(3) = Me.z - Z
                 SIGNN(3) = -1.0
-            ElseIf X < x0 And Y < y2 Then
+            ElseIf X <= x0 And Y < y2 Then
                 '1.7.1) Set values for point A
                 XI(0) = Math.Abs(X - y1)
                 YI(0) = Math.Abs(y3NOontarget - Y)
@@ -551,7 +551,7 @@ Partial Module MOD_Footings
                 YI(3) = Math.Abs(y2noontarget - Y)
                 ZI(3) = Me.z - Z
                 SIGNN(3) = 1.0
-            ElseIf X < x0 And Y > y2 And Y < y3 Then
+            ElseIf X < x0 And Y >= y2 And Y <= y3 Then
                 '1.8.1) Set values for point A
                 XI(0) = Math.Abs(X - xt)
                 YI(0) = Math.Abs(y2 - Y)
@@ -572,7 +572,7 @@ Partial Module MOD_Footings
                 YI(3) = Math.Abs(y3 - Y)
                 ZI(3) = Me.z - Z
                 SIGNN(3) = -1.0
-            ElseIf X < x0 And Y > y3 Then
+            ElseIf X <= x0 And Y > y3 Then
                 '1.9.1) Set values for point A
                 XI(0) = Math.Abs(X - xt)
                 YI(0) = Math.Abs(y2 - Y)
