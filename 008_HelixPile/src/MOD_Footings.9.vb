@@ -126,7 +126,7 @@ Partial Module MOD_Footings
                 MULT(3) = -1
 
 
-            ElseIf X > x2 And X < x1 And x0 < i1 Then
+            ElseIf X >= x2 And X < x1 And x0 < i1 Then
                 LArr(0) = Math.Abs(X - x1)
                 BArr(0) = Math.Abs(yMax - x0)
                 zarr(0) = Me.z - Z
@@ -148,7 +148,7 @@ Partial Module MOD_Footings
                 MULT(3) = -1
 
 
-            ElseIf X > x2 And X < x1 And x0 > yMax Then
+            ElseIf X >= x2 And X < x1 And x0 > yMax Then
                 LArr(0) = Math.Abs(X - x1)
                 BArr(0) = Math.Abs(i1 - x0)
                 zarr(0) = Me.z - Z
@@ -286,7 +286,9 @@ Partial Module MOD_Footings
             r = Math.Sqrt((L ^ 2.0#) + (b ^ 2.0#) + (z ^ 2.0#))
             Try
                 ' At z = 0 with b and L above zero, the division gives +Infinity. Atan then gives
-                ' π/2 and the second term is 0, so the result is q/4.
+                ' π/2 and the second term is 0, so the result is q/4. A rectangle with a zero side
+                ' gives 0.
+                If L * b = 0.0# Then Return 0.0#
                 qX_Rectangular_Surface_AtCorner = q * ((Math.Atan((L * b) / (z * r))) - (L * b * z / (r * (R2 ^ 2.0)))) / (2.0# * Math.PI)
             Catch ex As Exception
                 qX_Rectangular_Surface_AtCorner = 0.0#
@@ -491,7 +493,7 @@ Partial Module MOD_Footings
                     ' The result is not checked. A failed parse leaves Piles empty because it was
                     ' cleared above.
                     readXMLString(str0)
-                    n11 = i2 + 2
+                    n11 = i2 + 3
                 End If
             End If
             Return n11
