@@ -89,9 +89,9 @@ Partial Module MOD_Footings
                                             If ix > XF1_1 Then 'view is to the left
                                                 If ix > XF1_1 And ix <= XF1_2 Then  'insersection is within footing
                                                     ' Mirror case for a base rising to the right: the
-                                                    ' loaded part runs from ix to the right footing
-                                                    ' edge, clipped to the slice.
-                                                    HH = Math.Min(XF1_2, x2) - Math.Max(ix, XF1_1)
+                                                    ' loaded part runs from the left footing edge to
+                                                    ' ix, clipped to the slice.
+                                                    HH = Math.Min(ix, x2) - Math.Max(XF1_1, x1)
                                                     P_FootingWithinSlice = q * A * HH / (Math.Min(XF1_2, x2) - Math.Max(XF1_1, x1))
                                                 End If
                                             End If
@@ -176,7 +176,11 @@ Partial Module MOD_Footings
                                     FootingStart = Math.Min(XF1_2, x2)
                                     FootingEnd = Math.Max(XF1_1, x1)
                                 Else
-                                    If LinesIntersect(XF1_2, F1.z, 0, x1, zB1, x2, zB2, ix, iz) Then
+                                    If F1.z >= Math.Max(zB1, zB2) Then
+                                        MP_FootingWithinSlice = A * q
+                                        FootingStart = Math.Min(XF1_2, x2)
+                                        FootingEnd = Math.Max(XF1_1, x1)
+                                    ElseIf LinesIntersect(XF1_2, F1.z, 0, x1, zB1, x2, zB2, ix, iz) Then
                                         If zB1 > zB2 Then 'opens to the left- footing must be to the left
                                             If ix < XF1_2 Then 'view is to the right
                                                 If XF1_1 <= XF1_2 And XF1_2 > ix Then  'insersection is within footing
@@ -193,7 +197,7 @@ Partial Module MOD_Footings
                                         If zB1 < zB2 Then 'opens to the left- footing must be to the left
                                             If ix > XF1_1 Then 'view is to the left
                                                 If ix > XF1_1 And ix <= XF1_2 Then  'insersection is within footing
-                                                    Xm = Math.Min(XF1_2, x2) - Math.Max(ix, XF1_1)
+                                                    Xm = Math.Min(ix, x2) - Math.Max(XF1_1, x1)
                                                     MP_FootingWithinSlice = q * A * Xm / (Math.Min(XF1_2, x2) - Math.Max(XF1_1, x1))
                                                     FootingStart = Math.Min(ix, x2)
                                                     FootingEnd = Math.Max(XF1_1, x1)
@@ -442,8 +446,8 @@ Hell:
                 Dim myY1 As Double = Y_SurfaceGeneral(MyN1, X, DS, P3)
                 myY1 = Math.Max(myY1, F.z)
                 Dim A As Double = Point_Load_Mindlin_Sx_3D_HorLoadXY(Vcos, Vsin, myY1, F.x, F.y, F.z, X, Y, Z, v, THETArad)
-                ' The magnitude is added, whatever the sign of the shear or of xDIR.
-                qX += Math.Abs(A)
+                ' The magnitude is added in the direction of xDIR, whatever the sign of the shear.
+                qX += Math.Abs(A) * xDIR
             End If
         End If
     End Sub
