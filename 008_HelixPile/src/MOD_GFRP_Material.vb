@@ -104,7 +104,7 @@ Module MOD_GFRP_Material
             d = Nothing
             fy = Nothing
             Dim icnt As Integer = DiamCombos.Count - 1
-            If icnt > 0 Then
+            If icnt >= 0 Then
                 ReDim d(icnt)
                 ReDim fy(icnt)
                 For i = 0 To icnt
@@ -235,6 +235,8 @@ Module MOD_GFRP_Material
         End Function
         Public Function GetFy(ByRef dbar As Double) As Double
             Dim fyi As Double
+            ' A single diameter has no segment to interpolate on, so its own size is matched.
+            If d.Length = 1 AndAlso dbar = d(0) Then Return fy(0)
             If Find_VALatX(d, fy, dbar, fyi, 0) Then
                 Return fyi
             Else
