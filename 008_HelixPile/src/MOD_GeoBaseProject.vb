@@ -207,13 +207,14 @@ Module MOD_GeoBaseProject
         End Sub
         Public Sub New(ByRef typ As Integer, ByRef l As List(Of GeotechTest))
             TEST_TYPE = typ
-            ' Same count-minus-one rule as NumberBoringLogs: 3 entries give 2.
-            NumberOfTests = l.Count - 1
+            ' Stores the full list count: 3 entries give 3.
+            NumberOfTests = l.Count
         End Sub
         Public Sub WriteToXML(ByRef x As XmlWriter, ByRef ID As String)
             x.WriteStartElement("TestSummaryInfo")
             x.WriteStartAttribute("ID", ID)
             x.WriteElementString("TEST_TYPE", TEST_TYPE)
+            x.WriteElementString("NumberOfTests", NumberOfTests)
             x.WriteEndElement()
         End Sub
         Public Sub ReadFromXML(ByRef xL As XmlNodeList)
@@ -221,6 +222,8 @@ Module MOD_GeoBaseProject
                 Select Case x.LocalName
                     Case "TEST_TYPE"
                         TEST_TYPE = x.InnerText
+                    Case "NumberOfTests"
+                        NumberOfTests = x.InnerText
                 End Select
             Next
         End Sub
