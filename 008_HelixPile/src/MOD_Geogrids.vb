@@ -227,6 +227,11 @@ Module MOD_Geogrids
             Anet = CDbl(GetTextToCharNew(e1, nST, D))
             Dim x1 As New Boolean
             x1 = CBool(GetTextToCharNew(e1, nST, D))
+            If (x1) Then
+                SteelStripType = TypeSteelGrid
+            ElseIf (SteelStripType = TypeSteelGrid) Then
+                SteelStripType = TypeRibbedSteelStrips
+            End If
             N_of_bars = GetTextToCharNew(e1, nST, D)
             R.D = GetTextToCharNew(e1, nST, D)
             Rebar_mat_index = GetTextToCharNew(e1, nST, D)
@@ -387,8 +392,12 @@ Module MOD_Geogrids
             If (Is_SteelGrid()) Then
                 t = R.D ^ 2
                 dt = Math.Max(R.D - 2 * tLoss, 0) ^ 2
-                Dim gg = t / dt
-                GetAreaWithLoss = Anet * gg
+                If (dt <= 0) Then
+                    GetAreaWithLoss = 0
+                Else
+                    Dim gg = dt / t
+                    GetAreaWithLoss = Anet * gg
+                End If
             Else
                 Dim dt1 As Double = Math.Max(Ec - 2 * tLoss, 0)
                 If (dt1 <= 0) Then
@@ -409,10 +418,15 @@ Module MOD_Geogrids
                 MyXML.Add_TwoParameterFractionExtended("A", "o", GREEK_PI & " D", "bar", "2", "4", "", "", Math.Round(t, 4), " initial bar area")
                 dt = Math.Max(R.D - 2 * tLoss, 0) ^ 2
                 MyXML.Add_TwoParameterFractionExtended("A", "t", GREEK_PI & " (D.bar - t.loss)", "", "2", "4", "", "", Math.Round(dt, 4), " final bar area")
-                Dim gg = t / dt
-                Dim ad1 As Double = Anet * gg
-                MyXML.Add_FractionTwoByOne("A", "st.des", "", "A", "o", "A", "net", "", "A", "t", "", Math.Round(ad1, iRR), " adjusted area for corrosion loss")
-                GetAreaWithLoss = ad1
+                If (dt <= 0) Then
+                    MyXML.Add_SimpleText("Warning: All section lost due to corrosion structure collapse.")
+                    GetAreaWithLoss = 0
+                Else
+                    Dim gg = dt / t
+                    Dim ad1 As Double = Anet * gg
+                    MyXML.Add_FractionTwoByOne("A", "st.des", "", "A", "t", "A", "net", "", "A", "o", "", Math.Round(ad1, iRR), " adjusted area for corrosion loss")
+                    GetAreaWithLoss = ad1
+                End If
             Else
                 Dim dt1 As Double = Math.Max(Ec - 2 * tLoss, 0)
                 MyXML.Add_TwoParameterSubtract("t", "final", "t", "initial", "2 t", "loss", Math.Round(dt1, iRR), " final strip thickness")
