@@ -612,9 +612,11 @@ StartOver:
         End Function
 
         Public Sub ModifyUnits(ByRef u As UnitConversion, ByRef DoRound As Boolean)
-            For Each a In InputVal
+            For I As Integer = 0 To InputVal.Count - 1
+                Dim a As MOD_SoilStatPoint.SoilInputVal = InputVal(I)
                 Dim Convval As Double = SoilStatPoint.ReturnConversionFactor(a.Type, u)
                 a.val *= Convval
+                InputVal(I) = a
             Next
 
         End Sub
