@@ -1051,8 +1051,8 @@ Public Class WallResults
 
             For i As Integer = 0 To nNodes
                 'ATTENTION: DT NOT USE SceneUNITS SINCE THE MULTIPLICATION DOES NOT INFLUENCE THE FINAL RESULT
-                Vshear(i) = Math.Max(Vshear(i), Math.Abs(RES.VI(i, st)))
-                Vshear(i) = Math.Max(Vshear(i), Math.Abs(RES.VJ(i, st)))
+                Vshear(i) = Math.Max(Vshear(i), Math.Abs(RES.VI(i, st)) * FS)
+                Vshear(i) = Math.Max(Vshear(i), Math.Abs(RES.VJ(i, st)) * FS)
             Next
         Next
 
@@ -2033,8 +2033,8 @@ block:  SmoothingBoolean = False
 
             U1 = uWaveL(i, MyN) + uFlowL(i, MyN)
             U2 = (uWaveL(i + 1, MyN) + uFlowL(i + 1, MyN))
-            WxDL += ((U1 + U2) * (Me.RES.EL(i) - Me.RES.EL(i + 1)))  '  force [N/m]*m = k.m : Unit for force and U
-            WxDM += U1 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (0.5 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) + Me.RES.EL(i + 1) - U) + (0.5 * (U2 - U1) * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * ((2 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) / 3) + Me.RES.EL(i + 1) - U))
+            WxDL += (0.5 * (U1 + U2) * (Me.RES.EL(i) - Me.RES.EL(i + 1)))  '  force [N/m]*m = k.m : Unit for force and U
+            WxDM += U1 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (0.5 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) + Me.RES.EL(i + 1) - U) + (0.5 * (U2 - U1) * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (((Me.RES.EL(i) - Me.RES.EL(i + 1)) / 3) + Me.RES.EL(i + 1) - U))
         Next
         If WxDL <> 0 And WxDM <> 0 Then
             WaveFloodForceMomentCenter = WxDM / WxDL
@@ -2069,7 +2069,7 @@ block:  SmoothingBoolean = False
 
         Else
 
-            TotalStressAtNode += EQJ(i + 1, MyN) + EQJw(i, MyN) + QpresJ(i, MyN)
+            TotalStressAtNode += EQJ(i, MyN) + EQJw(i, MyN) + QpresJ(i, MyN)
 
             Select Case SOIL_PRESSURE_TYPE
                 Case -1
@@ -2103,8 +2103,8 @@ block:  SmoothingBoolean = False
             U1 = TotalStressAtNode(i, MyN, False, IncludeWaveB, SOIL_PRESSURE_TYPE)
             U2 = TotalStressAtNode(i + 1, MyN, True, IncludeWaveB, SOIL_PRESSURE_TYPE)
 
-            FxDL += (U1 + U2) * (Me.RES.EL(i) - Me.RES.EL(i + 1))
-            FxDM += U1 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (0.5 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) + Me.RES.EL(i + 1) - U) + 0.5 * (U2 - U1) * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * ((2 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) / 3) + Me.RES.EL(i + 1) - U)
+            FxDL += 0.5 * (U1 + U2) * (Me.RES.EL(i) - Me.RES.EL(i + 1))
+            FxDM += U1 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (0.5 * (Me.RES.EL(i) - Me.RES.EL(i + 1)) + Me.RES.EL(i + 1) - U) + 0.5 * (U2 - U1) * (Me.RES.EL(i) - Me.RES.EL(i + 1)) * (((Me.RES.EL(i) - Me.RES.EL(i + 1)) / 3) + Me.RES.EL(i + 1) - U)
 
 
             'FOR THE ABOVE FORMULA THERE IS NO NEED TO SET THE UNITS
