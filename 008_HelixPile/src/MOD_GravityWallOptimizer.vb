@@ -158,7 +158,7 @@ Module MOD_GravityWallOptimizer
                         ' Moving Btop and b by the same amount keeps their stored difference.
                         ' result.BlockWidths must have at least as many entries as the stored wall
                         ' has blocks.
-                        Dim DBtop As Double = result.BlockWidths(i) - P3.RT_WallSections(RTWall).Blocks(i).Btop
+                        Dim DBtop As Double = result.BlockWidths(i) - P3.RT_WallSections(RTWall).Blocks(i).b
                         P3.RT_WallSections(RTWall).Blocks(i).Btop += DBtop
                         P3.RT_WallSections(RTWall).Blocks(i).b += DBtop
                     Next
@@ -430,8 +430,8 @@ Module MOD_GravityWallOptimizer
                     result.IsValid = True
                 End If
                 If result.HasExtremeCheck Then
-                    If (result.IsValid = (result.BlockResEQ(iBlock).FSrot >= params.FSrot_min) AndAlso
-                    result.BlockResEQ(iBlock).FSslide >= params.FSpass_min) = False Then
+                    If (result.BlockResEQ(iBlock).FSrot >= params.FSrot_minExtreme AndAlso
+                    result.BlockResEQ(iBlock).FSslide >= params.FSpass_minExtreme) = False Then
                         result.IsValid = False
                     End If
                 End If
@@ -487,16 +487,16 @@ Module MOD_GravityWallOptimizer
                 Dim widths As New List(Of Double)
 
                 ' Retries until every block gets a width. The limits must admit at least one grid
-                ' sequence in which each width is at least the previous one, otherwise this loop
+                ' sequence in which each width is at most the previous one, otherwise this loop
                 ' never exits.
                 Do
                     widths.Clear()
-                    Dim lastWidth As Double = params.MinWidths(0) ' Start with minimum width for first block
+                    Dim lastWidth As Double = params.MaxWidths(0) ' Start with maximum width for first block
 
                     For j As Integer = 0 To params.BlockHeights.Count - 1
-                        ' Ensure minimum width is at least the last block's width (monotonic constraint)
-                        Dim minW As Double = Math.Max(params.MinWidths(j), lastWidth)
-                        Dim maxW As Double = params.MaxWidths(j)
+                        ' Ensure maximum width is at most the last block's width (monotonic constraint)
+                        Dim minW As Double = params.MinWidths(j)
+                        Dim maxW As Double = Math.Min(params.MaxWidths(j), lastWidth)
 
                         ' Skip if min > max (can't satisfy all constraints)
                         If minW > maxW Then
@@ -846,6 +846,7 @@ Module MOD_GravityWallOptimizer
                 Else
                     'if it is valid then we need to shrink it over time 
                     For i As Integer = 0 To fastCheckCount
+                        ListAddVal(testWidths, -increment) 'Add a constant to all elements in the list by amount b (Increment)
                         Dim currentWall As BlockWallConfiguration = CalculateWall(params, testWidths, DS, P3, iW, DSindex, -1)
                         'Check if valid
                         If currentWall.IsValid Then
@@ -854,10 +855,8 @@ Module MOD_GravityWallOptimizer
 
                             'Update the current widths with this test width
                             currentWidths = New List(Of Double)(testWidths)
-
-                            Exit For
                         Else
-                            ListAddVal(testWidths, -increment) 'Add a constant to all elements in the list by amount b (Increment)
+                            Exit For
                         End If
 
                     Next
@@ -944,13 +943,13 @@ Module MOD_GravityWallOptimizer
             Dim minWidth As Double = params.MinWidths(blockIndex)
             Dim maxWidth As Double = params.MaxWidths(blockIndex)
 
-            ' Constraint: this block must be at least as wide as the previous block
+            ' Constraint: this block cant be wider than the previous block
             If blockIndex > 0 Then
-                minWidth = Math.Max(minWidth, currentWidths(blockIndex - 1))
+                maxWidth = Math.Min(maxWidth, currentWidths(blockIndex - 1))
             End If
-            'Constraint: this block cant be wider than the next block
+            'Constraint: this block must be at least as wide as the next block
             If blockIndex < currentWidths.Count - 1 Then
-                maxWidth = Math.Min(maxWidth, currentWidths(blockIndex + 1))
+                minWidth = Math.Max(minWidth, currentWidths(blockIndex + 1))
             End If
 
             ' Loop through possible widths at resolution of dx
