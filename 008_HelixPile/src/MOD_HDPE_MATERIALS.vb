@@ -229,6 +229,7 @@ Module MOD_HDPE_MATERIALS
             w.WriteElementString("g", Me.g)
             w.WriteElementString("E24HOURS", Me.E24HOURS)
             w.WriteElementString("vLongTerm", Me.vLongTerm)
+            w.WriteElementString("vShortTerm", Me.vShortTerm)
             ' The element names "PT" and "ElasticityVsTimeList" must match the cases in ReadXML or
             ' the lists are lost on load.
             HDPE_MaterialPoint.WriteXMLlist(w, "list", Me.PT, "PT")
@@ -285,6 +286,8 @@ Module MOD_HDPE_MATERIALS
                         Me.E24HOURS = Double.Parse(ch.InnerText)
                     Case "vLongTerm"
                         Me.vLongTerm = Double.Parse(ch.InnerText)
+                    Case "vShortTerm"
+                        Me.vShortTerm = Double.Parse(ch.InnerText)
 
                     Case "PT"
                         Me.PT = HDPE_MaterialPoint.ReadXMLlist(ch.ChildNodes)
