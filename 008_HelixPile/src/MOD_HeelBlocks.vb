@@ -500,6 +500,9 @@ skip:
             If MyDetect Is Nothing Then MyDetect = New DetectionPath(0, 0, 0, 0)
             MyDetect.GRP.Reset()
             MyDetect.GRP.AddPath(pth, True)
+            pth.Dispose()
+            myPen.Dispose()
+            b1.Dispose()
 
         End Sub
 
@@ -630,7 +633,7 @@ skip:
             Dim MyN As Integer = IsActive.GetUpperBound(0)
             ' At least one entry is always kept.
             If MyN <= 0 Then Exit Sub
-            Array_RemoveItem(IsActive, MyN)
+            Array_RemoveItem(IsActive, n)
         End Sub
         Public Sub InsertStage(ByRef n As Integer)
             Dim i As Integer
@@ -1292,9 +1295,9 @@ Plotresults:
 
             MyResults(MyN).Tbase = CalculateBaseFriction(MyN, DS, tempUserCode, p3.Borings(DS.BoringIndex), MySoils, DS.UseCustomLineMode, p3)
             Dim FS_PASS As Double = 1.0#
-            ' The factor comes from the same source as FS_PASS in CalculateStageReactions, but
-            ' without its lower bound of 1.
-            FS_PASS = DS.Staging(0).S(MyN).FS_RES_HeelBlocks
+            ' The factor comes from the same source as FS_PASS in CalculateStageReactions, with
+            ' the same lower bound of 1.
+            FS_PASS = Math.Max(DS.Staging(0).S(MyN).FS_RES_HeelBlocks, 1.0#)
             If DS.Staging(0).S(MyN).SoilCode_Use Or DS.Staging(0).S(0).UseMultipleCodes Then
                 FS_PASS = tempUserCode.S(0).F_RES
             End If
