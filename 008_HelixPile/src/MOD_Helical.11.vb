@@ -100,7 +100,7 @@ Partial Module MOD_Helical
 
                     Else
                         ' A non-tapered section uses one width for both ends.
-                        Dside1 = Math.Max((NonHelicalSections(Li(iSect - 1).NonHelicalIndex).D) * sx, 2)
+                        Dside1 = Math.Max((NonHelicalSections(Li(iSect - 1).NonHelicalIndex).D) * MyI.ConvDX * sx, 2)
                         Dside2 = Dside1
                     End If
 
@@ -152,6 +152,7 @@ Partial Module MOD_Helical
                     Dim hBrush = New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.DottedDiamond, MySoil.Color)
                     g.FillPath(hBrush, gpath)
                     g.DrawPath(Pens.DarkGray, gpath)
+                    hBrush.Dispose()
                 Next
             End If
 
@@ -187,16 +188,17 @@ Partial Module MOD_Helical
             Dim i As Integer
             Dim j As Integer
             Dim ydir As Integer
+            Dim xdir As Integer
 
             Dim zero_x As Double
             Dim zero_y As Double
 
-            ' X only picks its origin and is never sign-flipped here, unlike Y.
+            ' X picks its origin and sign the same way as Y.
             If Not MyG.ReverseX Then
-
+                xdir = 1
                 zero_x = MyG.Xmin
             Else
-
+                xdir = -1
                 zero_x = MyG.Xmax
             End If
             If Not MyG.ReverseY Then
@@ -226,9 +228,9 @@ Partial Module MOD_Helical
                         Dside1 = CSng((.D_Shaft(iSect - 1)) * sx)
                         Dside2 = CSng((.D_Shaft(iSect)) * sx)
 
-                        Xi1 = Xo + (.X(iSect - 1) - zero_x) * sx
+                        Xi1 = Xo + (.X(iSect - 1) - zero_x) * xdir * sx
                         Yi1 = Yo + (.Z(iSect - 1) - zero_y) * ydir * sy
-                        Xf1 = Xo + (.X(iSect) - zero_x) * sx
+                        Xf1 = Xo + (.X(iSect) - zero_x) * xdir * sx
                         Yf1 = Yo + (.Z(iSect) - zero_y) * ydir * sy
 
 
@@ -256,6 +258,7 @@ Partial Module MOD_Helical
                         End If
                         Dim mybrush = New SolidBrush(CheckColor)
                         g.FillPath(mybrush, gpath)
+                        mybrush.Dispose()
 
                     Next iSect
 
@@ -263,7 +266,7 @@ Partial Module MOD_Helical
                     ' and shows the ratio rounded to 3 decimals.
                     If RATmax >= 0 AndAlso ModMain.Show_MinMax Then
                         i = RATmax
-                        Xf1 = Xo + (.X(i) - zero_x + .D_Shaft(i)) * sx
+                        Xf1 = Xo + ((.X(i) - zero_x) * xdir + .D_Shaft(i)) * sx
                         Yf1 = Yo + (.Z(i) - zero_y) * ydir * sy
                         Dim MyText = "RAT.max.rp=" & Math.Round(ValRAT, 3)
                         g.DrawString(MyText, MyFont, Brushes.Black, CSng(Xf1), CSng(Yf1))
