@@ -78,6 +78,7 @@ Partial Module MOD_Helical
                 yP = Yend - (Lpunta * Sin(Angolo)) * i / Nfrecce + ShaftRay * Cos(Angolo)
                 DrawHalfLeader(g, xP, yP, Linit, LdoublePunta, 5, 0, " ", pen, MyFont, a2)
             Next
+            pen.Dispose()
         End Sub
         Sub DrawSideArrowBeyondPlates(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer, _
                             ByVal Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, _
@@ -134,6 +135,7 @@ Partial Module MOD_Helical
                 yP = Yend - (Lpunta * Sin(Angolo)) * i / Nfrecce + ShaftRay * Cos(Angolo)
                 DrawHalfLeader(g, xP, yP, Linit, LdoublePunta, 5, 0, " ", pen, MyFont, a2)
             Next
+            pen.Dispose()
         End Sub
 
         Sub DrawDistribution(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, Yo As Integer,
@@ -203,7 +205,13 @@ Partial Module MOD_Helical
 
             ' When shaft friction is excluded, both fills are skipped, even though the cylinder
             ' path has already been built.
-            If Me.IncludeShaftFriction = False Then Exit Sub
+            If Me.IncludeShaftFriction = False Then
+                PenTensionFront.Dispose()
+                MyBrush.Dispose()
+                oGraphicsPathConcrete.Dispose()
+                oGraphicsPathShaft.Dispose()
+                Exit Sub
+            End If
             MyBrush.Color = Color.Orange
             MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
             g.FillPath(MyBrush, oGraphicsPathConcrete)
@@ -228,6 +236,10 @@ Partial Module MOD_Helical
             MyBrush.Color = Color.Red
             MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
             g.FillPath(MyBrush, oGraphicsPathShaft)
+            PenTensionFront.Dispose()
+            MyBrush.Dispose()
+            oGraphicsPathConcrete.Dispose()
+            oGraphicsPathShaft.Dispose()
 
 
         End Sub
@@ -404,7 +416,7 @@ Partial Module MOD_Helical
                 End Select
                 ' The grout disk is painted over the plate shape.
                 If Me.ShaftIsGrouted = True Then
-                    Diam_Pixel = Me.ShaftGroutDiameter * MyG.ScaleX
+                    Diam_Pixel = Me.ShaftGroutDiameter * MyI.ConvDX * MyG.ScaleX
                     ZC = Xcpile - (Diam_Pixel / 2)
                     zu = Ycpile - (Diam_Pixel / 2)
                     grPath.Reset()
@@ -422,6 +434,8 @@ Partial Module MOD_Helical
                     SB.tP = HA.ExternalPipe.Tp
                     SB.Type = 1
                     Draw_SteelBeamSection(SB, 0, g, SCALE, Xcpile, Ycpile, Color.Red, Nothing, False, 0, False, Color.Black, PlanDetect.GRP)
+                    Udisplay = New DetectionPath
+                    Udisplay.GRP = New GraphicsPath
                 Else
                     Udisplay = PlanDetect
                 End If
