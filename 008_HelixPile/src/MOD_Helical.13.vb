@@ -239,7 +239,7 @@ Partial Module MOD_Helical
             'first plate
             Dim iH As Integer
 
-            Xk = Xo + H.InitialOffset * Cos(m)
+            Xk = Xo + H.InitialOffset * Cos(m) * tCos
             Zk = ZO + H.InitialOffset * Sin(m)
             ds = H.MyPlates(0).S
 
