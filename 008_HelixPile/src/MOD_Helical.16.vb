@@ -18,9 +18,9 @@ Partial Module MOD_Helical
             ReDim S(10, NC)
 
             S(0, 0) = "Plate" : S(0, 1) = "Number"
-            ' The first support decides the heading, so a non-helical pile labels the columns as
+            ' This pile's type decides the heading, so a non-helical pile labels the columns as
             ' end bearing.
-            If Not DS.PileSupports(0).IsHelical Then S(0, 0) = "End" : S(0, 1) = "Bearing"
+            If Not Me.IsHelical Then S(0, 0) = "End" : S(0, 1) = "Bearing"
             S(1, 0) = "Area" : S(1, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitL & "2)"
             S(2, 0) = "X" : S(2, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitL & ")"
             S(3, 0) = "El." : S(3, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitL & ")"
