@@ -55,7 +55,7 @@ Partial Module MOD_Helical
             Dim Norland_Adjust_Method As Integer = 0
             RecommendedNHmethods(BCF, cmet, SHmet, SPT_EQ, BestEST, DCfrac, Norland_Adjust_Method)
             If BCF <> H.BearingCapacityFormulation Then RecommendedNHmethodsAreSame = False
-            If SHmet <> CInt(H.IncludeShaftFriction) Then RecommendedNHmethodsAreSame = False
+            If SHmet <> H.Shaft_Friction_Method Then RecommendedNHmethodsAreSame = False
             If cmet <> H.MyTB.Adhesion_Mode Then RecommendedNHmethodsAreSame = False
             ' The OCR estimate, SPT equation and concrete fraction are compared only when a
             ' recommendation exists for them.
@@ -321,7 +321,7 @@ Partial Module MOD_Helical
                         RC /= H.E
                         Kaxial_Shaft += RC
 
-                        If OptIncludeAeff = True Then
+                        If OptIncludeAeff = True AndAlso H.SectionType <> 0 AndAlso H.SectionType <> HelicalSectionType.RoundBar AndAlso H.SectionType <> HelicalSectionType.L2x2Steel Then
                             Kaxial_Shaft *= Math.Max((HA.Settlement_Aeffect / 100), 0.001)
                         End If
 
