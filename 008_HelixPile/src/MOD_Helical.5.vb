@@ -275,9 +275,10 @@ Partial Module MOD_Helical
                 Case Helical_Plate.SHAPE_CIRCULAR
                     'Calculation with perimeter (needed for min center to center distance)
                     TotalPerimeter = MyI.ConvDX * Math.PI * (Me.Dh)
-                Case Helical_Plate.SHAPE_SQUARE,
-                Helical_Plate.SHAPE_RECT
-                    TotalPerimeter = Me.Dh * Me.B * (MyI.ConvDX)
+                Case Helical_Plate.SHAPE_SQUARE
+                    TotalPerimeter = 4.0 * Me.Dh * (MyI.ConvDX)
+                Case Helical_Plate.SHAPE_RECT
+                    TotalPerimeter = 2.0 * (Me.Dh + Me.B) * (MyI.ConvDX)
                 Case Helical_Plate.SHAPE_RECT_TWOBLADE
                     TotalPerimeter = (Me.Dh * Me.B + Me.Dh * Me.Bext) * MyI.ConvDX
                 Case Else
