@@ -72,12 +72,12 @@ Partial Module MOD_Helical
 					If OptShowInTension = False Then
 						Ns = "q= " & CStr(Math.Round(MyQ, 2)) & GeneralInfo.UnitS & ", Nq= " & CStr(Math.Round(nQ(MyN), 2)) & ", F= " & CStr(Math.Round(CAPGEO(MyN), GeneralInfo.RoundF)) & GeneralInfo.UnitF
 						If OptPlaceTextAtBottom Then
-							' Centres the text on X1 using the width measured in MyFontLarge,
+							' Centres the text on X1 using the width measured in MyFont,
 							' wrapped at 200 pixels. The text is drawn lower down, by LQ plus 5.
-							X1 -= g.MeasureString(Ns, ModMain.MyFontLarge, 200).Width / 2
-							Y1 += 5 + LQ
 							' The bottom label uses a shorter form without Nq.
 							Ns = "qTip= " & CStr(Math.Round(MyQ, 2)) & GeneralInfo.UnitS & ", Ftip= " & CStr(Math.Round(CAPGEO(MyN), GeneralInfo.RoundF)) & GeneralInfo.UnitF
+							X1 -= g.MeasureString(Ns, MyFont, 200).Width / 2
+							Y1 += 5 + LQ
 							g.DrawString(Ns, MyFont, Brushes.Black, X1, Y1)
 						Else
 							g.DrawString(Ns, MyFont, Brushes.Black, X1 + rx, Y1 + ry)
@@ -102,6 +102,9 @@ Partial Module MOD_Helical
 					RAD = -H.Angle * Math.PI / 180 'in Math Pi angles are positive counterclockwise
 					'recalculate angles for ScaleY and ScaleX 
 					RAD = Math.Atan(Math.Tan(RAD) * MyG.ScaleY / MyG.ScaleX)
+					'azimuth
+					If H.Angle > 90 Then RAD = RAD + Math.PI
+					If OptShowInTension = True Then RAD += Math.PI
 					' Same leader spacing as the vertical case.
 					N = rx * 2 / 10
 					MODgraphs.DrawLeader(g, x2, y2, LQ, RAD, 3, 0, " ", MyPen, MyFont, False)
