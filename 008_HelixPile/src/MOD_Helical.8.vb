@@ -115,7 +115,7 @@ ExitProcedure:
                     I = Math.Round(A1, Project3D.GeneralInfo.RoundIX)
                     A1 = Math.Round(Sqrt(I / A), Project3D.GeneralInfo.RoundDX)
                     r = A1
-                    A1 = (Dp ^ 3 / 6 - (Dp - 2 * Tp) ^ 3 / 6)
+                    A1 = (Dp ^ 4 - (Dp - 2 * Tp) ^ 4) / (6 * Dp)
                     A1 = Max(A1, 0)
                     Sxx = Math.Round(A1, Project3D.GeneralInfo.RoundIX)
                     ' Equals Dp^3/4 - (Dp-2Tp)^3/4; for Dp = 10 and Tp = 1 this is 250 - 128 =
@@ -225,7 +225,7 @@ ExitProcedure:
                         DimR = Dp * 0.5 * convDX
                         retValue = Mod_Math.SetCircularNodePath(DimR, offSetX, offsetY, True)
                     Case Else
-                        DimR = Dp
+                        DimR = Dp * convDX
                         retValue = Mod_Math.SetPathRect(DimR, DimR, offSetX, offsetY, THETArad, True)
                 End Select
             End If
