@@ -634,6 +634,8 @@ Module MOD_HelicalPileAnalysisSettings
             x.WriteElementString("DrilledPile_NcrRock", DrilledPile_NcrRock)
 
             x.WriteElementString("DrilledPile_QRockMethod", DrilledPile_QRockMethod)
+            x.WriteElementString("DrilledPile_Cfactor_Rock", DrilledPile_Cfactor_Rock)
+            x.WriteElementString("DrilledPile_MethodSideRock", DrilledPile_MethodSideRock)
 
             x.WriteElementString("UseMobAxialForSTRcheckAxial", UseMobAxialForSTRcheckAxial)
             x.WriteElementString("IncludePileWeight", IncludePileWeight)
@@ -1229,6 +1231,8 @@ Module MOD_HelicalPileAnalysisSettings
                 If DS.PerformTorqueAnalysis = True Then
                     If TorqueMethod > 0 Then
                         LineNumbers += 1
+                    ElseIf TorqueMethod = TorqueMethod_Kt And TorqueMethodKt_CapacityMode = 1 Then
+                        LineNumbers += 1
                     End If
                 ElseIf TorqueMethodKt_CapacityMode = 1 Then
                     LineNumbers += 1
@@ -1606,7 +1610,11 @@ Module MOD_HelicalPileAnalysisSettings
 
                 Case BearingEQ_DCP
                     S(1, i) = "DCP "
-                    S(1, i) &= Project3D.DCP_Records(DS.DCP_Index).Name
+                    Try
+                        S(1, i) &= Project3D.DCP_Records(DS.DCP_Index).Name
+                    Catch ex As Exception
+                        S(1, i) &= " NO RECORD"
+                    End Try
                     Select Case DCP_Method
                         Case DCP_METHOD_TRM_DuctilePiles
                             S(1, i) &= " (TRM)"
