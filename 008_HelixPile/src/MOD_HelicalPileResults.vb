@@ -490,7 +490,7 @@ Module MOD_HelicalPileResults
                 For MyN As Integer = 0 To Me.IsActive.GetUpperBound(0)
                     If Me.ResultsExist(MyN) And Me.IsActive(MyN) Then
                         Try
-                            If Me.LateralPY(MyN).PY IsNot Nothing Then
+                            If Me.LateralPY_YY(MyN).PY IsNot Nothing Then
                                 Dim N As Integer = Me.LateralPY_YY(MyN).PY.GetUpperBound(0)
                                 Dim Px(N) As Double
                                 Dim Py(N) As Double
@@ -834,7 +834,7 @@ Module MOD_HelicalPileResults
                 End If
                 If Me.StressCheckGEOcomp(i) >= Me.RATmaxCompression Then
                     iCritComp = i
-                    RATmaxCompression = StressCheckGEO(i)
+                    RATmaxCompression = StressCheckGEOcomp(i)
                     RmaxComp = PallGEO(i)
                     FmaxComp = Fx(i)
                 End If
@@ -1734,7 +1734,7 @@ Module MOD_HelicalPileResults
 ' Reached both after normal drawing and after an error. With OptShowCAP False the sub ends here in
 ' both cases.
 L0:
-            If OptShowCAP = False Then Exit Sub
+            If OptShowCAP = False Or ZX Is Nothing Then Exit Sub
             ' The two points span from the pile head elevation down to the deepest torque point,
             ' both at |Ty|. This draws the capacity as a straight line parallel to the depth axis.
             Dim xC(1) As Double
@@ -2472,7 +2472,7 @@ L0:
             'INITIALIZE RESULTS
             Me.LateralCritical_YY.DX = Me.StressPoints(0).PYpileRES(0).DY
             Me.LateralCritical_YY.Fx = Math.Abs(Me.StressPoints(0).PYpileRES(0).VBOT_YY)
-            Me.LateralCritical_YY.M = ReturnMaxLatMomentComb(0)
+            Me.LateralCritical_YY.M = ReturnMaxLatMomentYY(0)
 
             Me.LateralPY_YY(0).FXreport = Me.LateralCritical_YY.Fx
             Me.LateralPY_YY(0).Mreport = Me.LateralCritical_YY.M
@@ -2854,6 +2854,10 @@ L0:
 
             h.PallGEO(MyN) = Me.PallGEO(MyN)
             h.PultSTR(MyN) = Me.PultSTR(MyN)
+            h.PallSTRtension(MyN) = Me.PallSTRtension(MyN)
+            h.PultSTRtension(MyN) = Me.PultSTRtension(MyN)
+            h.PallTension(MyN) = Me.PallTension(MyN)
+            h.PultTension(MyN) = Me.PultTension(MyN)
 
             h.ResultsExist(MyN) = Me.ResultsExist(MyN)
             h.StressCheckGEO(MyN) = Me.StressCheckGEO(MyN)
@@ -2875,16 +2879,16 @@ L0:
             h.FXshaftGEO(MyN) = Me.FXshaftGEO(MyN)
             h.FXshaftTensionGEO(MyN) = Me.FXshaftTensionGEO(MyN)
             h.FXshaftGEO_ULT(MyN) = Me.FXshaftGEO_ULT(MyN)
-            h.FXcylinderGEO(MyN) = Me.FXcylinderGEO_Tension(MyN)
+            h.FXcylinderGEO(MyN) = Me.FXcylinderGEO(MyN)
             h.FXcylinderGEO_Tension(MyN) = Me.FXcylinderGEO_Tension(MyN)
             h.FXcylinderGEO_ULT(MyN) = Me.FXcylinderGEO_ULT(MyN)
             h.FXindividualPlate(MyN) = Me.FXindividualPlate(MyN)
             h.FXindividualPlate_ULT(MyN) = Me.FXindividualPlate_ULT(MyN)
-            h.FXindividualPlateTension(MyN) = Me.FXcylinderGEO_Tension(MyN)
+            h.FXindividualPlateTension(MyN) = Me.FXindividualPlateTension(MyN)
             h.FXindividualPlateTension_ULT(MyN) = Me.FXindividualPlateTension_ULT(MyN)
             h.FXcylinderMethod(MyN) = Me.FXcylinderMethod(MyN)
-            h.FXcylinderMethod_ULT(MyN) = Me.FXcylinderGEO_ULT(MyN)
-            h.FXcylinderMethod_Tension(MyN) = Me.FXcylinderGEO_Tension(MyN)
+            h.FXcylinderMethod_ULT(MyN) = Me.FXcylinderMethod_ULT(MyN)
+            h.FXcylinderMethod_Tension(MyN) = Me.FXcylinderMethod_Tension(MyN)
             h.FXcylinderMethod_Tension_ULT(MyN) = Me.FXcylinderMethod_Tension_ULT(MyN)
             h.FXshaftCylinderGEO(MyN) = Me.FXshaftCylinderGEO(MyN)
             h.FXshaftCylinderGEO_ULT(MyN) = Me.FXshaftCylinderGEO_ULT(MyN)
@@ -2898,11 +2902,11 @@ L0:
             CopyStressPoint(Me.StressPoints(MyN), h.StressPoints(MyN))
 
 
-            Array_Copy(h.PYcriteria(MyN).Pall, Me.PYcriteria(MyN).Pall)
-            Array_Copy(h.PYcriteria(MyN).Pult, Me.PYcriteria(MyN).Pult)
-            Array_Copy(h.PYcriteria(MyN).HasPult, Me.PYcriteria(MyN).HasPult, -1)
-            Array_Copy(h.PYcriteria(MyN).yAll, Me.PYcriteria(MyN).yAll)
-            Array_Copy(h.PYcriteria(MyN).yUlt, Me.PYcriteria(MyN).yUlt)
+            Array_Copy(Me.PYcriteria(MyN).Pall, h.PYcriteria(MyN).Pall)
+            Array_Copy(Me.PYcriteria(MyN).Pult, h.PYcriteria(MyN).Pult)
+            Array_Copy(Me.PYcriteria(MyN).HasPult, h.PYcriteria(MyN).HasPult, -1)
+            Array_Copy(Me.PYcriteria(MyN).yAll, h.PYcriteria(MyN).yAll)
+            Array_Copy(Me.PYcriteria(MyN).yUlt, h.PYcriteria(MyN).yUlt)
 
         End Sub
 
@@ -2945,6 +2949,7 @@ L0:
             'check if results are too small to display properly
             If McombMax <= 0.000005 Then
                 For nst1 As Integer = 0 To Me.StressPoints.Count - 1
+                    If Me.StressPoints(nst1).PYpileRES Is Nothing Then Continue For
                     For j As Integer = 0 To Me.StressPoints(nst1).PYpileRES.GetUpperBound(0)
                         Me.StressPoints(nst1).PYpileRES(j).MBOT_XX = Math.Round(Me.StressPoints(nst1).PYpileRES(j).MBOT_XX, 3)
                         Me.StressPoints(nst1).PYpileRES(j).MBOT_YY = Math.Round(Me.StressPoints(nst1).PYpileRES(j).MBOT_YY, 3)
