@@ -160,10 +160,10 @@ Module MOD_HoekBrown
 
             x0 = 4 * h
             ' Math.Asin needs h^-1.5 ≤ 1, that is h ≥ 1; smaller h gives NaN.
-            TH1 = 30 + 0.33 * Math.Asin(h ^ -1.5)
+            TH1 = 30 + 0.33 * Math.Asin(h ^ -1.5) * 180 / Math.PI
 
             TH2 = x0 * Math.Cos(Mod_Math.RAD(TH1)) ^ 2 - 1
-            PHIi = Math.Atan(Math.Sqrt(TH2))
+            PHIi = Math.Atan(1 / Math.Sqrt(TH2))
 
         End Function
 
@@ -347,7 +347,7 @@ Module MOD_HoekBrown
             ' Returns s3 divided by sci, which is why return_s3 multiplies by sci. When mb·s3/sci
             ' + s is negative and a is not a whole number, the power gives NaN;
             ' ReturnShearStrengthBase catches NaN and falls back to equation 17.
-            return_s3bySciBase = sn / sci - a * mb * ((mb * s3 / sci + s) ^ a) / (2 + a * mb * (mb * s3 / sci + s) ^ (a - 1))
+            return_s3bySciBase = sn / sci - ((mb * s3 / sci + s) ^ a) / (2 + a * mb * (mb * s3 / sci + s) ^ (a - 1))
 
         End Function
 
@@ -530,8 +530,8 @@ Module MOD_HoekBrown
                                              ByRef s As Double, _
                                              ByRef st As Double) As Double 'for constant a evaluate at s3n = 0
 
-            ' For a = 0.5, s = 1, mb = 4: (8 + 1.414)/7.5 = 1.255·sci.
-            Return sci * (mb + 4 * s - a * (mb - 8 * s) * (mb / 4 + s) ^ (a - 1)) / (2 * (1 + a) * (2 + a))
+            ' For a = 0.5, s = 1, mb = 4: (8 + 2)·0.707/7.5 = 0.943·sci.
+            Return sci * (mb + 4 * s - a * (mb - 8 * s)) * (mb / 4 + s) ^ (a - 1) / (2 * (1 + a) * (2 + a))
 
         End Function
 
