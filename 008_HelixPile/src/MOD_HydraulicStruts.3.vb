@@ -25,7 +25,7 @@ Partial Module MOD_HydraulicStruts
             CapProfileToString += C.IsAllowable & vbCrLf                'Boolean
             CapProfileToString += C.UseCapProfile & vbCrLf                'Boolean
 
-            Dim I As Integer = C.P.GetUpperBound(0)
+            Dim I As Integer = If(C.P Is Nothing, -1, C.P.GetUpperBound(0))
 
             CapProfileToString += I & vbCrLf                'Integer
             If (I >= 0) Then
@@ -207,15 +207,15 @@ Partial Module MOD_HydraulicStruts
 
             Dim ZendStrut As Double = MySP.Z
 
-            ' Y is measured down from Ymax, so higher elevations are drawn higher on screen.
-            Dim MyStartYlocation As Integer = Yo + (MyG.Ymax - MySP.Z) * MyG.ScaleY
-            Dim MyYlocation As Integer = Yo + (MyG.Ymax - ZendStrut) * MyG.ScaleY
-
             If (MySP.Type <> MOD_Supports.SupportType.Anchor) Then
                 ' Only non-anchor supports slope with Angle. An anchor ends at its own Z.
                 ZendStrut = MySP.Z - MySP.Lfree * Math.Sin(MySP.Angle * Math.PI / 180.0#)
 
             End If
+
+            ' Y is measured down from Ymax, so higher elevations are drawn higher on screen.
+            Dim MyStartYlocation As Integer = Yo + (MyG.Ymax - MySP.Z) * MyG.ScaleY
+            Dim MyYlocation As Integer = Yo + (MyG.Ymax - ZendStrut) * MyG.ScaleY
 
             If (MySP.IsActive(MyStage)) Then
                 Call DrawStrut2D(g, XstartStrut, MySP.Z, XendStrut, ZendStrut, TheFirst, Xo, Yo, MyG, MyI, ShowTransparentB, TranLevel, ShowStressCheckB, ResultOptionB, MyFont, MySP, MyStage, XstrutB, MyGRP)
@@ -263,6 +263,9 @@ Partial Module MOD_HydraulicStruts
                     g.DrawString(MyStr, MyFont, mysolidbrush, MyCX, MyCY)
                 End If
             End If
+
+            mysolidbrush.Dispose()
+            myPen.Dispose()
 
         End Sub
 
