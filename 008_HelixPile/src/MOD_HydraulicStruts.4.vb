@@ -110,7 +110,7 @@ Partial Module MOD_HydraulicStruts
                     Xend = X2 - Math.Cos(phi) * Lconnect * 0.5 - Math.Cos(phi) * Lconnect * 0.5 / Math.Abs(Math.Cos(phi))
                     Zend = ZZ - Math.Sin(phi) * Lconnect * 0.5
                     If EndPlate.UsePlate = True Then
-                        DrawStrutConnector(g, X2, Z2, EndPlate, MyG, Xo, Yo, MyI, False, tn, tG1, MyGRP, MyPEN, MyBR, 0, 0)
+                        DrawStrutConnector(g, X2, ZZ, EndPlate, MyG, Xo, Yo, MyI, False, tn, tG1, MyGRP, MyPEN, MyBR, 0, 0)
                     End If
                 End If
             Else
@@ -137,6 +137,8 @@ Partial Module MOD_HydraulicStruts
             Else
                 DrawStrutSection(g, Xstart, Zstart, LL, tn, phi, MyG, Xo, Yo, MyPEN, MyBR, MyI, False, MyGRP)
             End If
+            MyBR.Dispose()
+            MyPEN.Dispose()
 
         End Sub
 
@@ -229,6 +231,8 @@ Partial Module MOD_HydraulicStruts
                     End If
                 Next
             End If
+            MyBR.Dispose()
+            MyPEN.Dispose()
 
         End Sub
 
@@ -394,6 +398,8 @@ Partial Module MOD_HydraulicStruts
             ' Both outlines are collected for hit testing of the strut.
             MyGRP.AddPath(recC, True)
             MyGRP.AddPath(recC2, True)
+            recC.Dispose()
+            recC2.Dispose()
         End Sub
 
     End Class
