@@ -60,11 +60,11 @@ Partial Module MOD_HydraulicStruts
             Z(3) = Z1 + (he * 0.5 - ST.t) * MyI.ConvDX
             Dim AlphaRAD As Double
 
-            ' Taper slope from the full change in depth over the length, taken before rotation, so
-            ' it is relative to the member axis. For hs 400, he 600, ConvDX 0.001 and L 1 it is
-            ' Atan(0.2), about 0.197 rad. With L zero the division gives ±π/2, or NaN when hs
-            ' equals he.
-            AlphaRAD = Math.Atan(1.0# * (he - hs) * MyI.ConvDX / ST.L)
+            ' Taper slope of each face, half the change in depth over the length, taken before
+            ' rotation, so it is relative to the member axis. For hs 400, he 600, ConvDX 0.001
+            ' and L 1 it is Atan(0.1), about 0.0997 rad. With L zero the division gives ±π/2, or
+            ' NaN when hs equals he.
+            AlphaRAD = Math.Atan(0.5# * (he - hs) * MyI.ConvDX / ST.L)
 
             If AngleRAD <> 0.0# Then Rotate_CoordinatesMult(X, Z, X1, Z1, AngleRAD)
             GenPointsF(p, X, Z, Xo, Yo, MyG)
@@ -72,6 +72,7 @@ Partial Module MOD_HydraulicStruts
             Dim MyPEN2 As New Pen(Color.Black, 1.0#)
             MyPEN2.DashStyle = Drawing2D.DashStyle.Dash
             g.DrawPath(MyPEN2, MyPath)
+            MyPEN2.Dispose()
 
             ' rinforzi
 
@@ -131,7 +132,7 @@ Partial Module MOD_HydraulicStruts
                     Dim Xs As Double, Zs As Double
                     ' The base sits one stiffener thickness in from X1 and is then turned with the
                     ' member about X1, Z1.
-                    Xs = X1 + ST.Tstiff * MyI.ConvDX
+                    Xs = X1 + DIR * ST.Tstiff * MyI.ConvDX
                     Zs = Z1
                     If AngleRAD <> 0.0# Then Rotate_Coordinates(Xs, Zs, X1, Z1, AngleRAD)
                     SP1.tStiff = ST.Tstiff
@@ -198,6 +199,7 @@ Partial Module MOD_HydraulicStruts
             g.DrawPath(MyPEN, MyPath)
 
 
+            MyPath.Dispose()
         End Sub
 
         ''' <summary>
@@ -266,10 +268,13 @@ Partial Module MOD_HydraulicStruts
             If JackType = 1 Then
                 Dim MYHACT As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.LightUpwardDiagonal, Drawing.Color.LightGray, Drawing.Color.Gray)
                 g.FillPath(MYHACT, MyPath)
+                MYHACT.Dispose()
             End If
             g.FillPath(MyBR, MyPath2)
             g.DrawPath(MyPEN, MyPath)
             g.DrawPath(MyPEN, MyPath2)
+            MyPath.Dispose()
+            MyPath2.Dispose()
 
         End Sub
         Public Sub DrawStrutSection(ByRef g As Graphics, ByRef X1 As Double, ByRef Z1 As Double, ByRef MyL As Double, ByRef DIR As Integer, ByRef AngleRAD As Double, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen, ByRef MyBR As Brush, ByRef MyI As ProjectInformation, ByRef OptIsPlan As Boolean, ByRef MyGRP As GraphicsPath)
@@ -330,6 +335,8 @@ Partial Module MOD_HydraulicStruts
             Dim mYPEN2 As New Pen(MyPEN.Color)
             mYPEN2.DashStyle = Drawing2D.DashStyle.Dash
             g.DrawPath(mYPEN2, MyPath)
+            mYPEN2.Dispose()
+            MyPath.Dispose()
 
             ' piastre di collegamento
             ' piastra inizio 
@@ -507,7 +514,7 @@ Partial Module MOD_HydraulicStruts
                     X(0) = X1
                     Z(0) = Z1 + DIR_Z * DTmp * MyI.ConvDX
                     X(1) = X1 + PL.LstTop * MyI.ConvDX
-                    Z(1) = Z(0)
+                    Z(1) = Z1 + DIR_Z * ((X(1) - X(0)) * Math.Sin(MemberSizeAng))
                     X(2) = X1 + PL.LstTop * MyI.ConvDX
                     Z(2) = Z1 + DIR_Z * (DTmp * MyI.ConvDX + ((X(1) - X(0)) * Math.Sin(MemberSizeAng)))
 
