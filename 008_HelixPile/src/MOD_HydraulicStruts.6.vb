@@ -57,9 +57,9 @@ Partial Module MOD_HydraulicStruts
                     If PaC > 0 Then
                         If PaN > 0 Then
                             ' The original check is rescaled to the profile capacity, e.g. 0.5 at
-                            ' PaN 200 against PaC 100 gives 1.0; the lower of this and the current
+                            ' PaN 200 against PaC 100 gives 1.0; the higher of this and the current
                             ' check is kept.
-                            MyBM.StressCheck = Math.Min(MyBM.StressCheck, Stresscheck * PaN / PaC)
+                            MyBM.StressCheck = Math.Max(MyBM.StressCheck, Stresscheck * PaN / PaC)
                             MyBM.Pa = Math.Min(MyBM.Pa, PaC)
                             ' The direct load ratio is also tried, and the governing capacity
                             ' becomes PaC whenever this ratio is higher.
