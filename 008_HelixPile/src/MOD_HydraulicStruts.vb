@@ -211,6 +211,7 @@ Partial Module MOD_HydraulicStruts
             Dhydraulic *= U.Dx
             DhydInner *= U.Dx
             LHydraulicUnit *= U.L
+            Lconnect *= U.L
             FySteel *= U.fc
             HYD_Lmax *= U.L
             HYD_Lmin *= U.L
@@ -222,6 +223,7 @@ Partial Module MOD_HydraulicStruts
                 Dhydraulic = Math.Round(Dhydraulic, U.rDx)
                 DhydInner = Math.Round(DhydInner, U.rDx)
                 LHydraulicUnit = Math.Round(LHydraulicUnit, U.rL)
+                Lconnect = Math.Round(Lconnect, U.rL)
                 FySteel = Math.Round(FySteel, U.rfc)
                 HYD_Lmax = Math.Round(HYD_Lmax, U.rL)
                 HYD_Lmin = Math.Round(HYD_Lmin, U.rL)
