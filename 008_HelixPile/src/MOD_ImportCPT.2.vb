@@ -208,8 +208,8 @@ Partial Module MOD_ImportCPT
                     ' STD_E = 2000, TempM = 1 gives 18000. Eoed and Eu were set earlier from the
                     ' same mean and are not reduced.
                     MyS(BoringIndex).E = MyS(BoringIndex).E - TempM * MyS(BoringIndex).STD_E 'take off one std by default 
-                    MyS(BoringIndex).STD_Su = MyS(BoringIndex).STD_Su - TempM * MyS(BoringIndex).STD_Su 'take off one std by default 
-                    MyS(BoringIndex).STD_Fr = MyS(BoringIndex).STD_Fr - TempM * MyS(BoringIndex).STD_Fr   'take off one std by default 
+                    MyS(BoringIndex).Su = MyS(BoringIndex).Su - TempM * MyS(BoringIndex).STD_Su 'take off one std by default 
+                    MyS(BoringIndex).FR = MyS(BoringIndex).FR - TempM * MyS(BoringIndex).STD_Fr   'take off one std by default 
 
                     ' OCR is never below 1, even when the mean from the log is smaller.
                     MyS(BoringIndex).OCR = Math.Max(MyS(BoringIndex).OCR, 1.0)
@@ -370,8 +370,7 @@ Partial Module MOD_ImportCPT
 
 
         ''' <summary>
-        ''' This fills the existing C2 in place and does not copy alpha, Maxqt, Maxfs, MaxU or MinU,
-        ''' which keep C2's values.
+        ''' This fills the existing C2 in place, including alpha, Maxqt, Maxfs, MaxU and MinU.
         ''' </summary>
         Public Sub Copy(ByVal C1 As CPTlog, ByRef C2 As CPTlog)
             Dim i As Integer
@@ -390,6 +389,11 @@ Partial Module MOD_ImportCPT
             C2.Longitude = C1.Longitude
             C2.ExplorationTypeCPT = C1.ExplorationTypeCPT
             C2.nKT = C1.nKT
+            C2.alpha = C1.alpha
+            C2.Maxqt = C1.Maxqt
+            C2.Maxfs = C1.Maxfs
+            C2.MaxU = C1.MaxU
+            C2.MinU = C1.MinU
             If C1.Samples Is Nothing Then
                 C2.Samples = Nothing
             Else
