@@ -53,13 +53,14 @@ Partial Module MOD_ImportCPT
 
             For i As Integer = 0 To nSubLength
                 Select Case tmp(i).ToUpper
-                    ' A header that matches no case leaves its entry at 0, which is the DEPTH
-                    ' code.
+                    ' A header that matches no case is marked -1, and its column is not
+                    ' converted.
                     Case "DEPTH" : TYPindex(i) = DEPTH
                     Case "QT" : TYPindex(i) = Qt
                     Case "QC" : TYPindex(i) = QC
                     Case "FS" : TYPindex(i) = FS
                     Case "U", "U2", "WATER" : TYPindex(i) = U2
+                    Case Else : TYPindex(i) = -1
                 End Select
             Next i
             tmp = LineInput(nfile).Split(vbTab)
@@ -84,12 +85,11 @@ Partial Module MOD_ImportCPT
                 LineIn = LineInput(nfile)
                 If LineIn.Length > 0 Then
                     tmp = LineIn.Split(vbTab)
-                    ' A sample is added for every non-empty line. It is filled only when the line
-                    ' has as many fields as the header.
-                    AddCPTlogPoint()
-                    nLength = Samples.GetUpperBound(0)
-
+                    ' A sample is added and filled only when the line has as many fields as
+                    ' the header.
                     If tmp.GetUpperBound(0) = TYPindex.GetUpperBound(0) Then
+                        AddCPTlogPoint()
+                        nLength = Samples.GetUpperBound(0)
                         ReadTabFile(tmp, Samples(nLength), TYPindex)
                         ' Each sample starts where the one before it ended, so depths become
                         ' back-to-back intervals.
@@ -235,7 +235,7 @@ Partial Module MOD_ImportCPT
         ''' <summary>
         ''' Needs at least two samples, otherwise only the maxima are updated. Each pass recomputes
         ''' every point's properties and then the stresses. The loop stops once the deepest total
-        ''' stress is within 2% of the first estimate, or after 30 passes.
+        ''' stress changes from the previous pass by less than 2% of the first estimate, or after 30 passes.
         ''' </summary>
         Public Sub ProcessProperties(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef gammaW As Double)
             Dim dz As Double
@@ -256,8 +256,8 @@ Partial Module MOD_ImportCPT
                 CalcTotalVerticalStress(MyI, gammaSat)
                 CalcEffectVerticalStress(MyI)
                 SVt1 = Samples(Samples.GetUpperBound(0)).SVt
-                ' The tolerance is 2% of the first deepest total stress, and SVt1 is never
-                ' updated. For example, an SVt1 of 400 allows a difference of 8.
+                ' The tolerance is 2% of the first deepest total stress, and SVt1 then holds
+                ' the previous pass. For example, an SVt1 of 400 allows a difference of 8.
                 Eps = SVt1 * dz
                 nTrys = 30
 
@@ -276,6 +276,7 @@ Partial Module MOD_ImportCPT
                         Test_Depth = Samples(Samples.GetUpperBound(0)).EndDepth
                         Exit Do
                     End If
+                    SVt1 = SVt2
                 Loop
             End If
             Maxfs = ReturnMaxfs()
@@ -506,6 +507,12 @@ Partial Module MOD_ImportCPT
                 End If
             Next iy
 L0:
+            If MySmallFont IsNot Nothing Then MySmallFont.Dispose()
+            If G0.XaxisPen IsNot Nothing Then G0.XaxisPen.Dispose()
+            If G0.MajorGridPenX IsNot Nothing Then G0.MajorGridPenX.Dispose()
+            If G0.MajorGridPenY IsNot Nothing Then G0.MajorGridPenY.Dispose()
+            If G0.MinorGridPenX IsNot Nothing Then G0.MinorGridPenX.Dispose()
+            If G0.MinorGridPenY IsNot Nothing Then G0.MinorGridPenY.Dispose()
         End Sub
         ''' <summary>
         ''' Fills a rectangle from the axis origin out to the sample's SBTn, spanning its start and
@@ -534,6 +541,8 @@ L0:
             ' CloseFigure adds the fourth side back along the axis.
             GP.CloseFigure()
             g.FillPath(FillBrush, GP)
+            FillBrush.Dispose()
+            GP.Dispose()
         End Sub
         Private Sub DrawCPTpoint_SBTnBase(ByRef P As CPTlogPoint, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, _
                                           ByRef SCLy As Double, ByRef yMax As Double)
