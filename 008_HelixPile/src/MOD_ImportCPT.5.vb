@@ -246,7 +246,7 @@ ErrHand:
             Next
             For i = 0 To n
                 DLn(i) = Ymax - Samples(i).EndDepth
-                If FirstPoint >= 0 Then SVn(i) = Samples(i).MyData.u2
+                If i >= FirstPoint Then SVn(i) = Samples(i).MyData.u2
             Next
             ' Moves x to the pixel where u2 = 0 lies, since Xmin can be below zero. With MyWidth
             ' 70, Xmin -30 and Xmax 50, ScaleX is 0.875 and x moves 26 px to the right.
@@ -350,8 +350,10 @@ ErrHand:
                     End If
                 End If
             Next
+            MyFontRes.Dispose()
             Exit Sub
 ErrHand:
+            If MyFontRes IsNot Nothing Then MyFontRes.Dispose()
         End Sub
         ''' <summary>
         ''' This is Draw_qtgraph for the 3D project. The column comes from xPixel and the units from
