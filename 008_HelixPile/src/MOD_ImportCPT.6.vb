@@ -358,8 +358,9 @@ L0:
                     Dim strT() As String = MyString.Split(":")
                     Name = strT(strT.GetUpperBound(0)).TrimStart(" ")
                 ElseIf MyString.StartsWith("GW During Test") Then
-                    ' Needs at least 10 characters after the colon. Only digit characters are
-                    ' kept; every other character is dropped.
+                    ' Needs at least 10 characters after the colon. Only digit characters and
+                    ' the first decimal point after a digit are kept; every other character is
+                    ' dropped.
                     Dim str1 As String = MyString.Substring(MyString.IndexOf(":") + 1, 10)
                     str1 = str1.Replace(" ", "")
                     Dim MyR As String = ""
@@ -370,7 +371,7 @@ L0:
                             MyR = MyR & t
 
                         Catch ex As Exception
-
+                            If MyR.Length > 0 AndAlso n < str1.Length AndAlso str1.Substring(n, 1) = "." AndAlso Not MyR.Contains(".") Then MyR = MyR & "."
                         End Try
                     Next
                     If MyR.Length > 0 Then
@@ -403,6 +404,8 @@ L0:
                     Dim MyA1() As String = MyString.Split(" ")
                     Dim st As Integer = 0
                     Dim nd As Integer = 1
+                    CI.Clear()
+                    CJ.Clear()
                     For j As Integer = 0 To MyA1.GetUpperBound(0)
 
                         CI.Add(st)
@@ -491,7 +494,7 @@ L0:
             Name = "GEF CPT"
             Do Until EOF(nFile)
                 MyString = LineInput(nFile)
-                If MyString Is Nothing Then GoTo lineNext
+                If MyString Is Nothing OrElse MyString.Trim().Length = 0 Then GoTo lineNext
                 If MyString.StartsWith("#") Then
                     If MyString.StartsWith("#COLUMNINFO") Then
                         SplitResults = MyString.Split(",")
@@ -567,9 +570,9 @@ lineNext:
                 Test_Depth = Samples(previousSample).EndDepth
 
                 For i As Integer = 0 To previousSample
-                    ' Negative qc is clamped to 0 before qt is formed as qc + fs.
+                    ' Negative qc is clamped to 0 before qt is formed as qc + u2 * (1 - alpha).
                     Samples(i).MyData.qc = Math.Max(Samples(i).MyData.qc, 0)
-                    Samples(i).MyData.qt = Samples(i).MyData.qc + Samples(i).MyData.fs
+                    Samples(i).MyData.qt = Samples(i).MyData.qc + Samples(i).MyData.u2 * (1 - alpha)
                 Next
             End If
         End Sub
