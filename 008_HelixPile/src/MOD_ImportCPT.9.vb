@@ -263,7 +263,7 @@ Partial Module MOD_ImportCPT
 
             Ko = EstimateKo(SBTn, P.Q_t, MySVE, MySVT, MeanN60, ATM_kpa, MyI)
 
-            If Double.IsInfinity(Ko) Or Double.IsNaN(Ko) Then Ko = 1 - Sin(RAD(MeanFriction))
+            If Double.IsInfinity(Ko) Or Double.IsNaN(Ko) Then Ko = 1 - Sin(RAD(MeanPhi))
 
             Dim T As New SPT_Record
             MeanEs = T.SetElasticityFromSPT(MainSoilType, MeanN60, MyI)
@@ -341,7 +341,7 @@ Partial Module MOD_ImportCPT
 
 
             Dim Kup2U1V01 As Double = 0.91 * E ^ (-0.09 * QtMPA ^ 0.47)
-            Dim KU2U1Vo As Double = 1 / (1 + FRatio * (0.17 + 0.061 * (QtMPA - 21.6) ^ 1 / 3)) - E ^ (-2 * FRatio)
+            Dim KU2U1Vo As Double = 1 / (1 + FRatio * (0.17 + 0.061 * Sign(QtMPA - 21.6) * Abs(QtMPA - 21.6) ^ (1 / 3))) - E ^ (-2 * FRatio)
             Dim Ku2U1 As Double = Kup2U1V01 * KU2U1Vo
             Ku2U1 = Min(Max(0.0, Ku2U1), 1.0)
             Return Ku2U1
