@@ -149,12 +149,12 @@ Partial Module MOD_ImportCPT
                 End If
 
 
-                ' Errors from the library are swallowed. The read below then uses whatever file is
-                ' at FileToOpen, and a missing file throws into the outer handler.
+                ' Errors from the library are passed to the outer handler. The read below then uses
+                ' the file at FileToOpen, and a missing file throws into the outer handler.
                 Try
                     ExportCPTLog(FileToOpen, PASS, True)
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
 
@@ -273,6 +273,7 @@ Partial Module MOD_ImportCPT
             textReader.XmlResolver = Nothing
             Dim xmlTxtReader As Xml.XmlReader = textReader
 
+            Try
             While xmlTxtReader.Read()
 
                 Select Case xmlTxtReader.NodeType
@@ -420,6 +421,7 @@ Partial Module MOD_ImportCPT
                                     i = i + 1
                                     MyCPT.Name = "CPT-" & i
                                     newCPTs.Add(MyCPT)
+                                    MyCPT = New CPTlog(MyI.UnitSystem)
                                     MyCPT.Samples = Nothing
                                     MyCPT.Name = ""
                                     MyCPT.Number_of_Samples = 0
@@ -446,6 +448,9 @@ Partial Module MOD_ImportCPT
 
 
             End While
+            Finally
+                textReader.Close()
+            End Try
 
             ' i counts the completed logs.
             If i >= 1 Then
