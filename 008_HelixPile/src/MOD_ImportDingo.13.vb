@@ -54,9 +54,10 @@ Partial Module MOD_ImportDingo
                 result.CyclicLoadTests = ExtractCyclicLoadTests(tables.GetValueOrDefault("CYCL", Nothing))
 
             Catch ex As Exception
-                ' A failure is only written to the console. The caller still receives a DingoFile,
-                ' filled only as far as the steps before the failure got.
+                ' A failure is written to the console and passed on to the caller; the Finally
+                ' block still closes the workbook and Excel.
                 Console.WriteLine("Error importing Excel file: " & ex.Message)
+                Throw
             Finally
                 ' Clean up COM objects
                 If worksheet IsNot Nothing Then
@@ -102,7 +103,13 @@ Partial Module MOD_ImportDingo
             Dim data(rowCount, colCount) As Object
 
             ' Read all data into array
-            data = range.Value
+            Dim rangeValue As Object = range.Value
+            If TypeOf rangeValue Is Object(,) Then
+                data = DirectCast(rangeValue, Object(,))
+            Else
+                ' An empty sheet or a single used cell gives Nothing or a scalar, not an array.
+                data(1, 1) = rangeValue
+            End If
 
             ' Special handling for PROJ sheet which has a different format
             If sheetName.ToUpper() = "PROJ" Then
@@ -326,11 +333,10 @@ Partial Module MOD_ImportDingo
 
             ' Row indices (absolute)
             Dim hdrRow As Integer = headerRow            ' Header row (where the table begins)
-            ' Unlike ParseTableFromExcel, keyRowIndex here is an absolute row of the data array,
-            ' not an offset from the header row. If the header is found at row 4, the key row
-            ' stays 2, so keys come from above the header and data starts at row 5, or at row 4
-            ' (the header itself) when row 3 passes the unit test.
-            Dim keyRow As Integer = keyRowIndex          ' Key row
+            ' keyRowIndex is an absolute row of the data array. A header found by its field IDs
+            ' (LOCA_, GEOL_, ...) below that row is itself the key row, so a header found at row 4
+            ' gives key row 4.
+            Dim keyRow As Integer = Math.Max(headerRow, keyRowIndex)          ' Key row
 
             ' Validate key row index
             If keyRow < 1 Or keyRow > endRow Then
@@ -576,10 +582,9 @@ Partial Module MOD_ImportDingo
             }
 
             For Each unit In commonUnits
-                ' Matching is a case-sensitive substring test, so one-letter entries such as "m",
-                ' "s", "g", "N" and "%" accept ordinary words. "Notes" and "Name" both return
-                ' True, while a plain number such as "12.5" returns False.
-                If value.Contains(unit) Then
+                ' Matching is case-sensitive and a unit must not be part of a longer word, so
+                ' "kN/m2" returns True while "Notes", "Name" and "12.5" return False.
+                If System.Text.RegularExpressions.Regex.IsMatch(value, "(?<!\p{L})" & System.Text.RegularExpressions.Regex.Escape(unit) & "(?!\p{L})") Then
                     Return True
                 End If
             Next
