@@ -62,7 +62,7 @@ Partial Module MOD_ImportDingo
                 ' Primary load cell
                 If row.ContainsKey("PSLT_LOA1") Then result.Load = SafeParseDouble(row("PSLT_LOA1"))
                 If row.ContainsKey("PSLT_SET1") Then result.Settlement = SafeParseDouble(row("PSLT_SET1"))
-                If row.ContainsKey("PSTL_TIME") Then result.Time = SafeParseDouble(row("PSTL_TIME"))
+                If row.ContainsKey("PSLT_TIME") Then result.Time = SafeParseDouble(row("PSLT_TIME"))
 
                 ' Secondary load cells
                 If row.ContainsKey("PSLT_LOC2") Then result.LoadCell2Depth = row("PSLT_LOC2")
@@ -172,10 +172,10 @@ Partial Module MOD_ImportDingo
         Private Const N0 As Double = -100000.0
 
         ' Helmert parameters OSGB36 -> WGS84
-        Private Const tx As Double = -446.448
-        Private Const ty As Double = 125.157
-        Private Const tz As Double = -542.06
-        Private Const s As Double = 0.0000204894
+        Private Const tx As Double = 446.448
+        Private Const ty As Double = -125.157
+        Private Const tz As Double = 542.06
+        Private Const s As Double = -0.0000204894
         ''' <summary>
         ''' The rotations are ReadOnly fields set in the constructor, unlike the other parameters,
         ''' which are constants.
@@ -185,9 +185,9 @@ Partial Module MOD_ImportDingo
         Private ReadOnly rz As Double
 
         Public Sub New()
-            rx = -0.00000072819014902652309
-            ry = -0.0000011974897923405538
-            rz = -0.000004082616008623402
+            rx = 0.00000072819014902652309
+            ry = 0.0000011974897923405538
+            rz = 0.000004082616008623402
         End Sub
 
         Private Function ConvertGridToOSGB36LatLon(easting As Double, northing As Double) As Coordinate
