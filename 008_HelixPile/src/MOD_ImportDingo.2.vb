@@ -332,7 +332,7 @@ Partial Module MOD_ImportDingo
                     SZ.ConcCodeIndex = 22
                     SZ.SteelCodeIndex = 26
                     SZ.MySteelCode = SZ.SteelCodeIndex
-                    SZ.MySupportConcCodeALL = SZ.SteelCodeIndex
+                    SZ.MySupportConcCodeALL = SZ.ConcCodeIndex
                     SZ.Stages(0).HelicalSettings.IgnoreCPTsoilStrengths = False
                     If SZ.Stages(0).LoadTestIndex >= 0 Then
                         SZ.Name += " - Test: " + MOD_3D_Project.LoadTestRecords(SZ.Stages(0).LoadTestIndex).Name
@@ -407,7 +407,7 @@ Partial Module MOD_ImportDingo
                     ' Lateral tests start at stage 0 and reuse the existing stages. A stage is
                     ' added only past the current last one.
                     Dim vTestlat As List(Of Integer) = MOD_LoadTest.LoadTest.ReturnListFromPileID(MOD_3D_Project.LoadTestRecordsLat, p.Id)
-                    If vTestlat IsNot Nothing AndAlso vTestlat.Count > 1 Then
+                    If vTestlat IsNot Nothing AndAlso vTestlat.Count > 0 Then
                         Dim imax As Integer = SZ.GetNumberOfStages
                         For i = 0 To vTestlat.Count - 1
                             If i > imax Then SZ.AddStage(SZ.Stages, i)
