@@ -69,6 +69,7 @@ Partial Module MOD_ImportDingo
                 ' while the pipe or H-beam choice made from the shape remains.
                 If p.Material.ToLower.StartsWith("steel") Then
                     iConcreteType = 9    'steel
+                    bEMG = False
                 End If
 
                 ''Helical Pile Taper Type - Determine if Step or Cont
@@ -79,8 +80,8 @@ Partial Module MOD_ImportDingo
 
                 If bEMG Then
                     If p.Shape IsNot Nothing Then
-                        ' Runs after the steel check, so an octagonal, square or rectangular shape
-                        ' replaces type 9 and the pile is built as concrete. When the text holds
+                        ' Skipped for steel piles, so type 9 stays; otherwise an octagonal, square
+                        ' or rectangular shape sets the concrete type. When the text holds
                         ' both "oct" and "square", square wins.
                         If p.Shape.ToLower.StartsWith("oct") Then
                             iConcreteType = 8    'octagonal
@@ -336,12 +337,13 @@ Partial Module MOD_ImportDingo
                                             sConcrete.ConcMatIndex = iCONC
                                         End If
                                     Else
-                                        ' The first two characters are converted straight to
-                                        ' Double, so a class such as "30/37" gives 30. A class
-                                        ' shorter than two characters, or one that starts with a
-                                        ' non-number, throws instead; the Catch then leaves
-                                        ' ConcMatIndex and iCONC as they were.
-                                        Dim iCC As Double = p.ConcreteStrengthClass.Substring(0, 2)
+                                        ' The first two characters after any leading letters are
+                                        ' converted straight to Double, so a class such as
+                                        ' "C30/37" gives 30. A class that leaves fewer than two
+                                        ' characters, or one that then starts with a non-number,
+                                        ' throws instead; the Catch then leaves ConcMatIndex and
+                                        ' iCONC as they were.
+                                        Dim iCC As Double = p.ConcreteStrengthClass.TrimStart("ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz ".ToCharArray()).Substring(0, 2)
                                         If Double.TryParse(iCC, ciConcrete) Then
                                             Dim bConcMatFoud As Boolean = False
                                             For i As Integer = 0 To project3D.Concrete.GetUpperBound(0)
@@ -479,7 +481,7 @@ Partial Module MOD_ImportDingo
 
 
                     ''number of sections, one per 3.66 m of length
-                    Dim iNoSections As Integer = Math.Max(CInt((p.GroundLevel - p.BaseLevel) / 3.66), 1)
+                    Dim iNoSections As Integer = Math.Max(CInt((o.MyPile.Z - p.BaseLevel) / 3.66), 1)
 
                     Dim dd As Double
                     Dim tt As Double
@@ -503,7 +505,7 @@ Partial Module MOD_ImportDingo
                         addSection.SteelBMS = New List(Of PositionedSteelBeam)   'always the first one
                         addSection.SteelBMS.Add(oPosSB)
                         addSection.Type = iConcreteType
-                        addSection.Name = "Section " & i + 1 & "CHS" & Math.Round(dd, 1) & "x" & Math.Round(tt, 1)
+                        addSection.Name = "Section " & i & " CHS" & Math.Round(dd, 1) & "x" & Math.Round(tt, 1)
                         oShaftSections.Add(addConcreteSectiontoNonhelical(addSection))
                     Next
 
