@@ -45,7 +45,7 @@ Partial Module MOD_ImportDingo
                     pWT = 1.0
                     If pD > 20 Then pWT = 1.9
                 Else
-                    pWT = GetPipeThickness(pD, PileType.A)
+                    pWT = GetPipeThickness(pD, p.ShaftArea * 10000)
                 End If
             End If
             ' This is the last fallback, used when neither the file nor the area check yields a
@@ -63,9 +63,10 @@ Partial Module MOD_ImportDingo
             pT = 1.5
             Dim pl As New Helical_Plate
             If p.BaseDimension IsNot Nothing Then
-                ' TryParse writes 0 into pDh on failure, so the 0.3 default survives only when
-                ' BaseDimension is Nothing.
-                Double.TryParse(p.BaseDimension, pDh)
+                ' The value is parsed into a temporary, so the 0.3 default survives when
+                ' BaseDimension is Nothing or does not parse.
+                Dim parsedDh As Double
+                If Double.TryParse(p.BaseDimension, parsedDh) Then pDh = parsedDh
             End If
             ' Spacing is three plate diameters, taken before scaling: 0.3 gives S = 0.9 and Dh =
             ' 30.
@@ -157,7 +158,7 @@ Partial Module MOD_ImportDingo
             MyI.MyYear = d.ProjectInfo.Year
             MyI.MyCity = d.ProjectInfo.Location
             MyI.MyCountry = "UK"
-            If MyI.MyCity IsNot Nothing AndAlso MyI.MyCity.ToLower.Contains("USA") Then MyI.MyCountry = "USA"
+            If MyI.MyCity IsNot Nothing AndAlso Regex.IsMatch(MyI.MyCity, "\busa\b", RegexOptions.IgnoreCase) Then MyI.MyCountry = "USA"
 
             If d.ProjectInfo.Location IsNot Nothing Then
                 Dim loc As String = d.ProjectInfo.Location
@@ -243,8 +244,9 @@ Partial Module MOD_ImportDingo
             Dim groundWaterLevel As Double = 3.0
             Dim refCoordinate As Double    'reference coordinate
 
-            ' An unparsable value leaves 0, not 3.0, because TryParse resets the output.
-            If d.ProjectInfo.GroundWaterLevel IsNot Nothing Then Double.TryParse(d.ProjectInfo.GroundWaterLevel, groundWaterLevel)
+            ' An unparsable value keeps the 3.0 default.
+            Dim parsedGwl As Double
+            If d.ProjectInfo.GroundWaterLevel IsNot Nothing AndAlso Double.TryParse(d.ProjectInfo.GroundWaterLevel, parsedGwl) Then groundWaterLevel = parsedGwl
 
             ' The soil list is emptied, so only soils from this file remain.
             Soil.ResizeList(P3.Soils, 0)
@@ -268,9 +270,8 @@ Partial Module MOD_ImportDingo
             P3.Borings.Add(New Boring(False, False))
             Dim groupedLayers = d.GeologyLayers.GroupBy(Function(o) o.LocationId)
             refCoordinate = 0
-            ' Reference is converted implicitly. A non-numeric value throws here, outside the
-            ' per-location Try.
-            If d.ProjectInfo.Reference <> "" Then refCoordinate = d.ProjectInfo.Reference
+            ' A non-numeric Reference leaves the coordinate at 0.
+            If d.ProjectInfo.Reference <> "" Then Double.TryParse(d.ProjectInfo.Reference, refCoordinate)
             Dim i = -1
             For Each l In groupedLayers
                 Dim oid = l.Key
@@ -308,7 +309,7 @@ Partial Module MOD_ImportDingo
                     If NewBoring.MyLayers.Count > 1 Then
                         ' Layer 0 takes the top layer's elevation.
                         NewBoring.MyLayers(0).EL = NewBoring.MyLayers(1).EL
-                        If NewBoring.MyLayers(1).EL = 0 Then
+                        If NewBoring.MyLayers(1).EL = 0 AndAlso refCoordinate = 0 Then
                             If d.ProjectInfo.Reference <> "" Then
                                 Try
                                     Dim r As Double = d.ProjectInfo.Reference
@@ -334,6 +335,7 @@ Partial Module MOD_ImportDingo
                 nLayers.Ko = 0.5
                 nLayers.OCR = 1
                 nSoil.MyLayers.Add(nLayers)
+                P3.Borings.Add(nSoil)
             End If
             MODsoils.Soil.SimplifyLongSoilNames(P3.Soils)
 
