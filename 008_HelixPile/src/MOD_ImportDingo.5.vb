@@ -32,8 +32,9 @@ Partial Module MOD_ImportDingo
 
             ' Only the part before the first underscore drives the main Select, so "LMBE_WRB"
             ' becomes "LMBE". Branches that need the suffix test the full mainCode instead.
+            ' "LMBE_G" keeps its full code so it reaches its own case.
             Dim Code As String = mainCode
-            If Code.Contains("_") Then
+            If Code.Contains("_") AndAlso mainCode <> "LMBE_G" Then
                 Code = Code.Substring(0, Code.IndexOf("_"))
             End If
 
@@ -96,7 +97,7 @@ Partial Module MOD_ImportDingo
                     If secondaryCode.ToLower.Contains("clay") Or secondaryCode.ToLower.Contains("cohesive") Then
                         Soil.c = 5
                     End If
-                    If Code.Contains("soft") And Code.Contains("clay") Then
+                    If Name.Contains("soft") And Name.Contains("clay") Then
                         Soil.Su = 20
                         Soil.FR = 20
                         Soil.SoilType = 1
@@ -136,7 +137,7 @@ Partial Module MOD_ImportDingo
                     Soil.gt = 19
                     Soil.E = 30000
                     AdjustSoilForSecondaryCode(Soil, secondaryCode, 32, 26, 22, 40, 40, 25, 30000, 20000, 50000)
-                    If Code.Contains("loam") Then
+                    If Name.Contains("loam") Then
                         Soil.FR = 28
                         Soil.gt = 16
                     End If
@@ -197,7 +198,7 @@ Partial Module MOD_ImportDingo
                     If Soil.SoilType = 1 Then
                         ' This is an exact comparison; only an Su of exactly 150 is lowered.
                         If Soil.Su = 150 Then Soil.Su = 120
-                        If Code.Contains("firm to very stiff") Then
+                        If Name.Contains("firm to very stiff") Then
                             Soil.Su = 140
                             Soil.E = 30000
                         End If
@@ -766,7 +767,8 @@ Partial Module MOD_ImportDingo
                         Soil.Su = 70
                         Soil.E = 20000
                     End If
-                Case "OXC", Soil.SoilType = 1
+                Case "OXC"
+                    Soil.SoilType = 1
 
                     Soil.Model = 1
                     Soil.FR = 27.5
@@ -953,14 +955,14 @@ Partial Module MOD_ImportDingo
                     Soil.c = 250
                     Soil.gt = 21
                     Soil.E = 500000
-                    If Code.Contains("sandstone") Then
+                    If Name.Contains("sandstone") Then
                         Soil.c = 1050
                         Soil.Bond = 250
                         Soil.RockQu = 2100
                         Soil.E = 580000
                         Soil.FR = 30
                     End If
-                    If Code.Contains("mudstone") Then
+                    If Name.Contains("mudstone") Then
                         Soil.c = 100
                         Soil.Bond = 250
                         Soil.RockQu = 500
@@ -1038,7 +1040,7 @@ Partial Module MOD_ImportDingo
 
                 Case "LMBE"
                     ' The variant is chosen from the full mainCode because Code is "LMBE" for all
-                    ' of them.
+                    ' of these variants.
                     Select Case mainCode
                         Case "LMBE_WRB"
                             Soil.SoilType = 1
@@ -1383,10 +1385,10 @@ Partial Module MOD_ImportDingo
 
             If Soil.SoilType = 1 Then
                 If Soil.FRpeak = 0 Then
-                    ' Derived peak angle when none was set: atan of FRcv in radians divided by
+                    ' Derived peak angle when none was set: atan of tan(FRcv) divided by
                     ' 1.5, converted to degrees and rounded to 0.1. For example, FRcv 30 gives
-                    ' 0.5236/1.5 = 0.349, atan 0.3358 rad, so 19.2.
-                    Soil.FRpeak = Math.Round(DEG(Math.Atan(RAD(Soil.FRcv) / 1.5)), 1)
+                    ' 0.5774/1.5 = 0.3849, atan 0.3674 rad, so 21.1.
+                    Soil.FRpeak = Math.Round(DEG(Math.Atan(Math.Tan(RAD(Soil.FRcv)) / 1.5)), 1)
                 End If
                 ' Type 1 layers are always treated as undrained, and IsDrained is kept as the
                 ' opposite flag.
