@@ -443,7 +443,7 @@ Partial Friend Module MOD_ImportDingo
                 cptLog.nKT = 15
 
                 ' Sort CPT data points by depth
-                Dim sortedPoints = group.OrderBy(Function(p) p.Depth).ToList()
+                Dim sortedPoints = group.Where(Function(p) p.Depth.HasValue AndAlso (p.QtValue.HasValue OrElse p.QcValue.HasValue)).OrderBy(Function(p) p.Depth).ToList()
 
 
                 cptLog.WaterDepth = waterLevel
@@ -460,7 +460,7 @@ Partial Friend Module MOD_ImportDingo
                 End If
                 cptLog.z = refElevation
 
-                ' There is one slot per point. A point skipped below leaves its slot Nothing.
+                ' There is one slot per point. Points without a depth, or without both qt and qc, were dropped above.
                 ReDim cptLog.Samples(sortedPoints.Count - 1)
                 For i As Integer = 0 To sortedPoints.Count - 1
                     Dim point As CPTDataPointDingo = sortedPoints(i)
