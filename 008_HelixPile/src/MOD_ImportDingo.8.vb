@@ -154,6 +154,7 @@ Partial Module MOD_ImportDingo
                 ' borehole, discards every profile and leaves the empty list assigned above.
                 P3.SuProfiles = Me.ParseTriaxialTestDataFromDingo(d.TriaxialTests, d)
             Catch ex As Exception
+                Console.WriteLine("Triaxial test import error: " & ex.Message)
             End Try
         End Sub
 
