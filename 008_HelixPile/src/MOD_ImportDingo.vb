@@ -260,6 +260,16 @@ Partial Module MOD_ImportDingo
 			Return Nothing ' Not found
 		End Function
 
+		Private Function GetTestByPileAndId(tests As List(Of DingoPileTest), pileId As String, testId As String) As DingoPileTest
+			If tests Is Nothing OrElse String.IsNullOrEmpty(testId) Then Return Nothing
+
+			For Each test In tests
+				If test.PileId = pileId AndAlso test.TestId = testId Then Return test
+			Next
+
+			Return Nothing
+		End Function
+
 		''' <summary>
 		''' NEW improved method to convert Dingo Tables to Deep-Fnd 
 		''' </summary>
@@ -368,7 +378,7 @@ Partial Module MOD_ImportDingo
 					loadTest.PY = ExtractPYDataFromDingoTests(tests)
 					loadTests.Add(loadTest)
 					' Find the full pile test info...
-					Dim pileTestInfo As DingoPileTest = GetTestById(d.PileTests, testId)
+					Dim pileTestInfo As DingoPileTest = GetTestByPileAndId(d.PileTests, pileId, testId)
 					' To determine load type, use the Dingo pile test record and add later Loads + S data per Pile ID and TestID, if passed
 
 					loadTest.LoadTestType = LoadTypesSelection.StaticLoadTest
@@ -429,7 +439,7 @@ Partial Module MOD_ImportDingo
 					loadTest.PY = ExtractPYDataFromDingoTests(tests)
 					lateralLoadTests.Add(loadTest)
 					' Find the full pile test info...
-					Dim pileTestInfo As DingoPileTest = GetTestById(d.PileTests, testId)
+					Dim pileTestInfo As DingoPileTest = GetTestByPileAndId(d.PileTests, pileId, testId)
 					' To determine load type, use the Dingo pile test record and add later Loads + S data per Pile ID and TestID, if passed
 
 					loadTest.LoadTestType = LoadTypesSelection.StaticLoadTest
