@@ -23,9 +23,9 @@ Partial Module MOD_ImportFHWAdatabase
             Dim pileLengthM As Double = If(foundation.Length.HasValue, foundation.Length.Value / 1000.0, 0.0)
             If pileLengthM <= 0 Then
                 ' Abs makes the order of ground and tip elevation irrelevant; the difference is
-                ' divided by 100, unlike Length, which is divided by 1000.
+                ' divided by 1000, like Length.
                 pileLengthM = Math.Abs((If(foundation.GroundElevation.HasValue, foundation.GroundElevation.Value, 0.0) -
-                                If(foundation.TipElevation.HasValue, foundation.TipElevation.Value, 0.0)) / 100.0)
+                                If(foundation.TipElevation.HasValue, foundation.TipElevation.Value, 0.0)) / 1000.0)
             End If
 
             ' Calculate number of 12-foot (3.66m) sections needed
@@ -85,7 +85,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Set the type and name
                 concreteSection.Type = ConcreteSection.SectionType.CAISSON
-                concreteSection.Name = $"Section {i + 1} CHS{Math.Round(stepDiameter, 1)}x{Math.Round(stepThickness, 1)}"
+                concreteSection.Name = $"Section {i} CHS{Math.Round(stepDiameter, 1)}x{Math.Round(stepThickness, 1)}"
 
                 ' Add to collection
                 pileSections.Add(concreteSection)
