@@ -110,12 +110,15 @@ Partial Module MOD_ImportFHWAdatabase
             For i As Integer = 0 To loadTests.Count - 1
                 P3.LoadTestRecords(i) = loadTests(i)
 
-                ' Correct LoadType based on DisplacementSum
-                P3.LoadTestRecords(i).LoadType = P3.LoadTestRecords(i).GetLoadTypeFromDisplacementSum()
+                ' Correct LoadType based on DisplacementSum; the displacements were made positive
+                ' above, so a test imported as tension keeps its direction.
+                P3.LoadTestRecords(i).LoadType = If(P3.LoadTestRecords(i).IsTensionTest, LoadTest.LoadType_T, P3.LoadTestRecords(i).GetLoadTypeFromDisplacementSum())
 
                 ' Set IsTensionTest flag based on the determined load type
-                If P3.LoadTestRecords(i).LoadType = LoadTest.LoadTypeFlag.AxialTension Then
+                If P3.LoadTestRecords(i).LoadType = LoadTest.LoadType_T Then
                     P3.LoadTestRecords(i).IsTensionTest = True
+                Else
+                    P3.LoadTestRecords(i).IsTensionTest = False
                 End If
             Next
             Console.WriteLine($"Created {loadTests.Count} axial load test records with proper units (kN, cm)")
@@ -303,6 +306,8 @@ Partial Module MOD_ImportFHWAdatabase
 
             Dim mergedNames As New List(Of String)
             mergedNames.Add(baseLoadTest.Name)
+            Dim mergedIndexes As New List(Of Integer)
+            mergedIndexes.Add(ld(0))
 
             ' Process each subsequent load test to merge
             For i As Integer = 1 To ld.Count - 1
@@ -332,6 +337,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Merge this continuation test
                 MergeSingleContinuationTest(baseLoadTest, continuationLoadTest, startIndex)
                 mergedNames.Add(continuationLoadTest.Name)
+                mergedIndexes.Add(ld(i))
 
                 Console.WriteLine($"Merged continuation test {continuationLoadTest.Name} into {baseLoadTest.Name}")
             Next
@@ -343,6 +349,7 @@ Partial Module MOD_ImportFHWAdatabase
                     mergedName &= $" - Merge ({mergedNames(i)})"
                 Next
                 baseLoadTest.Name = mergedName
+                ld.RemoveAll(Function(x) Not mergedIndexes.Contains(x))
                 Console.WriteLine($"Created merged test: {baseLoadTest.Name}")
                 Return True
             End If
