@@ -373,9 +373,9 @@ Partial Module MOD_ImportFHWAdatabase
                 Return ConvertToDaldaDexMetric(value, sourceUnit, targetQuantityType)
             Catch ex As Exception
                 Console.WriteLine(String.Format("Error converting field {0}: {1}", key, ex.Message))
-                ' Any failure returns the value still in its stored unit, which looks the same as
-                ' a converted result. Only the console line shows that it was not converted.
-                Return value
+                ' Any failure returns Nothing rather than the value still in its stored unit, so it
+                ' cannot be mistaken for a converted result.
+                Return Nothing
             End Try
         End Function
 
@@ -396,7 +396,7 @@ Partial Module MOD_ImportFHWAdatabase
             Try
                 ' Matching here is case-insensitive, unlike the ConversionToSI keys. A Nothing
                 ' targetQuantityType or sourceUnit throws on ToLower and ends in the Catch, which
-                ' returns the value unconverted.
+                ' returns Nothing.
                 Select Case targetQuantityType.ToLower()
                     Case "force"
                         ' e.g. 1334500 N / 1000 = 1334.5 kN.
@@ -416,7 +416,7 @@ Partial Module MOD_ImportFHWAdatabase
                 Return ConvertToDaldaDexMetric(value, sourceUnit, targetQuantityType)
             Catch ex As Exception
                 Console.WriteLine(String.Format("Error converting load test value {0} {1}: {2}", value, sourceUnit, ex.Message))
-                Return value
+                Return Nothing
             End Try
         End Function
 
