@@ -198,8 +198,7 @@ ORDER BY lng_KeyDeepFoundation, lng_KeyLoadTest", foundationKeys)
             Dim displacementColumn As String = "dbl_DisplGeneric"
 
             ' For Statnamic tests (STAT), use the dedicated Statnamic table
-            If testType IsNot Nothing AndAlso
-           (testType.ToUpper().Contains("STA") OrElse testType.ToUpper().Contains("STAT")) Then
+            If IsStatnamicTest(testType) Then
                 tableName = "tbl_LoadTestStatnamic"
                 loadColumn = "dbl_StatnamicForce"
                 displacementColumn = "dbl_StatnamicDisplacement"
@@ -232,6 +231,7 @@ ORDER BY lng_KeyDeepFoundation, lng_KeyLoadTest", foundationKeys)
                     End Using
                 End Using
             Catch ex As Exception
+                Console.WriteLine($"Error getting load test steps: {ex.Message}")
             End Try
 
             Return steps
