@@ -193,7 +193,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             s.Name = CreateSoilKeyFromExplorationLayer(explorationLayer)
             s.Description = explorationLayer.LayerDescription
-            If s.Description.StartsWith("Stiff gray clay with organic matter") Then
+            If s.Description IsNot Nothing AndAlso s.Description.StartsWith("Stiff gray clay with organic matter") Then
                 s.Name = s.Name
             End If
             Dim usedDescriptionClassifier As Boolean = False
@@ -237,7 +237,7 @@ Partial Module MOD_ImportFHWAdatabase
                         s.kReese = descriptionSoil.kReese
                         s.e50 = descriptionSoil.e50
                         s.OCR = descriptionSoil.OCR
-                        s.KoNC = s.KoNC
+                        s.KoNC = descriptionSoil.KoNC
                         usedDescriptionClassifier = True
 
                         Console.WriteLine($"Used description classifier for exploration soil: {s.Name} -> Type: {s.SoilType}")
