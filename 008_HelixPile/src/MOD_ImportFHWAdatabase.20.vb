@@ -63,8 +63,7 @@ Partial Module MOD_ImportFHWAdatabase
             
             ' If no data found, return empty list
             If rawData.Count = 0 Then
-                ' This covers no rows, rows that were all filtered out as zero, and a query that
-                ' failed inside GetRawStatnamicData.
+                ' This covers no rows and rows that were all filtered out as zero.
                 Console.WriteLine($"No Statnamic data found for test {loadTestKey}")
                 Return New List(Of FHWALoadTestStep)()
             End If
@@ -125,8 +124,8 @@ Partial Module MOD_ImportFHWAdatabase
             preference As StatnamicAnalysisPreference
         ) As List(Of FHWALoadTestStep)
             
-            ' Rows are added only while the reader runs, so this is returned as-is, possibly
-            ' partial, when an error is caught.
+            ' Rows are added only while the reader runs; an error is logged and rethrown, so a
+            ' partial list is never returned.
             Dim rawData As New List(Of FHWALoadTestStep)
             
             Dim commandText As String = "
@@ -150,8 +149,8 @@ Partial Module MOD_ImportFHWAdatabase
         AND lng_KeyLoadTest = ?
         ORDER BY lng_KeyLoadStep"
 
-            ' Any failure is printed and swallowed, and the rows read before it are still
-            ' returned. Callers therefore see a partial or empty list rather than an exception.
+            ' Any failure is printed and then rethrown, so callers see an exception rather than
+            ' a partial list.
             Try
                 Using command As System.Data.IDbCommand = dbConnection.CreateCommand(commandText, connection)
                     ' The query uses positional ? markers, so the parameters must be added in the
@@ -224,6 +223,7 @@ Partial Module MOD_ImportFHWAdatabase
                 
             Catch ex As Exception
                 Console.WriteLine($"Error getting raw Statnamic data: {ex.Message}")
+                Throw
             End Try
             
             Return rawData
@@ -373,7 +373,7 @@ Partial Module MOD_ImportFHWAdatabase
         ''' Private method to get Osterberg load test data with current unit handling
         ''' </summary>
         Private Function GetOsterbergLoadTestData(connection As System.Data.IDbConnection, projectKey As Integer, foundationKey As Integer, loadTestKey As Integer) As List(Of FHWALoadTestStep)
-            ' Returned even after a caught error, holding whatever rows were read before it.
+            ' Returned only when reading finished; a caught error is logged and rethrown.
             Dim testData As New List(Of FHWALoadTestStep)
 
             Dim commandText As String = "
@@ -470,6 +470,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             Catch ex As Exception
                 Console.WriteLine($"Error getting Osterberg load test data: {ex.Message}")
+                Throw
             End Try
 
             Return testData
