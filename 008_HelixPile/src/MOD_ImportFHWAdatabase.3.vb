@@ -481,8 +481,6 @@ Partial Module MOD_ImportFHWAdatabase
         ' Set drainage conditions
         s.IsDrained = True ' Default
 
-        s.kReese = 8000
-
         ' Calculate e50 if not set (from NSPT correlation or default)
         If s.e50 <= 0 Then
             s.e50 = 0.02 ' Default value use NSPT correlation or optional for stiff Saturated clays
@@ -529,6 +527,8 @@ Partial Module MOD_ImportFHWAdatabase
 
         End Select
 
+        If s.kReese <= 0 Then s.kReese = 8000
+
         ' Set hydraulic conductivity defaults
         s.Kx = If(s.SoilType = 1, 1.0E-8, 1.0E-5)
         ' Kz is 3e-9 for clay and 3e-6 for every other type.
@@ -561,7 +561,7 @@ Partial Module MOD_ImportFHWAdatabase
         For Each cpt In projectData.CPTData
             If Math.Abs(cpt.Depth - soil.SVtot / soil.gt) < 5.0 Then
                 If cpt.SleeveFriction.HasValue Then soil.qS = cpt.SleeveFriction.Value
-                soil.qC = cpt.ConeResistance.Value
+                If cpt.ConeResistance.HasValue Then soil.qC = cpt.ConeResistance.Value
 
                 ApplyCPTCorrelations(soil)
                 Exit For
@@ -684,7 +684,7 @@ Partial Module MOD_ImportFHWAdatabase
 
         ' Set other properties with soil type-aware defaults
         SetDefaultSoilProperties(defaultSoil, P3)
-        ' This runs after the sand defaults, so v ends at 0.35, kReese at 8000 rather than 10000,
+        ' This runs after the sand defaults, so v ends at 0.35, kReese stays at 10000,
         ' and IsDrained stays True.
         SetAnalysisParameters(defaultSoil)
 
