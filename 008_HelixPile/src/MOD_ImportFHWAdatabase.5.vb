@@ -209,9 +209,9 @@ Partial Module MOD_ImportFHWAdatabase
 
                     ' The design section array grows on demand, so index iFound can be read on the
                     ' next line.
-                    If iFound > P3.DesignSections.GetUpperBound(0) Then
+                    Do While iFound > P3.DesignSections.GetUpperBound(0)
                         ADD_DesignSection(P3.DesignSections, False)
-                    End If
+                    Loop
                     Dim designSection = P3.DesignSections(iFound)
                     MODprojectInfo.CopyProjectInfoLocationData(P3.GeneralInfo, designSection.ProjectInfo)
                     MODprojectInfo.CopyProjectInfoLocationData(P3.GeneralInfo, designSection.MyInfo)
