@@ -349,13 +349,11 @@ Partial Module MOD_ImportFHWAdatabase
                             ' Try to match by pile designation or key
                             Dim matchesPile = False
 
-                            ' The first primary match is looser than the later checks: it also
-                            ' accepts any name that contains the designation as a substring. If
-                            ' the designation is Nothing, Contains throws, and the Catch then
-                            ' leaves stage 0 with no test.
+                            ' The first primary match uses the same whole-token name check as
+                            ' the later checks.
                             If LoadTestRecords(i).PileID = foundation.PileDesignation OrElse
                                LoadTestRecords(i).PileID = foundation.FoundationKey.ToString() OrElse
-                               LoadTestRecords(i).Name.Contains(foundation.PileDesignation) Then
+                               IsExactPileMatch(LoadTestRecords(i).Name, foundation.PileDesignation) Then
                                 matchesPile = True
                             End If
 
