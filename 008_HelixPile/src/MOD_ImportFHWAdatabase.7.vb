@@ -247,7 +247,7 @@ Partial Module MOD_ImportFHWAdatabase
         Else
             ' Clamps iDS into 1 to Count-1, so a list with one real boring always yields index 1.
             Dim lastBoring As Integer = borings.Count - 1
-            ds.BoringIndex = Math.Max(1, Math.Min(lastBoring, iDS))
+            ds.BoringIndex = Math.Min(lastBoring, Math.Max(1, iDS))
             Console.WriteLine($"No exploration assignment found for pile {foundation.PileDesignation}, using default boring")
             Return ds.BoringIndex
         End If
@@ -406,12 +406,12 @@ Partial Module MOD_ImportFHWAdatabase
                             ' A converted value that is missing throws here and in the lines
                             ' below, and the catch then returns Nothing.
                             beam.tf = (flangeDepth * 100).Value
-                            beam.tw = flangeDepth.Value
+                            beam.tw = (flangeDepth * 100).Value
                         End If
                         beam.D = (depth * 100).Value
                         beam.bf = (flangeWidth * 100).Value
-                        beam.Ixx = 1000
-                        beam.Iyy = 500
+                        beam.Ixx = (beam.bf * beam.D ^ 3 - (beam.bf - beam.tw) * (beam.D - 2 * beam.tf) ^ 3) / 12
+                        beam.Iyy = (2 * beam.tf * beam.bf ^ 3 + (beam.D - 2 * beam.tf) * beam.tw ^ 3) / 12
                         ' Area is the web between the flanges plus two flanges. For example, D=31,
                         ' bf=31, tf=tw=1.5 gives 28·1.5 + 2·31·1.5 = 135.
                         beam.A = (beam.D - beam.tf * 2) * beam.tw + 2 * beam.bf * beam.tf
