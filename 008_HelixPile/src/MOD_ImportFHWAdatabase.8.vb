@@ -78,9 +78,9 @@ Partial Module MOD_ImportFHWAdatabase
             If myBeam.tf = 0 And myBeam.D > 0 And myBeam.bf > 0 Then
                 ' Typical HP shapes: tw ≈ 60% of tf
                 myBeam.tf = DingoImporter.GetFlangeThickness(myBeam)
-                ' This overwrites any web thickness already converted above. For example, tf = 1.5
+                ' A web thickness already converted above is kept. For example, tf = 1.5
                 ' gives tw = 0.9.
-                myBeam.tw = myBeam.tf * 0.6
+                If myBeam.tw = 0 Then myBeam.tw = myBeam.tf * 0.6
             End If
             ' This runs after the estimate so that an estimated tf is reused. If tf is still 0, tw
             ' stays 0.
@@ -121,6 +121,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Set default pipe dimensions (will be overridden by FHWA data)
             Dim outerDiameter As Double = 30.0  ' cm
             Dim wallThickness As Double = 1.5   ' cm
+            Dim hasWallThickness As Boolean = False
             Dim hasConcrete As Boolean = False
 
             ' Extract section properties from FHWA data
@@ -143,6 +144,7 @@ Partial Module MOD_ImportFHWAdatabase
                     "tbl_DescriptionSteelPipe", "dbl_WallThickness")
                     If thicknessValue.HasValue AndAlso thicknessValue.Value > 0 Then
                         wallThickness = thicknessValue.Value * 100  ' Convert m to cm
+                        hasWallThickness = True
                     End If
                     ' This rounds whenever the key exists, even if conversion failed and the
                     ' default is still in use.
@@ -186,13 +188,13 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Calculate wall thickness from area if needed
-            If wallThickness = 0 AndAlso foundation.SectionProperties?.ContainsKey("CrossSectionArea") Then
+            If Not hasWallThickness AndAlso foundation.SectionProperties?.ContainsKey("CrossSectionArea") Then
                 Dim areaValue = FHWAUnitConverter.ConvertFHWAFieldToDaldaDex(
             CDbl(foundation.SectionProperties("CrossSectionArea")),
             "tbl_DescriptionSteelPipe",
             "dbl_CrossSectionArea")
-                If areaValue.HasValue Then
-                    wallThickness = GetPipeThickness(outerDiameter, CDbl(areaValue.Value))
+                If areaValue.HasValue AndAlso areaValue.Value > 0 Then
+                    wallThickness = GetPipeThickness(outerDiameter, CDbl(areaValue.Value) * 10000)  ' Convert m2 to cm2
                 End If
             End If
 
