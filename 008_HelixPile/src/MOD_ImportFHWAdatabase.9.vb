@@ -243,7 +243,7 @@ Partial Module MOD_ImportFHWAdatabase
             P3.Concrete(iConc).v = 0.2
             P3.Concrete(iConc).eru = 0.003
 
-            Console.WriteLine($"Created monotube concrete material: {Concrete(iConc).Name} with fc = {concreteStrength} MPa, E = {Concrete(iConc).E} MPa")
+            Console.WriteLine($"Created monotube concrete material: {P3.Concrete(iConc).Name} with fc = {concreteStrength} MPa, E = {P3.Concrete(iConc).E} MPa")
             Return iConc
 
         Catch ex As Exception
