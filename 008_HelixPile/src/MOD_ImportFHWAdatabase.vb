@@ -597,7 +597,7 @@ Partial Module MOD_ImportFHWAdatabase
         Try
             newSoil.Name = CreateSoilKey(fhwaSoil.USCSCode, fhwaSoil.SoilDescription)
             newSoil.Description = fhwaSoil.SoilDescription
-            If newSoil.Description.StartsWith("Stiff gray clay with organic matter") Then
+            If newSoil.Description IsNot Nothing AndAlso newSoil.Description.StartsWith("Stiff gray clay with organic matter") Then
                 newSoil.Name = newSoil.Name
             End If
 
