@@ -76,10 +76,10 @@ Partial Module MOD_ImportPILOTdatabase
                     Return New SPTRange(mean:=11, min:=7, max:=15)
 
                     ' Other Iowa-specific lithologies
-                ElseIf desc.Contains("stiff") And desc.Contains("silt") And Not desc.Contains("clay") Then
-                    Return New SPTRange(mean:=6, min:=3, max:=7)
                 ElseIf desc.Contains("stiff") And desc.Contains("sandy silt") Then
                     Return New SPTRange(mean:=6, min:=4, max:=8)  ' Overlaps with native sand/gravel
+                ElseIf desc.Contains("stiff") And desc.Contains("silt") And Not desc.Contains("clay") Then
+                    Return New SPTRange(mean:=6, min:=3, max:=7)
                 ElseIf desc.Contains("stiff") And desc.Contains("sandy clay") Then
                     Return New SPTRange(mean:=6, min:=4, max:=8)  ' Overlaps with native sand/gravel
 
@@ -102,11 +102,11 @@ Partial Module MOD_ImportPILOTdatabase
                     Return New SPTRange(mean:=11, min:=7, max:=15)
                 ElseIf desc.Contains("firm") And desc.Contains("gumbotil") Then
                     Return New SPTRange(mean:=12, min:=9, max:=15)
-                ElseIf desc.Contains("firm") And desc.Contains("glacial clay") And Not desc.Contains("very") Then
-                    Return New SPTRange(mean:=11, min:=7, max:=15)
                 ElseIf desc.Contains("firm") And desc.Contains("sandy glacial clay") And Not desc.Contains("very") Then
                     Return New SPTRange(mean:=13, min:=9, max:=15)
-                ElseIf desc.Contains("firm") And desc.Contains("very firm") And desc.Contains("glacial clay") Then
+                ElseIf desc.Contains("firm") And desc.Contains("glacial clay") And Not desc.Contains("very") Then
+                    Return New SPTRange(mean:=11, min:=7, max:=15)
+                ElseIf desc.Replace("very firm", "").Contains("firm") And desc.Contains("very firm") And desc.Contains("glacial clay") Then
                     Return New SPTRange(mean:=14, min:=11, max:=17)
                 ElseIf desc.Contains("very firm") And desc.Contains("glacial clay") And Not desc.Contains("sandy") Then
                     Return New SPTRange(mean:=24, min:=17, max:=30)
