@@ -130,6 +130,24 @@ Partial Module MOD_ImportPILOTdatabase
                             Optional askForOptimization As Boolean = True,
                             Optional SkipOptimization As Boolean = False,
                             Optional ModifyToMetric As Boolean = False)
+        ' Import the requested PILOT data
+        Dim importedTests As List(Of PILOTLoadTestRecord)
+
+        If testIDsToImport IsNot Nothing AndAlso testIDsToImport.Count > 0 Then
+            ' Import specific test IDs
+            importedTests = ImportSpecificPILOTTests(dbPath, testIDsToImport)
+        Else
+            ' Import with filters
+            importedTests = ImportFilteredPILOTLoadTests(dbPath, usableStaticOnly, usableDynamicOnly, recordCompleteOnly)
+        End If
+
+        ' Returns before any part of the project is changed.
+        If importedTests Is Nothing OrElse importedTests.Count = 0 Then
+            MessageBox.Show("No tests found matching the filter criteria.",
+                       "Import Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
+
         ' The import writes every value in unit system 1, so existing design sections are
         ' converted to system 1 before anything is added.
         If P3.GeneralInfo.UnitSystem <> 1 Then ModifyUnitsNew(P3.GeneralInfo.UnitSystem, 1, UnitConvert, True, P3.DesignSections, False)
@@ -154,25 +172,6 @@ Partial Module MOD_ImportPILOTdatabase
         ' match.
         P3.Soils.Add(New Soil(False)) ' Add blank soil at index 0
 
-        ' Import the requested PILOT data
-        Dim importedTests As List(Of PILOTLoadTestRecord)
-
-        If testIDsToImport IsNot Nothing AndAlso testIDsToImport.Count > 0 Then
-            ' Import specific test IDs
-            importedTests = ImportSpecificPILOTTests(dbPath, testIDsToImport)
-        Else
-            ' Import with filters
-            importedTests = ImportFilteredPILOTLoadTests(dbPath, usableStaticOnly, usableDynamicOnly, recordCompleteOnly)
-        End If
-
-        ' Returns before the project is rebuilt further, but after the existing soils, borings and
-        ' SPT records were already cleared.
-        If importedTests Is Nothing OrElse importedTests.Count = 0 Then
-            MessageBox.Show("No tests found matching the filter criteria.",
-                       "Import Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            Exit Sub
-        End If
-
         ' Create boring index counter
         Dim iBoring As Integer = -1
 
@@ -184,7 +183,7 @@ Partial Module MOD_ImportPILOTdatabase
         If importedTests.Count > 0 Then
             ' The project header fields come from the first imported test only.
             P3.GeneralInfo.Name = importedTests(0).ProjectNumber
-            If importedTests(0).DateTested.HasValue Then P3.GeneralInfo.MyYear = importedTests(0).DateTested.ToString
+            If importedTests(0).DateTested.HasValue Then P3.GeneralInfo.MyYear = importedTests(0).DateTested.Value.Year.ToString
             P3.GeneralInfo.MyState = "Iowa"
             P3.GeneralInfo.MyCountry = "USA"
             P3.GeneralInfo.MyCity = importedTests(0).Township & ", " & importedTests(0).County
@@ -205,9 +204,9 @@ Partial Module MOD_ImportPILOTdatabase
 
                 ' Import boring data
                 If Not ImportBoringDataFromSPT_PILOT(testRecord, P3) Then
-                    ' Runs only when the SPT-based import returns False, which happens only when
-                    ' it throws, for example when BoreholeSPTInformation is Nothing. An empty SPT
-                    ' list still returns True and adds a boring with only the surface layer.
+                    ' Runs only when the SPT-based import returns False, which happens when it
+                    ' throws, for example when BoreholeSPTInformation is Nothing, or when it adds
+                    ' no layer while an average soil profile is available.
                     ImportBoringDataFromPILOT(testRecord, P3)
 
                 End If
@@ -243,6 +242,7 @@ Partial Module MOD_ImportPILOTdatabase
         End If
 
         ' Create default boring if none were created
+        If P3.Borings.Count = 0 Then P3.Borings.Add(New Boring(False, False))
         If P3.Borings.Count = 1 Then CreateDefaultBoring(P3, 0)
 
         FixFHWAsoilsBorings(P3)
@@ -357,8 +357,13 @@ Partial Module MOD_ImportPILOTdatabase
              Double.TryParse(Regex.Replace(testRecord.WaterTableLocation, "[^\d.-]", ""), waterTableValue) AndAlso
              waterTableValue > 0 Then
                     ' The value is read as an elevation and turned into a depth below the boring
-                    ' top, e.g. 910 - 895 = 15.
-                    waterTableDepth = pileToeEL - waterTableValue
+                    ' top, e.g. 910 - 895 = 15. If the text says "below", the number is used as a
+                    ' depth instead; a negative result keeps the default depth.
+                    If testRecord.WaterTableLocation.ToLower.Contains("below") Then
+                        waterTableDepth = waterTableValue
+                    ElseIf pileToeEL - waterTableValue >= 0 Then
+                        waterTableDepth = pileToeEL - waterTableValue
+                    End If
                 End If
                 newBoring.DepthWaterTable = waterTableDepth
 
@@ -413,7 +418,7 @@ Partial Module MOD_ImportPILOTdatabase
                     mySoilLayer.LayerIndx = soilIndex
 
                     mySoilLayer.OCR = 1 '..assume vertically consolidated
-                    If mySoil.Name.ToLower.Contains("glacial") Or mySoil.Description.Contains("till") Then mySoilLayer.OCR = 2 '..glacially deposited
+                    If mySoil.Name.ToLower.Contains("glacial") Or mySoil.Description.ToLower.Contains("till") Then mySoilLayer.OCR = 2 '..glacially deposited
                     ' This is Jaky's Ko = 1 - sin(phi), with FR in degrees. It is recomputed on
                     ' the shared Soil for every layer that uses it.
                     mySoil.KoNC = 1 - Math.Sin(RAD(mySoil.FR))
@@ -475,6 +480,8 @@ Partial Module MOD_ImportPILOTdatabase
         Dim newSoil As New Soil(False)
         newSoil.Name = soilName
         newSoil.Description = layer.MaterialDescription
+        Dim layerN As Double
+        If Double.TryParse(layer.NAVG, layerN) Then newSoil.N60 = layerN
 
         ' Estimate soil properties based on soil type and N-value
         Dim soilClass = SoilClassifier.ClassifySoil(newSoil.Description)
@@ -524,6 +531,7 @@ Partial Module MOD_ImportPILOTdatabase
         Dim newSoil As New Soil(False)
         newSoil.Name = soilName
         newSoil.Description = layer.Description
+        newSoil.N60 = layer.AverageSPTValue
 
         ' Apply Iowa-specific SPT adjustments
         Dim region = SoilColorAssignment.RegionalSoilAdjustment.Region.Iowa
@@ -678,7 +686,8 @@ Partial Module MOD_ImportPILOTdatabase
 
     Private Function ImportBoringDataFromSPT_PILOT(testRecord As PILOTLoadTestRecord,
                                              ByRef P3 As Project3D_Deep) As Boolean
-        ' Returns True whenever no exception occurs, even if no layer was added.
+        ' Returns True whenever no exception occurs, except when no layer was added and an
+        ' average soil profile is available.
         Try
 
             Dim boringName As String = $"B-{testRecord.LabNumber}"
@@ -732,8 +741,8 @@ Partial Module MOD_ImportPILOTdatabase
 
                 lastRow += 1 '0-based
 
-                ' Rows with an empty description are skipped entirely, so their Depth is not added
-                ' to cumulativeDepth. Unlike the SPT record, rows are taken in list order, not
+                ' Rows with an empty description add no layer, but their Depth is still added to
+                ' cumulativeDepth. Unlike the SPT record, rows are taken in list order, not
                 ' sorted by SoilLayer.
                 If layer.Description <> "" Then
 
@@ -777,13 +786,14 @@ Partial Module MOD_ImportPILOTdatabase
 
                     newBoring.MyLayers.Add(mySoilLayer)
 
-                    cumulativeDepth += layer.Depth
-
                 End If
+
+                cumulativeDepth += layer.Depth
 
             Next
 
             ' Add to project
+            If layerNumber = 0 AndAlso testRecord.AverageSoilProfile IsNot Nothing AndAlso testRecord.AverageSoilProfile.Count <> 0 Then Return False
             If P3.Borings.Count = 0 Then P3.Borings.Add(New Boring(False, False))
             ' Index 0 holds a placeholder boring, so the first imported boring lands at index 1.
             P3.Borings.Add(newBoring)
