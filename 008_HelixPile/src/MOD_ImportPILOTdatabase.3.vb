@@ -155,9 +155,6 @@ Partial Module MOD_ImportPILOTdatabase
     Private Sub SetAnalysisParameters(ByRef s As Soil)
         ' Set flags based on soil type
         s.IsDrained = True
-        ' Resets kReese to 30 on every call, replacing any per-type value set earlier, so the "<=
-        ' 0" checks below see 30.
-        s.kReese = 30
         If s.e50 <= 0 Then s.e50 = 0.02 ' Default for clay strain at 50% stress
         ' Set analysis type and model based on soil type
         Select Case s.SoilType
@@ -193,6 +190,8 @@ Partial Module MOD_ImportPILOTdatabase
                 If s.kReese <= 0 Then s.kReese = 250
                 s.v = 0.15 ' Default Poisson's ratio for rock
         End Select
+        ' Types without their own fallback get 30 when kReese is not set.
+        If s.kReese <= 0 Then s.kReese = 30
 
         ' Set typical Kx and Kz values for permeability
         s.Kx = If(s.SoilType = SoilType.Clay, 0.00000001, 0.00001)
@@ -724,7 +723,7 @@ Partial Module MOD_ImportPILOTdatabase
         Try
             ' Create MOD_LoadTest object for static test
             Dim staticLoadTest As New LoadTest() With {
-                .Name = $"Static-{testRecord.LabNumber}",
+                .Name = $"Static ({testRecord.LabNumber})",
                 .LoadTestType = LoadTestType.Static,
                 .LoadType = 1, ' 1=Top, 2=Bottom
                 .IsTensionTest = False,
