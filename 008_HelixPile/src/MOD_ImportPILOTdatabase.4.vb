@@ -81,6 +81,7 @@ Partial Module MOD_ImportPILOTdatabase
 
             Dim mergedNames As New List(Of String)
             mergedNames.Add(mainTest.Name)
+            Dim mergedIndexes As New List(Of Integer)
 
             ' Look through all other load tests
             For i = 1 To ld.Count - 1
@@ -107,6 +108,7 @@ Partial Module MOD_ImportPILOTdatabase
                             ' and merge.
                             MergeSingleContinuationTest(mainTest, continuationTest, continuationStart)
                             mergedNames.Add(continuationTest.Name)
+                            mergedIndexes.Add(iLdTi)
                             Console.WriteLine(String.Format("Merged continuation test {0} into {1}", continuationTest.Name, mainTest.Name))
                         End If
                     End If
@@ -121,6 +123,9 @@ Partial Module MOD_ImportPILOTdatabase
                     newName += String.Format(" - Merge ({0})", mergedNames(i))
                 Next
                 mainTest.Name = newName
+                ' Keep only the main test and the records actually merged into it in the list.
+                Dim mainIndex = ld.Item(0)
+                ld.RemoveAll(Function(x) x <> mainIndex AndAlso Not mergedIndexes.Contains(x))
                 Console.WriteLine(String.Format("Created merged test: {0}", mainTest.Name))
                 Return True
             End If
@@ -365,7 +370,7 @@ Partial Module MOD_ImportPILOTdatabase
     ''' </summary>
     Private Sub ImportPilesFromPilotRevised(ByVal projectData As PILOTLoadTestRecord, ByRef P3 As Project3D_Deep, ByRef iBORING As Integer, ByRef iDS As Integer)
         ' FHWA pile import using existing PILOT import methodology
-        If projectData?.StaticLoadTestResults IsNot Nothing OrElse projectData.StaticLoadTestRemarks.Count() <> 0 Then
+        If projectData?.StaticLoadTestResults IsNot Nothing OrElse (projectData?.StaticLoadTestRemarks IsNot Nothing AndAlso projectData.StaticLoadTestRemarks.Count() <> 0) Then
             Try
                 ' Initialize variables needed for PILOT-style import
                 Dim ILdT As Integer = -1
@@ -487,7 +492,7 @@ Partial Module MOD_ImportPILOTdatabase
                             End If
                         End If
 
-                        If projectData.Section.Contains("MONOTUBE") AndAlso iNonHfixEnd - iNonHfixStart = 2 Then
+                        If projectData.Section IsNot Nothing AndAlso projectData.Section.Contains("MONOTUBE") AndAlso iNonHfixEnd - iNonHfixStart = 2 Then
                             Lincrement = Math.Min(5.0, Math.Max(1.0, PILE.MyPile.Lfix - 1.0)) ' Length of the top section
                             taperLowerSection = True
                             Console.WriteLine(String.Format("Monotube pile with taper: DL = {0} m, taperLowerSection = {1}", Lincrement, taperLowerSection))
