@@ -52,6 +52,9 @@ Partial Module MOD_ImportPILOTdatabase
         If sectionTypeCode.Contains("PIPE") Then
             pileSectionType = "PIPE"
         End If
+        If sectionTypeCode.Contains("PIPE") AndAlso (sectionTypeCode.Contains("CIP") OrElse sectionTypeCode.Contains("CAST")) Then
+            pileSectionType = "CMP"
+        End If
         If sectionTypeCode.Contains("TIMBER") Or sectionTypeCode.Contains("WOOD") Then
             pileSectionType = "TIMBER"
         End If
@@ -703,7 +706,7 @@ Partial Module MOD_ImportPILOTdatabase
             ' Handle steel beam name retrieval (following aashtoHYsoils pattern)
             Dim ThisSteelSection As String
             ' The beam name is the pile type with spaces removed, so "HP 12x53" is looked up as
-            ' "HP12x53". Any type without "HP" uses HP10x42.
+            ' "HP12x53". Any type without "HP" uses the Section name when it holds "HP", else HP10x42.
             If Not foundation.PileType Is Nothing AndAlso foundation.PileType.ToUpper.Contains("HP") Then
                 ThisSteelSection = foundation.PileType.Replace(" ", "")
                 If GetSteelBeamFromDataBaseNew(ThisSteelSection, m_steel, False, targetUnitSystem, True) Then
@@ -711,6 +714,14 @@ Partial Module MOD_ImportPILOTdatabase
                 Else
                     ' If the named beam is not found, HP10x42 is loaded instead. The result of
                     ' that second lookup is not checked.
+                    m_steel.Name = "HP10x42"
+                    GetSteelBeamFromDataBaseNew("HP10x42", m_steel, False, targetUnitSystem, True)
+                End If
+            ElseIf Not foundation.Section Is Nothing AndAlso foundation.Section.ToUpper.Contains("HP") Then
+                ThisSteelSection = foundation.Section.Replace(" ", "")
+                If GetSteelBeamFromDataBaseNew(ThisSteelSection, m_steel, False, targetUnitSystem, True) Then
+                    m_steel.Name = ThisSteelSection
+                Else
                     m_steel.Name = "HP10x42"
                     GetSteelBeamFromDataBaseNew("HP10x42", m_steel, False, targetUnitSystem, True)
                 End If
