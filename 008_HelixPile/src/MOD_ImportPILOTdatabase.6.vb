@@ -267,7 +267,7 @@ Partial Module MOD_ImportPILOTdatabase
             For I01 As Integer = 0 To P3.Concrete.GetUpperBound(0)
                 ' The first material within 1 ksi of 5.0 (above 4.0 and below 6.0) is returned,
                 ' and nothing is changed or created.
-                If Math.Abs(Concrete(I01).Fc - concreteThickness) < 1 Then
+                If Math.Abs(P3.Concrete(I01).Fc - concreteThickness) < 1 Then
                     Return I01
                 End If
             Next
@@ -276,7 +276,7 @@ Partial Module MOD_ImportPILOTdatabase
             If iConc > P3.Concrete.GetUpperBound(0) Then
                 Dim L90 As Integer = P3.Concrete.GetUpperBound(0) + 1
                 ReDim Preserve P3.Concrete(L90)
-                MOD_Materials.Copy_Material(Concrete(L90 - 1), Concrete(L90))
+                MOD_Materials.Copy_Material(P3.Concrete(L90 - 1), P3.Concrete(L90))
                 iConc = L90
             End If
 
@@ -286,7 +286,7 @@ Partial Module MOD_ImportPILOTdatabase
             ' 57000 × √5.0 ≈ 127,460.
             P3.Concrete(iConc).E = 57000.0 * Math.Sqrt(concreteThickness) ' elastic modulus
             P3.Concrete(iConc).FcTP = 10.0
-            P3.Concrete(iConc).g = 24
+            P3.Concrete(iConc).g = 0.15
             P3.Concrete(iConc).v = 0.2
             P3.Concrete(iConc).eru = 0.003
 
