@@ -338,7 +338,8 @@ Partial Module MOD_ImportPILOTdatabase
 
             Dim gravelPos As Integer = -1
             If hasPrimaryGravel Then
-                gravelPos = GetLastKeywordPosition(primaryDescription, GravelNoun)
+                gravelPos = Math.Max(GetLastKeywordPosition(primaryDescription, GravelNoun),
+                                     GetLastKeywordPosition(primaryDescription, "boulder"))
             End If
 
             ' Determine the primary soil type based on the position of the last component
@@ -467,7 +468,8 @@ Partial Module MOD_ImportPILOTdatabase
                         secondaryComponents.Add(MODsoils.SOIL_TYPE_SAND)
                     End If
 
-                    If (ContainsKeyword(cleanSecondary, GravelNoun) OrElse ContainsKeyword(cleanSecondary, "boulder")) AndAlso
+                    If (ContainsKeyword(cleanSecondary, GravelNoun) OrElse ContainsKeyword(cleanSecondary, "boulder") OrElse
+                        ContainsKeyword(cleanSecondary, "boulders")) AndAlso
                    primarySoilType <> MODsoils.SOIL_TYPE_GRAVEL AndAlso
                    Not secondaryComponents.Contains(MODsoils.SOIL_TYPE_GRAVEL) Then
                         secondaryComponents.Add(MODsoils.SOIL_TYPE_GRAVEL)
@@ -714,7 +716,7 @@ Partial Module MOD_ImportPILOTdatabase
 
             ' Non-sandy lean clays behave more plastically
             If Not classification.OriginalDescription.ToLower().Contains("slc") AndAlso
-           classification.OriginalDescription.ToLower().Contains("lc") Then
+           ContainsKeyword(classification.OriginalDescription.ToLower(), "lc") Then
                 soil.Su *= 1.5
             End If
 
