@@ -933,8 +933,10 @@ Partial Module MOD_ImportPILOTdatabase
             Dim _hue As Single = inputColor.GetHue()         ' 0-360 degrees
             ' The hue comes from Color.GetHue in degrees. The shift below wraps past 360, so 340
             ' plus a 0.1 shift (36 degrees) becomes 16.
-            Dim _saturation As Single = inputColor.GetSaturation() ' 0-1
-            Dim _brightness As Single = inputColor.GetBrightness() ' 0-1
+            Dim _max As Integer = Math.Max(inputColor.R, Math.Max(inputColor.G, inputColor.B))
+            Dim _min As Integer = Math.Min(inputColor.R, Math.Min(inputColor.G, inputColor.B))
+            Dim _saturation As Single = If(_max = 0, 0.0F, CSng((_max - _min) / _max)) ' 0-1
+            Dim _brightness As Single = CSng(_max / 255) ' 0-1
 
             ' Shift hue by the specified amount
             _hue = CSng(((_hue + (shift * 360)) Mod 360))
