@@ -115,9 +115,8 @@ Partial Module MOD_ImportPILOTdatabase
                 End Using
             End Using
         Catch ex As Exception
-            ' On failure the dictionary is returned empty or partly filled. Every later lookup
-            ' that misses then resolves to "" rather than raising an error.
-            Console.WriteLine($"Error loading pile types: {ex.Message}")
+            ' On failure the error is raised to the caller with the original exception attached.
+            Throw New Exception($"Error loading pile types: {ex.Message}", ex)
         End Try
 
         Return pileTypes
@@ -429,7 +428,7 @@ Partial Module MOD_ImportPILOTdatabase
                 End Using
             End Using
         Catch ex As Exception
-            Console.WriteLine($"Error loading static load test results for record {recordID}: {ex.Message}")
+            Throw New Exception($"Error loading static load test results for record {recordID}: {ex.Message}", ex)
         End Try
 
         Return results
