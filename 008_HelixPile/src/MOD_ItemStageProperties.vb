@@ -72,6 +72,10 @@ Public Class ItemStageProperties
         L.DrainagePercent = Me.DrainagePercent
         L.UseInternalPressure = Me.UseInternalPressure
         L.InternalPressure = Me.InternalPressure
+        L.InternalPressure_dp_dz = Me.InternalPressure_dp_dz
+        L.UsefacePressure = Me.UsefacePressure
+        L.facePressure = Me.facePressure
+        L.facePressure_dp_dz = Me.facePressure_dp_dz
 
         Return L
 
@@ -273,7 +277,7 @@ Public Class ItemStageProperties
     End Function
 
     Public Shared Function ReturnItemIndexApplicableUpToStage(ByRef L As List(Of ItemStageProperties), ByRef MyN As Integer) As Integer
-        If L Is Nothing Then Return 0
+        If L Is Nothing Then Return -1
         Dim ii As Integer = -1
         Dim n As Integer = -1
         Dim ii_all As Integer = -1
