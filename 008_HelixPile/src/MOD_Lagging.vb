@@ -1085,7 +1085,7 @@ keepgoing:
                                     S(2, j) = CStr(System.Math.Round(P3.TimberLaggingSections(WSEC(WsecIndex).LagIndex_Timber).Thick, 5))
                                     S(3, j) = CStr(System.Math.Round(P3.TimberLaggingSections(WSEC(WsecIndex).LagIndex_Timber).Sxx, 5))
                                     S(4, j) = "N/A"
-                                    S(5, j) = "Timber: " & P3.Timber(P3.TimberLaggingSections(MyW.LagIndex_Timber).TimberMat_Index).Name   'mat
+                                    S(5, j) = "Timber: " & P3.Timber(P3.TimberLaggingSections(WSEC(WsecIndex).LagIndex_Timber).TimberMat_Index).Name   'mat
                                 Case 1    'conc
                                     S(1, j) = P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Name
                                     S(2, j) = CStr(System.Math.Round(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.H, 5))
@@ -1266,8 +1266,8 @@ keepgoing:
                     End If
                     MateriCa = ConcreteCodes(P3.DesignSections(0).ConcCodeIndex).Fb
                     VFrFvc_ACI318(0, P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Fc, 0.85, MyI.UnitSystem, MyI, True, False)
-                    Mcap = Mu_RectConc(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, Lvolt, MyI.UnitSystem, MateriCa)
-                    Vcap = Vconc_Cap_Slab(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, 2, 0, MyI)
+                    Mcap = Mu_RectConc(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, Lvolt, MyI.UnitSystem, MateriCa) / (P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Bf * MyI.ConvDX)
+                    Vcap = Vconc_Cap_Slab(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, 2, 0, MyI) / (P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Bf * MyI.ConvDX)
                 Case 2
                     FT = WSEC(WsecIndex).Lag_SteelFy
                     Dim MyT As TimberLagging = New TimberLagging(" ", 0, 0)
@@ -1365,7 +1365,7 @@ keepgoing:
 
             For i = 0 To MyWLres.Nd
                 'f plate is below the excavated surface ignore it
-                If MyW.EL(i) < PL Then Exit For
+                If MyWLres.RES.EL(i) < PL Then Exit For
                 If MyWLres.RES.EL(i) < MyW.Bottom Then Exit For
                 'f plate is above the surface? ignore it
                 If MyWLres.RES.EL(i) > MyW.Top Then GoTo 1224
@@ -1409,7 +1409,7 @@ keepgoing:
         cantilever = (MyWE.LagPressure(MyN) * Span ^ 2) / 8
 
         If ANGLEARCH <> 0 Then
-            Presults = ((MyWres.RES.LagPressure(MyN) * Span) / 2) * System.Math.Sin(ANGLEARCH)
+            Presults = ((MyWE.LagPressure(MyN) * Span) / 2) * System.Math.Sin(ANGLEARCH)
             If DR_Side = 1 Then Presults = -Presults
         End If
         Vresults = ((MyWE.LagPressure(MyN) * Span) / 2) * Math.Cos(ANGLEARCH)
