@@ -522,6 +522,8 @@ Module MOD_LineLoading
             y1 *= U.L
             x2 *= U.L
             y2 *= U.L
+            z1 *= U.L
+            z2 *= U.L
             For Each l In Load
                 l.ModifyUnits(U, DoRound)
             Next
@@ -552,9 +554,11 @@ Module MOD_LineLoading
         Public Sub SetActive(ByVal val As Boolean, ByVal i1 As Integer, ByVal i2 As Integer)
             Dim nLoads As Integer = Load.Count - 1
             If i2 > nLoads Then
-                ' AdjustForNumberOfStages takes a last index, so passing i2 aims for i2 + 1
-                ' entries, which makes Load(i2) the final one.
-                AdjustForNumberOfStages(i2)
+                ' New entries are added up to index i2, each copying the previous stage, which
+                ' makes Load(i2) the final one.
+                For j = nLoads + 1 To i2
+                    AddStage()
+                Next
             End If
             For i = i1 To i2
                 Load(i).IsActive = val
