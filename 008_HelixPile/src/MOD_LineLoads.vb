@@ -56,6 +56,7 @@ Module MOD_LineLoads
                 L2.X = Me.X
                 L2.Type = Me.Type
                 L2.ElasticityEquation = Me.ElasticityEquation
+                L2.CutOffAboveElevation = Me.CutOffAboveElevation
 
 
                 ' Only stages 0..Up are copied from this load.
@@ -138,7 +139,6 @@ Module MOD_LineLoads
             KeepBehindWall = GetTextToChar(Strout, NewPos, Up, DIVS, True)
             N = KeepBehindWall.ToString
             NewPos = NewPos + N.Length + 1
-            KeepBehindWall = False
             Xkeepback = GetTextToChar(Strout, NewPos, Up, vbCrLf, True)
             N = Xkeepback.ToString
             NewPos = NewPos + N.Length + 2
