@@ -338,7 +338,7 @@ Module MOD_LineResults3d
                 ' It removes entries from the end of the sorted list, so the largest products
                 ' stay.
                 If MaxLim > 0 Then
-                    For i = LD.Count - 1 To MaxLim + 1 Step -1
+                    For i = LD.Count - 1 To MaxLim Step -1
                         LD.RemoveAt(i)
                     Next
                 End If
