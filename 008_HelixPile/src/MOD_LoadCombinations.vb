@@ -591,6 +591,7 @@ Module MOD_LoadCombinations
 
         'first determine number of L/S
         n = DS.GetUpperBound(0)
+        nl = -1 : ns = -1
         ' After this loop, nl and ns hold the largest line-load and surcharge upper bounds over
         ' all design sections.
         For iseg = 0 To n
@@ -717,7 +718,7 @@ Module MOD_LoadCombinations
         n1 = -1 : ns = -1
         For iseg = 0 To DS.GetUpperBound(0)
             n1 = Math.Max(DS(iseg).LineLoads.Count - 1, n1)
-            ns = Math.Max(DS(iseg).Surcharges.Count - 1, ns)
+            Try : ns = Math.Max(DS(iseg).Surcharges.Count - 1, ns) : Catch ex As Exception : End Try
         Next
 
         nLC = 0
