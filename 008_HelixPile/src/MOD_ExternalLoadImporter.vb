@@ -1008,6 +1008,7 @@ Module MOD_ExternalLoadImporter
             End If
 
             ' --- Start ETABS Application ---
+            Try
             ETABSobject.ApplicationStart()
             ETABSmodel = ETABSobject.SapModel
 
@@ -1195,6 +1196,10 @@ Module MOD_ExternalLoadImporter
 
             ' --- Close ETABS Application ---
             ETABSobject.ApplicationExit(False)
+            Catch ex As Exception
+                Try : ETABSobject.ApplicationExit(False) : Catch ex2 As Exception : End Try
+                Throw
+            End Try
 
             For i As Integer = finMASS.Count - 1 To 0 Step -1
                 If finMASS(i).RES.Count = 0 Then
