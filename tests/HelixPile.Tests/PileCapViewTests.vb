@@ -383,6 +383,13 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub PointLoadAtTheGroundSurfaceGivesBoussinesqVerticalStress()
+        ' Mindlin's vertical stress for a point load at the ground surface (load depth 0) is
+        ' Boussinesq's: P = 100 at 0, the point 2 below it: 3 * 100 * 8 / (2 pi * 32) = 11.9366.
+        Assert.Equal(11.936621, MOD_ElasticitySurcharges.ElasticityEquations.Point_Load_Mindlin_Sz_3D(100, 0, 0, 0, 0, 0, 0, -2, 0.3, 0), 6)
+    End Sub
+
+    <Fact>
     Public Sub StripPieceLoadActsAtItsCentroid()
         ' A 0.1 long vertical piece of a strip from 0 down to -0.1 with qz = 10 at both ends is a
         ' line load of 1 at its middle, -0.05; the point (1, -1) is 0.95 below it. Melan with v =
