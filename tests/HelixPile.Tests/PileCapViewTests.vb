@@ -346,6 +346,26 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub ReimportingACapJointUpdatesItsLoadGroup()
+        ' A joint tied to the section's pile cap (type 1) imported to the section three times, its
+        ' load read afresh each time as the file importers do (CopyTo): the cap keeps one
+        ' "Imported 12" group, holding the last value.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim cap = TwoByTwoCap(ds)
+        Dim joint As New MOD_ExternalLoadImporter.ExternalLoadConnection(True) With {.JointName = "12", .DaldaDexTYPE = 1}
+        For Each fz In {80.0, 90.0, 100.0}
+            Dim read As New MOD_ExternalLoadImporter.ExternalLoadConnection(False) With {.JointName = "12", .DaldaDexTYPE = 1}
+            read.MyLoad.VAL.Add(New MOD_LoadGroup.StagePointLoad With {.IsActive = True, .FZ = fz})
+            read.CopyTo(False, joint)
+            MOD_ExternalLoadImporter.ExternalConnectionLoadGenerator.ImportExternalLoadConnectionToDesignSections(ds, joint)
+        Next
+        Assert.Single(cap.MyLoads)
+        Assert.Equal("Imported 12", cap.MyLoads(0).Name)
+        Assert.Equal(100.0, cap.MyLoads(0).MyLoads.Single().VAL(0).FZ)
+    End Sub
+
+    <Fact>
     Public Sub StripResultNoneReleasesMomentAndShear()
         Dim frm = HelixPileTests.MainWindow()
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_STRIPS_Mxx"))
