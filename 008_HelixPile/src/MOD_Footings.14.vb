@@ -33,7 +33,7 @@ Partial Module MOD_Footings
                             FRrad *= Math.PI / 180
 
                             FOOT_Fgs = 1 + 0.1 * (B / L) * Math.Tan(FRrad) ^ 2
-                            MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "+", " 0.1 B tan(45/2 +" & GREEK_PHI & ")^2", "", "L", "", Math.Round(FOOT_Fgs, 3), " Meyerhof 1963 for friction 10 deg+")
+                            MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "+", " 0.1 B tan(45 + " & GREEK_PHI & "/2)^2", "", "L", "", Math.Round(FOOT_Fgs, 3), " Meyerhof 1963 for friction 10 deg+")
                         End If
 
                     Case 0, 2        'Hansen 1970, Vesic 1973
@@ -167,7 +167,7 @@ Partial Module MOD_Footings
                             FRrad = 45 + FR / 2
                             FRrad *= Math.PI / 180
                             FOOT_Fcd = 1 + 0.2 * (Df / B) * Math.Tan(FRrad)
-                            MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "+", " 0.2 Df tan(45/2 +" & GREEK_PHI & ")", "", "B", "", Math.Round(FOOT_Fcd, 3), " Meyerhof 1963 for friction 10 deg+")
+                            MyXML.Add_OneParameterMergeTwoParameterFraction("F", "cd", "1", "", "+", " 0.2 Df tan(45 + " & GREEK_PHI & "/2)", "", "B", "", Math.Round(FOOT_Fcd, 3), " Meyerhof 1963 for friction 10 deg+")
                         End If
 
                     Case Else
@@ -232,7 +232,7 @@ Partial Module MOD_Footings
                         FRrad = 45 + FR / 2
                         FRrad *= Math.PI / 180
                         FOOT_Fqd = 1 + 0.1 * (Df / B) * Math.Tan(FRrad)
-                        MYXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "+", " 0.1 Df tan(45/2 +" & GREEK_PHI & ")", "", "B", "", Math.Round(FOOT_Fqd, 3), " Meyerhof 1963 for friction 10 deg+")
+                        MYXML.Add_OneParameterMergeTwoParameterFraction("F", "qd", "1", "", "+", " 0.1 Df tan(45 + " & GREEK_PHI & "/2)", "", "B", "", Math.Round(FOOT_Fqd, 3), " Meyerhof 1963 for friction 10 deg+")
                     End If
 
                 Case Else
@@ -281,7 +281,7 @@ Partial Module MOD_Footings
                         FRrad = 45 + FR / 2
                         FRrad *= Math.PI / 180
                         FOOT_Fgd = 1 + 0.1 * (Df / B) * Math.Tan(FRrad)
-                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gs", "1", "", "+", " 0.1 Df tan(45/2 +" & GREEK_PHI & ")", "", "B", "", Math.Round(FOOT_Fgd, 3), " Meyerhof 1963 for friction 10 deg+")
+                        MyXML.Add_OneParameterMergeTwoParameterFraction("F", "gd", "1", "", "+", " 0.1 Df tan(45 + " & GREEK_PHI & "/2)", "", "B", "", Math.Round(FOOT_Fgd, 3), " Meyerhof 1963 for friction 10 deg+")
                     End If
 
                 Case Else
