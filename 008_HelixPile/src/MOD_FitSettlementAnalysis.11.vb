@@ -42,6 +42,9 @@ Partial Module MOD_FitSettlementAnalysis
                 Next
                 copy.mTipBaseResistance = mTipBaseResistance
                 copy.mTipElasticResponse = mTipElasticResponse
+                For Each adj In SoilAdjustments
+                    copy.SoilAdjustments.Add(adj.Clone(False, False))
+                Next
                 Return copy
             End Function
 
@@ -315,7 +318,7 @@ Partial Module MOD_FitSettlementAnalysis
 
         Public Function CalculateEndStiffness(testData As List(Of LoadTestPoint)) As Double
             ' End stiffness measured at end of test (80% of test to last point)
-            Dim endLoadIndex_85 As Integer = Math.Max(0, CInt(testData.Count * 0.8))
+            Dim endLoadIndex_85 As Integer = Math.Max(0, Math.Min(testData.Count - 2, CInt(testData.Count * 0.8)))
             Dim endLoadIndex_95 As Integer = testData.Count - 1
 
             ' Ensure we have valid indices
