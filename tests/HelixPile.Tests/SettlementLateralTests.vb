@@ -330,4 +330,14 @@ Public Class SettlementLateralTests
         rock.MaterialRecorderDeepFEM(p, uDeep, 0, -1.6, 0.5, 1, 0)
         Assert.Equal(CDbl(uDeep(11)), CDbl(uShallow(11)), 8)
     End Sub
+
+    <Fact>
+    Public Sub FootingSoilElementAtRestHasTheHalfDifferenceAsQ()
+        ' Pile-raft settlement, p and q of a soil element: with no load and no shear, the stress
+        ' circle through sv = 100 and sh = 50 is centred at 75 with radius 25.
+        Dim c As New MOD_FootingSettlements.SimpleSoilCol With {.sv = 100, .sh0 = 50}
+        Call New MOD_FootingSettlements.FootingSettlementCalculator(2.0).SetPQCurrentStress(c)
+        Assert.Equal(75, c.p, 9)
+        Assert.Equal(25, c.q, 9)
+    End Sub
 End Class
