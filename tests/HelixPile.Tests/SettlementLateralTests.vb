@@ -340,4 +340,17 @@ Public Class SettlementLateralTests
         Assert.Equal(75, c.p, 9)
         Assert.Equal(25, c.q, 9)
     End Sub
+
+    <Fact>
+    Public Sub FootingSoilElementPastTheBearingLimitSettlesMore()
+        ' Pile-raft settlement of a soil element in reload (final stress 200 under its past 400):
+        ' with the bearing limit on, the 50 of the increase past the bearing-limited stress takes
+        ' 1 % of Eur, so the element settles 50.5 times as much as the whole 100 on Eur alone.
+        Dim calc As New MOD_FootingSettlements.FootingSettlementCalculator(2.0)
+        Dim c As New MOD_FootingSettlements.SimpleSoilCol With {.sv = 100, .svo = 100, .svPast = 400, .Eur = 10000, .DL = 1, .v = 0.3, .dsv_qBearingCap = 50}
+        Dim info As New ProjectInformation With {.ConvLD = 1}
+        Dim plain = calc.ElementSettlement(c, 100, info, Nothing, False, 0, 0, Nothing)
+        Dim limited = calc.ElementSettlement(c, 100, info, Nothing, True, 0, 0, Nothing)
+        Assert.Equal(50.5 * plain, limited, 9)
+    End Sub
 End Class
