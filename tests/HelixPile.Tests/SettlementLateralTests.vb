@@ -353,4 +353,15 @@ Public Class SettlementLateralTests
         Dim limited = calc.ElementSettlement(c, 100, info, Nothing, True, 0, 0, Nothing)
         Assert.Equal(50.5 * plain, limited, 9)
     End Sub
+
+    <Fact>
+    Public Sub HorizontalLoadDoesNotRaiseTheBearingOnClay()
+        ' Ultimate bearing of a 2 x 2 footing on clay (phi 0, c 50), Vesic: a horizontal load of
+        ' 10 beside the vertical 100 may lower the bearing, never raise it.
+        Dim f As New MOD_Footings.Footing(False)
+        Dim vertical = f.BearingCapacityEquation_qU(New MOD_XmlResults.MyXML_Result, 2, 2, False, False, 1, 0, 18, 50, 0, 18, 0, 50, 0, 100, 0)
+        Dim inclined = f.BearingCapacityEquation_qU(New MOD_XmlResults.MyXML_Result, 2, 2, False, False, 1, 0, 18, 50, 0, 18, 0, 50, 10, 100, 0)
+        Assert.True(vertical > 0)
+        Assert.True(inclined <= vertical)
+    End Sub
 End Class
