@@ -365,9 +365,8 @@ Module MOD_SupportElementGroup
         End Function
         ''' <summary>
         ''' Scale value for drawing plan reactions at stage MyN, taken from active Type 4 elements
-        ''' only. Each pile takes the larger of the running value and its bottom shear resultant,
-        ''' then adds a quarter of the absolute axial component. Because the sum is assigned rather
-        ''' than compared again, the axial part of each pile stacks on the running value. Example:
+        ''' only. Each pile's value is its bottom shear resultant plus a quarter of the absolute axial
+        ''' component, and the largest of these is kept. Example:
         ''' VBOT_XX = 3 and VBOT_YY = 4 give 5; with the cosine of the angle equal to 1 and Paxial =
         ''' -20, the value becomes 5 + 0.25 × 20 = 10. Returns 0 when no active pile has results.
         ''' </summary>
@@ -384,9 +383,9 @@ Module MOD_SupportElementGroup
                                     ' and that pile is then skipped.
                                     Dim Np As Integer = Min(MyN, SEL.MyRes.StressPoints.GetUpperBound(0))
                                     If Np >= 0 Then
-                                        Dim VMAX As Double = Max(ReturnPlanReactScaleGetVmax, Math.Sqrt((SEL.MyRes.StressPoints(Np).PYpileRES(0).VBOT_XX) ^ 2 + (SEL.MyRes.StressPoints(Np).PYpileRES(0).VBOT_YY) ^ 2))
+                                        Dim VMAX As Double = Math.Sqrt((SEL.MyRes.StressPoints(Np).PYpileRES(0).VBOT_XX) ^ 2 + (SEL.MyRes.StressPoints(Np).PYpileRES(0).VBOT_YY) ^ 2)
                                         Dim Fsection As Double = 0.25
-                                        ReturnPlanReactScaleGetVmax = VMAX + Fsection * Math.Abs(Math.Cos(Mod_Math.RAD(SEL.MyPile.MyPile.Angle)) * SEL.MyRes.StressPoints(Np).PYpileRES(0).Paxial)
+                                        ReturnPlanReactScaleGetVmax = Max(ReturnPlanReactScaleGetVmax, VMAX + Fsection * Math.Abs(Math.Cos(Mod_Math.RAD(SEL.MyPile.MyPile.Angle)) * SEL.MyRes.StressPoints(Np).PYpileRES(0).Paxial))
                                     End If
                                 End If
                         End Select
