@@ -284,8 +284,8 @@ Partial Module MOD_Footings
 
             If IncludeSideWalls = False Then
                 ' Each pair of crossings (entry, exit) bounds one solid span of the cut, so arr is
-                ' read two at a time and is expected to hold an even count.
-                For i = 0 To arr.Count - 1 Step 2
+                ' read two at a time; an unpaired last entry is skipped.
+                For i = 0 To arr.Count - 2 Step 2
 
                     Dim footingPathSolid As New Drawing2D.GraphicsPath
 
@@ -307,7 +307,7 @@ Partial Module MOD_Footings
 
                 Dim ybTOP As Integer = Yo + (MyG.Ymax - (Me.z + Me.T + Me.Hwalls)) * ScaleY
 
-                For i = 0 To arr.Count - 1 Step 2
+                For i = 0 To arr.Count - 2 Step 2
 
                     Dim footingPathSolid As New Drawing2D.GraphicsPath
 
@@ -343,7 +343,7 @@ Partial Module MOD_Footings
             Else
                 Dim ybTOP As Integer = Yo + (MyG.Ymax - (Me.z + Me.Hwalls)) * ScaleY
 
-                For i = 0 To arr.Count - 1 Step 2
+                For i = 0 To arr.Count - 2 Step 2
 
                     Dim footingPathSolid As New Drawing2D.GraphicsPath
 
