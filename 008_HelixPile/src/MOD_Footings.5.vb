@@ -271,8 +271,8 @@ Partial Module MOD_Footings
                 alambda = 1.5 * T * MyG.ScaleY / Math.Abs(q)
 
                 ' Intersections are taken in pairs as the start and end of each span crossed at
-                ' ym, so the list must hold an even number of entries.
-                For I = 0 To MyXintersects.Count - 1 Step 2
+                ' ym; an unpaired last entry is skipped.
+                For I = 0 To MyXintersects.Count - 2 Step 2
                     zw = z + T
                     ' Downward (positive) pressure is drawn from the slab top z + T, and negative
                     ' pressure from z.
@@ -284,7 +284,7 @@ Partial Module MOD_Footings
                 For Each myLoad In MyAreaLoads
                     q = myLoad.ReturnDesignPressure(MyN, aUcode, 1)
                     If q <> 0 Then alambda = 1.5 * T * MyG.ScaleY / Math.Abs(q)
-                    For I = 0 To MyXintersects.Count - 1 Step 2
+                    For I = 0 To MyXintersects.Count - 2 Step 2
                         zw = z + T
                         If q < 0 Then zw = z
                         DrawFullAreaLoadSide(g, q, Xo, Yo, MyG, DS.ProjectInfo, alambda, ShowTransparentB, TranLevel, MyFont, Color.Red, MyXintersects(I), MyXintersects(I + 1), zw, True)
