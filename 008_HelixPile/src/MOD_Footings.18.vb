@@ -222,8 +222,8 @@ Partial Module MOD_Footings
 
             Dim unitLabel As String = MOD_3D_Project.GeneralInfo().UnitM & "/" & MOD_3D_Project.GeneralInfo().UnitL
             ' Intersections are taken in pairs, each pair being the start and end of one stretch
-            ' across the cap. An odd count would read past the end of the list at j + 1.
-            For j = 0 To lstDistances.Count - 1 Step 2
+            ' across the cap. An unpaired last entry is skipped.
+            For j = 0 To lstDistances.Count - 2 Step 2
 
                 Dim lstX As New List(Of Double)
                 Dim lstY As New List(Of Double)
