@@ -19,9 +19,9 @@ Partial Module MOD_Footings
             Dim MyUnit As String = GeneralInfo.UnitM & "/" & GeneralInfo.UnitL
             Dim j As Integer
             ' Intersections are used as entry/exit pairs (i, i + 1) of the cut line with the
-            ' outline, so the list must hold an even count. A concave outline gives several pairs,
+            ' outline; an unpaired last entry is skipped. A concave outline gives several pairs,
             ' and each one is drawn as a separate diagram.
-            For i = 0 To xINTER.Count - 1 Step 2
+            For i = 0 To xINTER.Count - 2 Step 2
                 Dim x1 As List(Of Double) = New List(Of Double)
                 Dim valI As List(Of Double) = New List(Of Double)
                 ' Sample about every dX along the span, with at least 2 intervals (3 points). The
@@ -74,7 +74,7 @@ Partial Module MOD_Footings
             Dim dX As Double = 0.5
             Dim MyUnit As String = GeneralInfo.UnitD
             Dim j As Integer
-            For i = 0 To xINTER.Count - 1 Step 2
+            For i = 0 To xINTER.Count - 2 Step 2
                 Dim x1 As List(Of Double) = New List(Of Double)
                 Dim valI As List(Of Double) = New List(Of Double)
                 Dim nn As Integer = ((xINTER(i + 1) - xINTER(i)) / dX)
@@ -118,7 +118,7 @@ Partial Module MOD_Footings
             Dim dX As Double = 0.5
             Dim MyUnit As String = GeneralInfo.UnitF & "/" & GeneralInfo.UnitL
             Dim j As Integer
-            For i = 0 To xINTER.Count - 1 Step 2
+            For i = 0 To xINTER.Count - 2 Step 2
                 Dim x1 As List(Of Double) = New List(Of Double)
                 Dim valI As List(Of Double) = New List(Of Double)
                 Dim nn As Integer = ((xINTER(i + 1) - xINTER(i)) / dX)
@@ -162,7 +162,7 @@ Partial Module MOD_Footings
             Dim dX As Double = 0.5
             Dim MyUnit As String = GeneralInfo.UnitF & "/" & GeneralInfo.UnitL
             Dim j As Integer
-            For i = 0 To xINTER.Count - 1 Step 2
+            For i = 0 To xINTER.Count - 2 Step 2
                 Dim x1 As List(Of Double) = New List(Of Double)
                 Dim valI As List(Of Double) = New List(Of Double)
                 Dim nn As Integer = ((xINTER(i + 1) - xINTER(i)) / dX)
@@ -207,7 +207,7 @@ Partial Module MOD_Footings
             Dim MyUnit As String = GeneralInfo.UnitS
 
             Dim j As Integer
-            For i = 0 To xINTER.Count - 1 Step 2
+            For i = 0 To xINTER.Count - 2 Step 2
                 Dim x1 As List(Of Double) = New List(Of Double)
                 Dim valI As List(Of Double) = New List(Of Double)
                 Dim nn As Integer = ((xINTER(i + 1) - xINTER(i)) / dX)
