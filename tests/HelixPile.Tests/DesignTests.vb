@@ -611,4 +611,15 @@ Public Class DesignTests
         Assert.Equal(100.0, CDbl(Mod_Math.PolyThirdOrderValue(0.1, a, b, c, 0.0)), 6)
         Assert.Equal(280.0, CDbl(Mod_Math.PolyThirdOrderValue(0.2, a, b, c, 0.0)), 6)
     End Sub
+
+    <Fact>
+    Public Sub BuriedFootingCellsTakeTheSameMindlinVerticalStressAsASingleLoad()
+        ' A load 1 below the ground (a cell of a buried footing, IntegrateFootingLoad_SZ), at a point
+        ' 2 below it and 1 aside: the same Mindlin stress as the single-load path (DeepCalculatorSimple)
+        ' gives. Its mirror term was divided by the squared distance instead of the cubed one.
+        Dim cell = MOD_Footings.Point_Load_Mindlin_Sz_3D(100.0, 0.0, 0.0, 0.0, -1.0, 1.0, 0.0, -3.0, 0.3, 0.0)
+        Dim one = MOD_DeepCalculator.DeepCalculatorSimple.Point_Load_Mindlin_Sz_3D(100.0, 0.0, 0.0, 0.0, -1.0, 1.0, 0.0, -3.0, 0.3, 0.0)
+        Assert.True(one > 0)
+        Assert.Equal(one, cell, 9)
+    End Sub
 End Class
