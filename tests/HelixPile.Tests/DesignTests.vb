@@ -622,4 +622,19 @@ Public Class DesignTests
         Assert.True(one > 0)
         Assert.Equal(one, cell, 9)
     End Sub
+
+    <Fact>
+    Public Sub BuriedFootingLoadsTheSliceOnlyWhereTheRisingSliceBaseLiesBelowIt()
+        ' A slice from x -1 to 1 whose base rises from 2 to 0.5 below the ground meets the base level
+        ' of a 2 x 2 footing 1 deep (P = 40, q = 10) at x = 1/3. The footing bears on the slice left
+        ' of that point: 10 x 4 x (4/3) / 2. The part right of it (half that) was taken.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim g As Double = MOD_SVE.Y_SurfaceGeneral(0, 0.0, ds)
+        Dim f As New MOD_Footings.Footing(True) With {.x = 0, .y = 0, .Bx = 2, .By = 2, .z = g - 1}
+        f.RedimStages(0, False)
+        f.IsActive(0) = True : f.P(0) = 40
+        Dim p = MOD_Footings.P_FootingWithinSlice(f, 0, -1.0, 1.0, -1.0, 1.0, ds, g - 2, g - 0.5, Project3D)
+        Assert.Equal(40 * 2 / 3.0, p, 6)
+    End Sub
 End Class
