@@ -637,4 +637,16 @@ Public Class DesignTests
         Dim p = MOD_Footings.P_FootingWithinSlice(f, 0, -1.0, 1.0, -1.0, 1.0, ds, g - 2, g - 0.5, Project3D)
         Assert.Equal(40 * 2 / 3.0, p, 6)
     End Sub
+
+    <Fact>
+    Public Sub FootingPressureUnderItsLeftEdgeLineMirrorsTheRightOne()
+        ' A 2 x 2 surface footing of 40 at the origin, at points 2 down on its edge lines x = 1 and
+        ' x = -1, 3 aside: the same stress on both. The left point matched no plan region and got 0.
+        Dim f As New MOD_Footings.Footing(True) With {.x = 0, .y = 0, .Bx = 2, .By = 2, .z = 0}
+        f.RedimStages(0, False)
+        f.P(0) = 40
+        Dim right = f.qX_Footing_Rect_AtXYZ(0, 1.0, 3.0, -2.0)
+        Assert.True(right > 0)
+        Assert.Equal(right, f.qX_Footing_Rect_AtXYZ(0, -1.0, 3.0, -2.0), 9)
+    End Sub
 End Class
