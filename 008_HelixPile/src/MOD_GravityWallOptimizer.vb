@@ -809,11 +809,11 @@ Module MOD_GravityWallOptimizer
                 'set the currentWidths equal to the current design to start
                 currentWidths.Clear()
                 For i As Integer = 0 To RTold.Blocks.Count - 1
-                    ' This overwrites the caller's MinWidths with the existing Btop values. The
+                    ' This overwrites the caller's MinWidths with the existing b values. The
                     ' stored wall must not have more blocks than params has limits.
-                    params.MinWidths(i) = RTold.Blocks(i).Btop
+                    params.MinWidths(i) = RTold.Blocks(i).b
 
-                    currentWidths.Add(RTold.Blocks(i).Btop)
+                    currentWidths.Add(RTold.Blocks(i).b)
                 Next
 
                 ' The loop runs 0 To 25, which makes 26 trials. Example: with a step of 0.5, every
