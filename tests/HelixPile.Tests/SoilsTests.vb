@@ -295,4 +295,19 @@ Public Class SoilsTests
         End Try
         Assert.Equal(5.0, Project3D.Soils(1).rEur)
     End Sub
+
+    <Fact>
+    Public Sub ActiveEarthThrustActsAtAThirdOfTheWallHeight()
+        ' Active pressure from 0 at the top of a 10 high wall (EL 10) to 10 at its base (EL 0): a
+        ' triangle, so the thrust acts H/3 = 3.333 above the base. The slab's at-rest point load
+        ' takes its moment about this centre (TotalForceMomentCenter).
+        Dim w As New WallResults
+        w.RedimWallResults(0, 2)
+        w.RES.EL = {10.0, 5.0, 0.0}
+        For i = 0 To 2
+            w.SpLI(i).Sa(0) = 10.0 - w.RES.EL(i)
+            w.SpLJ(i).Sa(0) = 10.0 - w.RES.EL(i)
+        Next
+        Assert.Equal(10.0 / 3, w.TotalForceMomentCenter(0, False, 0), 6)
+    End Sub
 End Class
