@@ -310,4 +310,16 @@ Public Class SoilsTests
         Next
         Assert.Equal(10.0 / 3, w.TotalForceMomentCenter(0, False, 0), 6)
     End Sub
+
+    <Fact>
+    Public Sub CorrosionShrinksASteelGridReinforcement()
+        ' A steel grid soil reinforcement (Anet 0.5) of 0.5 bars losing 0.05 per side keeps
+        ' (0.4 / 0.5)^2 = 64 % of its area, the area its capacity is taken from.
+        Dim grid As New MOD_Geogrids.SteelStrip
+        grid.SteelStripType = MOD_Geogrids.SteelStrip.TypeSteelGrid
+        grid.R.D = 0.5
+        Assert.Equal(0.32, grid.GetAreaWithLoss(0.05), 6)
+        ' Bars eaten through leave no area.
+        Assert.Equal(0.0, grid.GetAreaWithLoss(0.25), 6)
+    End Sub
 End Class
