@@ -322,4 +322,23 @@ Public Class SoilsTests
         ' Bars eaten through leave no area.
         Assert.Equal(0.0, grid.GetAreaWithLoss(0.25), 6)
     End Sub
+
+    <Fact>
+    Public Sub PlanOfAHelicalPileWithAnExternalPipeIsDrawn()
+        ' The cap plan draws a helical pile whose anchor is driven inside an external pipe: the pipe
+        ' outline is the plan's detection path, and the shaft inside is drawn too.
+        HelixPileTests.NewProject()
+        Dim pile = Project3D.DesignSections(0).PileSupports(0).MyPile
+        With pile : .GeneralType = 1 : .Index = 0 : End With
+        Dim H = Project3D.HelicalAnchors(0)
+        H.HasExternalPipe = True
+        H.ExternalPipe.Dp = 2 * H.Dp : H.ExternalPipe.Tp = H.Tp
+        pile.GeneratePlatePositions(True, Project3D.HelicalAnchors)
+        Dim detect As New DetectionPath(0, 0, 0, 0)
+        Using bmp As New Drawing.Bitmap(300, 300), g = Drawing.Graphics.FromImage(bmp)
+            pile.DrawPlanHelicalPile(g, 0, 150, 150, New MODgraphs.GraphSetting With {.ScaleX = 20, .ScaleY = 20},
+                                     Project3D.GeneralInfo, H, 0, 0, 0, detect)
+        End Using
+        Assert.True(detect.GRP.PointCount > 0)
+    End Sub
 End Class
