@@ -389,6 +389,7 @@ Partial Module MOD_HydraulicStruts
             g.FillPath(MyBR, MyPath)
             g.DrawPath(MyPEN, MyPath)
             MyGRP.AddPath(MyPath, True)
+            MyPath.Dispose()
             'ripresa della piastra oppure
             If PL.HasStiffeners = True And hs > 0.0 Then
                 DrawStiffenerPlatesOnMember(g, X1, Z1, PL, MyG, AngleRAD, ConnectMemberSize, Xo, Yo, MyI, MyPEN, MyBR, MyGRP, ConnectMemberAng, DIR)
@@ -505,6 +506,7 @@ Partial Module MOD_HydraulicStruts
 
             g.DrawPath(MyPEN, MyPath)
             MyGRP.AddPath(MyPath, True)
+            MyPath.Dispose()
 
             ' The extra line marking where the top edge ends is drawn only for edge-on plates
             ' whose tStiff times ScaleY exceeds 4, and only when LstTop lies between 0 and LstBot.
