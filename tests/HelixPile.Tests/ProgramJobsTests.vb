@@ -343,6 +343,25 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub RockCFactorFromTheAnalysisSettingsComesBackWithTheSavedProject()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim file = HelixPileTests.TempFile(".HELX")
+        Try
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
+                Sub(f)
+                    If TypeOf f Is FRM_HelicalAnalysisSettings Then DirectCast(f, FRM_HelicalAnalysisSettings).TXT_Drilled_Cfactor.Text = "0.8"
+                    HelixPileTests.Press(f, "OK")
+                End Sub)
+            Assert.Equal(0.8, HelixPileTests.Settings.DrilledPile_Cfactor_Rock)
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SaveAs")), Sub(f) HelixPileTests.FileDialog(f, file, "Save"))
+            HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Open")), Sub(f) HelixPileTests.FileDialog(f, file, "Open"))
+            Assert.Equal(0.8, HelixPileTests.Settings.DrilledPile_Cfactor_Rock)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WaterLevelBoxShowsTheStageAndSetsIt()
         Dim frm = HelixPileTests.MainWindow()
         Dim ST = Project3D.DesignSections(0).Stages(0)
