@@ -362,6 +362,20 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub AssumptionsTableHasTheTorqueRowForKtAtMaximumCapacity()
+        ' Torque analysis with the Kt method at "max. plate-cylinder" capacity: the assumptions
+        ' table beside the section (Draw_GeneralAssumptionTableOnSide) holds its torque method row.
+        Dim frm = HelixPileTests.MainWindow()
+        Helical()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_TorqueCalculate"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TORQUE_KT_USEMAXCAP"))
+        Dim DS = Project3D.DesignSections(0)
+        Dim S As String(,) = Nothing
+        DS.Stages(0).HelicalSettings.Generate_AssumptionsQuickTable(S, 0, DS, ModMain.MyFontSmall, DS.PileSupports(0))
+        Assert.Contains("Max. Plate-Cylinder", Enumerable.Range(0, S.GetLength(1)).Select(Function(k) S(1, k)))
+    End Sub
+
+    <Fact>
     Public Sub WaterLevelBoxShowsTheStageAndSetsIt()
         Dim frm = HelixPileTests.MainWindow()
         Dim ST = Project3D.DesignSections(0).Stages(0)
