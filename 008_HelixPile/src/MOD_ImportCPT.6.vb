@@ -93,7 +93,7 @@ Partial Module MOD_ImportCPT
                     ' Converts depth to height below the shared top, because the Y axis is
                     ' reversed.
                     Depth(i) = Ymax - Me.Samples(i).EndDepth
-                    If FirstSample >= 0 Then
+                    If i >= FirstSample Then
                         CPT(i) = Me.Samples(i).MyData.u2
                     End If
                 Next i
