@@ -829,7 +829,7 @@ Module MOD_SoilsFromDescriptionDetailed
 
             ' 2024.10.22
             If s.SoilType = 1 Then
-                If s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(RAD(s.FRcv) / 1.5)), 1)
+                If s.FRpeak = 0 Then s.FRpeak = Math.Round(DEG(Math.Atan(Math.Tan(RAD(s.FRcv)) / 1.5)), 1)
                 s.IsUndrained = True
                 s.IsDrained = False
                 ' Default e50 (if not already set)
