@@ -512,4 +512,14 @@ Public Class HelixPileTests
         Assert.Equal(-7.7, w.EL(15), 6)
         Assert.Equal(-10.0, w.EL(20), 6)
     End Sub
+
+    <Fact>
+    Public Sub DingoOxfordClayLayerIsAClay()
+        ' Dingo import, a GEOL layer with main code OXC (Oxford Clay) and no description: the code
+        ' alone makes it a clay (type 1) in CreateSoilFromCode, not the default sand (type 0).
+        HelixPileTests.NewProject()
+        Dim geo As New MOD_ImportDingo.GeologyLayer With {.LocationId = "P1", .TopDepth = 4, .BaseDepth = 12, .GeologyCode = "OXC", .Description = ""}
+        Dim s = MOD_ImportDingo.DingoImporter.CreateSoilFromCode(New MOD_ImportDingo.DingoFile, "OXC", geo, 3.0, geo.Description, "P1")
+        Assert.Equal(1, s.SoilType)
+    End Sub
 End Class
