@@ -522,4 +522,15 @@ Public Class HelixPileTests
         Dim s = MOD_ImportDingo.DingoImporter.CreateSoilFromCode(New MOD_ImportDingo.DingoFile, "OXC", geo, 3.0, geo.Description, "P1")
         Assert.Equal(1, s.SoilType)
     End Sub
+
+    <Fact>
+    Public Sub DingoConcreteClassC40SetsTheSectionConcrete()
+        ' Dingo import of a bored concrete pile whose strength class is written "C40/50": its
+        ' section takes a concrete of Fc 40 (found or added to the project's concretes).
+        HelixPileTests.NewProject()
+        Dim p As New MOD_ImportDingo.DingoPile With {.Id = "B", .Material = "Concrete", .InstallationMethod = "Bored", .Dimension = 0.6, .GroundLevel = 0, .ConcreteStrengthClass = "C40/50"}
+        Dim made = CType(New MOD_ImportDingo.DingoImporter().ImportPileNonHelicalSection(p, New MOD_PileClass.Pile, Project3D.Borings(1), 0), List(Of Object))
+        Dim sec = CType(made(0), ConcreteCirSec)
+        Assert.Equal(40.0, Project3D.Concrete(sec.ConcreteId).Fc, 6)
+    End Sub
 End Class
