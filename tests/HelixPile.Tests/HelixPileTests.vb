@@ -533,4 +533,26 @@ Public Class HelixPileTests
         Dim sec = CType(made(0), ConcreteCirSec)
         Assert.Equal(40.0, Project3D.Concrete(sec.ConcreteId).Fc, 6)
     End Sub
+
+    <Fact>
+    Public Sub DingoExcelSheetWithoutUnitsRowKeepsItsFirstRow()
+        ' Import > Dingo (Excel): a GEOL sheet with a header row, a key row and no units row. The
+        ' first data row (a description in words) is read as data, so both layers are imported.
+        Dim file = TempFile(".xlsx")
+        Try
+            Using wb As New ClosedXML.Excel.XLWorkbook()
+                Dim ws = wb.AddWorksheet("GEOL")
+                Dim rows = {({"Location", "Top", "Base", "Geology", "Description"}),
+                            ({"LOCA_ID", "GEOL_TOP", "GEOL_BASE", "GEOL_GEOL", "GEOL_DESC"}),
+                            ({"P1", "0", "4", "ALV", "Soft grey sandy CLAY"}),
+                            ({"P1", "4", "20", "RTD", "Dense sandy GRAVEL"})}
+                For r = 0 To 3 : For c = 0 To 4 : ws.Cell(r + 1, c + 1).Value = rows(r)(c) : Next : Next
+                wb.SaveAs(file)
+            End Using
+            Dim d = New MOD_ImportDingo.DingoExcelImporter().ImportDingoFileExcel(file)
+            Assert.Equal({"ALV", "RTD"}, d.GeologyLayers.Select(Function(g) g.GeologyCode))
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
 End Class
