@@ -416,6 +416,7 @@ ORDER BY lng_KeyDeepFoundation, lng_KeyLoadTest", foundationKeys)
 
             Catch ex As Exception
                 Console.WriteLine($"Error getting static load test data: {ex.Message}")
+                Throw
             End Try
 
             Return dataPoints
