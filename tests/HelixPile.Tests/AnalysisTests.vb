@@ -419,4 +419,19 @@ Public Class AnalysisTests
         End Try
         Assert.Equal(0, st.STAT_ConfidenceParameters.Dvmax)
     End Sub
+
+    <Fact>
+    Public Sub DingoCptRowWithoutConeReadingsIsLeftOutOfTheLog()
+        ' Dingo CPT import (ImportCPTrecordsToDaldaDex, as the Excel import runs it): a log read at
+        ' 1, 2 and 3 m whose 2 m row has sleeve friction but no qc or qt gives a log of the other two rows.
+        HelixPileTests.NewProject()
+        Dim d As New MOD_ImportDingo.DingoFile With {.CPTPoints = New List(Of MOD_ImportDingo.CPTDataPointDingo)}
+        For Each z In {1.0, 2.0, 3.0}
+            d.CPTPoints.Add(New MOD_ImportDingo.CPTDataPointDingo With {.LocationId = "CPT1", .Depth = z, .FsValue = 0.05, .QcValue = If(z = 2.0, Nothing, CType(5.0, Double?))})
+        Next
+        Call New MOD_ImportDingo.DingoImporter().ImportCPTrecordsToDaldaDex(d, Project3D)
+        Dim log = Project3D.CPTlogs.Single()
+        Assert.Equal(2, log.Samples.Length)
+        Assert.Equal(log.Samples(1).StartDepth, log.Samples(0).EndDepth, 6) ' the 1 m row runs down to the 3 m row
+    End Sub
 End Class
