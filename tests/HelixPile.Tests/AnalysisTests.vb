@@ -434,4 +434,21 @@ Public Class AnalysisTests
         Assert.Equal(2, log.Samples.Length)
         Assert.Equal(log.Samples(1).StartDepth, log.Samples(0).EndDepth, 6) ' the 1 m row runs down to the 3 m row
     End Sub
+
+    <Fact>
+    Public Sub DingoLoadTestsWithOneTestIdPerPileTakeTheirOwnPileTestType()
+        ' Dingo load tests (ImportDingoLoadTests): piles P1 and P2 each have a test T1, a static test
+        ' on P1 and a capacity test on P2; each pile's load test takes the type of its own test.
+        HelixPileTests.NewProject()
+        Dim d As New MOD_ImportDingo.DingoFile
+        For Each p In {"P1", "P2"}
+            d.PileTests.Add(New MOD_ImportDingo.DingoPileTest With {.PileId = p, .TestId = "T1", .LoadingType = If(p = "P1", "Static", "Capacity")})
+            For Each q In {0.0, 1000.0, 2000.0}
+                d.StaticLoadTests.Add(New MOD_ImportDingo.DingoStaticLoadTestResult With {.PileId = p, .TestId = "T1", .Load = q, .Settlement = q / 500})
+            Next
+        Next
+        Call New MOD_ImportDingo.DingoImporter().ImportDingoLoadTests(d.StaticLoadTests, d, Project3D)
+        Assert.Equal(LoadTypesSelection.StaticLoadTest, Project3D.LoadTestRecords.Single(Function(t) t.PileID = "P1").LoadTestType)
+        Assert.Equal(LoadTypesSelection.CapacityStaticLoadTest, Project3D.LoadTestRecords.Single(Function(t) t.PileID = "P2").LoadTestType)
+    End Sub
 End Class
