@@ -451,4 +451,16 @@ Public Class AnalysisTests
         Assert.Equal(LoadTypesSelection.StaticLoadTest, Project3D.LoadTestRecords.Single(Function(t) t.PileID = "P1").LoadTestType)
         Assert.Equal(LoadTypesSelection.CapacityStaticLoadTest, Project3D.LoadTestRecords.Single(Function(t) t.PileID = "P2").LoadTestType)
     End Sub
+
+    <Fact>
+    Public Sub FhwaSteelPipeWithoutWallThicknessTakesItFromItsArea()
+        ' FHWA import of a steel pipe (CreateSteelPipeSection) whose record gives the outer diameter
+        ' (323.9 mm) and the cross-section area (9852 mm2) but no wall thickness: the wall is 1.0 cm.
+        HelixPileTests.NewProject()
+        Dim f As New MOD_ImportFHWAdatabase.FHWAFoundation
+        f.SectionProperties("OuterDiameter") = 323.9
+        f.SectionProperties("CrossSectionArea") = 9852.0
+        Dim sec = GetType(MOD_ImportFHWAdatabase).GetMethod("CreateSteelPipeSection", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {f, 2})
+        Assert.Equal(1.0, CType(sec, MOD_ConcreteSections.ConcreteSection).SteelBMS(0).BM.tP, 2)
+    End Sub
 End Class
