@@ -719,8 +719,8 @@ Partial Module MOD_ImportPILOTdatabase
          Double.TryParse(Regex.Replace(testRecord.WaterTableLocation, "[^\d.-]", ""), waterTableValue) AndAlso
          waterTableValue > 0 Then
                 ' Read as an elevation first, e.g. 910 - 895 = 15. If the text says "below", the
-                ' number is used as a depth instead.
-                waterTableDepth = pileToeEL - waterTableValue
+                ' number is used as a depth instead; a negative result keeps the default depth.
+                If pileToeEL - waterTableValue >= 0 Then waterTableDepth = pileToeEL - waterTableValue
 
                 If testRecord.WaterTableLocation.ToLower.Contains("below") Then
                     waterTableDepth = waterTableValue
@@ -780,7 +780,7 @@ Partial Module MOD_ImportPILOTdatabase
                     mySoilLayer.LayerIndx = soilIndex
 
                     mySoilLayer.OCR = 1 '..assume vertically consolidated
-                    If mySoil.Name.ToLower.Contains("glacial") Or mySoil.Description.Contains("till") Then mySoilLayer.OCR = 2 '..glacially deposited
+                    If mySoil.Name.ToLower.Contains("glacial") Or mySoil.Description.ToLower.Contains("till") Then mySoilLayer.OCR = 2 '..glacially deposited
                     mySoil.KoNC = 1 - Math.Sin(RAD(mySoil.FR))
                     mySoilLayer.Ko = Ko_nOCR(mySoil, mySoilLayer.OCR)
 
