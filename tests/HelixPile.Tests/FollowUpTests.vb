@@ -1,6 +1,7 @@
 ' Tests of follow-ups to the main window's jobs: the pile dialog (Edit pile) with its install method,
 ' minimum length, section drawing and buttons, the surface line editor of the section view, and the
 ' torque-profile editor.
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
@@ -260,5 +261,21 @@ Public Class FollowUpTests
             Assert.Equal(MOD_DesignSection.SurfaceElevationAtX(ds.Stages(i).SurfaceL, -10), q(i).Z1)
             Assert.Equal(i >= ds.StageCur, q(i).IsActive)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub PilotBoringCountsTheDepthOfAnSptRowWithoutDescription()
+        ' PILOT import of a test's SPT rows (toe 850 plus 60 embedded: the boring's top is 910):
+        ' sand 10 deep, a row with no description 5 deep, then clay, which starts 15 down, at 895.
+        HelixPileTests.NewProject()
+        Project3D.Soils.Clear() : Project3D.Soils.Add(New MODsoils.Soil(False)) ' as ImportPILOTProjectData leaves them
+        Project3D.Borings.Clear()
+        Dim row = Function(d As String, h As Double) New MOD_ImportPILOTdatabase.BoreholeSPTInfo With {.Description = d, .Depth = h, .AverageSPTValue = 12}
+        Dim rec As New MOD_ImportPILOTdatabase.PILOTLoadTestRecord With {.LabNumber = "1", .PileToeElevation = "850", .EmbeddedPileLength = 60,
+            .BoreholeSPTInformation = New List(Of MOD_ImportPILOTdatabase.BoreholeSPTInfo) From {row("brown sand", 10), row("", 5), row("gray clay", 10)}}
+        Dim import = GetType(MOD_ImportPILOTdatabase).GetMethod("ImportBoringDataFromSPT_PILOT", BindingFlags.NonPublic Or BindingFlags.Static)
+        Assert.True(CBool(import.Invoke(Nothing, {rec, Project3D})))
+        Dim layers = Project3D.Borings.Last().MyLayers
+        Assert.Equal({910.0, 895.0}, {layers(1).EL, layers(2).EL})
     End Sub
 End Class
