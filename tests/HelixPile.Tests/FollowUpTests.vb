@@ -5,6 +5,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports HelixPile
 Imports HelixPile.MOD_3D_Project
+Imports HelixPile.MOD_DesignSection
 Imports Xunit
 
 Public Class FollowUpTests
@@ -277,5 +278,27 @@ Public Class FollowUpTests
         Assert.True(CBool(import.Invoke(Nothing, {rec, Project3D})))
         Dim layers = Project3D.Borings.Last().MyLayers
         Assert.Equal({910.0, 895.0}, {layers(1).EL, layers(2).EL})
+    End Sub
+
+    <Fact>
+    Public Sub PilotLoadTestMergeKeepsATestThatContinuesNone()
+        ' A section's three stages point at three PILOT load tests: the second continues the first
+        ' (it starts unloaded at the first's last deflection), the third is a tension test. The
+        ' merge joins the second into the first and keeps the third with its stage.
+        HelixPileTests.NewProject()
+        AddStageDS(Project3D.DesignSections, 0) : AddStageDS(Project3D.DesignSections, 0)
+        Dim test = Function(name As String, p As Double(), y As Double())
+                       Dim t As New MOD_LoadTest.LoadTest With {.Name = name}
+                       t.PY.P = p : t.PY.y = y
+                       Return t
+                   End Function
+        Project3D.LoadTestRecords = {test("Main", {0, 50, 100}, {0, 0.5, 1}), test("Cont", {0, 0.5, 120, 150}, {1, 1, 1.2, 1.5}), test("Pull", {0, 40}, {0, 0.3})}
+        Project3D.LoadTestRecords(2).IsTensionTest = True
+        For i = 0 To 2 : Project3D.DesignSections(0).Stages(i).LoadTestIndex = i : Next
+        GetType(MOD_ImportPILOTdatabase).GetMethod("MergeLoadTests", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Project3D})
+        Assert.Equal({"Main - Merge (Cont)", "Pull"}, Project3D.LoadTestRecords.Select(Function(t) t.Name))
+        Dim ds = Project3D.DesignSections(0)
+        Assert.Equal(1, ds.GetNumberOfStages())
+        Assert.Equal({0, 1}, {ds.Stages(0).LoadTestIndex, ds.Stages(1).LoadTestIndex})
     End Sub
 End Class
