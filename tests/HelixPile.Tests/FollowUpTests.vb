@@ -301,4 +301,19 @@ Public Class FollowUpTests
         Assert.Equal(1, ds.GetNumberOfStages())
         Assert.Equal({0, 1}, {ds.Stages(0).LoadTestIndex, ds.Stages(1).LoadTestIndex})
     End Sub
+
+    <Fact>
+    Public Sub PilotBoringWithoutToeElevationKeepsTheDefaultWaterDepth()
+        ' PILOT import of a test's average soil profile whose pile toe elevation is not given and
+        ' whose water table reads "895 ft": the boring's top is unknown, so no depth follows from
+        ' that elevation and the water table stays at the default depth, 5.
+        HelixPileTests.NewProject()
+        Project3D.Soils.Clear() : Project3D.Soils.Add(New MODsoils.Soil(False)) ' as ImportPILOTProjectData leaves them
+        Project3D.Borings.Clear()
+        Dim rec As New MOD_ImportPILOTdatabase.PILOTLoadTestRecord With {.LabNumber = "1", .PileToeElevation = "", .WaterTableLocation = "895 ft",
+            .AverageSoilProfile = New List(Of MOD_ImportPILOTdatabase.AverageSoilProfileLayer) From {
+                New MOD_ImportPILOTdatabase.AverageSoilProfileLayer With {.SoilLayer = 1, .MaterialDescription = "brown sand", .Thickness = 10, .NAVG = "12"}}}
+        GetType(MOD_ImportPILOTdatabase).GetMethod("ImportBoringDataFromPILOT", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {rec, Project3D})
+        Assert.Equal(5.0, Project3D.Borings.Last().DepthWaterTable)
+    End Sub
 End Class
