@@ -793,10 +793,7 @@ Module MOD_ExternalLoadImporter
             mySapModel = Nothing
             mySapObject = Nothing
             Catch ex As Exception
-                If mySapObject IsNot Nothing Then
-                    Try : mySapObject.ApplicationExit(False) : Catch ex2 As Exception : End Try
-                    mySapObject = Nothing
-                End If
+                Try : mySapObject.ApplicationExit(False) : Catch ex2 As Exception : End Try
                 Throw
             End Try
             ' The loop runs backwards so that RemoveAt does not shift entries that have not been
