@@ -202,9 +202,9 @@ Partial Module MOD_ExtrudedStructure
                 Next
 
             End If
+            MyPen.Dispose()
 
             'DRAW FOOTING 
-            MyPen.Dispose()
             Dim WallCenterStart As New NODE(False) With {.X = Xint, .Y = Yint}
             Dim WallCenterend As New NODE(False)
             If CheckStructure Then
