@@ -227,11 +227,7 @@ Module MOD_Geogrids
             Anet = CDbl(GetTextToCharNew(e1, nST, D))
             Dim x1 As New Boolean
             x1 = CBool(GetTextToCharNew(e1, nST, D))
-            If (x1) Then
-                SteelStripType = TypeSteelGrid
-            ElseIf (SteelStripType = TypeSteelGrid) Then
-                SteelStripType = TypeRibbedSteelStrips
-            End If
+            If (x1) Then SteelStripType = TypeSteelGrid
             N_of_bars = GetTextToCharNew(e1, nST, D)
             R.D = GetTextToCharNew(e1, nST, D)
             Rebar_mat_index = GetTextToCharNew(e1, nST, D)
