@@ -435,7 +435,6 @@ Partial Module MOD_Helical
                     SB.Type = 1
                     Draw_SteelBeamSection(SB, 0, g, SCALE, Xcpile, Ycpile, Color.Red, Nothing, False, 0, False, Color.Black, PlanDetect.GRP)
                     Udisplay = New DetectionPath
-                    Udisplay.GRP = New GraphicsPath
                 Else
                     Udisplay = PlanDetect
                 End If
