@@ -2852,8 +2852,6 @@ L0:
             h.PultGEO(MyN) = Me.PultGEO(MyN)
             h.PultGEOtension(MyN) = Me.PultGEOtension(MyN)
 
-            h.PallGEO(MyN) = Me.PallGEO(MyN)
-            h.PultSTR(MyN) = Me.PultSTR(MyN)
             h.PallSTRtension(MyN) = Me.PallSTRtension(MyN)
             h.PultSTRtension(MyN) = Me.PultSTRtension(MyN)
             h.PallTension(MyN) = Me.PallTension(MyN)
