@@ -151,11 +151,7 @@ Partial Module MOD_ImportCPT
 
                 ' Errors from the library are passed to the outer handler. The read below then uses
                 ' the file at FileToOpen, and a missing file throws into the outer handler.
-                Try
-                    ExportCPTLog(FileToOpen, PASS, True)
-                Catch ex As Exception
-                    Throw
-                End Try
+                ExportCPTLog(FileToOpen, PASS, True)
 
 
                 Dim MsgStr As String
