@@ -235,7 +235,8 @@ Partial Module MOD_ImportCPT
         ''' <summary>
         ''' Needs at least two samples, otherwise only the maxima are updated. Each pass recomputes
         ''' every point's properties and then the stresses. The loop stops once the deepest total
-        ''' stress changes from the previous pass by less than 2% of the first estimate, or after 30 passes.
+        ''' stress changes from the previous pass by less than 2% of the first estimate, or after
+        ''' 30 passes.
         ''' </summary>
         Public Sub ProcessProperties(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef gammaW As Double)
             Dim dz As Double
