@@ -242,32 +242,21 @@ Partial Module MOD_ImportDingo
 		End Function
 
 		''' <summary>
-		''' Helper method to retrieve a test result by TestId from the collection of pile tests
+		''' Helper method to retrieve a test result by PileId and TestId from the collection of pile tests
 		''' </summary>
 		''' <param name="tests"></param>
+		''' <param name="pileId"></param>
 		''' <param name="testId"></param>
 		''' <returns></returns>
-		Public Function GetTestById(tests As List(Of DingoPileTest), testId As String) As DingoPileTest
+		Public Function GetTestById(tests As List(Of DingoPileTest), pileId As String, testId As String) As DingoPileTest
 			' Returns Nothing for a missing list or an empty id.
-			If tests Is Nothing OrElse String.IsNullOrEmpty(testId) Then Return Nothing
-
-			For Each test In tests
-				' Only TestId is compared, so when two piles share a TestId the first record in
-				' the list is returned.
-				If test.TestId = testId Then Return test
-			Next
-
-			Return Nothing ' Not found
-		End Function
-
-		Private Function GetTestByPileAndId(tests As List(Of DingoPileTest), pileId As String, testId As String) As DingoPileTest
 			If tests Is Nothing OrElse String.IsNullOrEmpty(testId) Then Return Nothing
 
 			For Each test In tests
 				If test.PileId = pileId AndAlso test.TestId = testId Then Return test
 			Next
 
-			Return Nothing
+			Return Nothing ' Not found
 		End Function
 
 		''' <summary>
@@ -378,7 +367,7 @@ Partial Module MOD_ImportDingo
 					loadTest.PY = ExtractPYDataFromDingoTests(tests)
 					loadTests.Add(loadTest)
 					' Find the full pile test info...
-					Dim pileTestInfo As DingoPileTest = GetTestByPileAndId(d.PileTests, pileId, testId)
+					Dim pileTestInfo As DingoPileTest = GetTestById(d.PileTests, pileId, testId)
 					' To determine load type, use the Dingo pile test record and add later Loads + S data per Pile ID and TestID, if passed
 
 					loadTest.LoadTestType = LoadTypesSelection.StaticLoadTest
@@ -439,7 +428,7 @@ Partial Module MOD_ImportDingo
 					loadTest.PY = ExtractPYDataFromDingoTests(tests)
 					lateralLoadTests.Add(loadTest)
 					' Find the full pile test info...
-					Dim pileTestInfo As DingoPileTest = GetTestByPileAndId(d.PileTests, pileId, testId)
+					Dim pileTestInfo As DingoPileTest = GetTestById(d.PileTests, pileId, testId)
 					' To determine load type, use the Dingo pile test record and add later Loads + S data per Pile ID and TestID, if passed
 
 					loadTest.LoadTestType = LoadTypesSelection.StaticLoadTest
