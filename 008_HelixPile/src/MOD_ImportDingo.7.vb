@@ -460,17 +460,10 @@ Partial Friend Module MOD_ImportDingo
                 End If
                 cptLog.z = refElevation
 
-                ' There is one slot per point. Points without a depth, or without both qt and qc, were dropped above.
+                ' There is one slot per point. Points without a depth, or with neither qt nor qc, were dropped above.
                 ReDim cptLog.Samples(sortedPoints.Count - 1)
                 For i As Integer = 0 To sortedPoints.Count - 1
                     Dim point As CPTDataPointDingo = sortedPoints(i)
-
-                    ' Only process if depth and qt, or else qc, are present
-                    If Not ((point.Depth.HasValue AndAlso point.QtValue.HasValue) OrElse point.QcValue.HasValue) Then
-                        Continue For
-                    End If
-
-
 
                     cptLog.Samples(i) = New CPTlogPoint()
                     cptLog.Samples(i).MyData = New CPT_RAW_DATA()
