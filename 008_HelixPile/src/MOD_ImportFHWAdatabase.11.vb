@@ -117,8 +117,6 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Set IsTensionTest flag based on the determined load type
                 If P3.LoadTestRecords(i).LoadType = LoadTest.LoadType_T Then
                     P3.LoadTestRecords(i).IsTensionTest = True
-                Else
-                    P3.LoadTestRecords(i).IsTensionTest = False
                 End If
             Next
             Console.WriteLine($"Created {loadTests.Count} axial load test records with proper units (kN, cm)")
