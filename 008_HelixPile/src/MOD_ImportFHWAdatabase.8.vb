@@ -78,7 +78,7 @@ Partial Module MOD_ImportFHWAdatabase
             If myBeam.tf = 0 And myBeam.D > 0 And myBeam.bf > 0 Then
                 ' Typical HP shapes: tw ≈ 60% of tf
                 myBeam.tf = DingoImporter.GetFlangeThickness(myBeam)
-                ' A web thickness already converted above is kept. For example, tf = 1.5
+                ' A web thickness already converted above is kept; otherwise, for example, tf = 1.5
                 ' gives tw = 0.9.
                 If myBeam.tw = 0 Then myBeam.tw = myBeam.tf * 0.6
             End If
