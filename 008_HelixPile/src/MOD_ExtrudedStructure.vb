@@ -98,7 +98,6 @@ Partial Module MOD_ExtrudedStructure
         Public Sub ImportFromDXF(ByRef baseFILE As String, ByVal OptSmartGenBasementAndSlab As Boolean, ByRef MyI As ProjectInformation, ByRef P3 As Project3D_Deep, ByRef latlongvectors As List(Of NODE), ByRef triangles2 As List(Of MeshTriangle), ByRef vectors As List(Of NODE))
             Dim LL = latlongvectors
             Dim T2 = MeshTriangle.CloneBasic(triangles2)
-            Dim UnUsedTriangles = MeshTriangle.CloneBasic(triangles2)
             Dim VV = GenerateProjectVertices(LL, Project3D.MapRef.RefLatitude, Project3D.MapRef.RefLongitude, Project3D.GeneralInfo)
             ' Defaults are loaded before the optional suggestions, so a suggested Tslab overrides
             ' the default. Swapping the order would silently discard the suggestion.
