@@ -1026,8 +1026,8 @@ Public Class WallResults
 
     End Sub
     ''' <summary>
-    ''' Shear envelope: the largest absolute VI or VJ at each node over the chosen stages. It starts
-    ''' at zero, so it is never negative.
+    ''' Shear envelope: the largest absolute VI or VJ at each node over the chosen stages, times the
+    ''' stage FS_STR_Wall when OptSetUltimate is set. It starts at zero, so it is never negative.
     ''' </summary>
     Public Sub SetEnvelopeShears(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Vshear() As Double, ByVal OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As DesignSection)
 
