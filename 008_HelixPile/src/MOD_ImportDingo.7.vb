@@ -460,7 +460,8 @@ Partial Friend Module MOD_ImportDingo
                 End If
                 cptLog.z = refElevation
 
-                ' There is one slot per point. Points without a depth, or with neither qt nor qc, were dropped above.
+                ' There is one slot per point. Points without a depth, or with neither qt nor qc,
+                ' were dropped above.
                 ReDim cptLog.Samples(sortedPoints.Count - 1)
                 For i As Integer = 0 To sortedPoints.Count - 1
                     Dim point As CPTDataPointDingo = sortedPoints(i)
