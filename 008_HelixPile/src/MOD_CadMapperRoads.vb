@@ -1840,17 +1840,17 @@ fff:
             If Not newIntersectionPoints Is Nothing Then
 
 
+                Dim CenterCrossSection As New NODE(False)
+                Dim Centervector As New NODE(False)
+                For Each Nodevector1 As NODE In newIntersectionPoints
+                    Centervector.X += Nodevector1.X
+                    Centervector.Y += Nodevector1.Y
+                Next
+
+                CenterCrossSection.X = Centervector.X / newIntersectionPoints.Count
+                CenterCrossSection.Y = Centervector.Y / newIntersectionPoints.Count
+
                 For Each RoadinterSection1 In RoadInterSectionList
-                    Dim CenterCrossSection As New NODE(False)
-                    Dim Centervector As New NODE(False)
-                    For Each Nodevector1 As NODE In newIntersectionPoints
-                        Centervector.X += Nodevector1.X
-                        Centervector.Y += Nodevector1.Y
-                    Next
-
-                    CenterCrossSection.X = Centervector.X / newIntersectionPoints.Count
-                    CenterCrossSection.Y = Centervector.Y / newIntersectionPoints.Count
-
                     ' A crossing whose centroid lies within 1 unit on both axes of an existing
                     ' intersection center is merged into it rather than added. Roads not yet
                     ' listed there are appended together with their angles. Every existing
