@@ -70,34 +70,30 @@ Partial Module MOD_DeepCalculator
                     ' calculation that throws is passed on to the caller.
                     DrivingSideN = 0
                     MyBoring = New Boring(False, False)
-                    Try
-                        Dim TempSCu As Integer
-                        Dim TempSCe As General_SoilCode
-                        TempSCu = DS.Return_CurrentUserSoilCode()
-                        TempSCe = New General_SoilCode()
-                        ' Fills TempSCe with the soil code for this stage before it is passed on.
-                        DS.Return_TempUserCode(StageIndex, TempSCu, TempSCe)
+                    Dim TempSCu As Integer
+                    Dim TempSCe As General_SoilCode
+                    TempSCu = DS.Return_CurrentUserSoilCode()
+                    TempSCe = New General_SoilCode()
+                    ' Fills TempSCe with the soil code for this stage before it is passed on.
+                    DS.Return_TempUserCode(StageIndex, TempSCu, TempSCe)
 
-                        MyBoring = DS.BoringAtX(DS.Staging(Windex).MyWall.X, StageIndex, P3.Soils, P3.Borings, P3, False)
+                    MyBoring = DS.BoringAtX(DS.Staging(Windex).MyWall.X, StageIndex, P3.Soils, P3.Borings, P3, False)
 
-                        DrivingSideN = DrivingSide(
-                                StageIndex,
-                                DS.Staging(Windex).Wres,
-                                DS.Staging(Windex).S(StageIndex),
-                                DS.Staging(0).S(StageIndex),
-                                DS.Water(Windex, StageIndex),
-                                Myboring,
-                                DS.ProjectInfo.UnitSystem,
-                                P3.Soils,
-                                TempSCe,
-                                DS, Windex,
-                                DS.UseCustomLineMode,
-                                DS.Staging(Windex).MyWall,
-                                P3)
+                    DrivingSideN = DrivingSide(
+                            StageIndex,
+                            DS.Staging(Windex).Wres,
+                            DS.Staging(Windex).S(StageIndex),
+                            DS.Staging(0).S(StageIndex),
+                            DS.Water(Windex, StageIndex),
+                            Myboring,
+                            DS.ProjectInfo.UnitSystem,
+                            P3.Soils,
+                            TempSCe,
+                            DS, Windex,
+                            DS.UseCustomLineMode,
+                            DS.Staging(Windex).MyWall,
+                            P3)
 
-                    Catch ex As Exception
-                        Throw
-                    End Try
                     DS.Staging(Windex).S(StageIndex).DR_Side = CInt(DrivingSideN)
                 Next
             Next
