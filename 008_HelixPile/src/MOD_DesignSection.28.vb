@@ -351,7 +351,6 @@ jNext2:
 
         Dim X_Left2 As Double
         Dim X_Right2 As Double
-        Dim RT_SetR As Boolean() = New Boolean(NS) {}
 
         If WLEFT IsNot Nothing Then
             Sx = WallSections(WLEFT.MyWallIndex).GetSectionWidth()
@@ -405,22 +404,22 @@ jNext2:
                 MyST(i).SurfaceR(k).X = MyW.X + Sx
             Next
 
+            ' The inclination shift is added to the X set above. An RT limit found below replaces
+            ' the shifted X, so the shift never adds to an RT limit.
+            If MyW.WallIsInclined Then
+                For i = 0 To NS
+                    MyST(i).SurfaceR(k).X += (MyW.Top - MyST(i).SurfaceR(k).Y) * Tan(RAD(MyW.BetaWall))
+                Next
+            End If
+
             If MyW.UseRT_Wall AndAlso MyRT IsNot Nothing Then
                 For i = 0 To NS
 
                     If MyST(i).BaseWallIsActive Then
                         If MOD_RT_WALL.Find_RT_Xlimits_AtEL(MyRT, MyST(i).SurfaceR(0).Y, X_Left2, X_Right2) Then
                             MyST(i).SurfaceR(0).X = X_Right2
-                            RT_SetR(i) = True
                         End If
                     End If
-                Next
-            End If
-
-            ' The inclination shift is added to the X set above, except where an RT limit was used.
-            If MyW.WallIsInclined Then
-                For i = 0 To NS
-                    If Not RT_SetR(i) Then MyST(i).SurfaceR(k).X += (MyW.Top - MyST(i).SurfaceR(k).Y) * Tan(RAD(MyW.BetaWall))
                 Next
             End If
 
