@@ -244,19 +244,15 @@ Partial Module MOD_DesignSection
 
 		Dim MyIndx As Integer
 
-		Try
-			For i2 As Integer = 0 To Me.GetNumberOfWalls
-				' Only walls flagged for an RT wall receive a copy of the project's section, then
-				' have its path set against this wall.
-				If Me.UseRT_Wall(i2) Then
-					MyIndx = Me.MyRT_WallIndex(i2)
-					MOD_RT_WALL.Copy_RT_Wall(P3.RT_WallSections(MyIndx), Me.Staging(i2).RT_Wal)
-					MOD_RT_WALL.Set_RT_WallPath(Me.Staging(i2).RT_Wal, Me.Staging(i2).MyWall, Me.ProjectInfo, P3)
-				End If
-			Next
-		Catch ex As Exception
-			Throw
-		End Try
+		For i2 As Integer = 0 To Me.GetNumberOfWalls
+			' Only walls flagged for an RT wall receive a copy of the project's section, then
+			' have its path set against this wall.
+			If Me.UseRT_Wall(i2) Then
+				MyIndx = Me.MyRT_WallIndex(i2)
+				MOD_RT_WALL.Copy_RT_Wall(P3.RT_WallSections(MyIndx), Me.Staging(i2).RT_Wal)
+				MOD_RT_WALL.Set_RT_WallPath(Me.Staging(i2).RT_Wal, Me.Staging(i2).MyWall, Me.ProjectInfo, P3)
+			End If
+		Next
 
 
 	End Sub
