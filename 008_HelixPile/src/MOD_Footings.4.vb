@@ -397,11 +397,6 @@ Partial Module MOD_Footings
                 Dim brush As New Drawing.SolidBrush(Fcolor)
                 Dim dPen As New Pen(Color.Black)
                 Dim ShowScale As Boolean = False
-                ' Deformed-mesh factor is one over the largest displacement magnitude from the X
-                ' and Y extremes. For example, Dxmin=-0.02, Dymin=-0.01, Dxmax=0.005 and
-                ' Dymax=0.015 give 1/0.02 = 50. If all four are zero, the division gives infinity
-                ' in Double.
-                Dim mysclf As Double = If(IsNothing(Me.CapMeshResults(MyN)), 0.0, 1 / Math.Max(Math.Abs(Math.Min(CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dymin)), Math.Max(CapMeshResults(MyN).Dxmax, CapMeshResults(MyN).Dymax)))
                 Dim MyMin, MyMax As Double
                 Dim MySTR As String
 
@@ -465,6 +460,11 @@ Partial Module MOD_Footings
                     End If
 
                     If SlabDeformedMeshIsVisible Then
+                        ' Deformed-mesh factor is one over the largest displacement magnitude from
+                        ' the X and Y extremes. For example, Dxmin=-0.02, Dymin=-0.01, Dxmax=0.005
+                        ' and Dymax=0.015 give 1/0.02 = 50. If all four are zero, the division gives
+                        ' infinity in Double.
+                        Dim mysclf As Double = 1 / Math.Max(Math.Abs(Math.Min(CapMeshResults(MyN).Dxmin, CapMeshResults(MyN).Dymin)), Math.Max(CapMeshResults(MyN).Dxmax, CapMeshResults(MyN).Dymax))
                         For K = 0 To Me.CapMeshResults(MyN).SlabQuads.Count - 1
                             Me.CapMeshResults(MyN).SlabQuads(K).PlotDeformedMesh(MyXo, MyYo, MyG, SCLP, g, mysclf)
                         Next
