@@ -572,7 +572,7 @@ lineNext:
                 For i As Integer = 0 To previousSample
                     ' Negative qc is clamped to 0 before qt is formed as qc + u2 * (1 - alpha).
                     Samples(i).MyData.qc = Math.Max(Samples(i).MyData.qc, 0)
-                    Samples(i).MyData.qt = Samples(i).MyData.qc + Samples(i).MyData.u2 * (1 - alpha)
+                    Samples(i).MyData.qt = CPTlogPoint.Calculate_qt(Samples(i).MyData.qc, Samples(i).MyData.u2, alpha)
                 Next
             End If
         End Sub
