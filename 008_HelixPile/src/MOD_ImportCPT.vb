@@ -418,10 +418,6 @@ Partial Module MOD_ImportCPT
                                     MyCPT.Name = "CPT-" & i
                                     newCPTs.Add(MyCPT)
                                     MyCPT = New CPTlog(MyI.UnitSystem)
-                                    MyCPT.Samples = Nothing
-                                    MyCPT.Name = ""
-                                    MyCPT.Number_of_Samples = 0
-                                    MyCPT.Test_Depth = 0
                                 End If
                             Case Else
                                 Dim M2 As String
