@@ -473,17 +473,14 @@ Public Class HelixPileTests
     Public Sub MseEdgeLineForceBetweenTwoElevationsIsCutAtTheLineEnds()
         ' An MSE edge line of three nodes at EL 10, 5 and 0 with a uniform value of 2 (per unit
         ' height) at stage 0. Between EL 12 (above the line) and 3 the force is 2 * (10 - 3) = 14.
-        Dim lineOf = Function()
-                         Dim r As New MOD_RT_Line.RT_Line
-                         r.np = 2
-                         r.xp = {0.0, 0.0, 0.0}
-                         r.yp = {10.0, 5.0, 0.0}
-                         ReDim r.EQx(2, 0)
-                         For i = 0 To 2 : r.EQx(i, 0) = 2.0 : Next
-                         Return r
-                     End Function
+        Dim r As New MOD_RT_Line.RT_Line
+        r.np = 2
+        r.xp = {0.0, 0.0, 0.0}
+        r.yp = {10.0, 5.0, 0.0}
+        ReDim r.EQx(2, 0)
+        For i = 0 To 2 : r.EQx(i, 0) = 2.0 : Next
         Dim m As Double
-        Assert.Equal(14.0, MOD_DeepCalculator.DeepCalculatorSimple.MSE_RTline_FX_MEQ_Exact(lineOf(), 0, 12.0, 3.0, m, 0.0), 6)
+        Assert.Equal(14.0, MOD_DeepCalculator.DeepCalculatorSimple.MSE_RTline_FX_MEQ_Exact(r, 0, 12.0, 3.0, m, 0.0), 6)
     End Sub
 
     <Fact>
