@@ -387,16 +387,22 @@ Public Class AnalysisTests
         Assert.Equal(15, MOD_DeepCalculator.Ppeck(s, 0, 100, 9.5, 10, 0, m, limit, echo, space, mangle, alpha, xml, New MOD_XmlResults.MyXML_Result, GeneralInfo(), ghTot, soft), 6)
     End Sub
 
-    <Fact>
-    Public Sub SpringConfidenceLeavesDvmaxWhenSettlementsAreNotCalculated()
-        ' Springs, three runs with Dmin -10, -20 and -30 and no settlements calculated: at 90% the
-        ' Dmin pass gives -10, which Dvmax must not take; Dvmax stays 0.
-        Dim ds As New MOD_DesignSection.DesignSection With {.UseSprings = True}
+    ' A stage's three runs with Dmin -10, -20 and -30, its settlements asked for but not calculated.
+    Private Shared Function RunsWithoutSettlements() As MOD_StageClass.Stage
         Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
         ReDim st.STAT(2)
         For i = 0 To 2
             st.STAT(i).Dmin = -10 * (i + 1)
         Next
+        Return st
+    End Function
+
+    <Fact>
+    Public Sub SpringConfidenceLeavesDvmaxWhenSettlementsAreNotCalculated()
+        ' Springs, three runs with Dmin -10, -20 and -30 and no settlements calculated: at 90% the
+        ' Dmin pass gives -10, which Dvmax must not take; Dvmax stays 0.
+        Dim ds As New MOD_DesignSection.DesignSection With {.UseSprings = True}
+        Dim st = RunsWithoutSettlements()
         MOD_DeepCalculator.CALC_StageConfidenceLevels(0, st, New WallResults, New List(Of MOD_Supports.Support), 90, ds)
         Assert.Equal(0, st.STAT_ConfidenceParameters.Dvmax)
     End Sub
@@ -405,11 +411,7 @@ Public Class AnalysisTests
     Public Sub FEConfidenceLeavesDvmaxWhenSettlementsAreNotCalculated()
         ' The same three runs by the FE method: Dvmax stays 0, not the Dmin pass's -10.
         Dim ds As New MOD_DesignSection.DesignSection With {.ModelType = MOD_DesignSection.DesignSection.ModelType_FEM}
-        Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
-        ReDim st.STAT(2)
-        For i = 0 To 2
-            st.STAT(i).Dmin = -10 * (i + 1)
-        Next
+        Dim st = RunsWithoutSettlements()
         Dim fem = ModMain.Enable_FEM
         ModMain.Enable_FEM = True
         Try
