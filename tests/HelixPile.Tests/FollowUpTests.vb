@@ -264,13 +264,18 @@ Public Class FollowUpTests
         Next
     End Sub
 
+    ' The new project made ready for the import of a PILOT test's boring.
+    Private Shared Sub PilotProject()
+        HelixPileTests.NewProject()
+        Project3D.Soils.Clear() : Project3D.Soils.Add(New MODsoils.Soil(False)) ' as ImportPILOTProjectData leaves them
+        Project3D.Borings.Clear()
+    End Sub
+
     <Fact>
     Public Sub PilotBoringCountsTheDepthOfAnSptRowWithoutDescription()
         ' PILOT import of a test's SPT rows (toe 850 plus 60 embedded: the boring's top is 910):
         ' sand 10 deep, a row with no description 5 deep, then clay, which starts 15 down, at 895.
-        HelixPileTests.NewProject()
-        Project3D.Soils.Clear() : Project3D.Soils.Add(New MODsoils.Soil(False)) ' as ImportPILOTProjectData leaves them
-        Project3D.Borings.Clear()
+        PilotProject()
         Dim row = Function(d As String, h As Double) New MOD_ImportPILOTdatabase.BoreholeSPTInfo With {.Description = d, .Depth = h, .AverageSPTValue = 12}
         Dim rec As New MOD_ImportPILOTdatabase.PILOTLoadTestRecord With {.LabNumber = "1", .PileToeElevation = "850", .EmbeddedPileLength = 60,
             .BoreholeSPTInformation = New List(Of MOD_ImportPILOTdatabase.BoreholeSPTInfo) From {row("brown sand", 10), row("", 5), row("gray clay", 10)}}
@@ -307,9 +312,7 @@ Public Class FollowUpTests
         ' PILOT import of a test's average soil profile whose pile toe elevation is not given and
         ' whose water table reads "895 ft": the boring's top is unknown, so no depth follows from
         ' that elevation and the water table stays at the default depth, 5.
-        HelixPileTests.NewProject()
-        Project3D.Soils.Clear() : Project3D.Soils.Add(New MODsoils.Soil(False)) ' as ImportPILOTProjectData leaves them
-        Project3D.Borings.Clear()
+        PilotProject()
         Dim rec As New MOD_ImportPILOTdatabase.PILOTLoadTestRecord With {.LabNumber = "1", .PileToeElevation = "", .WaterTableLocation = "895 ft",
             .AverageSoilProfile = New List(Of MOD_ImportPILOTdatabase.AverageSoilProfileLayer) From {
                 New MOD_ImportPILOTdatabase.AverageSoilProfileLayer With {.SoilLayer = 1, .MaterialDescription = "brown sand", .Thickness = 10, .NAVG = "12"}}}
