@@ -44,6 +44,7 @@ Module MOD_LoadGroup
             MyLoads(0).SetLoadsStages(0, 1)
 
             MyLoads(0).x = X
+            MyLoads(0).y = Y
             MyLoads(0).z = Z
 
         End Sub
@@ -650,6 +651,7 @@ L0:
                 MODgraphs.DrawLeader(g, mX, mZ, Cmag * myscl, theta, sARC, 0, Cmag & " " & MyI.UnitF, PEN1, MyFont)
             Else
                 theta = Mod_Math.FindAnglefromX(0.0, TotalLoadZcomp(MyStage), 0.0, 0.0)
+                Cmag = Math.Round(Math.Abs(TotalLoadZcomp(MyStage)), 3)
                 MODgraphs.DrawLeader(g, mX, mZ, Cmag * myscl, theta, sARC, 0, Cmag & " " & MyI.UnitF, PEN1, MyFont)
                 theta = 0
                 If RES_LOAD_EDGE <> 0 Or RES_LOAD_EDGE_Min <> 0 Then
@@ -667,6 +669,8 @@ L0:
 
             '   'draw symbol
             MODgraphs.DrawMark(g, mX, mZ, MySER1)
+            PEN1.Dispose()
+            BR1.Dispose()
         End Sub
         ''' <summary>
         ''' As the other Draw, but the arrows are turned by the pile inclination, and compression or
@@ -929,6 +933,8 @@ L0:
                         Name = xM.InnerText
                     Case "x"
                         x = xM.InnerText
+                    Case "y"
+                        y = xM.InnerText
                     Case "z"
                         z = xM.InnerText
                     Case "IsPermanent"
@@ -1141,7 +1147,7 @@ L0:
                 VAL(i).Mxx *= U.M : VAL(i).Myy *= U.M : VAL(i).Mzz *= U.M
             Next
             If DoRound = True Then
-                Me.x = Math.Round(Me.x, U.rL) : z = Math.Round(z, U.rL)
+                Me.x = Math.Round(Me.x, U.rL) : y = Math.Round(y, U.rL) : z = Math.Round(z, U.rL)
                 For i = 0 To VAL.Count - 1
                     VAL(i).FZ = Math.Round(FZ(i), U.rF) : VAL(i).FY = Math.Round(FY(i), U.rF) : VAL(i).FX = Math.Round(FX(i), U.rF)
                     VAL(i).Myy = Math.Round(Me.My(i), U.rM) : VAL(i).Mxx = Math.Round(Mx(i), U.rM) : VAL(i).Mzz = Math.Round(Mz(i), U.rM)
@@ -2017,12 +2023,12 @@ L0:
             On Error Resume Next
             Dim i As Integer
             For i = 0 To Qxf.GetUpperBound(0)
-                Qxf(i) *= (U.F * U.L)
-                Qxs(i) *= (U.F * U.L)
-                Qyf(i) *= (U.F * U.L)
-                Qys(i) *= (U.F * U.L)
-                Qzs(i) *= (U.F * U.L)
-                Qzf(i) *= (U.F * U.L)
+                Qxf(i) *= (U.F / U.L)
+                Qxs(i) *= (U.F / U.L)
+                Qyf(i) *= (U.F / U.L)
+                Qys(i) *= (U.F / U.L)
+                Qzs(i) *= (U.F / U.L)
+                Qzf(i) *= (U.F / U.L)
                 Li(i) *= U.L
                 Lf(i) *= U.L
             Next
