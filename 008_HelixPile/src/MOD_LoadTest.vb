@@ -78,6 +78,7 @@ Module MOD_LoadTest
             S2.IsLateralLoadTest = IsLateralLoadTest
             S2.LoadTestType = LoadTestType
             S2.LoadType = LoadType
+            S2.PileID = PileID
             S2.PY.P = Nothing
             S2.PY.y = Nothing
             Dim Ns As Integer = -1
