@@ -106,6 +106,7 @@ Module MOD_Loads
             MyColWidth(i) = 80
         Next
         MyColWidth(2) = 80
+        MyFont.Dispose()
         MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
         Dim MyLText As String = "Table: Beam Loading Combination"
         ev.Graphics.DrawString(MyLText, MyFont, aBrush, MyHDX, MyHDY)
@@ -121,11 +122,13 @@ Module MOD_Loads
             bx = HDTX
             by = MyHDY
             ev.Graphics.DrawRectangle(myPen, bx, by, dx, dy)  ' Draw Headers as rectanbles
+            MyFont.Dispose()
             MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centring assumes 2.5 units per character. For example, "Mx" in width 80 at x 100
             ' starts at 135.
             cx = bx + dx / 2 - MyBlockData(stX, 0).Length * 2.5
             ev.Graphics.DrawString(MyBlockData(stX, 0), MyFont, aBrush, cx, MyHDY + 10)
+            MyFont.Dispose()
             MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
             cx = bx + dx / 2 - MyBlockData(stX, 1).Length * 2.5
             ev.Graphics.DrawString(MyBlockData(stX, 1), MyFont, aBrush, cx, MyHDY + 25)
@@ -140,6 +143,9 @@ Module MOD_Loads
         ' Returns the y below the table: title 25, header 40, and 20 per load. For example, MyHDY
         ' 100 with three loads gives 225.
         cx = CInt(cy)
+        MyFont.Dispose()
+        myPen.Dispose()
+        aBrush.Dispose()
         Return cx
 
     End Function
