@@ -369,9 +369,9 @@ Module MOD_Localization
         ' previous language's labels in place.
         formLabelsLocalizationList.Clear()
 
-        ' The first node of the file must be the root element. A leading XML declaration or
-        ' comment is not an XmlElement, so this cast throws.
-        Dim xRoot As XmlElement = CType(xDoc.FirstChild, XmlElement)
+        ' The root element is taken from DocumentElement, so a leading XML declaration or
+        ' comment before it is skipped.
+        Dim xRoot As XmlElement = xDoc.DocumentElement
 
         ' The loop variable casts every child of the root, and every child of each form element
         ' below, to XmlElement. A comment or processing instruction between them throws.
@@ -796,7 +796,7 @@ Module MOD_Localization
 
                 'Text
                 Dim xTextElement As XmlElement = xDoc.CreateElement("text")
-                xTextElement.InnerText = controlText.Replace("&", "&amp;")
+                xTextElement.InnerText = controlText
                 controlElement.AppendChild(xTextElement)
 
                 Dim xDescriptionElement As XmlElement = xDoc.CreateElement("description")
