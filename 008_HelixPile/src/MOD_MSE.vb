@@ -221,6 +221,8 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
                     MyBlockRows(iBlck).Blocks(0).Y(2) = APY3(iBlck)
                     MyBlockRows(iBlck).Blocks(0).X(3) = APX4(iBlck) - BB.Width
                     MyBlockRows(iBlck).Blocks(0).Y(3) = APY4(iBlck)
+                    MyBlockRows(iBlck).Blocks(0).Width = BB.Width
+                    MyBlockRows(iBlck).Blocks(0).Height = BB.Height
                     MyBlockRows(iBlck).RefPoint.X = APX2(iBlck)
                     MyBlockRows(iBlck).RefPoint.Y = APY2(iBlck)
                 Next iBlck
@@ -563,16 +565,16 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
                     ' the row. Example: 2.4/0.8 gives 3.
                     For Ctr As Integer = 0 To CInt(Math.Round(BLX(iBlck) / CY, 0)) - 1
                         MyBlockRows(iBlck).Blocks.Add(New BlockBox)
-                        MyBlockRows(iBlck).Blocks(0).X(0) = APX1(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Y(0) = APY1(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).X(1) = APX2(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Y(1) = APY2(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).X(2) = APX3(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Y(2) = APY3(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).X(3) = APX4(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Y(3) = APY4(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Width = BLX(iBlck)
-                        MyBlockRows(iBlck).Blocks(0).Height = CY
+                        MyBlockRows(iBlck).Blocks(Ctr).X(0) = APX1(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Y(0) = APY1(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).X(1) = APX2(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Y(1) = APY2(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).X(2) = APX3(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Y(2) = APY3(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).X(3) = APX4(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Y(3) = APY4(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Width = BLX(iBlck)
+                        MyBlockRows(iBlck).Blocks(Ctr).Height = CY
                     Next Ctr
                     If Me.ReinforcementIsR = False Then
                         MyBlockRows(iBlck).RefPoint.X = APX1(iBlck)
@@ -639,6 +641,7 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
                             B1.Draw_Blockbox(g, MyG, Xo, Yo, SCLX, SCLY, Color.Black, WS, WH, MyI)
                         Next
                     Next
+                    WS.Dispose() : WH.Dispose()
                 Case 2
                     '2: draw gabions
                     Dim WS As New System.Drawing.SolidBrush(Color.Black)
@@ -649,9 +652,12 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
                             B1.Draw_Blockbox(g, MyG, Xo, Yo, SCLX, SCLY, Color.Black, WS, WH, MyI)
                         Next
                     Next
+                    WS.Dispose() : WH.Dispose()
                 Case 0
+                    myp.Dispose()
                     Exit Sub 'nothing to draw
             End Select
+            myp.Dispose()
         End Sub
         ''' <summary>
         ''' nST is the last stage index, so the list ends with nST+1 entries. Example: nST = 3 gives
@@ -699,7 +705,7 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
             End Try
         End Sub
         Public Sub AddStage()
-            Dim MyN As Integer
+            Dim MyN As Integer = Stages.Count
             Me.RedimInputParameters(MyN)
             Me.CopyStageInput(MyN - 1, MyN)
         End Sub
@@ -836,6 +842,8 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
             ' The fill goes first so the black outline drawn next stays visible.
             g.FillPath(MyB2, AP)
             g.DrawPath(lb, AP)
+            lb.Dispose()
+            AP.Dispose()
         End Sub
         ''' <summary>
         ''' Appends the same closed outline to the caller's path without drawing, so several blocks
