@@ -99,8 +99,8 @@ Module MOD_MapReferences
 
             Dim myS As String = "http://maps.google.com/maps/place/"
             If (Street <> String.Empty) Then
-                Street.Replace(" ", "+")
-                myS = myS & Street & ",+"
+                Dim sx As String = Street.Replace(" ", "+")
+                myS = myS & sx & ",+"
             End If
             If (City <> String.Empty) Then
                 Dim sx As String = City.Replace(" ", "+")
@@ -274,6 +274,7 @@ Module MOD_MapReferences
             objGraphics.CopyFromScreen(tmpWebBrowser.PointToScreen(New Point(0, 0)), New Point(0, 0), New Size(tmpWebBrowser.Width,
                                                                                                                 tmpWebBrowser.Height))
             objGraphics.Dispose()
+            tmpWebBrowser.Dispose()
             GetImage = MyImg
 
         End Function
@@ -284,7 +285,11 @@ Module MOD_MapReferences
                 ' The file on disk only decides whether anything is drawn. The pixels drawn come
                 ' from Img in memory, passed as a clone so the stored bitmap is not drawn
                 ' directly.
-                DrawImageWithGeoref(gr, Xo, Yo, MyG, MyWidth, MyHeight, MyI, Img.Clone)
+                If Img IsNot Nothing Then
+                    Dim tmpImg As System.Drawing.Bitmap = CType(Img.Clone, System.Drawing.Bitmap)
+                    DrawImageWithGeoref(gr, Xo, Yo, MyG, MyWidth, MyHeight, MyI, tmpImg)
+                    tmpImg.Dispose()
+                End If
             End If
 
         End Sub
@@ -748,6 +753,7 @@ Module MOD_MapReferences
 
                     ' Only the first result is used. The function returns as soon as that result
                     ' is read.
+                    If GeoCodeDS.Tables.Contains("result") Then
                     For Each d As DataRow In GeoCodeDS.Tables("result").Rows
                         Dim GeometryID As String = GeoCodeDS.Tables("geometry").
                                                     Select("result_id = " & d("result_id").ToString)(0)("geometry_id").ToString
@@ -759,6 +765,7 @@ Module MOD_MapReferences
                         latitudeRef = CDbl(locationRow(0))
                         Return True
                     Next d
+                    End If
                 End Using
             End Using
             Return False
@@ -784,7 +791,7 @@ Module MOD_MapReferences
             Dim L As Double
             ' This uses 10020 km per 90 degrees. One degree gives about 111333 m.
             L = 10020 * LATITUDE * 1000 / 90
-            If MyI.UnitSystem = 1 Then L = L * 3.2804
+            If MyI.UnitSystem = 1 Then L = L * 3.28084
             LatitudeToLength = L
             Return L
         End Function
@@ -820,7 +827,7 @@ Module MOD_MapReferences
 
             LONGITUDE = Mod_Math.RAD(LAT)
             Dim RadiusEq As Double = 6378137
-            Circumf = PI * RadiusEq / (180 * Sqrt(1 - 0.00669437999014 * (Sin(LONGITUDE)) ^ 2))
+            Circumf = PI * RadiusEq * Cos(LONGITUDE) / (180 * Sqrt(1 - 0.00669437999014 * (Sin(LONGITUDE)) ^ 2))
             If MyI.UnitSystem = 1 Then
                 Circumf *= 3.280839895013123
             End If
@@ -830,10 +837,10 @@ Module MOD_MapReferences
         Public Function ToNode3D(ByRef xLNG As Double, ByRef yLAT As Double, ByRef MyI As ProjectInformation, ByVal MyZ As Double) As Node3D
 
             Dim G As New Dpoint
-            G.X = RefLongitude
-            G.Y = RefLatitude
+            G.X = RefLatitude
+            G.Y = RefLongitude
             Dim refPoint As Dpoint = LatLngToXY(G)
-            Dim PP As Dpoint = LatLngToXY(New Dpoint With {.X = xLNG, .Y = yLAT})
+            Dim PP As Dpoint = LatLngToXY(New Dpoint With {.X = yLAT, .Y = xLNG})
 
             Dim DX As Double = PP.X - refPoint.X
             Dim DY As Double = PP.Y - refPoint.Y
