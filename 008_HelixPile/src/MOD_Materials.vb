@@ -1073,6 +1073,7 @@ Module MOD_Materials
         Try : FileOpen(15, DataBaseFile, OpenMode.Input)
         Catch : GoTo CloseFile
         End Try
+        Try
         nx = -1
         Do While Not EOF(15)
             l = LineInput(15)
@@ -1152,6 +1153,9 @@ Module MOD_Materials
                 Exit For
             End If 'mat-name=name
         Next
+        Finally
+            Try : FileClose(15) : Catch ex As Exception : End Try
+        End Try
 CloseFile:
         If Material_fromSteelWDatabase = True Then
 
@@ -1717,7 +1721,7 @@ CloseFile:
         End If
     End Function
     ''' <summary>
-    ''' At fck 70 this gives (2.6 + 35*0.2^4)/1000 = 0.002656. Below fck 50 the fixed value 0.00375
+    ''' At fck 70 this gives (2.6 + 35*0.2^4)/1000 = 0.002656. Below fck 50 the fixed value 0.0035
     ''' is returned.
     ''' </summary>
     Function EC_ConcreteRupture_ec3u(ByRef fck As Double) As Double
@@ -1725,7 +1729,7 @@ CloseFile:
             EC_ConcreteRupture_ec3u = 2.6 + 35 * ((90 - fck) / 100) ^ 4
             EC_ConcreteRupture_ec3u /= 1000
         Else
-            EC_ConcreteRupture_ec3u = 0.00375
+            EC_ConcreteRupture_ec3u = 0.0035
         End If
     End Function
     ''' <summary>
@@ -2197,8 +2201,8 @@ CloseFile:
         Function DeleteStage(ByVal MyN As Object) As Boolean
             DeleteStage = False
             Try
-                If MyN < ActStage Then ActStage = ActStage - 1
                 If MyN = ActStage Then DeleteStage = True 'we delete this stage
+                If MyN < ActStage Then ActStage = ActStage - 1
             Catch ex As Exception
             End Try
         End Function
@@ -2238,10 +2242,10 @@ CloseFile:
             'every change in M() is fitted to the arrays used in the input
             'if this fails then the record is deleted
             Try
-                Dim i, j, nm As Integer
+                Dim i, j, nm, i0 As Integer
 StartOver:
                 nm = M.GetUpperBound(0)
-                For i = 0 To nm
+                For i = i0 To nm
                     Select Case M(i).MatType
                         Case 0
                             For j = 0 To MSindex.GetUpperBound(0)
@@ -2274,6 +2278,7 @@ StartOver:
                     End Select
                     'if not assigned then delete
                     M(0).DeleteChange(M, i)
+                    i0 = i
                     GoTo StartOver
 NextChange:
                 Next
@@ -2363,7 +2368,7 @@ StartOver:
         End Sub
 
         Sub ModifyMyUnits(ByRef Utemp As UnitConversion, ByVal DoRound As Boolean)
-            Enew *= Utemp.fc
+            Enew *= Utemp.E
             If DoRound = True Then
                 Enew = Math.Round(Enew, Utemp.rE)
             End If
@@ -2374,7 +2379,7 @@ StartOver:
             Try
                 MaterialE = Ebase
                 For j = 0 To M.GetUpperBound(0)
-                    If MatT = M(j).MatType And MatN = M(j).MatIndex AndAlso (M(j).ActStage >= jxp And M(j).ActStage) Then
+                    If MatT = M(j).MatType And MatN = M(j).MatIndex AndAlso (M(j).ActStage >= jxp And M(j).ActStage <= MyN) Then
                         MaterialE = M(j).Enew : jxp = M(j).ActStage
                     End If
                 Next
