@@ -21,10 +21,10 @@ Partial Module Mod_Math
     'Ρ Σ
     Public DAGGER_SYMBOL As String = "†"
     ''' <summary>
-    ''' Chr converts through the current ANSI code page, so this character depends on system
-    ''' settings, unlike the literal strings above.
+    ''' ChrW takes a Unicode code point, so this character does not depend on system
+    ''' settings, like the literal strings above.
     ''' </summary>
-    Public PLUS_MINUS As String = Chr(177)
+    Public PLUS_MINUS As String = ChrW(177)
     ''' <summary>
     ''' Returns the first dagger at or after position n. Only if there is no dagger does it look for
     ''' "?" followed by CRLF, even when that pair comes earlier in the text. Returns -1 if neither
@@ -400,11 +400,15 @@ Partial Module Mod_Math
 
     ''' <summary>
     ''' BB is always replaced by a new array. Only the second dimension is capped. If AA is Nothing,
-    ''' the exception is swallowed and BB keeps its previous value.
+    ''' BB becomes Nothing.
     ''' </summary>
     Public Sub Array_Copy(ByRef AA(,) As Double, ByRef BB(,) As Double, ByVal nJmax As Double)
 
         Try
+            If AA Is Nothing Then
+                BB = Nothing
+                Exit Sub
+            End If
 
             Dim i As Integer
             Dim j As Integer
@@ -438,7 +442,7 @@ Partial Module Mod_Math
 
             Try
 
-                n = AA.GetUpperBound(0)
+                n = Math.Min(n, AA.GetUpperBound(0))
                 BB = New Boolean(n) {}
 
 
