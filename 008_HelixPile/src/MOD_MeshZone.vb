@@ -158,10 +158,12 @@ Module MOD_MeshZone
                 Mypen.DashStyle = Drawing2D.DashStyle.Dash
                 Mypen.DashStyle = Drawing2D.DashStyle.DashDotDot
                 g.DrawPath(Mypen, GRP)
+                Mypen.Dispose()
 
                 'set detection path
                 MyDetect.GRP = New Drawing2D.GraphicsPath
                 MyDetect.GRP.AddPath(GRP, False)
+                GRP.Dispose()
 
             End If
 
