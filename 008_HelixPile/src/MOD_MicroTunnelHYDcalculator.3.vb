@@ -96,6 +96,11 @@ Partial Module MOD_MicroTunnelHYDcalculator
 
             Dim DEL2 As Double = (Ro / Rpmax) ^ 2 + (So * Math.Sin(ff) + c * Math.Cos(ff)) / G
 
+            ' For ff = 0 the expression below is the limit of the general form as ff tends to 0.
+            If ff = 0 Then
+                Return Math.Max(u + So + c - c * Math.Log(DEL2), 0)
+            End If
+
             Dim EXP As Double = -Math.Sin(ff) / (1 + Math.Sin(ff))
 
             ' EXP is never positive. For ff = 30°, sin = 0.5, so EXP = -1/3. A larger DEL2 (a
