@@ -80,7 +80,7 @@ PerformHDPEanalysis:
                 Dim dOADatedesign As Double = DateDesign.ToOADate
 
                 Dim ChangeRatioInstallation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatehour)
-                Dim ChangeRatioOperation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatehour)
+                Dim ChangeRatioOperation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatedesign)
 
                 For i = 1 To r.PT.Count - 2
 
@@ -287,7 +287,9 @@ PerformHDPEanalysis:
             Dim CheckHoop As Double = ANSI_CombinedCheckWithHoopAction(sigmaY, MyFbendingStress, sigmaX, fhoop, Fc)
 
             Dim FcCheck As Double = Math.Abs(fhoop / (0.67 * Fc))
-            Dim FtCheck As Double = Math.Abs(sigmaX - sigmaX) / (0.45 * sigmaY)
+            ' Maximum shear (sigmaX - hoop) / 2 against 0.45 sigmaY. External pressure makes the hoop
+            ' stress compressive, so the hoop is -fhoop.
+            Dim FtCheck As Double = Math.Abs(sigmaX + fhoop) / (2 * 0.45 * sigmaY)
 
 
             ' The result is the largest of the utilisation ratios, so a single governing check
@@ -628,7 +630,7 @@ PerformHDPEanalysis:
             Dim dOADatedesign As Double = DateDesign.ToOADate
 
             Dim ChangeRatioInstallation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatehour)
-            Dim ChangeRatioOperation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatehour)
+            Dim ChangeRatioOperation As Double = mat.GetChangeRatioFromEref(dOADateFinal, dOADatedesign)
 
             Dim E_Install As Double = MatPT_INST.E * ChangeRatioInstallation
             Dim E_Operate As Double = MatPT_OPER.E * ChangeRatioOperation
