@@ -452,7 +452,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
         ''' StressCheckMax is derived only after the loop, as the larger of the two stress checks.
         ''' </summary>
         Public Sub SetMaxValues()
-            Pmax = 0 : UfluidMax = 0 : svMAX = 0 : PullForceMax = 0 : StressMaxOP = 0
+            Pmax = 0 : UfluidMax = 0 : svMAX = 0 : uMax = 0 : PullForceMax = 0 : StressMaxOP = 0
             StressMaxInst = 0 : SettlementMax = 0
             DisplacementMAXDX = 0
             PminMax = 0
