@@ -39,7 +39,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
             RR(3, mm) = "(" & MyI.UnitL & ")"
             RR(4, mm) = "(" & MyI.UnitL & ")"
 
-            RR(5, mm) = "(" & MyI.UnitL & ")"
+            RR(5, mm) = "(" & MyI.UnitS & ")"
             RR(6, mm) = "(" & MyI.UnitC & ")"
             RR(7, mm) = "(deg)"
             RR(8, mm) = "(" & MyI.UnitS & ")"
@@ -226,7 +226,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
             RR(3, mm) = "(" & MyI.UnitL & ")"
             RR(4, mm) = "(" & MyI.UnitL & ")"
 
-            RR(5, mm) = "(" & MyI.UnitL & ")"
+            RR(5, mm) = "(" & MyI.UnitS & ")"
             RR(6, mm) = "(" & MyI.UnitC & ")"
             RR(7, mm) = "(deg)"
             RR(8, mm) = "(" & MyI.UnitS & ")"
