@@ -151,6 +151,9 @@ Module MOD_MomentLoads
             Else
                 Call DrawLeaderAngle(g, xG, zG, 0, Math.PI / 4, 2, 10, 2 * 10, TEXT, col, MyF)
             End If
+            p1.Dispose()
+            pBrush.Dispose()
+            DSS.MyPen.Dispose()
         End Sub
         Public Sub Copy(ByRef M2 As MOD_MomentLoads.MomentLoad)
             Dim nST As Integer = Me.IsActive.GetUpperBound(0)
@@ -356,7 +359,7 @@ Module MOD_MomentLoads
                 If Me.IsFavorable(MyN) = True Then
                     MyLF = tempCase.F_LPfavor
                 Else
-                    Return tempCase.F_LP
+                    MyLF = tempCase.F_LP
                 End If
             End If
 
