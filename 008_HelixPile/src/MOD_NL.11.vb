@@ -35,7 +35,7 @@ Partial Module MOD_NL
             ' The name is cut to 8 characters, so the index mostly identifies it. For example,
             ' "CONC_3_C 30" becomes "CONC_3_C". WINPARA_SetDefaultWallMaterial builds and cuts
             ' names the same way, so a wall refers to a name defined here.
-            MCS(cc) = MCS(cc).Substring(0, 8)
+            MCS(cc) = MCS(cc).Substring(0, Math.Min(MCS(cc).Length, 8))
             OUT = OUT & tempSpace5 & "*Concrete material: " & cc & " Name= " & MC(cc).Name & ", E= " & Math.Round(MC(cc).E, 3) & MyI.UnitFy & vbCrLf
             ' Poisson's ratio follows two zero fields and is written only for concrete and steel.
             If OptDefinePoisson Then POI = " 0 0 " & Math.Round(MC(cc).v, 3)
@@ -57,7 +57,7 @@ Partial Module MOD_NL
         For cc = 0 To MREB.GetUpperBound(0)
             MRS(cc) = "REB_" & cc & "_" & MREB(cc).Name
             MRS(cc) = MRS(cc).Replace(" ", "_")
-            MRS(cc) = MRS(cc).Substring(0, 8)
+            MRS(cc) = MRS(cc).Substring(0, Math.Min(MRS(cc).Length, 8))
             OUT = OUT & tempSpace5 & "*Rebar material: " & cc & " Name= " & MREB(cc).Name & ", E= " & Math.Round(MREB(cc).E, 3) & MyI.UnitFy & vbCrLf
             OUT = OUT & tempSpace5 & tempSpace5 & "material " & MRS(cc) & " " & MREB(cc).E * Econv & vbCrLf & vbCrLf
         Next
@@ -78,7 +78,7 @@ Partial Module MOD_NL
         For cc = 0 To MTIMB.GetUpperBound(0)
             MTIMBS(cc) = "TIMB_" & cc & "_" & MTIMB(cc).Name
             MTIMBS(cc) = MTIMBS(cc).Replace(" ", "_")
-            MTIMBS(cc) = MTIMBS(cc).Substring(0, 8)
+            MTIMBS(cc) = MTIMBS(cc).Substring(0, Math.Min(MTIMBS(cc).Length, 8))
             OUT = OUT & tempSpace5 & "*Timber material: " & cc & " Name= " & MTIMB(cc).Name & ", E= " & Math.Round(MTIMB(cc).E, 3) & MyI.UnitFy & vbCrLf
             OUT = OUT & tempSpace5 & tempSpace5 & "material " & MTIMBS(cc) & " " & MTIMB(cc).E * Econv & vbCrLf & vbCrLf
         Next
