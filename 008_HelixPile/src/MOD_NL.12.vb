@@ -662,9 +662,10 @@ REDOPAR8_NEW:
             PAR8(COUNTER) = CDbl(CHAR1.ToString)  'convert to number
         End If
         resetN = nPAR + 1
+        If nPARAM = 8 Then GoTo PAR_ASSIGNED_NEW
 
-' No exit follows field 8, so whenever nPARAM is 8 or more, fields 9 and 10 are parsed too and
-' each line must hold at least ten values.
+' Fields 9 and 10 are parsed only when nPARAM reaches 9 and 10, and each line must hold at
+' least nPARAM values.
 REDOPAR9_NEW:
         CHAR1 = TextLine.Substring(resetN, 1)       'is this " "; empty character, if so redo
         If CHAR1 = " " Then
@@ -677,6 +678,7 @@ REDOPAR9_NEW:
             PAR9(COUNTER) = CDbl(CHAR1.ToString)  'convert to number
         End If
         resetN = nPAR + 1
+        If nPARAM = 9 Then GoTo PAR_ASSIGNED_NEW
 
 REDOPAR10_NEW:
         CHAR1 = TextLine.Substring(resetN, 1)       'is this " "; empty character, if so redo
