@@ -117,7 +117,7 @@ Partial Module MOD_NL
 
         ' The accept band is FX plus or minus TOLERANCE as a fraction. For example, FX 100 with
         ' 0.05 accepts 95 to 105.
-        If Fint >= FX * (1 - TOLERANCE) And Fint <= FX * (1 + TOLERANCE) Then
+        If Fint >= FX - Abs(FX) * TOLERANCE And Fint <= FX + Abs(FX) * TOLERANCE Then
             KpNEW = TKa
             CaNew = CMulFact * NEW_Ct
             Exit Sub
@@ -264,7 +264,7 @@ Partial Module MOD_NL
                 WED_dUSE = -TempSoil.gt * (YsurfaceOrg - MyZ) ^ 2 * DS.ProjectInfo.ConvG - TempSoil.C * ZBelowGround
             End If
 
-            If WED_dz = 0.0 Then WED_dz = 0.025 * (YsurfaceOrg - MyZ)
+            If WED_dz = 0.0 Then WED_dz = 0.025 * MyW.RES.L
 
             If WEDGE_dx2 = WEDGE_dx1 Then
                 If WEDGE_dx2 = MyX Then WEDGE_dx2 = MyX + 0.01
@@ -336,7 +336,7 @@ Partial Module MOD_NL
             WEDGE_dx1 = (YsurfaceOrg - MyZ) * WEDGE_ACTmin * Tan(PI / 4 - TempSoil.FR / 2)
             WEDGE_dx2 = (YsurfaceOrg - MyZ) * WEDGE_ACTmax * Tan(PI / 4 - TempSoil.FR / 2)
 
-            If TempSoil.SoilType = SoilTypes.Clay Then  '************ DBFC ***********
+            If TempSoil.SoilType = SoilTypes.Clay And UseClayPB Then  '************ DBFC ***********
                 WEDGE_dx1 = (YsurfaceOrg - MyZ) * WEDGE_ACTmin * Tan(PI / 4 - TempSoil.FRpeak / 2)
                 WEDGE_dx2 = (YsurfaceOrg - MyZ) * WEDGE_ACTmax * Tan(PI / 4 - TempSoil.FRpeak / 2)
             End If
