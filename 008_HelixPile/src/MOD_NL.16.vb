@@ -186,7 +186,7 @@ Partial Module MOD_NL
                     P3.Slabs, MyN, X(i), Y_p(i), TOC_inc(i), 0, _
                     MyST, MyB, MyWi, False, MyU, MySoils, DS, False, UseCustomLineMode, tempUserCode, True, P3)
 
-                If (X1 >= 0) Then
+                If (X1 >= X0) Then
                     ef_VE_TOC(i) = Water_UatXYZ(MyN, GWT, MyWi, MyST, MySTF, Math.Min(X(i), cssp), Y_p(i), 0, MyU, DS.ProjectInfo, DS, MyW, P3)
                 Else
                     ef_VE_TOC(i) = Water_UatXYZ(MyN, GWT, MyWi, MyST, MySTF, Math.Max(X(i), cssp), Y_p(i), 0, MyU, DS.ProjectInfo, DS, MyW, P3)
@@ -194,7 +194,7 @@ Partial Module MOD_NL
 
                 Y_s(i) = Y_Surface(MyN, X(i), MyST, MyWi, P3, False)
 
-                If (X1 >= 0) Then
+                If (X1 >= X0) Then
                     ef_VE_BOT(i) = Math.Max(0, MODwater.Water_U(MyN, GWT, Math.Min(X(i), cssp), Y_s(i), MyW.RES.x,
                                                   DS.ProjectInfo, DS))
                 Else
@@ -211,7 +211,7 @@ Partial Module MOD_NL
                 Alpha_Al(MyINC) = Math.Atan((Y_p(i) - Y_p(i - 1)) / temp1)
                 Alpha_R(MyINC) = Math.Atan((Y_s(i) - Y_s(i - 1)) / temp1)
 
-                If (X1 >= 0) Then
+                If (X1 >= X0) Then
                     ConvEF(i) = Water_LineF(MyN, GWT, MyWi, MyST, Math.Min(X(i), cssp), Y_p(i), Math.Min(X(i), cssp), Y_s(i), 1, MyU, DS.ProjectInfo, DS, MyW, P3, MySTF)
                 Else
                     ConvEF(i) = Water_LineF(MyN, GWT, MyWi, MyST, Math.Max(X(i), cssp), Y_p(i), Math.Max(X(i), cssp), Y_s(i), 1, MyU, DS.ProjectInfo, DS, MyW, P3, MySTF)
