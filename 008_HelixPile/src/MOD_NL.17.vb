@@ -322,14 +322,14 @@ Partial Module MOD_NL
                 EmatAx = W.Esteel
                 tempECHO = "* Sheet pile min of web and flange thickness used =  " & teff & MyI.UnitL
             Case WallTypes.SecantPileWall
-                ' For overlapping secant piles teff = R sin(acos(S/2R)), with R taken as W. For W
-                ' = 1.0 and S = 0.8, acos(0.4) = 66.42 deg and teff = 0.917. The W * 2 > S test
+                ' For overlapping secant piles teff = R sin(acos(S/R)), with R taken as the diameter
+                ' W. For W = 1.0 and S = 0.8, acos(0.8) = 36.87 deg and teff = 0.6. The W > S test
                 ' keeps the Acos argument below 1; otherwise teff stays 0.
-                If W.W * 2 > W.S Then
+                If W.W > W.S Then
                     'valid secant wall
                     'zero area overlap!
                     Dim R As Double = W.W
-                    Dim ralpha As Double = Math.Acos(0.5 * W.S / R)
+                    Dim ralpha As Double = Math.Acos(W.S / R)
                     teff = 0.5 * R * Math.Sin(ralpha) * 2
                     tempECHO = "* Secant pile wall piles intersect Tbase=diam x sin(intersection angle) = " & Math.Round(R, 3) & " x sin(" & Math.Round((ralpha * 180 / Math.PI), 3) & " deg) = " & Math.Round(teff, 5) & MyI.UnitL
                 Else
