@@ -23,10 +23,10 @@ Partial Module MOD_NL
         If SL.SoilType <> 1 Then '--Non-Clay mat properties
             If Not SL.UseParatieResistance Then
                 tempstring = tempstring & "*Set User Specified Default KaP, KpP for non-clay layers" & vbCrLf
-                tempstring = "Resistance " & SL.c / ConvDSE & " " & SL.FR & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & vbCrLf
+                tempstring = tempstring & "Resistance " & SL.c / ConvDSE & " " & SL.FR & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & vbCrLf
             Else
                 tempstring = tempstring & "*Non-clay KaP & KpP set to zero designates that both Ka & Kp are calculated within Paratie" & vbCrLf
-                tempstring = "Resistance " & SL.c / ConvDSE & " " & SL.FR & " " & 0 & " " & 0 & vbCrLf
+                tempstring = tempstring & "Resistance " & SL.c / ConvDSE & " " & SL.FR & " " & 0 & " " & 0 & vbCrLf
             End If
         Else
             If SL.IsUndrained Then SelectedUndrained = SL.IsUndrained
@@ -58,7 +58,7 @@ Partial Module MOD_NL
                 ' Guarantees a nonzero undrained stiffness when both Eu and Kwu end up zero.
                 If CurEu = 0 And CurKwu = 0 Then CurEu = SL.E
                 tempstring = tempstring & "*Set User Specified Default KaP, KpP for clay type soil" & vbCrLf
-                tempstring = tempstring & "* Base parameters: UND=1 FRcv= " & Math.Round(SL.FRcv, 3) & ", KaCV= " & Math.Round(SL.KaCV, 3) & ", KpCV= " & Math.Round(SL.KpCV, 3) & ", FRpeak= " & Math.Round(SL.FRpeak, 3) & ", KaP= " & Math.Round(SL.KaP, 3) & ", KpP= " & Math.Round(SL.KpP, 3) & "Su= " & Math.Round(SL.Su / ConvDSE, 3) & ""
+                tempstring = tempstring & "* Base parameters: UND=1 FRcv= " & Math.Round(SL.FRcv, 3) & ", KaCV= " & Math.Round(SL.KaCV, 3) & ", KpCV= " & Math.Round(SL.KpCV, 3) & ", FRpeak= " & Math.Round(SL.FRpeak, 3) & ", KaP= " & Math.Round(SL.KaP, 3) & ", KpP= " & Math.Round(SL.KpP, 3) & "Su= " & Math.Round(SL.Su / ConvDSE, 3) & vbCrLf
                 CurCu = SL.Su
                 If DS.SuProfileTags.Count > 0 AndAlso SUPROFS.Count > 0 Then
                     ' The profile lookup elevation is the layer top minus 5 length units, or 1
@@ -90,7 +90,7 @@ Partial Module MOD_NL
                 End If
                 ' Field order must match the header written at 214: UND, FRcv, KaCV, KpCV, FRpeak,
                 ' KaP, KpP, SU, EU, Kwu.
-                tempstring = "Clay " & iUnd & " " & SL.FRcv & " " & Math.Round(SL.KaCV, 3) & " " & Math.Round(SL.KpCV, 3) & " " & SL.FRpeak & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & " " & Math.Round(CurCu / ConvDSE, 3) & " " & CurEu & " " & Math.Round(CurKwu, 3) & vbCrLf
+                tempstring = tempstring & "Clay " & iUnd & " " & SL.FRcv & " " & Math.Round(SL.KaCV, 3) & " " & Math.Round(SL.KpCV, 3) & " " & SL.FRpeak & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & " " & Math.Round(CurCu / ConvDSE, 3) & " " & CurEu & " " & Math.Round(CurKwu, 3) & vbCrLf
             Else
                 Dim KaCV As Double
                 Dim KpCV As Double
@@ -237,6 +237,7 @@ Partial Module MOD_NL
                 If SL.SimpleClayType = 1 Then 'stiff clay
                     CurEu = 0
                 End If
+                If CurEu = 0 And CurKwu = 0 Then CurEu = SL.E
                 tempstring = tempstring & "*Clay UND=1  FrCV  KaCV  KpCV   FRpeak KaPeak KpPeak  SU   EU   Kwu" & vbCrLf
                 If ST0.UseWallKaC Or ST0.UseWallKpC Then
                     Dim fToApply As Double = Math.Sqrt(1 + MyWi.adhesionPerSu / 100)
@@ -330,12 +331,12 @@ Partial Module MOD_NL
         End If
         ' A pinned slab carries no dead load into the engine.
         If SP.MomentEffective = 0 Then Winelastic = 0
+        If Winelastic <> 0 Then Winelastic = Winelastic * SL.Bf * MyI.ConvDX / SP.S
 
         If Not OptionIgnoreParatieCommentsB Then
             CalcString1 = CalcString1 & tempSpace1 & "* Unfactored loads: Live= " &
                 SP.wL(MyN) & ", Slab dead load wD1= " & Math.Round(SL.W, 3) & " on slab width: " & Math.Round(SL.Bf, 3) & MyI.UnitD & vbCrLf
             If Winelastic <> 0 Then
-                Winelastic = Winelastic * SL.Bf * MyI.ConvDX / SP.S
                 CalcString1 = CalcString1 & tempSpace1 & "* Slab load adjusted to account for support spacing Wd = wD1 x " _
                     & " Slab width/Support Spacing  = " _
                     & Math.Round(SL.W, 3) & "x" & Math.Round(SL.Bf * MyI.ConvDX, 3) & MyI.UnitL & " /" & Math.Round(SP.S, 3) & MyI.UnitL & "= " & Math.Round(Winelastic, 5) & vbCrLf
