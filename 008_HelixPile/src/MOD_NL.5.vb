@@ -100,7 +100,8 @@ Partial Module MOD_NL
             If SP.IsConnectedToHeelBlock = True Then
                 ' WIRE lines order the fields as stiffness, prestress, angle, compression,
                 ' tension. ELPL lines put the angle last. In this branch the stiffness field holds
-                ' strGap, which is still 0 here.
+                ' strGap, the heel-block-adjusted a/L.
+                strGap = RakersAdjustAbyL_ForHeelblocks(SP, DS.HeelBlocks(SP.HeelBlockConnectionIndex), aByl, DS, CalcString1, tempSpace1, P3)
                 ElementsELPL = tempSpace1 & "WIRE" & " " & ename & " " & wname & " " & SP.Z & " " & mat & " " & strGap & " " & div_moment & " " &
                     SP.Angle & " " & div_axial & " " & div_moment1 & slave & vbCrLf & vbCrLf
             Else
