@@ -416,7 +416,7 @@ Partial Module MOD_NL
 
         Select Case ShapeType
             Case 2 ' Circular axisymmetric wall
-                If IgnoreHoopAct Then Cartesian = True
+                Cartesian = IgnoreHoopAct
         End Select
 
         If Cartesian Then
