@@ -316,9 +316,9 @@ Partial Module MOD_NL
             If SurchargeVar = "" Then
                 ' SurchargeVar is set only for struts (Type 1). Slabs write name, compression and
                 ' thermal strain, and struts add ThermalE as a fourth field.
-                tStr = tempSpace & "VARIABLE " & NameVar & " " & CompressionVar & " " & ThermalStrainVar & vbCrLf
+                tStr = tStr & tempSpace & "VARIABLE " & NameVar & " " & CompressionVar & " " & ThermalStrainVar & vbCrLf
             Else
-                tStr = tempSpace & "VARIABLE " & NameVar & " " & CompressionVar & " " & ThermalStrainVar & " " & SurchargeVar & vbCrLf
+                tStr = tStr & tempSpace & "VARIABLE " & NameVar & " " & CompressionVar & " " & ThermalStrainVar & " " & SurchargeVar & vbCrLf
             End If
 
 
@@ -611,6 +611,7 @@ Partial Module MOD_NL
                 ' of nodes.
                 If W.WpresR(I, MyN) > 0.0# And W.WpresR(I - 1, MyN) = 0.0# Then
                     GeoStr = GeoStr & "UTAB " & Wname & " D " & Round(RwaterLevel, 5) & " " & Round(0, 5) & vbCrLf
+                    Exit For
 
                 End If
             Next
@@ -650,6 +651,7 @@ Partial Module MOD_NL
             For I = 1 To W.WpresL.GetUpperBound(0)
                 If W.WpresR(I, MyN) > 0.0# And W.WpresR(I - 1, MyN) = 0.0# Then
                     GeoStr = GeoStr & "UTAB " & Wname & " U " & Round(RwaterLevelR, 5) & " " & Round(0, 5) & vbCrLf
+                    Exit For
 
                 End If
             Next
