@@ -340,6 +340,7 @@ Partial Module MOD_NL
 
 				'Eq. Ieff. for Composite section computation of ncomposite section
 				Temp1 = Emm * (MyW.Beam.Ixx * MyW.Esteel + MyW.ConcreteEffectI / 100 * (MyW.Diaphragm(0).Bf * Math.Pow(MyW.Diaphragm(0).H, 3) / 12) * MyW.Econc)
+				If MyW.UseDoubleChannel = True Then Temp1 = Temp1 + Emm * MyW.Beam.Ixx * MyW.Esteel
 			Case WallTypeEnum.CombinedStell_Wall
 				If OptionIgnoreParatieCommentsB = False Then Calcstring1 = "*Calculate equivalent for Combined Steel Sheet Pile Ixx. x Wall Spacing " & vbCrLf
 				Ecc = Math.Round(MyW.Esteel, 3) & UnitSTR1
@@ -353,7 +354,7 @@ Partial Module MOD_NL
 						' Adds the user percentage of the concrete core's gross circular I, using
 						' Diaphragm(0).H as the core diameter. This is on top of the sheet or king
 						' pile stiffness.
-						Temp1 = Temp1 + Math.Pow(MyW.Diaphragm(0).H, 4) * Math.PI / 64 * MyW.Econc / MyW.Esteel * MyW.ConcreteEffectI / 100 * Emm
+						Temp1 = Temp1 + Math.Pow(MyW.Diaphragm(0).H, 4) * Math.PI / 64 * MyW.Econc * MyW.ConcreteEffectI / 100 * Emm
 					End If
 				Else
 					'in this case of reduced EI, only kng piles are used in the calculations
@@ -371,7 +372,7 @@ Partial Module MOD_NL
 					If MyW.WallTypeClassIndex = WallTypeClassEnum.CombinedSheet_Pipe Then
 						'update 2020.01.08 added pipe diaphragm stiffness
 						If OptionIgnoreParatieCommentsB = False Then Calcstring1 = "*Pipe is filled with concrete, add percentage " & MyW.ConcreteEffectI & " of gross EI as defined by user" & vbCrLf
-						Temp1 = Temp1 + Math.Pow(MyW.Diaphragm(0).H, 4) * Math.PI / 64 * MyW.Econc / MyW.Esteel * MyW.ConcreteEffectI / 100 * Emm
+						Temp1 = Temp1 + Math.Pow(MyW.Diaphragm(0).H, 4) * Math.PI / 64 * MyW.Econc * MyW.ConcreteEffectI / 100 * Emm
 					End If
 				End If
 			Case WallTypeEnum.SteelBoxSheetPileWall
