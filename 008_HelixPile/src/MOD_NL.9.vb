@@ -304,7 +304,7 @@ Partial Module MOD_NL
         OUTSTR = OUTSTR & vbNewLine
         OUTSTR = OUTSTR & "setwall LeftWall"
         OUTSTR = OUTSTR & vbNewLine
-        OUTSTR = OUTSTR & "geom 0 - 22.5"
+        OUTSTR = OUTSTR & "geom 0 -22.5"
         OUTSTR = OUTSTR & vbNewLine
         OUTSTR = OUTSTR & "water -2.5 20"
         OUTSTR = OUTSTR & vbNewLine
