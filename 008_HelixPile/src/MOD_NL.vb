@@ -298,7 +298,7 @@ Partial Module MOD_NL
         Dim SideFound As Boolean = False
         LastElem = ST.Count - 1
 
-        If DS.UserDrivingSide = True Then
+        If DS IsNot Nothing AndAlso DS.UserDrivingSide = True Then
             DrivingSide = PARATIE_DrivingSide(nW, DS, DR_SideParatie)
             DR_SideParatie = DrivingSide
             If DrivingSide < 0 Then
@@ -439,7 +439,7 @@ Partial Module MOD_NL
         Dim SideFound As Boolean = False
 
         Dim timpLOther, timpROther As Double
-        If DS.UserDrivingSide = True Then
+        If DS IsNot Nothing AndAlso DS.UserDrivingSide = True Then
             StageBooleanDriving = PARATIE_DrivingSide(nW, DS, DR_SideParatie)
             DR_SideParatie = StageBooleanDriving
 
