@@ -64,7 +64,7 @@ Partial Module MOD_NL
                         temp2 = Caquot_Kp(MyFR, 0, 0, False, True)
                     Case Else 'Butee table
                         tempSKP1 = GetKpString("Butee_", MyFR, 0, 0, 0, 0, True)
-                        temp2 = Kp_ButteeTable(MyFR, 0, temp1, False, True)
+                        temp2 = Kp_ButteeTable(0, 0, MyFR, False, True)
                 End Select
             End If
         End If
@@ -186,7 +186,7 @@ Partial Module MOD_NL
                 For i = ENUMINTa To SurfaceMinA - 1
                     Dim lengthDXF0 As Double = LineLength(Xns, Zns, TempSurfaceX(i + 1), TempSurfaceY(i + 1))
                     lengthDXFB += lengthDXF0
-                    SumZ += lengthDXF0 * (Ztop + Zns) / 2
+                    SumZ += lengthDXF0 * (TempSurfaceY(i + 1) + Zns) / 2
                     Xns = TempSurfaceX(i + 1)
                     Zns = TempSurfaceY(i + 1)
                 Next
@@ -204,7 +204,7 @@ Partial Module MOD_NL
                     Else
                         Dim lengthDXF0 As Double = LineLength(Xns, Zns, TempSurfaceX(i + 1), TempSurfaceY(i + 1))
                         lengthDXFB += lengthDXF0
-                        SumZ += lengthDXF0 * (Ztop + Zns) / 2
+                        SumZ += lengthDXF0 * (TempSurfaceY(i + 1) + Zns) / 2
                         Xns = TempSurfaceX(i + 1)
                         Zns = TempSurfaceY(i + 1)
                     End If
@@ -336,7 +336,7 @@ Partial Module MOD_NL
                 NewKpCV *= (1 / RES) 'Apply resist factor
                 tempSKa &= "* KpCVcalc= (1/ Fres) x KpCV x New Rankine Kp(" & NewFRcv & " deg) / Base Rankine Kp(" & SL.FRcv & " deg) = " & Math.Round(NewKpCV, 3) & vbNewLine
             Else
-                TEMP1p = Kp_ButteeTable(NewFRcv, 0, 0, True, True)
+                TEMP1p = Kp_ButteeTable(0, 0, FRcalcRADcv, True, True)
                 NewKpCV = TEMP1p
                 NewKpCV *= (1 / RES) 'Apply resist factor
                 tempSKa &= "* KpCVcalc= (1 / Fres) x KpCV Caquot (" & FRcalcRADcv & " = " & Math.Round(NewKpCV, 3) & vbNewLine
