@@ -65,6 +65,9 @@ Module MOD_NORVODEX
             Dim SigH As Double
             Dim ExcLev As Double
 
+            ' ExcLev, AA, BB and both start indexes are only set here. Everything below that uses
+            ' them must stay after this call.
+            Call MOD_DeepCalculator.SetExcavationLevelsAndIndexes(ST, MyW, BB, AA, ExcLev, DRSide, BBStart, AAStart)
             If DRSide <= 0 Then
                 SigH = MyW.SvL(AAStart, MyN)
             Else
@@ -84,9 +87,6 @@ Module MOD_NORVODEX
             MyXML.Add_SimpleEqual("Effective vertical stress " & GREEK_Sigma, "ve.Bot", Math.Round(SigH, 3), MyI.UnitS & " at excavation level.")
 
             MyXML.Add_SimpleEqual("Apparent pressures set as trapezoid, max. pressure from 0.2H to 0.8H and stiffness factor m", "", Math.Round(StiffFactor, 2), " ")
-            ' ExcLev, AA, BB and both start indexes are only set here. Everything below that uses
-            ' them must stay after this call.
-            Call MOD_DeepCalculator.SetExcavationLevelsAndIndexes(ST, MyW, BB, AA, ExcLev, DRSide, BBStart, AAStart)
             Dim Atop As Double
             Dim Abotm As Double
             Atop = 0.2 * ExcLev
@@ -211,7 +211,7 @@ Module MOD_NORVODEX
             If MyI.UnitSystem > 1 Then
                 S0 = Math.Round(2 * ft_m, 2)
             End If
-            Dim HupSearch As Double = SurfaceElev - BottomELmax - S0        'Increase search length in case where surface returns back to original El
+            Dim HupSearch As Double = SurfaceElev - BottomELmax + S0        'Increase search length in case where surface returns back to original El
             ' On a flat driving surface only the influence limit is found. The elevation at the
             ' wall is returned unchanged, and MaxH keeps surface minus wall bottom.
             If SurfaceLslopeSearch And Math.Round(alpha, 2) = 0 Then
@@ -258,7 +258,7 @@ Module MOD_NORVODEX
                         End If
                     Next
                 Else            'Find right point of 1:1 influence zone and Xoverexcavated and minimum El
-                    Dim LastIndex As Integer = ST.SurfaceL.GetUpperBound(0)
+                    Dim LastIndex As Integer = ST.SurfaceR.GetUpperBound(0)
                     XX1 = MyW.x + HupSearch
                     Vec1.X = MyW.x
                     thetaInfluence = 1 * Math.PI / 4
@@ -267,10 +267,10 @@ Module MOD_NORVODEX
                         XX1 = VecInter1(0).X
                     End If
                     SurfaceElev = Y_SurfaceNoWalls(MyN, XX1, ST)
-                    ' On the right side SurfaceL vertices up to the limit are checked.
+                    ' On the right side SurfaceR vertices up to the limit are checked.
                     For ii As Integer = 0 To LastIndex
-                        If ST.SurfaceL(ii).X <= XX1 Then
-                            SurfaceElev = Math.Max(SurfaceElev, ST.SurfaceL(ii).Y)
+                        If ST.SurfaceR(ii).X <= XX1 Then
+                            SurfaceElev = Math.Max(SurfaceElev, ST.SurfaceR(ii).Y)
                         End If
                     Next
                 End If
@@ -353,7 +353,7 @@ Module MOD_NORVODEX
                         XX1 = VecInter1(0).X
                     End If
                     SurfaceElev = Y_Surface(MyN, XX1, ST, MyW, P3, False)
-                    ' Unlike the other overload, the right side here checks SurfaceR vertices.
+                    ' As in the other overload, the right side here checks SurfaceR vertices.
                     For ii As Integer = 0 To LastIndex
                         If ST.SurfaceR(ii).X <= XX1 Then
                             SurfaceElev = Math.Max(SurfaceElev, ST.SurfaceR(ii).Y)
