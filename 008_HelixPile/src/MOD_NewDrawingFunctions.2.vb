@@ -75,7 +75,7 @@ Partial Module MOD_NewDrawingFunctions
 
             End Try
             Try
-                For i = 0 To DS.PileSupports(0).myLoadsTrap.myLoads.Count - 1
+                For i = 0 To DS.PileSupports(0).myLoadsTrap.Combinations.Count - 1
                     If DS.PileSupports(0).myLoadsTrap.Combinations(i).DetectPath.IsSelected Then
                         g.DrawPath(PEN1, DS.PileSupports(0).myLoadsTrap.Combinations(i).DetectPath.GRP)
                     End If
@@ -142,6 +142,7 @@ Partial Module MOD_NewDrawingFunctions
             End If
         Catch ex As Exception
         End Try
+        PEN1.Dispose()
         Return Nothing
     End Function
     ''' <summary>
@@ -275,8 +276,9 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
         Catch ex As Exception
         End Try
 
-        ' Needs at least one pile support. The bound is read outside any Try, so with none the Sub
-        ' ends here and the water, layer lines, slope surfaces and boring are not rebuilt.
+        ' Needs at least one pile support. With none the combinations are skipped, and the water,
+        ' layer lines, slope surfaces and boring are still rebuilt.
+        Try
         For i = 0 To DS.PileSupports(0).myLoadsTrap.Combinations.Count - 1
             Try
                 Try
@@ -290,6 +292,8 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
             Catch ex As Exception
             End Try
         Next
+        Catch ex As Exception
+        End Try
         Try
             ' Uses the DS.Water() paths for a level and the stage's own path for a custom surface,
             ' matching DrawSelectedPaths.
@@ -474,11 +478,19 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
 
         For j = 0 To MySP.Count - 1
             Dim temp As Integer = -1
+            If MIndex >= 0 Then
+                For Each FP As FootingPile In MySP(j).Piles
+                    If FP.MyPile.MyPile.DetectPath IsNot Nothing AndAlso FP.MyPile.MyPile.DetectPath.IsSelected Then
+                        FP.MyPile.MyPile.DetectPath.IsSelected = False
+                        ChangeHasOccured = True
+                    End If
+                Next
+                Continue For
+            End If
             temp = DetectFootingPilePixel(MySP(j).Piles, MyX, MyY, ChangeHasOccured)
             If temp >= 0 Then
                 iPile = temp
                 MIndex = j
-                Exit For
             End If
         Next
 
@@ -702,8 +714,9 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
                 Catch ex As Exception
                 End Try
             Else
+                Dim CustomValue As Boolean
                 Try
-                    MyValue(0) = DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected
+                    CustomValue = DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected
                     DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected = False
                 Catch ex As Exception
                 End Try
@@ -712,6 +725,7 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
                     DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected = True
 
                 End If
+                If CustomValue <> DS.Stages(MyN).Water.CustomSurface.DetectPath.IsSelected Then ChangeHasOccured = True
             End If
             If MyValue(0) <> DS.Water().DetectPathL.IsSelected Then
                 ChangeHasOccured = True
@@ -750,10 +764,10 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
             Dim MyValue(iNo) As Boolean
             ReDim SelectedIndex(iNo)
             For j = 0 To iNo
-                If MySP(0).DetectPath Is Nothing Then
-                    MySP(0).DetectPath = New DetectionPath(0, 0, 0, 0)
+                If MySP(j).DetectPath Is Nothing Then
+                    MySP(j).DetectPath = New DetectionPath(0, 0, 0, 0)
                 End If
-                MyValue(j) = MySP(0).DetectPath.IsSelected
+                MyValue(j) = MySP(j).DetectPath.IsSelected
                 MySP(j).DetectPath.IsSelected = False
             Next
             For j = 0 To iNo
@@ -767,9 +781,11 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
                 End If
 
             Next
-            If MyValue(0) <> MySP(0).DetectPath.IsSelected Then
-                ChangeHasOccured = True
-            End If
+            For j = 0 To iNo
+                If MyValue(j) <> MySP(j).DetectPath.IsSelected Then
+                    ChangeHasOccured = True : Exit For
+                End If
+            Next
         Catch ex As Exception
 
         End Try
@@ -793,10 +809,10 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
             Dim MyValue(iNo) As Boolean
             ReDim SelectedIndex(iNo)
             For j = 0 To iNo
-                If MySP(0).DetectPath Is Nothing Then
-                    MySP(0).DetectPath = New DetectionPath(0, 0, 0, 0)
+                If MySP(j).DetectPath Is Nothing Then
+                    MySP(j).DetectPath = New DetectionPath(0, 0, 0, 0)
                 End If
-                MyValue(j) = MySP(0).DetectPath.IsSelected
+                MyValue(j) = MySP(j).DetectPath.IsSelected
                 MySP(j).DetectPath.IsSelected = False
             Next
             For j = 0 To iNo
@@ -810,9 +826,11 @@ MyViewInfo, SCLload, Xo, Yo, DS.Surcharges(i).DetectPath)
                 End If
 
             Next
-            If MyValue(0) <> MySP(0).DetectPath.IsSelected Then
-                ChangeHasOccured = True
-            End If
+            For j = 0 To iNo
+                If MyValue(j) <> MySP(j).DetectPath.IsSelected Then
+                    ChangeHasOccured = True : Exit For
+                End If
+            Next
         Catch ex As Exception
 
         End Try
