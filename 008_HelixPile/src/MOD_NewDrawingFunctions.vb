@@ -588,6 +588,8 @@ Module MOD_NewDrawingFunctions
 
                 GRP.Reset() : GRP.AddLines(PTS) : GRP.CloseFigure()
             Catch ex As Exception
+            Finally
+                MyFont.Dispose()
             End Try
         End Sub
 
@@ -1502,10 +1504,10 @@ Module MOD_NewDrawingFunctions
 
 
                     X1 = Xo + (MyS.Slices(i).Xs1 - MyG.Xmin) * MyG.ScaleX : X2 = Xo + (MyS.Slices(i).Xs2 - MyG.Xmin) * MyG.ScaleX
-                    y1 = Xo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY
-                    y1b = Xo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY
-                    Dim XsTop As Integer = Xo + (MyG.Ymax - MyS.Slices(i).ZT2) * MyG.ScaleY
-                    Dim XsTop2 As Integer = Xo + (MyG.Ymax - MyS.Slices(i).zt1) * MyG.ScaleY
+                    y1 = Yo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY
+                    y1b = Yo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY
+                    Dim XsTop As Integer = Yo + (MyG.Ymax - MyS.Slices(i).ZT2) * MyG.ScaleY
+                    Dim XsTop2 As Integer = Yo + (MyG.Ymax - MyS.Slices(i).zt1) * MyG.ScaleY
                     MyS.Slices(i).DetectPath.GRP = New GraphicsPath
                     MyS.Slices(i).DetectPath.GRP.Reset()
                     MyS.Slices(i).DetectPath.GRP.AddLine(X1, y1, X2, y1b)
@@ -1532,15 +1534,15 @@ Module MOD_NewDrawingFunctions
                 Dim X1, X2 As Integer, y1 As Integer, y1b As Integer
                 For i As Integer = 0 To maxi
                     X1 = Xo + (MyS.Slices(i).Xs1 - MyG.Xmin) * MyG.ScaleX : X2 = Xo + (MyS.Slices(i).Xs2 - MyG.Xmin) * MyG.ScaleX
-                    y1 = CInt(Xo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY - 1)
-                    y1b = CInt(Xo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY - 1)
+                    y1 = CInt(Yo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY - 1)
+                    y1b = CInt(Yo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY - 1)
                     MyDET.GRP.AddLine(X1, y1, X2, y1b)
                 Next
                 For i As Integer = maxi To 0 Step -1
                     X1 = Xo + (MyS.Slices(i).Xs1 - MyG.Xmin) * MyG.ScaleX
                     X2 = Xo + (MyS.Slices(i).Xs2 - MyG.Xmin) * MyG.ScaleX
-                    y1 = CInt(Xo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY + 1)
-                    y1b = CInt(Xo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY + 1)
+                    y1 = CInt(Yo + (MyG.Ymax - MyS.Slices(i).Zs1) * MyG.ScaleY + 1)
+                    y1b = CInt(Yo + (MyG.Ymax - MyS.Slices(i).Zs2) * MyG.ScaleY + 1)
                     MyDET.GRP.AddLine(X2, y1b, X1, y1)
                 Next
                 MyDET.GRP.CloseFigure()
@@ -1808,6 +1810,7 @@ Module MOD_NewDrawingFunctions
             PEN1.Width = 2
 
             g.DrawPath(PEN1, GRP)
+            PEN1.Dispose()
         End Sub
     End Class
 
