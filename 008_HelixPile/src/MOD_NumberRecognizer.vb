@@ -105,6 +105,8 @@ Module MOD_NumberRecognizer
             AddToItems(NR)
             NR = New NumberRecognitionItem("negative", Type_Sign, -1.0, 0)
             AddToItems(NR)
+            NR = New NumberRecognitionItem("forty", Type_Number, 40.0, 1)
+            AddToItems(NR)
         End Sub
         ''' <summary>
         ''' Προσθήκη νέου αριθμού στα βασικά
@@ -308,8 +310,7 @@ Module MOD_NumberRecognizer
             'Ο Αριθμός ξεκινάει από μονοψήφιο
             If BasicItems(MyL(iStart)).ItemType = Type_Number Then
                 MyNumberList.Add(BasicItems(MyL(iStart)).Value)
-                ' l always points at the most recent number term, which is the one an order word
-                ' scales.
+                ' l always points at the most recent number term.
                 l = MyNumberList.Count - 1
                 If iStart <> iend Then
                     '(1)Στην ανάγνωση της λίστας μπορούν να συμβούν 3 τύποι αναγνώρισης που
@@ -333,12 +334,14 @@ Module MOD_NumberRecognizer
                                 ' Nothing after the decimal part is read, so the point always ends
                                 ' the number.
                                 Exit For
-                            ' An order word multiplies only the latest term: "two thousand three
-                            ' hundred" gives [2000, 300].
+                            ' An order word multiplies every term smaller than itself: "two thousand
+                            ' three hundred" gives [2000, 300].
                             Case Type_Order
                                 '(1)Το μόνο πρόβλημα είναι ότι κάθε νέα τάξη
                                 'ενεργοποιεί αυτόματα διεργασία πολλαπλασιασμού
-                                MyNumberList(l) *= BasicItems(MyL(i)).Order
+                                For k = 0 To MyNumberList.Count - 1
+                                    If MyNumberList(k) < BasicItems(MyL(i)).Order Then MyNumberList(k) *= BasicItems(MyL(i)).Order
+                                Next
                         End Select
                     Next
                 End If
@@ -356,8 +359,8 @@ Module MOD_NumberRecognizer
                 'Προστέθηκε κλάδος με υποστήριξη της -κόμμας- / Απρόσμενο αποτέλεσμα
                 Dim tmpNumber As Double
                 ' Invariant culture is used so "." is always the separator here, whatever the
-                ' machine locale. The decimal part is added after the sign is applied.
-                If Double.TryParse(ic, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, tmpNumber) Then myNumber = myNumber + tmpNumber
+                ' machine locale. The decimal part takes the same sign as the integer part.
+                If Double.TryParse(ic, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, tmpNumber) Then myNumber = myNumber + tmpNumber * Sign
             End If
 
 
