@@ -274,12 +274,12 @@ Module MOD_Pile_DRILLED
 
                 Su2 = Su * DetermineUnitConvertorStress(MyI.UnitSystem, 1)
 
-                If Su2 < 0.5 Then
+            End If
 
-                    'account for sampler disturbance
-                    Nc *= 0.67
+            If Su2 < 0.5 Then
 
-                End If
+                'account for sampler disturbance
+                Nc *= 0.67
 
             End If
 
@@ -780,9 +780,9 @@ insideSand:
                     Select Case RockType
 
                         Case RockType_A
-                            Return 0.07
+                            Return 0.007
                         Case 1
-                            Return 0.1
+                            Return 0.01
                         Case 2
                             Return 0.015
                         Case 3
@@ -1265,8 +1265,8 @@ insideSand:
 
                 Case 1     ' case clay
                     If sl.FR = 0.0# Then
-                        soilCurve = 0
-                    Else : soilCurve = 1
+                        soilCurve = 1
+                    Else : soilCurve = 0
                     End If
                 Case 2 'case cohesionless soil Dry granular, loose to dense
                     If sl.c > 0.0# And sl.FR = 0.0# Then
@@ -1457,14 +1457,14 @@ insideSand:
                     ' reduces it to 1.2.
                     ly = 2.0# - 0.06 * zFt ^ 0.75
 
-                Else : ly = (N60 / 15.0#) - 0.135 * Math.Sqrt(zFt)
+                Else : ly = (N60 / 15.0#) * (1.5 - 0.135 * Math.Sqrt(zFt))
                 End If
             Else
                 If N60 >= 15 Then
                     ' Example at z = 16 ft: 1.5 - 0.135 * 4 = 0.96.
                     ly = 1.5 - 0.135 * Math.Sqrt(zFt)
 
-                Else : ly = (N60 / 15.0#) - 0.135 * Math.Sqrt(zFt)
+                Else : ly = (N60 / 15.0#) * (1.5 - 0.135 * Math.Sqrt(zFt))
                 End If
             End If
             ly = Math.Max(ly, 0.25)
@@ -1509,13 +1509,13 @@ insideSand:
                 If N60 >= 15 Then
                     ly = 2.0# - 0.06 * zFt ^ 0.75
 
-                Else : ly = (N60 / 15.0#) - 0.135 * Math.Sqrt(zFt)
+                Else : ly = (N60 / 15.0#) * (1.5 - 0.135 * Math.Sqrt(zFt))
                 End If
             Else
                 If N60 >= 15 Then
                     ly = 1.5 - 0.135 * Math.Sqrt(zFt)
 
-                Else : ly = (N60 / 15.0#) - 0.135 * Math.Sqrt(zFt)
+                Else : ly = (N60 / 15.0#) * (1.5 - 0.135 * Math.Sqrt(zFt))
                 End If
             End If
             ly = Math.Max(ly, 0.25)
