@@ -285,7 +285,7 @@ Partial Module MOD_PileCapResults
                 ' those lists must also hold one value per node.
                 If sxx.Count = soilNodes.Count Then
                     ' SoilFEMresults 0 to 5 picks a stress component, and 6 to 8 picks a
-                    ' displacement. Other values fall back to the brown layer colour.
+                    ' displacement. Other values fall back to the layer colours.
                     If SoilFEMresults = 0 Then
                         aColor = Coloring.getColor(sxx(stressindex), sxxmin, sxxmax, False)
                         stressValue = Coloring.getColorBarPosition(sxx(stressindex), sxxmin, sxxmax, False)
@@ -322,10 +322,11 @@ Partial Module MOD_PileCapResults
                     aColor = Color.SaddleBrown
                 End If
 
-                ' Depth bands override any result colour. Nodes with z above -8, -22 or -50 get
-                ' the fixed layer colour and bar position 0, so only nodes at z of -50 or below
-                ' keep the chosen result colour. The test uses the raw node z, not z plus zg.
-                If soilNodes(stressindex).z > -8.0 Then
+                ' Depth bands apply only when no result colour is shown. Nodes with z above -8,
+                ' -22 or -50 then get the fixed layer colour and bar position 0. The test uses
+                ' the raw node z, not z plus zg.
+                If sxx.Count = soilNodes.Count AndAlso SoilFEMresults >= 0 AndAlso SoilFEMresults <= 8 Then
+                ElseIf soilNodes(stressindex).z > -8.0 Then
                     stressValue = 0
                     aColor = Color.SaddleBrown
                 ElseIf soilNodes(stressindex).z > -22 Then
