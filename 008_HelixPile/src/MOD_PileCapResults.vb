@@ -427,8 +427,8 @@ Partial Module MOD_PileCapResults
                 RTPILE(0, k) = DS.Stages(ns).Name
                 ' The Load column shows the sine-scaled reaction total from the single-stage
                 ' SetPileCapOverallAxialCapacity.
-                RTPILE(1, k) = Math.Round(StageCapSummary(ns).Freactions, MyI.RoundM)
-                RTPILE(2, k) = Math.Round(StageCapSummary(ns).Cap_RDES_COMP, MyI.RoundM)
+                RTPILE(1, k) = Math.Round(StageCapSummary(ns).Freactions, MyI.RoundF)
+                RTPILE(2, k) = Math.Round(StageCapSummary(ns).Cap_RDES_COMP, MyI.RoundF)
                 RTPILE(3, k) = Math.Round(StageCapSummary(ns).Cap_RDES_TENS, MyI.RoundF)
                 RTPILE(4, k) = Math.Round(StageCapSummary(ns).Cap_RULT_COMP, MyI.RoundF)
                 RTPILE(5, k) = Math.Round(StageCapSummary(ns).Cap_RULT_TENS, MyI.RoundF)
