@@ -270,7 +270,7 @@ Partial Module MOD_PileClass
                 ' Grout length is Lfix - ShaftGrout_Offset, offset by Lfree from zc. For example,
                 ' Lfree 2, Lfix 8 and offset 0.5 give 7.5.
                 Dim L As Double = Lfree() + Lfix() - MyPile.ShaftGrout_Offset
-                drawPipe(MyPile.ShaftGroutDiameter * GeneralInfo.ConvDX, MyAnchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc + LS, L - LS, wireOffset)
+                drawPipe(MyPile.ShaftGroutDiameter * GeneralInfo.ConvDX, MyAnchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc - LS, L - LS, wireOffset)
             End If
 
             If MyAnchor.HasExternalPipe = True Then
