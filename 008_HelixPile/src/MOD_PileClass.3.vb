@@ -293,6 +293,8 @@ Partial Module MOD_PileClass
                         Ya = CInt(Ya + (-Yspace) * Math.Abs(Math.Cos(MyPile.Angle * Math.PI / 180)))
 
                         g.DrawString(myT, MyFont, fBrush, Xa, Ya)
+                        fBrush.Dispose()
+                        br.Dispose()
 
                     End If
                 End If
