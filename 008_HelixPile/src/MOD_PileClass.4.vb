@@ -40,6 +40,9 @@ Partial Module MOD_PileClass
             Else 'tension
                 MyMax = Mod_Math.Array_FindMax(MyRes.FdepthTEN)
                 MyMax = Math.Max(MyMax, MyRes.PultGEOtension(MyN))
+                If DrawMyResults(41) Then
+                    MyMax = Math.Max(MyMax, Mod_Math.Array_FindMax(MyRes.FdepthTEN_ULT))
+                End If
                 ' Abs is needed because tension loads are negative, and the axis starts at zero.
                 MyMax = Math.Max(MyMax, Math.Abs(MyRes.Fx(MyN)))
                 MyLabel = "Tension GEO Cap."
