@@ -68,7 +68,7 @@ Partial Module MOD_PileClass
             End If
             Dim MyYmin As Double = 0
             If DS.Stages(MyN).LoadTestIndex >= 0 Then
-                If LoadTestRecords().Length > 0 Then
+                If LoadTestRecords().Length > 0 AndAlso DS.Stages(MyN).LoadTestIndex <= LoadTestRecords.GetUpperBound(0) Then
                     Dim Ltemp As Double = Array_FindMax(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
                     Xmax = Math.Max(Xmax, Ltemp)
                     ' The lowest test reading is used only to extend the uplift axis.
@@ -103,7 +103,6 @@ Partial Module MOD_PileClass
                     MyGS2.MajorGridY = 2.5 * Dx
                     MyGS2.UseMinorGridY = Not (0.5 * Dx = 0)
                     MyGS2.MinorGridY = 0.5
-                    MyGS2.MajorGridY = 1
             End Select
             ' Rounds the axis end up to a whole minor step, e.g. 137 with a minor step of 10
             ' becomes 140.
@@ -328,7 +327,7 @@ L0:
                 Xmax = Math.Max(Xmax, MyRes.PultGEOtension(MyN))
                 Xmax = Math.Max(Xmax, Math.Abs(MyRes.Fx(MyN)))
             End If
-            If DS.Stages(MyN).LoadTestIndex >= 0 Then
+            If DS.Stages(MyN).LoadTestIndex >= 0 AndAlso LoadTestRecords() IsNot Nothing AndAlso DS.Stages(MyN).LoadTestIndex <= LoadTestRecords.GetUpperBound(0) Then
                 Dim Ltemp As Double = Array_FindMax(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
                 Xmax = Math.Max(Xmax, Ltemp)
             End If
@@ -399,7 +398,7 @@ L0:
             MyGS.UseMinorTickX = True
             MyGS.UseMinorTickY = False
             MyGS.ReverseY = True
-            MyGS.Xtitle = "Compression load P (" & MyInfo.UnitF & ")"
+            MyGS.Xtitle = If(MyRes.Fx(MyN) >= 0, "Compression load P (", "Tension load T (") & MyInfo.UnitF & ")"
 
             Dim SCLy2 As Double = (MyHeight - Yo) / Ytmax
             MyGS.ScaleY = SCLy2
