@@ -114,6 +114,7 @@ Partial Module MOD_PileClass
         ''' the head point (xc, yc, zc).
         ''' </summary>
         Sub update3dNonhelical(xc, yc, zc, wireOffset)
+            zc = zc + MyPile.Z
             For i = 0 To MyPile.Li.Count - 1
                 Dim mygraphicObject As New GraphicsObjectInt
                 ' These are the top and bottom sections. All array sizes below depend on this
@@ -141,7 +142,7 @@ Partial Module MOD_PileClass
                 xg = xc
                 yg = yc
                 ' This is the top of the segment, Li below the head, shifted by the pile Z.
-                zg = zc - MyPile.Li(i).Li + MyPile.Z
+                zg = zc - MyPile.Li(i).Li
                 ' An Angle of 90 is vertical. The tilt is -(Angle-90) degrees in radians about the
                 ' head point; for example, Angle 75 gives 15° or about 0.262 rad.
                 If MyPile.Angle <> 90 Then
@@ -177,7 +178,7 @@ Partial Module MOD_PileClass
                     xg = xc
                     yg = yc
                     ' The replicated section sits at the segment's Lf depth.
-                    zg = zc - MyPile.Li(i).Lf + MyPile.Z
+                    zg = zc - MyPile.Li(i).Lf
                     If MyPile.Angle <> 90 Then
                         rotatePoint(xg, yg, zg, xc, yc, zc, , -(MyPile.Angle - 90) / 360 * 2 * Math.PI)
                     End If
