@@ -201,6 +201,7 @@ Partial Module MOD_PileClass
                         iy2p = Yo + ((((MyPile.Z) - Math.Max(MyPile.Lfree + MyPile.Lfix - MyPile.ShaftGrout_Offset, 0) * Math.Sin(MyPile.Angle * Math.PI / 180.0)) - ymin) * omegaY * sY)
                     End If
                     g.DrawLine(Mypen2, ix2p, iy2p, ix2, iy2)
+                    Mypen2.Dispose()
 
                 End If
                 ' The corner points sit half a width either side of the axis: p2/p4 at the head,
@@ -264,19 +265,18 @@ Partial Module MOD_PileClass
                     pe1.Y = CSng(iy4 - WW * Math.Cos(MyPile.Angle * Math.PI / 180.0) / 2.0 * cos_aplan)
                     pe2.X = CSng(ix4 + WW * Math.Sin(MyPile.Angle * Math.PI / 180.0) / 2.0)
                     pe2.Y = CSng(iy4 + WW * Math.Cos(MyPile.Angle * Math.PI / 180.0) / 2.0 * cos_aplan)
-                    ' ClearMarkers does not remove figures, so the path still holds the embedded
-                    ' shaft segment added above, and the fills below paint that segment again
-                    ' together with the external casing.
-                    myGraphicsPath.ClearMarkers()
+                    ' The path is reset so that the fills below paint only the external casing.
+                    myGraphicsPath.Reset()
                     myGraphicsPath.AddLine(pe3, pe1)
                     myGraphicsPath.AddLine(pe1, pe2)
                     myGraphicsPath.AddLine(pe2, pe4)
                     myGraphicsPath.CloseFigure()
                     If MyTB.HasExternalPipe Then
+                        MYGRAD.Dispose()
                         MYGRAD = New Drawing2D.LinearGradientBrush(pe1, pe2, Color.DarkGray, Color.LightGray)
                         g.FillPath(MYGRAD, myGraphicsPath)
                     Else
-                        g.FillPath(New Drawing.SolidBrush(Color.Gray), myGraphicsPath)
+                        g.FillPath(Brushes.Gray, myGraphicsPath)
                     End If
 
                     g.DrawPath(Pens.DarkGray, myGraphicsPath)
@@ -340,9 +340,12 @@ Partial Module MOD_PileClass
                                 Dim graphicsPath As Drawing2D.GraphicsPath = GenerateGraphicsPathFromNode3D(myL, Xo, Yo, MyG)
                                 g.FillPath(BRUSH_FIN, graphicsPath)
                                 g.DrawPath(MypenL, graphicsPath)
+                                graphicsPath.Dispose()
                             End If
 
                         Next
+                        MypenL.Dispose()
+                        BRUSH_FIN.Dispose()
                     End If
 
                 End If
@@ -443,6 +446,10 @@ Partial Module MOD_PileClass
                 g.DrawString(s, MyFont, Mybrush, x1, y1)
 
             End If
+            Mypen.Dispose()
+            Mybrush.Dispose()
+            myGraphicsPath.Dispose()
+            If MYGRAD IsNot Nothing Then MYGRAD.Dispose()
         End Sub
 
         Public Sub DrawHeaderPlate(ByRef g As System.Drawing.Graphics, ByRef MyStage As Integer, ByRef EmbedDX As Double, ByRef Tplate As Double, ByRef Bplate As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphSetting, ByRef MyPEN As Drawing.Pen, ByRef MyI As ProjectInformation, ByRef cos_aplan As Double)
