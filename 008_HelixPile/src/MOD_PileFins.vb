@@ -248,7 +248,7 @@ Module MOD_PileFins
       Case PileFinConfiguration.SECTION_T
 
        Dim myAngle As Double = Math.PI / Me.NPLATES
-       Dim LB As Double = Me.NPLATES * Me.Bf
+       Dim LB As Double = Me.Bf * MyI.ConvDX
        Dim mydp As Double = PER / Math.PI
 
        ' R is the distance from the pile axis to a flange edge, with half the flange width across
@@ -257,7 +257,7 @@ Module MOD_PileFins
        ' ALFA is the angle the half flange subtends at the pile axis, seen from the fin centre
        ' line.
        Dim ALFA As Double = Math.Atan(0.5 * Me.Bf * MyI.ConvDX / (0.5 * mydp + dFIN))
-       Dim BETA As Double = myAngle - 2 * ALFA
+       Dim BETA As Double = 2 * myAngle - 2 * ALFA
        Dim LI As Double = R * Math.Sin(BETA / 2) * 2
 
        Return (LB + LI) * NPLATES
@@ -296,7 +296,7 @@ Module MOD_PileFins
       Case PileFinConfiguration.SECTION_T
 
        Dim myAngle As Double = Math.PI / Me.NPLATES
-       Dim LB As Double = Me.NPLATES * Me.Bf
+       Dim LB As Double = Me.Bf
        Dim R As Double = System.Math.Sqrt((0.5 * Me.Bf) ^ 2 + (0.5 * dp + dFIN) ^ 2)
        Dim ALFA As Double = Math.Atan(0.5 * Me.Bf / (0.5 * dp + dFIN))
        Dim BETA As Double = myAngle - 2 * ALFA
@@ -885,12 +885,13 @@ Module MOD_PileFins
    End If
   End Sub
   ''' <summary>
-  ''' Converts t, D, L and every PT coordinate by convDX. Rounding to iRDX decimals happens only
+  ''' Converts t, D, L, Bf and every PT coordinate by convDX. Rounding to iRDX decimals happens only
   ''' after all values are scaled.
   ''' </summary>
   Public Sub ModifyUnits(ByRef convDX As Double, ByVal DoRound As Boolean, ByVal iRDX As Integer)
    ' Multiplies the dimension of the fin to new units (not lengths) by convDX
    Me.t *= convDX
+   Me.Bf *= convDX
    Me.D *= convDX
    Me.L *= convDX
    For Each nn As Node3D In Me.PT
@@ -900,6 +901,7 @@ Module MOD_PileFins
    Next
    If DoRound Then
     Me.t = Math.Round(Me.t, iRDX)
+    Me.Bf = Math.Round(Me.Bf, iRDX)
     Me.D = Math.Round(Me.D, iRDX)
     Me.L = Math.Round(Me.L, iRDX)
     For Each nn As Node3D In Me.PT
@@ -920,8 +922,8 @@ Module MOD_PileFins
    For Each nn As Node3D In Me.PT
     mC += 1
     myM(0, mC) = mC
-    myM(1, mC) = Math.Round(nn.X, MyI.RoundDX)
-    myM(2, mC) = Math.Round(nn.Z, MyI.RoundDX)
+    myM(1, mC) = Math.Round(nn.Z, MyI.RoundDX)
+    myM(2, mC) = Math.Round(nn.X, MyI.RoundDX)
    Next
    Return myM
   End Function
@@ -1036,9 +1038,9 @@ Module MOD_PileFins
     myC += 1
     myM(0, myC) = Math.Round(pA.LSTART, 3)
     If pA.FromBottom Then
-     myM(1, myC) = "Top"
-    Else
      myM(1, myC) = "Bottom"
+    Else
+     myM(1, myC) = "Top"
     End If
     myM(2, myC) = Math.Round(pA.THETA_DEG, 2)
     ' Names are looked up in Project3D.PileFinConfigs, not in a list passed in.
