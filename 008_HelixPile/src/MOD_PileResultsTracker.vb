@@ -222,15 +222,15 @@ Module MOD_PileResultsTracker
         End Sub
         Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
 
-            If SH Is Nothing Then SH = New TrackGraph("Wave load")
+            If uWave Is Nothing Then uWave = New TrackGraph("Wave load")
 
-            If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
+            If uWave.MyDetect Is Nothing Then uWave.MyDetect = New DetectionPath(0, 0, 0, 0)
             ' uWaveX must have at least as many entries as Z.
             Dim uWaveX(MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)) As Double
             For i = 0 To MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
                 uWaveX(i) = MyP.MyRes.StressPoints(MyN).uWaveX(i)
             Next
-            SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X,
+            uWave.SetFromRotatedGraph(uWave.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X,
                                    MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo,
                                    Yo, Offset, 2, uWaveX)
         End Sub
@@ -534,7 +534,7 @@ Module MOD_PileResultsTracker
             If DX.MyDetect.IsSelected <> DX.InitStateDetect Then
                 Return True
             End If
-            If DY.MyDetect.IsSelected <> DX.InitStateDetect Then
+            If DY.MyDetect.IsSelected <> DY.InitStateDetect Then
                 Return True
             End If
             If V.MyDetect.IsSelected <> V.InitStateDetect Then
