@@ -457,7 +457,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 HRES.FXcylinderMethod_Tension(MyN) = HRES.FXcylinderGEO_Tension(MyN) +
                   HRES.FXshaftCylinderGEOtension(MyN) +
-                  HRES.MyPlates(NupperAnchoredPlateIndex2).CAPGEO(MyN)
+                  HRES.MyPlates(NupperAnchoredPlateIndex2).CAPGEO_TENS(MyN)
 
 
                 ' shaft
@@ -474,7 +474,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Tension plate mode is rebuilt here from the AASHTO shaft value, replacing the
                 ' FS_Shaft result.
-                HRES.FXindividualPlateTension(MyN) = capgeoSumPlateCompression + HRES.FXshaftTensionGEO(MyN)
+                HRES.FXindividualPlateTension(MyN) = CAPGEO_TENSsumPlateTension + HRES.FXshaftTensionGEO(MyN)
 
             End If
 
