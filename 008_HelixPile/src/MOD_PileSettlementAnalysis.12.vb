@@ -196,6 +196,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Next Li
             Catch ex As Exception
                 Li = Li
+                Throw
             End Try
         End Sub
 
@@ -531,7 +532,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     ' plate distance, so the number of points never changes.
                                     ' Example: plate at 7.3 with points at 7.0 and 7.5 moves one
                                     ' of them to 7.3.
-                                    If Math.Abs(pastPointDist - thisPointDist) <= Math.Abs(MyPointDist - thisPointDist) Then
+                                    If Math.Abs(pastPointDist - thisPointDist) <= Math.Abs(MyPointDist - pastPointDist) Then
                                         STRP.X(Li - 1) = STRP.X(0) - pastPointDist * Math.Cos(Pileangr) * Math.Cos(topPILEANGLE)
                                         STRP.Z(Li - 1) = STRP.Z(0) - pastPointDist * Math.Sin(Pileangr)
                                         STRP.Y(Li - 1) = STRP.Y(0) - pastPointDist * Math.Cos(Pileangr) * Math.Sin(topPILEANGLE)
@@ -653,7 +654,7 @@ Partial Module MOD_PileSettlementAnalysis
                     STRP.Lid(iStressPOINT) = setLid(STRP, iStressPOINT, HP.PileTipIsPlugged, DS.ProjectInfo, HP)
                     STRP.PER(iStressPOINT) = setPerimeterNH(STRP, iStressPOINT, DS.ProjectInfo, HP)
                     STRP.Omega(iStressPOINT) = setOmegaNH(STRP, iStressPOINT, DS.ProjectInfo, HP)
-                    Dim PileIncludesH1 As Boolean
+                    Dim PileIncludesH1 As Boolean = False
 
                     ' A positive Omega marks the section as tapered for ReturnNorlundPileType.
                     If STRP.Omega(iStressPOINT) > 0.0# Then PileIncludesH1 = True
