@@ -55,8 +55,8 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Both offsets grow in proportion to the depth of the point below the
                     ' pile-surface intersection, so deeper points read the slope farther from the
                     ' pile. They use the friction at index MyN, not at point i.
-                    DistBack = Xpile.X + InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) / 2)
-                    DistForward = Xpile.X - InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) / 2)
+                    DistBack = Xpile.X + InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) * PI / 180 / 2)
+                    DistForward = Xpile.X - InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) * PI / 180 / 2)
                 End If
                 'Calculate the surface angle for both slopes
                 STRP.MySurfaceAng(i) = InvertMod * DS.ReturnSurfaceAngleAtX(MyN, Xpile.X, DistBack)
@@ -65,8 +65,8 @@ Partial Module MOD_PileSettlementAnalysis
                 StressPointPsi = -InvertMod * DS.ReturnSurfaceAngleAtX(MyN, Xpile.X, DistForward)
 
                 'Calculate active and passive Ka's and Kp's for each stress point
-                STRP.KaLat(i) = MODsoils.Coulomb_Ka(STRP.fr(MyN) * Math.PI / 180, PilePsiNeg, StressPointPsi, 0, True, False)
-                STRP.KpLat(i) = MODsoils.Coulomb_Kp(STRP.fr(MyN) * Math.PI / 180, STRP.MySurfaceAng(i), PilePsiPos, 0, True, False, 0, 0)
+                STRP.KaLat(i) = MODsoils.Coulomb_Ka(STRP.fr(i) * Math.PI / 180, PilePsiNeg, StressPointPsi, 0, True, False)
+                STRP.KpLat(i) = MODsoils.Coulomb_Kp(STRP.fr(i) * Math.PI / 180, STRP.MySurfaceAng(i), PilePsiPos, 0, True, False, 0, 0)
             Next i
         End Sub
 
@@ -104,7 +104,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' This Sub looks up the SPT record value at the stress point locations and resets the soil properties at the
             ' stress points locations using empirical correlations determined in this file.
             '_________________________________________________________________________________________________________________
-            If HA.SoilFrictionFromSPT < 1 And HA.Soil_EstimateE_FromSPT = False And HA.Soil_EstimateSu_FromSPT = False Then Exit Sub
+            If HA.SoilFrictionFromSPT < 1 And HA.Soil_EstimateE_FromSPT = False And HA.Soil_EstimateSu_FromSPT = False And HA.Soil_EstimateRQD_FromRecord < 1 And HA.Soil_EstimateOCR_FromSPT = False Then Exit Sub
             Dim i As Integer
             Dim j As Integer
             Dim MySoilMemH As Double
