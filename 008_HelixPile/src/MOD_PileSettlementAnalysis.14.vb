@@ -140,7 +140,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Stiff Fissured Clay IGM
                         If SL1.SoilType = 4 And SL1.c = 0.0# And H.Soil_EstimateOCR_FromSPT Then
 
-                            Dim MyOCRAveragedOverLayer As Double = SL1.FR
+                            Dim MyOCRAveragedOverLayer As Double = SL1.FR * PI / 180.0
                             MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, MyOCRAveragedOverLayer, Project3D.GeneralInfo, False)
 
                         End If
@@ -295,7 +295,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If SPTindex >= 0 Then
                         Dim DS As New FHWA_DRILLED_PILE_METHODS
 
-                        If SL1.SoilType = 2 Or SL1.SoilType = 0 Or SL1.SoilType = 3 Then
+                        If SL1.SoilType = 2 Or SL1.SoilType = 0 Or SL1.SoilType = 3 Or (SL1.SoilType = 4 And HAS_EXTERNAL_CASING) Then
 
                             ' Uncased shafts use the CALTRANS method with the depth-corrected N60.
                             ' Cased shafts use FHWA 1999 with the uncorrected blow count.
@@ -310,7 +310,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 ' Stiff Fissured Clay IGM
                                 If SL1.SoilType = 4 And SL1.c = 0.0# And H.Soil_EstimateOCR_FromSPT Then
 
-                                    Dim MyOCRAveragedOverLayer As Double = SL1.FR
+                                    Dim MyOCRAveragedOverLayer As Double = SL1.FR * PI / 180.0
                                     MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, MyOCRAveragedOverLayer, Project3D.GeneralInfo, False)
                                 End If
                             End If
