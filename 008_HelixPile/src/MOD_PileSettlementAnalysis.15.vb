@@ -323,7 +323,7 @@ Partial Module MOD_PileSettlementAnalysis
                 STRP.tf_cylinder(i) = kcm_s(i) * tangfrict + STRP.c(i) * ADHCORR
 
                 'ADDITIONAL SHAFT ADHESION ON EQUATIONS
-                STRP.tf_shaft(i) = friction_M * MultFriction * kcm_s(i) * tangfrict1 + STRP.c(i) * ADHCORR * ShaftDisturbance * MultCohesion
+                STRP.tf_shaft(i) = friction_M * MultFriction * FMULT * kcm_s(i) * tangfrict1 + STRP.c(i) * ADHCORR * ShaftDisturbance * MultCohesion
 
                 'For the torque application:
                 STRP.tf_shaftForTorque(i) = STRP.tf_shaft(i)
