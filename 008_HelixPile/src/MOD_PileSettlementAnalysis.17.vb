@@ -342,8 +342,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Next
 
 
-                ' Index is clamped at 0 so that IFIXint = 0 does not read D_FINS(-1).
-                If SP.D_FINS(Max(IFIXint - 1, 0)) > 0 Then prevPer = GetPerimeterForDfinsNH(prevPer, LSTARTF, MyFINS, DS.ProjectInfo, SP, Max(IFIXint - 1, 0))
+                ' The starting perimeter uses the fin state at IFIXint, the first node of the first segment.
+                If SP.D_FINS(IFIXint) > 0 Then prevPer = GetPerimeterForDfinsNH(prevPer, LSTARTF, MyFINS, DS.ProjectInfo, SP, IFIXint)
                 For i As Integer = IFIXint + 1 To SP.X.GetUpperBound(0)
                     Dim sht As Double = StressPointDistanceFromStart(i, SP)
                     '<--new method
@@ -477,7 +477,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim PrevPerr As Double = 0
                 Dim SPD As PileFinConfiguration = Nothing
                 If Findex >= 0 Then SPD = Project3D.PileFinConfigs(Findex)
-                PrevPerr = Return_ShaftGroutPerimeterAtPoint(SP, 0, H, DS, HP, SPD)
+                PrevPerr = Return_ShaftGroutPerimeterAtPoint(SP, IFIXint, H, DS, HP, SPD)
                 For i = IFIXint + 1 To SP.X.GetUpperBound(0)
                     TempPer = Return_ShaftGroutPerimeterAtPoint(SP, i, H, DS, HP, SPD)
 
