@@ -70,9 +70,9 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim pToid As Double
                 Dim pTotx As Double
                 If MyFIN Is Nothing Then
-                    ' The starting perimeter is taken at point 0, so the first segment averages
-                    ' point 0 with point iFix+1.
-                    pToid = Return_ShaftGroutPerimeterAtPoint(SP, 0, H, DS, HP, Nothing)
+                    ' The starting perimeter is taken at point iFix, so the first segment averages
+                    ' point iFix with point iFix+1.
+                    pToid = Return_ShaftGroutPerimeterAtPoint(SP, iFix, H, DS, HP, Nothing)
                     For i = iFix + 1 To SP.X.GetUpperBound(0)
                         If StressPointDistanceFromStart(i, SP) > Llimit Then
                             Return (Area)
@@ -85,7 +85,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Area = Area + TEMP
                     Next
                 Else
-                    pToid = Return_ShaftGroutPerimeterAtPoint(SP, 0, H, DS, HP, MyFIN)
+                    pToid = Return_ShaftGroutPerimeterAtPoint(SP, iFix, H, DS, HP, MyFIN)
                     For i = iFix + 1 To SP.X.GetUpperBound(0)
                         If StressPointDistanceFromStart(i, SP) > Llimit Then
                             Return (Area)
@@ -144,7 +144,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' ignored.
                     If Lstart >= 0 Then
                         If x >= Lstart And x <= Lstart + MyFIN.GetLength(DS.ProjectInfo.ConvDX) Then
-                            Dim Di As Double = MyFIN.ReturnFinAtDepth(x, DS.ProjectInfo.ConvLD, H.MyFin.LSTART, True)
+                            Dim Di As Double = MyFIN.ReturnFinAtDepth(x, DS.ProjectInfo.ConvLD, Lstart, True)
                             Dim pfull As Double = MyFIN.ReturnPerimeterFull(DTemp, Di)
                             Dim pafin As Double = MyFIN.ReturnPerimeterArroundFins(DTemp, Di)
                             ' Within the fin span the diameter is replaced, not maxed, by the
@@ -207,10 +207,12 @@ Partial Module MOD_PileSettlementAnalysis
                 If HP.ShaftGroutLimitLength = False Then
                     DTemp = System.Math.Max(DTemp, HP.ShaftGroutDiameter * DS.ProjectInfo.ConvDX)
                     If H.SectionType <> 0 Then
-                        ' With grout over the full length, a section narrower than the grout keeps
-                        ' the user perimeter set above.
+                        ' With grout over the full length, a section narrower than the grout takes
+                        ' the perimeter of the grout circle.
                         If H.Dp >= HP.ShaftGroutDiameter Then
                             pToid = H.PerimeterUser * DS.ProjectInfo.ConvDX
+                        Else
+                            pToid = DTemp * Math.PI
                         End If
                     Else
                         pToid = DTemp * Math.PI
@@ -236,7 +238,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If H.HasExternalPipe Then
                 If x <= HP.Lexternal Then
-                    DTemp = H.ExternalPipe.Dp
+                    DTemp = H.ExternalPipe.Dp * DS.ProjectInfo.ConvDX
                     pToid = System.Math.Max(pToid, Math.PI * H.ExternalPipe.Dp * DS.ProjectInfo.ConvDX)
                 End If
             End If
@@ -245,7 +247,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' larger, so RC height governs within Lexternal.
             If H.HasExternalRC Then
                 If x <= HP.Lexternal Then
-                    DTemp = H.RC.H
+                    DTemp = H.RC.H * DS.ProjectInfo.ConvDX
                     pToid = H.RC.H * Math.PI * DS.ProjectInfo.ConvDX
                 End If
             End If
@@ -377,6 +379,10 @@ Partial Module MOD_PileSettlementAnalysis
             ' Fins can only widen the plan widths, since each update takes the larger value.
             If HP.MyFins.Count > 0 Then
                 Dim Lpile As Double = HP.GetLength
+                ' D_FINS is cleared once at every point before the fin arrangements are processed.
+                For i = 0 To SP.X.GetUpperBound(0)
+                    SP.D_FINS(i) = 0
+                Next
                 For Each FA As PileFinArrangement In HP.MyFins
                     Dim index As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, FA.CONFIG_TAG)
                     If Not index < 0 Then
@@ -387,10 +393,6 @@ Partial Module MOD_PileSettlementAnalysis
                         If Lstart >= 0 Then
                             For i = 0 To SP.X.GetUpperBound(0)
                                 Li = StressPointDistanceFromStart(i, SP)
-                                ' D_FINS is cleared at every point for each fin arrangement, so it
-                                ' ends up holding only the values from the last arrangement
-                                ' processed with a non-negative start.
-                                SP.D_FINS(i) = 0
                                 ' The fin span is half-open: Lstart is included and Lend is
                                 ' excluded.
                                 If Not (Li < Lstart Or Li >= Lend) Then
@@ -400,7 +402,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     Dim FinX As Double = GetFinEffectiveDepthAtPosition(MyFIN, Li, FA, Project3D.GeneralInfo, 0, Lpile) * Project3D.GeneralInfo.ConvDX
                                     Dim DtotY As Double = 2 * FinX + SP.yWidth(i)
                                     Dim DtotX As Double = 2 * FinX + SP.xWidth(i)
-                                    SP.D_FINS(i) = DtotY
+                                    SP.D_FINS(i) = System.Math.Max(SP.D_FINS(i), DtotY)
                                     Select Case MyFIN.NPLATES
                                         Case 2
                                             ' Two plates form one line through the shaft at
@@ -522,7 +524,9 @@ Partial Module MOD_PileSettlementAnalysis
             Dim MyFIN As PileFinConfiguration = Nothing
             If H.HasFins And OptConsiderFINS Then
                 index = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
-                MyFIN = Project3D.PileFinConfigs(index)
+                If index >= 0 Then
+                    MyFIN = Project3D.PileFinConfigs(index)
+                End If
             End If
 
             If MyFIN Is Nothing Then
@@ -539,8 +543,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Lstart As Double = H.MyFin.GetLstart(L, 0)
             Dim Lend As Double = Lstart + MyFIN.GetLength(DS.ProjectInfo.ConvDX)
 
-            ' When Lstart is negative, no point is written, and the arrays keep their previous
-            ' contents.
+            ' When Lstart is negative, the fins are ignored and every point takes the shaft
+            ' diameter.
             If Lstart >= 0 Then
                 For i = 0 To SP.X.GetUpperBound(0)
                     Dim Li As Double = StressPointDistanceFromStart(i, SP)
@@ -558,7 +562,7 @@ Partial Module MOD_PileSettlementAnalysis
                         SP.D_FINS(i) = DSHAFT * DS.ProjectInfo.ConvLD
                         Select Case MyFIN.NPLATES
                             Case 2
-                                FinX = 2 * FinX + SP.D_Shaft(i)
+                                FinX = 2 * FinX - SP.D_Shaft(i)
                                 Dim DXX As Double = Math.Abs(FinX * Math.Cos(RAD(H.MyFin.THETA_DEG)))
                                 Dim DXY As Double = Math.Abs(FinX * Math.Sin(RAD(H.MyFin.THETA_DEG)))
                                 SP.xWidth(i) = System.Math.Max(SP.xWidth(i), DXX)
@@ -586,6 +590,13 @@ Partial Module MOD_PileSettlementAnalysis
                         End Select
                     End If
 
+                Next
+            Else
+                For i = 0 To SP.X.GetUpperBound(0)
+                    SP.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(SP, i, H, DS, HP, OptIncludeExternalRC, Nothing) * DS.ProjectInfo.ConvLD
+                    SP.D_FINS(i) = 0
+                    SP.xWidth(i) = SP.D_Shaft(i)
+                    SP.yWidth(i) = SP.D_Shaft(i)
                 Next
             End If
 
