@@ -244,11 +244,11 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim PileType As Integer = DS1.Return_SoilCodePileType(MyN, DS1, SP.PileInstallMethod)
                     'SIC PER ESPLICITA LA DIVISIONE
                     Bearing_Capacity_Factor = 1 / (tempUserCode.PileR_AASHTO(PileType).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, PileType))
-                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
+                    HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(Bearing_Capacity_Factor, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
                 End If
 
-                ' The design value is fixed here. The later M, disturbance and PREDUCTION factors
-                ' change only the ultimate values, not CAPGEO or the returned QDES.
+                ' The design value is set here for the report and recomputed at the end, after the
+                ' M, disturbance and PREDUCTION factors have been applied to the ultimate value.
                 HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / Bearing_Capacity_Factor
                 HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), Project3D.GeneralInfo.RoundF), GeneralInfo.UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), 0, 0, Math.Round(Bearing_Capacity_Factor, 3))
             Else
@@ -308,6 +308,7 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= PREDUCTION
             End If
 
+            If HA.IncludeTipResistance Then HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / Bearing_Capacity_Factor
             QDES = HRES.MyTipPlate.CAPGEO(MyN)
 
             Return QDES
