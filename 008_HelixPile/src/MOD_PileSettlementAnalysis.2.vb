@@ -191,9 +191,9 @@ Partial Module MOD_PileSettlementAnalysis
                     ' with FEM nodal values before the structural check.
                     FemtoPileresults(nRES, RES.StressPoints(nRES))
                     Dim HA2 As New Helical_Analysis_Settings(DS.ProjectInfo)
-                    HA.CopyTo(HA, DS.ProjectInfo)
+                    HA.CopyTo(HA2, DS.ProjectInfo)
                     HA2.UseMobAxialForSTRcheckAxial = True
-                    CalculateStructuralCapacityWithCodesStressPoints(nRES, SP, DS, P3.HelicalAnchors, RES.StressPoints(nRES), HA, RES, MyAxLoads, False, False, P3)
+                    CalculateStructuralCapacityWithCodesStressPoints(nRES, SP, DS, P3.HelicalAnchors, RES.StressPoints(nRES), HA2, RES, MyAxLoads, False, False, P3)
                 End If
 
             Else
