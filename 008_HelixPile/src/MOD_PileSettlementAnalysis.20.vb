@@ -53,11 +53,11 @@ Partial Module MOD_PileSettlementAnalysis
                     BearingGamma = 1 / tempUserCode.PileR_AASHTO(MyCategory).Return_TipResist(HRES.MyTipPlate.MySL(MyN).SoilType, MyCategory)
                     HRES.MyTipPlate.MyXML(MyN). _
                         Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", _
-                                        Math.Round(GammaBearing, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
+                                        Math.Round(BearingGamma, 3), " soil " & HRES.MyTipPlate.MySL(MyN).Name)
                 End If
-                ' Design capacity is fixed here. The disturbance and reduction factors applied
-                ' further down change only the ultimate values, so CAPGEO and the returned QDES do
-                ' not include them.
+                ' Design capacity is first set here. It is recomputed after the disturbance and
+                ' reduction factors applied further down, so CAPGEO and the returned QDES
+                ' include them.
                 HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / BearingGamma
                 HRES.MyTipPlate.MyXML(MyN). _
                     Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), Project3D.GeneralInfo.RoundF),
@@ -107,6 +107,7 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= PREDUCTION
             End If
 
+            If HA.IncludeTipResistance = True Then HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / BearingGamma
             ' The result is returned and also passed back through the ByRef QDES.
             QDES = HRES.MyTipPlate.CAPGEO(MyN)
 
