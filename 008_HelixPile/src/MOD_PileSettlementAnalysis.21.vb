@@ -683,7 +683,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' phi = 0 it is exactly 1.
                         Dim zQD As Double = 1 + 2 * Math.Tan(phirad) * (1 - Math.Sin(phirad)) ^ 2 * Math.Atan(ZV / B)
                         MyXL.Add_ThreeParameterMerge("z", "qd", "1", "", "", "+", "", "2 tan(" & GREEK_PHI & ") [1-sin(" & GREEK_PHI & ")]", "", "2", "", "atan(D/B)", "", "", "", Math.Round(zQD, 3), " depth factor")
-                        Dim zCD As Double = zQD - (1 - zQD) / (Nc_temp * Math.Tan(phirad))
+                        Dim zCD As Double = If(phirad <> 0, zQD - (1 - zQD) / (Nc_temp * Math.Tan(phirad)), 1 + 2 * Math.Atan(ZV / B) / Nc_temp)
                         MyXL.Add_OneParameterMergeTwoParameterFraction("z", "cd", "z", "qd", "-", "1 - z", "qd", "tan(" & GREEK_PHI & ") N", "c", Math.Round(zCD, 3), " cohesion depth factor")
                         MyXL.Add_SimpleEqual("z", "gd", "1", " depth factor for soil density")
                         Dim zCS As Double = 1 + Nq / Nc_temp
