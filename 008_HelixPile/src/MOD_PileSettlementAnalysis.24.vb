@@ -267,7 +267,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Next
             End If
 
-            If (ktmp < STRP.X.GetUpperBound(0)) Then
+            If (ktmp <= STRP.X.GetUpperBound(0)) Then
                 For i = ktmp To STRP.X.GetUpperBound(0)
                     STRP.tf_cylinder(i) = 0.0#
                 Next
@@ -525,16 +525,18 @@ Partial Module MOD_PileSettlementAnalysis
                                                                  IsTension, RES, HA(HAindex), SP, OptIncludeExternalRC, P3)
                             Case 0
                                 ' Exceptions from the NH and stone column analyses are
-                                ' swallowed and the loop moves on to the next stage. The
-                                ' helical branch lets them propagate.
+                                ' passed on to the caller, as in the
+                                ' helical branch.
                                 Try
                                     PerformSettlementAnalysisNH(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                             Case 2
                                 Try
                                     PerformSettlementAnalysisStoneColumn(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                         End Select
                     End If
