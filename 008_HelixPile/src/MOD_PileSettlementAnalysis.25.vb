@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.IsHelical Then
                 PerformAcceptanceTests(MyN, Qinput, H, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HRES, HP, optPerformTension)
             Else
-                PerformAcceptanceTestsNH(MyN, P3, Qinput, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HP, HRES, False)
+                PerformAcceptanceTestsNH(MyN, P3, Qinput, DS1.ProjectInfo, PileSettlementCriteria, HA, DS1, HP, HRES, optPerformTension)
             End If
 
 
@@ -275,7 +275,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Segments with no capacity keep the plain curve from PassPtoPYresponse.
                 If QShAtpoint > 0 Then
-                    Gsoil = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(i).v)
+                    Gsoil = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / (2 * (1 + HRES.StressPoints(MyN).SL(i).v))
 
                     If Not ForceGroutSegment Then
                         If FlagGroutFull Then
@@ -290,7 +290,7 @@ Partial Module MOD_PileSettlementAnalysis
                             SetPYresponse_ShaftFriction(PY1scSHAFT(jj), Gsoil, p, o, YPointN, QShAtpoint, T, DS1.ProjectInfo, HP.MyPlates(0).D, Exp, RM, HRES.StressPoints(MyN).SL(i).Model, HRES.StressPoints(MyN).SL(i).UseStrainSoftening, HRES.StressPoints(MyN).SL(i), o, HA, HP)
                         End If
                     Else
-                        Dim DCylinder As Double = HRES.StressPoints(MyN).D_Cylinder(jj)
+                        Dim DCylinder As Double = HRES.StressPoints(MyN).D_Cylinder(i)
                         Dim PerimeterCylinder As Double = Math.PI * DCylinder * DS1.ProjectInfo.ConvDX
                         SetPYresponse_ShaftFriction(PY1scSHAFT(jj), Gsoil, PerimeterCylinder, DCylinder, YPointN, QShAtpoint, T, DS1.ProjectInfo, HP.MyPlates(0).D, Exp, RM, HRES.StressPoints(MyN).SL(i).Model, HRES.StressPoints(MyN).SL(i).UseStrainSoftening, HRES.StressPoints(MyN).SL(i), DCylinder, HA, HP)
                     End If
