@@ -146,7 +146,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Same section lookup and clamping as Kaxial_NH, but returns EA without dividing by a
         ''' length.
         ''' </summary>
-        Public Shared Function Get_EA(ByRef NH As Object, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LoadType As Integer, Optional nonprismatic As Boolean = False, Optional rescalefactor As Single = 1, Optional SEC As MOD_ConcreteSections.ConcreteSection = Nothing) As Double
+        Public Shared Function Get_EA(ByRef NH As Object, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LoadType As Integer, Optional nonprismatic As Boolean = False, Optional rescalefactor As Single = 1, Optional ByRef SEC As MOD_ConcreteSections.ConcreteSection = Nothing) As Double
             Dim Csec As New MOD_ConcreteSections.ConcreteSection(0)
             If nonprismatic Then
                 Csec = NH.getConcreteSection(True, rescalefactor)
@@ -449,7 +449,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Next iP
                 End If
                 ' Shaft segments above the last plate are added only when some remain.
-                If iSH < maxSH Then
+                If iSH <= maxSH Then
                     iL = maxSH
                     Pshaft = IterateShaftSprings_P(Pp, target_y, PYshaft, kShaft, iSH, iL, yShaft)
                     Pp = Pshaft
