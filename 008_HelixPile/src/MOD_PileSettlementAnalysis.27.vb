@@ -53,7 +53,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 ' Sums the nodes above the top plate; if the top plate sits on the last node, none
                 ' are left.
-                If MYjshaft0 < nShaft Then
+                If MYjshaft0 <= nShaft Then
                     Mji = nShaft
                     yTemp = IterateShaftSprings_P(Ph, y, PYshaft, kShaft, MYjshaft0, Mji, Pshaft)
                     Ph = yTemp : y = Pshaft
@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Ph = Ph + yTemp
                     Next
                 End If
-                If MYjshaft0 < nShaft Then
+                If MYjshaft0 <= nShaft Then
                     Mji = nShaft
                     yTemp = IterateShaftSprings_P(Ph, y, PYshaft, kShaft, MYjshaft0, Mji, Pshaft)
                     Ph = yTemp : y = Pshaft
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Ph = Ph + yTemp
                     Next
                 End If
-                If MYjshaft0 < nShaft Then
+                If MYjshaft0 <= nShaft Then
                     Mji = nShaft
                     yTemp = IterateShaftSprings_P_NLshaft(Ph, y, PYshaft, kShaft, MYjshaft0, Mji, Pshaft, IgnoreSoilSprings)
                     Ph = yTemp : y = Pshaft
@@ -518,9 +518,9 @@ Partial Module MOD_PileSettlementAnalysis
                 '
                 Dim eFIN As Double = eFinal * Rshear
                 Dim es As Double = 1.0
-                Dim eok As Integer = ii + nDIVs : ReDim Preserve PY.P(eok + 1), PY.y(eok + 1)
+                Dim eok As Integer = ii + nDIVs + 1 : ReDim Preserve PY.P(eok + 1), PY.y(eok + 1)
                 For i = 1 To nDIVs
-                    Dim [iF] As Integer = eStart + i
+                    Dim [iF] As Integer = ii + i
                     ' cX runs from 1/nDIVs to 1, ending at eFIN with myPult(1 - ResidualRedRat).
                     ' Example: ResidualRedRat 0.4 gives 0.6·myPult at the end, and 0.8·myPult at
                     ' cX 0.5, at eLIMIT + 0.354(eFIN - eLIMIT).
