@@ -66,7 +66,7 @@ Partial Module MOD_PileSettlementAnalysis
         Next
         PERI = NonHelicalSections(HP.Li(CURnhIND).NonHelicalIndex).getPerimeter * DS1.ProjectInfo.ConvDX
 
-        MyDist = StressPointDistanceFromStart(i1, HRES.StressPoints(MyN))
+        MyDist = StressPointDistanceFromStart(i2, HRES.StressPoints(MyN))
         For i = 1 To HP.Li.Count
             If HP.Li(i - 1).isWithIn(MyDist) Then
                 CURnhIND = i - 1
@@ -84,7 +84,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' This must run before SetPYresponse_ShaftFriction, which pairs displacements with
                 ' the P values set here.
                 PassPtoPYresponse(PYshaft, Qshaft, nDIV, 0.99, False, 0, 1)
-                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / (2 * (1 + HRES.StressPoints(MyN).SL(i2).v))
                 ' CC is the end perimeter divided back by ConvDX.
                 CC = PERIFIN / DS1.ProjectInfo.ConvDX
                 SetPYresponse_ShaftFriction(PYshaft, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, 0.00000001, mPULTmult, mPlastic, HRES.StressPoints(MyN).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
@@ -101,7 +101,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PYshaftPOS As PYresponse
             If Qshaft <> 0 Then
                 PassPtoPYresponse(PYshaftPOS, Qshaft, nDIV, 0.99, False, 0, 1)
-                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i2), True) / (2 * (1 + HRES.StressPoints(MyN).SL(i2).v))
                 CC = PERIFIN / DS1.ProjectInfo.ConvDX
                 SetPYresponse_ShaftFriction(PYshaftPOS, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, HP.MyPlates(0).D, mPULTmult, mPlastic, HRES.StressPoints(0).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
             Else
@@ -197,9 +197,9 @@ Partial Module MOD_PileSettlementAnalysis
         If OptCreateReverse = False Then
             If Qshaft <> 0 Then
                 PassPtoPYresponse(PYshaft, Qshaft, nDIV, 0.99, False, 0, 1)
-                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / (2 * (1 + HRES.StressPoints(MyN).SL(i2).v))
                 CC = PeriFIN / DS1.ProjectInfo.ConvDX
-                SetPYresponse_ShaftFriction(PYshaft, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, HP.MyPlates(0).D, mPULTmult, mPlastic, HRES.StressPoints(0).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
+                SetPYresponse_ShaftFriction(PYshaft, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, HP.MyPlates(0).D, mPULTmult, mPlastic, HRES.StressPoints(MyN).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
             Else
                 SetPYresponzeZeroSpring(PYshaft, PER)
             End If
@@ -210,9 +210,9 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PYshaftPOS As PYresponse
             If Qshaft <> 0 Then
                 PassPtoPYresponse(PYshaftPOS, Qshaft, nDIV, 0.99, False, 0, 1)
-                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i2).v)
+                GG = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i2), HRES.StressPoints(MyN).SVeff(i1), True) / (2 * (1 + HRES.StressPoints(MyN).SL(i2).v))
                 CC = PeriFIN / DS1.ProjectInfo.ConvDX
-                SetPYresponse_ShaftFriction(PYshaftPOS, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, HP.MyPlates(0).D, mPULTmult, mPlastic, HRES.StressPoints(0).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
+                SetPYresponse_ShaftFriction(PYshaftPOS, GG, PER, CC, SpringType, Qshaft, DS, DS1.ProjectInfo, HP.MyPlates(0).D, mPULTmult, mPlastic, HRES.StressPoints(MyN).SL(i2).Model, HRES.StressPoints(MyN).SL(i2).UseStrainSoftening, HRES.StressPoints(MyN).SL(i2), CC, HA, HP)
             Else
                 SetPYresponzeZeroSpring(PYshaftPOS, PER)
             End If
@@ -331,7 +331,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim dD As Double
                 Dim bIN As Boolean
                 For i2 = 1 To HRES.StressPoints(MyN).AxialSpring.GetUpperBound(0)
-                    dD = Math.Sqrt((HRES.StressPoints(MyN).X(i2 - 1) - XM) ^ 2 + (HRES.StressPoints(MyN).Z(i2 - 1) - HM) ^ 2 + (HRES.StressPoints(MyN).Y(i2 - 1) - YM) ^ 2)
+                    dD = Math.Sqrt((HRES.StressPoints(MyN).X(i2 - 1) - XM) ^ 2 + (HRES.StressPoints(MyN).Z(i2 - 1) - HM) ^ 2)
                     bIN = True
                     ' Segments outside the cylinder (bIN False) use ordinary shaft friction, and
                     ' those inside use cylinder friction.
@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' DIR and dD here are measured in the X-Z plane only. Segments beyond the last
                 ' plate use ordinary shaft friction.
                 Dim HM As Double = HP.Z - (HP.Lfree + HP.Lfix) * Math.Sin(HP.Angle * Math.PI / 180)
-                Dim XM As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180)
+                Dim XM As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(RAD(HP.AnglePlan))
                 Dim DIR As Double = Math.Sqrt((HP.MyPlates(R).X - XM) ^ 2 + (HP.MyPlates(R).Z - HM) ^ 2)
                 Dim dD As Double
                 Dim bIN As Boolean
