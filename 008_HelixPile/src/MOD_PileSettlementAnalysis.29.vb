@@ -526,12 +526,12 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim Asteel As Double = H.RC.ReturnTotalLongBarArea()
                     Arc = Arc - Asteel
 
-                    Dim AE As Double = Arc * Concrete(H.RC.ConcMatIndex).E + Asteel & RebarSteel(H.RC.RebarMatIndex).E
+                    Dim AE As Double = Arc * Concrete(H.RC.ConcMatIndex).E + Asteel * RebarSteel(H.RC.RebarMatIndex).E
                     Dim mconv = 1 / H.E
                     'this needs to be in units of ksi
 
 
-                    Kaxial += Arc
+                    Kaxial += AE * mconv
                     If OptIncludeAeff = True Then Kaxial *= System.Math.Max(HA.Settlement_Aeffect / 100, 0.001)
 
                 ElseIf H.SectionType = 0 Then
