@@ -232,7 +232,8 @@ Partial Module MOD_PileSettlementAnalysis
                     PYcriteria.P(2) = Pval
                     PYcriteria.y(2) = yVAL
                     PYcriteria.P(3) = XR
-                    PYcriteria.y(3) = YR
+                    PYcriteria.y(3) = -YR
+                    FND = True
                 End If
             End If
 
