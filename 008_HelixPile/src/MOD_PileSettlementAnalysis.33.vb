@@ -160,12 +160,12 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A zero shear capacity gives a ratio of 100 so the point reads as failed. A zero
                 ' YY capacity also overwrites the XX ratio with 100.
                 If STRP.PYpileRES(iSTRP).VcapXX <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(LoadB.Vx) / STRP.PYpileRES(iSTRP).VcapXX
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Abs(LoadB.Vx / MultFact) / STRP.PYpileRES(iSTRP).VcapXX
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
                 If STRP.PYpileRES(iSTRP).VcapYY <> 0 Then
-                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(LoadB.Vy) / STRP.PYpileRES(iSTRP).VcapYY)
+                    STRP.PYpileRES(iSTRP).StressCheckV = Math.Max(STRP.PYpileRES(iSTRP).StressCheckV, Math.Abs(LoadB.Vy / MultFact) / STRP.PYpileRES(iSTRP).VcapYY)
                 Else
                     STRP.PYpileRES(iSTRP).StressCheckV = 100
                 End If
@@ -292,7 +292,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim MyXLx As New MyXML_Result
                 ' The MPL arrays are indexed by the non-helical section index of the segment found
                 ' at the start.
-                STRP.PYpileRES(iSTRP).VcapXX = CalcShearCap(NonHelicalSections(SP.Li(LiIndex).NonHelicalIndex), ConcreteCodes(DS.ConcCodeIndex), AllLoads(0), MyXLx, True, DS.ProjectInfo, OptRecalcMPLS, MPLwithoutConcrete(NonHLindex), MPLwithConc(NonHLindex), False, False)
+                STRP.PYpileRES(iSTRP).VcapXX = CalcShearCap(NonHelicalSections(SP.Li(LiIndex).NonHelicalIndex), ConcreteCodes(DS.ConcCodeIndex), AllLoads(0), MyXLx, True, DS.ProjectInfo, OptRecalcMPLS, MPLwithoutConcrete(SP.Li(LiIndex).NonHelicalIndex), MPLwithConc(SP.Li(LiIndex).NonHelicalIndex), False, False)
                 STRP.PYpileRES(iSTRP).VcapXX *= 1 / MultFact
 
                 STRP.PYpileRES(iSTRP).VcapBOT = STRP.PYpileRES(iSTRP).VcapXX
