@@ -238,7 +238,7 @@ Partial Module MOD_PileSettlementAnalysis
                         If SP.Li.Item(i3 - 1).IsTampered Then
                             If MOD_3D_Project.NonHelicalSections(SP.Li.Item(i3 - 1).NonHelicalIndex).SectionType = 4 Then
                                 Abearing = MOD_3D_Project.NonHelicalSections(SP.Li.Item(i3 - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged(), eBPdist, SP.Li.Item(i3 - 1).PreviousSection, True)
-                                If STRP.SL(i1 - 1).SoilType = 5 Then IsConfinedInRockT = True
+                                IsConfinedInRockT = (STRP.SL(i1 - 1).SoilType = 5)
                                 Capacity = AxialCapacityWithPileSTRcodeConcTimb(P3, HA, SP, LoadType, C, MyI,
                                                                                 P3.NonHelicalSections(SP.Li.Item(i3 - 1).NonHelicalIndex).getConcreteSection,
                                                                                 MyXML, IsConfinedInRockT, Abearing)
@@ -255,7 +255,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' unfilled case below. The internal area goes first and the external
                             ' second, matching A_Conc_Int and A_Conc_Ext.
                             If CSEC.SteelSecHasConc Then
-                                If STRP.SL(i1 - 1).SoilType = 5 Then IsConfinedInRock = True
+                                IsConfinedInRock = (STRP.SL(i1 - 1).SoilType = 5)
                                 Dim A2 As Double = CSEC.SteelSection_ExternalConcreteArea
                                 Dim A1 As Double = CSEC.SteelSection_InternalConcreteArea
                                 Capacity = AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, P3.NonHelicalSections(SP.Li.Item(i3 - 1).NonHelicalIndex).getSteelSection,
