@@ -589,15 +589,15 @@ Partial Module MOD_PileSettlementAnalysis
                     ' With no galvanizing, or with protection type 1 or 2, the whole design
                     ' time is charged to steel.
                     If SP.ProtectionType = 1 Or SP.Tgalvanize = 0 Or SP.ProtectionType = 2 Then 'There is no protection
-                        Tsteel = ThicknessLoss_ICC_AC358(SP.ProtectionType, HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
+                        Tsteel = ThicknessLoss_ICC_AC358(If(SP.ProtectionType = 0, 1, SP.ProtectionType), HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
                     End If
                 Case 1
                     If SP.Tgalvanize > 0 AndAlso SP.ProtectionType = 0 Then
                         Tprotect = ThicknessLoss_AASHTO_Galvanizing(HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
 
                         ' Steel loss here is only counted once the AASHTO coating loss exceeds
-                        ' the coating thickness.
-                        If Tprotect > SP.Tgalvanize Then
+                        ' twice the coating thickness.
+                        If Tprotect > Tgalvanize * 2 Then
                             Dim TimeSteel As Double = HA.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(Tgalvanize * 2, MOD_3D_Project.Project3D.GeneralInfo)
                             Tsteel = ThicknessLoss_AASHTO_BareSteel(TimeSteel, MOD_3D_Project.Project3D.GeneralInfo) * 2
                         End If
