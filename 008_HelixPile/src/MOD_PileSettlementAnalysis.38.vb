@@ -81,17 +81,17 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Area ratio of two solid circles. For example, Dp = 2.0 and a loss of 0.1
                     ' give dPile = 1.95, so the ratio is (1.95 / 2.0)^2 = 0.951.
                     Afrac = (dPile / H.Dp) ^ 2
-                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "D", "new", "2", "D", "pile", "2", Math.Round(Afrac), " approximate area ratio")
+                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "D", "new", "2", "D", "pile", "2", Math.Round(Afrac, 3), " approximate area ratio")
                 Case eSectionType.tube
                     'just one tube...
                     Afrac = Max(PipeA(dPile, tPile, 6), 0) / H.A
-                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "A", "new", "", "A", "initial", "", Math.Round(Afrac), " approximate area ratio")
+                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "A", "new", "", "A", "initial", "", Math.Round(Afrac, 3), " approximate area ratio")
                 Case eSectionType.solid
                     ' Outer width squared minus inner width squared, where the inner width is
                     ' dPile - 2t. The result is clamped at zero so that a negative area never
                     ' scales the capacities.
                     Afrac = Max((dPile ^ 2 - (dPile - 2 * tPile) ^ 2), 0) / H.A
-                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "A", "new", "", "A", "initial", "", Math.Round(Afrac), " approximate area ratio")
+                    MyXL.Add_TwoParameterFractionExtended("RAT", "areas", "A", "new", "", "A", "initial", "", Math.Round(Afrac, 3), " approximate area ratio")
             End Select
             'recalculate capacities
             Dim tempP As Double = RES.PultSTR(MyN)
@@ -222,6 +222,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim Rate As Double = 12 * timeDes
             Rate = Rate * ConvertFactorThicknessLossToProperUnits(MyI)
+            Return Rate
 
         End Function
 
