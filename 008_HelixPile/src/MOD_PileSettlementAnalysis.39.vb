@@ -67,8 +67,8 @@ Partial Module MOD_PileSettlementAnalysis
             '''  2.1 TREAT AS PILE RAFT (not a big deal as Piles supporteing single pile caps have the same head deflection than the pile cap.
             Dim PQresponse As MOD_HelicalPileResults.PYresponse
             Dim ForcePYresponse As Double
-            ' PQresponse stays Nothing when the cap is not treated as a raft, or when building the
-            ' response throws. Later calls receive it in that state.
+            ' PQresponse stays Nothing when the cap is not treated as a raft. Later calls receive it
+            ' in that state.
             If F.TreatAsPileRaft Then
                 Try
                     PQresponse = FST.SetPQresponse(F, 0, F.x, F.y, MySoils, ForcePYresponse, Backbone, DS, PQpointForBackbone, PileRaftStageForBackBone, PilesCalculatePQadmMethods, 20)
@@ -86,7 +86,8 @@ Partial Module MOD_PileSettlementAnalysis
                         PQresponse.y(2) = 1
                     End If
                 Catch ex As Exception
-                    nn = nn
+                    MsgBox("The pile raft response could not be calculated: " & ex.Message & " Analysis aborted.", MsgBoxStyle.Exclamation)
+                    Exit Sub
                 End Try
             End If
 
