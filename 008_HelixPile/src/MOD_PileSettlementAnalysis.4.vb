@@ -173,6 +173,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
                     RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, ULStension, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo, MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FSstr, P3)
+                    MyLprog = 1.0 / FSstr
                     MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", Math.Round(MyLprog, 3), " design stress factor for structural section.")
                     RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo, MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FSstr, P3)
                 End If
