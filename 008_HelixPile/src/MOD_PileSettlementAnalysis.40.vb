@@ -264,8 +264,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim FTsettings As New List(Of Helical_Analysis_Settings)
             Dim tempSetting As Helical_Analysis_Settings
             Dim myProfile As PileAnalysisProfile
-            If UseProfiles Then
-                myProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles, DS.ProjectInfo)
+            If UseProfiles Then myProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles, DS.ProjectInfo)
+            If UseProfiles AndAlso myProfile IsNot Nothing Then
                 myProfile.H.LateralAssume.AnalysisType = LateralResistanceModel.PYcurves
                 myProfile.H.LateralAssume.HeadIsFixedForRotation = FT.PilesAreFixed
                 myProfile.H.LateralAssume.SetDefaultDX(DS.ProjectInfo)
@@ -333,6 +333,11 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The profile is chosen per pile because it depends on each pile's install
                     ' method.
                     myProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(pileIndex).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles, DS.ProjectInfo)
+                    If myProfile Is Nothing Then
+                        myProfile = New PileAnalysisProfile(DS.ProjectInfo)
+                        myProfile.H = New Helical_Analysis_Settings(DS.ProjectInfo)
+                        DS.Stages(MyN).HelicalSettings.CopyTo(myProfile.H, DS.ProjectInfo)
+                    End If
                     myProfile.H.LateralAssume.AnalysisType = LateralResistanceModel.PYcurves
                     myProfile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
                     myProfile.H.LateralAssume.SetDefaultDX(DS.ProjectInfo)
