@@ -315,11 +315,12 @@ Partial Module MOD_PileSettlementAnalysis
                         mykm = tempFTC.SetLateralK(F, iST, F.x, F.y, MySoils, DS)
                         myPilegroup.addraftproperties(PYraftC, F, mykm)
                     Case 1
-                        ' A failure here is shown in a message box and the analysis still runs.
+                        ' A failure here is shown in a message box and then passed on to the caller.
                         Try
                             myPilegroup.addraftpropertiesAtEachPT(tempFTC, F, MySoils, dqRaftEvaluation, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
                         Catch ex As Exception
                             MsgBox(ex.ToString())
+                            Throw
                         End Try
 
                 End Select
