@@ -235,8 +235,8 @@ Partial Module MOD_PileSettlementAnalysis
                     ' slope across the box is not represented.
                     Dim bor As MOD_BoringClass.Boring = DS.BoringAtX((.FEM3D_modelproperties.Xmin + .FEM3D_modelproperties.Xmax) / 2, iiST, MySoils)
 
-                    ' The top is EL(0) of that boring and the base is Zmin of the model box.
-                    surface.addHorizontalBaseSurface(.FEM3D_modelproperties.Xmin, .FEM3D_modelproperties.Xmax, .FEM3D_modelproperties.Ymin, .FEM3D_modelproperties.Ymax, .FEM3D_modelproperties.Zmin, bor.EL(0) 'elevation of the surface
+                    ' The top is EL(1) of that boring and the base is Zmin of the model box.
+                    surface.addHorizontalBaseSurface(.FEM3D_modelproperties.Xmin, .FEM3D_modelproperties.Xmax, .FEM3D_modelproperties.Ymin, .FEM3D_modelproperties.Ymax, .FEM3D_modelproperties.Zmin, bor.EL(1) 'elevation of the surface
                                                      )
                     DS.systematicFEMmodel.StageSurfaces.Add(surface)
 
