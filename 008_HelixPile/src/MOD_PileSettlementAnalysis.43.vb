@@ -110,7 +110,7 @@ Partial Module MOD_PileSettlementAnalysis
                             tanSoilX.Add(Predxx(i).Pred(j) + farctionX * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
                             tanSoilY.Add(Predyy(i).Pred(j) + farctionX * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
                         Next
-                    ElseIf SP(i).MyPile.AnglePlan <= 180 Then
+                    ElseIf angleF <= 180 Then
                         'IF THE ANGLE OF ALIGNMENT IS BETWEEN 90 AND 180 THEN INTERPOLATE THE MODULLI USING COSINE LAW
                         Dim farctionX As Double = (angleF - 90) / 90
                         For j As Integer = 0 To Predxx(i).Pred.Count - 1
