@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 mx = F.MyLoads(j).MyLoads(jj).Mx(iST)
                                 my = F.MyLoads(j).MyLoads(jj).My(iST)
 
-                                P.slab.addSlabPointLoad(fx, fy, fz, mx, my, mz, F.MyLoads(j).X, F.MyLoads(j).Y, F.MyLoads(j).MyLoads(jj).isDynamicExcitation, F.MyLoads(j).MyLoads(jj).excitationMultiplierId)
+                                P.slab.addSlabPointLoad(fx, fy, fz, my, mx, mz, F.MyLoads(j).X, F.MyLoads(j).Y, F.MyLoads(j).MyLoads(jj).isDynamicExcitation, F.MyLoads(j).MyLoads(jj).excitationMultiplierId)
                             End If
                         Next
 
@@ -168,6 +168,7 @@ Partial Module MOD_PileSettlementAnalysis
                     mz = F.Torsion(iST)
 
                     P.slab.addSlabPointLoad(fx, fy, fz, mx, my, mz, 0, 0, False, 0)
+                    mz = 0
                     For j = 0 To F.MyLoads.Count - 1
                         For jj = 0 To F.MyLoads(j).MyLoads.Count - 1
                             fx = F.MyLoads(j).MyLoads(jj).FX(iST)
@@ -197,7 +198,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage is clamped to the last index of IsActive so that stages past the footing's
             ' stage list do not index out of range.
-            iST = Min(iST, F.IsActive.GetUpperBound(0))
+            iST = Min(iST1, F.IsActive.GetUpperBound(0))
 
             springs = DeepCalculatorSimple.GenerateSoilSlabSpringAtRestPointLoadFooting(iST, F)
             ' With no wall loads, nothing is added to the slab.
@@ -212,7 +213,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As Footing, ByRef IST1 As Integer, ByRef SL As List(Of Soil), ByRef P As Object, ByRef nST As Integer)
             Dim iST As Integer
 
-            iST = Min(iST, F.IsActive.GetUpperBound(0))
+            iST = Min(IST1, F.IsActive.GetUpperBound(0))
             Dim springs As New List(Of slabSpring)
             springs = DeepCalculatorSimple.GenerateSoilSlabSpringForFootingSideWalls(iST, F, SL, nST)
             If springs Is Nothing OrElse springs.Count = 0 Then Exit Sub
