@@ -125,7 +125,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case VerticalGroupInteractionMode__1.LiteratureFormula
                         PYint = GenerateAxialInteractionFactorForFootingPilesAtStage(F, k, iPile, MyI, P3)
                     Case VerticalGroupInteractionMode__1.CustomPY
-                        PYint = F.Piles(k).UserPY.PZ
+                        PYint = F.Piles(iPile).UserPY.PZ
                     Case VerticalGroupInteractionMode__1.POULOS
                         PYint = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, k, iPile, MyI, DS, Soils, P3)
                 End Select
@@ -192,7 +192,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingPile), ByRef MyI As ProjectInformation, ByRef P3 As Project3D_Deep) As List(Of Double)
             Dim Vect As New List(Of Double)
             For k = 0 To P.Count - 1
-                CalculateAxialInteractionEffectBetweenPileAndPileList(P(k).MyPile.MyPile, P, k, MyI, P3)
+                Vect.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(k).MyPile.MyPile, P, k, MyI, P3))
             Next
             Return Vect
 
@@ -262,6 +262,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ElseIf ztop > P2.Z And zbottom < P2.Z - Peff Then
                             weight = 1
                         End If
+                        weight = Math.Max(weight, 0)
 
                         Mu_av += weight * Soils(B.MyLayers(j).LayerIndx).v
                         Esum += weight * Soils(B.MyLayers(j).LayerIndx).E
@@ -333,6 +334,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A belled caisson uses the bell diameter itself as the zone, not six times it.
                 Dia1 = P1.MyPile.MyPile.BelledDiam
             End If
+            iLast = 0
             If P2.MyPile.IsHelical = False Then iLast = P2.MyPile.MyPile.Li.Count - 1
             Dim Dia2 As Double = P2.MyPile.MyPile.GetDiameterBasic(iLast, MyI, P3.HelicalAnchors, P3.NonHelicalSections) * 6
             If P2.MyPile.IsHelical = False AndAlso P2.MyPile.MyPile.UseBelledCaisson Then
@@ -378,7 +380,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case VerticalGroupInteractionMode__1.LiteratureFormula
                         PYint = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(F, k, iPile, MyI, P3)
                     Case VerticalGroupInteractionMode__1.CustomPY
-                        PYint = F.Piles(k).UserPY.PZ
+                        PYint = F.Piles(iPile).UserPY.PZ
                     Case VerticalGroupInteractionMode__1.POULOS
                         PYint = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(F, k, iPile, MyI, DS, Soils, P3)
                 End Select
