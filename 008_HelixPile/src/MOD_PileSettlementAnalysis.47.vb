@@ -32,11 +32,11 @@ Partial Module MOD_PileSettlementAnalysis
                         Htot = .BM.D * DS1.ProjectInfo.ConvDX
                         Select Case .BM.Type
                             Case steeljoistChordType.HSS_sections
-                                Htot = Math.Sqrt((.BM.bf) ^ 2 + (.BM.D) ^ 2)
+                                Htot = Math.Sqrt((.BM.bf) ^ 2 + (.BM.D) ^ 2) * DS1.ProjectInfo.ConvDX
                                 InnerBoxWidth = .BM.bf * DS1.ProjectInfo.ConvDX
                                 InnerBoxHeight = .BM.D * DS1.ProjectInfo.ConvDX
                             Case steeljoistChordType.Unequal_legs_Angle
-                                Htot = Math.Sqrt((.BM.bf) ^ 2 + (.BM.D) ^ 2)
+                                Htot = Math.Sqrt((.BM.bf) ^ 2 + (.BM.D) ^ 2) * DS1.ProjectInfo.ConvDX
                                 InnerBoxWidth = .BM.bf * DS1.ProjectInfo.ConvDX
                                 InnerBoxHeight = .BM.D * DS1.ProjectInfo.ConvDX
                             Case steeljoistChordType.Circular_HSS
@@ -107,7 +107,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 Dim QbTip As Double = PI_inner
                                 ' The plug cannot carry more than the inner shaft friction that
                                 ' holds it in place, so the smaller value is taken.
-                                QbPlugULT = Qbring + Math.Min(((Ra) * ToolQ), QbTip)
+                                QbPlugULT = Qbring + Math.Min(ToolQ, QbTip)
                         End Select
 
                     Case 1 'CPT Methods
