@@ -130,10 +130,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 JP = RES.Zdepth.GetUpperBound(0)
 
-                ' A final row is added when stepping stopped short of MAXDEPTH. It uses the pile's
-                ' original fixed length, and its Zdepth is stored as LFIX0 without LFREE added.
-                If RES.Zdepth(JP) < MAXDEPTH Then
-                    SP.Lfix = LFIX0
+                ' A final row is added when stepping stopped short of MAXDEPTH. It uses MAXDEPTH as
+                ' the fixed length, and its Zdepth is stored with LFREE added.
+                If RES.Zdepth(JP) < LFREE + MAXDEPTH Then
+                    SP.Lfix = MAXDEPTH
                     BoringSectionIndex = DS1.BoringIndex
                     CalculateCapacitiesBase(P3, DS1, MOD_3D_Project.HelicalAnchors, P3.Borings(BoringSectionIndex), tempSoils, tempXML, SP, RES, LEVEL, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing, True)
 
@@ -143,7 +143,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ReDim Preserve RES.FdepthTEN(I)
                     ReDim Preserve RES.FdepthTEN_ULT(I)
                     ReDim Preserve RES.Zdepth(I)
-                    RES.Zdepth(I) = LFIX0
+                    RES.Zdepth(I) = LFREE + MAXDEPTH
                     RES.FdepthCOMP(I) = Mod_Math.Array_FindMin(RES.PallGEO)
                     RES.FdepthCOMP_ULT(I) = Mod_Math.Array_FindMin(RES.PultGEO)
                     RES.FdepthTEN(I) = Mod_Math.Array_FindMin(RES.PallGEOtension)
@@ -193,8 +193,8 @@ Partial Module MOD_PileSettlementAnalysis
 
                 JP = RES.Zdepth.GetUpperBound(0)
 
-                If RES.Zdepth(JP) < MAXDEPTH Then
-                    SP.Lfix = LFIX0
+                If RES.Zdepth(JP) < LFREE + MAXDEPTH Then
+                    SP.Lfix = MAXDEPTH
                     BoringSectionIndex = DS1.BoringIndex
                     CalculateCapacitiesBase(P3, DS1, MOD_3D_Project.HelicalAnchors, P3.Borings(BoringSectionIndex), tempSoils, tempXML, SP, RES, LEVEL, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing, True)
 
@@ -204,7 +204,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ReDim Preserve RES.FdepthTEN(I)
                     ReDim Preserve RES.FdepthTEN_ULT(I)
                     ReDim Preserve RES.Zdepth(I)
-                    RES.Zdepth(I) = LFIX0
+                    RES.Zdepth(I) = LFREE + MAXDEPTH
                     RES.FdepthCOMP(I) = Mod_Math.Array_FindMin(RES.PallGEO)
                     RES.FdepthCOMP_ULT(I) = Mod_Math.Array_FindMin(RES.PultGEO)
                     RES.FdepthTEN(I) = Mod_Math.Array_FindMin(RES.PallGEOtension)
@@ -242,6 +242,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Rows are scanned from shallow to deep, and the first row that carries both loads is
             ' recalculated. SP.Lfix and RES are left at the last row tried, and if no row passes
             ' they keep the last stepped results.
+            JP = RES.Zdepth.GetUpperBound(0)
             For I = 0 To JP
 
 
@@ -422,8 +423,8 @@ endanalysis:
             ' On Error catches that throw.
             Dim JP As Integer = torqueLoads.GetUpperBound(0)
 
-            If torqueLoads(JP) < MAXDEPTH Then
-                SP.Lfix = LFIX0
+            If torqueLoads(JP) < LFREE + MAXDEPTH Then
+                SP.Lfix = MAXDEPTH
 
 
                 Dim BoringSectionIndex As Integer = 0
@@ -437,7 +438,7 @@ endanalysis:
                 ReDim Preserve RES.TtorqueCalc(I)
 
 
-                torqueLoads(I) = LFIX0
+                torqueLoads(I) = LFREE + MAXDEPTH
                 RES1.FdepthCOMP(I) = Mod_Math.Array_FindMin(RES1.PallGEO)
                 RES1.FdepthTEN(I) = Mod_Math.Array_FindMin(RES1.PallGEOtension)
 
@@ -449,6 +450,7 @@ endanalysis:
 
 
             '///COPY FROM RES1 TO RES -- to save results for the complete pile torque analysis
+            JP = torqueLoads.GetUpperBound(0)
             ReDim RES.Ztorque(JP)
 
             For I = 0 To JP
