@@ -194,6 +194,7 @@ Partial Module MOD_PileSettlementAnalysis
                 reqLOADtension = Abs(reqLOADtension)
             End If
             'we still need to add in the pile weight to the required load. The pile weight is a function of how EMBEDDED into the soil our pile is. The required load must take this into account.
+            dd = RES.Zdepth.GetUpperBound(0)
             Dim CC2 As Integer = dd
 
             If HA(0).IncludePileWeight <> 0 Then
@@ -323,7 +324,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If jj < oRIGINALLiSECTIONS Then
                         For k = jj + 1 To newLIS.Count - 1
                             newLIS(k).Li = newLIS(k - 1).Lf
-                            newLIS(k).Lf += newLIS(k).dL
+                            newLIS(k).Lf = newLIS(k).Li + newLIS(k).dL
                         Next
                     End If
                 End If
