@@ -178,7 +178,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ShaftArea = Math.PI
                 ShaftArea *= (SP.D_Shaft(_Si) + SP.D_Shaft(_Si - 1))
                 ShaftArea *= UnitConvertX
-                ShaftTorque = ShaftLen * (SP.tf_shaftForTorque(_Si) + SP.tf_shaftForTorque(_Si - 1)) * ShaftRadius * ShaftArea
+                ShaftTorque = ShaftLen * (SP.tf_shaftForTorque(_Si) + SP.tf_shaftForTorque(_Si - 1)) * 0.5 * ShaftRadius * ShaftArea
                 Tqs += ShaftTorque
             Next
             'Plate 1 Torque
