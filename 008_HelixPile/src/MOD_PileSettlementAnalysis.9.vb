@@ -273,7 +273,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Fweight_Ordinary = tempUserCode.S(0).FS_DeadLoad.ValMax
                         ' Under AASHTO the lower dead-load factor is used, because the weight here
                         ' resists uplift rather than loading the pile.
-                        Fweight = tempUserCode.S(0).FS_DeadLoad.ValMin
+                        Fweight = 1.0 / tempUserCode.S(0).FS_DeadLoad.ValMin
                     End If
 
                 End If
@@ -285,7 +285,7 @@ Partial Module MOD_PileSettlementAnalysis
                 HRES.PultGEOtension(MyN) += HP.PileWeight
                 MyXL.Add_TwoParameterAdd("R", "GEO.ULT.TENSION.W", "R", "GEO.ULT.TENSION", "PILE", "WEIGHT", Math.Round(HRES.PultGEOtension(MyN), P3.GeneralInfo.RoundF), P3.GeneralInfo.UnitF)
                 HRES.PallGEOtension(MyN) += HP.PileWeight / Fweight
-                MyXL.Add_TwoParameterAdd("R", "GEO.ALL.TENSION.W", "R", "GEO.ULT.TENSION", Math.Round(1.0 / Fweight, 3) & " x PILE", "WEIGHT", Math.Round(HRES.PallGEOtension(MyN), P3.GeneralInfo.RoundF), P3.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterAdd("R", "GEO.ALL.TENSION.W", "R", "GEO.DES.TENSION", Math.Round(1.0 / Fweight, 3) & " x PILE", "WEIGHT", Math.Round(HRES.PallGEOtension(MyN), P3.GeneralInfo.RoundF), P3.GeneralInfo.UnitF)
             End If
 
         End Sub
