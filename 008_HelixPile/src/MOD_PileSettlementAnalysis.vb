@@ -167,8 +167,8 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Reset each stage so a depth from an earlier stage is not handed to this
                         ' stage's down-drag and lateral calls.
                         PushOVERdepth = -1
-                        Dim TrapLoadgroupAvgDownDrag As TrapLoadGroup
-                        Dim TrapLoadGroupWave As TrapLoadGroup
+                        Dim TrapLoadgroupAvgDownDrag As TrapLoadGroup = Nothing
+                        Dim TrapLoadGroupWave As TrapLoadGroup = Nothing
 
                         If HA(ii).DownDragSettings.ANALYSIS_TYPE > 0 Then
                             TrapLoadgroupAvgDownDrag = New TrapLoadGroup
@@ -365,8 +365,8 @@ Partial Module MOD_PileSettlementAnalysis
                         Call DS.Return_TempUserCode(ii, DS.Return_UserCodeIndex, tempCode)
                         If EnableLateralPileAnalysis Then
 
-                            Dim TrapLoadgroupAvgDownDrag As TrapLoadGroup
-                            Dim TrapLoadGroupWave As TrapLoadGroup
+                            Dim TrapLoadgroupAvgDownDrag As TrapLoadGroup = Nothing
+                            Dim TrapLoadGroupWave As TrapLoadGroup = Nothing
                             PushOVERdepth = -1
                             ' TEMPHA holds one entry, so I3 is always 0. For example, ii = 3 with
                             ' Count 1 gives Min(3, 0) = 0.
