@@ -644,8 +644,8 @@ Module MOD_Pile_Settlement_Acceptance
                 ' counts as reaching m1.
                 m2 = (PY1.y(i) - PY1.y(i - 1)) / (PY1.p(i) - PY1.p(i - 1))
                 If m2 >= m1 Then
-                    Yval1 = Find_VALinBetweenX(m1, Yval2, PY1.y(i - 2), m2, PY1.y(i - 1))
-                    Pval1 = Find_VALinBetweenX(m1, Yval2, PY1.p(i - 2), m2, PY1.p(i - 1))
+                    Yval1 = Find_VALinBetweenX(m1, Yval2, PY1.y(i - 1), m2, PY1.y(i))
+                    Pval1 = Find_VALinBetweenX(m1, Yval2, PY1.p(i - 1), m2, PY1.p(i))
                     Return True
                 End If
                 Yval2 = m2
