@@ -470,7 +470,7 @@ Module MOD_Piles
             If TB.UseAdhesionFactors Then
                 If c <= TB.Clim1 Then AdhesionFactor = TB.aC1
                 If c > TB.Clim1 And c < TB.Clim2 Then AdhesionFactor = TB.aC1 + (c - TB.Clim1) * (TB.aC2 - TB.aC1) / (TB.Clim2 - TB.Clim1)
-                If c > TB.Clim2 Then AdhesionFactor = TB.aC2
+                If c >= TB.Clim2 Then AdhesionFactor = TB.aC2
             Else
                 AdhesionFactor = 1
             End If
@@ -1372,7 +1372,9 @@ SkipWallSheets:
                     MyW.PaxialBearingCap_DES(MyN) = MyW.PaxialBearingCap(MyN) / MySF
                 End If
             Catch ex As Exception
-
+                MyW.PaxialBearingCap(MyN) = 0
+                MyW.PaxialBearingCap_DES(MyN) = 0
+                Throw
             End Try
         End Sub
         ''' <summary>
@@ -1584,9 +1586,9 @@ SkipAreas:
                 API_Approach_2 = 1
             End If
             If c > Lower And c < Upper Then
-                API_Approach_2 = 1 + (c - Lower) * 0.5 / (Upper - Lower)
+                API_Approach_2 = 1 - (c - Lower) * 0.5 / (Upper - Lower)
             End If
-            If c > Upper Then
+            If c >= Upper Then
                 API_Approach_2 = 0.5
             End If
         End Function
@@ -1986,6 +1988,7 @@ SkipAreas:
                 ' Model 1: E scaled by (vertical effective stress / Pref)^m. A negative stress is
                 ' floored at 0 first. Other models keep f·Kur.
                 Case 1
+                    gs = tempSoil.gt * g_UNIT ' (T / m3)
                     UW = MODwater.Water_UatXYZ(MyN, GWT, MyW, ST, ST, X, tempZ, 0, MyU, DS.ProjectInfo, DS, Wres, P3)
                     If X <= MyW.X Then WatEL = GWT.Z Else WatEL = GWT.Zexc
                     If GWT.UseCustomSurface Then WatEL = GWT.CustomSurface.Y_Surface(X)
@@ -2198,8 +2201,8 @@ SkipThisOne:
         'set up perimeter
         Dim UnitPileLength2d As Double = DS.ProjectInfo.ConvG
         Dim ConvLD As Double = DS.ProjectInfo.ConvLD
-        ' Only MyU 1 and 2 are listed. Other systems keep ConvLD, MyCF and UnitPileLength2d from
-        ' ProjectInfo and leave PILE_CONSTANT at 0.
+        ' Only MyU 1, 2 and 5 are listed. MyU 5 and other systems keep ConvLD, MyCF and
+        ' UnitPileLength2d from ProjectInfo, and systems not listed leave PILE_CONSTANT at 0.
         Select Case MyU
             Case 1
                 ConvLD = 12      'US-F convert feet to inches
@@ -2217,6 +2220,8 @@ SkipThisOne:
                 If MyU = 5 Then
                     PILE_CONSTANT = PILE_CONSTANT * 10000
                 End If
+            Case 5
+                PILE_CONSTANT = DS.ProjectInfo.ConvC * 10000
         End Select
 
         Dim phi As Double = MySP.Angle * Math.PI / 180
@@ -2353,7 +2358,7 @@ SkipThisOne:
 
             iLayer = LayerAt_XYZ(MyN, Zarray(i), Elevation(i), MyST, MyB, MyW, DS, False, P3.Soils, P3)
             If iLayer >= 0 Then
-                h(i) = Pho(0) * MyB.MyLayers(iLayer).Ko
+                h(i) = Pho(i) * MyB.MyLayers(iLayer).Ko
                 '
             Else
                 h(i) = 0
@@ -2372,7 +2377,7 @@ SkipThisOne:
 
             ' Trapezoidal average of the two end nodes of the segment, with ESUB holding the
             ' perimeter at each node.
-            pSeg = Math.PI * PileSubdivL * ((Fr(i - 1) + Tau(i - 1)) * ESUB(i - 1) + (Fr(i) + Tau(i)) * ESUB(i)) / 2
+            pSeg = PileSubdivL * ((Fr(i - 1) + Tau(i - 1)) * ESUB(i - 1) + (Fr(i) + Tau(i)) * ESUB(i)) / 2
 
             If LimitSkinB = True Then pSeg = Math.Min(pSeg, PileSubdivL * PERIM_C * AllowableSkinFriction)
 
@@ -2450,7 +2455,7 @@ SkipThisOne:
         Select Case EQ
             Case Is = -1
                 Dim MyF As New Footing(False)
-                PILE_Nc = (MyF.FOOT_Nq(FR) - 1) * Math.Cos(ANGLE) / Math.Sin(ANGLE)
+                If FR <> 0 Then PILE_Nc = (MyF.FOOT_Nq(FR) - 1) * Math.Cos(ANGLE) / Math.Sin(ANGLE)
                 'OR COTAN = 1/TAN --> B.M. DAS principles of foundation engineering
             Case Is = 0
                 'TERZAGHI
@@ -2470,8 +2475,8 @@ SkipThisOne:
         Dim PC(Umax) As Double
         Dim PT(Umax) As Double
         If DS.Staging(0).S(MyN).UseWallAxial = True Then
-            Call calc_total_pile_axial(DS, PC, tempC, MyN, Windex, check_uplift, P3)
-            Call calc_total_pile_axial(DS, PT, tempC, MyN, Windex, check_uplift, P3)
+            Call calc_total_pile_axial(DS, PC, tempC, MyN, Windex, False, P3)
+            Call calc_total_pile_axial(DS, PT, tempC, MyN, Windex, True, P3)
             For C = 0 To DS.Staging(Windex).Wres.Nd
                 DS.Staging(Windex).Wres.PdesignComp(C, MyN) = PC(C)
                 DS.Staging(Windex).Wres.PdesignTension(C, MyN) = PT(C)
@@ -2609,10 +2614,10 @@ SkipThisOne:
                         ' band add a trapezoid slice, and nodes below it add the bottom load.
                         For C2 = 1 To MyW.Nd
                             If MyW.RES.EL(C2) < elF And MyW.RES.EL(C2) >= elFI Then
-                                P(uY) += qs_Loaded * (MyW.RES.EL(C2 + 1) - MyW.RES.EL(C2)) * (2 * qsT + MR_Qz * (elF - MyW.RES.EL(C2))) / 2
+                                P(C2) += qs_Loaded * (MyW.RES.EL(C2 - 1) - MyW.RES.EL(C2)) * (2 * qsT + MR_Qz * (elF - MyW.RES.EL(C2))) / 2
 
                             ElseIf MyW.RES.EL(C2) < elFI Then
-                                P(uY) += qsF * qs_Loaded
+                                P(C2) += qsF * qs_Loaded
                             End If
                         Next C2
 
@@ -2650,7 +2655,7 @@ SkipThisOne:
                         ' Every node at or below the load's level takes the full factored load
                         ' times wall spacing.
                         If MyW.RES.EL(C) <= L(i).Z(MyN) Then
-                            P(i) += L(i).Pz(MyN) * MyW.S * LL_Factor
+                            P(C) += L(i).Pz(MyN) * MyW.S * LL_Factor
                         End If
 
                     Next C
