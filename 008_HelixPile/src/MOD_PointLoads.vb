@@ -444,6 +444,7 @@ Module MOD_PointLoads
             ' stage is drawn grey instead of in MyColor.
             sz = Math.Min(MyN, S.IsActive.GetUpperBound(0))
             If S.IsActive(sz) = False Then
+                SectionBrush.Dispose()
                 SectionBrush = New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent50, Color.LightGray, Color.Empty)
                 MyBrush2.Color = Drawing.Color.Black
                 SectionPen.Color = Drawing.Color.LightGray
@@ -474,6 +475,12 @@ Module MOD_PointLoads
             tekst = S.Name + " P=" + Math.Round(S.Pz(sz), 2).ToString + " " + MyI.UnitF
 
             g.DrawString(tekst, MySmallFont, MyBrush2, xx + 1, yy + 4)
+
+            SectionBrush.Dispose()
+            SectionPen.Dispose()
+            MySmallFont.Dispose()
+            MyBrush2.Dispose()
+            l1.Dispose()
 
         End Sub
 
@@ -1193,6 +1200,9 @@ Module MOD_PointLoads
 
         DrawMark(g, Xplot, Yplot, DSS)
 
+        pen1.Dispose()
+        brush2.Dispose()
+
 
     End Sub
 
@@ -1872,6 +1882,7 @@ Module MOD_PointLoads
 
             sz = Math.Min(MyN, S.IsActive.GetUpperBound(0))
             If S.IsActive(sz) = False Then
+                SectionBrush.Dispose()
                 SectionBrush = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DottedDiamond, Color.LightGray, Color.Empty)
                 MyBrush2.Color = Drawing.Color.Black
                 SectionPen.Color = Drawing.Color.LightGray
@@ -2108,6 +2119,13 @@ Module MOD_PointLoads
 
             Next
 
+            SectionBrush.Dispose()
+            SectionPen.Dispose()
+            MySmallFont.Dispose()
+            MyBrush2.Dispose()
+            l1.Dispose()
+            l2.Dispose()
+
         End Sub
 
         Public Sub DrawSection(ByRef g As System.Drawing.Graphics, ByRef S As Vehicle, _
@@ -2131,6 +2149,7 @@ Module MOD_PointLoads
 
             sz = Math.Min(MyN, S.IsActive.GetUpperBound(0))
             If S.IsActive(sz) = False Then
+                SectionBrush.Dispose()
                 SectionBrush = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DottedDiamond, Color.LightGray, Color.Empty)
                 MyBrush2.Color = Drawing.Color.Black
                 SectionPen.Color = Drawing.Color.LightGray
@@ -2431,6 +2450,13 @@ Module MOD_PointLoads
             Next
 
 
+            SectionBrush.Dispose()
+            SectionPen.Dispose()
+            MySmallFont.Dispose()
+            MyBrush2.Dispose()
+            l1.Dispose()
+            l2.Dispose()
+
         End Sub
 
         Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
@@ -2470,23 +2496,23 @@ Module MOD_PointLoads
 
 
             If DoRound = True Then
-                Math.Round(WheelDiameter, U.rL)
-                Math.Round(WheelThick, U.rL)
-                Math.Round(Width, U.rL)
-                Math.Round(Height, U.rL)
+                WheelDiameter = Math.Round(WheelDiameter, U.rL)
+                WheelThick = Math.Round(WheelThick, U.rL)
+                Width = Math.Round(Width, U.rL)
+                Height = Math.Round(Height, U.rL)
 
-                Math.Round(Lend, U.rL)
-                Math.Round(Lstart, U.rL)
-                Math.Round(Ltract, U.rL)
-                Math.Round(Lfront, U.rL)
+                Lend = Math.Round(Lend, U.rL)
+                Lstart = Math.Round(Lstart, U.rL)
+                Ltract = Math.Round(Ltract, U.rL)
+                Lfront = Math.Round(Lfront, U.rL)
 
 
                 Try
                     n = AxleLoad.GetUpperBound(0)
                     For i = 0 To n
-                        Math.Round(AxleLoad(i), U.rF)
-                        Math.Round(AxleWidth(i), U.rL)
-                        Math.Round(AxleOffset(i), U.rL)
+                        AxleLoad(i) = Math.Round(AxleLoad(i), U.rF)
+                        AxleWidth(i) = Math.Round(AxleWidth(i), U.rL)
+                        AxleOffset(i) = Math.Round(AxleOffset(i), U.rL)
                     Next
                 Catch ex As Exception
 
@@ -2495,9 +2521,9 @@ Module MOD_PointLoads
                 Try
                     n = X.GetUpperBound(0)
                     For i = 0 To n
-                        Math.Round(X(i), U.rL)
-                        Math.Round(Y(i), U.rL)
-                        Math.Round(Z(i), U.rL)
+                        X(i) = Math.Round(X(i), U.rL)
+                        Y(i) = Math.Round(Y(i), U.rL)
+                        Z(i) = Math.Round(Z(i), U.rL)
                     Next
                 Catch ex As Exception
 
@@ -2939,8 +2965,10 @@ Module MOD_PointLoads
                     P.Pz(n1) = U.AxleLoad(k) * 0.5
 
                     If DS.OptUseDistributionSurchargeApproachLEM = 8 Then
-                        CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, LF, theta, DYwalls)
+                        CALC_PointLoadQx_AREMA(n1, Qn, X, Y, EL2, v, P, 1, theta, DYwalls)
+                        CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, 1, theta, DYwalls)
                     Else
+                        CALC_PointLoadQx(n1, Qn, X, Y, EL2, v, P, LF, theta)
                         CALC_PointLoadQx(n1, Qp, X, Y, EL2, EQV2, P, LF, theta)
                     End If
                 Next
