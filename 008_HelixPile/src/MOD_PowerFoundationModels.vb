@@ -41,6 +41,8 @@ Module MOD_PowerFoundationModels
                     Case 3
                         Kp = Lancellota_Kp(FRrad, ALPHArad, DFR, True, GetToHorizontal, Ax, Ay)
                         If Round(B, 4) <> Round(consPI / 2, 4) Then Kp = New DM72_Calculations().Adjust_Kp_InclinedWall(Kp, FRrad, B, True)
+                    Case 6
+                        Kp = Coulomb_Kp_DAS(FRrad, ALPHArad, B, DFR, True, GetToHorizontal, Ax, Ay)
                     Case 7
                         Kp = Kp_BrinchHansen(FRrad, DFR, True)
                     Case Else
@@ -183,7 +185,7 @@ Module MOD_PowerFoundationModels
             ' depth.
             Dim uw As Double = gWater * Math.Max(ELw - (ELsur - MyDepth), 0)
             Dim TANn As Double = Math.Tan(consPI / 4 - 0.5 * RAD(MySoils(iSL).FR))
-            Dim SVEbase As Double = SVE_BASE_BORING(ELsur, ELw, uw, MyB, True, MySoils, MyI, gWater)
+            Dim SVEbase As Double = SVE_BASE_BORING(ELtrace, ELw, uw, MyB, True, MySoils, MyI, gWater)
             ' The pivot rises from the trace along a line inclined at tan(45° - FR/2) over the
             ' block length.
             Dim ELpivot As Double = ELtrace + BlockLength * TANn
@@ -227,7 +229,7 @@ Module MOD_PowerFoundationModels
             If ELsur > ELw Then
                 MyB.MyLayers(1).EL = ELsur
                 If ELw > ELtrace Then
-                    Dim SveAtWater As Double = SVE_BASE_BORING(ELw, ELw, uwPivot, MyB, True, MySoils, MyI, gWater)
+                    Dim SveAtWater As Double = SVE_BASE_BORING(ELw, ELw, 0, MyB, True, MySoils, MyI, gWater)
                     SveAreaBase = 0.5 * (ELsur - ELw) * SveAtWater + 0.5 * (SveAtWater + SVEbase) * (ELw - ELtrace)
                 Else
                     SveAreaBase = 0.5 * (ELsur - ELtrace) * SVEbase
@@ -239,7 +241,7 @@ Module MOD_PowerFoundationModels
             If MyWedgeElevation > ELw Then
                 MyB.MyLayers(1).EL = MyWedgeElevation
                 If ELw > ELpivot Then
-                    Dim SveAtWater As Double = SVE_BASE_BORING(ELw, ELw, uwPivot, MyB, True, MySoils, MyI, gWater)
+                    Dim SveAtWater As Double = SVE_BASE_BORING(ELw, ELw, 0, MyB, True, MySoils, MyI, gWater)
                     SveAreaPivot = 0.5 * (MyWedgeElevation - ELw) * SveAtWater + 0.5 * (SveAtWater + SVEpivot) * (ELw - ELpivot)
                 Else
                     SveAreaPivot = 0.5 * (MyWedgeElevation - ELpivot) * SVEpivot
