@@ -165,6 +165,7 @@ Module MOD_PrescribedConditions
                 Call DrawLeaderAngle(g, X1, Y1, 0, ANGR, 2, 10, 20, TXT, BCOL)
 
             End If
+            PEN1.Dispose() : B1.Dispose() : PEN.MyPen.Dispose()
 
         End Sub
 
@@ -298,13 +299,12 @@ Module MOD_PrescribedConditions
         ''' parameter X hides the field, so the load's own X is read as Me.X.
         ''' </summary>
         Public Function Detect_Prescribed(ByRef X As Double, ByRef Y As Double, ByRef MyInfo As ProjectInformation) As Boolean
-            Dim x1 As Integer
-            Dim y1 As Integer, ETOLL As Double
+            Dim x1 As Double
+            Dim y1 As Double, ETOLL As Double
             ETOLL = 1 'cm
             If MyInfo.UnitSystem = 2 Then ETOLL = 0.5 'inches
             Detect_Prescribed = False
-            ' The load position is rounded to whole units by the Integer assignment before it is
-            ' compared. x1 holds Z and y1 holds X.
+            ' The load position is compared as stored. x1 holds Z and y1 holds X.
             x1 = Z : y1 = Me.X
             If X <= y1 + ETOLL And X >= y1 - ETOLL Then
                 If Y >= x1 - ETOLL And Y <= x1 + ETOLL Then
