@@ -186,13 +186,14 @@ Module MOD_Project3D_Utilities
             ''' <summary>
             ''' Asks for a new elevation and copies the wales and struts of the current level there;
             ''' without a current level, the lowest level is the source. An empty answer cancels,
-            ''' and text that is not a number makes CDbl throw.
+            ''' and so does text that is not a number.
             ''' </summary>
             Public Shared Sub AddSupportLevel(ByRef P3 As Project3D_Deep)
                 If P3.D3_Levels Is Nothing Then Exit Sub
                 Dim F As FRM_GenericInput = New FRM_GenericInput("Specify elevation", "Enter new support elevation", Nothing)
                 F.ShowDialog()
                 If F.getValue = "" Then Exit Sub
+                If Not IsNumeric(F.getValue) Then Exit Sub
                 Dim myLev As Double = CDbl(F.getValue)
                 Dim cEL As Double
                 If P3.D3_CurrentLevel >= 0 Then
@@ -625,8 +626,8 @@ SetPreviousResult:
                             tempW.OFFset2 = LX2(i)
                             ' Stage activation follows the first wale.
                             tempW.ResetActivationsFromWaler(WL(idx1))
-                            tempW.WL1_TAG = WSEG1.Tag
-                            tempW.WL2_TAG = WSEG2.Tag
+                            tempW.WL1_TAG = WL(idx1).Tag
+                            tempW.WL2_TAG = WL(idx2).Tag
                             S3.Add(tempW)
                         End If
                     End If
@@ -1523,6 +1524,14 @@ SetPreviousResult:
                     Dim R11 As Boolean = posL(iPOS).InsertAtX(TMP2, Dclear)
                     'ADD CURRENT STRUT TO THE LIST OF STRUTS IF STRUT IS AN ADEQUATE SPACING
                     If R11 = False Or R21 = False Then
+                        If R21 Then
+                            ' The wale 2 point either was inserted or filled a free entry: free
+                            ' that entry again and take out the inserted one.
+                            For Each p In posL(iTEMP).R
+                                If p.StrutIndexPos = STRpos.Count AndAlso p.IsWale1 = False Then p.StrutIndexPos = -1
+                            Next
+                            posL(iTEMP).R.Remove(TMP1)
+                        End If
                         Return False
                     Else
                         STRpos.Add(tempLSTRUT)
@@ -2110,7 +2119,7 @@ SetPreviousResult:
                 If LSTRUT IsNot Nothing Then
                     If LSTRUT.Count > 0 Then
                         Dim tempLST As List(Of RelPositionFromStart) = LSTRUT
-                        AddStrutPosItem(tempLST(0), STRpos, posL, i1, L1, True, True)
+                        If AddStrutPosItem(tempLST(0), STRpos, posL, i1, L1, True, True) = True Then
                         ' The posL end or start entry is tagged with the strut index, so the
                         ' candidate generator treats that end as already holding a strut.
                         If bSt1 Then
@@ -2120,6 +2129,7 @@ SetPreviousResult:
                         Else
                             posL(i1).R(0).StrutIndexPos = STRpos.Count - 1
                             'ADD TO THE START
+                        End If
                         End If
                     End If
                 End If
@@ -2132,7 +2142,7 @@ SetPreviousResult:
                 If LSTRUT IsNot Nothing Then
                     If LSTRUT.Count > 0 Then
                         Dim tempLST As List(Of RelPositionFromStart) = LSTRUT
-                        AddStrutPosItem(tempLST(0), STRpos, posL, i2, L2, True, True)
+                        If AddStrutPosItem(tempLST(0), STRpos, posL, i2, L2, True, True) = True Then
                         If bSt2 Then
                             'ADD TO THE END
                             Dim idxP As Integer = posL(i2).R.Count - 1
@@ -2140,6 +2150,7 @@ SetPreviousResult:
                         Else
                             posL(i2).R(0).StrutIndexPos = STRpos.Count - 1
                             'ADD TO THE START
+                        End If
                         End If
                     End If
                 End If
