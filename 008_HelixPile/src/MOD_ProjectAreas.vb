@@ -391,6 +391,7 @@ Module MOD_ProjectAreas
                 '''KANOYME DETECTION PATHS
                 GenerateDetectionPaths(Me.DetectPath, A, MyPen)
                 g.DrawPath(MyPen, A)
+                A.Dispose()
 
 
             End If
@@ -400,7 +401,7 @@ Module MOD_ProjectAreas
                                       Optional ByRef FillBrush As System.Drawing.Brush = Nothing)
             Dim A As Drawing2D.GraphicsPath
             Dim p() As PointF
-            If Me.PT.Count > 1 OrElse Me.PT_GLOBAL.Count > 1 Then
+            If Me.PT_GLOBAL.Count > 1 Then
                 A = New Drawing2D.GraphicsPath
                 ReDim p(Me.PT_GLOBAL.Count - 1)
 
@@ -422,6 +423,7 @@ Module MOD_ProjectAreas
                     g.FillPath(FillBrush, A)
                 End If
                 g.DrawPath(MyPen, A)
+                A.Dispose()
 
             End If
         End Sub
@@ -447,12 +449,14 @@ Module MOD_ProjectAreas
                 DP.Handle.X = PT(0).x
                 DP.Handle.Y = PT(0).y
             End If
+            If DP.GRP IsNot Nothing Then DP.GRP.Dispose()
             DP.GRP = New Drawing2D.GraphicsPath
             ' The detection path is a separate copy, widened into a 3-pixel band around the drawn
             ' line in screen coordinates. It is rebuilt on every draw, so hit tests match the last
             ' drawn position.
             DP.GRP.AddPath(GRP, False)
             DP.GRP.Widen(CSELECTPEN)
+            CSELECTPEN.Dispose()
         End Sub
 
         Public Function GetLength() As Double
