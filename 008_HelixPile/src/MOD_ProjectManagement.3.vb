@@ -149,7 +149,7 @@ Partial Module MOD_ProjectManagement
                     ' before the first Crew element.
                     If (Ncrew >= 0) Then ReDim c.Crews(Ncrew)
                 Case "Ncrews"
-                    ReadIntegerArrayFromXML(wn, c.Ncrews)
+                    ReadIntegerArrayFromXML(xx1, c.Ncrews)
 
                 Case "Crew" : Iword += 1 : ReadCrewXML(xx1, c.Crews(Iword))
 
@@ -445,6 +445,7 @@ Partial Module MOD_ProjectManagement
             NS = T1.Crews(I).SubCrews.GetUpperBound(0)
             ReDim Preserve T2.Crews(I).SubCrews(NS)
 
+            T2.Crews(I).GenType = T1.Crews(I).GenType
             T2.Crews(I).UseEFF = T1.Crews(I).UseEFF
             T2.Crews(I).EF0 = T1.Crews(I).EF0
             T2.Crews(I).EF1 = T1.Crews(I).EF1
