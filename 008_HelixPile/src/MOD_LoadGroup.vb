@@ -791,6 +791,8 @@ L0:
 
             '   'draw symbol
             MODgraphs.DrawMark(g, mX, mZ, MySER1)
+            PEN1.Dispose()
+            BR1.Dispose()
 
         End Sub
 
