@@ -649,4 +649,45 @@ Public Class DesignTests
         Assert.True(right > 0)
         Assert.Equal(right, f.qX_Footing_Rect_AtXYZ(0, -1.0, 3.0, -2.0), 9)
     End Sub
+
+    <Fact>
+    Public Sub PointLoadKeepsItsYCoordinateThroughAProjectFile()
+        ' A pile head load at y = 2.5 is written with its y; reading the file back must give 2.5, not 0.
+        Dim ld As New MOD_LoadGroup.BasicLoad With {.Name = "Live load", .x = 1.0, .y = 2.5, .z = -3.0}
+        Dim sb As New System.Text.StringBuilder
+        Using w = System.Xml.XmlWriter.Create(sb)
+            ld.WriteToXML(w, "0")
+        End Using
+        Dim doc As New System.Xml.XmlDocument
+        doc.LoadXml(sb.ToString)
+        Dim back As New MOD_LoadGroup.BasicLoad
+        back.ReadFromXML(doc.DocumentElement)
+        Assert.Equal(1.0, back.x, 9)
+        Assert.Equal(2.5, back.y, 9)
+        Assert.Equal(-3.0, back.z, 9)
+    End Sub
+
+    <Fact>
+    Public Sub DelftFracturePressureOfAnUndrainedClayIsItsFrictionlessLimit()
+        ' With no friction angle (an undrained clay, c = 50) the Delft cavity pressure is
+        ' u + So + c - c ln((Ro/Rpmax)^2 + c/G): 10 + 100 + 50 - 50 ln(0.01 + 0.01) here.
+        ' cot(0) is infinite, so the general form gave NaN as the fracture pressure.
+        Dim clay As New MODsoils.Soil With {.FR = 0.0, .c = 50.0}
+        Dim calc As New MOD_MicroTunnelHYDcalculator.MicroTunnelHydraulicFractureCalculator
+        Dim info As New MODprojectInfo.ProjectInformation
+        Dim p As Double = calc.DelftEquation(clay, 100.0, info, 5000.0, False, 0.1, 1.0, 10.0)
+        Assert.Equal(160.0 - 50.0 * Math.Log(0.02), p, 6)
+    End Sub
+
+    <Fact>
+    Public Sub MaterialStiffnessChangeOfALaterStageLeavesEarlierStagesAtTheirBaseModulus()
+        ' Concrete 0's modulus drops from 3000 to 1500 at stage 2: stages 0 and 1 keep 3000, stages 2
+        ' and 3 take 1500. The stage was never compared, so stage 0 already took 1500.
+        Dim changes = {New MOD_Materials.MaterialChange("0", 2, 1, 0, 1500.0)}
+        Dim m = changes(0)
+        Assert.Equal(3000.0, CDbl(m.MaterialE(0, 3000.0, 1, 0, changes)), 9)
+        Assert.Equal(3000.0, CDbl(m.MaterialE(1, 3000.0, 1, 0, changes)), 9)
+        Assert.Equal(1500.0, CDbl(m.MaterialE(2, 3000.0, 1, 0, changes)), 9)
+        Assert.Equal(1500.0, CDbl(m.MaterialE(3, 3000.0, 1, 0, changes)), 9)
+    End Sub
 End Class
