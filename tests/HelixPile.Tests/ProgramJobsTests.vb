@@ -748,4 +748,34 @@ Public Class ProgramJobsTests
         Dim result = New MOD_DeepCommandCenter.DeepCommandCenters().SetAverageSoilFromList(list, eq, clay, New MODsoils.Soil(False))
         Assert.Equal(20.0, result.Su, 6)
     End Sub
+
+    <Fact>
+    Public Sub SecantPileWallAxisymmetricThicknessIsTheChordOfTwoPilesOfTheGivenDiameter()
+        ' Piles of diameter 1.0 at spacing 0.8 overlap in a chord of (1.0^2 - 0.8^2)^0.5 = 0.6, the
+        ' same as the tangent wall's formula; piles of diameter 1.0 at spacing 1.5 do not overlap.
+        Dim w As New MOD_Walls.Wall
+        w.WallType = WallTypes.SecantPileWall
+        w.W = 1.0 : w.S = 0.8
+        Dim e As Double = 0, echo As String = ""
+        Assert.Equal(0.6, MOD_NL.ReturnEffectiveWallAxisymThick(w, e, False, 10.0, echo, New WallInstance, New MODprojectInfo.ProjectInformation), 9)
+        w.S = 1.5
+        Assert.Equal(0.0, MOD_NL.ReturnEffectiveWallAxisymThick(w, e, False, 10.0, echo, New WallInstance, New MODprojectInfo.ProjectInformation), 9)
+        Assert.Contains("DO NOT intersect", echo)
+    End Sub
+
+    <Fact>
+    Public Sub HydFractureStageMaximaAreRebuiltFromThePoints()
+        ' A stage whose points were recalculated down to a pore pressure of 5 keeps no maximum from
+        ' an earlier pass (40): every maximum, u included, comes from the points again.
+        Dim st As New MOD_MicroTunnelHYDcalculator.HydFractureStageResults
+        Dim pt As New MOD_MicroTunnelHYDcalculator.HYDfractureResultPoint
+        pt.u = 40.0 : pt.sv = 40.0
+        st.PT.Add(pt)
+        st.SetMaxValues()
+        Assert.Equal(40.0, st.uMax, 9)
+        pt.u = 5.0 : pt.sv = 5.0
+        st.SetMaxValues()
+        Assert.Equal(5.0, st.svMAX, 9)
+        Assert.Equal(5.0, st.uMax, 9)
+    End Sub
 End Class
