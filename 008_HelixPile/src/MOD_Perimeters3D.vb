@@ -516,7 +516,7 @@ Module MOD_Perimeters3D
         Public Sub DrawPlan(ByRef g As Graphics, ByRef NN As List(Of NODE), ByRef NV As List(Of NODE_VAR), ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
             Dim i As Integer
             Dim np As Integer = PTS.Count - 1
-            Dim GRP As New GraphicsPath
+            Dim GRP As GraphicsPath = Nothing
             Dim SB As New SolidBrush(MyColor)
             Try
                 GenerateGraphicsPath(NN, NV, MyG, MyI, Xo, Yo, SCLP, GRP, MyOffset)
@@ -525,6 +525,9 @@ Module MOD_Perimeters3D
                 g.FillPath(SB, GRP)
             Catch ex As Exception
 
+            Finally
+                If GRP IsNot Nothing Then GRP.Dispose()
+                SB.Dispose()
             End Try
         End Sub
         Public Function PointIsWithinPerimeter(ByRef NN As List(Of NODE), ByRef NV As List(Of NODE_VAR), ByRef x As Double, ByRef y As Double) As Boolean
@@ -655,9 +658,9 @@ Module MOD_Perimeters3D
 
         Public Function ReturnElevationAtNode(ByRef i As Integer, ByRef P3 As Project3D_Deep) As Double
             If IsVAR(i) = False Then
-                ReturnElevationAtNode = P3.NODES(i).Z
+                ReturnElevationAtNode = P3.NODES(Me.N1(i)).Z
             Else
-                ReturnElevationAtNode = P3.NODES_VAR(i).Z(0)
+                ReturnElevationAtNode = P3.NODES_VAR(Me.N1(i)).Z(0)
             End If
         End Function
 
