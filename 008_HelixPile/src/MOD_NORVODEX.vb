@@ -304,7 +304,7 @@ Module MOD_NORVODEX
             If MyI.UnitSystem > 1 Then
                 S0 = Math.Round(2 * ft_m, 2)
             End If
-            Dim HupSearch As Double = SurfaceElev - ExcavElev - S0        'Increase search length in case where surface returns back to original El
+            Dim HupSearch As Double = SurfaceElev - ExcavElev + S0        'Increase search length in case where surface returns back to original El
             If SurfaceLslopeSearch And Math.Round(alpha, 2) = 0 Then
                 If DR_SIDE <= 0 Then
                     Dim LastIndex As Integer = ST.SurfaceL.GetUpperBound(0)
