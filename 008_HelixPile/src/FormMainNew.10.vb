@@ -121,7 +121,8 @@ Partial Public Class FormMainNew
 
                         Dim L As Integer
                         ' This reads PileSupports(0), so it needs at least one pile support. With
-                        ' none it fails outside the inner Try and reaches the outer Catch.
+                        ' none the combinations are skipped, and the checks below still run.
+                        Try
                         For L = 0 To Project3D.DesignSections(Par).PileSupports(0).myLoadsTrap.Combinations.Count - 1
                             Try
                                 ntype = MOD_NewDrawingFunctions.DetectLoadGroupTrapPixel(Project3D.DesignSections(Par).PileSupports(0).myLoadsTrap.Combinations(L), MouseCur.X, MouseCur.Y, SelectedItemChanged)
@@ -138,6 +139,8 @@ Partial Public Class FormMainNew
 
                             End Try
                         Next
+                        Catch ex As Exception
+                        End Try
                         End If
 
                     ' Pile caps and footing piles are hit-tested only in analysis mode 1.
