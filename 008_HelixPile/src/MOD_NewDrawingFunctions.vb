@@ -211,6 +211,7 @@ Module MOD_NewDrawingFunctions
             PTS(6).Y = yPlus + MyAy : PTS(7).Y = yMin + MyAy
 
             GRP.Reset() : GRP.AddLines(PTS) : GRP.CloseFigure()
+            PEN1.Dispose()
         End Sub
 
 
@@ -326,6 +327,7 @@ Module MOD_NewDrawingFunctions
             Next i
 
             GRP.Reset() : GRP.AddLines(PTS) : GRP.CloseFigure()
+            PEN1.Dispose()
         End Sub
 
         ''' <summary>
@@ -426,6 +428,7 @@ Module MOD_NewDrawingFunctions
             Next i
 
             GRP.Reset() : GRP.AddLines(PTS) : GRP.CloseFigure()
+            PEN1.Dispose()
         End Sub
 
         ''' <summary>
@@ -845,6 +848,7 @@ Module MOD_NewDrawingFunctions
             DP.Handle.X = Xmin
             DP.Handle.Y = yPlus
             GenerateFromLeader(g, Xmin, yPlus, MyScale * c, MyAngle, EWT, 0, CStr(MyScale), DP)
+            PEN1.Dispose() : SOLIDBRUSH.Dispose()
         End Sub
         ''' <summary>
         ''' Same arrow as the line load, drawn for a pile's load group and turned with the pile.
@@ -881,6 +885,7 @@ Module MOD_NewDrawingFunctions
             DP.Handle.X = Xmin
             DP.Handle.Y = yPlus
             GenerateFromLeader(g, Xmin, yPlus, MyScale * c, MyAngle, EWT, 0, CStr(MyScale), DP)
+            PEN1.Dispose() : SOLIDBRUSH.Dispose()
         End Sub
 
         ''' <summary>
@@ -1021,6 +1026,7 @@ Module MOD_NewDrawingFunctions
 
             End If
             GRP.Reset() : GRP.AddLines(PTS) : GRP.CloseFigure()
+            PEN1.Dispose() : SOLIDBRUSH.Dispose()
         End Sub
 
         ''' <summary>
@@ -1116,6 +1122,7 @@ Module MOD_NewDrawingFunctions
             Catch ex As Exception
 
             End Try
+            MyFont.Dispose() : myBrush.Dispose()
         End Sub
         ''' <summary>
         ''' Thin quad along one segment. Offset_Path reworks tempX/tempY in place with ThicknessAdd
@@ -1359,6 +1366,7 @@ Module MOD_NewDrawingFunctions
             GRP.Reset()
             GRP.AddLines(PTS)
             GRP.CloseFigure()
+            PEN1.Dispose() : SOLIDBRUSH.Dispose()
         End Sub
         ''' <summary>
         ''' Writes into PTS of this instance without resizing it, so the caller must already have
