@@ -486,4 +486,53 @@ Public Class PileCapViewTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PickingAPileOfOneCapDeselectsThePileOfAnotherCap()
+        ' Two 2 x 2 caps in pile-cap mode, the first pile of the second cap selected. A click on
+        ' the first pile of the first cap selects it and leaves the second cap's pile unselected,
+        ' so one pile only is selected.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim capA = TwoByTwoCap(ds)
+        Dim capB = ds.PileCapWizard(0, 5, 20, 20, 0, 2, 2, 0, 3, 0, 0, True, 40, 0, 0, 0, False)
+        ds.Footings.Add(capB)
+        Dim k = 0
+        For Each cap In {capA, capB}
+            For Each FP In cap.Piles
+                FP.MyPile.MyPile.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(0, 0, 0, 0)
+                FP.MyPile.MyPile.DetectPath.GRP.AddRectangle(New Rectangle(20 * k, 0, 10, 10))
+                k += 1
+            Next
+        Next
+        Dim pileB = capB.Piles(0).MyPile.MyPile
+        pileB.DetectPath.IsSelected = True
+        Dim changed = False
+        Dim iPile = -1
+        Assert.Equal(0, MOD_NewDrawingFunctions.DetectPileCapandFootingPilePixel(ds.Footings, 5, 5, changed, iPile))
+        Assert.Equal(0, iPile)
+        Assert.True(capA.Piles(0).MyPile.MyPile.DetectPath.IsSelected)
+        Assert.False(pileB.DetectPath.IsSelected)
+        Assert.True(changed)
+    End Sub
+
+    <Fact>
+    Public Sub DrilledShaftBetaBelowFifteenBlowsScalesTheDepthRule()
+        ' Drilled shaft side resistance (FHWA 1999), US units, fine-grained soil at 16 ft with N60
+        ' 10: beta = 10 / 15 x (1.5 - 0.135 x 4) = 0.64, not 10 / 15 - 0.54 clamped to 0.25.
+        Dim m As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
+        Dim us As New MODprojectInfo.ProjectInformation : us.UnitSystem = 1
+        Assert.Equal(0.64, m.CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(1.0, us, 16, 10, 0), 9)
+    End Sub
+
+    <Fact>
+    Public Sub DrilledShaftTipInSoftClayTakesTheDisturbanceFactorInUsUnits()
+        ' Tip of a drilled shaft in clay, US units (ksf), z/D 3: Nc = 9; su 0.4 ksf is below 0.5, so
+        ' Nc x 0.67: qp = 9 x 0.67 x 0.4 = 2.412 (3.6 without the reduction).
+        Dim m As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
+        Dim us As New MODprojectInfo.ProjectInformation : us.UnitSystem = 1
+        Assert.Equal(2.412, m.FHWA_1999_qtipClays(3, 0.4, us), 9)
+        ' su 1 ksf keeps Nc 9: qp = 9.
+        Assert.Equal(9.0, m.FHWA_1999_qtipClays(3, 1.0, us), 9)
+    End Sub
+
 End Class
