@@ -299,7 +299,7 @@ Module MOD_PileFins
        Dim LB As Double = Me.Bf
        Dim R As Double = System.Math.Sqrt((0.5 * Me.Bf) ^ 2 + (0.5 * dp + dFIN) ^ 2)
        Dim ALFA As Double = Math.Atan(0.5 * Me.Bf / (0.5 * dp + dFIN))
-       Dim BETA As Double = myAngle - 2 * ALFA
+       Dim BETA As Double = 2 * myAngle - 2 * ALFA
        Dim LI As Double = R * Math.Sin(BETA / 2) * 2
 
        Return (LB + LI) * NPLATES
