@@ -37,6 +37,7 @@ Partial Module MOD_PileClass
 
 
                 Dim numpoints As Integer = res3d.Count
+                If numpoints = 0 Then Continue For
 
                 Dim MySection = NonHelicalSections(MyPile.Li(j).NonHelicalIndex)
                 ' Must run before the arrays are sized, because their lengths come from numVertex
@@ -66,8 +67,7 @@ Partial Module MOD_PileClass
                 Dim Y2check As Double
                 Dim Z2check As Double
 
-                ' At least one stress point must fall inside each segment, because res3d(0) is
-                ' read without a check.
+                ' A segment with no stress point inside was skipped above, so res3d(0) exists.
                 X2check = MyRes.StressPoints(istg).PYpileRES3D(res3d(0)).DX
                 Y2check = MyRes.StressPoints(istg).PYpileRES3D(res3d(0)).DY
                 Z2check = MyRes.StressPoints(istg).PYpileRES3D(res3d(0)).DZ
