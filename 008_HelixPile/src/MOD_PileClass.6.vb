@@ -776,6 +776,7 @@ L0:
 
             ' A second brush replaces the first one, so the caller receives only the last brush
             ' created.
+            MyFillBrush.Dispose()
             MyFillBrush = New SolidBrush(MyG.ColorRange(MyN))
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, MyMTOP, MyMBOT, MOD_3D_Project.GeneralInfo().RoundM, Project3D.GeneralInfo.UnitM, False, True, False)
 L0:
