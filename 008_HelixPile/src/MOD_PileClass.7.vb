@@ -42,8 +42,8 @@ Partial Module MOD_PileClass
                     Next i
                 Case 2
                     For i = 0 To UB
-                        READI(i) = -Math.Sqrt(W.PYpileRES(i).McapXX ^ 2 + W.PYpileRES(i).McapYY ^ 2)
-                        READJ(i) = READI(i)
+                        READI(i) = -Math.Sqrt(W.PYpileRES(i).VcapTOP ^ 2 + W.PYpileRES(i).VcapTOPYY ^ 2)
+                        READJ(i) = -Math.Sqrt(W.PYpileRES(i).VcapBOT ^ 2 + W.PYpileRES(i).VcapBOTYY ^ 2)
                     Next i
             End Select
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, READI, READJ, GeneralInfo.RoundF, Project3D.GeneralInfo.UnitF, False, True, False)
