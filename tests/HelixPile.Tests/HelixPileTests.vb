@@ -552,4 +552,19 @@ Public Class HelixPileTests
             System.IO.File.Delete(file)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TSectionFinsWrapOnceAroundEachFlange()
+        ' Shaft perimeter around four T-section fins (GetPerimeterForDfinsNH and the grout diameter
+        ' at a point take it where it is below the full outline): pile 0.3, fins 0.1 out, flanges
+        ' 0.1 wide. Each flange edge sits at (0.05, 0.25) from the axis and the next fin's at
+        ' (0.25, 0.05), so the outline is 4 x (0.1 + 0.2 sqrt 2) = 1.5313708.
+        Dim fin As New MOD_PileFins.PileFinConfiguration
+        fin.SECTION_TYPE = MOD_PileFins.PileFinConfiguration.SECTION_T
+        fin.NPLATES = 4 : fin.Bf = 0.1 : fin.t = 0.01
+        Dim si As New ProjectInformation : si.ConvDX = 1
+        Dim per As Double = Math.PI * 0.3, dp As Double = 0.3, dFin As Double = 0.1
+        Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFinsNH(per, dFin, si), 6)
+        Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFins(dp, dFin), 6)
+    End Sub
 End Class
