@@ -567,4 +567,16 @@ Public Class HelixPileTests
         Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFinsNH(per, dFin, si), 6)
         Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFins(dp, dFin), 6)
     End Sub
+
+    <Fact>
+    Public Sub FinFlangeWidthFollowsTheUnitsLikeTheOtherFinSizes()
+        ' Project units changed (ModifyUnits of the fin configurations): a T-section fin 10 thick
+        ' with a 100 wide flange, converted by 0.1, becomes 1 thick and 10 wide.
+        Dim fin As New MOD_PileFins.PileFinConfiguration
+        fin.SECTION_TYPE = MOD_PileFins.PileFinConfiguration.SECTION_T
+        fin.t = 10 : fin.Bf = 100
+        fin.ModifyUnits(0.1, True, 3)
+        Assert.Equal(1.0, fin.t, 6)
+        Assert.Equal(10.0, fin.Bf, 6)
+    End Sub
 End Class
