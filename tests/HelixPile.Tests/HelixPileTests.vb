@@ -579,4 +579,17 @@ Public Class HelixPileTests
         Assert.Equal(1.0, fin.t, 6)
         Assert.Equal(10.0, fin.Bf, 6)
     End Sub
+
+    <Fact>
+    Public Sub FinArrangementTableNamesTheEndItsStartIsMeasuredFrom()
+        ' The fin arrangement table (report): a start measured from the pile bottom reads "Bottom",
+        ' one measured from the top reads "Top".
+        HelixPileTests.NewProject()
+        Dim l As New List(Of MOD_PileFins.PileFinArrangement) From {
+            New MOD_PileFins.PileFinArrangement With {.LSTART = 2, .FromBottom = True},
+            New MOD_PileFins.PileFinArrangement With {.LSTART = 1, .FromBottom = False}}
+        Dim t = MOD_PileFins.PileFinArrangement.GenerateTable(l, New ProjectInformation)
+        Assert.Equal("Bottom", t(1, 1))
+        Assert.Equal("Top", t(1, 2))
+    End Sub
 End Class
