@@ -54,9 +54,9 @@ Partial Module MOD_PileSettlementAnalysis
                 If STRP.SVeff(i) > 0 Or STRP.c(i) > 0 Then
                     ' Both offsets grow in proportion to the depth of the point below the
                     ' pile-surface intersection, so deeper points read the slope farther from the
-                    ' pile. They use the friction at index MyN, not at point i.
-                    DistBack = Xpile.X + InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) * PI / 180 / 2)
-                    DistForward = Xpile.X - InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(MyN) * PI / 180 / 2)
+                    ' pile.
+                    DistBack = Xpile.X + InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(i) * PI / 180 / 2)
+                    DistForward = Xpile.X - InvertMod * (Xpile.Y - STRP.Z(i)) * Tan(PI / 4 - STRP.fr(i) * PI / 180 / 2)
                 End If
                 'Calculate the surface angle for both slopes
                 STRP.MySurfaceAng(i) = InvertMod * DS.ReturnSurfaceAngleAtX(MyN, Xpile.X, DistBack)
