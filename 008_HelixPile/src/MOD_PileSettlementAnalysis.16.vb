@@ -227,7 +227,7 @@ Partial Module MOD_PileSettlementAnalysis
                         End If
                     End If
                 End If
-                STRP.tf_shaft(k) = MULT_Shaft_C * TFsideAV(k) * Math.Tan(STRP.fr(k) * Math.PI / 180 * Mult_Grout) + STRP.c(k) * fINT * MULT_Shaft_D * MULT_Shaft_F
+                STRP.tf_shaft(k) = MULT_Shaft_C * MULT_FrFactor * TFsideAV(k) * Math.Tan(STRP.fr(k) * Math.PI / 180 * Mult_Grout) + STRP.c(k) * fINT * MULT_Shaft_D * MULT_Shaft_F
                 ' Friction uses the soil-to-pile interface percentage on the angle before the
                 ' tangent, not on the tangent. For example, fr = 30 and DFRP = 67 give tan(20.1°)
                 ' ≈ 0.366 rather than 0.67 × tan(30°) ≈ 0.387. Cohesion carries the adhesion
