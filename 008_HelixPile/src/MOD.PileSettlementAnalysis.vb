@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' An interval with no friction keeps only the response built by
                     ' PassPtoPYresponse.
                     If Tmed_Int > 0 Then
-                        TmedSL = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(k), HRES.StressPoints(MyN).SVeff(k - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(k).v)
+                        TmedSL = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(k), HRES.StressPoints(MyN).SVeff(k - 1), False) / (2 * (1 + HRES.StressPoints(MyN).SL(k).v))
 
                         If iscylinder = False Then
 
@@ -409,7 +409,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 End With
 
-                Dim TmedSL As Double = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(k), HRES.StressPoints(MyN).SVeff(k - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(k).v)
+                Dim TmedSL As Double = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(k), HRES.StressPoints(MyN).SVeff(k - 1), True) / (2 * (1 + HRES.StressPoints(MyN).SL(k).v))
 
                 If Tmed_Int > 0 Then
 
