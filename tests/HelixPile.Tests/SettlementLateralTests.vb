@@ -364,4 +364,41 @@ Public Class SettlementLateralTests
         Assert.True(vertical > 0)
         Assert.True(inclined <= vertical)
     End Sub
+
+    <Fact>
+    Public Sub HansenBearingOnClayWithoutFrictionIsANumber()
+        ' Tip of the section's pile by the Hansen formulation in soils with no friction angle (all
+        ' c = Su = 1 ksf): at phi = 0 the cohesion depth factor takes its limit 1 + 2 atan(D/B) / Nc,
+        ' so the tip bears a finite load, not 0 / 0.
+        Dim frm = HelixPileTests.MainWindow()
+        For Each s In Project3D.Soils
+            s.FR = 0 : s.c = 1 : s.Su = 1
+        Next
+        HelixPileTests.Settings.IncludeTipResistance = True
+        HelixPileTests.Settings.BearingCapacityFormulation = 8 ' Hansen
+        Dim tip = HelixPileTests.Calculate(frm).MyTipPlate.CAPGEOULT(0)
+        Assert.False(Double.IsNaN(tip))
+        Assert.True(tip > 0)
+    End Sub
+
+    <Fact>
+    Public Sub HigherPoissonRatioLetsTheShaftSettleMore()
+        ' Settlement of the section's pile on its shaft alone (tip resistance off): the shaft
+        ' springs take the soil shear modulus G = E / (2 (1 + v)), so soils with v = 0.45 in place
+        ' of 0.1 make the shaft softer and the pile settles more at half its capacity.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_PerformSettlement"))
+        HelixPileTests.Settings.IncludeTipResistance = False
+        Dim settles = Function(v As Double)
+                          For Each s In Project3D.Soils
+                              s.v = v
+                          Next
+                          Dim py = HelixPileTests.Calculate(frm).PYresponse(0)
+                          Dim p As Double = 0.5 * py.P(py.P.GetUpperBound(0))
+                          Return MOD_PileSettlementAnalysis.PileAnalysisCalculator.ReturnYatP(py, p)
+                      End Function
+        Dim stiff As Double = settles(0.1)
+        Dim soft As Double = settles(0.45)
+        Assert.True(Math.Abs(soft) > Math.Abs(stiff))
+    End Sub
 End Class
