@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
                 shaftQ = IntegrateStressPointsShaftFriction(HRES.StressPoints(MyN), i - 1, i, x, ShaftStress)
                 Ishaft0 = Ishaft0 + shaftQ
                 Call PassPtoPYresponse(PYshaft(Ipy), shaftQ, N_Focus, 0.99, False, 0, 1)
-                nL1 = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(i).v)
+                nL1 = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), True) / (2 * (1 + HRES.StressPoints(MyN).SL(i).v))
                 If shaftQ > 0 Then
                     ' The larger of shaft and fin diameter at point i sets the size passed to the
                     ' friction curve.
@@ -293,7 +293,7 @@ Partial Module MOD_PileSettlementAnalysis
                 shaftQ = IntegrateStressPointsShaftFriction(HRES.StressPoints(MyN), iT - 1, iT, perShaft, ShaftStress)
                 Ishaft0 = Ishaft0 + shaftQ
                 Call PassPtoPYresponse(PYshaft(Ipy), shaftQ, N_Focus, 0.99, False, 0, 1)
-                nL1 = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(iT), HRES.StressPoints(MyN).SVeff(iT - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(iT).v)
+                nL1 = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(iT), HRES.StressPoints(MyN).SVeff(iT - 1), False) / (2 * (1 + HRES.StressPoints(MyN).SL(iT).v))
                 If shaftQ > 0 Then
                     If HasDifferentGroutSection Then
                         Dim y1 = Return_ShaftGroutDiameterAtPoint(HRES.StressPoints(MyN), iT, H, DS1, HP, OptIncludeExternalRC, Nothing)
