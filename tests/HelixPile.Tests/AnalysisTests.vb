@@ -465,4 +465,51 @@ Public Class AnalysisTests
         Dim sec = GetType(MOD_ImportFHWAdatabase).GetMethod("CreateSteelPipeSection", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {f, 2})
         Assert.Equal(1.0, CType(sec, MOD_ConcreteSections.ConcreteSection).SteelBMS(0).BM.tP, 2)
     End Sub
+
+    <Fact>
+    Public Sub AashtoCorrosionTakesTheBareSteelLossOverTheDesignTime()
+        ' AASHTO corrosion (approach 1) of a bare steel pile (protection type 1) over 50 years: the
+        ' steel loses 12 a year on each face, 2 x 12 x 50 = 1200 in the rate table's units (halved for
+        ' section type 1).
+        Dim frm = HelixPileTests.MainWindow()
+        Dim SP = Project3D.DesignSections(0).PileSupports(0).MyPile
+        Dim RES = HelixPileTests.Calculate(frm)
+        HelixPileTests.Settings.CorrosionApproach = 1
+        HelixPileTests.Settings.TimeDesign = 50
+        SP.ProtectionType = 1
+        Dim H = Project3D.HelicalAnchors(SP.Index)
+        Dim calc As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+        calc.CalculateCorrosionThickness(0, H, HelixPileTests.Settings, SP, RES)
+        Dim expected = 1200 * calc.ConvertFactorThicknessLossToProperUnits(GeneralInfo()) / If(H.SectionType = 1, 2, 1)
+        Assert.True(expected > 0)
+        Assert.Equal(expected, RES.TlossSteel(0), 9)
+    End Sub
+
+    <Fact>
+    Public Sub SettlementCurveTakesTheFrictionOfTheOnlyShaftSegment()
+        ' A base plate taking 10 per unit of displacement under one shaft segment taking 5 (no
+        ' shortening, no free length): at a displacement of 1 the head carries 10 + 5 = 15.
+        Dim plates = {New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 10.0, 20.0}, .y = {0.0, 1.0, 2.0}}}
+        Dim shaft = {New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 5.0, 10.0}, .y = {0.0, 1.0, 2.0}, .POS = 1}}
+        Dim k = {0.0}, kfree As Double = 0, yIn = {0.0, 1.0}
+        Dim head As New MOD_HelicalPileResults.PYresponse
+        Call New MOD_PileSettlementAnalysis.PileAnalysisCalculator().IterateSettlementsDetailedMethod(head, plates, shaft, k, kfree, yIn)
+        Assert.Equal(15, head.P(1), 9)
+    End Sub
+
+    <Fact>
+    Public Sub StrainSofteningKeepsThePeakAndEndsAtTheResidualLoad()
+        ' A shaft curve rising 10 per unit to y = 4, softened (AdjustPYresponseSoftening) with a peak
+        ' of 30 at y = 1.5, half lost by y = 3 in two steps: the curve holds (1.5, 30), then decays to
+        ' 15 and ends at (4, 15).
+        Dim py As New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 10.0, 20.0, 30.0, 40.0}, .y = {0.0, 1.0, 2.0, 3.0, 4.0}}
+        Dim args As Object() = {py, 30.0, 0.5, 1.5, 3.0, 1.0, 2}
+        GetType(MOD_PileSettlementAnalysis.PileAnalysisCalculator).GetMethod("AdjustPYresponseSoftening", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New MOD_PileSettlementAnalysis.PileAnalysisCalculator, args)
+        py = CType(args(0), MOD_HelicalPileResults.PYresponse)
+        Assert.Equal(1.5, py.y(2), 9)
+        Assert.Equal(30, py.P(2), 9)
+        Assert.Equal(30, py.P.Max(), 9)
+        Assert.Equal(4, py.y(py.y.GetUpperBound(0)), 9)
+        Assert.Equal(15, py.P(py.P.GetUpperBound(0)), 9)
+    End Sub
 End Class
