@@ -176,7 +176,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' The radius comes from the mean of the two end diameters of the segment.
                 ShaftRadius = 0.5 * (SP.D_Shaft(_Si) + SP.D_Shaft(_Si - 1)) * UnitConvertX / 2
                 ShaftArea = Math.PI
-                ShaftArea *= (SP.D_Shaft(_Si) + SP.D_Shaft(_Si - 1))
+                ShaftArea *= 0.5 * (SP.D_Shaft(_Si) + SP.D_Shaft(_Si - 1))
                 ShaftArea *= UnitConvertX
                 ShaftTorque = ShaftLen * (SP.tf_shaftForTorque(_Si) + SP.tf_shaftForTorque(_Si - 1)) * 0.5 * ShaftRadius * ShaftArea
                 Tqs += ShaftTorque
