@@ -319,4 +319,56 @@ Public Class FollowUpTests
         GetType(MOD_ImportPILOTdatabase).GetMethod("ImportBoringDataFromPILOT", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {rec, Project3D})
         Assert.Equal(5.0, Project3D.Borings.Last().DepthWaterTable)
     End Sub
+
+    <Fact>
+    Public Sub SlopeCriterionMetOnTheFirstSegmentGivesAPointOnIt()
+        ' Acceptance by slope (dy/dP 0.025, as the preset from slope): the pile's load-settlement
+        ' curve (0, 0), (10, 0.5), (20, 2) already sinks 0.05 per unit load on its first segment,
+        ' so the point is found there, between the start (slope 0) and (10, 0.5) at half the way:
+        ' (5, 0.25), not an error.
+        Dim pc As New MOD_Pile_Settlement_Acceptance.PileSettlementAcceptance
+        Dim curve As New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 10, 20}, .y = {0.0, 0.5, 2}}
+        Dim y, p As Double
+        Assert.True(pc.FindPYatSlope(curve, 0.025, y, p))
+        Assert.Equal(0.25, y, 9)
+        Assert.Equal(5.0, p, 9)
+    End Sub
+
+    <Fact>
+    Public Sub FrictionTorqueOfTheShaftIsItsFrictionTimesTheRadius()
+        ' Installation torque by the friction method of a shaft 2 long of diameter 0.5 with a
+        ' friction of 3 along it, in soil with no friction angle and no cohesion (so the plates add
+        ' nothing): the shaft's friction force, 3 x pi x 0.5 x 2, times its radius 0.25.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim cx = ds.ProjectInfo.ConvDX
+        Dim sp As New MOD_HelicalPileResults.StressPoint With {.X = {0.0, 0}, .Y = {0.0, 0}, .Z = {0.0, -2}, .D_Shaft = {0.5, 0.5}, .tf_shaftForTorque = {3.0, 3}}
+        Dim res As New MOD_HelicalPileResults.HelicalPileResults
+        res.MyTipPlate.RedimStages(0)
+        res.MyPlates = {New MOD_Helical.HelicPlateResults}
+        res.MyPlates(0).RedimStages(0)
+        For Each sl In {res.MyTipPlate.MySL(0), res.MyPlates(0).MySL(0)}
+            sl.FR = 0 : sl.c = 0
+        Next
+        Dim torque = New MOD_PileSettlementAnalysis.PileAnalysisCalculator().InstallationTorqueWithFrictionMethod(0, ds, sp, New MOD_Helical.Helical_Anchor, res)
+        Assert.Equal(3 * Math.PI * 0.5 * cx * 2 * (0.25 * cx), torque, 9)
+    End Sub
+
+    <Fact>
+    Public Sub CustomAxialGroupFactorOfEachCapPileHoldsAtEveryStage()
+        ' A pile cap whose axial group factors are the user's own (custom p-z): pile 1 given 0.8 and
+        ' pile 2 given 0.6, over three stages, keep their own factor at every stage.
+        HelixPileTests.NewProject()
+        Dim f As New MOD_Footings.Footing(True) With {.VerticalGroupMode = VerticalGroupInteractionMode__1.CustomPY}
+        For Each pz In {0.8, 0.6}
+            Dim fp As New MOD_Footings.FootingPile
+            fp.UserPY.PZ = pz
+            f.Piles.Add(fp)
+        Next
+        Dim axial(), bearing() As MOD_PYred.PYred
+        Call New MOD_PileSettlementAnalysis.PileAnalysisCalculator().CalculatePZaxialInteractiorFactors(f, axial, bearing, 2, Project3D.DesignSections(0), Project3D.Soils, Project3D)
+        Assert.Equal({0.8, 0.8, 0.8}, axial(0).Pred)
+        Assert.Equal({0.6, 0.6, 0.6}, axial(1).Pred)
+        Assert.Equal({0.6, 0.6, 0.6}, bearing(1).Pred)
+    End Sub
 End Class
