@@ -1186,6 +1186,7 @@ CloseFile:
         Try : FileOpen(15, DataBaseFile, OpenMode.Input)
         Catch : GoTo CloseFile
         End Try
+        Try
         nx = -1
         Do While Not EOF(15)
             l = LineInput(15)
@@ -1204,6 +1205,9 @@ CloseFile:
             myline = CRMS(j).Substring(0, i)
             Names(j - 3) = myline
         Next
+        Finally
+            Try : FileClose(15) : Catch ex As Exception : End Try
+        End Try
 CloseFile:
         Try : FileClose(15) : Catch ex As Exception : End Try
     End Function
