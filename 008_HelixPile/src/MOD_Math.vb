@@ -442,7 +442,6 @@ Partial Module Mod_Math
 
             Try
 
-                n = Math.Min(n, AA.GetUpperBound(0))
                 BB = New Boolean(n) {}
 
 
