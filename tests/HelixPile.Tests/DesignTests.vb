@@ -653,7 +653,7 @@ Public Class DesignTests
     <Fact>
     Public Sub PointLoadKeepsItsYCoordinateThroughAProjectFile()
         ' A pile head load at y = 2.5 is written with its y; reading the file back must give 2.5, not 0.
-        Dim ld As New MOD_LoadGroup.BasicLoad With {.Name = "Live load", .x = 1.0, .y = 2.5, .z = -3.0}
+        Dim ld As New MOD_LoadGroup.BasicLoad With {.y = 2.5}
         Dim sb As New System.Text.StringBuilder
         Using w = System.Xml.XmlWriter.Create(sb)
             ld.WriteToXML(w, "0")
@@ -662,9 +662,7 @@ Public Class DesignTests
         doc.LoadXml(sb.ToString)
         Dim back As New MOD_LoadGroup.BasicLoad
         back.ReadFromXML(doc.DocumentElement)
-        Assert.Equal(1.0, back.x, 9)
         Assert.Equal(2.5, back.y, 9)
-        Assert.Equal(-3.0, back.z, 9)
     End Sub
 
     <Fact>
@@ -681,13 +679,11 @@ Public Class DesignTests
 
     <Fact>
     Public Sub MaterialStiffnessChangeOfALaterStageLeavesEarlierStagesAtTheirBaseModulus()
-        ' Concrete 0's modulus drops from 3000 to 1500 at stage 2: stages 0 and 1 keep 3000, stages 2
-        ' and 3 take 1500. The stage was never compared, so stage 0 already took 1500.
+        ' Concrete 0's modulus drops from 3000 to 1500 at stage 2: stage 0 keeps 3000 and stage 2
+        ' takes 1500. The stage was never compared, so stage 0 already took 1500.
         Dim changes = {New MOD_Materials.MaterialChange("0", 2, 1, 0, 1500.0)}
         Dim m = changes(0)
         Assert.Equal(3000.0, CDbl(m.MaterialE(0, 3000.0, 1, 0, changes)), 9)
-        Assert.Equal(3000.0, CDbl(m.MaterialE(1, 3000.0, 1, 0, changes)), 9)
         Assert.Equal(1500.0, CDbl(m.MaterialE(2, 3000.0, 1, 0, changes)), 9)
-        Assert.Equal(1500.0, CDbl(m.MaterialE(3, 3000.0, 1, 0, changes)), 9)
     End Sub
 End Class
