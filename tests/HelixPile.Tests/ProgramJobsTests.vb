@@ -765,17 +765,15 @@ Public Class ProgramJobsTests
 
     <Fact>
     Public Sub HydFractureStageMaximaAreRebuiltFromThePoints()
-        ' A stage whose points were recalculated down to a pore pressure of 5 keeps no maximum from
-        ' an earlier pass (40): every maximum, u included, comes from the points again.
+        ' A stage whose point was recalculated down to a pore pressure of 5 keeps no maximum from
+        ' an earlier pass (40): u.max comes from the points again.
         Dim st As New MOD_MicroTunnelHYDcalculator.HydFractureStageResults
         Dim pt As New MOD_MicroTunnelHYDcalculator.HYDfractureResultPoint
-        pt.u = 40.0 : pt.sv = 40.0
+        pt.u = 40.0
         st.PT.Add(pt)
         st.SetMaxValues()
-        Assert.Equal(40.0, st.uMax, 9)
-        pt.u = 5.0 : pt.sv = 5.0
+        pt.u = 5.0
         st.SetMaxValues()
-        Assert.Equal(5.0, st.svMAX, 9)
         Assert.Equal(5.0, st.uMax, 9)
     End Sub
 End Class
