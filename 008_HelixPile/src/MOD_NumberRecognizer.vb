@@ -295,7 +295,6 @@ Module MOD_NumberRecognizer
             ' Digits after "point" are appended to this string and parsed once at the end. With no
             ' point read it stays "0.", and the integer part is left unchanged.
             Dim ic As String = "0."
-            Dim l As Integer 'position in number list array
             Dim Sign As Double = 1.0
             Dim iend As Integer = MyL.Count - 1
             'ΑΝΑΛΥΣΗ ΛΙΣΤΑΣ----------------------------------------------------------------
@@ -310,8 +309,6 @@ Module MOD_NumberRecognizer
             'Ο Αριθμός ξεκινάει από μονοψήφιο
             If BasicItems(MyL(iStart)).ItemType = Type_Number Then
                 MyNumberList.Add(BasicItems(MyL(iStart)).Value)
-                ' l always points at the most recent number term.
-                l = MyNumberList.Count - 1
                 If iStart <> iend Then
                     '(1)Στην ανάγνωση της λίστας μπορούν να συμβούν 3 τύποι αναγνώρισης που
                     'καθορίζουν και το περιεχόμενό τους :αριθμός/στόιχείο αριθμού/τάξη αριθμού
@@ -319,7 +316,6 @@ Module MOD_NumberRecognizer
                         Select Case BasicItems(MyL(i)).ItemType
                             Case Type_Number
                                 MyNumberList.Add(BasicItems(MyL(i)).Value)
-                                l = MyNumberList.Count - 1
                             Case Type_Decimal
                                 ' A trailing "point" adds no decimals.
                                 If i = iend Then Exit For
