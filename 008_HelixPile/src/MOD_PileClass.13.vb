@@ -205,15 +205,7 @@ Partial Module MOD_PileClass
             'numero di dischi
 
             Dim numberofsectionstoDraw As Integer = indexPyramid.Count 'numero di sezioni da disegnare
-            If numberofsectionstoDraw = 0 Then
-                storageobjInt.vertices = New Single() {}
-                storageobjInt.Wirevertices = New Single() {}
-                storageobjInt.colors = New Single() {}
-                storageobjInt.indices = New Integer() {}
-                storageobjInt.Wirecolors = New Single() {}
-                storageobjInt.Wireindices = New Integer() {}
-                Return storageobjInt
-            End If
+            If numberofsectionstoDraw = 0 Then Return storageobjInt
             'ACCURACY PARAMETERS
             Dim accuracy As Double = 16 'numero di punte per ogni disco
             Dim nWireVerticesPipe As Integer = CInt(accuracy * 2 * 3)
