@@ -140,15 +140,7 @@ Partial Module MOD_PileClass
             Next i
             Dim MyItem As New GraphicsObjectInt
             Dim nthread As Integer = littlelist.Count
-            If nthread = 0 Then
-                MyItem.vertices = New Single() {}
-                MyItem.Wirevertices = New Single() {}
-                MyItem.colors = New Single() {}
-                MyItem.indices = New Integer() {}
-                MyItem.Wirecolors = New Single() {}
-                MyItem.Wireindices = New Integer() {}
-                Return MyItem
-            End If
+            If nthread = 0 Then Return MyItem
             Dim ntperim As Integer = 36
             Dim nSecIdx As Integer = 16
             Dim nSideIdx As Integer = 24
@@ -172,8 +164,6 @@ Partial Module MOD_PileClass
 
             Dim DGX, DGY, DGZ, GX, GY, GZ, SCALERX, SCALERY, SCALERZ As Double
             Dim Rot As SectionGraphicsStorage
-            ' Needs at least one stress point with a distance inside [Li, Lf]; with none,
-            ' an empty item was already returned above.
             DGX = Me.MyRes.StressPoints(istg).PYpileRES3D(littlelist(0)).DX
             DGY = Me.MyRes.StressPoints(istg).PYpileRES3D(littlelist(0)).DY
             DGZ = Me.MyRes.StressPoints(istg).PYpileRES3D(littlelist(0)).DZ
