@@ -68,7 +68,7 @@ Partial Module MOD_PileClass
             End If
             Dim MyYmin As Double = 0
             If DS.Stages(MyN).LoadTestIndex >= 0 Then
-                If LoadTestRecords().Length > 0 AndAlso DS.Stages(MyN).LoadTestIndex <= LoadTestRecords.GetUpperBound(0) Then
+                If LoadTestRecords() IsNot Nothing AndAlso DS.Stages(MyN).LoadTestIndex <= LoadTestRecords.GetUpperBound(0) Then
                     Dim Ltemp As Double = Array_FindMax(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
                     Xmax = Math.Max(Xmax, Ltemp)
                     ' The lowest test reading is used only to extend the uplift axis.
