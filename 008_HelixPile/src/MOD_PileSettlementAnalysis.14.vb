@@ -140,8 +140,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Stiff Fissured Clay IGM
                         If SL1.SoilType = 4 And SL1.c = 0.0# And H.Soil_EstimateOCR_FromSPT Then
 
-                            Dim MyOCRAveragedOverLayer As Double = SL1.FR * PI / 180.0
-                            MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, MyOCRAveragedOverLayer, Project3D.GeneralInfo, False)
+                            MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR * PI / 180.0, Project3D.GeneralInfo, False)
 
                         End If
                     End If
@@ -310,8 +309,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 ' Stiff Fissured Clay IGM
                                 If SL1.SoilType = 4 And SL1.c = 0.0# And H.Soil_EstimateOCR_FromSPT Then
 
-                                    Dim MyOCRAveragedOverLayer As Double = SL1.FR * PI / 180.0
-                                    MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, MyOCRAveragedOverLayer, Project3D.GeneralInfo, False)
+                                    MyK = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR * PI / 180.0, Project3D.GeneralInfo, False)
                                 End If
                             End If
 
