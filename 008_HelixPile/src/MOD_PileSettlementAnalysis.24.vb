@@ -524,20 +524,9 @@ Partial Module MOD_PileSettlementAnalysis
                                 PerformSettlementAnalysisHelical(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, P3.HelicalAnchors(SP.Index),
                                                                  IsTension, RES, HA(HAindex), SP, OptIncludeExternalRC, P3)
                             Case 0
-                                ' Exceptions from the NH and stone column analyses are
-                                ' passed on to the caller, as in the
-                                ' helical branch.
-                                Try
-                                    PerformSettlementAnalysisNH(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
-                                Catch ex As Exception
-                                    Throw
-                                End Try
+                                PerformSettlementAnalysisNH(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
                             Case 2
-                                Try
-                                    PerformSettlementAnalysisStoneColumn(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
-                                Catch ex As Exception
-                                    Throw
-                                End Try
+                                PerformSettlementAnalysisStoneColumn(MyN, DS, tempUserCode, P3.Borings(DS.BoringIndex), tempSoils, IsTension, RES, HA(HAindex), SP, P3)
                         End Select
                     End If
                 End If
