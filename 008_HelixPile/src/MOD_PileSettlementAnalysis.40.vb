@@ -265,7 +265,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim tempSetting As Helical_Analysis_Settings
             Dim myProfile As PileAnalysisProfile
             If UseProfiles Then myProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles, DS.ProjectInfo)
-            If UseProfiles AndAlso myProfile IsNot Nothing Then
+            If myProfile IsNot Nothing Then
                 myProfile.H.LateralAssume.AnalysisType = LateralResistanceModel.PYcurves
                 myProfile.H.LateralAssume.HeadIsFixedForRotation = FT.PilesAreFixed
                 myProfile.H.LateralAssume.SetDefaultDX(DS.ProjectInfo)
