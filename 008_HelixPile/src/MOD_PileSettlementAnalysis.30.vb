@@ -221,7 +221,7 @@ Partial Module MOD_PileSettlementAnalysis
                         m = (PYpileNEGATIVE.P(1) - PYpile.P(0)) / (PYpileNEGATIVE.y(1) - PYpileNEGATIVE.y(0))
                         Call LinesInfiniteIntersect(0, 0, 1 / m, False, XR, YR, PC.mSlope, x, y)
                         PYcriteria.P(1) = x
-                        PYcriteria.y(1) = y
+                        PYcriteria.y(1) = -y
                     End If
                     Pval = x
                     ' The deflection is negated back so the tension result carries negative
