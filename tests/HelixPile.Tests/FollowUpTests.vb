@@ -347,9 +347,6 @@ Public Class FollowUpTests
         res.MyTipPlate.RedimStages(0)
         res.MyPlates = {New MOD_Helical.HelicPlateResults}
         res.MyPlates(0).RedimStages(0)
-        For Each sl In {res.MyTipPlate.MySL(0), res.MyPlates(0).MySL(0)}
-            sl.FR = 0 : sl.c = 0
-        Next
         Dim torque = New MOD_PileSettlementAnalysis.PileAnalysisCalculator().InstallationTorqueWithFrictionMethod(0, ds, sp, New MOD_Helical.Helical_Anchor, res)
         Assert.Equal(3 * Math.PI * 0.5 * cx * 2 * (0.25 * cx), torque, 9)
     End Sub
