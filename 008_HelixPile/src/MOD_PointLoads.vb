@@ -2951,7 +2951,6 @@ Module MOD_PointLoads
                     P.IsActive(n1) = True
 
                     If DS.OptUseDistributionSurchargeApproachLEM = 8 Then
-                        LF *= 1 / ST.mElasticLoads
                         CALC_PointLoadQx_AREMA(n1, Qn, X, Y, EL2, v, P, 1, theta, DYwalls)
                         CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, 1, theta, DYwalls)
                     Else
