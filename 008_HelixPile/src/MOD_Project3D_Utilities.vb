@@ -2117,9 +2117,7 @@ SetPreviousResult:
                 ' the intersection test, because the strut starts on the corner itself.
                 LSTRUT = GenStrutFromAngles(L1, WP, WL, iWL1(i1), iWL1, NN, NV, posL, STRpos, ANG2, False, Nothing, True)
                 If LSTRUT IsNot Nothing Then
-                    If LSTRUT.Count > 0 Then
-                        Dim tempLST As List(Of RelPositionFromStart) = LSTRUT
-                        If AddStrutPosItem(tempLST(0), STRpos, posL, i1, L1, True, True) = True Then
+                    If LSTRUT.Count > 0 AndAlso AddStrutPosItem(LSTRUT(0), STRpos, posL, i1, L1, True, True) Then
                         ' The posL end or start entry is tagged with the strut index, so the
                         ' candidate generator treats that end as already holding a strut.
                         If bSt1 Then
@@ -2130,7 +2128,6 @@ SetPreviousResult:
                             posL(i1).R(0).StrutIndexPos = STRpos.Count - 1
                             'ADD TO THE START
                         End If
-                        End If
                     End If
                 End If
                 Dim L2 As Double = 0
@@ -2140,9 +2137,7 @@ SetPreviousResult:
                 LSTRUT = New List(Of RelPositionFromStart)
                 LSTRUT = GenStrutFromAngles(L2, WP, WL, iWL1(i2), iWL1, NN, NV, posL, STRpos, ANG1, False, Nothing, True)
                 If LSTRUT IsNot Nothing Then
-                    If LSTRUT.Count > 0 Then
-                        Dim tempLST As List(Of RelPositionFromStart) = LSTRUT
-                        If AddStrutPosItem(tempLST(0), STRpos, posL, i2, L2, True, True) = True Then
+                    If LSTRUT.Count > 0 AndAlso AddStrutPosItem(LSTRUT(0), STRpos, posL, i2, L2, True, True) Then
                         If bSt2 Then
                             'ADD TO THE END
                             Dim idxP As Integer = posL(i2).R.Count - 1
@@ -2150,7 +2145,6 @@ SetPreviousResult:
                         Else
                             posL(i2).R(0).StrutIndexPos = STRpos.Count - 1
                             'ADD TO THE START
-                        End If
                         End If
                     End If
                 End If
