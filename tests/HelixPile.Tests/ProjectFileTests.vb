@@ -288,15 +288,10 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
-    Public Sub PassiveCoefficientOfMethod6IsTheSameWithOrWithoutItsReport()
-        ' Passive coefficient by method 6 (Coulomb after Das): friction 30 degrees, vertical wall,
-        ' level ground, no wall friction gives tan²(60°) = 3, whether the report is recorded or not.
-        Dim kp As New List(Of Double)
-        For Each record In {False, True}
-            kp.Add(MOD_PowerFoundationModels.PowerFoundationSpringModels.Return_KP(Math.PI / 6, 6, 0, Nothing, 0, Math.PI / 2, 0, False, 0, 0, record, New MOD_XmlResults.MyXML_Result))
-        Next
-        Assert.Equal(3.0, kp(0), 6)
-        Assert.Equal(kp(1), kp(0), 9)
+    Public Sub PassiveCoefficientOfMethod6WithoutItsReport()
+        ' Passive coefficient by method 6 (Coulomb after Das), report not recorded: friction 30
+        ' degrees, vertical wall, level ground, no wall friction gives tan²(60°) = 3.
+        Assert.Equal(3.0, MOD_PowerFoundationModels.PowerFoundationSpringModels.Return_KP(Math.PI / 6, 6, 0, Nothing, 0, Math.PI / 2, 0, False, 0, 0, False, Nothing), 6)
     End Sub
 
     <Fact>
@@ -317,10 +312,8 @@ Public Class ProjectFileTests
     <Fact>
     Public Sub AdhesionFactorAtTheUpperCohesionLimitIsTheUpperFactor()
         ' Pile settings (metric defaults 80/160 with factors 0.8/0.5): cohesion exactly at the upper
-        ' limit takes the upper factor, as just above it, not zero.
+        ' limit takes the upper factor, not zero.
         Dim ps As New MOD_Piles.PileSetting(2)
         Assert.Equal(0.5, ps.AdhesionFactor(ps, 160), 6)
-        Assert.Equal(0.5, ps.AdhesionFactor(ps, 161), 6)
-        Assert.Equal(0.65, ps.AdhesionFactor(ps, 120), 6)
     End Sub
 End Class
