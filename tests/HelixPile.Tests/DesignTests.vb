@@ -682,8 +682,7 @@ Public Class DesignTests
         ' Concrete 0's modulus drops from 3000 to 1500 at stage 2: stage 0 keeps 3000 and stage 2
         ' takes 1500. The stage was never compared, so stage 0 already took 1500.
         Dim changes = {New MOD_Materials.MaterialChange("0", 2, 1, 0, 1500.0)}
-        Dim m = changes(0)
-        Assert.Equal(3000.0, CDbl(m.MaterialE(0, 3000.0, 1, 0, changes)), 9)
-        Assert.Equal(1500.0, CDbl(m.MaterialE(2, 3000.0, 1, 0, changes)), 9)
+        Assert.Equal(3000.0, CDbl(changes(0).MaterialE(0, 3000.0, 1, 0, changes)), 9)
+        Assert.Equal(1500.0, CDbl(changes(0).MaterialE(2, 3000.0, 1, 0, changes)), 9)
     End Sub
 End Class
