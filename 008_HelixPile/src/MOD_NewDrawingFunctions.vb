@@ -1392,6 +1392,7 @@ Module MOD_NewDrawingFunctions
             PTS(1).Y = MyY - 1 : PTS(2).Y = yP1 : PTS(3).Y = yP1 : PTS(4).Y = MyY - 1
             PTS(7).X = PTS(3).X + EWT : PTS(8).X = MyX : PTS(9).X = PTS(2).X - EWT
             PTS(7).Y = MyY + 1 : PTS(8).Y = MyY + 7 : PTS(9).Y = MyY + 1
+            PEN1.Dispose() : SOLIDBRUSH.Dispose()
 
         End Sub
 
