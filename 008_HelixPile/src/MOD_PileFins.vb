@@ -176,7 +176,7 @@ Module MOD_PileFins
   ''' <param name="dP"></param>
   ''' <param name="dFIN"></param>
   ''' <returns></returns>
-  Public Function ReturnPerimeterFull(ByRef dP As Double, ByRef dFIN As Double) As Double
+  Public Function ReturnPerimeterFull(ByRef dP As Double, ByRef dFIN As Double, ByRef MyI As ProjectInformation) As Double
    ' Exact outline: the pile circle plus both faces of every plate. Example: dP = 0.3, dFIN = 0.1,
    ' four plates gives 0.942 + 0.8 = 1.742. Negative NPLATES counts as zero, and an unknown
    ' SECTION_TYPE adds nothing.
@@ -187,7 +187,7 @@ Module MOD_PileFins
     Case PileFinConfiguration.SECTION_T
      ' A T section also adds 2·Bf − t per plate, the flange outline minus the part covered by the
      ' web, clamped at zero.
-     myF += Math.Max(Me.NPLATES, 0) * (dFIN * 2.0# + Math.Max(Me.Bf * 2.0# - Me.t, 0.0#))
+     myF += Math.Max(Me.NPLATES, 0) * (dFIN * 2.0# + Math.Max((Me.Bf * 2.0# - Me.t) * MyI.ConvDX, 0.0#))
    End Select
    Return myF
   End Function
@@ -272,9 +272,9 @@ Module MOD_PileFins
   ''' <param name="dp"></param>
   ''' <param name="dFIN"></param>
   ''' <returns></returns>
-  Public Function ReturnPerimeterArroundFins(ByRef dp As Double, ByRef dFIN As Double) As Double
+  Public Function ReturnPerimeterArroundFins(ByRef dp As Double, ByRef dFIN As Double, ByRef MyI As ProjectInformation) As Double
 
-   ' Same as the NH version but takes a diameter, and Bf and t are used without unit conversion.
+   ' Same as the NH version but takes a diameter.
    If Me.NPLATES < 2 Then Return Math.PI * dp
    Select Case Me.NPLATES
     Case 2
@@ -283,7 +283,7 @@ Module MOD_PileFins
       Case PileFinConfiguration.SECTION_PLATE
        Return myPER + dFIN * Me.NPLATES * 2
       Case PileFinConfiguration.SECTION_T
-       Return myPER + (dFIN * 2.0# + Math.Max(Me.Bf * 2.0# - Me.t, 0.0#)) * Me.NPLATES
+       Return myPER + (dFIN * 2.0# + Math.Max((Me.Bf * 2.0# - Me.t) * MyI.ConvDX, 0.0#)) * Me.NPLATES
      End Select
 
     Case Else
@@ -296,9 +296,9 @@ Module MOD_PileFins
       Case PileFinConfiguration.SECTION_T
 
        Dim myAngle As Double = Math.PI / Me.NPLATES
-       Dim LB As Double = Me.Bf
-       Dim R As Double = System.Math.Sqrt((0.5 * Me.Bf) ^ 2 + (0.5 * dp + dFIN) ^ 2)
-       Dim ALFA As Double = Math.Atan(0.5 * Me.Bf / (0.5 * dp + dFIN))
+       Dim LB As Double = Me.Bf * MyI.ConvDX
+       Dim R As Double = System.Math.Sqrt((0.5 * LB) ^ 2 + (0.5 * dp + dFIN) ^ 2)
+       Dim ALFA As Double = Math.Atan(0.5 * LB / (0.5 * dp + dFIN))
        Dim BETA As Double = 2 * myAngle - 2 * ALFA
        Dim LI As Double = R * Math.Sin(BETA / 2) * 2
 

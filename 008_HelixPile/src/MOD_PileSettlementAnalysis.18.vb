@@ -145,8 +145,8 @@ Partial Module MOD_PileSettlementAnalysis
                     If Lstart >= 0 Then
                         If x >= Lstart And x <= Lstart + MyFIN.GetLength(DS.ProjectInfo.ConvDX) Then
                             Dim Di As Double = MyFIN.ReturnFinAtDepth(x, DS.ProjectInfo.ConvLD, Lstart, True)
-                            Dim pfull As Double = MyFIN.ReturnPerimeterFull(DTemp, Di)
-                            Dim pafin As Double = MyFIN.ReturnPerimeterArroundFins(DTemp, Di)
+                            Dim pfull As Double = MyFIN.ReturnPerimeterFull(DTemp, Di, DS.ProjectInfo)
+                            Dim pafin As Double = MyFIN.ReturnPerimeterArroundFins(DTemp, Di, DS.ProjectInfo)
                             ' Within the fin span the diameter is replaced, not maxed, by the
                             ' equivalent circle of the smaller perimeter, full or around the fins.
                             DTemp = System.Math.Min(pfull, pafin) / Math.PI
@@ -261,8 +261,8 @@ Partial Module MOD_PileSettlementAnalysis
                             Dim Di As Double = MyFIN.ReturnFinAtDepth(x, DS.ProjectInfo.ConvLD, Lstart, True)
                             ' A zero fin depth leaves the perimeter unchanged.
                             If Di > 0 Then
-                                Dim pfull As Double = MyFIN.ReturnPerimeterFull(DTemp, Di)
-                                Dim pafin As Double = MyFIN.ReturnPerimeterArroundFins(DTemp, Di)
+                                Dim pfull As Double = MyFIN.ReturnPerimeterFull(DTemp, Di, DS.ProjectInfo)
+                                Dim pafin As Double = MyFIN.ReturnPerimeterArroundFins(DTemp, Di, DS.ProjectInfo)
                                 pToid = System.Math.Min(pfull, pafin)
                             End If
                         End If

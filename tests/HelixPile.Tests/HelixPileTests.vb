@@ -565,7 +565,7 @@ Public Class HelixPileTests
         Dim si As New ProjectInformation : si.ConvDX = 1
         Dim per As Double = Math.PI * 0.3, dp As Double = 0.3, dFin As Double = 0.1
         Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFinsNH(per, dFin, si), 6)
-        Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFins(dp, dFin), 6)
+        Assert.Equal(1.5313708, fin.ReturnPerimeterArroundFins(dp, dFin, si), 6)
     End Sub
 
     <Fact>
