@@ -875,11 +875,9 @@ Module MOD_ExternalLoadImporter
                     End If
                 End If
             End While
-            FileClose(fhandle)
             Return jointRes
-            Catch ex As Exception
+            Finally
                 FileClose(fhandle)
-                Throw
             End Try
         End Function
 
@@ -1283,11 +1281,9 @@ Module MOD_ExternalLoadImporter
                     End If
                 End If
             End While
-            FileClose(fhandle)
             Return jointRes
-            Catch ex As Exception
+            Finally
                 FileClose(fhandle)
-                Throw
             End Try
         End Function
         Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInformation)
@@ -1441,11 +1437,9 @@ Module MOD_ExternalLoadImporter
                     End If
                 End If
             End While
-            FileClose(fhandle)
             Return jointRes
-            Catch ex As Exception
+            Finally
                 FileClose(fhandle)
-                Throw
             End Try
         End Function
         Public Shared Sub ImportFromRobot(ByRef P3 As Project3D_Deep, ByRef fname As String, ByRef o As ExternalLoadImporter)
