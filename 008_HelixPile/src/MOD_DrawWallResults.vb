@@ -770,7 +770,6 @@ Module MOD_DrawWallResults
                         yL2 = DS.Stages(MyN).SurfaceL(0).X
                         minN = (Wres(Windex).RES.x - yL2) * xmin - colX
                         For n3 = 1 To n2
-                            yL1 = DS.Stages(0).GetRightXLimit()
                             xN = (yL1 - Wres(n3).RES.x) * xmin - colX
                             minN = Math.Min(minN, xN)
                         Next
@@ -786,7 +785,6 @@ Module MOD_DrawWallResults
                         yL2 = DS.Stages(MyN).SurfaceL(0).X
                         minN = (Wres(Windex).RES.x - yL2) * xmin - colX
                         If (n2 > 0) Then
-                            yL1 = DS.Stages(0).GetRightXLimit()
                             xN = (yL1 - Wres(Windex).RES.x) * xmin - colX
                             minN = Math.Min(minN, xN)
                         End If
