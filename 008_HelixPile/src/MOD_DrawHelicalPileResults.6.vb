@@ -195,7 +195,6 @@ err_:
 
             Dim zi As Double, Xi As Double, Yi As Integer
             Dim MyBrush = New SolidBrush(Color.Black)
-            Dim MyBrs = New SolidBrush(Color.Black)
 
             Dim SCLX As Double = MyG.ScaleX
             Dim SCLY As Double = MyG.ScaleY
@@ -207,7 +206,6 @@ err_:
             ' Nothing is drawn unless the graph uses a reversed Y axis.
             If MyG.ReverseY Then
 
-                Dim PP As New Drawing2D.GraphicsPath()
                 Dim D As Double = RES.StressPoints(MyN).D_Shaft(0)
                 Dim x(3) As Double
                 Dim Y(3) As Double
@@ -276,10 +274,8 @@ err_:
                     g.DrawString(Math.Round(maxV, 3), MyFont, MyBrush, X1, Yi)
                 End If
 
-                PP.Dispose()
             End If
             MyBrush.Dispose()
-            MyBrs.Dispose()
             brSTR.Dispose()
 
         End Sub
@@ -298,7 +294,6 @@ err_:
 
             Dim zi As Double, Xi As Double, Yi As Integer
             Dim MyBrush = New SolidBrush(Color.Black)
-            Dim MyBrs = New SolidBrush(Color.Black)
 
             Dim SCLX As Double = MyG.ScaleX
             Dim SCLY As Double = MyG.ScaleY
@@ -309,7 +304,6 @@ err_:
             Dim TorsionIndex As Double
             If MyG.ReverseY Then
 
-                Dim PP As New Drawing2D.GraphicsPath()
                 Dim D As Double = RES.StressPoints(MyN).D_Shaft(0)
                 Dim x(3) As Double
                 Dim Y(3) As Double
@@ -367,10 +361,8 @@ err_:
                     g.DrawString(Math.Round(maxV, 3), MyFont, MyBrush, X1, Yi)
                 End If
 
-                PP.Dispose()
             End If
             MyBrush.Dispose()
-            MyBrs.Dispose()
             brSTR.Dispose()
 
         End Sub
