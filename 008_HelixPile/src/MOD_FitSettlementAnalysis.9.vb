@@ -756,7 +756,8 @@ Partial Module MOD_FitSettlementAnalysis
 
                   Dim foundImprovementThisGen As Boolean = False
 
-                  ' Copies of the individuals as they are scored, kept apart from the in-place mutations below
+                  ' Copies of the individuals as they are scored, kept apart from the in-place mutations below.
+                  ' Each generation makes new copies, so the elites go into the next population as they are.
                   Dim scoredPopulation As List(Of List(Of Soil)) = basePopulation.Select(Function(ind) ind.Select(Function(s) s.Clone(False, False)).ToList()).ToList()
 
                   ' --- Evaluate all individuals in the current generation ---
@@ -1045,7 +1046,7 @@ Partial Module MOD_FitSettlementAnalysis
                         ' Strictly cap the number of elites and only keep the BEST elites
                         ' This prevents a large number of elites from killing diversity
                         For i As Integer = 0 To numElitesToKeep - 1
-                           newPopulation.Add(scoredPopulation(multiObjectiveImprovements(i)).Select(Function(s) s.Clone(False, False)).ToList())
+                           newPopulation.Add(scoredPopulation(multiObjectiveImprovements(i)))
                         Next
 
                         ' If there are fewer improvers than elite slots, add elites that are not already kept
@@ -1055,7 +1056,7 @@ Partial Module MOD_FitSettlementAnalysis
                            For Each eliteIdx In eliteIndices
                               ' Skip this elite if it's already in the improvers list (to avoid duplication)
                               If Not multiObjectiveImprovements.Take(numElitesToKeep).Contains(eliteIdx) Then
-                                 newPopulation.Add(scoredPopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
+                                 newPopulation.Add(scoredPopulation(eliteIdx))
                                  If newPopulation.Count >= eliteCount Then Exit For
                               End If
                            Next
@@ -1063,7 +1064,7 @@ Partial Module MOD_FitSettlementAnalysis
                      Else ' if we have no improvers, then start from the elites
                         Dim eliteIndices As List(Of Integer) = GetEliteIndices(popFitnesses, eliteCount)
                         For Each eliteIdx In eliteIndices
-                           newPopulation.Add(scoredPopulation(eliteIdx).Select(Function(s) s.Clone(False, False)).ToList())
+                           newPopulation.Add(scoredPopulation(eliteIdx))
                         Next
 
                      End If
