@@ -293,13 +293,8 @@ Partial Module MOD_FitSettlementAnalysis
             End If
 
             ' Define point indices for 80% and 100% stiffness calculation
-            Dim index80 As Integer = Math.Max(0, Math.Min(totalPoints - 2, CInt(totalPoints * 0.8))) ' 80% index
+            Dim index80 As Integer = Math.Max(0, Math.Min(totalPoints - 2, CInt(totalPoints * 0.8))) ' 80% index, always before index100
             Dim index100 As Integer = totalPoints - 1 ' Last point (100% load)
-
-            ' Ensure index80 points to a point before index100
-            If index100 <= index80 Then
-                Return False ' Cannot calculate stiffness between 80% and 100% points
-            End If
 
             ' Get the 80% and 100% points
             Dim point80 As Dpoint = orderedData(index80) ' At 80% of data points
