@@ -144,6 +144,8 @@ Partial Module MOD_Helical
                              ByVal TranLevel As Integer, ByRef STRP As StressPoint)
             On Error Resume Next
             If IsActive(MyStage) = False Then Exit Sub
+            ' When shaft friction is excluded, nothing is drawn, so the paths are not built.
+            If Me.IncludeShaftFriction = False Then Exit Sub
             ' Fills always use alpha 250, whatever value is passed in.
             TranLevel = 250
             Dim PenTensionFront As New Pen(Color.DarkGreen)
@@ -203,15 +205,6 @@ Partial Module MOD_Helical
             oGraphicsPathConcrete.AddLine(x1, y1, x2, y2)
             oGraphicsPathConcrete.CloseFigure()
 
-            ' When shaft friction is excluded, both fills are skipped, even though the cylinder
-            ' path has already been built.
-            If Me.IncludeShaftFriction = False Then
-                PenTensionFront.Dispose()
-                MyBrush.Dispose()
-                oGraphicsPathConcrete.Dispose()
-                oGraphicsPathShaft.Dispose()
-                Exit Sub
-            End If
             MyBrush.Color = Color.Orange
             MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
             g.FillPath(MyBrush, oGraphicsPathConcrete)
