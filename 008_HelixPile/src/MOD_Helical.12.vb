@@ -148,7 +148,6 @@ Partial Module MOD_Helical
             If Me.IncludeShaftFriction = False Then Exit Sub
             ' Fills always use alpha 250, whatever value is passed in.
             TranLevel = 250
-            Dim PenTensionFront As New Pen(Color.DarkGreen)
             Dim i, x1, y1, x2, y2, ix2, iy2 As Integer
             Dim MyBrush As New SolidBrush(Color.Orange)
             Dim ScaleX As Double = MyG.ScaleX
@@ -229,7 +228,6 @@ Partial Module MOD_Helical
             MyBrush.Color = Color.Red
             MyBrush.Color = Color.FromArgb(TranLevel, MyBrush.Color.R, MyBrush.Color.G, MyBrush.Color.B)
             g.FillPath(MyBrush, oGraphicsPathShaft)
-            PenTensionFront.Dispose()
             MyBrush.Dispose()
             oGraphicsPathConcrete.Dispose()
             oGraphicsPathShaft.Dispose()
