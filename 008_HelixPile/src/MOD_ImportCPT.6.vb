@@ -494,7 +494,7 @@ L0:
             Name = "GEF CPT"
             Do Until EOF(nFile)
                 MyString = LineInput(nFile)
-                If MyString Is Nothing OrElse MyString.Trim().Length = 0 Then GoTo lineNext
+                If String.IsNullOrWhiteSpace(MyString) Then GoTo lineNext
                 If MyString.StartsWith("#") Then
                     If MyString.StartsWith("#COLUMNINFO") Then
                         SplitResults = MyString.Split(",")
