@@ -410,8 +410,8 @@ Partial Module MOD_ImportFHWAdatabase
                         End If
                         beam.D = (depth * 100).Value
                         beam.bf = (flangeWidth * 100).Value
-                        beam.Ixx = (beam.bf * beam.D ^ 3 - (beam.bf - beam.tw) * (beam.D - 2 * beam.tf) ^ 3) / 12
-                        beam.Iyy = (2 * beam.tf * beam.bf ^ 3 + (beam.D - 2 * beam.tf) * beam.tw ^ 3) / 12
+                        beam.Ixx = RectIxx(beam.bf, beam.D) - RectIxx(beam.bf - beam.tw, beam.D - 2 * beam.tf)
+                        beam.Iyy = 2 * RectIxx(beam.tf, beam.bf) + RectIxx(beam.D - 2 * beam.tf, beam.tw)
                         ' Area is the web between the flanges plus two flanges. For example, D=31,
                         ' bf=31, tf=tw=1.5 gives 28·1.5 + 2·31·1.5 = 135.
                         beam.A = (beam.D - beam.tf * 2) * beam.tw + 2 * beam.bf * beam.tf
