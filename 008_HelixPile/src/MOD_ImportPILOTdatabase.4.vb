@@ -82,6 +82,7 @@ Partial Module MOD_ImportPILOTdatabase
             Dim mergedNames As New List(Of String)
             mergedNames.Add(mainTest.Name)
             Dim mergedIndexes As New List(Of Integer)
+            mergedIndexes.Add(ld.Item(0))
 
             ' Look through all other load tests
             For i = 1 To ld.Count - 1
@@ -124,8 +125,7 @@ Partial Module MOD_ImportPILOTdatabase
                 Next
                 mainTest.Name = newName
                 ' Keep only the main test and the records actually merged into it in the list.
-                Dim mainIndex = ld.Item(0)
-                ld.RemoveAll(Function(x) x <> mainIndex AndAlso Not mergedIndexes.Contains(x))
+                ld.RemoveAll(Function(x) Not mergedIndexes.Contains(x))
                 Console.WriteLine(String.Format("Created merged test: {0}", mainTest.Name))
                 Return True
             End If
