@@ -704,24 +704,20 @@ Partial Module MOD_ImportPILOTdatabase
             m_steel.E = Steel(0).E
             m_steel.Type = 0 ' CSC
             ' Handle steel beam name retrieval (following aashtoHYsoils pattern)
-            Dim ThisSteelSection As String
+            Dim ThisSteelSection As String = Nothing
             ' The beam name is the pile type with spaces removed, so "HP 12x53" is looked up as
             ' "HP12x53". Any type without "HP" uses the Section name when it holds "HP", else HP10x42.
             If Not foundation.PileType Is Nothing AndAlso foundation.PileType.ToUpper.Contains("HP") Then
                 ThisSteelSection = foundation.PileType.Replace(" ", "")
+            ElseIf Not foundation.Section Is Nothing AndAlso foundation.Section.ToUpper.Contains("HP") Then
+                ThisSteelSection = foundation.Section.Replace(" ", "")
+            End If
+            If ThisSteelSection IsNot Nothing Then
                 If GetSteelBeamFromDataBaseNew(ThisSteelSection, m_steel, False, targetUnitSystem, True) Then
                     m_steel.Name = ThisSteelSection
                 Else
                     ' If the named beam is not found, HP10x42 is loaded instead. The result of
                     ' that second lookup is not checked.
-                    m_steel.Name = "HP10x42"
-                    GetSteelBeamFromDataBaseNew("HP10x42", m_steel, False, targetUnitSystem, True)
-                End If
-            ElseIf Not foundation.Section Is Nothing AndAlso foundation.Section.ToUpper.Contains("HP") Then
-                ThisSteelSection = foundation.Section.Replace(" ", "")
-                If GetSteelBeamFromDataBaseNew(ThisSteelSection, m_steel, False, targetUnitSystem, True) Then
-                    m_steel.Name = ThisSteelSection
-                Else
                     m_steel.Name = "HP10x42"
                     GetSteelBeamFromDataBaseNew("HP10x42", m_steel, False, targetUnitSystem, True)
                 End If
