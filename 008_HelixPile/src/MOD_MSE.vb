@@ -654,8 +654,7 @@ Module MOD_MSE 'Name the MODULE after the OBJECT it represents...
                     Next
                     WS.Dispose() : WH.Dispose()
                 Case 0
-                    myp.Dispose()
-                    Exit Sub 'nothing to draw
+                    'nothing to draw
             End Select
             myp.Dispose()
         End Sub
