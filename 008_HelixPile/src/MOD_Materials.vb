@@ -1168,7 +1168,6 @@ CloseFile:
             End If
 
         End If
-        Try : FileClose(15) : Catch ex As Exception : End Try
     End Function
     ''' <summary>
     ''' Names gets one entry per line after the three header lines, in file order. Each of those
@@ -1209,7 +1208,6 @@ CloseFile:
             Try : FileClose(15) : Catch ex As Exception : End Try
         End Try
 CloseFile:
-        Try : FileClose(15) : Catch ex As Exception : End Try
     End Function
     ''' <summary>
     ''' The timber table is multiplied by fixed factors before conversion: 2.77 on Fc, 3.33 on Fv
