@@ -179,17 +179,9 @@ Module MOD_PileFins
   Public Function ReturnPerimeterFull(ByRef dP As Double, ByRef dFIN As Double, ByRef MyI As ProjectInformation) As Double
    ' Exact outline: the pile circle plus both faces of every plate. Example: dP = 0.3, dFIN = 0.1,
    ' four plates gives 0.942 + 0.8 = 1.742. Negative NPLATES counts as zero, and an unknown
-   ' SECTION_TYPE adds nothing.
-   Dim myF As Double = Math.PI * dP
-   Select Case Me.SECTION_TYPE
-    Case PileFinConfiguration.SECTION_PLATE
-     myF += Math.Max(Me.NPLATES, 0) * dFIN * 2.0#
-    Case PileFinConfiguration.SECTION_T
-     ' A T section also adds 2·Bf − t per plate, the flange outline minus the part covered by the
-     ' web, clamped at zero.
-     myF += Math.Max(Me.NPLATES, 0) * (dFIN * 2.0# + Math.Max((Me.Bf * 2.0# - Me.t) * MyI.ConvDX, 0.0#))
-   End Select
-   Return myF
+   ' SECTION_TYPE adds nothing. A T section also adds 2·Bf − t per plate, the flange outline minus
+   ' the part covered by the web, clamped at zero.
+   Return ReturnPerimeterFullNH(Math.PI * dP, dFIN, MyI)
   End Function
   ''' <summary>
   ''' Returns the perimeter of the pile + fins EXACT NON HEL/INT PILES
