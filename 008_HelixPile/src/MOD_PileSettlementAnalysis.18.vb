@@ -204,34 +204,16 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim x As Double = StressPointDistanceFromStart(iP, SP)
             If HP.ShaftIsGrouted Then
-                If HP.ShaftGroutLimitLength = False Then
+                ' The grout runs over the full length, or down to Lfix + Lfree - ShaftGrout_Offset
+                ' when limited.
+                If HP.ShaftGroutLimitLength = False OrElse x <= HP.Lfix + HP.Lfree - HP.ShaftGrout_Offset Then
                     DTemp = System.Math.Max(DTemp, HP.ShaftGroutDiameter * DS.ProjectInfo.ConvDX)
-                    If H.SectionType <> 0 Then
-                        ' With grout over the full length, a section narrower than the grout takes
-                        ' the perimeter of the grout circle.
-                        If H.Dp >= HP.ShaftGroutDiameter Then
-                            pToid = H.PerimeterUser * DS.ProjectInfo.ConvDX
-                        Else
-                            pToid = DTemp * Math.PI
-                        End If
+                    ' Inside the grout, a user section narrower than the grout takes the perimeter
+                    ' of the grout circle.
+                    If H.SectionType <> 0 AndAlso H.Dp >= HP.ShaftGroutDiameter Then
+                        pToid = H.PerimeterUser * DS.ProjectInfo.ConvDX
                     Else
                         pToid = DTemp * Math.PI
-                    End If
-                Else
-                    Dim xLimit As Double = HP.Lfix + HP.Lfree - HP.ShaftGrout_Offset
-                    If x <= xLimit Then
-                        DTemp = System.Math.Max(DTemp, HP.ShaftGroutDiameter * DS.ProjectInfo.ConvDX)
-                        If H.SectionType <> 0 Then
-                            ' Inside the grouted length, a section narrower than the grout takes
-                            ' the perimeter of the grout circle.
-                            If H.Dp >= HP.ShaftGroutDiameter Then
-                                pToid = H.PerimeterUser * DS.ProjectInfo.ConvDX
-                            Else
-                                pToid = DTemp * Math.PI
-                            End If
-                        Else
-                            pToid = DTemp * Math.PI
-                        End If
                     End If
                 End If
             End If
