@@ -22,7 +22,6 @@ Partial Module MOD_PileSettlementAnalysis
             Dim i0 As Integer
 
             Dim LFREE As Double
-            Dim LFIX0 As Double
 
             LFREE = SP.Lfree
             zeroth = 0.0#
@@ -30,7 +29,6 @@ Partial Module MOD_PileSettlementAnalysis
             Dim BoringSectionIndex As Integer
 
 
-            LFIX0 = SP.Lfix
             ' Steps count embedded length below the free length, so the maximum depth is converted
             ' to a length measured below LFREE and is never negative.
             MAXDEPTH = Math.Max(DepthMax - LFREE, 0.0#)
@@ -345,7 +343,6 @@ endanalysis:
             SP.GeneralType = 1 'None
             Dim LFREE As Double = SP.Lfree
             Dim zeroth As Double = 0
-            Dim LFIX0 As Double = SP.Lfix
             Dim MAXDEPTH As Double = Math.Max(DepthMax - LFREE, 0.0#)
             RES1.FdepthCOMP = Nothing
             RES1.FdepthTEN = Nothing
