@@ -320,11 +320,10 @@ Partial Module MOD_PileSettlementAnalysis
         If OptIsCylinder Then
             With DS1
                 Dim R As Integer = HP.MyPlates.GetUpperBound(0)
-                ' HM, XM and YM form a reference point on the pile axis, Lfree+Lfix back from the
+                ' HM and XM form a reference point on the pile axis, Lfree+Lfix back from the
                 ' pile coordinates. Angle is in degrees.
                 Dim HM As Double = HP.Z - (HP.Lfree + HP.Lfix) * Math.Sin(HP.Angle * Math.PI / 180)
                 Dim XM As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(RAD(HP.AnglePlan))
-                Dim YM As Double = HP.Y - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Sin(RAD(HP.AnglePlan))
                 ' DIR is the distance from the reference point to the last plate, measured in X
                 ' and Z only. Stress points farther than this are treated as outside the cylinder.
                 Dim DIR As Double = Math.Sqrt((HP.MyPlates(R).X - XM) ^ 2 + (HP.MyPlates(R).Z - HM) ^ 2)
