@@ -35,13 +35,11 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim PP As Double = StressPointDistanceFromStart(iSTRP, RES.StressPoints(MyN))
             Dim LiIndex As Integer = 0
-            Dim NonHLindex As Integer = 0
             ' The first segment that contains the stress point sets the section. If none contains
             ' it, index 0 is used.
             For index = 1 To SP.Li.Count
                 If SP.Li(index - 1).isWithIn(PP) Then
                     LiIndex = index - 1
-                    NonHLindex = SP.Li(LiIndex).NonHelicalIndex
                     Exit For
                 End If
             Next
