@@ -2944,32 +2944,21 @@ Module MOD_PointLoads
                 ' example, AxleLoad 20 gives two loads of 10 at xA/yA(k, 0) and xA/yA(k, 1), at
                 ' the wheel elevation zA.
                 For k = 0 To U.AxleOffset.GetUpperBound(0)
-                    P.X = U.xA(k, 0, n1)
-                    P.Y = U.yA(k, 0, n1)
-                    P.Z(n1) = U.zA(k, 0, n1)
-                    P.Pz(n1) = U.AxleLoad(k) * 0.5
-                    P.IsActive(n1) = True
+                    For iW As Integer = 0 To 1
+                        P.X = U.xA(k, iW, n1)
+                        P.Y = U.yA(k, iW, n1)
+                        P.Z(n1) = U.zA(k, iW, n1)
+                        P.Pz(n1) = U.AxleLoad(k) * 0.5
+                        P.IsActive(n1) = True
 
-                    If DS.OptUseDistributionSurchargeApproachLEM = 8 Then
-                        CALC_PointLoadQx_AREMA(n1, Qn, X, Y, EL2, v, P, 1, theta, DYwalls)
-                        CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, 1, theta, DYwalls)
-                    Else
-                        CALC_PointLoadQx(n1, Qn, X, Y, EL2, v, P, LF, theta)
-                        CALC_PointLoadQx(n1, Qp, X, Y, EL2, EQV2, P, LF, theta)
-                    End If
-
-                    P.X = U.xA(k, 1, n1)
-                    P.Y = U.yA(k, 1, n1)
-                    P.Z(n1) = U.zA(k, 1, n1)
-                    P.Pz(n1) = U.AxleLoad(k) * 0.5
-
-                    If DS.OptUseDistributionSurchargeApproachLEM = 8 Then
-                        CALC_PointLoadQx_AREMA(n1, Qn, X, Y, EL2, v, P, 1, theta, DYwalls)
-                        CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, 1, theta, DYwalls)
-                    Else
-                        CALC_PointLoadQx(n1, Qn, X, Y, EL2, v, P, LF, theta)
-                        CALC_PointLoadQx(n1, Qp, X, Y, EL2, EQV2, P, LF, theta)
-                    End If
+                        If DS.OptUseDistributionSurchargeApproachLEM = 8 Then
+                            CALC_PointLoadQx_AREMA(n1, Qn, X, Y, EL2, v, P, 1, theta, DYwalls)
+                            CALC_PointLoadQx_AREMA(n1, Qp, X, Y, EL2, EQV2, P, 1, theta, DYwalls)
+                        Else
+                            CALC_PointLoadQx(n1, Qn, X, Y, EL2, v, P, LF, theta)
+                            CALC_PointLoadQx(n1, Qp, X, Y, EL2, EQV2, P, LF, theta)
+                        End If
+                    Next
                 Next
 
 
