@@ -2217,9 +2217,6 @@ SkipThisOne:
                 UnitPileLength2d = 1    'assumes that pile length is in meters
 
                 PILE_CONSTANT = DS.ProjectInfo.ConvC
-                If MyU = 5 Then
-                    PILE_CONSTANT = PILE_CONSTANT * 10000
-                End If
             Case 5
                 PILE_CONSTANT = DS.ProjectInfo.ConvC * 10000
         End Select
