@@ -192,7 +192,6 @@ Module MOD_Project3D_Utilities
                 If P3.D3_Levels Is Nothing Then Exit Sub
                 Dim F As FRM_GenericInput = New FRM_GenericInput("Specify elevation", "Enter new support elevation", Nothing)
                 F.ShowDialog()
-                If F.getValue = "" Then Exit Sub
                 If Not IsNumeric(F.getValue) Then Exit Sub
                 Dim myLev As Double = CDbl(F.getValue)
                 Dim cEL As Double
