@@ -597,26 +597,30 @@ Nw:
                 End If
 
             Case 1
-                MyNU = MyNU
+                MyNU = NC
                 If T.Crews(2).IsActive(MyN) Then
                     Dim UP As Integer = T.Crews(2).SubCrews.GetUpperBound(0)
 
-                    For j As Integer = 0 To 2
+                    For j As Integer = 0 To UP
 
                         If T.Crews(2).SubCrews(j).IsActive(MyN) Then
-                            MyNU = MyNU + T.Crews(2).SubCrews(j).Ncrews(j)
+                            For h As Integer = 0 To T.Crews(2).SubCrews(j).Ncrews.GetUpperBound(0)
+                                MyNU = MyNU + T.Crews(2).SubCrews(j).Ncrews(h)
+                            Next
                         End If
                     Next
                 End If
             Case 2
-                MyNU = MyNU
+                MyNU = NC
                 If T.Crews(1).IsActive(MyN) Then
                     Dim UP As Integer = T.Crews(1).SubCrews.GetUpperBound(0)
 
 
-                    For j As Integer = 0 To 1
+                    For j As Integer = 0 To UP
                         If T.Crews(1).SubCrews(j).IsActive(MyN) Then
-                            MyNU = MyNU + T.Crews(2).SubCrews(j).Ncrews(j)
+                            For h As Integer = 0 To T.Crews(1).SubCrews(j).Ncrews.GetUpperBound(0)
+                                MyNU = MyNU + T.Crews(1).SubCrews(j).Ncrews(h)
+                            Next
                         End If
                     Next
 
