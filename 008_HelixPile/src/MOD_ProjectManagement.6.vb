@@ -413,13 +413,12 @@ Partial Module MOD_ProjectManagement
         Dim SubType As Integer
         Dim UseHammer As Boolean
         Dim LastE As Integer = -1
-        Dim WorkQuanHammer As Double
+        Dim WorkQuanHammer, WorkQuanSun As Double
         Dim Temp_rate1, WallInstRate1, WallInstRate2, WallInstRate3 As Double
         Dim WArmering, WHammer As Double
 
         'TRACK END DATES OF VARIOUS ACTIVITIES 
-        Dim WallStartDate, WallEndDate As Date
-        Dim EstWallDaysNO_CURING As Double
+        Dim WallStartDate, WallEndDate, FirstWallStartDate As Date
 
         Dim ReductionFactor1, TotalWallInstallationCost As Double
 
@@ -504,14 +503,15 @@ Partial Module MOD_ProjectManagement
 
 
         If (TM.SUN_WORK And (TM.SHIFTS_SUN > 0)) Then
-            ProductionRate(0, 0, WinstType, False, TM, ReductionFactor, MyW, ST, C, mYI, 2, WallInstRate2, WorkQuanHammer, ReductionFactor1, WallLength, Hexc)
+            ProductionRate(0, 0, WinstType, False, TM, ReductionFactor, MyW, ST, C, mYI, 2, WallInstRate3, WorkQuanSun, ReductionFactor1, WallLength, Hexc)
         End If
 
         WallStartDate = ST(0).Stage_StartDate
         WallEndDate = WallStartDate
 
         'DETERMINE Wall INSTALLATION TIME AND THE CONSTRUCTION SCHEDULE 
-        Schedule_Task(C, WorkQuantitydwwall, WallInstRate1, WallInstRate2, WallInstRate3, WorkQuantity, WorkQuanHammer, EstWallDaysNO_CURING, WallStartDate, WallEndDate, WArmering)
+        Schedule_Task(C, WorkQuantitydwwall, WallInstRate1, WallInstRate2, WallInstRate3, WorkQuantity, WorkQuanHammer, WorkQuanSun, WallStartDate, WallEndDate, WArmering)
+        FirstWallStartDate = WallStartDate
 
         ' Rock volume needs a second, sequential pass with sub-crew 7. It starts the day after the
         ' soil pass ends, so WallEndDate covers both passes.
@@ -533,7 +533,7 @@ Partial Module MOD_ProjectManagement
             End If
 
             If (TM.SUN_WORK And (TM.SHIFTS_SUN > 0)) Then
-                ProductionRate(0, 0, WinstType, False, TM, ReductionFactor, MyW, ST, C, mYI, 2, WallInstRate2, WorkQuanHammer, ReductionFactor1, WallLength, Hexc)
+                ProductionRate(0, 0, WinstType, False, TM, ReductionFactor, MyW, ST, C, mYI, 2, WallInstRate3, WorkQuanSun, ReductionFactor1, WallLength, Hexc)
             End If
 
             ' START WORK ON NEXT DAY:
@@ -542,7 +542,7 @@ Partial Module MOD_ProjectManagement
             WallEndDate = WallStartDate
 
             'DETERMINE Wall INSTALLATION TIME AND THE CONSTRUCTION SCHEDULE 
-            Schedule_Task(C, WorkQuantitydwwall, WallInstRate1, WallInstRate2, WallInstRate3, WorkQuantity, WorkQuanHammer, EstWallDaysNO_CURING, WallStartDate, WallEndDate, WHammer)
+            Schedule_Task(C, WorkQuantitydwwall, WallInstRate1, WallInstRate2, WallInstRate3, WorkQuantity, WorkQuanHammer, WorkQuanSun, WallStartDate, WallEndDate, WHammer)
 
         End If
 
@@ -566,7 +566,7 @@ Partial Module MOD_ProjectManagement
 
 
         ST(0).Stage_EndDate = WallEndDate
-        ST(0).Stage_Duration = WallEndDate.ToOADate - WallStartDate.ToOADate
+        ST(0).Stage_Duration = WallEndDate.ToOADate - FirstWallStartDate.ToOADate
 
         'UPDATE WALL COST
         Select Case MyW.WallType
