@@ -15,7 +15,7 @@ Partial Module MOD_ProjectManagement
         Dim nGEN, nSUB As Integer
         Dim PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, U_CC As Double
         Dim Qtb_Ls, Qtb_Lr, Qstr, Qwales, Qslab As Double
-        Dim Tb_S, Tb_R, TbT, STRT, Waletime As Double
+        Dim Tb_S, Tb_R, TbT, STRT, Waletime, SlabT As Double
         DAT1 = DAT_S
         DAT2 = DAT_S
 
@@ -94,7 +94,7 @@ Partial Module MOD_ProjectManagement
             End If
             Tb = Qtb_Lr
             Call Schedule_Task(C, Tb, PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, DAT1, DAT2, TbT)
-            Tb_R = TbT
+            Tb_R = TbT * Minst
             DAT1 = DAT2
         End If
 
@@ -149,7 +149,7 @@ Partial Module MOD_ProjectManagement
             End If
             Tb = Qslab
             Call Schedule_Task(C, Tb, PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, DAT1, DAT2, TbT)
-            Waletime = TbT * Minst
+            SlabT = TbT * Minst
             DAT1 = DAT2
             ' Curing days push only the finish date returned through DAT_F; no cost is attached to
             ' them.
@@ -271,6 +271,7 @@ Partial Module MOD_ProjectManagement
             Call Schedule_Task(C, Vexc, PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, DAT1, DAT2, TCexc)
             Tc_R = TCexc * Minst
             rock_end = DAT2
+            DAT1 = DAT2
             ST(MyN).Cost_S.Cexc_Rock = Tc_R
         End If
         If Vexc_Back > 0 Then
@@ -533,7 +534,7 @@ Partial Module MOD_ProjectManagement
                 ST(N).Cost_S.Cexc_HaulT = 0
             Else
                 NL = N - 1
-                ST(N).Cost_S.Cexc_Back = ST(N).Cost_S.Cexc_BackI + ST(N).Cost_S.Cexc_Back 'BACKFILL COSTS
+                ST(N).Cost_S.Cexc_Back = ST(N).Cost_S.Cexc_BackI + ST(N).Cost_S.Cexc_BackM 'BACKFILL COSTS
                 ' Contamination cost is only the extra over plain digging. Example: a multiplier
                 ' of 1.25 with soil 8000 and rock 2000 gives 10000 * 0.25 = 2500.
                 ST(N).Cost_S.Cexc_Cont = (ST(N).Cost_S.Cexc_Soil + ST(N).Cost_S.Cexc_Rock) * (C.C_EXC.MC(C.C_EXC.ContaminationM) - 1)  'HAULING OF SOIL AND ROCK TO DISPOSAL
