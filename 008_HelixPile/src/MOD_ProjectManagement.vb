@@ -178,6 +178,10 @@ Partial Module MOD_ProjectManagement
         SS = "Start Date= " & ST.Stage_StartDate & ", End Date= " & ST.Stage_EndDate & ", Duration= " & ST.Stage_Duration & " days"
 
         g.DrawString(SS, MyFont, myBrush, Xloc, Yloc)
+        MyPen.Dispose()
+        MyFont.Dispose()
+        myBrush.Dispose()
+        myBrush2.Dispose()
 
 
     End Sub
@@ -315,6 +319,10 @@ Partial Module MOD_ProjectManagement
             Xi = Xp + (Date_End.ToOADate - Date_Start.ToOADate) * DayScale
             MyBrush.Color = BrushColors(0)
             gg.FillRectangle(MyBrush, Xp, Y2, Xi - Xp, 20)
+            gg.DrawRectangle(MyPen2, Xp, Y2, Xi - Xp, 20)
+            SS = CStr(Date_Year_start)
+            X3 = Xp + (Xi - Xp) / 2 - (SS.Length * 5) / 2
+            gg.DrawString(SS, MyFont, MyBrush2, X3, Y2 + 5)
         Else
             Date_i = Date_Start
             Date_Year = Date_Start
@@ -345,6 +353,7 @@ Partial Module MOD_ProjectManagement
                 End If
             Loop
             ' The last band runs from the final 1 January to Date_End.
+            If Date_Year < Date_End Then
             MyBrush.Color = BrushColors(kk)
             Xp = MyXo + WidthAddition + (Date_Year.ToOADate - Date_Start.ToOADate) * DayScale
             W = (Date_End.ToOADate - Date_Year.ToOADate) * DayScale
@@ -354,6 +363,7 @@ Partial Module MOD_ProjectManagement
             SS = CStr(Date_End.Year)
             X3 = Xp + W / 2 - (SS.Length * 5) / 2
             gg.DrawString(SS, MyFont, MyBrush2, X3, Y2 + 5)
+            End If
         End If
 
         Dim Date_i_DayOfWeek As String
@@ -432,6 +442,7 @@ Partial Module MOD_ProjectManagement
 
 
             End If
+            TriangularPath.Dispose()
 
         End If
 
@@ -577,6 +588,12 @@ Partial Module MOD_ProjectManagement
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
+        Path.Dispose()
+        MyPen2.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
+        MyFont.Dispose()
+        gg.Dispose()
 
 
     End Sub
