@@ -108,8 +108,10 @@ Module MOD_ProjectPlanImages
             ' This replaces any transform already on gr instead of combining with it. The old one
             ' is put back after drawing.
             gr.Transform = ImgMat
-            gr.DrawImage(_Img, 0, 0)
+            gr.DrawImage(_Img, 0, 0, _Img.Width, _Img.Height)
             gr.Transform = ot
+            ot.Dispose()
+            ImgMat.Dispose()
 
         End Sub
 
@@ -153,6 +155,9 @@ Module MOD_ProjectPlanImages
         Public Shared Function readTrainsXMLString(ByRef xml As String, ByRef P As List(Of ProjectPlanImage)) As Boolean
             ' The list is cleared first, so after a failed parse it may hold only the images read
             ' before the error.
+            For Each OldP As ProjectPlanImage In P
+                If OldP.Img IsNot Nothing Then OldP.Img.Dispose()
+            Next
             P.Clear()
             Try
                 Dim reader As XmlReader = XmlReader.Create(New System.IO.StringReader(xml))
