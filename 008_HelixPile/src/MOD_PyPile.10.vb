@@ -110,7 +110,7 @@ Partial Module MOD_PyPile
                 ' The new material's id equals the list count after Add, which is how the spring
                 ' DOF array below refers to it. The 10^7 slope gives a near-rigid restraint.
                 deepmodel.UniaxialMaterials.Add(New FEUniaxialMultiLinearElastic(deepmodel.UniaxialMaterials.Count + 1, {-1, 0, +1}, {-1 * 10 ^ 7, 0, 1 * 10 ^ 7}))
-                newpileBeam1.addbeamtospringConnection(newpileBeam1.pileSegments(0).xs, newpileBeam1.pileSegments(0).ys, newpileBeam1.pileSegments(0).zs, newpileBeam1.isActive, {1, 1, 1, deepmodel.UniaxialMaterials.Count() - 1, deepmodel.UniaxialMaterials.Count, 1})
+                newpileBeam1.addbeamtospringConnection(newpileBeam1.pileSegments(0).xs, newpileBeam1.pileSegments(0).ys, newpileBeam1.pileSegments(0).zs, newpileBeam1.isActive, {1, 1, 1, deepmodel.UniaxialMaterials.Count(), deepmodel.UniaxialMaterials.Count, 1})
             End If
 
             deepmodel.piles.Add(newpileBeam1)
@@ -204,11 +204,14 @@ Partial Module MOD_PyPile
                             Dim resTemp(stress.PYpileRES.GetUpperBound(0)) As PYpileResult
                             stress.PYpileRESDyn.Add(resTemp)
                         Next
+                        Dim staticRes = stress.PYpileRES
                         For id = 0 To lateralinfo.DYN_N - 1
                             deepmodel.readResultsDyna(nInc, id)
                             ParsePilePropertiesToStressPointDyna(stress, stress.PYpileRESDyn.Item(id), deepmodel.piles(0), MyI)  ' leggo le proprietà del palo dinamico
+                            stress.PYpileRES = stress.PYpileRESDyn.Item(id)
                             ParsePYspringPropertiesToStressPoint(stress, deepmodel.piles(0), MyI) ' leggo le reazioni dei pyspring
                         Next
+                        stress.PYpileRES = staticRes
                     Case 3
                     Case 4
 
