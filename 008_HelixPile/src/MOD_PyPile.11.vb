@@ -82,8 +82,8 @@ Partial Module MOD_PyPile
                         stress.PYpileRES(i).DX = s.GetDX(distance)
                         stress.PYpileRES(i).DY = s.GetDY(distance)
                         stress.PYpileRES(i).DZ = s.GetDZ(distance) 'this variable now holds the "Y" soil displacement
-                        stress.PYpileRES(i).RY = s.GetRX(distance) 'this variable now holds pile torsion
-                        stress.PYpileRES(i).RX = s.GetRY(distance)
+                        stress.PYpileRES(i).RX = s.GetRX(distance) 'this variable now holds pile torsion
+                        stress.PYpileRES(i).RY = s.GetRY(distance)
                         stress.PYpileRES(i).RZ = s.GetRZ(distance) 'this variable now holds the "Y" soil displacement
 
                         ' The first segment that holds the point wins. A point that matches none
