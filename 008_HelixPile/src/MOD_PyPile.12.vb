@@ -32,8 +32,8 @@ Partial Module MOD_PyPile
                 Iy = CDbl(ES.getIy())
                 Iz = CDbl(ES.GetIz())
                 Area = CDbl(Sect.getA(False, 1, 0, False) * Project3D.GeneralInfo.ConvDX ^ 2)
-                ' For example, Iy 3 and Iz 4 give Jt 5.
-                Jt = Math.Sqrt(Iy ^ 2 + Iz ^ 2)
+                ' For example, Iy 3 and Iz 4 give Jt 7.
+                Jt = Iy + Iz
                 Beam = New FEbeamEuler3D(ElementId, NodeI, NodeJ, Area, Emod, Gmod, Iy, Iz, Jt, 0, 0)
                 ' Mass always uses the unit weight of the first concrete entry, whatever the
                 ' section.
