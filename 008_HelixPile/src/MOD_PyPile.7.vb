@@ -197,7 +197,7 @@ Partial Module MOD_PyPile
             PrintLine(1, " ")
             PrintLine(1, "set Tol 1.e-3; ")
             PrintLine(1, "set maxNumIter 100;  ")
-            PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
+            If Not UseCustomTol Then PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
             PrintLine(1, "constraints Transformation")
             PrintLine(1, "numberer RCM")
             PrintLine(1, "system SparseSYM")
