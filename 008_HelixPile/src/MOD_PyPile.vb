@@ -413,7 +413,7 @@ Partial Module MOD_PyPile
                     PileSections.Add(New ElasticSection With {.GENERAL_TYPE = 5})
                     EA = ((section.A + .A) * ConvA * MOD_3D_Project.Steel(0).g + Areac * ConvA * MOD_3D_Project.Concrete(.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
                     PileSections.Item(PileSections.Count - 1).inputElastic(PileSections.Count,
-                        (Areac + section.A + .A) * ConvA, section.E * FSUB, (Ixxc + section.I + section.ExternalPipe.I) * ConvI, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, EA,
+                        (Areac + section.A + .A) * ConvA, section.E * FSUB, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, EA,
                      .H * ConvDIM, (.H) * ConvDIM)
                     ' When LrcONLY is positive, a concrete-only section is added. It uses the
                     ' concrete's own modulus and contains no steel area.
@@ -441,13 +441,13 @@ Partial Module MOD_PyPile
                   Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * ConvDIM, Math.Max(pile.ShaftGroutDiameter, section.ExternalPipe.Dp) * ConvDIM)
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 With section.RC
-                    Dim Areac As Double = (MOD_3D_Project.Concrete(.ConcMatIndex).E / section.E * PI) * .A 'homogeniety basis
-                    Dim Ixxc As Double = (MOD_3D_Project.Concrete(.ConcMatIndex).E / section.E * PI) * .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)
+                    Dim Areac As Double = (MOD_3D_Project.Concrete(.ConcMatIndex).E / section.E) * .A 'homogeniety basis
+                    Dim Ixxc As Double = (MOD_3D_Project.Concrete(.ConcMatIndex).E / section.E) * .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)
 
                     PileSections.Add(New ElasticSection)
                     EA = ((section.A + .A) * ConvA * MOD_3D_Project.Steel(0).g + Areac * ConvA * MOD_3D_Project.Concrete(.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
                     PileSections.Item(PileSections.Count - 1).inputElastic(PileSections.Count,
-                       (Areac + section.A + .A) * ConvA, section.E * FSUB, (Ixxc + section.I + section.ExternalPipe.I) * ConvI, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, EA,
+                       (Areac + section.A + .A) * ConvA, section.E * FSUB, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, (Ixxc + section.I + .Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)) * ConvI, EA,
                   .H * ConvDIM, (.H) * ConvDIM)
                 End With
             End If
