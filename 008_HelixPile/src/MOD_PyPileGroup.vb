@@ -380,9 +380,9 @@ tendindex)
                 ' stored as read.
                 meshresults.Dy.Add(CDbl(temp(1)) * GeneralInfo.ConvLD)
                 meshresults.Dz.Add(CDbl(temp(2)) * GeneralInfo.ConvLD)
-                meshresults.Rx.Add(CDbl(temp(0)) * GeneralInfo.ConvLD)
-                meshresults.Ry.Add(CDbl(temp(1)) * GeneralInfo.ConvLD)
-                meshresults.Rz.Add(CDbl(temp(2)) * GeneralInfo.ConvLD)
+                meshresults.Rx.Add(CDbl(temp(3)))
+                meshresults.Ry.Add(CDbl(temp(4)))
+                meshresults.Rz.Add(CDbl(temp(5)))
 
                 icount += 1
             Loop
@@ -586,9 +586,9 @@ tendindex)
                 meshresults.Dx.Add(CDbl(temp(0)) * GeneralInfo.ConvLD)
                 meshresults.Dy.Add(CDbl(temp(1)) * GeneralInfo.ConvLD)
                 meshresults.Dz.Add(CDbl(temp(2)) * GeneralInfo.ConvLD)
-                meshresults.Rx.Add(CDbl(temp(0)) * GeneralInfo.ConvLD)
-                meshresults.Ry.Add(CDbl(temp(1)) * GeneralInfo.ConvLD)
-                meshresults.Rz.Add(CDbl(temp(2)) * GeneralInfo.ConvLD)
+                meshresults.Rx.Add(CDbl(temp(3)))
+                meshresults.Ry.Add(CDbl(temp(4)))
+                meshresults.Rz.Add(CDbl(temp(5)))
 
                 icount += 1
             Loop
@@ -709,6 +709,7 @@ tendindex)
             For i As Integer = 0 To slab.slabnodes.Count - 1
                 F.CapMeshResults(iST).SlabNodes.Add(New MeshNode(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))
             Next
+            F.CapMeshResults(iST).perimeterNodes.Clear()
             For i As Integer = 0 To Perimeter.Count - 1
                 F.CapMeshResults(iST).perimeterNodes.Add(Perimeter(i).clone)
             Next
@@ -798,7 +799,7 @@ tendindex)
 
             PrintLine(1, "set Tol 1.e-3; ")
             PrintLine(1, "set maxNumIter 100;  ")
-            PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
+            If Not UseCustomTol Then PrintLine(1, "test NormUnbalance $Tol $maxNumIter")
 
             PrintLine(1, "constraints Transformation")
 
