@@ -153,7 +153,7 @@ Module MOD_QuayWallOptions
 
             Dim DRY As Double
             If WATER_EL <= El_top Then
-                DRY = Math.Max(El_top - WATER_EL, 0.0)
+                DRY = Math.Max(El_top - Math.Max(WATER_EL, El_bot), 0.0)
             End If
 
             Dim BELOWWATER As Double
@@ -278,6 +278,7 @@ Module MOD_QuayWallOptions
 
             Me.StartFromBottom *= U.L
             Me.EndToFromTop *= U.L
+            Me.FillDepthUser *= U.L
 
             For Each t As MODgraphs.Dpoint In Me.pts
                 t.X *= U.L
@@ -287,6 +288,7 @@ Module MOD_QuayWallOptions
             If DoRound Then
                 Me.StartFromBottom = Math.Round(Me.StartFromBottom, U.rL)
                 Me.EndToFromTop = Math.Round(Me.EndToFromTop, U.rL)
+                Me.FillDepthUser = Math.Round(Me.FillDepthUser, U.rL)
                 For Each t As MODgraphs.Dpoint In Me.pts
                     t.X = Math.Round(t.X, U.rL)
                     t.Y = Math.Round(t.Y, U.rL)
