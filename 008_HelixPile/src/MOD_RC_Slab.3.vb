@@ -144,7 +144,7 @@ Partial Module MOD_RC_Slab
             MyG.Top = Center + (Offset / Scl)
             MyG.Left = -Offset / Scl
             MyG.Bottom = MyG.Top - ((Height - Yo) / Scl)
-            MyG.Right = MyG.Left + ((Width + Xo) / Scl)
+            MyG.Right = MyG.Left + ((Width - Xo) / Scl)
 
             Return Scl
 
@@ -266,6 +266,8 @@ Partial Module MOD_RC_Slab
             ' Without reinforcement, the routine ends after the outline and dimensions.
             If Slab_Reinf Is Nothing Then
                 MaxPoint = -1
+                pen.Dispose()
+                MyFont.Dispose()
                 Exit Sub
             Else
 
@@ -341,6 +343,8 @@ Partial Module MOD_RC_Slab
                     Next IP
                 End If
             End If
+            pen.Dispose()
+            MyFont.Dispose()
         End Sub
 
         Public Sub SetFromRectangle_Slab(ByRef S As Slab_Section, ByRef DY As Double, ByRef DX As Double,
@@ -471,6 +475,7 @@ Partial Module MOD_RC_Slab
 
             Dim No_X_Identical() As Integer
             Dim No_Y_Identical() As Integer
+            Dim RowOffset As Integer = 0
 
             index = -1 'reset group marker
             MaxX = -1
@@ -488,6 +493,8 @@ Partial Module MOD_RC_Slab
                     s(2, 0) = "No. Bars"
                     s(3, 0) = "Bar"
                     s(4, 0) = "Length (mm)"
+                    RowOffset = 1
+                    index = 0
                 End If
                 If Not IsXgroup Is Nothing And Not No_X_Identical Is Nothing Then
 
@@ -495,16 +502,16 @@ Partial Module MOD_RC_Slab
 
                     ' ReDim Preserve can only resize the last dimension, which is why the table is
                     ' laid out as s(column, row), with the five columns first and the rows second.
-                    ReDim Preserve s(4, MaxX)
+                    ReDim Preserve s(4, MaxX + RowOffset)
 
                     For Xg = 0 To MaxX
-                        index = Xg
+                        index = Xg + RowOffset
                         For I = 0 To upper
                             ' Only the first bar found in a group supplies the description, bar
                             ' name and length. A group with no matching bar leaves its row as
                             ' Nothing.
                             If L(I).Group = IsXgroup(Xg) Then
-                                s(0, index) = CStr(index + 1)
+                                s(0, index) = CStr(Xg + 1)
                                 s(1, index) = SlabReinforcementDescritions(L(I).Group)
                                 ' No_X_Identical must be in the same order as IsXgroup, because
                                 ' the count is taken by group position and not by group number.
@@ -532,15 +539,15 @@ Partial Module MOD_RC_Slab
                         Yg = MaxY
                     End If
 
-                    ReDim Preserve s(4, Yg)
+                    ReDim Preserve s(4, Yg + RowOffset)
 
                     For Yg = 0 To MaxY
-                        ' index carries on from the last X row, or from -1 when there are no X
-                        ' groups, so the first Y set lands straight after the X sets.
+                        ' index carries on from the last X row, or from the header row (or -1)
+                        ' when there are no X groups, so the first Y set lands straight after the X sets.
                         index = index + 1
                         For I = 0 To upper
                             If L(I).Group = IsYGroup(Yg) Then
-                                s(0, index) = CStr(index + 1)
+                                s(0, index) = CStr(index + 1 - RowOffset)
                                 s(1, index) = SlabReinforcementDescritions(L(I).Group)
                                 s(2, index) = CStr(No_Y_Identical(Yg))
                                 s(3, index) = L(I).R.Name
