@@ -348,7 +348,7 @@ Partial Module MOD_RC_Slab
                         Slab_Reinf(j).L4 = (Sections(0).h - 2 * (Sections(0).h - Sections(0).Dx)) * MyI.ConvDX
                         ' The bottom extra bar is the mirror image at the X = Lx end. Only L3, L4
                         ' and L5 count toward L.
-                        Slab_Reinf(j).L3 = (Lx - 2 * Slab_Reinf(j).L4 - 2 * Slab_Reinf(j).L5)
+                        Slab_Reinf(j).L3 = 0.25
                         Slab_Reinf(j).L = Slab_Reinf(j).L3 + Slab_Reinf(j).L4 / Math.Cos(Math.PI / 4) + Slab_Reinf(j).L5
 
                         ' The start is pulled back from Lx by the end piece, the bend run and the
@@ -523,7 +523,7 @@ Partial Module MOD_RC_Slab
                         Slab_Reinf(j).Points(0).Y = 0
                         Slab_Reinf(j).Points(1).Y = Slab_Reinf(j).L1 + Slab_Reinf(j).L2 + Slab_Reinf(j).L3
 
-                        Slab_Reinf(j).Points(0).Z = Sections(0).Dx * MyI.ConvDX
+                        Slab_Reinf(j).Points(0).Z = Sections(0).Dy * MyI.ConvDX
                         Slab_Reinf(j).Points(1).Z = Slab_Reinf(j).Points(0).Z
 
                         If j = nFull_prev + 1 Then
@@ -534,7 +534,7 @@ Partial Module MOD_RC_Slab
                             Slab_Reinf(j).Points(1).X = Slab_Reinf(j).Points(0).X
 
                         End If
-                        Slab_Reinf(j).Distanse = Sections(2).S_x(0)
+                        Slab_Reinf(j).Distanse = Sections(2).S_add(0)
                         Slab_Reinf(j).Group = 5
                     Next
                 End If
