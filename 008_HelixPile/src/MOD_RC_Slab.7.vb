@@ -325,7 +325,7 @@ Partial Module MOD_RC_Slab
 
             ' Returns the first plan match, or -1 when none is found.
             For I = 0 To L.Count - 1
-                If NodesMatchPlan(L(I), n, True) = True Then Return I
+                If NodesMatchPlan(L(I), n, DoRound) = True Then Return I
             Next
 
             Return -1
