@@ -118,10 +118,11 @@ Partial Module MOD_RC_Slab
             ' GetUpperBound throws when S_x or S_y is Nothing. The catch then gives S1 one
             ' zero-based element in each layer, so the copy loops below still have something to
             ' read.
+            n_add = S1.S_add.GetUpperBound(0)
             nX = S1.S_x.GetUpperBound(0)
             nY = S1.S_y.GetUpperBound(0)
         Catch ex As Exception
-            ' n_add is 0 on both paths, so only S_add(0) is copied and S2.S_add is cut to one
+            ' On this path n_add is 0, so only S_add(0) is copied and S2.S_add is cut to one
             ' element.
             n_add = 0
             nX = 0
@@ -131,6 +132,10 @@ Partial Module MOD_RC_Slab
         ' S2 is resized to S1's bounds first so the element copies below stay within range.
         SlabResetReinforcementLayers_RC(S2, n_add, nX, nY)
         S2.Name = S1.Name
+        S2.Dx = S1.Dx
+        S2.Dy = S1.Dy
+        S2.Beff = S1.Beff
+        S2.S_MaxPermitted = S1.S_MaxPermitted
         S2.Type = S1.Type
         S2.h = S1.h
         S2.d = S1.d
@@ -257,7 +262,7 @@ Partial Module MOD_RC_Slab
             S2.Sections(i) = New Slab_Section
             Copy_Slab_Sections(S1.Sections(i), S2.Sections(i))
         Next i
-        Copy_Slab_Reinforcements(S2.Slab_Reinf, S1.Slab_Reinf)
+        Copy_Slab_Reinforcements(S1.Slab_Reinf, S2.Slab_Reinf)
         S2.IsCalculated = S1.IsCalculated
         Dim UBmx As Integer = S1.Mx.GetUpperBound(0)
         Dim UBmy As Integer = S1.Myy.GetUpperBound(0)
@@ -329,7 +334,7 @@ Partial Module MOD_RC_Slab
         SR2.Is_main = SR1.Is_main
     End Sub
 
-    Public Sub Copy_Slab_Reinforcements(ByRef SR1() As Slab_Reinforcement, ByVal SR2() As Slab_Reinforcement)
+    Public Sub Copy_Slab_Reinforcements(ByRef SR1() As Slab_Reinforcement, ByRef SR2() As Slab_Reinforcement)
         Dim i As Integer
         Dim UB As Integer = SR1.GetUpperBound(0)
         ReDim SR2(UB)
@@ -596,9 +601,10 @@ Partial Module MOD_RC_Slab
 
             For i = 0 To SL.GetUpperBound(0)
                 ' The cap is 2, or the last steel index when fewer exist. An upper bound of 5
-                ' gives 2, and 1 gives 1. Fy and Fyd were taken from RebarSteel(1) above and are
-                ' not recomputed here.
+                ' gives 2, and 1 gives 1. Fy and Fyd are then taken again from the chosen steel.
                 SL(i).RebarMatIndex = System.Math.Min(2, Project3D.RebarSteel.GetUpperBound(0))
+                SL(i).Fy = RebarSteel(SL(i).RebarMatIndex).Ft(0)
+                SL(i).Fyd = RebarSteel(SL(i).RebarMatIndex).Ft(0)
             Next i
         End Sub
 
