@@ -309,7 +309,7 @@ Partial Module MOD_RCsolver_Calculations
 #Region "Detailing"
 
         Public Sub Calc_Final_Slab_Reinf(ByRef Myce As Slab_RC, ByRef Section_Index As Integer, ByRef Smax As Double, ByRef Asreq As Double, ByRef Asprov As Double, ByRef Reb As Rebar, ByRef MyI As ProjectInformation)
-            Asprov = MyI.ConvLD / Smax * Reb.D
+            Asprov = MyI.ConvLD / Smax * Reb.Ast
         End Sub
 
 #End Region
@@ -391,7 +391,7 @@ Partial Module MOD_RCsolver_Calculations
 
                     MyCE.Sections(Section_index).Direction = 0
                     As_min = Slab_Return_As_min(MyCE, Section_index, Ast_As_min, Ast_cal, dy_round, TempS, MyI, MyXML, MyCode, TempUserCode_g)
-                    S_L_mr1 = Return_Smax_slab_Place(MyCE, Section_index, MyCE.Sections(Section_index).Rx(0), MyCE.Myy(1), As_min, Ast1, TempS, MyI, MyCode, MyXML, Ast_Compression, RebarSteel)
+                    S_L_mr1 = Return_Smax_slab_Place(MyCE, Section_index, MyCE.Sections(Section_index).Ry(0), MyCE.Myy(1), As_min, Ast1, TempS, MyI, MyCode, MyXML, Ast_Compression, RebarSteel)
                     ' Rounds the spacing down to a whole multiple of DS so it stays within the
                     ' computed maximum, e.g. 247 with DS = 10 becomes 240.
                     MyCE.Sections(Section_index).S_y(0) = Int(S_L_mr1 / DS) * DS
