@@ -116,7 +116,7 @@ Partial Module MOD_RCsolver_Calculations
             Mx_Free_Side_1 = Slab_Return_As_min(MyCE, Section_index, Mx_Free_Side_2, As_Max_y, Local_Slab_Thickness_Dy, TempS, MyI, MyXML, MyCode, TempUserCode_g)
 
 
-            S1_max_y = Return_Smax_slab_Place(MyCE, Section_index, MyCE.Sections(Section_index).Rx(0), MyCE.Mx(1), Mx_Free_Side_1, S1_provided_y_initial, TempS, MyI, MyCode, MyXML, Extra_dY, RebarSteel)
+            S1_max_y = Return_Smax_slab_Place(MyCE, Section_index, MyCE.Sections(Section_index).Ry(0), MyCE.Mx(1), Mx_Free_Side_1, S1_provided_y_initial, TempS, MyI, MyCode, MyXML, Extra_dY, RebarSteel)
 
             MyCE.Sections(Section_index).S_y(0) = Int(S1_max_y / UnitSystemCorrection) * UnitSystemCorrection
 
@@ -200,8 +200,8 @@ Partial Module MOD_RCsolver_Calculations
             MyXML.MyRow.Add("<row><c><x v='" & lstr(6316) & "M'/><s v='y'/><x v=' = " & MyCe.Myy(0) & " " & MyI.UnitM & " , V'/><s v='y'/><x v=' = " & MyCe.Vy(0) & " " & MyI.UnitF & "'/></c></row>")
             MyXML.MyRow.Add("<row><c><x v='" & lstr(6317) & "M'/><s v='y'/><x v=' = " & MyCe.Myy(2) & " " & MyI.UnitM & " , V'/><s v='y'/><x v=' = " & MyCe.Vy(2) & " " & MyI.UnitF & "'/></c></row>")
 
-            MyXML.MyRow.Add("<row><c><x v='" & lstr(6318) & "M'/><s v='y'/><x v=' = " & MyCe.Mx(0) & " " & MyI.UnitM & " , V'/><s v='y'/><x v=' = " & MyCe.Vx(0) & " " & MyI.UnitF & "'/></c></row>")
-            MyXML.MyRow.Add("<row><c><x v='" & lstr(6319) & "M'/><s v='y'/><x v=' = " & MyCe.Mx(2) & " " & MyI.UnitM & " , V'/><s v='y'/><x v=' = " & MyCe.Vx(2) & " " & MyI.UnitF & "'/></c></row>")
+            MyXML.MyRow.Add("<row><c><x v='" & lstr(6318) & "M'/><s v='x'/><x v=' = " & MyCe.Mx(0) & " " & MyI.UnitM & " , V'/><s v='x'/><x v=' = " & MyCe.Vx(0) & " " & MyI.UnitF & "'/></c></row>")
+            MyXML.MyRow.Add("<row><c><x v='" & lstr(6319) & "M'/><s v='x'/><x v=' = " & MyCe.Mx(2) & " " & MyI.UnitM & " , V'/><s v='x'/><x v=' = " & MyCe.Vx(2) & " " & MyI.UnitF & "'/></c></row>")
 
             ' Index 1 holds the center moments that the two-way spacing calculation uses. Indices
             ' 0 and 2 are written here alongside their shears.
