@@ -13,19 +13,20 @@ Partial Module MOD_RCsolver_Calculations
             Dim fi_max1, fi_max2, Vcol1, Vcol2, D, B, kt, Fcd, fcm, fyd, d2, K2, KD, AvoVr As Double
             Dim D_left_col, D_right_col, Tw1, Tw2, H1, H2 As Double
             kt = Return_kt(MyI, MyCode)
-            Fcd = Return_Fcd(MyCols(i).Sections(0), MyCode.gConc, MyCode.acc, kt)
             fcm = Return_Fcm(MyBeam.Sections(0), MyI)
-            fyd = Return_Fyd(MyCode, MyBeam.Sections(0), MyCode.gConc, MyI)
-            ' A circular section uses half its diameter for both dimensions.
-            If MyCols(i).Sections(0).Type = enumSectionType.ST_CIRCULAR Then
-                Tw1 = MyCols(i).Sections(0).H / 2
-                Tw2 = MyCols(i).Sections(0).H / 2
-            Else
-                Tw1 = MyCols(i).Sections(0).Tw
-                Tw2 = MyCols(i).Sections(0).H
-            End If
+            fyd = Return_Fyd(MyCode, MyBeam.Sections(0), MyCode.gSteel, MyI)
             Dim D_max As Double
             For i = 0 To Number_of_Cols
+                Fcd = Return_Fcd(MyCols(i).Sections(0), MyCode.gConc, MyCode.acc, kt)
+                ' A circular section uses half its diameter for both dimensions.
+                If MyCols(i).Sections(0).Type = enumSectionType.ST_CIRCULAR Then
+                    Tw1 = MyCols(i).Sections(0).H / 2
+                    Tw2 = MyCols(i).Sections(0).H / 2
+                Else
+                    Tw1 = MyCols(i).Sections(0).Tw
+                    Tw2 = MyCols(i).Sections(0).H
+                End If
+                D = Return_Ned(MyCols(i), 0)
                 'calculate for left column 
                 If MyCols(i).Node_index1 = MyBeam.Node_index1 Then
                     If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='" & lstr(6403) & MyCols(i).Node_index1 & " (" & lstr(6409) & ")'/></c></row>")
@@ -68,18 +69,19 @@ Partial Module MOD_RCsolver_Calculations
             Dim fi_max1, fi_max2, Vcol1, Vcol2, D, B, kt, Fcd, fcm, fyd, d2, K2, KD, AvoVr As Double
             Dim D_left_col, D_right_col, Tw1, Tw2, H1, H2 As Double
             kt = Return_kt(MyI, MyCode)
-            Fcd = Return_Fcd(MyCols(i).Sections(0), MyCode.gConc, MyCode.acc, kt)
             fcm = Return_Fcm(MyBeam.Sections(0), MyI)
-            fyd = Return_Fyd(MyCode, MyBeam.Sections(0), MyCode.gConc, MyI)
-            If MyCols(i).Sections(0).Type = enumSectionType.ST_CIRCULAR Then
-                Tw1 = MyCols(i).Sections(0).H / 2
-                Tw2 = MyCols(i).Sections(0).H / 2
-            Else
-                Tw1 = MyCols(i).Sections(0).Tw
-                Tw2 = MyCols(i).Sections(0).H
-            End If
+            fyd = Return_Fyd(MyCode, MyBeam.Sections(0), MyCode.gSteel, MyI)
             Dim D_max As Double
             For i = 0 To Number_of_Cols
+                Fcd = Return_Fcd(MyCols(i).Sections(0), MyCode.gConc, MyCode.acc, kt)
+                If MyCols(i).Sections(0).Type = enumSectionType.ST_CIRCULAR Then
+                    Tw1 = MyCols(i).Sections(0).H / 2
+                    Tw2 = MyCols(i).Sections(0).H / 2
+                Else
+                    Tw1 = MyCols(i).Sections(0).Tw
+                    Tw2 = MyCols(i).Sections(0).H
+                End If
+                D = Return_Ned(MyCols(i), 0)
                 'calculate for left column 
                 If MyCols(i).Node_index1 = MyBeam.Node_index1 Then
                     If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='" & lstr(6403) & MyCols(i).Node_index1 & " (" & lstr(6409) & ")'/></c></row>")
@@ -100,7 +102,13 @@ Partial Module MOD_RCsolver_Calculations
                     joints(MyCols(i).Node_index1).Max_bar_diameter = D_right_col
                     If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='d'/><s v='DL,right'/><x v=' = '/></c><f v='0'><n><x v='7.5'/></n><d><x v='γ'/><s v='RD'/></d></f><c><x v=' · '/></c><f v='0'><n><x v='h'/><s v='c'/></n><d><x v='K'/><s v='2'/></d></f><c><x v=' · (1 + 0.8 · v'/><s v='d'/><x v=') · '/></c><f v='0'><n><x v='f'/><s v='ctm'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & D_right_col & "'/></c></row>")
                 End If
-                D_max = Math.Min(D_left_col, D_right_col)
+                If D_left_col = 0 Then
+                    D_max = D_right_col
+                ElseIf D_right_col = 0 Then
+                    D_max = D_left_col
+                Else
+                    D_max = Math.Min(D_left_col, D_right_col)
+                End If
                 If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='d'/><s v='DL,max'/><x v=' = " & D_max & "'/></c></row>")
             Next
             Return D_max
