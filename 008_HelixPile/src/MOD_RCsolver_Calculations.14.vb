@@ -130,7 +130,7 @@ Partial Module MOD_RCsolver_Calculations
             If Joints(MyBeam.Node_index1).Column_indexes IsNot Nothing Then
 
                 m = Joints(MyBeam.Node_index1).Column_indexes.GetUpperBound(0)
-                p = Joints(MyBeam.Node_index2).Column_indexes.GetUpperBound(0)
+                If Joints(MyBeam.Node_index2).Column_indexes IsNot Nothing Then p = Joints(MyBeam.Node_index2).Column_indexes.GetUpperBound(0) Else p = -1
 
                 For i = 0 To n
 
@@ -155,14 +155,13 @@ Partial Module MOD_RCsolver_Calculations
                                 Elements_Columns(i).ReturnBendingCapacity_XX_YY(Elements_Columns(i).Sections(0), Elements_Columns(i).Load_Max(0).N, False, MRDrc_bot_colD1, Vr1, MRDrc_top_colD1, Vr2, GeneralMode, CurrentConcreteCode, MCONC, MREB, MyGeneralInfo, P3)
 
                             End If
-                        End If
 
                         '2 joints
 
                         Dim ΣMR1Top As Double = System.Math.Abs(MRDrc_bot_colD1) + System.Math.Abs(MRDtopD1)
                         ' Each sum adds absolute capacities of the two columns meeting at the
-                        ' joint, e.g. |-120| + |80| = 200. It is recomputed on every pass of j, so
-                        ' the last pass decides VnewlD1.
+                        ' joint, e.g. |-120| + |80| = 200. It is recomputed for each column at this
+                        ' joint, so the last such column decides VnewlD1.
                         Dim ΣMR1Bot As Double = System.Math.Abs(MRDrc_top_colD1) + System.Math.Abs(MRDbotD1)
 
                         ' Both sides are rounded to 4 decimals so that floating noise does not
@@ -171,6 +170,7 @@ Partial Module MOD_RCsolver_Calculations
                             VnewlD1 = ΣMR1Top
                         Else
                             VnewlD1 = ΣMR1Bot
+                        End If
                         End If
 
                     Next
@@ -194,16 +194,16 @@ Partial Module MOD_RCsolver_Calculations
                             End If
 
                             '2 joints
-                        End If
 
                         Dim ΣMR2Top As Double = Math.Abs(MRDrc_bot_colD2) + Math.Abs(MRDtopD2)
                         Dim ΣMR2Bot As Double = Math.Abs(MRDrc_top_colD2) + Math.Abs(MRDbotD2)
 
-                        ' Same rule as the D1 joint. The last pass of k decides VnewlD2.
+                        ' Same rule as the D1 joint. The last column at this joint decides VnewlD2.
                         If Math.Round(Elements_Columns(i).Rotation, 4) = Math.Round(Lcapacity, 4) Then
                             VnewlD2 = ΣMR2Top
                         Else
                             VnewlD2 = ΣMR2Bot
+                        End If
                         End If
 
                     Next
@@ -498,7 +498,8 @@ Partial Module MOD_RCsolver_Calculations
                 n1 = Int((Ltemp_critL - MyBeam.L_first_bar_Start) / Dlength_temp) + 2
                 deltaL1 = (Ltemp_critL - MyBeam.L_first_bar_Start) / (n1 - 1)
 
-
+            Else
+                n1 = 1
             End If
 
             If Ltemp_critR > 0 Then
