@@ -6,10 +6,10 @@ Partial Module MOD_RCsolver_Calculations
             Dim VRatio As Double
 
             ' This assumes Vfar is nonzero. For example, Vclose = 10, Vfar = 5, Lcrit = 0.5 and
-            ' Lclear = 3 give a ratio of 2 and a result of 10·0.5·3 / (2·3) = 2.5.
+            ' Lclear = 3 give a ratio of 2 and a result of 10 − 10·0.5·3 / (2·3) = 7.5.
             VRatio = Math.Abs(Vclose) / Math.Abs(Vfar)
 
-            Return Math.Abs(Vclose) * Lcrit * (1 + VRatio) / (VRatio * Lclear)
+            Return Math.Abs(Vclose) - Math.Abs(Vclose) * Lcrit * (1 + VRatio) / (VRatio * Lclear)
         End Function
 
         Public Function Return_sw_calc_EC8(ByRef Asw As Double,
@@ -579,7 +579,7 @@ Calculation_Skip:
 
         Public Function Return_Temp_A1_parameter_shear_EC8(ByRef b0 As Double, ByRef h0 As Double, ByRef nn As Double, ByRef nb As Double) As Double
             'Pref 1422 (12)
-            Return 1 - (b0 / (nn - 1) * h0 + h0 / (nb - 1) * b0) / 3
+            Return 1 - (b0 / (nn - 1) / h0 + h0 / (nb - 1) / b0) / 3
         End Function
 
         Public Function Return_temp_A2_parameter_Shear_EC8(ByRef MyCol As ConcreteElement, ByRef Lwd As Double, ByRef Aswd As Double, ByRef fyd As Double, ByRef b0 As Double, ByRef h0 As Double, ByRef fcd As Double) As Double
@@ -623,10 +623,10 @@ Calculation_Skip:
         End Function
 
         Public Function Return_mf_EC8(ByRef TC As Double) As Double
-            ' For example, q = 3, T = 0.4 and TC = 0.6 give 1 + 5·1.5 = 8.5. When TC ≤ T, the
+            ' For example, q = 3, T = 0.4 and TC = 0.6 give 1 + 4·1.5 = 7. When TC ≤ T, the
             ' result is 5.
             If TC > T_in_Frame_plane Then
-                Return 1 + (2 * q_behavior - 1) * TC / T_in_Frame_plane
+                Return 1 + 2 * (q_behavior - 1) * TC / T_in_Frame_plane
             Else
                 Return 2 * q_behavior - 1
             End If
