@@ -46,9 +46,9 @@ Partial Module MOD_RCsolver_Calculations
                 MyXML.MyRow.Add("<row><c><x v=' '/></c></row>")
             End If
 
-            jcount = Elements_Beams.GetUpperBound(0)
+            If Elements_Beams IsNot Nothing Then jcount = Elements_Beams.GetUpperBound(0)
 
-            If Joints(NodeIndex).Beam_indexes Is Nothing Then
+            If Joints(NodeIndex).Beam_indexes Is Nothing OrElse Elements_Beams Is Nothing Then
                 If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='" & lstr(6421) & "'/></c></row>") ' No beams assigned to joint 
                 No_beams = True
             Else
@@ -148,9 +148,9 @@ Partial Module MOD_RCsolver_Calculations
                     Next
                 Next
 
-                ' Each call fills the same slot of one UP and one DOWN array. Slot 1 is built from
-                ' the top resistances, and the other slots use the bottom resistances at least
-                ' once. The last argument differs between the two calls of a slot.
+                ' Each call fills the same slot of one UP and one DOWN array. Slots 1 and 3 are built
+                ' from the top resistances, and slots 2 and 4 from the bottom resistances.
+                ' The last argument differs between the two calls of a slot.
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_Y_UP(1), MSD_Tors_Y_DOWN(1), MRD_beams, Beam_End_Angles, True)
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_X_UP(1), MSD_Tors_X_DOWN(1), MRD_beams, Beam_End_Angles, False)
 
@@ -158,7 +158,7 @@ Partial Module MOD_RCsolver_Calculations
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_X_UP(2), MSD_Tors_X_DOWN(2), MRD_Beams_Mzero_Bot, Beam_End_Angles, False)
 
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_X_UP(3), MSD_Tors_X_DOWN(3), MRD_beams, Beam_End_Angles, True)
-                Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_Y_UP(3), MSD_Tors_Y_DOWN(3), MRD_Beams_Mzero_Bot, Beam_End_Angles, False)
+                Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_Y_UP(3), MSD_Tors_Y_DOWN(3), MRD_beams, Beam_End_Angles, False)
 
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_X_UP(4), MSD_Tors_X_DOWN(4), MRD_Beams_Mzero_Bot, Beam_End_Angles, True)
                 Calc_MSDy_for_each_column(NSED_down, NSED, MSD_Tors_Y_UP(4), MSD_Tors_Y_DOWN(4), MRD_Beams_Mzero_Bot, Beam_End_Angles, False)
@@ -227,7 +227,7 @@ Partial Module MOD_RCsolver_Calculations
                                     MyXML.MyRow.Add("<row><c><x v='" & lstr(6423) & Elements_Columns(GetCurrLan).Name_Elem & "'/></c></row>")
                                 End If
 
-                                Calculate_omega_for_top_and_bot_all_combinations(Elements_Columns(GetCurrLan).Sections(1), omega_col_down, MSD_Tors_Y_DOWN, MSD_Tors_X_DOWN, NSED, Resulted, Fyd_col_down, Fc_col_down, Fy_col_down, Fcd_col_down, MyXML, 1, MyI)
+                                Calculate_omega_for_top_and_bot_all_combinations(Elements_Columns(GetCurrLan).Sections(1), omega_col_down, MSD_Tors_Y_DOWN, MSD_Tors_X_DOWN, NSED, Resulted, Fyd_col_down, Fc_col_down, Fy_col_down, Fcd_col_down, MyXML, Elements_Columns(GetCurrLan).Column_Reinf_Type, MyI)
 
                                 For kcount = 0 To Last_omega_down
 
@@ -246,7 +246,7 @@ Partial Module MOD_RCsolver_Calculations
                                                 MyXML.MyRow.Add("<row><c><x v='" & lstr(6420) & " (-)'/></c></row>")
                                         End Select
 
-                                        MyXML.MyRow.Add("<row><c><x v='M'/><s v='sd,y'/><x v=' = " & MSD_Tors_X_DOWN(kcount) & " ,M'/><s v='sd,x'/><x v=' = " & MSD_Tors_Y_DOWN(kcount) & " ,N =" & NSED_down & " ,omega =" & Math.Round(omega_col_down(kcount), 4) & "'/></c></row>")
+                                        MyXML.MyRow.Add("<row><c><x v='M'/><s v='sd,y'/><x v=' = " & MSD_Tors_X_DOWN(kcount) & " ,M'/><s v='sd,x'/><x v=' = " & MSD_Tors_Y_DOWN(kcount) & " ,N =" & NSED & " ,omega =" & Math.Round(omega_col_down(kcount), 4) & "'/></c></row>")
                                     End If
                                     omega_down = Math.Max(omega_down, omega_col_down(kcount))
                                 Next
@@ -424,6 +424,7 @@ Partial Module MOD_RCsolver_Calculations
                     Next
                 End If
 
+                If omega_Column_Counter_Clockwise_Loading > -1.0 Then
                 For kcount = 0 To lcount
                     If Elements_Columns(kcount).Node_index2 = 0 Then
 
@@ -436,6 +437,7 @@ Partial Module MOD_RCsolver_Calculations
 
                     End If
                 Next
+                End If
 
                 Call Capacity_design_EC8_for_each_joint(1, omega_Column_Down_Clockwise_Loading,
                                                          omega_Column_Down_Counter_Clockwise_Loading, MyI,
@@ -457,6 +459,7 @@ Partial Module MOD_RCsolver_Calculations
                     Next
                 End If
 
+                If omega_Column_Down_Counter_Clockwise_Loading > -1.0 Then
                 For kcount = 0 To lcount
                     If Elements_Columns(kcount).Node_index2 = 1 Then
                         Call Calculate_column_longitudinal_Reinf_EC8(Elements_Columns(kcount), omega_Column_Down_Counter_Clockwise_Loading,
@@ -467,6 +470,7 @@ Partial Module MOD_RCsolver_Calculations
 
                     End If
                 Next
+                End If
             End If
 
             ' Shear runs only after every element's longitudinal steel and detailed sections are
