@@ -96,7 +96,7 @@ Partial Module MOD_RCsolver_Calculations
             End If
 
             ' 4- Calculate Fcm1/3
-            f1 = (Math.Min(C.Fc * Nfactor, 4.0#)) ^ (1 / 3)
+            f1 = Math.Min((C.Fc * Nfactor) ^ (1 / 3), 4.0#)
             f1 *= 1.0# / Nfactor
 
             ' 5- Calculate steel factor
@@ -131,8 +131,8 @@ Partial Module MOD_RCsolver_Calculations
                     AS_ReturnConcreteShearArea = C.Tw * (C.H - C.RStop(0).C)
                     MyXML.Add_ThreeParameterMerge("Area for shear A", "vc", "B", "", "", "", "(", "H", "", "", "-", "c", "", "", ")", CStr(Math.Round(AS_ReturnConcreteShearArea, MyI.RoundA)), MyI.UnitA)
                 Else
-                    AS_ReturnConcreteShearArea = C.H * (C.Tw - 2.0# * C.RStop(0).C)
-                    MyXML.Add_ThreeParameterMerge("Area for shear A", "vc", "H", "", "", "", "(", "B", "", "", "-", "c", "", "", ")", CStr(Math.Round(AS_ReturnConcreteShearArea, MyI.RoundA)), MyI.UnitA)
+                    AS_ReturnConcreteShearArea = C.Tw * (C.H - C.RSbot(0).C)
+                    MyXML.Add_ThreeParameterMerge("Area for shear A", "vc", "B", "", "", "", "(", "H", "", "", "-", "c", "", "", ")", CStr(Math.Round(AS_ReturnConcreteShearArea, MyI.RoundA)), MyI.UnitA)
                 End If
             End If
 
