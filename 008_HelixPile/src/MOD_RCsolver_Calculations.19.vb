@@ -101,8 +101,8 @@ Partial Module MOD_RCsolver_Calculations
                     Av = 0.25 * PI * (C.H ^ 2)
                     Call MyXML.Add_TwoParameterLastParenthesesPower("Area For shear A", "vc", "0.25 " & GREEK_PI, "", "Diam", "", "2", CStr(Math.Round(Av, MyI.RoundA)), MyI.UnitA)
                 Case enumSectionType.RPipeOutside
-                    ' Dinside enters as H − Dinside, which is subtracted from H before squaring.
-                    Av = 0.25 * PI * (C.H ^ 2 - (C.H - C.Dinside) ^ 2)
+                    ' Dinside is the inner diameter, squared and subtracted from H squared.
+                    Av = 0.25 * PI * (C.H ^ 2 - C.Dinside ^ 2)
                     Call MyXML.Add_TwoParameterLastParenthesesPower("Area For shear A", "vc", "0.25 " & GREEK_PI, "", "(Diam-Di)", "", "2", CStr(Math.Round(Av, MyI.RoundA)), MyI.UnitA)
                 Case enumSectionType.RHS
                     ' Writes no report line for this section type, unlike the other cases.
@@ -131,7 +131,7 @@ Partial Module MOD_RCsolver_Calculations
                     Av = 0.25 * PI * (C.H ^ 2)
                     Call MyXML.Add_TwoParameterLastParenthesesPower("Area For shear A", "vc", "0.25 " & GREEK_PI, "", "Diam", "", "2", CStr(Math.Round(Av, MyI.RoundA)), MyI.UnitA)
                 Case enumSectionType.RPipeOutside
-                    Av = 0.25 * PI * (C.H ^ 2 - (C.H - C.Dinside) ^ 2)
+                    Av = 0.25 * PI * (C.H ^ 2 - C.Dinside ^ 2)
                     Call MyXML.Add_TwoParameterLastParenthesesPower("Area For shear A", "vc", "0.25 " & GREEK_PI, "", "(Diam-Di)", "", "2", CStr(Math.Round(Av, MyI.RoundA)), MyI.UnitA)
                 Case enumSectionType.RHS
                     ' Writes no report line for this section type, unlike the other cases.
