@@ -176,7 +176,7 @@ Partial Module MOD_RCsolver_Calculations
         Public Function Return_K(ByRef MyCE As ConcreteSection, ByRef TempS As String, ByRef MyCode As ConcreteCode, ByRef Calcs_resulted As Boolean, ByRef MyXML As MyXML_Result, ByRef M As Double, ByRef IsTopReinforcement As Boolean, ByRef MyI As ProjectInformation) As Double
             Dim tempb, tempD As Double
 
-            Dim tempFcd As Double = Return_Fcd(MyCE, MyCode.gConc, MyCode.acc, MyCode.kt)
+            Dim tempFcd As Double = Return_Fcd(MyCE, MyCode.gConc, MyCode.accBending, MyCode.kt)
 
             tempb = Return_b(MyCE, IsTopReinforcement)
             tempD = Return_D(MyCE)
@@ -274,8 +274,8 @@ Partial Module MOD_RCsolver_Calculations
             If Calcs_resulted = False Then
                 tempAs = 0.0
             Else
-                ' Here fcd uses accBending, while Return_K used acc. K and As can therefore be
-                ' based on different fcd values.
+                ' Here fcd uses accBending, as Return_K does. K and As are therefore
+                ' based on the same fcd value.
                 tempFcd = Return_Fcd(MyCE, MyCode.gConc, MyCode.accBending, MyCode.kt)
                 tempb = Return_b(MyCE, IsTopReinforcement)
                 tempD = Return_D(MyCE)
@@ -308,7 +308,7 @@ Partial Module MOD_RCsolver_Calculations
                 If Version_Show_Equations Then
                     MyXML.MyRow.Add("<row><c><x v='" & Reports.lstr(6102) & "'/></c></row>")
                     MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,calc'/>" &
-                  "<x v=' = " & tempAs & " cm'/><e v='2'/></c>" &
+                  "<x v=' = " & tempAs & " " & MyI.UnitD & "'/><e v='2'/></c>" &
                   "</row>")
                 End If
             End If
@@ -369,10 +369,10 @@ Partial Module MOD_RCsolver_Calculations
             tempb = Return_b(MyCE, IsTopReinforcement)
             tempd = Return_D(MyCE)
 
-            ' Example: fctm = 2.896, fy = 500 gives 0.0015, which shows as 0.002 after rounding to
-            ' 3 places.
+            ' Example: fctm = 2.896, fy = 500 gives 0.0015, which shows as 0.00151 after rounding to
+            ' 5 places.
             tempx = 0.26 * tempfctm / tempfy
-            tempx = Math.Round(tempx, 3)
+            tempx = Math.Round(tempx, 5)
 
             'Trace Code
             TempS = TempS + "Minimum geometric reinforcement ratio:" & vbCrLf
