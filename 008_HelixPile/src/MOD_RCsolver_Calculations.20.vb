@@ -204,7 +204,7 @@ Partial Module MOD_RCsolver_Calculations
             ' = 2 gives 15 - 5 = 10 in.
             Smax = 600 / fsC - 2.5 * cs
             MyXML.Add_TwoParameterFractionMergeOneParameter("Max. tension reinforcement spacing s", "", "15 x 40000", "", "f", "s.psi", "-", "2.5 c", "c", Math.Round(Smax, 3) & "in", " Eq. 10-4")
-            Smax = Math.Max(Smax, 480 / fsC)
+            Smax = Math.Min(Smax, 480 / fsC)
             MyXML.Add_TwoParameterFraction("Max. tension reinforcement spacing greater than s", "", "12 x 40000", "", "f", "s.psi", Math.Round(Smax, 3) & "in", " Eq. 10-4")
             If (MyI.UnitSystem > 1) Then
                 ' This converts the spacing back from inches to the project length unit.
@@ -376,12 +376,12 @@ Partial Module MOD_RCsolver_Calculations
                     fs = Esteel * Ecmax * (c - elevB) / c
                     fs = Math.Max(Math.Min(fs, Fy), 0)
                     ' Subtracting 0.85 Fc removes the concrete that the compression bars displace.
-                    Ast_comp = Mus * MyI.ConvLD / (MyI.ConvFY * (fs - 0.85 * Fc) * (d - elevB) * MyC.Fb)
+                    Ast_comp = Mus / (MyI.ConvFY * (fs - 0.85 * Fc) * (d - elevB) * MyC.Fb)
 
                     'Calculate tensile reinforcement area:
                     Dim ast1, Ast2 As Double
-                    ast1 = Mus * MyI.ConvLD / (Fy * MyI.ConvFY * (d - Temp / 2) * MyC.Fb)
-                    ast2 = Mus * MyI.ConvLD / (Fy * MyI.ConvFY * (d - elevB) * MyC.Fb)
+                    ast1 = Muc / (Fy * MyI.ConvFY * (d - Temp / 2) * MyC.Fb)
+                    ast2 = Mus / (Fy * MyI.ConvFY * (d - elevB) * MyC.Fb)
                     Ast = ast1 + ast2
 
 
