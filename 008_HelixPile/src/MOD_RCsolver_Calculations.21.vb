@@ -220,9 +220,9 @@ Partial Module MOD_RCsolver_Calculations
                 dd = dd * UnitConvert(0).Dx / UnitConvert(MyI.UnitSystem - 1).Dx
             End If
 
-            ' There is no square root here, so d = 20 in gives 2/3 = 0.667. Any d ≤ 10 in reaches
+            ' For example, d = 20 in gives the square root of 2/3 = 0.816. Any d ≤ 10 in reaches
             ' 1 or more and is then capped.
-            kn = 2 / (1 + dd / 10)
+            kn = Sqrt(2 / (1 + dd / 10))
             MyXML.Add_TwoParameterFractionExtendedWithRoot(GREEK_Lamda, "s", "2", "", "", "1+ 0.1 d (inches)", "", "", Round(kn, 3), " size effect factor", 2, 1, 1, 1 + 0.1 * dd, 1)
             kn = Min(kn, 1)
             MyXML.Add_SimpleEqual(GREEK_Lamda, "s", Round(kn, 3), " but smaller or equal to 1")
