@@ -262,7 +262,7 @@ Partial Public Class RCsolver
             Av = Av * UnitConvert2.A
             Ag = Ag * UnitConvert2.A
         End If
-        Ag = Min(Ag, Math.PI * SL.H ^ 2 / 4)
+        Ag = Min(Ag, Math.PI * SLCopy.H ^ 2 / 4)
 
         PHI_c = CC.Fv
         PHI_s = CC.Fv
@@ -358,6 +358,7 @@ Partial Public Class RCsolver
                             MyXML.Add_SimpleText("Shear reinforcement does not meet minimum area requirements. Capacity set to zero.")
                             OUTtext = "Shear reinf. does not meet min. area requirements" & vbNewLine
                             V_RebarIsGood = False
+                            Vn_kip = 0
                         Else
                             V_RebarIsGood = True
                             ' Only half of the concrete contribution is added to the steel
@@ -368,7 +369,7 @@ Partial Public Class RCsolver
                     Else
                         V_RebarIsGood = False
                         MeetsSmax = False
-                        Vn_kip = Vs + Vc / 2
+                        Vn_kip = 0
                         OUTtext &= "Shear reinf. spacing greater than d/2." & vbNewLine
                         MyXML.Add_SimpleText("Shear spacing is greater than 0.5d or 24inches, does not meet ACI requirements.")
                         MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -402,6 +403,7 @@ Partial Public Class RCsolver
                             MyXML.Add_SimpleText("Shear reinforcement does not meet minimum area requirements. Capacity set to zero.")
                             OUTtext = "Shear reinf. does not meet min. area requirements" & vbNewLine
                             V_RebarIsGood = False
+                            Vn_kip = 0
                         Else
                             V_RebarIsGood = True
                             Vn_kip = Vs + Vc / 2
@@ -410,7 +412,7 @@ Partial Public Class RCsolver
                     Else
                         V_RebarIsGood = False
                         MeetsSmax = False
-                        Vn_kip = Vs + Vc / 2
+                        Vn_kip = 0
                         OUTtext = "Shear reinf. spacing greater than d/4." & vbNewLine
                         MyXML.Add_SimpleText("Shear spacing is greater than 0.25d or 12inches, does not meet ACI requirements.")
                         MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -436,7 +438,7 @@ theEnds:
             ' project force units.
             Vn_kip *= 1 / UnitConvert2.F
             Smax1 = Smax1 * (1 / UnitConvert2.Dx)
-            MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Round(Smax, MyI.RoundDX), MyI.UnitD)
+            MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Round(Smax1, MyI.RoundDX), MyI.UnitD)
             MyXML.Add_SimpleEqual(GREEK_PHI & "V", "n", Round(Vn_kip, 3), MyI.UnitF)
         End If
 
