@@ -153,9 +153,9 @@ Partial Module MOD_RCsolver_Calculations
             IS456_ShearIncreaseAxial = delta
         End Function
         ''' <summary>
-        ''' Capacity is τc·area plus 0.87 times the stirrup shear. The result is 0 when the stirrups
-        ''' fall short of the required steel shear. V_RebarIsGood, MeetsSmax, Smax1 and OUTtext
-        ''' report which check failed.
+        ''' Capacity is τc·area plus 0.87 times the stirrup shear. The result is 0 when the upper
+        ''' limit, steel shear, spacing or minimum area check fails. V_RebarIsGood, MeetsSmax,
+        ''' Smax1 and OUTtext report which check failed.
         ''' </summary>
         Function IS456_2000_Vcap_Rect(ByRef SL As ConcreteSection, ByVal Mu As Double, ByVal Vu As Double,
                                        ByRef V_RebarIsGood As Boolean, ByRef OUTtext As String, ByVal MyU As Integer, ByRef Smax1 As Double,
@@ -209,6 +209,8 @@ Partial Module MOD_RCsolver_Calculations
                 Mu *= MyU1.M
 
                 s *= MyU1.Dx
+                d *= MyU1.Dx
+                bw *= MyU1.A
                 Astrp *= MyU1.A
                 AsForBarSpacingCheck *= MyU1.A
                 Dmin *= MyU1.Dx
@@ -303,6 +305,7 @@ Partial Module MOD_RCsolver_Calculations
                 V_RebarIsGood = False
                 MyXML.Add_SimpleEqual("Provided strength steel " + Mod_Math.GREEK_PHI + "V", "s", Math.Round(VcSteel, 3), "kN exceeds maximum permitted.")
                 MyXML.Add_SimpleText("Shear capacity strength set to zero.")
+                Vu_capacity = 0
                 OUTtext = OUTtext + ("Shear reinf greater than upper limit" + vbCrLf)
             Else
                 If Math.Abs(Vu) > Vcprovided Then
@@ -354,7 +357,7 @@ Partial Module MOD_RCsolver_Calculations
                             V_RebarIsGood = False
                             MeetsSmax = False
                             SpacingFails = True
-                            Vu_capacity = VcSteel + Vcprovided
+                            Vu_capacity = 0
                             OUTtext = OUTtext + ("Shear reinf. spacing greater than max. requirements" + vbCrLf)
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.75d or 30 cm, does not meet IS456 requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -364,7 +367,7 @@ Partial Module MOD_RCsolver_Calculations
                             V_RebarIsGood = False
                             MeetsSmax = False
                             SpacingFails = True
-                            Vu_capacity = VcSteel + Vcprovided
+                            Vu_capacity = 0
                             OUTtext = OUTtext + ("Shear reinf. spacing greater than max requirements." + vbCrLf)
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.75d or 30 cm, does not meet IS456 requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -386,6 +389,7 @@ Partial Module MOD_RCsolver_Calculations
                         If Astrp < MinAsv_IS_ Then
                             V_RebarIsGood = False
                             MyXML.Add_SimpleText("Shear reinforcement does not meet minimum area requirements. Capacity set to zero.")
+                            Vu_capacity = 0
                             OUTtext = OUTtext + ("Shear reinf. does not meet min. area requirements" + vbCrLf)
                             V_RebarIsGood = False
                         Else 'OK, all checks pass
@@ -402,10 +406,10 @@ Partial Module MOD_RCsolver_Calculations
             '19.3.1 if MyU<>2 (so we are in IP units) then go to IP units
             If MyU <> 2 Then
                 ' Capacity and Smax1 go back to the project units. The spacing report line prints
-                ' s_Iscode1, which is still in calculation units.
+                ' Smax1, which is in project units.
                 Vu_capacity *= (1 / MyU1.F)
                 Smax1 *= 1 / MyU1.Dx
-                MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Math.Round(s_Iscode1, MyI.RoundDX), MyI.UnitD)
+                MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Math.Round(Smax1, MyI.RoundDX), MyI.UnitD)
                 MyXML.Add_SimpleEqual(Mod_Math.GREEK_PHI + "V", "n", Math.Round(Vu_capacity, 3), MyI.UnitF)
             End If
 
