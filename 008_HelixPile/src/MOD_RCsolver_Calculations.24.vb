@@ -96,7 +96,7 @@ Partial Module MOD_RCsolver_Calculations
 
             If VcapExe > TcMAX Then
                 V_RebarIsGood = False : MyXML.Add_SimpleEqual("Provided strength steel " & GREEK_PHI & "V", "s", Round(VRebarPerStrength, 3), "kN exceeds maximum permitted.")
-                MyXML.Add_SimpleText("Shear capacity strength set to zero.") : OUTtext += "Shear reinf greater than upper limit" & vbNewLine
+                MyXML.Add_SimpleText("Shear capacity strength set to zero.") : OUTtext += "Shear reinf greater than upper limit" & vbNewLine : VcapExe = 0
 
             Else
                 'Check min required strength
@@ -130,7 +130,7 @@ Partial Module MOD_RCsolver_Calculations
                         ' Dy is recomputed here without the 0.8 D floor, so the spiral check uses
                         ' the actual core depth rather than the shear depth.
                         Dy = SectC.H - 2 * SectC.RStop(0).C
-                        Dim Ds = (Dy - Sqrt(Av / 2) * 4 / PI)
+                        Dim Ds = (Dy - Sqrt(Av / 2 * 4 / PI))
                         Dim rho_s As Double = SpiralVolumetricRatio(Ds, Dy, Av * 0.5, lv)
                         ' When the required steel strength exceeds half the margin between the
                         ' upper limit and the concrete strength, the spiral pitch is capped at 7.5
@@ -139,7 +139,7 @@ Partial Module MOD_RCsolver_Calculations
                             MyXML.Add_SimpleText("Increased shear strength required from spiral shear reinf. max spacing min 75mm")
                             Smax = Min(Smax, 7.5) : MyXML.Add_TwoParameterMinComma("Max shear bar spacing S", "max", "S", "max", "7.5 cm", "", Round(Smax, 3), "cm")
                         End If
-                        Dim SmaxVal As Double = IS456_2000_MinSpiralVolumeRatioUSunits(Ag, Akappa, SectC.Fc, SectC.Fy)
+                        Dim SmaxVal As Double = IS456_2000_MinSpiralVolumeRatioUSunits(Ag, PI * Dy ^ 2 / 4, SectC.Fc, SectC.Fy)
                         MyXML.Add_SimpleEqual("p", "s.min", Round(SmaxVal, 5), " min spiral volumetric ratio 39.4.1")
                         If rho_s < SmaxVal Then : V_RebarIsGood = False
                             MyXML.Add_SimpleText("Volumetric spiral ratio does not meet min requirements. Capacity set to zero.")
@@ -149,15 +149,15 @@ Partial Module MOD_RCsolver_Calculations
                         End If
                     End If
                     If lv > Smax Then : V_RebarIsGood = False
-                        MeetsSmax = False : VcapExe = VRebarPerStrength + Vc : OUTtext += "Shear reinf. spacing greater than d/2." & vbNewLine
+                        MeetsSmax = False : VcapExe = 0 : OUTtext += "Shear reinf. spacing greater than d/2." & vbNewLine
                         MyXML.Add_SimpleText("Shear spacing is greater than 0.75d or 30 cm, does not meet IS456 requirements.")
                         MyXML.Add_SimpleText("Shear capacity strength set to zero.")
                     Else
 
-                        AvMin = IS456_MinAsReq(Ag, lv, fy, MyI, MyXML)
+                        AvMin = IS456_MinAsReq(Ag, lv, fy, MyI2, MyXML)
                         If Av < AvMin Then : V_RebarIsGood = False
                             MyXML.Add_SimpleText("Shear reinforcement does not meet minimum area requirements. Capacity set to zero.")
-                            OUTtext = "Shear reinf. does not meet min. area requirements" & vbNewLine : V_RebarIsGood = False
+                            OUTtext = "Shear reinf. does not meet min. area requirements" & vbNewLine : V_RebarIsGood = False : VcapExe = 0
                         Else
                             V_RebarIsGood = True : VcapExe = VRebarPerStrength + Vc
                             MyXML.Add_TwoParameterAdd(GREEK_PHI + "V", "n", "V", "s", "V", "c", Round(VcapExe, 3), "k")
@@ -172,7 +172,7 @@ EE:
             ' limit.
             If MyU <> 2 Then : VcapExe *= 1 / MyUnit.F
                 Smax1 = Smax1 * (1 / MyUnit.Dx)
-                MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Round(Smax, MyI.RoundDX), MyI.UnitD)
+                MyXML.Add_SimpleEqual("Max. shear reinforcement spacing S", "max", Round(Smax1, MyI.RoundDX), MyI.UnitD)
                 MyXML.Add_SimpleEqual(GREEK_PHI + "V", "n", Round(VcapExe, 3), MyI.UnitF)
             End If
             Return VcapExe
@@ -196,7 +196,7 @@ EE:
                 theta1 = Atan(0.5 * S / d)
                 MyXML.Add_TwoParameterFraction("Spiral reinfocement step v", "", "0.5 S", "v", "d", "", Round(0.5 * S / d), " ")
                 MyXML.Add_SimpleEqual(GREEK_THETA, "", "atan(v)", Round(theta1 * 180 / PI, 3) & " degrees")
-                fv = Av * Fy * (Sin(theta1) + Cos(theta1)) * d / S
+                fv = Av * Fy * (Sin(theta1) + Cos(theta1)) * d / S * MyI.ConvFY
                 MyXML.Add_FractionTwoByOne("V", "s", "d A", "v.st", "", "F", "yv", "", "S", "v", "", Round(fv, MyI.RoundF), MyI.UnitF & " (spiral reinforcement 40.4.c)")
             End If
             IS456_Vs_COL = fv
