@@ -50,7 +50,7 @@ Partial Module MOD_RCsolver_Calculations
                 M_Ag = M_Ag * U.A
             End If
             ' Caps the area at the gross circle, e.g. H = 24 in gives pi*576/4 = 452.4 in2.
-            M_Ag = Math.Min(M_Ag, (Math.PI) * (SL.H ^ 2) / 4)
+            M_Ag = Math.Min(M_Ag, (Math.PI) * (MyC.H ^ 2) / 4)
             '===================================================== GET CONCRETE CAPACITY ================================================================
             FI = CC.Fv
             ' This is the same phi as FI, applied to the steel contribution at the next step.
@@ -126,7 +126,7 @@ Partial Module MOD_RCsolver_Calculations
                             ' 0.8D floor. The DistMax_shear already computed keeps the floored
                             ' d, but AREMA_AvMin later receives this smaller value.
                             d_to_steel = MyC.H - 2 * MyC.RStop(0).C
-                            vc_compressioncore_dia = d_to_steel - Math.Sqrt(Ash_total / 2) * 4 / Math.PI
+                            vc_compressioncore_dia = d_to_steel - Math.Sqrt(4 * (Ash_total / 2) / Math.PI)
                             p_calc = SpiralVolumetricRatio(vc_compressioncore_dia, d_to_steel, Ash_total / 2.0, MaxSpacing)
                             ' The 3 inch cap and the minimum volumetric ratio apply only when
                             ' the code index equals Code_AREMA_2015. Spirals under any other
@@ -165,7 +165,7 @@ Partial Module MOD_RCsolver_Calculations
                             Dim vc_compressioncore_dia As Double
                             Dim p_min As Double 'based on the compression-controlled cases when Fc<=10ksi
                             d_to_steel = MyC.H - 2 * MyC.RStop(0).C
-                            vc_compressioncore_dia = d_to_steel - Math.Sqrt(Ash_total / 2) * 4 / Math.PI
+                            vc_compressioncore_dia = d_to_steel - Math.Sqrt(4 * (Ash_total / 2) / Math.PI)
                             p_calc = SpiralVolumetricRatio(vc_compressioncore_dia, d_to_steel, Ash_total / 2.0, MaxSpacing)
                             If CC.Index = Code_AREMA_2015 Then
                                 DistMax_shear = Math.Min(DistMax_shear, 3)
