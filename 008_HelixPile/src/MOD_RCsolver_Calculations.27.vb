@@ -277,12 +277,12 @@ EndMe:
             Smax = phi_vc * 8 * Math.Sqrt(SLU.Fc * 1000) * Bo / 1000
             MyXML.Add_ThreeParameterMerge("V", "2", GREEK_PHI & "v 8", "", "", "", "", "f", "c", "0.5", "", "A", "vc", "", "", Math.Round(Smax, 2), "k")
 
-            Dim Vs_capacity As Double = Vc + Smax
+            Dim Vs_capacity As Double = V_cphi + Smax
             MyXML.Add_TwoParameterAdd("V", "cap", GREEK_PHI & "V", "c", "V", "2", Math.Round(Vs_capacity, 2), "k")
             Dim VSphi_capacity As Double = V_sphi + V_cphi
             MyXML.Add_TwoParameterAdd("V", "cap", GREEK_PHI & "V", "c", GREEK_PHI & "V", "s", Math.Round(VSphi_capacity, 2), "k")
-            ' The factored sum V_sphi + V_cphi is compared with Vc + Smax, where Vc carries no
-            ' phi. Above that limit, Vu_ACI_COL stays 0 and is returned as 0.
+            ' The factored sum V_sphi + V_cphi is compared with V_cphi + Smax, where both terms
+            ' carry phi. Above that limit, Vu_ACI_COL stays 0 and is returned as 0.
             If V_sphi + V_cphi > Vs_capacity Then
 
                 V_RebarIsGood = False
