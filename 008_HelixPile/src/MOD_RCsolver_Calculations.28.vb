@@ -206,8 +206,8 @@ Partial Module MOD_RCsolver_Calculations
             MyXML.Add_TwoParameterMultiply("V", "c2", Mod_Math.GREEK_PHI & "A", "c", "f", "vc2",
                     CStr(Math.Round(Vc2, 2)), MyI.UnitF)
 
-            ' The upper limit sums the unreduced concrete term Vc1 and the already factored Vc2.
-            Dim v_max_shear = Vc1 + Vc2
+            ' The upper limit sums the reduced concrete share PHI and the already factored Vc2.
+            Dim v_max_shear = PHI + Vc2
             MyXML.Add_TwoParameterAdd("V", "u.max", Mod_Math.GREEK_PHI & "V", "c", "V", "c2",
                                    CStr(Math.Round(v_max_shear, MyI.RoundF + 1)), MyI.UnitF)
 
@@ -454,7 +454,7 @@ Partial Module MOD_RCsolver_Calculations
             MyXML.Add_SimpleEqual("Thus f", "vca",
                                       CStr(Math.Round(CSA_23_2019_Shear_stress_vc, MyI.RoundF)), MyI.UnitFy)
 
-            lambda *= lambda * C1
+            lambda = CSA_23_2019_Shear_stress_vc * C1
             MyXML.Add_TwoParameterMultiply("f", "vc", C1, "", "f", "vca",
                                                     CStr(Math.Round(lambda, MyI.RoundF + 1)), MyI.UnitFy)
             CSA_23_2019_Shear_stress_vc = lambda
