@@ -59,7 +59,7 @@ Partial Module MOD_RCsolver_Calculations
             vc2 *= UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
             MyXML.Add_SimpleEqual("Thus f", "vca", Round(vc2, MyI.RoundF), MyI.UnitFY)
 
-            vc1 *= vc1 * b1
+            vc1 *= b1
             With MyXML
                 .Add_TwoParameterMultiply("f", "vc", b1, "", "f", "vca", Round(vc1, MyI.RoundF + 1), MyI.UnitFY & " Eq. 13.7")
             End With
@@ -105,22 +105,22 @@ Partial Module MOD_RCsolver_Calculations
             With MyXML
                 .Add_SimpleText("CSA A23.319 min shear area calculations, 11.2.8.2")
                 .Add_SimpleEqual("converted f", "c", Round(KR, 2), " MPa")
-                .Add_TwoParameterLastParenthesesPower("Value of f", "vc1", "", "", "f", "c", "0.5", Round(KR3, 1), " psi")
+                .Add_TwoParameterLastParenthesesPower("Value of f", "vc1", "", "", "f", "c", "0.5", Round(Math.Sqrt(KR), 1), " psi")
             End With
 
 
             ' For example, fc = 30, bw = 300, Sv = 200 and fy = 400 give 0.06 * 5.477 * 300 * 200
             ' / 400 ≈ 49.3.
-            KR3 = 0.06 * Math.Sqrt(KR) * bw * Sv / KR2
+            KR3 = 0.06 * Math.Sqrt(KR) * Bw_uC * Sv_uC / KR2
 
             With MyXML
                 .Add_SimpleEqual("A", "v.min", "0.06 fc^0.5 Bw Sv/Fy = " & Round(KR3, 3), "cm2")
             End With
 
-            ' The area is rescaled only when UnitSystem is above 1. System 1 returns the raw
-            ' product.
-            If MyI.UnitSystem > 1 Then
-                KR3 *= UnitConvert(0).A / UnitConvert(MyI.UnitSystem - 1).A
+            ' The area is rescaled from the base system whenever UnitSystem is not 2. System 2
+            ' returns the raw product.
+            If MyI.UnitSystem <> 2 Then
+                KR3 *= UnitConvert(1).A / UnitConvert(MyI.UnitSystem - 1).A
                 With MyXML
                     .Add_SimpleEqual("A", "v.min", Round(KR3, MyI.RoundA + 1), MyI.UnitA)
                 End With
@@ -176,7 +176,7 @@ Partial Module MOD_RCsolver_Calculations
 
             ' The depth is scaled by ConvDX, and by a further 0.328 for UnitSystem 1, before it is
             ' compared with 0.75. At or below 0.75, minimum steel is waived when the resultant
-            ' shear stays under VC.
+            ' shear stays under Vc_CAP.
             Dim LimitDepth As Double
             LimitDepth = CE.H * MyI.ConvDX
             If MyI.UnitSystem = 1 Then
@@ -189,7 +189,7 @@ Partial Module MOD_RCsolver_Calculations
                 ' give 50.
                 Vu = Math.Abs(Math.Pow(MyL.Vx, 2) + Math.Pow(MyL.Vy, 2)) ^ 0.5
                 MyXML.Add_SimpleEqual("V", "fu", Round(Vu, 3), MyI.UnitF)
-                If Math.Abs(Vu) < VC Then
+                If Math.Abs(Vu) < Vc_CAP Then
                     ' A zero requirement lets any ASW pass the minimum-steel test below.
                     TempKRMIN = 0
                     MyXML.Add_SimpleText("Vfu smaller than Vc, min shear reinforcement not required")
@@ -252,7 +252,7 @@ Partial Module MOD_RCsolver_Calculations
 
         ''' <summary>
         ''' Slab version of the rectangular check, using the slab vc. With shear steel present,
-        ''' capacity is capped at VC + Vc2. Without it, capacity is the concrete resistance alone.
+        ''' capacity is capped at Vc_CAP + Vc2. Without it, capacity is the concrete resistance alone.
         ''' </summary>
         Function CSA_Vcap_Rect_Slab(ByRef CE As ConcreteSection, ByRef CC As MOD_ConcreteCode.ConcreteCode, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef OptLookAtBot As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyL As BeamLoad)
             Dim KRmin As Double
@@ -311,7 +311,7 @@ Partial Module MOD_RCsolver_Calculations
                 Vsc2 = ACI_318_Shear_stress_vc_times_Factor(CE.Fc, MyXML, MyI, 8, "2") * AShear * CC.Fv * MyI.ConvFY
                 MyXML.Add_TwoParameterMultiply("V", "c2", Mod_Math.GREEK_PHI & "A", "c", "f", "vc2", Round(Vsc2, 2), MyI.UnitF)
                 ' Sum of the concrete value and the added term. Capacity may not exceed it.
-                MyCHECK2 = VC + Vsc2
+                MyCHECK2 = Vc_CAP + Vsc2
                 MyXML.Add_TwoParameterAdd("V", "u.max", Mod_Math.GREEK_PHI & "V", "c", "V", "c2", Round(MyCHECK2, MyI.RoundF + 1), MyI.UnitF)
                 mycheck = VsOnlyCap + Vc_CAP
                 With MyXML
@@ -408,10 +408,10 @@ Partial Module MOD_RCsolver_Calculations
             MyXML.Add_TwoParameterMultiply(Mod_Math.GREEK_PHI & "V", "s", Round(Phi_s, 3), "", "V", "s", Round(Vs, 3), "k")
 
 
-            kr_v = Return_FcToKsi(SectionTemp.Fc, MyI)
+            kr_v = SectionTemp.Fc * UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(0).fc
             ' Upper limit on steel strength, 4 * sqrt(1000 fc) * A / 1000. For example, fc = 4
             ' gives 4 * 63.25 = 253 per 1000 of area.
-            Smax1 = 4 * Math.Sqrt(SectionTemp.Fc * 1000) * dy / 1000
+            Smax1 = 4 * Math.Sqrt(kr_v * 1000) * dy * UnitConvert(MyI.UnitSystem - 1).A / UnitConvert(0).A / 1000
             If MyI.UnitSystem > 1 Then
                 Smax1 *= UnitConvert(0).F / UnitConvert(MyI.UnitSystem - 1).F
             End If
@@ -429,6 +429,7 @@ Partial Module MOD_RCsolver_Calculations
                 MyXML.Add_SimpleText("Shear capacity strength set to zero.")
                 OUTtext = OUTtext & "Shear reinf greater than upper limit" & vbCrLf
             Else
+                V_fc = Vc_COL
                 Vntemp = Vs + V_fc
                 ' Spacing limits are checked only when |Vu| exceeds half of V_fc. Below that,
                 ' Smax1 comes back as 0.
@@ -459,7 +460,7 @@ Partial Module MOD_RCsolver_Calculations
                         If Svstirrup > SmaxUI11 Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            Vntemp = Vs + V_fc / 2.0!
+                            Vntemp = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/2." & vbCrLf
 
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.5d or 24inches, does not meet ACI requirements.")
@@ -474,7 +475,7 @@ Partial Module MOD_RCsolver_Calculations
                         If Svstirrup > SmaxUI11 Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            Vntemp = Vs + V_fc / 2.0!
+                            Vntemp = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/4." & vbCrLf
 
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.25d or 12inches, does not meet ACI requirements.")
