@@ -174,7 +174,7 @@ Partial Module MOD_RCsolver_Calculations
                     Select Case MyCode.GeneralType
                         Case CodeType.ACI
                             As_req_min_D_9_25_2 = ACI_BeamMinReinforcement(Asprop, As_req_calc, MyCE.Sections(Section_index).Fc, MyCE.Sections(Section_index).Fy, MyCE.Sections(Section_index), MyXML, Positive_reinforcement, MyCode, MyI)
-                            If As_req_min_D_9_25_2 < As_req_calc Then As_req_calc = As_req_min_D_9_25_2
+                            If As_req_min_D_9_25_2 > As_req_calc Then As_req_calc = As_req_min_D_9_25_2
                         Case CodeType.EC2
                             As_req_Min_or_Max = EC2_Return_As_max(MyCE.Sections(Section_index), TempS, MyI, MyXML, Positive_reinforcement)
                             As_req_min_D_9_25_2 = EC2_Return_As_min(MyCE.Sections(Section_index), TempS, MyI, MyXML, Positive_reinforcement)
@@ -193,7 +193,7 @@ Partial Module MOD_RCsolver_Calculations
                             As_req_min_D_9_25_2 = AS3600_2018_Return_As_min(MyCE.Sections(Section_index), TempS, MyI, MyXML, Positive_reinforcement)
                             If As_req_min_D_9_25_2 > As_req_calc Then As_req_calc = As_req_min_D_9_25_2
 
-                            If As_req_calc > As_req_Min_or_Max Then
+                            If As_req_Min_or_Max > 0 AndAlso As_req_calc > As_req_Min_or_Max Then
                                 Calc_resulted = False
                                 Exit Sub
                             End If
@@ -224,10 +224,10 @@ Partial Module MOD_RCsolver_Calculations
                     Case CodeType.ACI
                         As_req_min_D_9_25_2 = ACI_BeamMinReinforcement(Asprop, As_req_calc, MyCE.Sections(Section_index).Fc, MyCE.Sections(Section_index).Fy, MyCE.Sections(Section_index), MyXML, Positive_reinforcement, MyCode, MyI)
                         As_req_calc = Return_As_calc(MyCE.Sections(Section_index), TempS, MyI, MyCode, Calc_resulted, MyXML, MyCE.Load_Min(Section_index).Mxx, Positive_reinforcement, False)
-                        ' Calc_resulted is set True whatever Return_As_calc reported, so the end
-                        ' sections always go on to bar selection.
-                        Calc_resulted = True
-                        As_req = Math.Min(As_req_calc, As_req_Min_or_Max)
+                        ' When Return_As_calc reports a failure, the sub returns before bar
+                        ' selection.
+                        If Calc_resulted = False Then Exit Sub
+                        As_req = As_req_calc
 
                         ' The minimum steel is applied last as a floor, and the result is then
                         ' rounded to 3 decimals.
@@ -237,13 +237,17 @@ Partial Module MOD_RCsolver_Calculations
                     Case CodeType.AS3600_2018
                         As_req_min_D_9_25_2 = AS3600_2018_Return_As_min(MyCE.Sections(Section_index), TempS, MyI, MyXML, Positive_reinforcement)
                         As_req_calc = Return_As_calc(MyCE.Sections(Section_index), TempS, MyI, MyCode, Calc_resulted, MyXML, MyCE.Load_Min(Section_index).Mxx, Positive_reinforcement, False)
-                        Calc_resulted = True
-                        As_req = Math.Min(As_req_calc, As_req_Min_or_Max)
+                        If Calc_resulted = False Then Exit Sub
+                        As_req = As_req_calc
 
                         As_req = Math.Max(As_req, As_req_min_D_9_25_2)
                         As_req = Math.Round(As_req, 3)
                     Case CodeType.EC2, CodeType.EC8
-
+                        As_req_calc = Return_As_calc(MyCE.Sections(Section_index), TempS, MyI, MyCode, Calc_resulted, MyXML, MyCE.Load_Min(Section_index).Mxx, Positive_reinforcement, False)
+                        If Calc_resulted = False Then Exit Sub
+                        As_req_min_D_9_25_2 = EC2_Return_As_min(MyCE.Sections(Section_index), TempS, MyI, MyXML, Positive_reinforcement)
+                        As_req = Math.Max(As_req_calc, As_req_min_D_9_25_2)
+                        As_req = Math.Round(As_req, 3)
                 End Select
 
                 TempS += "So, As_req= " & As_req & MyI.UnitA & vbNewLine
