@@ -221,6 +221,7 @@ Partial Module MOD_RCsolver_Calculations
                 fck = fck * conv_W
                 sigma_sy = sigma_sy * conv_W
                 Bc = Bc * conv_F
+                Hb = Hb * conv_F
                 dd = dd * conv_F
                 c = c * conv_F
                 phi = phi * conv_F
@@ -331,7 +332,7 @@ Partial Module MOD_RCsolver_Calculations
             Dim newTc As Double
             csec.Copy(tempsec)
             tempsec.H -= deltaH
-            tempsec.A *= (csec.A * tempsec.H / csec.H)
+            tempsec.A = (csec.A * tempsec.H / csec.H)
             newTc = 0
             ' The temperature is read at each bar's original cover, before C is shifted by deltaH.
             ' The hottest bar on the exposed face sets FyRATIO. If that face has no bars, the
