@@ -130,8 +130,8 @@ Partial Module MOD_RCsolver_Calculations
             Dim mylist As New List(Of MODgraphs.Dpoint)
 
             mylist.Add(New MODgraphs.Dpoint With {.X = 0, .Y = 1.0})
-            mylist.Add(New MODgraphs.Dpoint With {.X = 50, .Y = 1.0})
-            mylist.Add(New MODgraphs.Dpoint With {.X = 20, .Y = 0.75})
+            mylist.Add(New MODgraphs.Dpoint With {.X = 20, .Y = 1.0})
+            mylist.Add(New MODgraphs.Dpoint With {.X = 50, .Y = 0.75})
 
             mylist.Add(New MODgraphs.Dpoint With {.X = 400, .Y = 0.75})
             mylist.Add(New MODgraphs.Dpoint With {.X = 800, .Y = 0.15})
@@ -184,12 +184,12 @@ Partial Module MOD_RCsolver_Calculations
             Dim Out As Double = 0
             Dim HmaxOut As Double
             If MyI.UnitSystem = 1 Then
-                HmaxOut = 76.2
+                HmaxOut = 300 * 0.03937007874015748
             Else
                 HmaxOut = 0.3 * MyI.ConvLD
             End If
 
-            ' The slab thickness is capped before the lookup: 76.2 in unit system 1, 0.3 × ConvLD
+            ' The slab thickness is capped before the lookup: 11.81 in unit system 1, 0.3 × ConvLD
             ' otherwise. Thicker slabs are read at the cap.
             Dim Hmax As Double = Math.Min(HmaxOut, Hslab)
             Dim L1, L2 As New List(Of MODgraphs.Dpoint)
@@ -207,7 +207,7 @@ Partial Module MOD_RCsolver_Calculations
                 If Find_VALatX(L1, Hmax, A1, 0) Then
                     Return A1
                 Else
-                    Return 0.9 * Hslab
+                    Return If(Hmax > L1(L1.Count - 1).X, L1(L1.Count - 1).Y, 0)
                 End If
             ElseIf Tmin <= 30 Then
                 L1 = EC2_FireConcreteAdjust_Kc_T30(MyI)
@@ -227,10 +227,10 @@ Partial Module MOD_RCsolver_Calculations
                 If Tmin < 90 And Tmin >= 60 Then X1 = 90 : X2 = 60 : L1 = EC2_FireConcreteAdjust_Kc_T90(MyI) : L2 = EC2_FireConcreteAdjust_Kc_T60(MyI)
                 If Tmin < 60 And Tmin >= 30 Then X1 = 60 : X2 = 30 : L1 = EC2_FireConcreteAdjust_Kc_T60(MyI) : L2 = EC2_FireConcreteAdjust_Kc_T30(MyI)
 
-                ' The Boolean results are ignored here, unlike in the end branches, so a failed
-                ' lookup passes on whatever Y1 or Y2 then holds. A NaN Tmin matches no band, which
+                ' A depth past the end of L1 reads its last value; any other failed lookup passes
+                ' on whatever Y1 or Y2 then holds. A NaN Tmin matches no band, which
                 ' leaves L1 and L2 as the empty lists from the Dim and X1 = X2 = 0.
-                Find_VALatX(L1, Hmax, Y1, 0)
+                If Not Find_VALatX(L1, Hmax, Y1, 0) AndAlso L1.Count > 0 AndAlso Hmax > L1(L1.Count - 1).X Then Y1 = L1(L1.Count - 1).Y
                 Find_VALatX(L2, Hmax, Y2, 0)
                 Out = Find_VALinBetweenX(Tmin, X1, Y1, X2, Y2)
                 Return Out
