@@ -236,6 +236,7 @@ Partial Module MOD_RCsolver_Calculations
                             If IsOKBottom = False Then Exit Function
                             ReturnRequiredBarsAreaListWithMinMaxSpacing(AsreqPileBot, False, MySizeStandard, MinRebBot, MaxRebBot, MinReb, MaxReb, MyAplacedT, MyREBindexT, MyNRebT, 6, OptForceMinBars, MinNoBars, MinSpacing, MaxSpacing, bwT)
                         End If
+                        If MyAplacedB Is Nothing OrElse MyAplacedT Is Nothing Then Exit Function
                         SortReinforcementOptionsList(MyREBindexB, MyAplacedB, MyNRebB, 10)
                         SortReinforcementOptionsList(MyREBindexT, MyAplacedT, MyNRebT, 10)
                         GenerateReinforcementOptionStrings(MyAplacedB, MyNRebB, MyREBindexB, MyI, ListTop)
