@@ -271,7 +271,7 @@ Partial Module MOD_RCsolver_Calculations
                 Case Concrete_Element_Type.COLUMN
                     ' Columns always read load case 1, whatever Section_index is, and only
                     ' Sections(0) decides whether the circular rule applies.
-                    VE = Math.Max(MyCE.Load_Max(1).Vxx, MyCE.Load_Max(1).Vyy)
+                    VE = Math.Max(Math.Abs(MyCE.Load_Max(1).Vxx), Math.Abs(MyCE.Load_Max(1).Vyy))
                     If MyCE.Sections(0).Type = Structural_Sections_Type.Circle_Reinforced Then
                         ' On circular sections Vxx and Vyy combine as a vector, so 3 and 4 give 5
                         ' instead of 4.
@@ -296,8 +296,8 @@ Partial Module MOD_RCsolver_Calculations
                             VE = Math.Abs(MyCE.Load_Max(2).Vyy)
                     End Select
                 Case Concrete_Element_Type.COLUMN
-                    ' This is the larger of the signed components, without Math.Abs.
-                    VE = Math.Max(MyCE.Load_Max(1).Vxx, MyCE.Load_Max(1).Vyy)
+                    ' This is the larger of the component magnitudes.
+                    VE = Math.Max(Math.Abs(MyCE.Load_Max(1).Vxx), Math.Abs(MyCE.Load_Max(1).Vyy))
             End Select
             Return VE
 
