@@ -192,6 +192,7 @@ Partial Module MOD_RCsolver_Calculations
                     Dim Sreq_Tied_Column As Double = ACI_Column_ShearTies_MaxSpacing(MyCE, MyCE.Rv, MyXML, MyI)
                     If Sreq_Tied_Column < Sreq Then
                         MyXML.Add_SimpleEqual("Set shear reinforcement spacing to S", "max", Round(Sreq_Tied_Column, MyI.RoundDX), MyI.UnitD)
+                        Sreq = Sreq_Tied_Column
                     End If
 
                     ' Columns store their result in Sh/Sh_crit rather than Sv, so callers must
@@ -229,14 +230,14 @@ Partial Module MOD_RCsolver_Calculations
                     Dim Sreq_Tied_Column As Double = ACI_Column_ShearTies_MaxSpacing(MyCE, MyCE.Rv, MyXML, MyI)
                     If Sreq_Tied_Column < Sreq Then
                         MyXML.Add_SimpleEqual("Set shear reinforcement spacing to S", "max", Round(Sreq_Tied_Column, MyI.RoundDX), MyI.UnitD)
+                        Sreq = Sreq_Tied_Column
                     End If
 
                 End If
 
-                ' Round without a digit count rounds to a whole number using banker's rounding, so
-                ' 152.5 becomes 152 and 153.5 becomes 154. The result can end up slightly above
-                ' the computed Sreq.
-                Sreq = Round(Sreq)
+                ' Floor rounds down to a whole number, so 152.5 becomes 152 and 153.5 becomes
+                ' 153. The result never ends up above the computed Sreq.
+                Sreq = Math.Floor(Sreq)
 
                 MyXML.Add_SimpleEqual("Rounded shear bar spacing S", "v", Round(Sreq, MyI.RoundDX), MyI.UnitD)
 
@@ -360,6 +361,7 @@ Partial Module MOD_RCsolver_Calculations
                     Dim Sreq_Tied_Column As Double = ACI_Column_ShearTies_MaxSpacing(MyCE, MyCE.Rv, MyXML, MyI)
                     If Sreq_Tied_Column < Sreq Then
                         MyXML.Add_SimpleEqual("Set shear reinforcement spacing to S", "max", Round(Sreq_Tied_Column, MyI.RoundDX), MyI.UnitD)
+                        Sreq = Sreq_Tied_Column
                     End If
 
 
@@ -394,14 +396,15 @@ Partial Module MOD_RCsolver_Calculations
                     Dim Sreq_Tied_Column As Double = ACI_Column_ShearTies_MaxSpacing(MyCE, MyCE.Rv, MyXML, MyI)
                     If Sreq_Tied_Column < Sreq Then
                         MyXML.Add_SimpleEqual("Set shear reinforcement spacing to S", "max", Round(Sreq_Tied_Column, MyI.RoundDX), MyI.UnitD)
+                        Sreq = Sreq_Tied_Column
                     End If
 
                 End If
 
 
-                ' This uses the same whole-number banker's rounding as the ACI path, so 152.5
-                ' gives 152 and 153.5 gives 154.
-                Sreq = Round(Sreq)
+                ' This uses the same whole-number rounding down as the ACI path, so 152.5
+                ' gives 152 and 153.5 gives 153.
+                Sreq = Math.Floor(Sreq)
 
                 MyXML.Add_SimpleEqual("Rounded shear bar spacing S", "v", Round(Sreq, MyI.RoundDX), MyI.UnitD)
 
