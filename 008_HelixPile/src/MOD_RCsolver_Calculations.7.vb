@@ -189,10 +189,10 @@ Partial Module MOD_RCsolver_Calculations
                         If omega < 0.1 Then
                             alpha = 0.79
                         Else
-                            If v < 0.3 Then
+                            If omega < 0.3 Then
                                 alpha = 0.84
                             Else
-                                If v < 0.6 Then
+                                If omega < 0.6 Then
                                     alpha = 0.89
                                 Else
                                     alpha = 0.94
@@ -203,13 +203,13 @@ Partial Module MOD_RCsolver_Calculations
                         If omega < 0.2 Then
                             alpha = 0.75
                         Else
-                            If v < 0.3 Then
+                            If omega < 0.3 Then
                                 alpha = 0.79
                             Else
-                                If v < 0.4 Then
+                                If omega < 0.4 Then
                                     alpha = 0.84
                                 Else
-                                    If v < 0.8 Then
+                                    If omega < 0.8 Then
                                         alpha = 0.89
                                     Else
                                         alpha = 0.94
@@ -464,6 +464,7 @@ Partial Module MOD_RCsolver_Calculations
                 p = Math.Sqrt(mmy1 ^ 2 + mmz1 ^ 2)
                 Found = ReadValue.ReturnValueFromSectorVal(MyImage, 0, p, v, MyPV, TempECHO, Omega)
             End If
+            MyImage.Dispose()
             ' When the reader finds no value, the method returns False and only the warning line
             ' is added to tempS.
             If Found Then
