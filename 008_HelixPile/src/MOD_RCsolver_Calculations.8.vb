@@ -169,8 +169,8 @@ Partial Module MOD_RCsolver_Calculations
 
             tempS = tempS + "The required Reinforcement is As_req = " & System.Math.Round(As_req, 3) & " " + myI.UnitA + ControlChars.NewLine
             Dim resTT As String
-            ' The report row always shows cm², while the text log uses myI.UnitA.
-            resTT = "<row><c><x v='" + lstr(6217) + "A'/><s v='s,req'/><x v=' = " & System.Math.Round(As_req, 3) & " cm'/><e v='2'/></c></row>"
+            ' The report row and the text log both use myI.UnitA.
+            resTT = "<row><c><x v='" + lstr(6217) + "A'/><s v='s,req'/><x v=' = " & System.Math.Round(As_req, 3) & " " + myI.UnitA + "'/></c></row>"
             MyXML.MyRow.Add(resTT)
             Resulted = True
         End Sub
@@ -230,9 +230,9 @@ Partial Module MOD_RCsolver_Calculations
             Mez = Return_MedZ(MyCE, 1)
 
             ' The top is Sections(1) with load index 1, and its result is stored in
-            ' As_required_start. The bottom call below writes Calcs_Resulted again, so after both
-            ' calls it only reflects the bottom section.
-            Calc_As_col_req(MyCE.Sections(1), MyCE.As_required_start, Calc_progress_S_Column_top, MyI, MyCode, Calcs_Resulted, MyXML, Ned, Mey, Mez, MyCE.Column_Reinf_Type, False)
+            ' As_required_start. After both calls Calcs_Resulted reflects both sections.
+            Dim Top_Resulted As Boolean
+            Calc_As_col_req(MyCE.Sections(1), MyCE.As_required_start, Calc_progress_S_Column_top, MyI, MyCode, Top_Resulted, MyXML, Ned, Mey, Mez, MyCE.Column_Reinf_Type, False)
             ' The bottom log starts fresh here and does not keep anything from the top log.
             Calc_progress_S_Column_bot = " " & ControlChars.NewLine
             Calc_progress_S_Column_bot += "Bottom Column Calculations" & ControlChars.NewLine
@@ -250,6 +250,7 @@ Partial Module MOD_RCsolver_Calculations
             ' The bottom is Sections(0) with load index 0, and its result is stored in
             ' As_required_End.
             Calc_As_col_req(MyCE.Sections(0), MyCE.As_required_End, Calc_progress_S_Column_bot, MyI, MyCode, Calcs_Resulted, MyXML, Ned2, Mey2, Mez2, MyCE.Column_Reinf_Type, False)
+            Calcs_Resulted = Calcs_Resulted And Top_Resulted
 
             Dim As_req_MAX As Double
             'Calculate the max of the start and end 
