@@ -163,7 +163,7 @@ Partial Module MOD_RCsolver_Calculations
             Dim VE_1_bot As Double = Return_VE1(MyCE, 0)
             Dim VE_2_bot As Double = Return_VE2(MyCE, 0)
             Dim Naxial_bot As Double = Return_Ned(MyCE, 0) ' Find the axial force
-            Dim MEdz_bot As Double = Return_MedZ(MyCE, 0)
+            Dim MEdz_bot As Double = Return_MedY(MyCE, 0)
 
             ' Perform shear verification for bottom section
             Calculate_Shear_Reinforcement_for_Column_Section(MyCE.Sections(0), Calc_progress_S_Column_Shear_Bot, MyXML, MyCode, MyI, RNorm(1), VE_2_bot, VE_1_bot, Naxial_bot, 1, MEdz_bot)
@@ -272,14 +272,15 @@ Partial Module MOD_RCsolver_Calculations
 
             ' ALWAYS ASSUME THE CAP WILL BE REINFORCING, 
             Dim ASw As Double = Return_Asw(MyCE, TempS, MyI, MyXML)
-            ' With steel present the cap takes the larger of the steel and concrete resistance.
+            ' With steel present the cap takes the larger of the steel and concrete resistance,
+            ' limited by the strut capacity VRD_max_T.
             If ASw > 0 Then
                 ' check the steel strength is declared
                 Dim Endofsub As Double
                 ' Capcity of steel
                 Dim VRD_s As Double = VR_Steel(ASw, Endofsub, MyCE.Sh, D, MyI)
                 Dim Rho_min As Double = Return_pw_min(MyCE, TempS, MyI, MyXML)
-                Return Max(VRD_s, VRD_C)
+                Return Min(Max(VRD_s, VRD_C), VRD_max_T)
             End If
 
             Return Temp_VRD_min ' If ASw = 0 then use the minimum shear resistance.
@@ -399,7 +400,7 @@ Partial Module MOD_RCsolver_Calculations
             ' CAPACITY OF THE STEEL FRAME
             If OptTreatAsSlab = False Then
                 ASw = Return_Asw(MyCE, TempS, MyI, MyXML)
-            ElseIf MyCE.Sh > 0 Or MyCE.Sv > 0 Then
+            ElseIf MyCE.Sh > 0 And MyCE.Sv > 0 Then
                 ' For slabs the link area is the vertical bar area times Bf over the vertical
                 ' spacing Sv. The steel capacity below still uses Sh as the spacing.
                 ASw = MyCE.Rv.Ast * MyCE.Bf / MyCE.Sv  ' use ast from rebar, spacing from vertical
@@ -546,11 +547,11 @@ Partial Module MOD_RCsolver_Calculations
             ' Calculate the  mean value of the axial tensile strength of the concrete.
             Dim Temp As Double
 
-            ' The test uses the converted Fck, while the lower branch uses the raw Fc. Example: 30
+            ' The test and the lower branch both use the converted Fck. Example: 30
             ' gives 0.3 x 30^(2/3), about 2.90, and Fcm 68 gives 2.12 x ln(7.8), about 4.35.
             If Fck < 50 Then
                 ' Calculate mean tensile strength.
-                Temp = 0.3 * (MyCE.Sections(0).Fc) ^ (2 / 3)
+                Temp = 0.3 * (Fck) ^ (2 / 3)
             Else
                 ' Calculate mean tensile strength for 50MPa or above.
                 Temp = 2.12 * Log(1 + Fcm / 10)
@@ -579,9 +580,9 @@ Partial Module MOD_RCsolver_Calculations
                        ByRef tempCode_kt As Double,
                        ByRef tempCode_acc As Double) As Double
 
-            ' Unlike Return_Fcd_Slab_with_string, kt is not applied here, so the two give the same
-            ' value only when kt is 1. For example, acc 0.85, Fc 30 and g 1.5 give 17.0.
-            Return Round(tempCode_acc * MyCE.Sections(Section_index).Fc / tempCode_g, 3)
+            ' As in Return_Fcd_Slab_with_string, kt is applied here, so the two give the same
+            ' value. For example, kt 1, acc 0.85, Fc 30 and g 1.5 give 17.0.
+            Return Round(tempCode_kt * tempCode_acc * MyCE.Sections(Section_index).Fc / tempCode_g, 3)
 
 
         End Function
@@ -593,7 +594,7 @@ Partial Module MOD_RCsolver_Calculations
                         ByRef tempCode_acc As Double,
                         ByRef MyXML As MyXML_Result) As Double
 
-            ' kt is applied here but not in Return_Fcd_Slab, which Return_K_Slab uses. The value
+            ' kt is applied here as in Return_Fcd_Slab, which Return_K_Slab uses. The value
             ' is rounded to 3 decimals before it is reported and returned.
             Dim Fcd As Double = tempCode_kt * tempCode_acc * MyCE.Sections(Section_index).Fc / tempCode_g
 
