@@ -665,6 +665,7 @@ Partial Module MOD_RCsolver_Calculations
     ''' converted but never snapped.
     ''' </summary>
     Public Sub ModifyUnits_RcSolver(ByRef U As UnitConversion, ByRef DoRound As Boolean, ByVal OptResetBarsToStandard As Boolean)
+        On Error Resume Next
         For Each MyCS As ConcreteSection In Sections_Beams
             MyCS.ModifyUnits(U, DoRound)
             If OptResetBarsToStandard Then
