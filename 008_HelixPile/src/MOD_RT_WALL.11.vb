@@ -62,7 +62,7 @@ Partial Module MOD_RT_WALL
                                 If R.RL(j).xp(0) = L2X Then
                                     ' Soil is sampled 0.01 beyond the base's right edge rather
                                     ' than on the edge itself.
-                                    EndX += 0.01
+                                    EndX = R.x(0) + R.B + 0.01
                                     If UseCustomLineMode Then
                                         ' The equivalent boring must be rebuilt at the sample x
                                         ' before SVE and SoilAt_XYZ are called below.
@@ -142,7 +142,7 @@ Partial Module MOD_RT_WALL
                                         If R.RL(j).xp(i) > L1X Then
                                             Pr -= lenI
                                         End If
-                                        thisSoil = SoilAt_XYZ(MyN, EndX, R.RL(j).yp(i), ST, MyB, MyW, MySoils, tempusercode, Nothing, DS, Nothing, Nothing, Nothing, P3.Slabs, P3, 0.0)
+                                        thisSoil = SoilAt_XYZ(MyN, L1X, R.RL(j).yp(i), ST, MyB, MyW, MySoils, tempusercode, Nothing, DS, Nothing, Nothing, Nothing, P3.Slabs, P3, 0.0)
                                         thisSoil.c *= ucF
                                         ' Drive method 1 uses at-rest Ko = 1 - sin(phi); any other
                                         ' value uses Coulomb Ka with a vertical back (pi/2) and
@@ -180,7 +180,7 @@ Partial Module MOD_RT_WALL
                                         Pr = SVE(P3.Slabs, MyN, StartX, R.RL(j).yp(i), GWT.Z, Z1, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False, P3)
                                         thisSoil = SoilAt_XYZ(MyN, StartX, R.RL(j).yp(i), ST, MyB, MyW, MySoils, tempusercode, Nothing, DS, Nothing, Nothing, Nothing, P3.Slabs, P3, 0.0)
                                         KRER = 1.0 - Math.Sin(thisSoil.FR * Math.PI / 180.0)
-                                        thisSoil.c *= 1.0 / ucF
+                                        thisSoil.c *= ucF
                                         If ST.Resist_PressureMethod = 1 Or ST.Resist_PressureMethod = 3 Then
                                             Dim rFA As Double = 0.0
                                             If ST.UseWallFRP Then
@@ -225,7 +225,7 @@ Partial Module MOD_RT_WALL
                                         Pr = SVE(P3.Slabs, MyN, L2X, R.RL(j).yp(i), GWT.Zexc, Z1, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False, P3)
                                         If R.RL(j).xp(i) < EndX Then Pr -= lenI
                                         thisSoil = SoilAt_XYZ(MyN, L2X, R.RL(j).yp(i), ST, MyB, MyW, MySoils, tempusercode, False, DS, False, False, False, P3.Slabs, P3, 0.0)
-                                        thisSoil.c *= 1.0 / ucF
+                                        thisSoil.c *= ucF
                                         If ST.Drive_PressureMethod = 1 Then
                                             KRER = 1.0 - Math.Sin(thisSoil.FR * Math.PI / 180.0)
                                             I_Pr = Pr * KRER
