@@ -59,6 +59,7 @@ Partial Module MOD_RT_WALL
 
                         If ModMain.SoilAt_XYZ(MyN, R.RL(j).xp(I), R.RL(j).yp(I), MyST, MyB, MyWi, MySoils, tempUserCode, False, DS, UseCustomLineMode, Nothing, Nothing, P3.Slabs, P3, 0.0).FR > 0 Then 'solo se ho un Fr>0 ho attrito negativo 2012.06.27
                             Frai = MyW.SpLI(I).Fr(MyN)
+                            Br = MyW.SpLI(I).R(MyN)
                             Spi = R.RL(j).sxi(I, MyN)
 
                             If MyST.UseWallFRA = True Then
@@ -421,16 +422,18 @@ Partial Module MOD_RT_WALL
 
                                 x0 = (R.RL(j).xp(i + 1) + R.RL(j).xp(i)) * 0.5
                                 xR_Drive = x0
+                                MyDxi = Xc - x0
+                                If DR_Side = 1 Then MyDxi = x0 - Xc
                                 a1 = (R.RL(j).yp(i + 1) + R.RL(j).yp(i)) * 0.5
                                 'Peso della loc
                                 Swall = (R.RL(j).sy(i, MyN) + R.RL(j).sy(i + 1, MyN)) * 0.5 * yr
                                 ' Swall is the trapezoid average of sy times yr. For example, sy
                                 ' of 20 and 30 over yr = 2 gives 50.
                                 Nrisi += Swall
-                                Mris += Swall * (Xc - x0)
+                                Mris += Swall * (MyDxi)
                                 tNres_Soil += Swall
                                 ' This breakdown uses the absolute lever arm, while Mris keeps the
-                                ' sign of Xc - x0. A segment beyond Xc therefore lowers Mris but
+                                ' sign of MyDxi. A segment beyond Xc therefore lowers Mris but
                                 ' raises tMres_SoilY.
                                 tMres_SoilY += Swall * Math.Abs(Xc - x0)
 
@@ -444,15 +447,15 @@ Partial Module MOD_RT_WALL
                                 If R.UseDriveAtBackEdge = False Then
                                     Nrisi += Uc2_i
                                     Nrisi += Uloadi
-                                    Mris += Uc2_i * (Xc - x0)
-                                    Mris += Uloadi * (Xc - x0)
+                                    Mris += Uc2_i * (MyDxi)
+                                    Mris += Uloadi * (MyDxi)
                                     tNres_Water += Uc2_i
-                                    tMres_WaterY += Uc2_i * (Xc - x0)
+                                    tMres_WaterY += Uc2_i * (MyDxi)
                                 Else
                                     Nrisi += Uc2_i
-                                    Mris += Uc2_i * (Xc - x0)
+                                    Mris += Uc2_i * (MyDxi)
                                     tNres_Water += Uc2_i
-                                    tMres_WaterY += Uc2_i * (Xc - x0)
+                                    tMres_WaterY += Uc2_i * (MyDxi)
                                 End If
 
                                 ' Wave pressure counts as resisting when it pushes down on a face
@@ -573,7 +576,7 @@ Partial Module MOD_RT_WALL
                                         Mris += Sdr * (a2 - Yc)
 
                                         tFXres_SoilX += Sdr
-                                        tMres_SoilX += Sdr * (a1 - Yc)
+                                        tMres_SoilX += Sdr * (a2 - Yc)
                                     End If
 
                                 Else
@@ -661,6 +664,9 @@ Partial Module MOD_RT_WALL
 
                                         FXris += Uloadi
                                         Mris += Uloadi * (a1 - Yc)
+
+                                        FXris += Uflowi
+                                        Mris += Uflowi * (a1 - Yc)
 
                                         tFXres_Water += Ui_c2
                                         tMres_WaterX += Ui_c2 * (a1 - Yc)
