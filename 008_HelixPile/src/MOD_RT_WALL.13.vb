@@ -39,7 +39,7 @@ Partial Friend Module MOD_RT_WALL
         Dim a0 As Double = Math.Min(ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y)
         ' Example: Sact 3 and SpaceH 2 give pact 1.5. A zero SpaceH gives an infinite or NaN
         ' factor rather than an exception.
-        Dim pact As Double = R.Sact / R.SpaceH, ppass As Double = R.Spass / R.SpaceH, pAP As Double = R.WidthH / R.WidthH
+        Dim pact As Double = R.Sact / R.SpaceH, ppass As Double = R.Spass / R.SpaceH, pAP As Double = R.WidthH / R.SpaceH
 
         Try
 
@@ -116,8 +116,8 @@ Partial Friend Module MOD_RT_WALL
                                 ' DELTA changes only when UseWallFRA is set; otherwise it keeps
                                 ' its last value, which starts at zero.
                                 If ST.UseWallFRA Then
-                                    DELTA = Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(i).frj(L_))
-                                    Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(i).frj(L_ + 1))
+                                    DELTA = 0.5 * (Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(i).frj(L_)) +
+                                    Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(i).frj(L_ + 1)))
 
                                 End If
                                 '----------------------------------------------soil LOADS-----------------------------------------------------------------------------------------------------
@@ -163,7 +163,7 @@ Partial Friend Module MOD_RT_WALL
                                             Mres_SoilXY_LOC += ALFA * System.Math.Abs(Xc - CEN_X)
                                         End If
                                     Else
-                                        If R.RL(i).yp(L_) <= a0 Then
+                                        If R.RL(i).yp(L_) < a0 Then
                                             DX = ppass * DX
 
                                         End If
