@@ -244,7 +244,7 @@ Partial Module MOD_RT_WALL
         Dim i As Integer, AYP() As Double
         Dim INTERSECT As Boolean
         Dim Total As Double = ZERO
-        Inter_ClosedPath_MultiYatX(R.x, R.y, AYP, x, False)
+        INTERSECT = Inter_ClosedPath_MultiYatX(R.x, R.y, AYP, x, False)
         If INTERSECT = True Then
             Dim NB As Integer
             If UseYLimB Then
@@ -345,7 +345,7 @@ Partial Module MOD_RT_WALL
         ElseIf Nct = 1 Then
             sig_V = (ytopSVE - Y) * MySoils(MyB.MyLayers(1).LayerIndx).gT / EL
             If ELW < ytopSVE And Y < ELW Then sig_V = sig_V - (ytopSVE - ELW) * (MySoils(MyB.MyLayers(1).LayerIndx).gT - MySoils(MyB.MyLayers(1).LayerIndx).gD) / EL
-            If ELW < Y Then sig_V = sig_V - (Y - ELW) * (MySoils(MyB.MyLayers(1).LayerIndx).gT - MySoils(MyB.MyLayers(1).LayerIndx).gD) / EL
+            If ELW < Y Then sig_V = sig_V - (ytopSVE - Y) * (MySoils(MyB.MyLayers(1).LayerIndx).gT - MySoils(MyB.MyLayers(1).LayerIndx).gD) / EL
             sig_V = sig_V - u
         Else
             Dim Ztop As Double
