@@ -101,7 +101,7 @@ Partial Module MOD_RT_WALL
                     Zstr = Math.Min(Stg.SurfaceL(istr).Y, R.RL(i).yp(0))    'BEARING SURFACE
                     Stg.SurfaceL(istr).Y = Zstr
                     FlowZero = 1.0#
-                ElseIf QBearing.x(0) >= (MyWi.X = MyWi.W) Then
+                ElseIf QBearing.x(0) >= (MyWi.X + MyWi.W) Then
                     Xstr = MyWi.X + MyWi.W
                     istr = 0
                     Zstr = Math.Min(Stg.SurfaceR(0).Y, R.RL(i).yp(0))    'BEARING SURFACE
@@ -168,7 +168,7 @@ Partial Module MOD_RT_WALL
             Zstr = Stg.SurfaceL(istr).Y    'BEARING SURFACE
             FlowZero = 1.0#
             tYieldI = tYieldI * FlowZero
-        ElseIf QBearing.x(0) >= (MyWi.X = MyWi.W) Then
+        ElseIf QBearing.x(0) >= (MyWi.X + MyWi.W) Then
             Xstr = MyWi.X + MyWi.W
             istr = 0
             Zstr = Stg.SurfaceR(0).Y    'BEARING SURFACE
@@ -215,6 +215,7 @@ Partial Module MOD_RT_WALL
         P1.X = Xstr
 
         QBearing.IsSurface = True
+        bsurf = QBearing.IsSurface
         Select Case DS.BaseShearDistributionApproach
 
 
@@ -309,6 +310,7 @@ Partial Module MOD_RT_WALL
                     For j = 0 To iend
                         If R.RL(i).sy(j, MyN) > 0.0# Then
                             lowerbound = Math.Max(j - 1, 0)
+                            Exit For
                         End If
                     Next
                 End If
@@ -316,6 +318,7 @@ Partial Module MOD_RT_WALL
                     For j = iend - 1 To 0 Step -1
                         If R.RL(i).sy(j, MyN) > 0.0# Then
                             upperbound = Math.Min(j + 1, iend)
+                            Exit For
                         End If
                     Next
                 End If
@@ -359,7 +362,7 @@ Partial Module MOD_RT_WALL
                 For k = 0 To RT.RL.GetUpperBound(0)
                     ' Only RT layers that are not at the base and face the bearing side receive
                     ' loads.
-                    If RT.RL(k).xp IsNot Nothing AndAlso RT.RL(k).IsAtBot(0) = False Then
+                    If RT.RL(k).xp IsNot Nothing AndAlso RT.RL(k).IsAtBot IsNot Nothing AndAlso RT.RL(k).IsAtBot(0) = False Then
                         If RT.RL(k).xDir(0) = BearingSide Then
                             Select Case DS.GravityWallDistributionImpactApproachLEM
 
@@ -374,7 +377,7 @@ Partial Module MOD_RT_WALL
                                     ' to take that node's Poisson factor.
                                     Dim jj = MOD_Walls.Find_iAtEL(MyW.RES.EL, P1.Y)
                                     '##############################
-                                    tYieldI_Fac = MyW.nPoissonJ(jj)
+                                    tYieldI_Fac = MyW.nPoissonJ(Math.Max(jj, 0))
                                     tyieldJ = FlowZero * MOD_DeepCalculator.DeepCalculatorSimple.SH_StripLoad(QBearing, MyN, P1, tYieldI_Fac, bsurf, Stg, MyWi, DS, False, QBearing.CutOffAboveElevation, P3, 0) * PerpMulFac
                                     ' The load goes to RT's layer point, not to MyW's node arrays.
                                     RT.RL(k).qx(j, MyN) += tyieldJ
@@ -449,6 +452,7 @@ Partial Module MOD_RT_WALL
         P1.X = Xstr
 
         QBearing.IsSurface = True
+        bsurf = QBearing.IsSurface
         Select Case DS.BaseShearDistributionApproach
 
 
