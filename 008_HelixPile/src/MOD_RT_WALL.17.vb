@@ -102,7 +102,7 @@ Partial Module MOD_RT_WALL
                         Dim INts As New NODE
                         If VectorLineSegmentIntersect(INTP, theta, SP1, SP2, INts, Not thetaDipRad = 0) Then
                             Xint = ireg
-                            Z = INts.Z
+                            Z = INts.Y
                             Exit For
                         End If
                     End If
@@ -122,7 +122,7 @@ Partial Module MOD_RT_WALL
                         Dim INts As New NODE
                         If VectorLineSegmentIntersect(INTP, theta, SP1, SP2, INts, Not thetaDipRad = 0) Then
                             Xint = ireg
-                            Z = INts.Z
+                            Z = INts.Y
                             Exit For
                         End If
                     End If
@@ -260,7 +260,6 @@ Zeroload:
             XreturnEL = SUR.x(0)
             tantheta = +Math.Tan(thetaDipRad)
             Za = SUR.z(1, MyN)
-            If Za <= Zsurf Then GoTo Zeroload
             Zsurf = MyST.WallBottomActive
             If Za <= Zsurf Then GoTo Zeroload
             SURFAT = MyST.GetSurfaceELright()
