@@ -141,7 +141,7 @@ Partial Module MOD_RT_WALL
 
         If iR_base >= 0 Then
 
-            If RR_mat(0).Mx < 0 Then
+            If RR_mat(0).Mx > 0 Then
                 cap = "Right side reinforcement at EL. " & System.Math.Round(MyWres.RES.EL(iCritL), 3)
                 OkR = RCobj.OptimizeConcreteSection(RO_R, False, ConcreteCodes(DS.ConcCodeIndex), DS.ConcCodeIndex, noO, DS.ProjectInfo, 0, False, FSr, RR_mat, MinB, MaxB, P3.RebarSteel, P3.Concrete, cap, DS.SizeStandard, False, False, 1, -1, -1, False)
             End If
@@ -164,7 +164,7 @@ Partial Module MOD_RT_WALL
 
 
         If OkR Then
-            Call R.SetReinforcementSetFromReinforcementLayer(iR_base, RO_L.RSbot(0), RO_L.Bf)
+            Call R.SetReinforcementSetFromReinforcementLayer(iR_base, RO_R.RSbot(0), RO_R.Bf)
             RSEC.RebarSets(iR_base) = R.RebarSets(iR_base).clone
 
         End If
@@ -617,10 +617,11 @@ Partial Module MOD_RT_WALL
         ' Walls of Type 14 draw their segmental blocks when active.
         If R.Type = 14 And IsActiveB Then
             Dim MyPenI As New Pen(Color.DarkGray)
-            MyPen.DashStyle = Drawing2D.DashStyle.Dash
+            MyPenI.DashStyle = Drawing2D.DashStyle.Dash
             For Each B As SegmentalBlock In R.Blocks
                 B.Draw(g, MyPenI, Xo, Yo, MyG)
             Next
+            MyPenI.Dispose()
         End If
 
         ' The outline is drawn after the blocks so it stays on top.
@@ -704,6 +705,11 @@ Partial Module MOD_RT_WALL
             Draw_RetainingDrainageGalleries(g, MyG, Xo, Yo, R, CurrXwall)
 
         End If
+
+        MyPen.Dispose()
+        MyFont.Dispose()
+        mybrush.Dispose()
+        GP.Dispose()
 
     End Sub
 End Module
