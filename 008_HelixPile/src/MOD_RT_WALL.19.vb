@@ -103,10 +103,10 @@ Partial Module MOD_RT_WALL
                         g.DrawRectangle(System.Drawing.Pens.Black, RECT)
 
                         If DS IsNot Nothing Then
-                            If DS.Staging(0).S(MyN).Water.UseCustomSurface Then
+                            If DS.Staging(Windex).S(MyN).Water.UseCustomSurface Then
                                 ' With a custom water surface the level is read at the span's
                                 ' midpoint, so each span can show a different level.
-                                ywRSX = Y_water(MyN, DS.Staging(0).S(MyN).Water, 0.5 * (MyXval(i) + MyXval(i + 1)), DS.Staging(Windex).MyWall.X)
+                                ywRSX = Y_water(MyN, DS.Staging(Windex).S(MyN).Water, 0.5 * (MyXval(i) + MyXval(i + 1)), DS.Staging(Windex).MyWall.X)
                             End If
                             ' The water line is drawn only inside the box, at or below BaseELev
                             ' and strictly above FIllBot.
@@ -121,6 +121,7 @@ Partial Module MOD_RT_WALL
                         End If
 
                     Next
+                    MyPN.Dispose()
                 End If
 
             Catch ex As Exception
@@ -169,6 +170,7 @@ Partial Module MOD_RT_WALL
                     g.DrawLine(linePEN, xP, yp, xP2, yp2)
                 End If
             Next
+            linePEN.Dispose()
 
         Next G1
 
@@ -375,7 +377,6 @@ Partial Module MOD_RT_WALL
                     Text1 = Chr(65 + i)
                     Dim p1 As Integer = i - 1
                     If i = 0 Then p1 = j2
-                    If i = j1 - 1 Then p1 = 0
                     xt = xP + ARCRAD * Cos((R.RL(i).an(0) + R.RL(p1).an(0)) / 2)
                     yt = yp - 10 * Sin((R.RL(i).an(0) + R.RL(p1).an(0)) / 2)
                     g.DrawString(Text1, MyFont, RLSol, xt, yt)
@@ -522,9 +523,7 @@ Partial Module MOD_RT_WALL
                                     g.DrawLine(RLPEN, xP1, yp1, xP2, yp2)
                                     xP1 = Xo + (R.RL(j).xp(i) - MyG.Xmin) * ScaleX - Math.Abs(R.RL(j).sxj(i, MyN)) * SCLDraw * R.RL(j).xDir(i)
                                     g.DrawLine(RLPEN, xP2, yp2, xP1, yp2)
-                                    ' In this branch the next segment starts from this point's sxi
-                                    ' offset, not from the sxj end of the step.
-                                    xP1 = xP2
+                                    ' The next segment starts from the sxj end of the step.
                                     yp1 = yp2
                                     If ncont = MAXnum Then
                                         xDX2 = Xo + (R.RL(j).xp(i) - MyG.Xmin) * ScaleX
@@ -554,5 +553,9 @@ Partial Module MOD_RT_WALL
 
             End Try
         End If
+        RLPEN.Dispose()
+        MyFont.Dispose()
+        RLSol.Dispose()
+        RLSol9.Dispose()
     End Sub
 End Module
