@@ -411,6 +411,7 @@ Partial Module MOD_RT_WALL
 
                                 End If
                                 AngX = AngA
+                                bAngSet = False
                                 For iJ = iW + 1 To iRTtopLeft
                                     AngMax = FindAnglefromX(R.x(iJ), R.y(iJ), R.x(iW - 1), R.y(iW - 1))
                                     If AngMax > AngX Then
