@@ -28,8 +28,8 @@ Partial Module MOD_RT_WALL
                 ' = 4, SCLY = 20 and Yo = 50 the point lands at y = 170. CInt throws if the result
                 ' leaves the Int32 range, and nothing in this method catches it.
                 Y1 = CInt(Yo + (MyG.Ymax - RL.yp(k)) * SCLY)
-                ' Abs is applied after Max, so with sxi = -5 and sxj = 2 the first offset uses 2.
-                X1 = CInt(Xo + (RL.xp(k) - MyG.Xmin) * SCLX - Abs(Max(RL.sxi(k, MyN), RL.sxj(k, MyN))) * SCLDRAW * RL.xDir(k))
+                ' The first offset uses sxi, the value shown by its arrow.
+                X1 = CInt(Xo + (RL.xp(k) - MyG.Xmin) * SCLX - Abs(RL.sxi(k, MyN)) * SCLDRAW * RL.xDir(k))
 
                 Dim CountbyLine As Integer = 0
                 If RL.xDir(k) Then
@@ -299,6 +299,11 @@ Partial Module MOD_RT_WALL
 
 
         Catch ex As Exception
+        Finally
+            Mypen.Dispose()
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            MyBrushF.Dispose()
         End Try
     End Sub
 
