@@ -191,6 +191,10 @@ Partial Module MOD_RT_WALL
             Catch ex As Exception
             End Try
         End If
+        Myp.Dispose()
+        myFont.Dispose()
+        myBrush.Dispose()
+        myBrushF.Dispose()
 
     End Sub
     ''' <summary>
