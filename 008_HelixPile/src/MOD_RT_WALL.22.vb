@@ -112,6 +112,10 @@ Partial Module MOD_RT_WALL
 
         End If
 
+        MyPen.Dispose()
+        MyFont.Dispose()
+        MyBrushF.Dispose()
+        MyBrushText.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one line's water diagram with a caller-supplied angle and scales; MyBrushF is used as
@@ -269,6 +273,10 @@ Partial Module MOD_RT_WALL
             End Try
         End If
 
+        MyPen.Dispose()
+        MyFont.Dispose()
+        MyBrushF.Dispose()
+        MyBrushText.Dispose()
     End Sub
 
     ''' <summary>
@@ -326,9 +334,9 @@ Partial Module MOD_RT_WALL
 
                 'show for start
                 If val(0, MyN) <> 0 Then
-                    ' The start value is labelled only when at least one extreme was found at a
-                    ' later point.
-                    If iImin > 0 Or iImax > 0 Then
+                    ' Skipped when the first point already carries the min or max label, so the
+                    ' same value is not written twice.
+                    If iImin <> 0 And iImax <> 0 Then
                         i = 0
                         y = Yo + (MyG.Ymax - RL.yp(i)) * MyG.ScaleY - val(0, MyN) * SCLdraw * Math.Sin(B)
                         x = Xo + (RL.xp(i) - MyG.Xmin) * MyG.ScaleX - val(0, MyN) * SCLdraw * Math.Cos(B)
