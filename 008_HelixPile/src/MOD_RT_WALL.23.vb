@@ -76,10 +76,9 @@ Partial Module MOD_RT_WALL
                             ' against xDir by |value| * SCLDraw. Example: Xo = 10, xp = 3, Xmin =
                             ' 0, ScaleX = 20, uFlow = 2, SCLDraw = 5, xDir = 1 gives 70 - 10 = 60.
                             Yp1 = Yo + (MyG.Ymax - R.RL(i).yp(Z)) * SCLy
-                            ' The first point of this branch is offset by Abs(Max(uFlow, sxj)),
-                            ' while every later point uses Abs(uFlow) only; the xDir(0) < 0 branch
-                            ' uses uFlow alone even for its first point.
-                            Xp1 = Xo + (R.RL(i).xp(Z) - MyG.Xmin) * SCLx - (Abs(Max(R.RL(i).uFlow(Z, MyN), R.RL(i).sxj(Z, MyN))) * SCLDraw * R.RL(i).xDir(Z))
+                            ' The first point of this branch is offset by Abs(uFlow), like every
+                            ' later point and like the xDir(0) < 0 branch.
+                            Xp1 = Xo + (R.RL(i).xp(Z) - MyG.Xmin) * SCLx - (Abs(R.RL(i).uFlow(Z, MyN)) * SCLDraw * R.RL(i).xDir(Z))
                             '***************************************************************************
                             Dim NLN2 As Integer = 0
                             If R.RL(i).xDir(Z) <> 0 Then
@@ -240,6 +239,10 @@ Partial Module MOD_RT_WALL
 
             End Try
         End If 'MyG.ReverseY = True 		
+        MyPEN.Dispose()
+        MyFont.Dispose()
+        MySolidBrush.Dispose()
+        MySolidBrushP.Dispose()
     End Sub
     Public Sub Draw_MinMaxVals_RT_Line(ByRef g As Graphics, ByRef MyN As Integer,
                                        ByRef RL As RT_Line,
@@ -317,9 +320,9 @@ Partial Module MOD_RT_WALL
             'start and end point
             '***********************************
             If showStartEnd = True Then
-                ' The start label appears only when one of the extremes lies past index 0; if both
-                ' are at index 0 or absent, it is left out.
-                If (val(0, MyN) <> 0 AndAlso ((i_min > 0) Or (i_max > 0))) Then
+                ' The start label appears only when neither extreme is at index 0, so that point
+                ' is never labelled twice.
+                If (val(0, MyN) <> 0 AndAlso ((i_min <> 0) And (i_max <> 0))) Then
                     Z = 0
 
                     U = Yo + (MyG.Ymax - RL.yp(Z)) * MyG.ScaleY - ((val(0, MyN) * SCLdraw) * Sin(MyBeta))
@@ -458,6 +461,10 @@ Partial Module MOD_RT_WALL
 
             End Try
         End If 'MyG.ReverseY = True
+        MyPEN.Dispose()
+        MyFont.Dispose()
+        MySolidBrush.Dispose()
+        MySolidBrushP.Dispose()
     End Sub
 
     Public Function Set_RT_Wall_ResultScale(ByRef MyN As Integer,
@@ -551,7 +558,7 @@ Partial Module MOD_RT_WALL
 
 
             '*******************************************
-            MarginX = xL - Min(ST.SurfaceL(0).X, MyI.Left)
+            MarginX = xL - Max(ST.SurfaceL(0).X, MyI.Left)
             ' The horizontal margin is the smaller of the free space left of the wall (up to the
             ' nearer of the first left surface point and the project left bound) and the free
             ' space right of it.
