@@ -62,6 +62,7 @@ Partial Module MOD_RT_WALL
                 ' Dashed grey reference line from the first to the last point along the wall
                 ' back; the load diagram is drawn offset from it.
                 g.DrawLine(MyPenGR, x1, y1, xR, yR)
+                MyPenGR.Dispose()
                 x1 = xR
                 y1 = yR
 
@@ -99,9 +100,9 @@ Partial Module MOD_RT_WALL
                         xL = x1
                         yL = y1
                         If Show_MinMax = True Then
-                            ' The label at the first point shows QLx, while the arrow above
-                            ' shows qx.
-                            stringaloadingx = Math.Round(R.MyResults.BackRT(MyN).QLx(iP, 0), 3)
+                            ' The label at the first point shows qx, as the arrow above
+                            ' does.
+                            stringaloadingx = Math.Round(R.MyResults.BackRT(MyN).qx(iP, 0), 3)
                             g.DrawString(stringaloadingx, MyFontText, solidBrush, xL, yL)
                         End If
                     End If
@@ -220,6 +221,10 @@ Partial Module MOD_RT_WALL
             End Try
 
         End If
+        MyPen.Dispose()
+        MyFontText.Dispose()
+        solidBrush.Dispose()
+        solidBlackBrush.Dispose()
 
     End Sub
 
@@ -256,12 +261,9 @@ Partial Module MOD_RT_WALL
             'INIZIALIZZO AL PRIMO PUNTO
             iP = 0
             y1 = Yo + (MyG.Ymax - RL.yp(iP)) * SCLY
-            ' The first point applies Max before Abs, so it takes the algebraically larger
-            ' value rather than the larger magnitude. For example, vali = -8 and valj = -3
-            ' give Max = -3 and an offset of 3 * SCLDRAW pixels.
+            ' The first offset uses vali, the value shown by its arrow and label.
             x1 = Xo + (RL.xp(iP) - MyG.Xmin) * SCLX -
-                                        Math.Abs(Math.Max(vali(iP, MyN),
-                                        valj(iP, MyN))) * SCLDRAW * RL.xDir(iP)
+                                        Math.Abs(vali(iP, MyN)) * SCLDRAW * RL.xDir(iP)
             'DEVE ESSERE RIFERITO AL PRIMO DELLA SPEZZATA !!!!!!!!!!!!!!!!!
             'if ANCHE PER GLI ARROW
             Counter = 0
