@@ -287,6 +287,7 @@ Partial Module MOD_RT_WALL
                                     BV = -(DS.Staging(iw).Wres.RES.M(I, MyN) / DS.Staging(iw).Wres.S)
 
                                     W1 = System.Math.Min(BV, W1)
+                                    S1 = System.Math.Max(BV, S1)
 
                                     If ModMain.Show_CapacityM = True AndAlso DS.Staging(iw).RT_Wal.Type <> RT_WAll_Type.RC_WALL_for_BE Then
                                         W1 = System.Math.Min(W1, -DS.Staging(iw).Wres.RES.MultL(I, MyN) / DS.Staging(iw).Wres.S)
@@ -297,17 +298,18 @@ Partial Module MOD_RT_WALL
                                     End If
 
                                 Next
-                                ' Envelopes replace the range built from the per-node values
-                                ' instead of widening it.
+                                ' Envelopes widen the range built from the per-node values.
                                 If ModMain.Show_Envelopes = True Then
-                                    W1 = -DS.Staging(iw).Wres.RES.MmaxP / DS.Staging(iw).Wres.S
-                                    S1 = -DS.Staging(iw).Wres.RES.MmaxN / DS.Staging(iw).Wres.S
+                                    W1 = System.Math.Min(W1, -DS.Staging(iw).Wres.RES.MmaxP / DS.Staging(iw).Wres.S)
+                                    S1 = System.Math.Max(S1, -DS.Staging(iw).Wres.RES.MmaxN / DS.Staging(iw).Wres.S)
 
                                 End If
-                                If ModMain.LangNumber <> 1 Then
-                                    U = "Moment " & U
-                                Else
-                                    U = "Momento " & U
+                                If DoneAx(JJ) = False Then
+                                    If ModMain.LangNumber <> 1 Then
+                                        U = "Moment " & U
+                                    Else
+                                        U = "Momento " & U
+                                    End If
                                 End If
 
 
@@ -362,10 +364,12 @@ Partial Module MOD_RT_WALL
                                     Next
 
                                 End If
-                                If ModMain.LangNumber <> 1 Then
-                                    U = "Shear " & U
-                                Else
-                                    U = "Taglio " & U
+                                If DoneAx(JJ) = False Then
+                                    If ModMain.LangNumber <> 1 Then
+                                        U = "Shear " & U
+                                    Else
+                                        U = "Taglio " & U
+                                    End If
                                 End If
 
                             Case 3
@@ -636,6 +640,7 @@ Partial Module MOD_RT_WALL
             Y3 = Y3 - 50
         Next
 
+        fb.Dispose()
 
     End Sub
     ''' <summary>
@@ -744,7 +749,7 @@ Partial Module MOD_RT_WALL
 
         Next
 
-
+        fb.Dispose()
 
     End Sub
 
