@@ -137,8 +137,8 @@ Partial Module MOD_RT_WALL
         StringToRT_wall = StringToRT_wall + (StIn.Length + 2)
 
 
-        ' From here on, any parse error is swallowed and the function returns the cursor as far as
-        ' it got. Fields not yet read keep their earlier values or defaults. Before this point, a
+        ' From here on, any parse error is passed on to the caller once caught below. Fields not
+        ' yet read keep their earlier values or defaults. Before this point, a
         ' missing separator makes Substring throw to the caller.
         Try
 
@@ -656,6 +656,7 @@ Partial Module MOD_RT_WALL
             End If
             iDv = iDv
         Catch ex As Exception
+            Throw
 
         End Try
 
