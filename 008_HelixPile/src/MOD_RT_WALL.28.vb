@@ -116,7 +116,7 @@ Partial Module MOD_RT_WALL
             End Try
             Try
                 For i = 0 To R.RebarSets.Count - 1
-                    R.RebarSets(i).Ast = Math.Round(R.REB(i).Ast, U.rA)
+                    R.RebarSets(i).Ast = Math.Round(R.RebarSets(i).Ast, U.rA)
                     R.RebarSets(i).R.D = Math.Round(R.REB(i).D, U.rDx)
                     R.RebarSets(i).R.Ast = Math.Round(R.RebarSets(i).R.Ast, U.rA)
 
