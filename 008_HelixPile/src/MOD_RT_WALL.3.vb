@@ -19,7 +19,7 @@ Partial Module MOD_RT_WALL
             n3 = R.RL(iii).sxi.GetUpperBound(0)
             If True Then
                 For jjj = 0 To n3 - 1
-                    If MyB.Nlayers > 1 AndAlso iLayer < MyB.Nlayers And jjj + 1 < n3 Then
+                    If MyB.Nlayers > 1 AndAlso iLayer < MyB.Nlayers And jjj + 1 <= n3 Then
                         ' Segments whose two ends are equal are never snapped.
                         If R.RL(iii).yp(jjj) > R.RL(iii).yp(jjj + 1) Then
                             ' On a falling segment, the next boundary must lie in (lower end,
@@ -70,7 +70,7 @@ Partial Module MOD_RT_WALL
         Dim iii As Integer
         Try
             Dim n1 = R.RebarSets.Count - 1
-            R.ResizeReinforcementSet(n1, False)
+            R.ResizeReinforcementSet(n, False)
 
             If n1 < n Then
                 For iii = n1 + 1 To n
@@ -163,6 +163,7 @@ Partial Module MOD_RT_WALL
             ' Rotation is about (X1, Y1), the origin of the layout above.
             Rotate_CoordinatesMult(XP, YP, X1, Y1, ang)
         End If
+        mypen.Dispose()
 
     End Sub
     Public Sub Set_RT_WallBaseUserLines(ByRef R As RT_Wall)
@@ -374,8 +375,8 @@ RECHECKR:
                     '           Soil is at a horizontal boundary
                     '------------------------------------------------------------
                     If R.RL(jjj).yp(0) = R.RL(jjj).yp(PT1) Then
-                        R.RL(jjj).ci(iii) = S3.c * DS.ProjectInfo.ConvC
-                        R.RL(jjj).cj(iii) = S3.c * DS.ProjectInfo.ConvC
+                        R.RL(jjj).ci(iii) = S3.c / CocConv
+                        R.RL(jjj).cj(iii) = S3.c / CocConv
                         R.RL(jjj).fri(iii) = S3.FR
                         R.RL(jjj).frj(iii) = S3.FR
 
@@ -610,7 +611,7 @@ RECHECKR:
                 ' The last point of every line loses sxj. Right of W.RES.x, the first point also
                 ' loses sxi. Otherwise, end values are cleared only where sveb is zero.
                 R.RL(jjj).sxj(NNN, n) = 0
-                If x <= W.RES.x Then
+                If XL <= W.RES.x Then
                     If R.RL(jjj).sveb(0, n) = 0 Then
                         R.RL(jjj).sxj(0, n) = 0
                     End If
