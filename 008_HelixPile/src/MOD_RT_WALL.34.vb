@@ -26,6 +26,7 @@ Partial Module MOD_RT_WALL
                     ' MATindex must be a valid index into Soils.
                     Dim B = New SolidBrush(Soils(zz.MATindex).Color)
                     DrawFillPath(g, Xp, Yp, MyG, Xo, Yo, B, Pens.Black)
+                    B.Dispose()
                 End If
             Next
         End Sub
@@ -395,8 +396,8 @@ Partial Module MOD_RT_WALL
                     Else
                         If MyL.IsAtBot(0) Then 'Is base platform
                             Dim XL1 = x(0)
-                            ' For a base platform line the ramp ends at x(0)+xp(0), not at x(0)+B.
-                            Dim XR1 = XL1 + MyL.xp(0)
+                            ' For a base platform line the ramp ends at xp(0), not at x(0)+B.
+                            Dim XR1 = MyL.xp(0)
                             For i = 0 To j
                                 'No seaside; Interpolate linearly
                                 MyL.uWave(i, MyN) = Find_VALinBetweenX(MyL.xp(i), XL1, uWaveL, XR1, uWaveR)
@@ -491,7 +492,7 @@ Partial Module MOD_RT_WALL
         Public Sub AdjustWavePressuresForNonVerticalWallLeftSide(ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef ST As Stage)
             'run through the uWaveL lines and * by the ratio (total pressure/vertical pressure)to find pressures act on the vertical line.
             Dim PTestLeft1 As Int32 = FindBrearingFacePTLeft(MyN)
-            If PTestLeft1 > 0 Then
+            If PTestLeft1 >= 0 Then
                 Dim iPTleft = RL(PTestLeft1).xp.GetUpperBound(0)
                 Dim testxp = RL(PTestLeft1).xp(iPTleft)
                 Dim testyp = RL(PTestLeft1).yp(iPTleft)
@@ -586,6 +587,7 @@ Partial Module MOD_RT_WALL
                     ' EL is set to the elevation of the highest-index non-zero entry for the
                     ' stage.
                     EL = MyW.RES.EL(i)
+                    uWaveLMax = u1(i, MyN)
                     Return uWaveLMax
                 End If
             Next i
