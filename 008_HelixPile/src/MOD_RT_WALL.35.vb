@@ -284,7 +284,7 @@ Partial Module MOD_RT_WALL
 
             Dim Xl, El As Double
             Xl = NewW.x(0)
-            El = Xl + NewW.RL(nP).xp(0)
+            El = NewW.RL(nP).xp(0)
 
             Dim U1i, U2i, U1j, U2j As Double
             ' Base-line pressures for stage MyN only are interpolated between the start of the
