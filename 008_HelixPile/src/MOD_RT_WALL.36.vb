@@ -566,13 +566,19 @@ Partial Module MOD_RT_WALL
 
         End Sub
 
+        Private Shared Function ParseXmlDouble(ByVal s As String) As Double
+            Dim v As Double
+            If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, v) Then Return v
+            Return CDbl(s)
+        End Function
+
         Sub WriteToXML(ByRef w As System.Xml.XmlWriter, ByRef ID As String, Optional GENNAME As String = "DrainageGallery")
             w.WriteStartElement(GENNAME)
             w.WriteAttributeString("ID", ID)
 
 
             ' The doubles are written as text with the default conversion of the current culture.
-            ' ReadFromXML parses them back the same way.
+            ' ReadFromXML tries the invariant culture first, then the current one.
             w.WriteElementString("x", x)
             w.WriteElementString("y", y)
             w.WriteElementString("r", r)
@@ -589,11 +595,11 @@ Partial Module MOD_RT_WALL
             For Each n As Xml.XmlNode In wn
                 Select Case n.LocalName
                     Case "x"
-                        x = n.InnerText
+                        x = ParseXmlDouble(n.InnerText)
                     Case "y"
-                        y = n.InnerText
+                        y = ParseXmlDouble(n.InnerText)
                     Case "r"
-                        r = n.InnerText
+                        r = ParseXmlDouble(n.InnerText)
 
                     Case "xBase"
                         ReadDoubleListFromXML(n, xBase)
