@@ -573,7 +573,7 @@ Shape1:
                                                 xmin = Math.Min(R.RL(i).xp(0), R.RL(i).xp(K))
                                                 If L.X >= xmin And L.X <= xmax Then
                                                     Dim m As Double = (R.RL(i).yp(K) - R.RL(i).yp(0)) / (R.RL(i).xp(K) - R.RL(i).xp(0))
-                                                    If Math.Round((L.X - R.RL(i).xp(0)) * m, 3) = Math.Round(yp1) Then
+                                                    If Math.Round(R.RL(i).yp(0) + (L.X - R.RL(i).xp(0)) * m, 3) = Math.Round(yp1, 3) Then
 
                                                         For j = 0 To K - 1
                                                             If R.RL(i).xp(j) <= L.X And R.RL(i).xp(j + 1) >= L.X Then
@@ -610,7 +610,7 @@ Shape2:
                                             If L.X >= xmin And L.X <= xmax Then
                                                 Dim m As Double = (R.RL(i).yp(K) - R.RL(i).yp(0)) / (R.RL(i).xp(K) - R.RL(i).xp(0))
 
-                                                If Math.Round((L.X - R.RL(i).xp(0)) * m, 3) = Math.Round(L.Z(MyN)) Then
+                                                If Math.Round(R.RL(i).yp(0) + (L.X - R.RL(i).xp(0)) * m, 3) = Math.Round(L.Z(MyN), 3) Then
 
                                                     For j = 0 To K - 1
                                                         If R.RL(i).xp(j) <= L.X And R.RL(i).xp(j + 1) >= L.X Then
