@@ -39,7 +39,7 @@ Partial Module MOD_RT_WALL
 
     Public Sub Calc_RT_Wall_SelfW(ByRef R As RT_Wall, ByRef W As Double, ByRef Xc As Double, ByRef Yc As Double,
                                     ByRef gWall As Double, ByRef MyI As ProjectInformation, ByRef Xwall As Double)
-        ' Any exception is swallowed, so outputs keep whatever was assigned before the failure.
+        ' Any exception is passed on to the caller; outputs may hold values assigned before the failure.
         Try
             If R.Type = 14 Then
                 W = SegmentalBlock.WeightAndCentroid(R.Blocks, Xc, Yc, MyI)
@@ -71,10 +71,13 @@ Partial Module MOD_RT_WALL
                 ' A grillage keeps WidthH/SpaceH of the solid weight, e.g. 0.5/2 = 0.25.
                 W = W * (R.WidthH / R.SpaceH)
             End If
+            If Double.IsNaN(W) OrElse Double.IsInfinity(W) Then
+                Throw New ArithmeticException("Wall self weight is not a finite value.")
+            End If
 
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
