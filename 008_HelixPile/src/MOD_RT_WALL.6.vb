@@ -111,10 +111,10 @@ Partial Module MOD_RT_WALL
         'possibility of zero moment at front foot and zero sigma at front toe is possible.
         If eXX < -LBDisp / 6 Then
             If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    Eccentricity from wall centroid X is smaller than -B/6 due to large resisting forces. Set to -B/6 to permit computations, eXX.init = " & Math.Round(eXX, 3))
+            If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Eccentricity from wall centroid X is smaller than -B/6 due to large resisting forces. Set to -B/6 to permit computations, eXX.init = " & Math.Round(eXX, 3))
             ' Clamping to -B/6 keeps the eccentricity inside the middle-third trapezoid formulas
             ' for large resisting moments.
             eXX = -LBDisp / 6
-            If MyXML IsNot Nothing Then MyXML.Add_SimpleText("Eccentricity from wall centroid X is smaller than -B/6 due to large resisting forces. Set to -B/6 to permit computations, eXX.init = " & Math.Round(eXX, 3))
         End If
 
         If MyScratch IsNot Nothing Then MyScratch.WriteMSG("    Eccentricity from wall centroid X: eXX = B / 2 - (Mres - Mdr) / Nres = " & Math.Round(eXX, 3))
