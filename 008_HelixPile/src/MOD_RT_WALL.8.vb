@@ -41,10 +41,10 @@ Partial Module MOD_RT_WALL
                 For i = 0 To R.RL.GetUpperBound(0)
                     If R.RL(i).xp Is Nothing = False And R.RL(i).IsAtBot Is Nothing = False Then
 
-                        j = R.RL(i).xp.GetUpperBound(0) - 1
+                        j = R.RL(i).xp.GetUpperBound(0)
 
                         q = FindAnglefromX(R.RL(i).xp(j), R.RL(i).yp(j), R.RL(i).xp(0), R.RL(i).yp(0))
-                        ' q is the angle of the chord from the second-to-last point back to the
+                        ' q is the angle of the chord from the last point back to the
                         ' first; |cos q| projects the sloped resistance onto the horizontal and
                         ' equals 1 for a level line.
                         SumQ = Math.Abs(Math.Cos(q))
@@ -793,11 +793,11 @@ Partial Module MOD_RT_WALL
                 Next
 
                 'take stem Conc
-                AreaM = R.Th * Math.Abs(xA2 - R.x(0)) * gConc
-                SumPosM = SumPosM + AreaM * 0.5 * Math.Abs(xA2 - R.x(0))
+                AreaM = R.Tt * Math.Abs(R.x(0) + R.B - xA2) * gConc
+                SumPosM = SumPosM + AreaM * 0.5 * Math.Abs(R.x(0) + R.B - xA2)
 
                 'take calc section stem conc
-                AreaM = R.Th * Math.Abs(xA1 - R.x(0)) * gConc
+                AreaM = R.Tt * Math.Abs(R.x(0) + R.B - xA1) * gConc
                 SumPosArea = SumPosArea + AreaM
 
                 'FZsurcharge
