@@ -374,6 +374,10 @@ Partial Module MOD_RT_WALL
                             ' Each segment from iw to iw + 1 loads its two end nodes for stage
                             ' MyN.
                             If R.RL(i).xp(0) <> R.RL(i).xp(j) Then
+                                Dim q0(j) As Double
+                                For iw = 0 To j
+                                    q0(iw) = R.RL(i).qy(iw, MyN)
+                                Next iw
                                 For iw = 0 To j - 1
                                     xRL1 = R.RL(i).xp(iw)
                                     yRL1 = R.RL(i).yp(iw)
@@ -415,12 +419,11 @@ Partial Module MOD_RT_WALL
                                     If q <> 0 Then
                                         qy1 = q / Math.Abs(xRL1 - xRL2)  '/ ancho_elemento
                                         qy2 = q / Math.Abs(xRL1 - xRL2)   'carga lineal
-                                        ' These are plain assignments, not sums. A node shared by
-                                        ' two segments keeps the later segment's value, and when
-                                        ' several footings load the same line, the last nonzero
-                                        ' one stays.
-                                        R.RL(i).qy(iw, MyN) = qy1  'carga lineal
-                                        R.RL(i).qy(iw + 1, MyN) = qy2  'carga lineal
+                                        ' This footing's values are added to what the line held
+                                        ' before it (q0), so several footings add up. A node shared
+                                        ' by two segments keeps the later segment's value.
+                                        R.RL(i).qy(iw, MyN) = q0(iw) + qy1  'carga lineal
+                                        R.RL(i).qy(iw + 1, MyN) = q0(iw + 1) + qy2  'carga lineal
                                     End If
 
 
@@ -581,6 +584,10 @@ Partial Module MOD_RT_WALL
                 If RL.xp IsNot Nothing AndAlso RL.IsAtBot IsNot Nothing Then
                     j = RL.xp.GetUpperBound(0)
                     If RL.xp(0) <> RL.xp(j) Then
+                        Dim q0(j) As Double
+                        For i = 0 To j
+                            q0(i) = RL.qy(i, MyN)
+                        Next i
                         For i = 0 To j - 1
                             xRL1 = RL.xp(i)
                             yRL1 = RL.yp(i)
@@ -609,8 +616,8 @@ Partial Module MOD_RT_WALL
                             If q <> 0 Then
                                 qy1 = q / Math.Abs(xRL1 - xRL2)  '/ ancho_elemento
                                 qy2 = q / Math.Abs(xRL1 - xRL2)   'carga lineal
-                                RL.qy(i, MyN) = qy1  'carga lineal
-                                RL.qy(i + 1, MyN) = qy2  'carga lineal
+                                RL.qy(i, MyN) = q0(i) + qy1  'carga lineal
+                                RL.qy(i + 1, MyN) = q0(i + 1) + qy2  'carga lineal
                             End If
 
 
