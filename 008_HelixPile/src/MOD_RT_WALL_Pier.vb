@@ -521,8 +521,7 @@ Partial Module MOD_RT_WALL
                     DY = P3.Struts(ZI).BM.bf / CFT
                     Ipile = P3.Struts(ZI).BM.Ixx / CFT_torsion
                 End If
-            End If
-            If P3.Struts(ZI).BM.Type = OptionsBMcrossSection.TypeSection.RectTubular Then
+            Else
                 DX = P3.Struts(ZI).BM.D / CFT : DY = DX
                 Ipile = P3.Struts(ZI).BM.Ixx / CFT_torsion
             End If
