@@ -444,10 +444,10 @@ Module MOD_Redesign
             ' Below 8.185 nothing is written for the bars. Instead, default bars are assigned to R
             ' itself, so this call changes the object it writes.
             If MyI.UnitSystem > 1 Then
-                R.WL_MinBar = RebarFrom(Rebars, "D10")
+                R.WL_MinBar = RebarFrom(Rebars, "D14")
                 R.WL_MaxBar = RebarFrom(Rebars, "D28")
-                R.SLB_MinBar = RebarFrom(Rebars, "D6")
-                R.SLB_MaxBar = RebarFrom(Rebars, "D11")
+                R.SLB_MinBar = RebarFrom(Rebars, "D10")
+                R.SLB_MaxBar = RebarFrom(Rebars, "D20")
             Else
                 R.WL_MinBar = RebarFrom(Rebars, "#6")
                 R.WL_MaxBar = RebarFrom(Rebars, "#11")
@@ -767,8 +767,8 @@ Module MOD_Redesign
                     Re = vbYes
                 End If
                 If Re = vbYes Then
-                    ' Any exception from the slab redesign is caught. Without prompts it is
-                    ' dropped, and MSSGS stays empty for this support.
+                    ' Any exception from the slab redesign is caught. Without prompts its
+                    ' message is placed in MSSGS for this support.
                     Try
                         Dim Sup As New Support_New
                         Dim slabCI As Integer = DS(nDES).ConcCodeIndex
@@ -790,6 +790,8 @@ Module MOD_Redesign
                     Catch ex As Exception
                         If OptAskToContinueB Then
                             MsgBox(ex.ToString, MsgBoxStyle.OkOnly, MyProgName & ": CONCRETE REDESIGN ERROR")
+                        Else
+                            MSSGS = "Concrete slab redesign error for support " & iSPo & ": " & ex.Message & vbCrLf
                         End If
                     End Try
                 End If
@@ -1057,10 +1059,10 @@ Module MOD_Redesign
                     SL_Index(j) = MyW.RES.SlabIndex(i)
                 End If
                 For k = 0 To LSTG
-                    ' Stages are checked in order, and the scan for this node stops at the first
-                    ' stage where the node lies outside the active wall range. Later stages are
-                    ' not examined for it.
-                    If MyW.RES.EL(i) > ST(k).WallTopActive OrElse MyW.RES.EL(i) < ST(k).WallBottomActive Then Exit For
+                    ' Stages are checked in order, and a stage where the node lies outside the
+                    ' active wall range is skipped for that node. Later stages are still
+                    ' examined for it.
+                    If MyW.RES.EL(i) > ST(k).WallTopActive OrElse MyW.RES.EL(i) < ST(k).WallBottomActive Then Continue For
                     If MyW.RES.MultL(i, k) <> 0 Then
                         s = MyW.RES.M(i, k) / MyW.RES.MultL(i, k)
                         ' The ratio records start at 0, so only a positive moment-to-capacity
@@ -1206,10 +1208,9 @@ Cont:
                 ' False is passed for both prompt flags, so no dialogs are shown during a batch
                 ' redesign.
                 RedesignSupport(P3.DesignSections, nDES, ListIndex(iSp), False, MSSG, False, P3, AutomaticallySelect)
-                ECHO = ECHO & "Support " & SPT(iSp) & " optimization results: " & vbCrLf
+                ECHO = ECHO & "Support " & ListIndex(iSp) & " optimization results: " & vbCrLf
                 ECHO = ECHO & MSSG & vbCrLf
             Next
-            ECHO = ECHO & MSSG
 
             For iSp = 0 To DS.Supports.Count - 1
                 ' After the sections, each tieback with a negative WallIndexEnd gets a
@@ -1276,10 +1277,9 @@ Cont:
             For iSp = 0 To eiTmax
                 MSSG = ""
                 RedesignSupportSingleDS(DS, ListIndex(iSp), False, MSSG, False, P3, MyTiebacks, MyStruts, nDES, AutomaticallySelect)
-                ECHO = ECHO & "Support " & SPT(iSp) & " optimization results: " & vbCrLf
+                ECHO = ECHO & "Support " & ListIndex(iSp) & " optimization results: " & vbCrLf
                 ECHO = ECHO & MSSG & vbCrLf
             Next
-            ECHO = ECHO & MSSG
 
             ' Tieback fixed lengths are redesigned after the sections, against MyTiebacks and this
             ' DS only.
@@ -1492,7 +1492,7 @@ Cont:
                 Dim FF As New FRM_OptimizeSlabsSelect(intList, RTot, strlist)
                 ' The index comes back through MyVAL. A negative value means no choice, and the
                 ' wall is left as it was.
-                Dim po As Integer = intList(FF.MyVAL)
+                Dim po As Integer = If(FF.MyVAL >= 0, intList(FF.MyVAL), -1)
 
                 If po >= 0 Then
                     ' The change goes to the shared wall section, so every design section that
