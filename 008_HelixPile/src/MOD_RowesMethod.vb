@@ -116,9 +116,9 @@ Module MOD_RowesMethod
                         SvC = MyW.SvR(CInt(H_SoilClayProfile_i), MyN)
                     End If
 
-                    ' The clay charts read this ratio. For example, H = 4 and D = 6 give 0.6.
+                    ' The clay charts read this ratio. For example, H = 6 and D = 4 give 0.6.
                     ' Interpolateclay returns 1 above 0.8 and treats anything below 0.6 as 0.6.
-                    hp = D / (D + H)
+                    hp = H / (D + H)
                     Dim N_StabNo As Double
 
                     ' SvC is the vertical stress at the active wall bottom. Su = 50 over SvC = 125
