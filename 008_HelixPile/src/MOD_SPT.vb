@@ -1238,7 +1238,7 @@ L123:       FileClose(nFile)
                     SetElasticityAtElevationSPTvalue = Soil_EST_E_RandolphNSPT(nn1, 0.4, Project3D.GeneralInfo.UnitSystem)
 
                 Case Is = 5 'mudstone - bedrock
-                    If MySL.Name.ToLower.Contains("mudstone") Or MySL.RockExactType = 3 Or MySL.Description.Contains("mudstone") Then
+                    If MySL.Name.ToLower.Contains("mudstone") Or MySL.RockExactType = 3 Or MySL.Description.ToLower.Contains("mudstone") Then
                         SetElasticityAtElevationSPTvalue = Soil_EST_E_Mudstone(nn1, Project3D.GeneralInfo.UnitSystem)
                     End If
 
@@ -1446,7 +1446,7 @@ L123:       FileClose(nFile)
                 ' * 14 / 28 = 32.5. N of 30 or more gives 15.
                 FUT = 15 + 35 * (30 - nSPT) / 28
             ElseIf nSPT < 2 Then
-                FUT = 35
+                FUT = 50
             End If
 
             Return FUT
