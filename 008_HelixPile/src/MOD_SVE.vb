@@ -33,12 +33,12 @@ Module MOD_SVE
             EB = o.z - o.L
 
             ' EL collects slice boundaries from the top downward, each layer top capped at o.z and
-            ' kept only between z and the column bottom EB. Liq holds, at the same position, the
+            ' zSUR and kept only between z and the column bottom EB. Liq holds, at the same position, the
             ' layer index of the slice below each boundary. Contains keeps equal elevations from
             ' producing zero-thickness slices.
             For i = ZNegInd To ZToInd
                 Dim zp#
-                zp = Math.Min(B.MyLayers(i).EL, o.z)
+                zp = Math.Min(Math.Min(B.MyLayers(i).EL, o.z), zSUR)
                 If (zp >= z And zp > EB) Then
                     If (Not EL.Contains(zp)) Then
                         EL.Add(zp)
@@ -679,6 +679,7 @@ Module MOD_SVE
             Else
                 Dim tmpBDS As New MOD_BoringClass.Boring(0, 0)
                 MyB.CopyTo(tmpBDS, False, False)
+                MOD_SoilZone.SoilZone.AdjustBoringForZones(tmpBDS, MyN, X, MySoils, DS.SoilZones)
                 Return MOD_SVE.SVE_BASE(MyN, X, Y, ELW, u, MyST, tmpBDS, MyW, AddWaterAboveY, MyU, MySoils, DS, R, p3)
             End If
         End If
@@ -945,7 +946,7 @@ Module MOD_SVE
                             Y = MyST.SurfaceL(i).Y + slope * (X - MyST.SurfaceL(i).X)
                             Return Y
                         ElseIf (MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X) Then
-                            If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).X) Then
+                            If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y) Then
                                 Y = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
                                 Return Y
                             End If
@@ -981,6 +982,7 @@ Module MOD_SVE
                         ' Inside the wall thickness, when both polylines meet at the same rounded
                         ' height, the wall top is raised to the right surface start if that is
                         ' higher.
+                        Y = MyW.Top
                         ER = MyST.SurfaceL.GetUpperBound(0)
                         If (Math.Round(MyST.SurfaceL(ER).Y, 3) = Math.Round(MyST.SurfaceR(0).Y, 3)) Then
                             Y = MyW.Top
@@ -1300,7 +1302,7 @@ Module MOD_SVE
                 ' R.y(1) equals R.y(2) and the second test holds. Point 3 is skipped when it lies
                 ' above the last left-polyline point.
                 If R.Type <> 14 Then
-                    If R.y(1) = R.y(2) And R.y(2) > MyW.X Then
+                    If R.y(1) = R.y(2) And R.x(2) > MyW.X Then
                         If R.y(3) <= p(NVX).Y Then
                             NVX += 1
                             ReDim Preserve p(NVX)
