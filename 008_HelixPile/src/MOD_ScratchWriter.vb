@@ -507,6 +507,10 @@ Module MOD_ScratchWriter
                     BT2 = Me.BatchReadFromStartToEnd(203)
                     DSindex = DSindex + 1
                     If BT1 = BT2 Then
+                        Try
+                            Me.BatchReadCalcString(BT1, TableData1, hasCalc1, tempFname1)
+                        Catch ex As Exception
+                        End Try
                         IOL1.WriteMSG("* Deep File " & DSindex & " batch test OK :" & tempFname1)
                     Else
                         Me.BatchReadCalcString(BT1, TableData1, hasCalc1, tempFname1)
@@ -571,6 +575,10 @@ Module MOD_ScratchWriter
                     BT2 = Me.BatchReadFromStartToEnd(203)
                     DSindex = DSindex + 1
                     If BT1 = BT2 Then
+                        Try
+                            Me.BatchReadCalcString(BT1, TableData1, hasCalc1, tempFname1)
+                        Catch ex As Exception
+                        End Try
                         IOL1.WriteMSG("* Deep File " & DSindex & " batch test OK :" & tempFname1)
                         ' The last row of CompletedB holds this run, with one zero-based column
                         ' per deep file; DSindex counts from 1. More blocks than columns raises an
