@@ -551,9 +551,9 @@ Module MOD_SegmentalBlock
 			g.DrawPath(MyPEN, curvedPath)
 		End Sub
 		''' <summary>
-		''' Relies on pt ending with the right-side points in SetCoordinates order: the bottom-right
-		''' corner, plus one more point for each right cope. With both right copes present, the last
-		''' three points are checked.
+		''' Relies on pt ending with the right-side points in SetCoordinates order: the top-right and
+		''' bottom-right corners, plus one more point for each right cope. With both right copes
+		''' present, the last four points are checked.
 		''' </summary>
 		Public Function RightSideXmin() As Double
 			'identifies minimum x on right hand side
@@ -563,7 +563,7 @@ Module MOD_SegmentalBlock
 			If CopeBottomR.HasCope Then nP = nP - 1
 
 			If CopeTopR.HasCope Then nP = nP - 1
-			For i As Integer = nP0 - 1 To nP Step -1
+			For i As Integer = nP0 - 1 To nP - 1 Step -1
 				minX = System.Math.Min(minX, pt(i).X)
 			Next i
 			Return minX
