@@ -83,20 +83,20 @@ Partial Module MOD_SegmentalLining
 
         'Utility functions
         ''' <summary>
-        ''' Offsets all segments to add the specified angle to the segment theta
+        ''' Offsets all segments to add the specified angle to the segment centre angle THETA_REF
         ''' </summary>
         ''' <param name="ANG_DEG"></param>
         Public Sub OffsetSegments(ByRef ANG_DEG As Double)
 
             For Each SEG_POS In SEGS
 
-                SEG_POS.THETA += ANG_DEG
+                SEG_POS.THETA_REF += ANG_DEG
 
                 ' Only one wrap is applied in each direction, so ANG_DEG should stay within
                 ' -360..360. Exactly 360 is kept, because the test is > rather than >=. For
                 ' example, 350 + 20 gives 10, and 10 - 30 gives 340.
-                If SEG_POS.THETA > 360 Then SEG_POS.THETA += -360
-                If SEG_POS.THETA < 0 Then SEG_POS.THETA = 360 + SEG_POS.THETA
+                If SEG_POS.THETA_REF > 360 Then SEG_POS.THETA_REF += -360
+                If SEG_POS.THETA_REF < 0 Then SEG_POS.THETA_REF = 360 + SEG_POS.THETA_REF
 
             Next
 
@@ -330,6 +330,7 @@ Partial Module MOD_SegmentalLining
             out.width = width
             out.TAPER_CIRCUMFERANCE_TYPE = TAPER_CIRCUMFERANCE_TYPE
             out.ConcMatIndex = ConcMatIndex
+            out.Category = Category
             Return out
         End Function
         Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
@@ -352,6 +353,7 @@ Partial Module MOD_SegmentalLining
             taperOffsetRight *= U.D
             taperVerticalEnd *= U.D
             taperVerticalStart *= U.D
+            width *= U.D
 
             If DoRound = True Then
                 HoneyCombOffset = Math.Round(HoneyCombOffset, U.rD)
