@@ -261,14 +261,12 @@ Partial Module MOD_SegmentalLining
         ''' <returns>A list of segmental rings.</returns>
         Public Shared Function GenerateSegmentalRingsRectTyp(ByRef D As Double, ByRef t As Double, ByRef MyI As ProjectInformation, AngPreferred As Double, Optional Ldx As Double = -1) As List(Of SegmentalLining)
             Dim SG As New List(Of SegmentalLining)
-            ' CType rounds to the nearest integer, with halves going to the even value, rather
-            ' than truncating. At 67.5 degrees, 360 / 67.5 = 5.33 gives n = 5, but at 65 degrees,
-            ' 5.54 gives n = 6. A zero angle makes the quotient infinite, and the conversion
-            ' throws an OverflowException.
-            Dim n As Integer = CType(360.0R / AngPreferred, Integer)
+            ' The quotient is truncated to a whole number of segments. At 67.5 degrees,
+            ' 360 / 67.5 = 5.33 gives n = 5, and at 65 degrees, 5.54 also gives n = 5. A zero
+            ' angle makes the quotient infinite, and the conversion throws an OverflowException.
+            Dim n As Integer = CType(Math.Floor(360.0R / AngPreferred), Integer)
             ' This is the leftover angle given to the key. At 67.5 degrees, kA = 360 - 5 * 67.5 =
-            ' 22.5. When n was rounded up, kA is negative (65 degrees gives -30), and only the A
-            ' segment is returned.
+            ' 22.5. When the quotient is whole, kA is zero, and only the A segment is returned.
             Dim kA As Double = 360.0R - AngPreferred * n
             Dim Asg As New SegmentalLining(True)
             Asg = GenerateRectSegment(D, t, MyI, AngPreferred, Ldx)
