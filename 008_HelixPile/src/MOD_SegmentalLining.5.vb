@@ -67,10 +67,10 @@ Partial Module MOD_SegmentalLining
 
             Dim SecB2 As New SegmentalLiningPositioned(True)
 
-            CenterAng += Th_B1 / 2
+            CenterAng += Th_B2 / 2
             SecB2.SectionTag = B2.TAG
             SecB2.THETA_REF = CenterAng
-            SecB2.THETA = Th_B1
+            SecB2.THETA = Th_B2
             SecB2.NAME = "B2"
             SecB2.IsReversed = False
 
@@ -269,6 +269,9 @@ Partial Module MOD_SegmentalLining
 
 
             Dim OutMain = GenerateStartRingRectWithOneKeyTwoCountersQuickTapper(SG, D, Tdx, WidthDX, MyI, TaperDX, TaperType)
+            If OutMain Is Nothing Then
+                Return Nothing
+            End If
             '#####1#####################################################
             For Each B In MyBOLTS
                 ' The first bolt whose diameter matches BoltDiamDX at RoundDX decimals is used.
