@@ -81,7 +81,7 @@ Partial Friend Module MOD_SegmentalLining
             Try
                 rc_lining = P3.Linings(MySec.LiningId_final)
             Catch ex As Exception
-                myMSG &= "Tunnel lining section " & P3.Linings(MySec.LiningId_Initial).name & " is not concrete or not defined" & vbNewLine
+                myMSG &= "Final tunnel lining of section " & MySec.Name & " is not concrete or not defined" & vbNewLine
             End Try
             ' The diameter compared is 2r less twice the initial lining's heq. For example, r
             ' = 3.5 and heq = 0.3 give 7.0 - 0.6 = 6.4.
@@ -119,6 +119,11 @@ Partial Friend Module MOD_SegmentalLining
             Dim MySec As TunnelSection = TunnelSection.ReturnBasedOnTag(T.SectionTag, P3.TunnelSections)
             Dim RCL As Integer
             Dim SectionTunnelDdn As Double = MySec.r * 2
+            Dim InitialLiningT As Double = 0
+            If MySec.HAS_INITIAL_PROP Then
+                InitialLiningT = P3.Linings(MySec.LiningId_Initial).heq * 2
+            End If
+            SectionTunnelDdn -= InitialLiningT
             Dim WasCircular As Boolean
             ' Switches the instance to a circular clone added to the project. The original
             ' section stays in P3.TunnelSections.
@@ -135,7 +140,7 @@ Partial Friend Module MOD_SegmentalLining
                 'assign this section to the instance
                 T.SectionTag = NewSEC.Tag
                 RCL = MySec.LiningId_final
-                SectionTunnelDdn = NewSEC.r * 2
+                SectionTunnelDdn = NewSEC.r * 2 - InitialLiningT
                 WasCircular = True
             Else
                 RCL = MySec.LiningId_final
@@ -169,7 +174,7 @@ Partial Friend Module MOD_SegmentalLining
                     ' WasCircular is True once this instance points to its own clone, so that
                     ' clone's radius can be changed in place without touching other instances.
                     If WasCircular Then
-                        TunnelSection.ReturnBasedOnTag(T.SectionTag, P3.TunnelSections).r = TRT.D / 2
+                        TunnelSection.ReturnBasedOnTag(T.SectionTag, P3.TunnelSections).r = (TRT.D + InitialLiningT) / 2
                     Else
                         ' An originally circular section is never edited here. A clone with a
                         ' new tag is made instead, so other instances sharing the old section
@@ -179,11 +184,10 @@ Partial Friend Module MOD_SegmentalLining
                         NewSEC.Tag = TunnelSection.GetNextTag
                         NewSEC.SHAPE_TYPE = 0
                         NewSEC.Name = "New tunnel section"
-                        NewSEC.r = TRT.D / 2
+                        NewSEC.r = (TRT.D + InitialLiningT) / 2
                         P3.TunnelSections.Add(NewSEC)
                         'assign this section to the instance
                         T.SectionTag = NewSEC.Tag
-                        RCL = MySec.LiningId_Initial
                         WasCircular = True
                     End If
                     ChangedSectionDiameter = True
