@@ -219,6 +219,7 @@ Partial Module MOD_SegmentalLining
             ShieldLength *= U.L
 
             ' NumberOfPads, HasEPB and mFriction have no units and are not scaled.
+            NominalTorque *= U.M
             BreaktrhoughTorque *= U.M
             EPBpressure *= U.S
 
