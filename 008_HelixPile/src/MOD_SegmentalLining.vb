@@ -131,6 +131,9 @@ Partial Module MOD_SegmentalLining
             OUT.NAME = Me.NAME
             OUT.DIR = Me.DIR.Clone()
             OUT.POS = Me.POS.Clone()
+            OUT.DIR_EXIT = Me.DIR_EXIT.Clone()
+            OUT.POS_EXIT = Me.POS_EXIT.Clone()
+            OUT.RING_ROTATION_DEG = Me.RING_ROTATION_DEG
             OUT.EndRingIndex = Me.EndRingIndex
             OUT.EndRingTag = Me.EndRingTag
             OUT.STATION_POS = Me.STATION_POS
@@ -214,6 +217,8 @@ Partial Module MOD_SegmentalLining
                         NAME = n.InnerText
                     Case "TAG"
                         TAG = n.InnerText
+                    Case "RING_ROTATION_DEG"
+                        RING_ROTATION_DEG = n.InnerText
                     Case "TemplateTag"
                         TemplateTag = n.InnerText
                     Case "TemplateIndex"
