@@ -175,10 +175,10 @@ ExitPoint:
             If ST.EQ_Hexc = True Then EQI_Start = MyW.RES.iExc(MyN)
             Dim RightBoundaryP As Integer = MyW.Nd
             If ST.EQ_Hexc = True Then
-                ' Both branches leave EQI_Start equal to MyW.Nd, so the loops always cover points
-                ' 0 to Nd. A negative value exits before the arrays are resized, leaving the
+                ' With this option EQI_Start is the excavation index, so the loops cover points
+                ' 0 to that index. A negative value exits before the arrays are resized, leaving the
                 ' caller's arrays as they were.
-                EQI_Start = RightBoundaryP
+                EQI_Start = MyW.RES.iExc(MyN)
                 If EQI_Start < 0 Then GoTo NextNPoint
             End If
             ' ReDim without Preserve clears both arrays to zero, so the ignore option below
@@ -199,7 +199,7 @@ ExitPoint:
             Dim tempUB As Integer
             If DR_SIDE <= 0 Then
                 WettedDepth = Y_SurfaceNoWalls(MyW.X + MyW.RES.W, ST)
-                SurfaceElevAtWallRight = MyW.ReturnBottom
+                SurfaceElevAtWallRight = Y_SurfaceNoWalls(MyW.X + MyW.RES.W, ST)
                 RightBoundaryP = MyW.Nd
             Else
                 'The level of ST.GS and the level of the wall bottom is the same for all the walls in that stage condition no need to cycle on the walls to find it
@@ -351,7 +351,7 @@ SkipIt:
                         Case -1 'ACTIVE SIDE
                             If MyW.RES.EL(i) <= SurfaceElevAtWallRight Then
                                 'BE CAREFUL HERE TO CONFIRM THE ELEVATION where the soil parameter should be investigated ?????
-                                Dim tempKX As Double = SoilAt_XYZ(MyN, MyW.RES.X, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                                Dim tempKX As Double = SoilAt_XYZ(MyN, MyW.X + MyW.RES.W, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
                                 If tempKX < Kxmin Then
                                     PressWESTERGAARD = 0.0
                                     If OptRecordXML = True Then
