@@ -102,6 +102,7 @@ Partial Module MOD_Seismic
 
                 End If
             Catch ex As Exception
+                ECHOstring = ECHOstring & "* WARNING: wall seismic inertia effects could not be added: " & ex.Message & vbCrLf
 
             End Try
 
@@ -601,7 +602,7 @@ Partial Module MOD_Seismic
             myDFR = Math.Min(myDFR, myFRradLOCAL)
 
             resKp = (Math.Cos(beta + myFRradLOCAL - theta_eq) ^ 2) /
-                ((Math.Cos(beta) ^ 2) * (Math.Cos(theta_eq) ^ 2) * Math.Cos(myDFR - beta + theta_eq) * (1 - Math.Sqrt(Math.Sin(myFRradLOCAL + myDFR) * Math.Sin(myFRradLOCAL + myAsurLOCAL - theta_eq) / (Math.Cos(myDFR - beta + theta_eq) * Math.Cos(myAsurLOCAL - beta))) ^ 2))
+                ((Math.Cos(beta) ^ 2) * Math.Cos(theta_eq) * Math.Cos(myDFR - beta + theta_eq) * (1 - Math.Sqrt(Math.Sin(myFRradLOCAL + myDFR) * Math.Sin(myFRradLOCAL + myAsurLOCAL - theta_eq) / (Math.Cos(myDFR - beta + theta_eq) * Math.Cos(myAsurLOCAL - beta)))) ^ 2)
 
             ' A non-numeric result becomes 0.01, and the note goes to tempECHO.
             If Double.IsNaN(resKp) Then
