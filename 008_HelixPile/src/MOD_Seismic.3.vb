@@ -33,7 +33,8 @@ Partial Module MOD_Seismic
             Dim El_ExcNoWalls As Integer
             Dim Y_SoilTop As Double = MOD_SVE.Y_SurfaceNoWalls(MyW.RES.x, ST)
             El_ExcNoWalls = MyW.Find_iAtEL(Y_SoilTop)
-            El_ExcNoWalls = totalh = MyW.RES.Top - MyW.RES.L
+            El_ExcNoWalls = Math.Max(El_ExcNoWalls, 0)
+            totalh = MyW.RES.Top - MyW.RES.L
             El_WallBottom = MyW.RES.Nd
             NdW = El_WallBottom
 
@@ -83,7 +84,7 @@ Partial Module MOD_Seismic
                 '------------------------------------------------------------------------------
                 'soil at the left
                 For I = 0 To NdW
-                    SvT_TEMP = MyW.SvTL(I, MyN)
+                    SvT_TEMP = MyW.SvTL(I, MyN) - dH
                     c = MyW.SpLI(I).c(MyN) * N
                     Fr = MyW.SpLI(I).Fr(MyN) * M
                     If SvT_TEMP > 0 Then
@@ -164,7 +165,7 @@ Partial Module MOD_Seismic
                 '------------------------------------------------------------------------------
                 'soil at the right
                 For I = 0 To NdW
-                    ' On this side dH is taken off the total vertical stress before Keff is found.
+                    ' As on the left, dH is taken off the total vertical stress before Keff is found.
                     ' dH stays 0 when the soil surface is at or above the water level.
                     SvT_TEMP = MyW.SvTR(I, MyN) - dH
                     c = MyW.SpRI(I).c(MyN) * N
