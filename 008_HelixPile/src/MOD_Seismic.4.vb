@@ -173,8 +173,8 @@ Partial Module MOD_Seismic
             Try
 
                 ' Only flags 0, 1 and -1 are handled; any other value leaves the stage's seismic
-                ' arrays as they were. Exceptions from the chosen routine are swallowed, so
-                ' results can be partly written.
+                ' arrays as they were. An exception from the chosen routine is written to tempECHO
+                ' as a warning; results can then be partly written.
                 Select Case (ST.EQ_kFlag)
                     Case 0 : CALC_EQ_Wood_Impervious(MyN, DR_SIDE, MyW, ST, GWT, MyI, OptRecordXMl, MyXML)
                     Case 1 : CALC_EQ_Wood_Pervious(MyN, DR_SIDE, MyW, ST, GWT, MyI, OptRecordXMl, MyXML)
@@ -183,7 +183,7 @@ Partial Module MOD_Seismic
 
 
             Catch ex As Exception
-
+                tempECHO = tempECHO & MySpaceS & "* WARNING: Wood seismic pressures could not be calculated: " & ex.Message & vbCrLf
             End Try
         End Sub
         ''' <summary>
@@ -205,7 +205,7 @@ Partial Module MOD_Seismic
 
 
             Catch ex As Exception
-
+                tempECHO = tempECHO & MySpaceS & "* WARNING: Wood seismic pressures could not be calculated: " & ex.Message & vbCrLf
             End Try
         End Sub
         ''' <summary>
@@ -269,7 +269,7 @@ Partial Module MOD_Seismic
                 XSUR = Y_SurfaceNoWalls(MyW.RES.x, ST)
                 X = MyW.Find_iAtEL(XSUR)
                 ' Clamps X so a surface above the wall top starts at node 0; the right-side branch
-                ' does not clamp in this variant.
+                ' clamps the same way.
                 X = Math.Max(X, 0)
                 ' DeltaQ is the vertical stress gained between the ground-surface node X and node
                 ' Nd.
@@ -286,6 +286,7 @@ Partial Module MOD_Seismic
             ElseIf DR_SIDE = 1 Then ' search on right side
                 XSUR = Y_SurfaceNoWalls(MyW.RES.x + MyW.RES.W, ST)
                 X = MyW.Find_iAtEL(XSUR)
+                X = Math.Max(X, 0)
                 DeltaQ = (MyW.SvTR(Nd, MyN) - MyW.SvTR(X, MyN))
                 If OptRecordXML Then
                     MyXML.Add_SimpleEqual(GREEK_Sigma, "vTot.Bot", Math.Round(MyW.SvTR(Nd, MyN), 3), MyI.UnitS)
