@@ -61,7 +61,7 @@ Partial Module MOD_Seismic
                 Elsurf = Find_iAtEL(MyW, ST.SurfaceL(godown).Y)
             End If
 
-            MyGroundMsg = "Ground surface at EL= " & Math.Round(MyW.RES.EL(godown), 3) & MyI.UnitL
+            MyGroundMsg = "Ground surface at EL= " & Math.Round(MyW.RES.EL(Math.Max(Elsurf, 0)), 3) & MyI.UnitL
 
             ' In excavation mode, the loaded depth ends at the ground node of the chosen side
             ' instead of at the wall bottom.
@@ -328,6 +328,7 @@ Partial Module MOD_Seismic
                     ' Average pressure = thrust / height from the surface node to the base
                     ' node. Example: 144 / 5 = 28.8.
                     TTEQ = AREA_EQ / (MyW.RES.EL(gtop) - MyW.RES.EL(Elyi)) 'average seismic pressure
+                    If Double.IsNaN(TTEQ) OrElse Double.IsInfinity(TTEQ) Then Throw New DivideByZeroException()
                     tempECHO = tempECHO & MySpaceS & "* Averaged seismic pressure EQK.ave = " & Math.Round(AREA_EQ, 3) & "/H = " & Math.Round(TTEQ, 3) & MyI.UnitS & vbCrLf
                 Catch ex As Exception
                     TTEQ = 0
