@@ -35,6 +35,8 @@ Partial Module MOD_Seismic
             ' pointing more than 90 degrees away, also return.
             If Math.Cos(ST_Wall_Axy - ST_Axy) <= 0.1 Then
                 'angle too close to 90 degree, do not apply ax, az for this wall
+                ST.EQ_ax = tEQ_ax
+                ST.EQ_ay = tEQ_ay
                 Return
             End If
 
