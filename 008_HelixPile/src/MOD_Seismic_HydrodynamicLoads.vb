@@ -489,6 +489,7 @@ NextI1:
 
             MyST.EQ_B = 1
 
+            Dim ScaleAz As Boolean = (MyST.EQ_ax <> 0)
             If MyST.EQ_ax <> 0 Then
                 ' c must be taken from EQ_ax before EQ_ax is overwritten below. If EQ_ax is zero,
                 ' c = 1 and az is left unscaled.
@@ -504,7 +505,7 @@ NextI1:
 
             'these values of S are for example those listed in the NZ code.
             MyST.EQ_ax = Math.Round(MyST.EQ_aHbase * MyST.EQ_S * MyST.EQ_St * (Math.Max(b * a, 0.2)) * MyST.EQ_Gamma, 3)
-            MyST.EQ_az *= c
+            If ScaleAz Then MyST.EQ_az = c * MyST.EQ_ax Else MyST.EQ_az *= c
             MyST.EQ_az = Math.Round(MyST.EQ_az, 3)
         End Sub
         Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As Stage, ByRef MyU As Integer, ByVal SoilType As String) As Double
