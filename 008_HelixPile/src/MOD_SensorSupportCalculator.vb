@@ -148,11 +148,11 @@ Public Class SensorSupportResult
                         Dim SX = P3.WaleSections(A.WS_Index)
                         Dim BC As New SteelBeamCalculator
                         Dim XML As New MyXML_Result
-                        ' Axial force and shears are multiplied by NSI before the check, and
+                        ' Axial force, moments and shears are multiplied by NSI before the check, and
                         ' design capacity is Pa divided by NSI.
                         Dim NSI = A.MyWaler.RES(I_Stage).FS(ix)
                         BC.Mall_SteelBeam(SX.BM, SteelCodes(P3.DesignSections(0).MySteelCode), _
-                                          B, NSI * RE.P, P3.GeneralInfo.UnitSystem, RE.Mx, RE.Myy, False, SX.SteelMatIndex, XML, _
+                                          B, NSI * RE.P, P3.GeneralInfo.UnitSystem, NSI * RE.Mx, NSI * RE.Myy, False, SX.SteelMatIndex, XML, _
                                           NSI * RE.Vx, P3.GeneralInfo, NSI * RE.Vy, Nothing)
                         Dim NL = A.GetStartEndNodes(P3.NODES, P3.NODES_VAR, P3.WallPerimeters, P3.WaleSegments, True)
                         Dim DX = Node_Distance(NL(0), NL(1))
