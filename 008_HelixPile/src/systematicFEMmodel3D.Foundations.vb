@@ -208,8 +208,8 @@ Partial Class systematicFEMmodel3D
             Dim Iy As Double = eX.getIy
             Dim Iz As Double = eX.GetIz
             Dim Ar As Double = eX.getA
-            ' Iy = Iz = 1 gives J ≈ 1.414.
-            Dim J As Double = System.Math.Sqrt(Iy ^ 2 + Iz ^ 2)
+            ' Iy = Iz = 1 gives J = 2.
+            Dim J As Double = Iy + Iz
             Dim PilePoint1 As FEnode3D
             Dim PilePoint2 As FEnode3D
             ' Element end nodes are not set here. The caller positions the segments from the
