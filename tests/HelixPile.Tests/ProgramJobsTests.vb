@@ -776,4 +776,21 @@ Public Class ProgramJobsTests
         st.SetMaxValues()
         Assert.Equal(5.0, st.uMax, 9)
     End Sub
+
+    <Fact>
+    Public Sub StageBackfillCostIsItsInstallationPlusItsMaterialOnEverySum()
+        ' A stage whose backfill installation costs 100 and whose backfill material costs 50, with no
+        ' contamination surcharge: its backfill cost is 150, and summing the stages again keeps 150.
+        Dim ST As New List(Of MOD_StageClass.Stage) From {New MOD_StageClass.Stage, New MOD_StageClass.Stage}
+        Dim sc = ST(1).Cost_S
+        sc.Cexc_BackI = 100.0 : sc.Cexc_BackM = 50.0
+        ST(1).Cost_S = sc
+        Dim C As New MOD_COST.COST
+        C.C_EXC.MC = {1.0}
+        MOD_ProjectManagement.SUM_EXC_COSTS_1(ST, C)
+        Assert.Equal(150.0, ST(1).Cost_S.Cexc_Back, 9)
+        MOD_ProjectManagement.SUM_EXC_COSTS_1(ST, C)
+        Assert.Equal(150.0, ST(1).Cost_S.Cexc_Back, 9)
+        Assert.Equal(150.0, ST(1).Cost_S.CexcT, 9)
+    End Sub
 End Class
