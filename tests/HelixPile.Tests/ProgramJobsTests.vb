@@ -793,4 +793,24 @@ Public Class ProgramJobsTests
         Assert.Equal(150.0, ST(1).Cost_S.Cexc_Back, 9)
         Assert.Equal(150.0, ST(1).Cost_S.CexcT, 9)
     End Sub
+
+    <Fact>
+    Public Sub SlabBarTableKeepsItsHeaderAboveTheBarSets()
+        ' A slab with one X bar set (3 m) and one Y bar set (4 m): the table with headers has the
+        ' header row, then set 1 (X) and set 2 (Y).
+        HelixPileTests.MainWindow()
+        MOD_RC_Slab.SetDefaultSlabReinfStrings(MOD_RC_Slab.SlabReinforcementDescritions)
+        Dim x As New MOD_RC_Slab.Slab_Reinforcement With {.Group = 0, .L = 3.0}
+        Dim y As New MOD_RC_Slab.Slab_Reinforcement With {.Group = 2, .L = 4.0, .Is_X_direction = False}
+        Dim table(,) As String = Nothing
+        Dim slab As New MOD_RC_Slab.Slab_RC
+        slab.PopulateLongBarTable(table, {x, y}, True, Nothing)
+        Assert.Equal(2, table.GetUpperBound(1))
+        Assert.Equal("Set", table(0, 0))
+        Assert.Equal("Length (mm)", table(4, 0))
+        Assert.Equal("1", table(0, 1))
+        Assert.Equal("3000", table(4, 1))
+        Assert.Equal("2", table(0, 2))
+        Assert.Equal("4000", table(4, 2))
+    End Sub
 End Class
