@@ -588,7 +588,7 @@ Partial Module MOD_RC_Slab
                             Slab_Reinf(j).Points(1).X = Slab_Reinf(j).Points(0).X
 
                         End If
-                        Slab_Reinf(j).Distanse = Sections(1).S_x(0)
+                        Slab_Reinf(j).Distanse = Sections(1).S_add(0)
                         Slab_Reinf(j).Group = 4
                     Next
                 End If
