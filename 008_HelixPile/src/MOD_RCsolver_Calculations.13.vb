@@ -53,9 +53,15 @@ Partial Module MOD_RCsolver_Calculations
                     If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='d'/><s v='DL,right'/><x v=' = '/></c><f v='0'><n><x v='7.5'/></n><d><x v='γ'/><s v='RD'/></d></f><c><x v=' · '/></c><f v='0'><n><x v='h'/><s v='c'/></n><d><x v='K'/><s v='2'/></d></f><c><x v=' · (1 + 0.8 · v'/><s v='d'/><x v=') · '/></c><f v='0'><n><x v='f'/><s v='ctm'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & D_right_col & "'/></c></row>")
                 End If
             Next
-            ' The smaller end limit governs. An end with no matching column keeps D_right_col or
-            ' D_left_col at 0, and then D_max is 0.
-            D_max = Math.Min(D_left_col, D_right_col)
+            ' The smaller end limit governs. An end with no matching column keeps its limit at 0,
+            ' and then the other end's limit is taken.
+            If D_left_col = 0 Then
+                D_max = D_right_col
+            ElseIf D_right_col = 0 Then
+                D_max = D_left_col
+            Else
+                D_max = Math.Min(D_left_col, D_right_col)
+            End If
             If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='d'/><s v='DL,max'/><x v=' = " & D_max & "'/></c></row>")
         End Sub
         ''' <summary>
