@@ -685,4 +685,29 @@ Public Class DesignTests
         Assert.Equal(3000.0, CDbl(changes(0).MaterialE(0, 3000.0, 1, 0, changes)), 9)
         Assert.Equal(1500.0, CDbl(changes(0).MaterialE(2, 3000.0, 1, 0, changes)), 9)
     End Sub
+
+    <Fact>
+    Public Sub TwoWaySlabSpacesEachDirectionForItsOwnBar()
+        ' A two-way slab (Calculate_Provided_Reinf_slabs_Two_Way), 8 in thick with 0.75 in cover, ACI,
+        ' Mx 10 and Myy 12.5: the Y-Y bars (#5, Ry) take the same spacing whether the X-X bars are #5
+        ' or #6, and the larger #6 X-X bar alone spaces the X-X bars wider. The Y-Y spacing was sized
+        ' with the X-X bar's area and then stored and reported under the Y-Y bar.
+        HelixPileTests.NewProject()
+        MOD_Concrete.SetDefaultConcreteCodes()
+        Dim rc As New RCsolver
+        Dim cc = MOD_Concrete.ConcreteCodes(rc.CurrentConcreteCode)
+        Dim spaced = Function(barX As Integer) As MOD_RC_Slab.Slab_Section
+                         Dim sl As New MOD_RC_Slab.Slab_RC
+                         sl.Sections(0).h = 8 : sl.Sections(0).C = 0.75
+                         sl.Sections(0).Rx(0) = Rebars(barX) : sl.Sections(0).Ry(0) = Rebars(2)
+                         sl.Mx(1) = 10 : sl.Myy(1) = 12.5
+                         rc.Calculate_Provided_Reinf_slabs_Two_Way(sl, 0, "", 1.5, Project3D.GeneralInfo, New MyXML_Result, cc, Project3D.RebarSteel)
+                         Return sl.Sections(0)
+                     End Function
+        Dim same = spaced(2), mixed = spaced(3)
+        Assert.Equal("#5", same.Ry(0).Name)
+        Assert.Equal("#6", mixed.Rx(0).Name)
+        Assert.Equal(same.S_y(0), mixed.S_y(0), 9)
+        Assert.True(mixed.S_x(0) > same.S_x(0))
+    End Sub
 End Class
