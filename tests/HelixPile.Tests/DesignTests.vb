@@ -710,4 +710,15 @@ Public Class DesignTests
         Assert.Equal(same.S_y(0), mixed.S_y(0), 9)
         Assert.True(mixed.S_x(0) > same.S_x(0))
     End Sub
+
+    <Fact>
+    Public Sub BeamShearAtTheCriticalDistanceIsReadOffTheShearDiagram()
+        ' EC8 beam middle section (Calc_shear_reinf_beam_one_section_EC8): the shear 0.5 from the end
+        ' of a 3 long beam with 10 there and -5 at the far end lies on the straight diagram,
+        ' 10 - 15 x 0.5 / 3 = 7.5, and 0.5 from the far end it is -2.5. The drop over that length,
+        ' 2.5, was taken as the shear at the first end.
+        Dim rc As New RCsolver
+        Assert.Equal(7.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(10.0, -5.0, 0.5, 3.0), 9)
+        Assert.Equal(2.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(-5.0, 10.0, 0.5, 3.0), 9)
+    End Sub
 End Class
