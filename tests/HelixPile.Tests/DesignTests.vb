@@ -721,4 +721,22 @@ Public Class DesignTests
         Assert.Equal(7.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(10.0, -5.0, 0.5, 3.0), 9)
         Assert.Equal(2.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(-5.0, 10.0, 0.5, 3.0), 9)
     End Sub
+
+    <Fact>
+    Public Sub AciBeamWhoseEndZonesMeetGetsItsStirrupTable()
+        ' ACI beam shear (CLS_RCsolver): when the two end zones meet, Lcrit_Start and Lcrit_End stay 0
+        ' and the stirrup table is laid out with no left critical length. It starts at the first bar,
+        ' 0.05 from the face; with no stirrup counted in the left zone the centre loop read index -1
+        ' and the design stopped with an IndexOutOfRangeException.
+        HelixPileTests.NewProject()
+        Dim library = MOD_ConcreteSections.Sections_Beams
+        MOD_ConcreteSections.Sections_Beams = {New MOD_ConcreteSections.ConcreteSection(ENUM_BEAM_ELEMENT)}
+        Dim beam As New MOD_ConcreteElements.ConcreteElement(ENUM_BEAM_ELEMENT)
+        MOD_ConcreteSections.Sections_Beams = library
+        beam.Sections(1).Shear_Spacing = 6
+        Dim rc As New RCsolver
+        rc.Calculate_Shear_reinf_possitions_Table_Beams(beam, 3.0, 0.0, 0.0, 0.0, Project3D.GeneralInfo)
+        Assert.Equal(0.05, beam.ShearReinfPosition(0), 9)
+        Assert.All(beam.ShearReinfPosition, Sub(x) Assert.True(x >= 0.05))
+    End Sub
 End Class
