@@ -209,8 +209,8 @@ Module MOD_GRPD_Design_Codes
                     A = C.H * dv
                     MyXML.Add_TwoParameterMultiply("Area for shear A", "vc", "d", "v", "Diam", "", Math.Round(A, MyI.RoundA), MyI.UnitA, Math.Round(dv, 3), Math.Round(C.H, 3))
                 Case ConcreteSection.ConcreteSectionType.CIRCULAR_tube
-                    ' The inner diameter of the tube is taken as H - Dinside.
-                    A = Math.PI * (C.H ^ 2 - (C.H - C.Dinside) ^ 2) / 4
+                    ' Dinside is the inner diameter of the tube.
+                    A = Math.PI * (C.H ^ 2 - C.Dinside ^ 2) / 4
                     MyXML.Add_TwoParameterLastParenthesesPower("Area for shear A", "vc", "0.25 " & GREEK_PI, , "(Diam-Di)", , "2", Math.Round(A, MyI.RoundA), MyI.UnitA)
                 Case ConcreteSection.ConcreteSectionType.STAR
                     ' Star sections use 0.9 of 8 H cos(pi/16) H sin(pi/16). No report line is
