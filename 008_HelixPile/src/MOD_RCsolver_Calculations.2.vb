@@ -344,7 +344,7 @@ Partial Module MOD_RCsolver_Calculations
                 MyXML.MyRow.Add("<row>" &
                   "<c><x v='A'/><s v='s,min,calc'/><x v=' = 0.26 · f'/><s v='ctm'/><x v=' · b · '/></c>" &
                   "<f v='0'><n><x v='d'/></n><d><x v='f'/><s v='yk'/></d></f>" &
-                  "<c><x v=' = " & tempx & " cm'/><e v='2'/></c></row>")
+                  "<c><x v=' = " & tempx & " " & MyI.UnitD & "'/><e v='2'/></c></row>")
             End If
 
             Return tempx
@@ -416,7 +416,7 @@ Partial Module MOD_RCsolver_Calculations
             If Version_Show_Equations Then
                 MyXML.MyRow.Add("<row><c><x v='" & Reports.lstr(6103) & "'/></c></row>")
                 MyXML.MyRow.Add("<row>" &
-                                "<c><x v='A'/><s v='s,min,nom'/><x v=' = 0.0013 · b · d = " & tempx & " cm'/><e v='2'/></c>" &
+                                "<c><x v='A'/><s v='s,min,nom'/><x v=' = 0.0013 · b · d = " & tempx & " " & MyI.UnitD & "'/><e v='2'/></c>" &
                                 "</row>")
             End If
 
@@ -448,7 +448,7 @@ Partial Module MOD_RCsolver_Calculations
             If Version_Show_Equations Then
                 MyXML.MyRow.Add("<row><c><x v='" & Reports.lstr(6104) & "'/></c></row>")
                 MyXML.MyRow.Add("<row>" &
-                                "<c><x v='So, A'/><s v='s,min'/><x v=' = " & tempASReq & " cm'/><e v='2'/></c>" &
+                                "<c><x v='So, A'/><s v='s,min'/><x v=' = " & tempASReq & " " & MyI.UnitD & "'/><e v='2'/></c>" &
                                 "</row>")
             End If
 
