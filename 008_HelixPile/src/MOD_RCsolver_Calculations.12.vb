@@ -254,7 +254,7 @@ Partial Module MOD_RCsolver_Calculations
                 TempS = TempS & "As_min_calc = pmin * b * d = " & As_min_calc & " " & MyI.UnitA & vbCrLf
                 If Version_Show_Equations Then
                     MyXML.MyRow.Add("<row><c><x v='" & Reports.lstr(6101) & "'/></c></row>")
-                    MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,calc'/><x v=' = pmin · b · d'/></c><c><x v=' = " & As_min_calc & " cm'/><e v='2'/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,calc'/><x v=' = pmin · b · d'/></c><c><x v=' = " & As_min_calc & " " & MyI.UnitD & "'/><e v='2'/></c></row>")
                 End If
                 If IsMiddlePoint = False Then
                     If Ductility = 2 Then
