@@ -330,14 +330,14 @@ Partial Public Class RCsolver
                         ' From here on, Avd is D - 2C without the 0.8D floor, and AREMA_AvMin
                         ' later receives this value.
                         Avd = SLCopy.H - 2 * SLCopy.RStop(0).C
-                        Dim Sx_AREMA As Double = Avd - Math.Sqrt(Av / 2.0) * 4 / Math.PI
+                        Dim Sx_AREMA As Double = Avd - Math.Sqrt(Av / 2.0 * 4 / Math.PI)
                         Dim asp As Double = SpiralVolumetricRatio(Sx_AREMA, Avd, Av * 1 / 2, Sv)
                         ' The 3 inch spacing cap and the volumetric ratio check apply only when
                         ' the code index is Code_AREMA_2015.
                         If CC.Index = Code_AREMA_2015 Then
                             Smax = Min(Smax, 3)
                             MyXML.Add_TwoParameterMinComma("Max shear bar spacing S", "max", "S", "max", "3 inch", "", Round(Smax, 3), "inch")
-                            Dim asp_min As Double = AREMA_MinSpiralVolumeRatioUSunits(Ag, Avc, SLCopy.Fc, SLCopy.Fy)
+                            Dim asp_min As Double = AREMA_MinSpiralVolumeRatioUSunits(Ag, Math.PI * Avd ^ 2 / 4, SLCopy.Fc, SLCopy.Fy)
                             MyXML.Add_SimpleEqual("p", "s.min", Round(asp_min, 5), " min spiral volumetric ratio EQ 2-7")
                             If asp < asp_min Then
                                 V_RebarIsGood = False
@@ -380,12 +380,12 @@ Partial Public Class RCsolver
 
                     If IsSpiral Then
                         Avd = SLCopy.H - 2 * SLCopy.RStop(0).C
-                        Dim Sx_AREMA As Double = Avd - Math.Sqrt(Av / 2.0) * 4 / Math.PI
+                        Dim Sx_AREMA As Double = Avd - Math.Sqrt(Av / 2.0 * 4 / Math.PI)
                         Dim asp As Double = SpiralVolumetricRatio(Sx_AREMA, Avd, Av * 1 / 2, Sv)
                         If CC.Index = Code_AREMA_2015 Then
                             Smax = Min(Smax, 3)
                             MyXML.Add_TwoParameterMinComma("Max shear bar spacing S", "max", "S", "max", "3 inch", "", Round(Smax, 3), "inch")
-                            Dim asp_min As Double = AREMA_MinSpiralVolumeRatioUSunits(Ag, Avc, SLCopy.Fc, SLCopy.Fy)
+                            Dim asp_min As Double = AREMA_MinSpiralVolumeRatioUSunits(Ag, Math.PI * Avd ^ 2 / 4, SLCopy.Fc, SLCopy.Fy)
                             MyXML.Add_SimpleEqual("p", "s.min", Round(asp_min, 5), " min spiral volumetric ratio EQ 2-7")
                             If asp < asp_min Then
                                 V_RebarIsGood = False
