@@ -11,9 +11,9 @@ Partial Module MOD_RCsolver_Calculations
 
         ''' <summary>
         ''' Returns the factored shear capacity of a circular section under AREMA rules, in the
-        ''' caller's force units. It stays 0 when the steel exceeds the upper limit or a spiral
-        ''' fails the minimum volumetric ratio. It also sets V_RebarIsGood, MeetsSmax, Smax1 and
-        ''' adds to OUTtext.
+        ''' caller's force units. It is 0 when the steel exceeds the upper limit, a spiral fails
+        ''' the minimum volumetric ratio, or the spacing or minimum area fails. It also sets
+        ''' V_RebarIsGood, MeetsSmax, Smax1 and adds to OUTtext.
         ''' </summary>
         Public Function AREMA_2021_Vu_CIRCOL(ByRef SL As ConcreteSection, ByVal Mu As Double, ByVal Vu As Double,
                                              ByRef IsSpiral As Boolean, ByRef V_RebarIsGood As Boolean, ByRef OUTtext As String, ByVal MyU As Integer, ByRef Smax1 As Double,
@@ -134,7 +134,7 @@ Partial Module MOD_RCsolver_Calculations
                             If CC.Index = Code_AREMA_2015 Then
                                 DistMax_shear = Math.Min(DistMax_shear, 3)
                                 MyXML.Add_TwoParameterMinComma("Max shear bar spacing S", "max", "S", "max", "3 inch", "", Math.Round(DistMax_shear, 3), "inch")
-                                p_min = AREMA_MinSpiralVolumeRatioUSunits(M_Ag, Av_circ, MyC.Fc, MyC.Fy)
+                                p_min = AREMA_MinSpiralVolumeRatioUSunits(M_Ag, Math.PI * d_to_steel ^ 2 / 4, MyC.Fc, MyC.Fy)
                                 MyXML.Add_SimpleEqual("p", "s.min", Math.Round(p_min, 5), " min spiral volumetric ratio EQ 2-7")
                                 If p_calc < p_min Then
                                     V_RebarIsGood = False
@@ -147,11 +147,11 @@ Partial Module MOD_RCsolver_Calculations
                             End If
                         End If
                         ' On excess spacing the jump skips the minimum area check. The value
-                        ' returned is Vs plus half of phi Vc.
+                        ' returned is 0.
                         If (MaxSpacing > DistMax_shear) Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            AREMA_2021_Vu_CIRCOL = CONC_Vs_capacity + CONC_Vc_capacity / 2.0
+                            AREMA_2021_Vu_CIRCOL = 0.0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/2." & vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.5d or 24inches, does not meet ACI requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -170,7 +170,7 @@ Partial Module MOD_RCsolver_Calculations
                             If CC.Index = Code_AREMA_2015 Then
                                 DistMax_shear = Math.Min(DistMax_shear, 3)
                                 MyXML.Add_TwoParameterMinComma("Max shear bar spacing S", "max", "S", "max", "3 inch", "", Math.Round(DistMax_shear, 3), "inch")
-                                p_min = AREMA_MinSpiralVolumeRatioUSunits(M_Ag, Av_circ, MyC.Fc, MyC.Fy)
+                                p_min = AREMA_MinSpiralVolumeRatioUSunits(M_Ag, Math.PI * d_to_steel ^ 2 / 4, MyC.Fc, MyC.Fy)
                                 MyXML.Add_SimpleEqual("p", "s.min", Math.Round(p_min, 5), " min spiral volumetric ratio EQ 2-7")
                                 If p_calc < p_min Then
                                     V_RebarIsGood = False
@@ -183,7 +183,7 @@ Partial Module MOD_RCsolver_Calculations
                         If (MaxSpacing > DistMax_shear) Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            AREMA_2021_Vu_CIRCOL = CONC_Vs_capacity + CONC_Vc_capacity / 2.0
+                            AREMA_2021_Vu_CIRCOL = 0.0
                             OUTtext = "Shear reinf. spacing greater than d/4." & vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.25d or 12inches, does not meet ACI requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -202,6 +202,7 @@ FINALIZHE:
                         MyXML.Add_SimpleText("Shear reinforcement does not meet minimum area requirements. Capacity set to zero.")
                         OUTtext = "Shear reinf. does not meet min. area requirements" & vbNewLine
                         V_RebarIsGood = False
+                        AREMA_2021_Vu_CIRCOL = 0.0
                     Else
                         V_RebarIsGood = True
                         ' Only half of phi Vc is counted once the section passes all checks.
