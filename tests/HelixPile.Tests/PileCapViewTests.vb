@@ -535,4 +535,20 @@ Public Class PileCapViewTests
         Assert.Equal(9.0, m.FHWA_1999_qtipClays(3, 1.0, us), 9)
     End Sub
 
+    <Fact>
+    Public Sub As3600ConcreteShearCapsTheCubeRootOfTheStrengthNotTheStrength()
+        ' AS 3600 concrete shear (AS_BeamConcreteShearStrength), metric (cm, kN, MPa): a T-beam web
+        ' 30 x 50, top cover 5, four top bars of 3.14 cm2, f'c 32 MPa, no axial load. b1 = 1.1 (1.6 -
+        ' 0.45) = 1.265 and f'c^(1/3) = 3.1748 (under its cap of 4), so Vuc = 1.265 * 30 * 45 *
+        ' 3.1748 * 0.1 * (12.56 / 1350)^(1/3) = 114.03 kN; capping f'c itself at 4 halves it (57.02).
+        HelixPileTests.NewProject()
+        Dim si As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(si, 2)
+        Dim sec As New MOD_ConcreteSections.ConcreteSection(0)
+        sec.Type = 1 : sec.Tw = 30 : sec.H = 50 : sec.Fc = 32
+        sec.RStop(0).C = 5 : sec.RStop(0).N = 4 : sec.RStop(0).R.Ast = 3.14
+        Dim report As New MOD_XmlResults.MyXML_Result
+        Assert.Equal(114.0319, New MOD_RCsolver_Calculations.RCsolver().AS_BeamConcreteShearStrength(sec, 0, 0, report, False, si, False), 4)
+    End Sub
+
 End Class
