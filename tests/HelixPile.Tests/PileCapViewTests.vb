@@ -551,4 +551,21 @@ Public Class PileCapViewTests
         Assert.Equal(114.0319, New MOD_RCsolver_Calculations.RCsolver().AS_BeamConcreteShearStrength(sec, 0, 0, report, False, si, False), 4)
     End Sub
 
+    <Fact>
+    Public Sub AciDoublyReinforcedBeamSplitsTheTensionSteelBetweenConcreteAndSteelCouples()
+        ' ACI rectangular beam (ACI_RECT_TensileArea), US units: b 12, d 20, compression bars at 2.5,
+        ' f'c 4, fy 60 ksi, phi 0.9, Mu 400 k-ft = 4800 k-in. The stress block 8.23 is over beta1 c =
+        ' 0.85 * 7.5 = 6.375, so C = 0.85 * 4 * 12 * 6.375 = 260.1 k, Muc = 0.9 C (20 - 3.1875) =
+        ' 3935.64 and Mus = 864.36 k-in; fs' = 29000 * 0.003 * 5 / 7.5 = 58 ksi. As' = 864.36 /
+        ' (0.9 * 54.6 * 17.5) = 1.0051 and As = C / fy + 864.36 / (0.9 * 60 * 17.5) = 4.335 + 0.9147.
+        Dim us As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(us, 1)
+        Dim code As New MOD_ConcreteCode.ConcreteCode With {.Fb = 0.9}
+        Dim report As New MOD_XmlResults.MyXML_Result
+        Dim asComp As Double
+        Dim ast = New MOD_RCsolver_Calculations.RCsolver().ACI_RECT_TensileArea(12, 20, 2.5, 4, 60, 400, code, us, report, asComp, 29000)
+        Assert.Equal(1.00513, asComp, 5)
+        Assert.Equal(5.24967, ast, 5)
+    End Sub
+
 End Class
