@@ -568,4 +568,16 @@ Public Class PileCapViewTests
         Assert.Equal(5.24967, ast, 5)
     End Sub
 
+    <Fact>
+    Public Sub AciTensionBarSpacingTakesTheSmallerOfItsTwoLimits()
+        ' ACI 318 bar spacing for crack control (ACI_MaxTensileBarSpacing), US units: fy 60 ksi, so
+        ' fs = 40 ksi, and a #8 bar (1 in) at 2.5 in cover, clear cover 2 in: s = 600 / 40 - 2.5 * 2
+        ' = 10 in, and at most 480 / 40 = 12 in, so 10 in (not the larger limit, 12 in).
+        Dim us As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(us, 1)
+        Dim bar As New MOD_Concrete.Rebar With {.D = 1.0, .Ast = 0.79}
+        Dim report As New MOD_XmlResults.MyXML_Result
+        Assert.Equal(10.0, New MOD_RCsolver_Calculations.RCsolver().ACI_MaxTensileBarSpacing(60, 2.5, bar, report, us), 9)
+    End Sub
+
 End Class
