@@ -53,13 +53,13 @@ Partial Module MOD_RCsolver_Calculations
                 .Add_TwoParameterMinComma("f", "vca", "f", "vc.1", "f", "vc.max", Round(vc1, 2), "MPa")
             End With
 
-            ' vc2 holds the capped root in project units for the report only. It is overwritten
-            ' with the final value further down.
+            ' vc2 holds the capped root in project units, which the final value is taken from.
+            ' It is overwritten with that value further down.
             vc2 = vc1
             vc2 *= UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
             MyXML.Add_SimpleEqual("Thus f", "vca", Round(vc2, MyI.RoundF), MyI.UnitFY)
 
-            vc1 *= b1
+            vc1 = vc2 * b1
             With MyXML
                 .Add_TwoParameterMultiply("f", "vc", b1, "", "f", "vca", Round(vc1, MyI.RoundF + 1), MyI.UnitFY & " Eq. 13.7")
             End With
