@@ -199,7 +199,7 @@ Partial Module MOD_RCsolver_Calculations
             rebar_name = MyCe.Sections(0).RStop(0).R.Name
 
             tempS = tempS + "Provided tensile reinforcement: " & TotalBars & rebar_name + " ( " & As_available & " " + myI.UnitA + " )" + ControlChars.NewLine
-            ressT = "<row><c><x v='" + lstr(6149) & TotalBars & rebar_name + " ( " & As_available & " cm'/><e v='2'/><x v=' )'/></c></row>"
+            ressT = "<row><c><x v='" + lstr(6149) & TotalBars & rebar_name + " ( " & As_available & " " + myI.UnitA + " )'/></c></row>"
 
             MyXML.MyRow.Add(ressT)
         End Sub
