@@ -199,7 +199,7 @@ Partial Module MOD_RCsolver_Calculations
                             End If
                     End Select
 
-                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6121) & "A'/><s v='s,req'/><x v=' = " & As_req_calc & " cm'/><e v='2'/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6121) & "A'/><s v='s,req'/><x v=' = " & As_req_calc & " " & MyI.UnitA & "'/></c></row>")
 
                     Beams_Return_Number_of_placed_bars(MyCE, Section_index, Number_of_bars, Bar_area, Bar_type_tension, As_req_calc, MyCode, MyXML, MyI)
 
@@ -216,7 +216,7 @@ Partial Module MOD_RCsolver_Calculations
                     Asprop = Math.Round(Asprop, 3)
                     TempS = TempS & "Provided tensile reinforcement: " & Number_of_bars & Bar_type_tension & " ( " & Asprop & " " & MyI.UnitA & " )" & vbNewLine
 
-                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6149) & Number_of_bars & Bar_type_tension & " ( " & Asprop & " cm'/><e v='2'/><x v=' )'/></c></row>")
+                    MyXML.MyRow.Add("<row><c><x v='" & lstr(6149) & Number_of_bars & Bar_type_tension & " ( " & Asprop & " " & MyI.UnitA & " )'/></c></row>")
 
                 End If
             Else
@@ -252,7 +252,7 @@ Partial Module MOD_RCsolver_Calculations
 
                 TempS += "So, As_req= " & As_req & MyI.UnitA & vbNewLine
 
-                MyXML.MyRow.Add("<row><c><x v='" & lstr(6121) & "A'/><s v='s,req'/><x v=' = " & As_req & " cm'/><e v='2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='" & lstr(6121) & "A'/><s v='s,req'/><x v=' = " & As_req & " " & MyI.UnitA & "'/></c></row>")
 
                 Beams_Return_Number_of_placed_bars(MyCE, Section_index, Number_of_bars, Bar_area, Bar_type_tension, As_req, MyCode, MyXML, MyI)
 
@@ -262,7 +262,7 @@ Partial Module MOD_RCsolver_Calculations
 
                 Asprop = Math.Round(Asprop, 3)
                 TempS = TempS & "Provided tensile reinforcement: " & Number_of_bars & Bar_type_tension & " ( " & Asprop & " " & MyI.UnitA & " )" & vbNewLine
-                MyXML.MyRow.Add("<row><c><x v='" & lstr(6149) & Number_of_bars & Bar_type_tension & " ( " & Asprop & " cm'/><e v='2'/><x v=' )'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='" & lstr(6149) & Number_of_bars & Bar_type_tension & " ( " & Asprop & " " & MyI.UnitA & " )'/></c></row>")
 
                 ' Code_Selected is compared with the national code constants declared at the top
                 ' of the class.
