@@ -592,4 +592,16 @@ Public Class HelixPileTests
         Assert.Equal("Bottom", t(1, 1))
         Assert.Equal("Top", t(1, 2))
     End Sub
+
+    <Fact>
+    Public Sub CsaConcreteShearStressIsPointEighteenRootFc()
+        ' CSA A23.3-19 concrete shear stress (CSA_23_2019_Shear_stress_vc, beams and circular columns):
+        ' vc = 0.18 sqrt(f'c MPa), in the project's stress unit. SI f'c 30 MPa -> 0.18 * 5.4772 =
+        ' 0.985901 MPa; US f'c 4 ksi = 27.586 MPa -> 0.18 * 5.2523 MPa = 0.137084 ksi.
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Dim si As New ProjectInformation : si.UnitSystem = 2
+        Dim us As New ProjectInformation : us.UnitSystem = 1
+        Assert.Equal(0.985901, New RCsolver().CSA_23_2019_Shear_stress_vc(30, New MyXML_Result, 0, 0, 0, 0, 0, 0, si), 6)
+        Assert.Equal(0.137084, New RCsolver().CSA_23_2019_Shear_stress_vc(4, New MyXML_Result, 0, 0, 0, 0, 0, 0, us), 6)
+    End Sub
 End Class
