@@ -604,4 +604,21 @@ Public Class HelixPileTests
         Assert.Equal(0.985901, New RCsolver().CSA_23_2019_Shear_stress_vc(30, New MyXML_Result, 0, 0, 0, 0, 0, 0, si), 6)
         Assert.Equal(0.137084, New RCsolver().CSA_23_2019_Shear_stress_vc(4, New MyXML_Result, 0, 0, 0, 0, 0, 0, us), 6)
     End Sub
+
+    <Fact>
+    Public Sub ColumnShearDemandIsTheLargerShearMagnitude()
+        ' Column shear design demand (Return_VE1, which Calculate_Shear_Reinforcement_for_Column passes
+        ' to each column section): Vx -50 and Vy 10 at the load case give 50, the larger size, not the
+        ' signed maximum 10.
+        HelixPileTests.NewProject()
+        Dim columnSections = MOD_ConcreteSections.Sections_Columns
+        MOD_ConcreteSections.Sections_Columns = {New MOD_ConcreteSections.ConcreteSection(1)} ' the column section list a new column takes its section from
+        Try
+            Dim col As New MOD_ConcreteElements.ConcreteElement(MOD_ConcreteElements.ConcreteElement.Element_Column)
+            col.Load_Max(1).Vxx = -50 : col.Load_Max(1).Vyy = 10
+            Assert.Equal(50.0, New RCsolver().Return_VE1(col, 1), 6)
+        Finally
+            MOD_ConcreteSections.Sections_Columns = columnSections
+        End Try
+    End Sub
 End Class
