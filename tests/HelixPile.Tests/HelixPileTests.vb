@@ -621,4 +621,16 @@ Public Class HelixPileTests
             MOD_ConcreteSections.Sections_Columns = columnSections
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CsaSlabConcreteShearStressIsPointThirtyEightRootFc()
+        ' CSA A23.3-19 slab concrete shear stress (CSA_23_2019_Shear_stress_vc_Slab, slab shear capacity):
+        ' vc = 0.38 sqrt(f'c MPa), in the project's stress unit. SI f'c 30 MPa -> 0.38 * 5.4772 =
+        ' 2.081346 MPa; US f'c 4 ksi = 27.586 MPa -> 0.38 * 5.2523 MPa = 0.289399 ksi.
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        Dim si As New ProjectInformation : si.UnitSystem = 2
+        Dim us As New ProjectInformation : us.UnitSystem = 1
+        Assert.Equal(2.081346, New RCsolver().CSA_23_2019_Shear_stress_vc_Slab(30, New MyXML_Result, 0, 0, 0, 0, 0, 0, si), 6)
+        Assert.Equal(0.289399, New RCsolver().CSA_23_2019_Shear_stress_vc_Slab(4, New MyXML_Result, 0, 0, 0, 0, 0, 0, us), 6)
+    End Sub
 End Class
