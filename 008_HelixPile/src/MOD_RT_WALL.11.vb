@@ -171,7 +171,7 @@ Partial Module MOD_RT_WALL
                                 If R.RL(j).xp(0) = L1X Then
                                     ' Mirror of the right-side offset: soil is sampled 0.01 left
                                     ' of the base's left edge.
-                                    StartX -= 0.01
+                                    StartX = R.x(0) - 0.01
                                     If UseCustomLineMode Then
                                         DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, StartX, DS, MyB, MySoils, P3)
                                     End If
