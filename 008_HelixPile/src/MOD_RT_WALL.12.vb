@@ -509,6 +509,7 @@ Partial Module MOD_RT_WALL
                                 If ST.UseWallFRA = True Then
                                     Frai = Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(j).frj(i))
                                     Frai_AV = Return_ActiveWallFrictionDeltaRAD(MyW, R.RL(j).frj(i + 1))
+                                    Frai = 0.5 * (Frai + Frai_AV)
 
                                     'adesione
                                     Ps = MyW.adhesionPerSu / 100
