@@ -69,6 +69,8 @@ Partial Friend Module MOD_RT_WALL
                                 DY = Math.Abs(R.RL(i).yp(L_ + 1) - R.RL(i).yp(L_))
                                 ND_X = 0.5 * ((R.RL(i).xp(L_ + 1) + R.RL(i).xp(L_)))
                                 CEN_X = ND_X
+                                ' Mirrored about Xc for right-side driving, so Xc - ND_X stays the lever from the toe.
+                                If DR_Side = 1 Then ND_X = 2 * Xc - ND_X
                                 ND_CEN_Y = 0.5 * ((R.RL(i).yp(L_ + 1) + R.RL(i).yp(L_)))
 
 
@@ -322,6 +324,7 @@ ExitI:
                                 DL = Math.Abs(R.RL(i).xp(L_ + 1) - R.RL(i).xp(L_))
                                 DY = Math.Abs(R.RL(i).yp(L_ + 1) - R.RL(i).yp(L_))
                                 ND_X = 0.5 * ((R.RL(i).xp(L_ + 1) + R.RL(i).xp(L_)))
+                                If DR_Side = 1 Then ND_X = 2 * Xc - ND_X
                                 ND_CEN_Y = 0.5 * ((R.RL(i).yp(L_ + 1) + R.RL(i).yp(L_)))
 
                                 '-----vertical - water uplift ----------------------------   
