@@ -401,4 +401,25 @@ Public Class SettlementLateralTests
         Dim soft As Double = settles(0.45)
         Assert.True(Math.Abs(soft) > Math.Abs(stiff))
     End Sub
+    <Fact>
+    Public Sub SlabShearWithoutVerticalLinkSpacingCountsNoLinks()
+        ' EC2 shear of a section treated as a slab (EC2_Column_Shear_Capacity): links take both
+        ' spacings, so a horizontal spacing of 150 with no vertical spacing is a section without
+        ' links, as with no spacing at all, not Asw / 0 capped to the strut limit VRd,max.
+        HelixPileTests.NewProject()
+        Dim info = Project3D.DesignSections(0).ProjectInfo
+        Dim code = MOD_Concrete.ConcreteCodes.First(Function(c) c IsNot Nothing AndAlso c.IsEC2)
+        Dim shear = Function(sh As Double)
+                        Dim sec As New MOD_ConcreteSections.ConcreteSection(0)
+                        sec.Bf = 300 : sec.Tw = 300 : sec.H = 500 : sec.Fc = 30 : sec.Fy = 500 : sec.Theta = 45
+                        sec.Rv.Ast = 113 : sec.Sh = sh : sec.Sv = 0
+                        For Each rs In {sec.RStop(0), sec.RSbot(0)}
+                            rs.N = 2 : rs.R.Ast = 300 : rs.Ast = 600 : rs.C = 50
+                        Next
+                        Return New MOD_RCsolver_Calculations.RCsolver().EC2_Column_Shear_Capacity(sec, True, info, code, New MOD_XmlResults.MyXML_Result, False, 0.0)
+                    End Function
+        Dim noLinks As Double = shear(0)
+        Assert.True(noLinks > 0)
+        Assert.Equal(noLinks, shear(150), 6)
+    End Sub
 End Class
