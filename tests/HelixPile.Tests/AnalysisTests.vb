@@ -498,6 +498,17 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub RetainingWallRebarSetsGrowToOnePerLine()
+        ' A retaining wall with one rebar set (cover 3) asked for sets up to index 2, as the wall
+        ' capacity does for three lines (RT_Wall_RedimREB): it gets three sets, each a copy of the first.
+        Dim R As New MOD_RT_WALL.RT_Wall
+        R.RebarSets.Add(New MOD_ConcreteSections.ReinforcementSet With {.N = 4, .C = 3, .Ast = 2})
+        MOD_RT_WALL.RT_Wall_RedimREB(R, 2)
+        Assert.Equal(3, R.RebarSets.Count)
+        Assert.All(R.RebarSets, Sub(s) Assert.Equal(3.0, s.C))
+    End Sub
+
+    <Fact>
     Public Sub StrainSofteningKeepsThePeakAndEndsAtTheResidualLoad()
         ' A shaft curve rising 10 per unit to y = 4, softened (AdjustPYresponseSoftening) with a peak
         ' of 30 at y = 1.5, half lost by y = 3 in two steps: the curve holds (1.5, 30), then decays to
