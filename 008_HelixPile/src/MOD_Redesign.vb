@@ -970,6 +970,8 @@ Module MOD_Redesign
                     Catch ex As Exception
                         If OptAskToContinueB Then
                             MsgBox(ex.ToString, MsgBoxStyle.OkOnly, MyProgName & ": CONCRETE REDESIGN ERROR")
+                        Else
+                            MSSGS = "Concrete slab redesign error for support " & iSPo & ": " & ex.Message & vbCrLf
                         End If
                     End Try
                 End If
