@@ -964,7 +964,7 @@ Module MOD_SVE
                             Y = MyST.SurfaceR(i).Y + slope * (X - MyST.SurfaceR(i).X)
                             Return Y
                         ElseIf (MyST.SurfaceR(i).X = MyST.SurfaceR(i + 1).X And MyST.SurfaceR(i).X = X) Then
-                            If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).X) Then
+                            If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).Y) Then
                                 Y = Math.Max(MyST.SurfaceR(i).Y, MyST.SurfaceR(i + 1).Y)
                                 Return Y
                             End If
@@ -1014,7 +1014,7 @@ Module MOD_SVE
                                 Y = MyST.SurfaceL(i).Y + slope * (X - MyST.SurfaceL(i).X)
                                 Return Y
                             ElseIf (MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X) Then
-                                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).X) Then
+                                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y) Then
                                     Y = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
                                     Return Y
                                 End If
@@ -1038,7 +1038,7 @@ Module MOD_SVE
                                 Y = MyST.SurfaceR(i).Y + slope * (X - MyST.SurfaceR(i).X)
                                 Return Y
                             ElseIf (MyST.SurfaceR(i).X = MyST.SurfaceR(i + 1).X And MyST.SurfaceR(i).X = X) Then
-                                If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).X) Then
+                                If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).Y) Then
                                     Y = Math.Max(MyST.SurfaceR(i).Y, MyST.SurfaceR(i + 1).Y)
                                     Return Y
                                 End If
@@ -1168,7 +1168,7 @@ Module MOD_SVE
                     YY = MyST.SurfaceR(i).Y + slope * (X - MyST.SurfaceR(i).X)
                     Return YY
                 ElseIf (MyST.SurfaceR(i).X = MyST.SurfaceR(i + 1).X And MyST.SurfaceR(i).X = X) Then
-                    If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).X) Then
+                    If (MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).Y) Then
                         YY = Math.Max(MyST.SurfaceR(i).Y, MyST.SurfaceR(i + 1).Y)
                         Return YY
                     End If
@@ -1203,7 +1203,7 @@ Module MOD_SVE
                 Exit For
 
             ElseIf (MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X) Then
-                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).X) Then
+                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y) Then
                     Y_SurfaceNoWalls = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
                     Exit For
                 End If
@@ -1224,7 +1224,7 @@ Module MOD_SVE
                 Exit For
 
             ElseIf (MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X) Then
-                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).X) Then
+                If (MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y) Then
                     Y_SurfaceNoWalls = Math.Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
                     Exit For
                 End If
