@@ -184,7 +184,7 @@ Module MOD_SteelWorld
                         Dim f1 As New FRM_OptimizeSlabsSelect(USE_STEEL_INDS, USE_BAND, USE_TEXT)
                         ' The value picked on the form is a position in the sorted list, not in
                         ' the candidate arrays, so it is mapped back through USE_STEEL_INDS.
-                        MININD = USE_STEEL_INDS(f1.MyVAL)
+                        MININD = If(f1.MyVAL >= 0, USE_STEEL_INDS(f1.MyVAL), -1)
                         If MININD >= 0 Then
                             MyB = RBEAMS(MININD)
                             FINAL_DESIGNATION = RDESIG(MININD)
@@ -395,7 +395,7 @@ Module MOD_SteelWorld
 
                     If OptAskSelect = True Then
                         Dim f1 As New FRM_OptimizeSlabsSelect(USE_STEEL_INDS, USE_BAND, USE_TEXT)
-                        MININD = USE_STEEL_INDS(f1.MyVAL)
+                        MININD = If(f1.MyVAL >= 0, USE_STEEL_INDS(f1.MyVAL), -1)
                         If MININD >= 0 Then
                             MyB = RBEAMS(MININD)
                             FINAL_DESIGNATION = RDESIG(MININD)
