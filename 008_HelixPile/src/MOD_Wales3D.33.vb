@@ -550,7 +550,7 @@ Partial Module MOD_Wales3D
 
                     ' MyVAL indexes the arrays as left after SortListRedesignList, and INDEXES
                     ' maps the pick back to a MySTRS position.
-                    ResIndex = INDEXES(FRM2.MyVAL)
+                    ResIndex = If(FRM2.MyVAL >= 0, INDEXES(FRM2.MyVAL), -1)
 
                 End If
             End If
