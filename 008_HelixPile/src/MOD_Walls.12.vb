@@ -718,7 +718,7 @@ CheckNxtSHT2:
                 TestInt = 0
                 Dim NewoptASK As New FRM_OptimizeSlabsSelect(DIAM0, DIAMS, AllS, TestInt, "Timber sheet pile thickness optimization")
                 ' The chosen row is turned back into a DiamtList index through DIAM0.
-                Critical_Utility_Index = DIAM0(NewoptASK.MyVAL)
+                Critical_Utility_Index = If(NewoptASK.MyVAL >= 0, DIAM0(NewoptASK.MyVAL), -1)
             Else
                 ' The failure message appears only when OptAsk is set and RunInSilentMode is
                 ' False.
