@@ -80,7 +80,7 @@ Partial Class Strut3DD
                 SortListRedesignList(ALLselW, ALLselI, ALLselText, 10, DS.ProjectInfo, ALLselTextSorted, True)
                 Dim HEADER As String = "Select section from existing struts for 3D Strut: " & Me.Name
                 Dim FRMOPTSEL As New FRM_OptimizeSlabsSelect(ALLselI, ALLselW, ALLselTextSorted, MyIndex, HEADER)
-                FoundOK = ALLselI(FRMOPTSEL.MyVAL)
+                FoundOK = If(FRMOPTSEL.MyVAL >= 0, ALLselI(FRMOPTSEL.MyVAL), -1)
             End If
 
         End If
