@@ -325,7 +325,7 @@ Partial Module MOD_SteelBeams
                 Call SortListRedesignList(L_S3, L_tStop, Y_S, SteelBeam_Type_DoubleH, MyI, _S, False)
                 Call Beep()
                 mfsel1 = New FRM_OptimizeSlabsSelect(L_tStop, L_S3, _S, MyIndex, MyDescribe)
-                SelIndex = L_tStop(mfsel1.MyVAL)
+                SelIndex = If(mfsel1.MyVAL >= 0, L_tStop(mfsel1.MyVAL), -1)
             Else
                 ' SelIndex already holds the lightest passing candidate.
             End If
