@@ -269,9 +269,9 @@ Partial Module MOD_SteelBeamCalculator
                 SortListRedesignList(MySpacing, ValidWbeams, MyNames, 10, MyI, MinSpaceing2, False)
                 Beep()
                 Dim frmS As New FRM_OptimizeSlabsSelect(ValidWbeams, MySpacing, MinSpaceing2)
-                ' MyVAL is used as a position in ValidWbeams, so it must lie between 0 and
-                ' iFilteredBeams.
-                MinWBeamIndex = ValidWbeams(frmS.MyVAL)
+                ' MyVAL is used as a position in ValidWbeams. A dismissed dialog gives -1, and
+                ' no section is taken.
+                MinWBeamIndex = If(frmS.MyVAL >= 0, ValidWbeams(frmS.MyVAL), -1)
 
                 If (MinWBeamIndex >= 0) Then
 
@@ -550,7 +550,7 @@ Partial Module MOD_SteelBeamCalculator
 
                 If (OptAskToSelectBest) Then
                     Dim frmS As New FRM_OptimizeSlabsSelect(ValidWbeams, MySpacing, MinSpaceing2)
-                    MinWBeamIndex = ValidWbeams(frmS.MyVAL)
+                    MinWBeamIndex = If(frmS.MyVAL >= 0, ValidWbeams(frmS.MyVAL), -1)
                 Else
                     ' Without asking, the first entry of ValidWbeams as left by
                     ' SortListRedesignList is taken.
