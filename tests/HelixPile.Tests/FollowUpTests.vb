@@ -368,4 +368,14 @@ Public Class FollowUpTests
         Assert.Equal({0.6, 0.6, 0.6}, axial(1).Pred)
         Assert.Equal({0.6, 0.6, 0.6}, bearing(1).Pred)
     End Sub
+
+    <Fact>
+    Public Sub RingOfSixtyFiveDegreeSegmentsGetsItsKeyAndCounters()
+        ' A rectangular-type segmental ring asked for 65 degree segments: five of them fill 325
+        ' degrees, so the ring is the A segment with its two counter segments and a 35 degree key.
+        HelixPileTests.NewProject()
+        Dim rings = MOD_SegmentalLining.SegmentalRingGenerator.GenerateSegmentalRings(0, 6.0, 0.3, Project3D.GeneralInfo, 65.0)
+        Assert.Equal({"A", "BL", "BR", "C"}, rings.Select(Function(r) r.Name).ToArray())
+        Assert.Equal(35.0, rings(3).THETA_DEG, 9)
+    End Sub
 End Class
