@@ -378,4 +378,15 @@ Public Class FollowUpTests
         Assert.Equal({"A", "BL", "BR", "C"}, rings.Select(Function(r) r.Name).ToArray())
         Assert.Equal(35.0, rings(3).THETA_DEG, 9)
     End Sub
+
+    <Fact>
+    Public Sub BatteredBlockOfASegmentalWallEndsAtItsTopRightCorner()
+        ' A segmental block wall of one block 0.6 wide at its base and 0.4 at its top, its right
+        ' face battered back: the least x of its right side is the top-right corner's, 0.4.
+        HelixPileTests.NewProject()
+        Dim w As New MOD_RT_WALL.RT_Wall
+        w.Blocks.Add(New MOD_SegmentalBlock.SegmentalBlock With {.h = 0.5, .b = 0.6, .Btop = 0.4})
+        MOD_SegmentalBlock.SegmentalBlock.PositionBlockList(w.Blocks, 0.0, 0.0, 0.0, Project3D.GeneralInfo)
+        Assert.Equal(0.4, w.Return_RightSideXminBlocks(), 9)
+    End Sub
 End Class
