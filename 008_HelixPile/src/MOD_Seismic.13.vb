@@ -205,6 +205,7 @@ Partial Module MOD_Seismic
                 End If
 
             Catch ex As Exception
+                ECHOstring = ECHOstring & "* WARNING: wall element seismic inertia effects could not be added: " & ex.Message & vbCrLf
 
             End Try
 
