@@ -310,7 +310,7 @@ Math.Round(MyW.RES.EL(i), 3))
 
                             If MyW.RES.EL(i) <= q0 Then
                                 Dim kx As Double
-                                kx = SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, MyWi, P3.Soils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0).Kx
+                                kx = SoilAt_XYZ(MyN, MyW.RES.x + MyW.RES.W, MyW.RES.EL(i), ST, MyB, MyWi, P3.Soils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0).Kx
 
                                 If kx < Kmin_L Then
                                     DWpresR = 0
