@@ -271,7 +271,7 @@ Partial Module MOD_Seismic
                         If iSoil <> MyW.SpLJ(i).SoilIndex(MyN) Then
                             iSoil = MyW.SpLJ(i).SoilIndex(MyN)
                             If OptRecordXML Then
-                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpLI(i).SoilIndex(MyN)).Name)
+                                MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Math.Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SpLJ(i).SoilIndex(MyN)).Name)
                                 kapR(i) = Mononobe_Kae_KramerEquation(SeismicAccelerationR, SeismicVerticalAccelerationR, IsPervious(i), MyW.SpLJ(i).IsSubmerged(MyN), MyW.SpLJ(i).gT(MyN), MyW.SpLJ(i).gD(MyN), gammaW, BetaWall, FR, DFR, AlphaSurface, True, True, AlertPa, True, MyXML)
                                 kaR(i) = MODsoils.Coulomb_Ka(FR, BetaWall, AlphaSurface, DFR, True, True, MyXML)
 
@@ -437,12 +437,12 @@ Partial Module MOD_Seismic
             tempECHO = tempECHO & MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(FTotalU, 3) & MyI.UnitWL & vbNewLine
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(FTotalU, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
-                MyXML.Add_SimpleEqual("H", "", Math.Round(HEq, 3), MyI.UnitL)
             End If
             ' The trapezoid distribution receives the total thrust and the ground, bottom and
             ' excavation nodes. The load arrays below are built only from the sigH and sigV it
             ' works on.
             Call EQ_DistributeTrapezoid(ST, MyW, GO_iRes, HEq, FTotalU, BottomI, iResLeft, tempECHO, MySpaceS, sigH, sigV, MyI, OptRecordXML, MyXML)
+            If OptRecordXML Then MyXML.Add_SimpleEqual("H", "", Math.Round(HEq, 3), MyI.UnitL)
 
             ' Whatever sigH and sigV hold after the distribution becomes the left and right
             ' load, clipped at zero. aLeft and aRight start at zero, so the sum is just the
