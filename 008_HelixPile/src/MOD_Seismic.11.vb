@@ -406,11 +406,13 @@ Partial Module MOD_Seismic
             tempECHO = tempECHO & MySpaceS & "*     TOTAL HORIZONTAL SEISMIC THRUST DUE TO SOIL Feqk= " & Math.Round(TotalFeq, 3) & MyI.UnitWL & vbCrLf
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(TotalFeq, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
-                MyXML.Add_SimpleEqual("H", "", Math.Round(H, 3), MyI.UnitL)
             End If
 
             'Redistribute the total seismic thrust as a trapezoidal diagram
             EQ_DistributeTrapezoid(ST, MyW, iSUR, H, TotalFeq, nBase, nMax, tempECHO, MySpaceS, SigEQ_L, SigEQ_R, MyI, OptRecordXML, MyXML)
+            If OptRecordXML Then
+                MyXML.Add_SimpleEqual("H", "", Math.Round(H, 3), MyI.UnitL)
+            End If
 
             Dim iSURR As Integer
             Dim d_Feqk As Double
