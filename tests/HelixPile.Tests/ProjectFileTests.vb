@@ -316,4 +316,20 @@ Public Class ProjectFileTests
         Dim ps As New MOD_Piles.PileSetting(2)
         Assert.Equal(0.5, ps.AdhesionFactor(ps, 160), 6)
     End Sub
+
+    <Fact>
+    Public Sub SeismicOnAWallAcrossTheAccelerationLeavesTheStageAccelerations()
+        ' Seismic pressures of the first stage on a wall whose axis is at right angles to the
+        ' stage acceleration (ax 0.2 g along x, the wall along y): the wall takes none of it, and
+        ' the stage keeps ax 0.2 and ay 0 for the walls after it.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim st = ds.Stages(0)
+        st.EQ_ax = 0.2 : st.EQ_ay = 0
+        Dim w As New MOD_WallResults.WallResults
+        w.RES.xAxisRAD = Math.PI / 2
+        MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(0, w, st, Nothing, Nothing, False, Nothing, ds, Project3D.Soils, False, Nothing, Nothing, Project3D)
+        Assert.Equal(0.2, st.EQ_ax, 9)
+        Assert.Equal(0.0, st.EQ_ay, 9)
+    End Sub
 End Class
