@@ -332,4 +332,19 @@ Public Class ProjectFileTests
         Assert.Equal(0.2, st.EQ_ax, 9)
         Assert.Equal(0.0, st.EQ_ay, 9)
     End Sub
+
+    <Fact>
+    Public Sub SeismicDm08CodeAccelerationOfTheCalculationKeepsTheVerticalToHorizontalRatio()
+        ' The calculation's DM08 (Italian) code acceleration, R method 1: class "None" (a = 1), a
+        ' large design displacement (b at its 0.2 floor), aHbase 0.25 and S 1.2 give
+        ' aX = 0.25 * 1.2 * 1 * 0.2 * 1 = 0.06, and aZ keeps the stage's ratio 0.1/0.2, so 0.03.
+        HelixPileTests.MainWindow()
+        Dim st = Project3D.DesignSections(0).Stages(0)
+        st.EQ_Method = 0 : st.EQ_Rmethod = 1 : st.EQ_SoilType = "None" : st.EQ_ITA_Us = 100000
+        st.EQ_aHbase = 0.25 : st.EQ_S = 1.2 : st.EQ_St = 1 : st.EQ_Gamma = 1
+        st.EQ_ax = 0.2 : st.EQ_az = 0.1
+        MOD_Seismic.SeismicWallResultCalculator.Seismic_BuildingCodeAx(New MOD_WallResults.WallResults, st, Project3D.GeneralInfo.UnitSystem, 1)
+        Assert.Equal(0.06, st.EQ_ax, 9)
+        Assert.Equal(0.03, st.EQ_az, 9)
+    End Sub
 End Class
