@@ -15,7 +15,7 @@ Partial Module MOD_ProjectManagement
         Dim nGEN, nSUB As Integer
         Dim PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, U_CC As Double
         Dim Qtb_Ls, Qtb_Lr, Qstr, Qwales, Qslab As Double
-        Dim Tb_S, Tb_R, TbT, STRT, Waletime, SlabT As Double
+        Dim Tb_S, Tb_R, TbT, STRT, Waletime As Double
         DAT1 = DAT_S
         DAT2 = DAT_S
 
@@ -149,7 +149,6 @@ Partial Module MOD_ProjectManagement
             End If
             Tb = Qslab
             Call Schedule_Task(C, Tb, PROD_D, PROD_SAT, PROD_SUN, C_D, C_SAT, C_SUN, DAT1, DAT2, TbT)
-            SlabT = TbT * Minst
             DAT1 = DAT2
             ' Curing days push only the finish date returned through DAT_F; no cost is attached to
             ' them.
