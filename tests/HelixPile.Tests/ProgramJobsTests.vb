@@ -813,4 +813,22 @@ Public Class ProgramJobsTests
         Assert.Equal("2", table(0, 2))
         Assert.Equal("4000", table(4, 2))
     End Sub
+
+    <Fact>
+    Public Sub ExcavationCrewDensityCountsItsOwnCrewsWhenTheTiebackCrewsAreIdle()
+        ' One excavation crew on 20 of area, with the density ramp from 10 to 30 and the tieback
+        ' crews idle in this stage: 20 per crew gives a factor of 0.5, and the area per crew comes back.
+        Dim T As New MOD_ProjectManagement.ConstructionTeam
+        ReDim T.Crews(2)
+        T.Crews(1).UseEFF = True : T.Crews(1).EF0 = 10 : T.Crews(1).EF1 = 30
+        T.Crews(1).IsActive = {True}
+        T.Crews(2).IsActive = {False}
+        ReDim T.Crews(1).SubCrews(0)
+        ReDim T.Crews(1).SubCrews(0).Crews(0)
+        T.Crews(1).SubCrews(0).Ncrews = {1}
+        Dim area As Double = 20.0
+        Dim eff = MOD_ProjectManagement.CrewDensityEff(0, 1, 0, T, Nothing, Nothing, 0, Nothing, area, False)
+        Assert.Equal(0.5, eff, 9)
+        Assert.Equal(20.0, area, 9)
+    End Sub
 End Class
