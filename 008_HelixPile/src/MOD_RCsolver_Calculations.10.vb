@@ -33,7 +33,7 @@ Partial Module MOD_RCsolver_Calculations
             ' always written.
             If Version_Show_Equations = True Then
                 MyXML.MyRow.Add("<row><c><x v='" & lstr(6300) & "'/></c></row>")
-                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,req'/><x v=' = '/></c><f v='0'><n><x v='M'/></n><d><x v='f'/><s v='yd'/><x v=' · x'/></d></f><c><x v=' = " & As_req & " cm'/><e v='2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,req'/><x v=' = '/></c><f v='0'><n><x v='M'/></n><d><x v='f'/><s v='yd'/><x v=' · x'/></d></f><c><x v=' = " & As_req & " " & MyI.UnitD & "'/><e v='2'/></c></row>")
             End If
 
             ' Applied after the first report row so the log shows both the strength-based area and
@@ -43,7 +43,7 @@ Partial Module MOD_RCsolver_Calculations
             TempS = TempS & "Asreq = Max{Asreq,As_min} = " & As_req & " " & MyI.UnitA & vbCrLf
 
             If Version_Show_Equations = True Then
-                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,req'/><x v=' = Max{A'/><s v='s,req'/><x v=',A'/><s v='s,min'/><x v='} = " & As_req & " cm'/><e v='2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,req'/><x v=' = Max{A'/><s v='s,req'/><x v=',A'/><s v='s,min'/><x v='} = " & As_req & " " & MyI.UnitD & "'/><e v='2'/></c></row>")
             End If
 
 
@@ -74,7 +74,7 @@ Partial Module MOD_RCsolver_Calculations
 
             If Version_Show_Equations = True Then
                 MyXML.MyRow.Add("<row><c><x v='" & lstr(6301) & "'/></c></row>")
-                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,calc'/><x v=' = 0.26 · F'/><s v='ctm'/><x v=' · b · '/></c><f v='0'><n><x v='d'/></n><d><x v='f'/><s v='yd'/><x v=' · x'/></d></f><c><x v=' = " & As_min & " cm'/><e v='2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,calc'/><x v=' = 0.26 · F'/><s v='ctm'/><x v=' · b · '/></c><f v='0'><n><x v='d'/></n><d><x v='f'/><s v='yd'/><x v=' · x'/></d></f><c><x v=' = " & As_min & " " & MyI.UnitD & "'/><e v='2'/></c></row>")
             End If
 
 
@@ -148,7 +148,7 @@ Partial Module MOD_RCsolver_Calculations
 
             If Version_Show_Equations = True Then
                 MyXML.MyRow.Add("<row><c><x v='" & lstr(6302) & "'/></c></row>")
-                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,nom'/><x v=' = 0.0013 · b · d = " & As_min & " cm'/><e v='2'/><x v='/" & MyI.UnitL & "'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='A'/><s v='s,min,nom'/><x v=' = 0.0013 · b · d = " & As_min & " " & MyI.UnitD & "'/><e v='2'/><x v='/" & MyI.UnitL & "'/></c></row>")
             End If
 
             Return As_min
@@ -185,7 +185,7 @@ Partial Module MOD_RCsolver_Calculations
 
             If Version_Show_Equations = True Then
                 If MyC.IsEC2() Then MyXML.MyRow.Add("<row><c><x v='" & lstr(6104) & "'/></c></row>")
-                MyXML.MyRow.Add("<row><c><x v='So, A'/><s v='s,min'/><x v='= " & As_min & " cm'/><e v='2'/><x v='/" & MyI.UnitL & "'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='So, A'/><s v='s,min'/><x v='= " & As_min & " " & MyI.UnitD & "'/><e v='2'/><x v='/" & MyI.UnitL & "'/></c></row>")
             End If
 
             Return As_min
