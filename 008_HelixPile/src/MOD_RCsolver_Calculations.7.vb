@@ -266,10 +266,10 @@ Partial Module MOD_RCsolver_Calculations
                 MyXML.MyRow.Add(mystr)
                 If MyCE.Type = MOD_GLOBALCONSTANTS.SectionType.Circular Then
                     mystr = "<row><c><x v='A'/><s v='s,rot,req'/><x v=' = omega · r  · r · π · '/></c>"
-                    mystr = mystr & "<f v='0'><n><x v='f'/><s v='cd'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & Math.Round(As_rot, 3) & " cm'/><e v='2'/></c></row>"
+                    mystr = mystr & "<f v='0'><n><x v='f'/><s v='cd'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & Math.Round(As_rot, 3) & " " & MyI.UnitA & "'/></c></row>"
                 Else
                     mystr = "<row><c><x v='A'/><s v='s,rot,req'/><x v=' = omega · b  · h  · '/></c>"
-                    mystr = mystr & "<f v='0'><n><x v='f'/><s v='cd'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & Math.Round(As_rot, 2) & " cm'/><e v='2'/></c></row>"
+                    mystr = mystr & "<f v='0'><n><x v='f'/><s v='cd'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=' = " & Math.Round(As_rot, 2) & " " & MyI.UnitA & "'/></c></row>"
                 End If
                 MyXML.MyRow.Add(mystr)
             End If
@@ -300,7 +300,7 @@ Partial Module MOD_RCsolver_Calculations
                     Dim mystr As String = "<row><c><x v='" & lstr(6204) & "'/></c></row>"
                     MyXML.MyRow.Add(mystr)
                     mystr = "<row><c><x v='A'/><s v='s,min'/><x v=' = Max( 0.1 · '/></c>"
-                    mystr = mystr & "<f v='0'><n><x v='N'/><s v='ED'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=', 0.002 · A'/><s v='c'/><x v=' ) = " & Math.Round(As_min, 3) & " cm'/><e v='2'/></c></row>"
+                    mystr = mystr & "<f v='0'><n><x v='N'/><s v='ED'/></n><d><x v='f'/><s v='yd'/></d></f><c><x v=', 0.002 · A'/><s v='c'/><x v=' ) = " & Math.Round(As_min, 3) & " " & MyI.UnitA & "'/></c></row>"
                     MyXML.MyRow.Add(mystr)
                 End If
                 Return As_min
@@ -328,7 +328,7 @@ Partial Module MOD_RCsolver_Calculations
                 Dim mystr As String
                 mystr = "<row><c><x v='" & lstr(6204) & "'/></c></row>"
                 MyXML.MyRow.Add(mystr)
-                mystr = "<row><c><x v='A'/><s v='s,min'/><x v=' = 0.01 · A'/><s v='c'/><x v=' = " & Math.Round(As_min, 2) & " cm'/><e v='2'/></c></row>"
+                mystr = "<row><c><x v='A'/><s v='s,min'/><x v=' = 0.01 · A'/><s v='c'/><x v=' = " & Math.Round(As_min, 2) & " " & MyI.UnitA & "'/></c></row>"
                 MyXML.MyRow.Add(mystr)
             End If
             Return As_min
@@ -353,7 +353,7 @@ Partial Module MOD_RCsolver_Calculations
                     Dim mystr As String
                     mystr = "<row><c><x v='" & lstr(6205) & "'/></c></row>"
                     MyXML.MyRow.Add(mystr)
-                    mystr = "<row><c><x v='A'/><s v='s,max'/><x v=' = 0.04 · A'/><s v='c'/><x v=' = " & Math.Round(As_max, 2) & " cm'/><e v='2'/></c></row>"
+                    mystr = "<row><c><x v='A'/><s v='s,max'/><x v=' = 0.04 · A'/><s v='c'/><x v=' = " & Math.Round(As_max, 2) & " " & MyI.UnitA & "'/></c></row>"
                     MyXML.MyRow.Add(mystr)
                 End If
                 Return As_max
