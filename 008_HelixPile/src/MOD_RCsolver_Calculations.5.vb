@@ -471,7 +471,7 @@ Partial Module MOD_RCsolver_Calculations
             TempS = TempS & "Asw= " & Math.Round(Asw, 3) & " " & MyI.UnitA & vbCrLf
             If Version_Show_Equations = True Then
                 MyXML.MyRow.Add("<row><c><x v='" & lstr(6134) & MyCE.Rv.Name & "'/></c></row>")
-                MyXML.MyRow.Add("<row><c><x v='A'/><s v='SW'/><x v=' = " & Math.Round(Asw, 3) & " cm'/><e v='2'/></c></row>")
+                MyXML.MyRow.Add("<row><c><x v='A'/><s v='SW'/><x v=' = " & Math.Round(Asw, 3) & " " & MyI.UnitA & "'/></c></row>")
             End If
             Return Asw
 
