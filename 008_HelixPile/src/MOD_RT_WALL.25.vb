@@ -750,6 +750,7 @@ Partial Module MOD_RT_WALL
         Next
 
         fb.Dispose()
+        Pn.Dispose()
 
     End Sub
 
