@@ -959,7 +959,7 @@ Module MOD_TimberDesign
                 If Mi >= 0 Then
                     Dim MT As Integer = 0
                     Dim FX As New FRM_OptimizeSlabsSelect(BP, AR, BTsorted, MT, MyDescribe)
-                    Mi = BP(FX.MyVAL)
+                    Mi = If(FX.MyVAL >= 0, BP(FX.MyVAL), -1)
                 Else
                     MsgBox("Optimization failed to find a proper steel section.", , "Optimization: Routine failed to find proper reinforcement")
                 End If
