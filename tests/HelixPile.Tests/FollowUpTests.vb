@@ -389,4 +389,39 @@ Public Class FollowUpTests
         MOD_SegmentalBlock.SegmentalBlock.PositionBlockList(w.Blocks, 0.0, 0.0, 0.0, Project3D.GeneralInfo)
         Assert.Equal(0.4, w.Return_RightSideXminBlocks(), 9)
     End Sub
+
+    <Fact>
+    Public Sub TwoFootingsOnARetainingWallLineAddTheirLoads()
+        ' A level two-node line 2 below the ground under a 2 x 2 footing of 40 whose base is 1 deep:
+        ' a second such footing at the same place doubles the line's vertical load at both nodes.
+        ' The second one took the place of the first.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim g As Double = MOD_SVE.Y_SurfaceGeneral(0, 0.0, ds)
+        Dim st As New MOD_StageClass.Stage
+        st.SurfaceL = {New MODgraphs.Dpoint With {.X = -10, .Y = g}, New MODgraphs.Dpoint With {.X = 10, .Y = g}}
+        Dim footing = Function()
+                          Dim f As New MOD_Footings.Footing(True) With {.x = 0, .y = 0, .Bx = 2, .By = 2, .z = g - 1}
+                          f.RedimStages(0, False)
+                          f.IsActive(0) = True : f.P(0) = 40
+                          Return f
+                      End Function
+        Dim line = Function(n As Integer)
+                       Dim r As New MOD_RT_Line.RT_Line
+                       r.np = 1
+                       r.xp = {-1.0, 1.0}
+                       r.yp = {g - 2, g - 2}
+                       r.IsAtBot = {False}
+                       ReDim r.qy(1, 0)
+                       Dim fts As New List(Of MOD_Footings.Footing)
+                       For i = 1 To n : fts.Add(footing()) : Next
+                       MOD_RT_WALL.Calc_RT_LineFootingsSur(0, r, fts, New WallResults, 0.0, 0.0, st, 1, Project3D.Soils, ds,
+                                                          MOD_SoilCodes.UserSoilCodes(0), New MOD_WallResults.WallInstance, Project3D, 2.0, False)
+                       Return r
+                   End Function
+        Dim one = line(1), two = line(2)
+        Assert.True(one.qy(0, 0) > 0)
+        Assert.Equal(2 * one.qy(0, 0), two.qy(0, 0), 9)
+        Assert.Equal(2 * one.qy(1, 0), two.qy(1, 0), 9)
+    End Sub
 End Class
