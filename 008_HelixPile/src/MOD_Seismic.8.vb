@@ -422,13 +422,15 @@ Partial Module MOD_Seismic
 
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(ZEq, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
-                MyXML.Add_SimpleEqual("H", "", Math.Round(DistributionH, 3), MyI.UnitL)
             End If
 
 
             ' The total ZEq, the surface node, NBOT and NT are passed here to shape the seismic
             ' surcharge over the wall.
             EQ_DistributeTrapezoid(ST, MyW, iSur, DistributionH, ZEq, NBOT, NT, tempECHO, MySpaceS, Ps, PsK, MyI, OptRecordXML, MyXML)
+            If OptRecordXML Then
+                MyXML.Add_SimpleEqual("H", "", Math.Round(DistributionH, 3), MyI.UnitL)
+            End If
 
             gW = GWT.g * MyI.ConvG
 
