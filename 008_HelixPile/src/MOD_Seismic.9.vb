@@ -650,12 +650,14 @@ Partial Module MOD_Seismic
 
             If OptRecordXML Then
                 MyXML.Add_SimpleEqual("F", "eqk", Math.Round(temp02, MyI.RoundF), MyI.UnitF & " per " & MyI.UnitL & "(total soil seismic thrust)")
-                MyXML.Add_SimpleEqual("H", "", Math.Round(kh, 3), MyI.UnitL)
             End If
 
             ' Spreads the total thrust between the surface node and iBottom, with the excavation
             ' node as a reference.
             EQ_DistributeTrapezoid(ST, MyW, iSur, kh, temp02, iBottom, iBottomExcav, tempECHO, MySpaceS, PressDiffx_R, PressDiffz_R, MyI, OptRecordXML, MyXML)
+            If OptRecordXML Then
+                MyXML.Add_SimpleEqual("H", "", Math.Round(kh, 3), MyI.UnitL)
+            End If
 
             gw = GWT.g * MyI.ConvG
             kae_Kac_mining = 1.0
