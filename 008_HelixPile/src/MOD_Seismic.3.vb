@@ -34,7 +34,6 @@ Partial Module MOD_Seismic
             Dim Y_SoilTop As Double = MOD_SVE.Y_SurfaceNoWalls(MyW.RES.x, ST)
             El_ExcNoWalls = MyW.Find_iAtEL(Y_SoilTop)
             El_ExcNoWalls = Math.Max(El_ExcNoWalls, 0)
-            totalh = MyW.RES.Top - MyW.RES.L
             El_WallBottom = MyW.RES.Nd
             NdW = El_WallBottom
 
