@@ -178,7 +178,6 @@ ExitPoint:
                 ' With this option EQI_Start is the excavation index, so the loops cover points
                 ' 0 to that index. A negative value exits before the arrays are resized, leaving the
                 ' caller's arrays as they were.
-                EQI_Start = MyW.RES.iExc(MyN)
                 If EQI_Start < 0 Then GoTo NextNPoint
             End If
             ' ReDim without Preserve clears both arrays to zero, so the ignore option below
