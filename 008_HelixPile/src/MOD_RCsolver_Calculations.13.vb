@@ -362,7 +362,7 @@ Partial Module MOD_RCsolver_Calculations
 
             Dim xde As String
             xde = "<row><c><x v='" & lstr(6217) & "A'/><s v='s,req'/><x v=' = " &
-              Math.Round(Final_As_reinf, 2) & " cm'/><e v='2'/></c></row>"
+              Math.Round(Final_As_reinf, 2) & " " & MyI.UnitD & "'/><e v='2'/></c></row>"
             MyXML.MyRow.Add(xde)
 
             Resulted = True
