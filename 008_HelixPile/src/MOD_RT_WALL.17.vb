@@ -53,8 +53,6 @@ Partial Module MOD_RT_WALL
             tantheta = +Math.Tan(thetaDipRad)
             Za = SUR.z(1, MyN)
 
-            If Za <= Zsurf Then GoTo Zeroload
-
             ' Searches from the last region down for the first one not flagged IsAtBot(0). Its
             ' last node is the reference point, and iR remembers it as the start for the loading
             ' loop. If no region qualifies, Xp, Yp and iR keep zero.
@@ -68,6 +66,7 @@ Partial Module MOD_RT_WALL
                     Exit For
                 End If
             Next
+            If Za <= Yp Then GoTo Zeroload
             SURFAT = MyST.GetSurfaceELright()
         End If
 
