@@ -20,7 +20,6 @@ Partial Module MOD_Seismic
             'INPUT:     ax =          horizontal seismic coefficient
             '-----------------------------------
 
-            Dim totalh As Double
             Dim GeoCrit As Boolean
             Dim dH As Double
             Dim oldsoil As Integer
