@@ -129,7 +129,7 @@ Partial Module MOD_RCsolver_Calculations
                             ' Each exit through EndMe leaves V_RebarIsGood and MeetsSmax False.
                             ' MeetsSmax is only ever set False in this function, so its True value
                             ' has to come from the caller.
-                            Vu_ACI_COL = V_sphi + V_cphi / 2
+                            Vu_ACI_COL = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/2." + vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.5d or 24inches, does not meet ACI requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -142,7 +142,7 @@ Partial Module MOD_RCsolver_Calculations
                         If s > SmaxSpacing Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            Vu_ACI_COL = V_sphi + V_cphi / 2
+                            Vu_ACI_COL = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/4." + vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.25d or 12inches, does not meet ACI requirements.")
                             MyXML.Add_SimpleText("Shear capacity strength set to zero.")
@@ -306,7 +306,7 @@ EndMe:
                         If s > SmaxSpacing Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            Vu_ACI_COL = V_sphi + V_cphi / 2
+                            Vu_ACI_COL = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/2." + vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.5d or 24inches, does not meet ACI requirements.")
 
@@ -321,7 +321,7 @@ EndMe:
                         If s > SmaxSpacing Then
                             V_RebarIsGood = False
                             MeetsSmax = False
-                            Vu_ACI_COL = V_sphi + V_cphi
+                            Vu_ACI_COL = 0
                             OUTtext = OUTtext & "Shear reinf. spacing greater than d/4." + vbNewLine
                             MyXML.Add_SimpleText("Shear spacing is greater than 0.25d or 12inches, does not meet ACI requirements.")
 
