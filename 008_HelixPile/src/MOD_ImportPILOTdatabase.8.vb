@@ -468,8 +468,7 @@ Partial Module MOD_ImportPILOTdatabase
                         secondaryComponents.Add(MODsoils.SOIL_TYPE_SAND)
                     End If
 
-                    If (ContainsKeyword(cleanSecondary, GravelNoun) OrElse ContainsKeyword(cleanSecondary, "boulder") OrElse
-                        ContainsKeyword(cleanSecondary, "boulders")) AndAlso
+                    If ContainsAnyKeyword(cleanSecondary, {GravelNoun, "boulder", "boulders"}) AndAlso
                    primarySoilType <> MODsoils.SOIL_TYPE_GRAVEL AndAlso
                    Not secondaryComponents.Contains(MODsoils.SOIL_TYPE_GRAVEL) Then
                         secondaryComponents.Add(MODsoils.SOIL_TYPE_GRAVEL)
