@@ -1266,8 +1266,9 @@ keepgoing:
                     End If
                     MateriCa = ConcreteCodes(P3.DesignSections(0).ConcCodeIndex).Fb
                     VFrFvc_ACI318(0, P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Fc, 0.85, MyI.UnitSystem, MyI, True, False)
-                    Mcap = Mu_RectConc(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, Lvolt, MyI.UnitSystem, MateriCa) / (P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Bf * MyI.ConvDX)
-                    Vcap = Vconc_Cap_Slab(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, 2, 0, MyI) / (P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Bf * MyI.ConvDX)
+                    Dim SlabWidth As Double = P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab.Bf * MyI.ConvDX
+                    Mcap = Mu_RectConc(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, Lvolt, MyI.UnitSystem, MateriCa) / SlabWidth
+                    Vcap = Vconc_Cap_Slab(P3.ConcreteLaggingSections(WSEC(WsecIndex).LagIndex_Conc).MySlab, 0, 2, 0, MyI) / SlabWidth
                 Case 2
                     FT = WSEC(WsecIndex).Lag_SteelFy
                     Dim MyT As TimberLagging = New TimberLagging(" ", 0, 0)
