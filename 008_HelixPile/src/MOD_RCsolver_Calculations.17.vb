@@ -46,13 +46,12 @@ Partial Module MOD_RCsolver_Calculations
                 MyXML.MyRow.Add("<row><c><x v=' '/></c></row>")
             End If
 
-            If Elements_Beams IsNot Nothing Then jcount = Elements_Beams.GetUpperBound(0)
-
             If Joints(NodeIndex).Beam_indexes Is Nothing OrElse Elements_Beams Is Nothing Then
                 If Version_Show_Equations Then MyXML.MyRow.Add("<row><c><x v='" & lstr(6421) & "'/></c></row>") ' No beams assigned to joint 
                 No_beams = True
             Else
                 mcount = Joints(NodeIndex).Beam_indexes.GetUpperBound(0)
+                jcount = Elements_Beams.GetUpperBound(0)
 
                 'CALCULATE EVERY BEAM MRD (EFFECTIVE BENDING RESISTANCE)
 
