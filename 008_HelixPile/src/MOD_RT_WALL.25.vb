@@ -276,6 +276,11 @@ Partial Module MOD_RT_WALL
                                             MyG(JJ).MajorGridX = 50
                                             MyG(JJ).MinorGridX = 10
                                     End Select
+                                    If ModMain.LangNumber <> 1 Then
+                                        U = "Moment " & U
+                                    Else
+                                        U = "Momento " & U
+                                    End If
                                 End If
                                 MyG(JJ).UseMinorGridX = True
                                 NumRes = DS.Staging(iw).Wres.Nd
@@ -304,13 +309,6 @@ Partial Module MOD_RT_WALL
                                     S1 = System.Math.Max(S1, -DS.Staging(iw).Wres.RES.MmaxN / DS.Staging(iw).Wres.S)
 
                                 End If
-                                If DoneAx(JJ) = False Then
-                                    If ModMain.LangNumber <> 1 Then
-                                        U = "Moment " & U
-                                    Else
-                                        U = "Momento " & U
-                                    End If
-                                End If
 
 
                             Case 2
@@ -330,6 +328,11 @@ Partial Module MOD_RT_WALL
                                             MyG(JJ).MajorGridX = 50
                                             MyG(JJ).MinorGridX = 10
                                     End Select
+                                    If ModMain.LangNumber <> 1 Then
+                                        U = "Shear " & U
+                                    Else
+                                        U = "Taglio " & U
+                                    End If
                                 End If
 
 
@@ -363,13 +366,6 @@ Partial Module MOD_RT_WALL
 
                                     Next
 
-                                End If
-                                If DoneAx(JJ) = False Then
-                                    If ModMain.LangNumber <> 1 Then
-                                        U = "Shear " & U
-                                    Else
-                                        U = "Taglio " & U
-                                    End If
                                 End If
 
                             Case 3
