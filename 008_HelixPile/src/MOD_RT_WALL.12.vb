@@ -423,6 +423,8 @@ Partial Module MOD_RT_WALL
                                 x0 = (R.RL(j).xp(i + 1) + R.RL(j).xp(i)) * 0.5
                                 xR_Drive = x0
                                 MyDxi = Xc - x0
+                                ' The lever arm sign flips for right-side driving, so resisting
+                                ' moments stay positive on either side.
                                 If DR_Side = 1 Then MyDxi = x0 - Xc
                                 a1 = (R.RL(j).yp(i + 1) + R.RL(j).yp(i)) * 0.5
                                 'Peso della loc
@@ -484,11 +486,6 @@ Partial Module MOD_RT_WALL
 
                                 'carichi lineari
                                 Qyi = (R.RL(j).qy(i, MyN) + R.RL(j).qy(i + 1, MyN)) * 0.5 * yr
-
-                                MyDxi = Xc - x0
-                                ' The lever arm sign flips for right-side driving, so resisting
-                                ' moments stay positive on either side.
-                                If DR_Side = 1 Then MyDxi = x0 - Xc
 
                                 ' A positive Qyi resists. Zero or negative Qyi goes to the driving
                                 ' totals as -Qyi, which is never negative.
