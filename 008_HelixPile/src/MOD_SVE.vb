@@ -985,7 +985,6 @@ Module MOD_SVE
                         Y = MyW.Top
                         ER = MyST.SurfaceL.GetUpperBound(0)
                         If (Math.Round(MyST.SurfaceL(ER).Y, 3) = Math.Round(MyST.SurfaceR(0).Y, 3)) Then
-                            Y = MyW.Top
                             Y = Math.Max(Y, MyST.SurfaceR(0).Y)
                         End If
                     Else
