@@ -505,7 +505,7 @@ NextI1:
 
             'these values of S are for example those listed in the NZ code.
             MyST.EQ_ax = Math.Round(MyST.EQ_aHbase * MyST.EQ_S * MyST.EQ_St * (Math.Max(b * a, 0.2)) * MyST.EQ_Gamma, 3)
-            If ScaleAz Then MyST.EQ_az = c * MyST.EQ_ax Else MyST.EQ_az *= c
+            If ScaleAz Then MyST.EQ_az = c * MyST.EQ_ax
             MyST.EQ_az = Math.Round(MyST.EQ_az, 3)
         End Sub
         Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As Stage, ByRef MyU As Integer, ByVal SoilType As String) As Double
