@@ -76,19 +76,19 @@ Module MOD_Settings
                 ' 1) logo
                 If xmlDoc.GetElementsByTagName("defaultLogo").Count > 0 Then
                     nodeElement = xmlDoc.GetElementsByTagName("defaultLogo")(0)
-                    ' InnerXml is used both to write and to read, so the value returns as the same
-                    ' markup it was stored with.
-                    local_DefaultLogoFile = nodeElement.InnerXml
+                    ' InnerText is used both to write and to read, so the value returns as the same
+                    ' text it was stored with.
+                    local_DefaultLogoFile = nodeElement.InnerText
                 End If
                 ' 2) company
                 If xmlDoc.GetElementsByTagName("company").Count > 0 Then
                     nodeElement = xmlDoc.GetElementsByTagName("company")(0)
-                    local_DefaultCompany = nodeElement.InnerXml
+                    local_DefaultCompany = nodeElement.InnerText
                 End If
                 ' 3) engineer
                 If xmlDoc.GetElementsByTagName("engineer").Count > 0 Then
                     nodeElement = xmlDoc.GetElementsByTagName("engineer")(0)
-                    local_DefaultEngineer = nodeElement.InnerXml
+                    local_DefaultEngineer = nodeElement.InnerText
                 End If
 
                 ' 4) language
@@ -299,8 +299,8 @@ Module MOD_Settings
                 End If
 
                 ' 11) enable eq-Kp changes
-                If xmlDoc.GetElementsByTagName("eqpk").Count > 0 Then
-                    nodeElement = xmlDoc.GetElementsByTagName("eqpk")(0)
+                If xmlDoc.GetElementsByTagName("eq_kp").Count > 0 Then
+                    nodeElement = xmlDoc.GetElementsByTagName("eq_kp")(0)
                     If nodeElement.Attributes("checked") IsNot Nothing Then
                         local_EnableEqKpChanges = Convert.ToBoolean(nodeElement.Attributes("checked").Value)
                     End If
@@ -414,18 +414,18 @@ Module MOD_Settings
         rootNode.AppendChild(generalNode)
         ' 1a) defaultLogo
         Dim defaultLogoNode As XmlElement = settings.CreateElement("defaultLogo")
-        ' Stored as InnerXml, matching the read in ReadSettingsFromFile.
-        defaultLogoNode.InnerXml = local_DefaultLogoFile
+        ' Stored as InnerText, matching the read in ReadSettingsFromFile.
+        defaultLogoNode.InnerText = local_DefaultLogoFile
         generalNode.AppendChild(defaultLogoNode)
 
         ' 1b) company
         Dim companyNode As XmlElement = settings.CreateElement("company")
-        companyNode.InnerXml = local_DefaultCompany
+        companyNode.InnerText = local_DefaultCompany
         generalNode.AppendChild(companyNode)
 
         ' 1c) engineer
         Dim engineerNode As XmlElement = settings.CreateElement("engineer")
-        engineerNode.InnerXml = local_DefaultEngineer
+        engineerNode.InnerText = local_DefaultEngineer
         generalNode.AppendChild(engineerNode)
 
         ' 1d) language
@@ -661,11 +661,12 @@ Module MOD_Settings
         folders.AppendChild(paratieFolder)
 
 
-        ' A failed save is ignored without notice. The previous file, if any, is whatever Save
+        ' A failed save is reported to the user. The previous file, if any, is whatever Save
         ' left behind.
         Try
             settings.Save(settingsPath)
         Catch ex As Exception
+            MessageBox.Show("Error saving settings.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -892,6 +893,7 @@ Module MOD_Settings
             End If
             ' Uses local_StackDiagramsTypeL and R here. The graph index below may overwrite them.
             Project3D.DesignSections(nds).Auto_SoikKo_Paratie = local_Auto_SoikKo_Paratie
+            Project3D.DesignSections(nds).SizeStandard = local_SizeStandard
             Project3D.DesignSections(nds).StackDiagramsTypeL = local_StackDiagramsTypeL
             Project3D.DesignSections(nds).StackDiagramsTypeR = local_StackDiagramsTypeR
             Project3D.DesignSections(nds).MySupportConcCodeALL = local_ConcCodeALL
