@@ -147,6 +147,8 @@ Module MOD_SettlementSegment
 
 
             DrawSimpleMark(g, X1, Y1, , , , MyPen, MyBrush)
+            MyBrush.Dispose()
+            MyPen.Dispose()
 
         End Sub
         Public Sub DrawPlanLims(ByRef g As Graphics, ByRef MyG As GraphSetting,
@@ -619,6 +621,7 @@ Module MOD_SettlementSegment
 
             StageSettl.Clear()
             MaxDV = 0
+            MaxDH = 0
             MinDV = 0
             MaxDVshow = 1
             ' Shared display top for horizontal movement. It is reset to 1 here and raised to the
@@ -646,7 +649,6 @@ Module MOD_SettlementSegment
                 dum = P3.UtilityLines.Count
                 dum = 0
                 If Not (OptPasssInit) Then
-                    StageSettl.Add(New StageGlobalSettlement)
                     StageSettl(0).SetFromWallPerimeters(0, P3, True, InitTunnelPTS)
                 End If
 
@@ -660,11 +662,12 @@ Module MOD_SettlementSegment
                 j = -1
                 For i = dum To MaxStages
 
-                    ' Each thread reads the shared LsTempIndex when it starts. The pause gives it
-                    ' time to do so before the next pass changes the value.
+                    ' Each thread gets its own copy of the stage index. LsTempIndex still holds
+                    ' the stage last started.
                     LsTempIndex = i
                     MyBool.Add(False)
-                    Mythread.Add(New System.Threading.Thread(AddressOf CalculateStageSettlementSimple))
+                    Dim iStage As Integer = i
+                    Mythread.Add(New System.Threading.Thread(Sub() CalculateStageSettlement(GlobalSettlements3D.StageSettl(iStage), GlobalSettlements3D.StageSettl(iStage).StageNumber, Project3D)))
                     j += 1
                     Mythread(j).Start()
 
@@ -675,8 +678,8 @@ Module MOD_SettlementSegment
 
                 Do While MyBool.Contains(False)
 
+                    MyCountTHREADS = 0
                     For i = dum To MaxStages
-                        MyCountTHREADS = 0
                         If StageSettl(i).IsCompletedB Then
                             MyBool(i) = True
                             MyCountTHREADS += 1
@@ -1201,7 +1204,7 @@ Module MOD_SettlementSegment
                 ' for it.
                 If (Not (GlobalSettlements3D.VisiblePTS Is Nothing)) Then
                     For Each iv In GlobalSettlements3D.VisiblePTS
-                        MyColor = interpolatedColor((pointList(iv).DV - Me.MinDV) / (Me.MaxDVshow - Me.MinDVshow))
+                        MyColor = interpolatedColor((pointList(iv).DV - Me.MinDVshow) / (Me.MaxDVshow - Me.MinDVshow))
                         pointList(iv).DrawPlan(g, MyG, MyXo, MyYo, MyColor)
 
                     Next
@@ -1418,6 +1421,8 @@ Module MOD_SettlementSegment
             If ht > 0 Then
                 g.FillPath(MyBrush, gPath)
             End If
+            MyBrush.Dispose()
+            gPath.Dispose()
         End Sub
         ''' <summary>
         ''' The opposite rule: a triangle stays active only when its centroid lies inside some
@@ -1654,7 +1659,7 @@ Module MOD_SettlementSegment
                     If p.UsePerimeterOnly Then
                         For i = PL.Count - 1 To 0 Step -1
                             If P3.Perimeters3D(p.PER_Index).PointIsWithinPerimeter(P3.NODES, P3.NODES_VAR, PL(i).x, PL(i).y) Then
-                                vDel.Add(i)
+                                If Not vDel.Contains(i) Then vDel.Add(i)
                             End If
                         Next
                     End If
@@ -1663,6 +1668,8 @@ Module MOD_SettlementSegment
 
 
                 If vDel.Count > 0 Then
+                    vDel.Sort()
+                    vDel.Reverse()
                     For i = 0 To vDel.Count - 1
                         PL.RemoveAt(vDel(i))
                     Next
