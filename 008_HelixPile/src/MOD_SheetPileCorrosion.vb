@@ -468,7 +468,7 @@ Module MOD_SheetPileCorrosion
                     MyXML.Add_FractionSimple("x", "centroid.fromLeft", "", "(D.final * b.f.final) * 0.5 * D.final - T * (b.f.final - tw.final) * (0.5 * T + t.loss.R)", "", "", "", "A", "final", "", "", Math.Round(xCL, MyI.RoundIX), MyI.UnitI)
                     BMnew.Ixx = bIntoR * tFL ^ 3 / 12 + tFL * bIntoR * (newD - 0.5 * tFL - xCL) ^ 2 +
                                 bIntoR * tFR ^ 3 / 12 + tFR * bIntoR * (xCL - 0.5 * tFR) ^ 2 +
-                                HeightL * hI ^ 3 / 12 + (xCL - 0.5 * newD) ^ 2 * HeightL * hI
+                                HeightL * hI ^ 3 / 12 + (xCL - (tFR + 0.5 * hI)) ^ 2 * HeightL * hI
                     MyXML.Add_SimpleEqual("I", "xx.final", Math.Round(BMnew.Ixx, MyI.RoundDX), MyI.UnitI & " calculated about new centroid")
                     ' The smaller modulus governs, taken from whichever extreme fibre is farther
                     ' from the new centroid.
