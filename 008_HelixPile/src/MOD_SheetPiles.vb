@@ -976,7 +976,7 @@ Module MOD_SheetPiles
         BM.tw = SH.Tw
         If BM.tw = 0 Then BM.tw = SH.A / (1.5 * Bf)
         BM.W = SH.W
-        BM.J = 2.0 * BM.Ixx * Lz
+        BM.J = 2.0 * BM.Ixx
     End Sub
     ''' <summary>
     ''' Draws one pile outline in section units, scaled by SCL about the screen point (Xo, Yo), with
@@ -1217,6 +1217,12 @@ Module MOD_SheetPiles
         GPATH.CloseFigure()
         g.FillPath(DRAWB, GPATH)       'FILL
         g.DrawPath(PEN1, GPATH)       'outline
+        FONT1.Dispose()
+        PEN1.Dispose()
+        DRAWB.Dispose()
+        FILLB.Dispose()
+        GPATH.Dispose()
+        GPATH4.Dispose()
     End Sub
     Public Sub WriteCombinedSheetPileToXML(ByRef wn As XmlWriter, ByRef c As CombinedSheetPileAdditionalData, ByRef ID As String, Optional ByRef GENNAME As String = "CombinedSheetPileAdditionalData")
         wn.WriteStartElement(GENNAME)
@@ -1492,8 +1498,8 @@ L0:
                         End Select
 
                         SheetCombined.Designation = DES
-                        SheetCombined.Shape = DIVFILE(33)
-                        SheetCombined.Country = DIVFILE(32)
+                        SheetCombined.Shape = DIVFILE(38)
+                        SheetCombined.Country = DIVFILE(37)
 
                         DataCombined.SystemWidth = DIVFILE(5)
 
