@@ -262,7 +262,7 @@ Module MOD_SlabStrip
             'FIND THE LONGITUDINAL
             For Each act In LX
                 Dim TH0 As Double = FindAnglefromX(act.N1, act.N2)
-                If Math.Round(Math.Tan(TH0), 3) = dirs(0) Then
+                If Math.Round(TH0, 3) = Math.Round(dirs(0), 3) Then
                     ' Both directions use the top placed reinforcement, and the first matching
                     ' strip wins.
                     pl_x = act.ReturnPlacedReinforcementRatio(True, DslabDX)
@@ -1025,7 +1025,15 @@ Module MOD_SlabStrip
             RES(4, id) = "Fx.ULT (" + MyI.UnitF + ")"
             id += 1
             RES(0, id) = "Critical"
-            RES(1, id) = Math.Round(Me.RAT_MAX, 3)
+            ' RAT_MAX covers both stage lists, so with the tension flag the critical ratio is the
+            ' largest of the tension stages.
+            If OptLookTension Then
+                RAT_MAX_TENSION = 0
+                For Each act In StageResTension
+                    RAT_MAX_TENSION = Math.Max(RAT_MAX_TENSION, act.RAT_MAX)
+                Next
+            End If
+            RES(1, id) = Math.Round(If(OptLookTension, Me.RAT_MAX_TENSION, Me.RAT_MAX), 3)
             RES(2, id) = "-"
             RES(3, id) = " "
             RES(4, id) = " "
