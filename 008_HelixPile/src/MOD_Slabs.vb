@@ -179,7 +179,7 @@ Module MOD_Slabs
         ' previous column's width on each pass.
         Cellwidth(0) = 0
 
-        For J = 1 To 14 '1 = Name
+        For J = 1 To 15 '1 = Name
             W = Cellwidth(J)
             H = 40
             Buffer = Buffer + Cellwidth(J - 1)
@@ -188,12 +188,14 @@ Module MOD_Slabs
 
             ev.Graphics.DrawRectangle(Pen1, X, Y, W, H)
             'Text Format
+            MyFont.Dispose()
             MyFont = New System.Drawing.Font("Times New Roman", 8, FontStyle.Italic)
             ' Text is roughly centred using 2.5 units per character for headings and 3 for data
             ' cells.
             Xtext = X + W / 2 - myDataArray(J, 0).Length * 2.5
             ev.Graphics.DrawString(myDataArray(J, 0), MyFont, myBrush1, Xtext, Yo + 10)
 
+            MyFont.Dispose()
             MyFont = New System.Drawing.Font("Times New Roman", 8, FontStyle.Regular)
             Xtext = X + W / 2 - myDataArray(J, 1).Length * 2.5
             ev.Graphics.DrawString(myDataArray(J, 1), MyFont, myBrush1, Xtext, Yo + 25)
@@ -205,6 +207,7 @@ Module MOD_Slabs
                 ev.Graphics.DrawString(myDataArray(J, I), MyFont, myBrush1, Xtext, Ycell + 5)
             Next
         Next
+        MyFont.Dispose()
         ' This returns the header height plus 20 per row. For example, mySlabRow 4 gives 40 + 80 =
         ' 120.
         PrintSlabs = H + 20 * mySlabRow
@@ -1016,7 +1019,7 @@ Module MOD_Slabs
 
             '' Remove not designed elements:
             For I = Iused.GetUpperBound(0) To 0 Step -1
-                If (Iused(I) < -1) Then Array_RemoveItem(Iused, I)
+                If (Iused(I) < 0) Then Array_RemoveItem(Iused, I)
             Next I
         End If
         Return useThis
@@ -1051,8 +1054,8 @@ Module MOD_Slabs
     End Function
     Function Slab_ShearAreaVolume(ByRef S As ConcreteSection, ByRef IsCircular As Boolean) As Double
         If IsCircular = False Then
-            ' For example, Rv.Ast 0.2, H 20, Tw 12 and both covers 2 give 2 * 0.2 * 32 = 12.8.
-            Slab_ShearAreaVolume = 2 * S.Rv.Ast * (S.H + S.Tw - (S.RStop(0).C - S.RSbot(0).C))
+            ' For example, Rv.Ast 0.2, H 20, Tw 12 and both covers 2 give 2 * 0.2 * 28 = 11.2.
+            Slab_ShearAreaVolume = 2 * S.Rv.Ast * (S.H + S.Tw - (S.RStop(0).C + S.RSbot(0).C))
         Else
             ' For example, H 24, top cover 3 and Rv.Ast 0.2 give PI * 21 * 0.2, about 13.19.
             Slab_ShearAreaVolume = Math.PI * (S.H - S.RStop(0).C) * S.Rv.Ast '' Circumference x stirtrup area
