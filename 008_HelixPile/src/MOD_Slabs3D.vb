@@ -91,8 +91,8 @@ Module MOD_Slabs3D
         End Function
 
         Public Sub SetActiveState(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef val As Boolean)
-            ' If IsActive is Nothing, GetUpperBound throws here and the assignment loop below
-            ' throws too. Both are swallowed, so nothing is set.
+            ' With no stage data the slab starts from one active entry, as GetActiveState reads it.
+            If IsActive Is Nothing Then IsActive = New Boolean() {True}
             Try
                 Dim MAXia As Integer = IsActive.GetUpperBound(0)
                 ' Growing the array first copies the last stored state into the new stages, so
@@ -287,7 +287,7 @@ Module MOD_Slabs3D
                 Dim st As Integer = MOD_3D_Project.Project3D.StageNumber
                 ' Slabs inactive in the current stage are drawn at alpha 100. Any exception here
                 ' ends drawing for this slab without notice.
-                If Not IsActive(st) Then col = Color.FromArgb(100, col)
+                If Not GetActiveState(st) Then col = Color.FromArgb(100, col)
 
                 Select Case Type
                     ' Type 0 uses its own perimeter and Type 1 the perimeter of the surface it
