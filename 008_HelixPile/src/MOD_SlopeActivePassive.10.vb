@@ -124,7 +124,9 @@ Partial Module MOD_SlopeActivePassive
                     ' returns early for that particle.
                     MyForceSwarm(i).Velocity = InitializeSurfaceVelocity(MyForceSwarm(i).Surface, SL)
                     MyForceSwarm(i).PersonalBest = New SurfaceLine()
-                    MyForceSwarm(i).Surface.Copy(MyForceSwarm(i).Surface, MyForceSwarm(i).PersonalBest)
+                    If MyForceSwarm(i).Surface IsNot Nothing Then
+                        MyForceSwarm(i).Surface.Copy(MyForceSwarm(i).Surface, MyForceSwarm(i).PersonalBest)
+                    End If
 
                     ' Initialize scale-specific properties for scale particles
                     If MyForceSwarm(i).IsScaleParticle Then
