@@ -226,7 +226,7 @@ Partial Module MOD_SlopeActivePassive
 
             ' Re-initialize stagnant particles
             For Each i In stagnantParticles
-                If i < stagnantParticles.Count / 2 Then  ' Limit re-initialization
+                If stagnantParticles.IndexOf(i) < stagnantParticles.Count / 2 Then  ' Limit re-initialization
                     ReinitializeParticle(MyForceSwarm(i), False, DS, MyN, tempUserCode, MyB, MySoils, P3)
                 End If
             Next
@@ -246,7 +246,7 @@ Partial Module MOD_SlopeActivePassive
 
             ' Re-initialize stagnant particles
             For Each i In stagnantParticles
-                If i < stagnantParticles.Count / 2 Then  ' Limit re-initialization
+                If stagnantParticles.IndexOf(i) < stagnantParticles.Count / 2 Then  ' Limit re-initialization
                     ReinitializeParticle(MyForceSwarm(i), True, DS, MyN, tempUserCode, MyB, MySoils, P3)
                 End If
             Next
@@ -749,8 +749,8 @@ Partial Module MOD_SlopeActivePassive
             ' The first pass may have inserted points, so the upper bound is read again before the
             ' backward pass, which goes from the bottom up.
             i0 = EL.GetUpperBound(0)
-            If i0 > 2 Then
-                For i = i0 To 2 Step -1
+            If i0 > 0 Then
+                For i = i0 To 1 Step -1
                     ELi = EL(i - 1)
                     If ELi - EL(i) > DZmax Then Call InsertPointsEL(EL, ELi, DZmax, i)
                 Next i
@@ -770,7 +770,7 @@ Partial Module MOD_SlopeActivePassive
             ' divisor.
             nPTS = (TopEL - EL(iIns)) / DZZ
             ELtemp = (TopEL - EL(iIns)) / nPTS
-            If ELtemp < DZZ Then
+            If ELtemp > DZZ Then
                 nPTS = nPTS + 1
                 ELtemp = (TopEL - EL(iIns)) / nPTS
             End If
