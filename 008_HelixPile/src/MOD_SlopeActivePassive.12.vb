@@ -48,8 +48,8 @@ Partial Module MOD_SlopeActivePassive
             Else
                 MyW3D = Hslope * Limit3DHP
             End If
-            ' A Width3D of zero caps the width at zero, so LimitY is the surface itself.
-            MyW3D = Math.Min(MyW3D, Width3D)
+            ' A Width3D of zero does not limit the width.
+            If Width3D > 0 Then MyW3D = Math.Min(MyW3D, Width3D)
             Dim LimitY As Double = SURFACEL - MyW3D
             Dim IL As Integer = Find_iAtEL(MyW, LimitY)
             ' Clamp so the vertical stress is read from a valid node.
