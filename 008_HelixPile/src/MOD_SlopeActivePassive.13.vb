@@ -126,7 +126,7 @@ Partial Module MOD_SlopeActivePassive
             Else
 
                 ' Add the topmost spring of this layer
-                PL2.Add(MyW.SpRJ(iTopActive).R(MyN))
+                PL2.Add(MyW.SpRJ(iTopActive).Sa(MyN))
                 CL2.Add(MyW.RES.EL(iTopActive))
 
                 ' Add only NEW springs within this layer (skip duplicates)
