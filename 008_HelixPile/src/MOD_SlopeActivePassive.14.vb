@@ -209,6 +209,7 @@ Partial Module MOD_SlopeActivePassive
             If AP2 Is Nothing Then AP2 = New ActivePassivePressureCalculator
             AP2.nDIV = nDIV
             AP2.DZ = DZ
+            AP2.nP = nP
             AP2.DXtol = DXtol
             AP2.DXstart = DXstart
             AP2.mMin = mMin
@@ -271,6 +272,7 @@ Partial Module MOD_SlopeActivePassive
                         If MyCFS(j).MyDetect.IsDetected(MyX, MyY) = True Then
                             MyDetIndx = j
                             MyS = j & ": " & ADD_des & " " & MyCFS(j).ReturnQuickDescription(MyI)
+                            IsDetected = True
                             Exit For
 
                         End If
