@@ -379,7 +379,7 @@ Partial Module MOD_SlopeActivePassive
                 End Select
             End If
             If DR_SIDE <= 0 Then
-                For i1 As Double = Math.Min(TH1, TH2) To Math.Max(TH1, TH2)
+                For i1 As Double = Math.Min(TH1, TH2) To Math.Max(TH1, TH2) Step Mod_Math.RAD(1.0)
                     ' Requiring sin below -0.05 keeps Beta above about 2.9 degrees. Near a
                     ' horizontal plane, sin²(theta) in the Coulomb denominator goes to zero and Ka
                     ' blows up.
@@ -396,7 +396,7 @@ Partial Module MOD_SlopeActivePassive
             Else
                 ' Right side: only planes in the third quadrant (cos < 0, sin < -0.05) are tried.
                 ' Beta is the same absolute plane inclination as on the left side.
-                For i2 As Double = Math.Min(TH1, TH2) To Math.Max(TH1, TH2)
+                For i2 As Double = Math.Min(TH1, TH2) To Math.Max(TH1, TH2) Step Mod_Math.RAD(1.0)
                     If Math.Cos(i2) < 0 And Math.Sin(i2) < -0.05 Then
                         Beta = Math.Atan(Math.Abs(Math.Sin(i2) / Math.Cos(i2)))
 
