@@ -235,10 +235,11 @@ Partial Module MOD_SlopeActivePassive
                                 If (DS.Staging(Windex).S(MyN).SurfaceL(iL + 1).Y - DS.Staging(Windex).S(MyN).SurfaceL(iL).Y) / (DS.Staging(Windex).S(MyN).SurfaceL(iL + 1).X - DS.Staging(Windex).S(MyN).SurfaceL(iL).X) > 0.7 Then
                                     If iL < DS.Staging(Windex).S(MyN).SurfaceL.GetUpperBound(0) Then
                                         XRmaxFR = DS.Staging(Windex).S(MyN).SurfaceL(iL + 1).X
-                                        If DS.Staging(Windex).S(MyN).SurfaceL(iL).Y < DS.Staging(Windex).S(MyN).WallBottomActive Then
+                                        If iL > 0 AndAlso DS.Staging(Windex).S(MyN).SurfaceL(iL).Y < DS.Staging(Windex).S(MyN).WallBottomActive Then
                                             Xomitted = DS.Staging(Windex).S(MyN).SurfaceL(iL - 1).X
                                             XRmaxFR = DS.Staging(Windex).S(MyN).SurfaceL(iL).X
-                                            DXi = 0.1 * (MaxXR - MaxXL)
+                                            DXi = 0.1 * (XRmaxFR - Xomitted)
+                                            If DXi <= 0 Then DXi = 1
                                         End If
                                         GoTo Xendleft
                                     Else
@@ -427,8 +428,8 @@ INCL:
 Verify_MIN:
                         FX_L_ITER = CustomSurface_HorizontalForce(LD_Side, False, PTbaseX, MyN, DS, tempUserCode, MyB, MySoils, SL, SLPtrial, ThrustDepth, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, tempSSa_L, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK, False, False, 0, 0, 0, CalcSurface, True, Is3D, Width3D, UseSVE3DLimit, SVE3Dmax, DR_Min, IncludeNailsInRes, P3)
 
-                        ' LastITcount is never reset, so this stop counts 40 non-improving
-                        ' evaluations over the whole search, not in a row.
+                        ' LastITcount is reset on every improvement, so this stop counts 40
+                        ' non-improving evaluations in a row.
                         If LastITcount >= LastITLimit2 Then
                             MinThrust = NewThrust
                             SlopeStabIsCalculated = True
@@ -439,6 +440,7 @@ Verify_MIN:
                             ' to 290 gives 10, and RelChange = 10 / 300 = 0.033, well above DELRES
                             ' = 0.001.
                             AreaInactiveAct = Math.Abs(FX_L_ITER - NewThrust)
+                            LastITcount = 0
                             SS_Rupt = "Stage " & MyN & ": passive wedge search => " & Math.Round(FX_L_ITER, 4) & DS.ProjectInfo.UnitF & vbCrLf
                             Dim SliceCount As Integer = Slices.GetUpperBound(0)
                             Calc_Message = SS_Rupt
@@ -563,8 +565,8 @@ Verify_MIN:
                                 If AUTO_ExtrapolateSurface(RES_Side, tempSSa_L, tempSSa_X, Xground, Zground) Then
                                     NEWFX = CustomSurface_HorizontalForce(LD_Side, False, PTbaseX, MyN, DS, tempUserCode, MyB, MySoils, SL, SLPtrial, ThrustDepth, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, tempSSa_X, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK, False, False, 0, 0, 0, CalcSurface, True, Is3D, Width3D, UseSVE3DLimit, SVE3Dmax, DR_Min, IncludeNailsInRes, P3)
                                     ' The extrapolated surface is kept only if its force is below
-                                    ' the last evaluated one.
-                                    If NEWFX < FX_L_ITER Then
+                                    ' the best one so far.
+                                    If NEWFX < NewThrust Then
                                         NewThrust = NEWFX
                                         Call Copy(Me, SF)
                                         Call CopySlices(Me, SF)
