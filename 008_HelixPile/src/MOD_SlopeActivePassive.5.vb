@@ -59,7 +59,8 @@ Partial Module MOD_SlopeActivePassive
 			Dim circleX As Double = ((XR ^ 2 - 2 * R * z3(nP) + z3(nP) ^ 2) - (XL ^ 2 - 2 * R * z3(0) + z3(0) ^ 2)) /
 									(2 * (XR - XL))
 			Dim circleR As Double = Math.Sqrt((circleX - XL) ^ 2 + (R - z3(0)) ^ 2)
-			Dim temp As Double = (Ygsurf(j) - Ygsurf(0))
+			j = nP
+			Dim temp As Double = Math.Abs(CDbl(Ygsurf(j) - Ygsurf(0)))
 			For i = 1 To nP - 1
 				' Subtracting the root from R takes the lower half of the circle. The root stays
 				' real because no x between XL and XR is horizontally farther from circleX than an
@@ -287,7 +288,8 @@ ErrorHandler:
 				' are no interior points.
 				LinearZ = (z3(0) + z3(nP)) / 2
 			End If
-			Dim temp As Double = (Ygsurf(j) - Ygsurf(0))
+			j = nP
+			Dim temp As Double = Math.Abs(CDbl(Ygsurf(j) - Ygsurf(0)))
 			Dim lineFraction As Double
 			' The straight part always starts at index 0, the left end, whatever DR_Side is. It
 			' ends at the arc height LinearZ, so the straight and curved parts meet without a
