@@ -406,7 +406,7 @@ Partial Module MOD_SlopeActivePassive
                 End If
 
                 ' Adjust temperature based on success rate
-                If SuccessRate > 2.0 * TargetSuccessRate Then
+                If SuccessRate > 1.5 * TargetSuccessRate Then
                     CurrentTemperature *= 0.6
                 ElseIf SuccessRate < 0.5 * TargetSuccessRate Then
                     ' Fewer than a quarter of evaluated trials were accepted, so heat up to let
