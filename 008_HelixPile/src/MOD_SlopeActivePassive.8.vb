@@ -605,6 +605,10 @@ Partial Module MOD_SlopeActivePassive
                 ThrustIsCalculated = True
 
                 'transfer all properties used in AnalysisCalcs
+                ' Evaluate the best surface again so the slice state copied below belongs to TSL.
+                Call EvaluatePassiveForce(MyN, DS, tempUserCode, MyB, MySoils, SL, TSL,
+                       Windex, UserSoilCase1, Xground, Zground, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK,
+                       SideIsRight, OffsetValue, CalcOption, RC_Side, P3)
                 Call Copy(Me, SF)
                 Call CopySlices(Me, SF)
                 SF.DR_Side = DR_Side
