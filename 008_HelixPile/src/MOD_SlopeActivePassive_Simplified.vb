@@ -82,10 +82,9 @@ Partial Module MOD_SlopeActivePassive
                 Dim I_START As Double = Math.Min(TH1, TH2)
                 Dim I_END As Double = Math.Max(TH1, TH2)
 
-                ' The loop steps by a whole radian, so only I_START, I_START+1, and so on are
-                ' tested. A range of 0.2 to 0.9 rad evaluates only 0.2. The active result is the
+                ' The loop steps by 0.01 rad across the range. The active result is the
                 ' largest pressure over these sampled plane angles.
-                For I As Double = I_START To I_END
+                For I As Double = I_START To I_END Step 0.01
                     ' Planes must dip downhill by more than sin = 0.05, about 2.9 degrees.
                     ' Near-horizontal planes are skipped, which also keeps Cos(I) away from zero
                     ' in the division below.
@@ -101,7 +100,7 @@ Partial Module MOD_SlopeActivePassive
                 Dim I_START As Double = Math.Min(TH1, TH2)
                 Dim I_END As Double = Math.Max(TH1, TH2)
 
-                For I As Double = I_START To I_END
+                For I As Double = I_START To I_END Step 0.01
                     If Math.Cos(I) < 0.0 And Math.Sin(I) < -0.05 Then
                         DI = Math.Atan(Math.Abs(Math.Sin(I) / Math.Cos(I)))
                         P = Math.Max(SeismicActiveSoilPressureWedge(FR, DeltaTH, aSUR, DI, c, svt, u, ax, ay, adhFACTOR, True, 0, True), P)
@@ -221,9 +220,9 @@ Partial Module MOD_SlopeActivePassive
         ' RS_SIDE = -1 IF DOWNHILL IS RHS ELSE IS +1
         ' ================================================================================================
         Public Shared Function PassiveSoilPressureWedgeDiscreteStrengthProf(ByRef o As StrengthAnisotropyLayer, ByRef RS_SIDE As Integer, ByRef UseUndrained As Boolean, ByRef deltaDEG As Double, ByRef deltaP As Double, ByRef deltaType As Integer, ByRef aSUR As Double, ByRef svt As Double, ByRef u As Double, ByRef adhFACTOR As Double, ByRef mc As Double, ByRef mSU As Double, ByRef mtanFR As Double, ByRef MyI As ProjectInformation) As Double
-            ' An applicable layer whose sampled angles all fail the downhill test returns 0.
-            ' Across layers that 0 then becomes the minimum.
-            Dim PK As Double = 0.0
+            ' An applicable layer whose sampled angles all fail the downhill test returns -1,
+            ' like a layer that does not apply.
+            Dim PK As Double = -1.0
 
             Dim TH1 As Double = RAD(o.AngleMin)
             Dim TH2 As Double = RAD(o.AngleMax)
@@ -285,22 +284,24 @@ Partial Module MOD_SlopeActivePassive
                 Dim I_START As Double = Math.Min(TH1, TH2)
                 Dim I_END As Double = Math.Max(TH1, TH2)
 
-                For I As Double = I_START To I_END
-                    ' Within one layer the largest passive pressure over the sampled angles is
+                For I As Double = I_START To I_END Step 0.01
+                    ' Within one layer the smallest passive pressure over the sampled angles is
                     ' kept. Across layers the smallest is kept.
                     If Math.Cos(I) > 0.0 And Math.Sin(I) < -0.05 Then
                         DI = Math.Atan(Math.Abs(Math.Sin(I) / Math.Cos(I)))
-                        PK = Math.Max(PassiveSoilPressureWedge(FR, DeltaTH, aSUR, DI, c, svt, u, adhFACTOR, True, 0, True), PK)
+                        Dim PW As Double = PassiveSoilPressureWedge(FR, DeltaTH, aSUR, DI, c, svt, u, adhFACTOR, True, 0, True)
+                        PK = If(PK < 0.0, PW, Math.Min(PW, PK))
                     End If
                 Next
             Else
                 Dim I_START As Double = Math.Min(TH1, TH2)
                 Dim I_END As Double = Math.Max(TH1, TH2)
 
-                For I As Double = I_START To I_END
+                For I As Double = I_START To I_END Step 0.01
                     If Math.Cos(I) < 0.0 And Math.Sin(I) < -0.05 Then
                         DI = Math.Atan(Math.Abs(Math.Sin(I) / Math.Cos(I)))
-                        PK = Math.Max(PassiveSoilPressureWedge(FR, DeltaTH, aSUR, DI, c, svt, u, adhFACTOR, True, 0, True), PK)
+                        Dim PW As Double = PassiveSoilPressureWedge(FR, DeltaTH, aSUR, DI, c, svt, u, adhFACTOR, True, 0, True)
+                        PK = If(PK < 0.0, PW, Math.Min(PW, PK))
                     End If
                 Next
             End If
