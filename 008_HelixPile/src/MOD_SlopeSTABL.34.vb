@@ -606,7 +606,7 @@ Partial Module MOD_SlopeStabl
 
 
             ' The first base segment crossed, in slice order, is taken.
-            For bb As Integer = 0 To E - 1
+            For bb As Integer = 0 To E
                 WallIntersect = LineSegmentsIntesect(S.Slices(bb).Xs1, S.Slices(bb).Zs1, S.Slices(bb).Xs2, S.Slices(bb).Zs2, SX, SZ, DX, DZ, XintFound, YintFound)
                 If WallIntersect Then
                     Xint = XintFound
