@@ -60,6 +60,7 @@ Partial Module MOD_SlopeStabl
                 ' An empty support list throws here and falls back to the wall spacing band in the
                 ' Catch.
                 If SP.Count - 1 < 0 Then Throw New Exception
+                jm = MyN1
                 For J = 0 To SP.Count - 1
                     If SP(CInt(J)).IsActive(CInt(jm)) = True Then
                         ' The band is as wide as the widest active support spacing, and never
