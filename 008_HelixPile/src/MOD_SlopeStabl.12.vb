@@ -158,8 +158,8 @@ Partial Module MOD_SlopeStabl
         ' 2. Top water pressure force
         '**********************************************************************
         If S.UtF(nI) <> 0.0 Then
-            xx(0) = 0 : yy(0) = 0
-            xx(1) = -S.UtF(nI) * Sin(Beta) : yy(1) = -S.UtF(nI) * Cos(Beta)
+            xx(0) = xx(1) : yy(0) = yy(1)
+            xx(1) = xx(0) - S.UtF(nI) * Sin(Beta) : yy(1) = yy(0) - S.UtF(nI) * Cos(Beta)
             NewCurve = New correlationControl.GraphCurve("Top water force= " & Math.Round(S.UtF(nI), 3) & Un, Drawing.Color.Blue, xx, yy)
             graph.addCurve(NewCurve)
         End If
@@ -435,6 +435,8 @@ Partial Module MOD_SlopeStabl
         '****************************************************************************************************************************
 
         g.DrawPath(MyPenD, myPath)
+        myPath.Dispose()
+        MyPenD.Dispose()
     End Sub
     Public Sub DrawSlopeCircleRegion(ByRef g As Graphics, ByRef SL As SlopeSearch, ByRef MyN As Integer,
                                      ByRef MyG As MODgraphs.GraphSetting, MyI As ProjectInformation,
@@ -522,6 +524,7 @@ Partial Module MOD_SlopeStabl
             g.DrawString(Cor, MyFont, Brushes.Black, Xstart + 5, Ystart)
             g.DrawString(Cor1, MyFont, Brushes.Black, Xfin + 5, Yfin)
         End If
+        MyPenD.Dispose()
 
     End Sub
 End Module
