@@ -47,6 +47,7 @@ Partial Module MOD_SlopeStabl
                 g.DrawEllipse(MyPen, Myx1, Myy1, 2, 2)
             Next
         End If
+        MyPen.Dispose()
 
         ' write coordinates
         If OptionShowCoord = True Then
@@ -252,7 +253,7 @@ L0: ' got to here if there is an error in drawing the lines = no need to draw th
 
             If SS.IncludeAct AndAlso SS.Sweep_ActUse Then MyRep2 = "Active wedge: " & Math.Round(SF.Act_Angle, 3) & " deg"
             If SS.IncludePas Then
-                If SS.IncludeAct = True Then MyRep2 = MyRep2 & ", "
+                If MyRep2 <> "" Then MyRep2 = MyRep2 & ", "
                 MyRep2 = MyRep2 & "passive wedge: " & Math.Round(SF.Pas_Angle, 3) & " deg"
 
             End If
@@ -579,7 +580,9 @@ L0: ' got to here if there is an error in drawing the lines = no need to draw th
         Dim MyStr As String
         Dim i As Integer, j As Integer, k As Integer, Umax As Integer
         Dim l As Integer = DS.GetNumberOfStages
-        DS.Staging(0).S(i).CustomSlopeSurface.Clear()
+        For i = 0 To l
+            DS.Staging(0).S(i).CustomSlopeSurface.Clear()
+        Next
         ' Text from version 8.175 or older has no custom-surface block, so this returns with n
         ' left where it was.
         If MyVER <= 8.175 Then Exit Sub
