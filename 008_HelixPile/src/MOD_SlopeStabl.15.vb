@@ -602,7 +602,7 @@ Partial Module MOD_SlopeStabl
                                     '############### Write a stage (single) slip surface figure based on wedge search intermediate surfaces ###############
                                     If DS.Staging(0).S(MyN).OptionStoreIntermediateSlopes Then PassSlicesToTemporarySurface(Me, DS.Staging(0).S(MyN).SlopeSurfaceIntermediate(iSSI2), FSrotStaging) 'Takes the temporary soil slice array and passes it to the Surface_Line object.
 
-                                    Call CallSoilNailMobilization(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, SLIPtemp, ri, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, XWL, XWR, A_act, A_pas, TempSurface, UseSlopeCodeB, y3Dmin, y3Dmax, ChangeR, UU, UseExactCoordinates, MyScratch, OptRecordScratch, P3)
+                                    Call CallSoilNailMobilization(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, SLIPtemp, ri, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, XpLeft, XpRight, A_act, A_pas, TempSurface, UseSlopeCodeB, y3Dmin, y3Dmax, ChangeR, UU, UseExactCoordinates, MyScratch, OptRecordScratch, P3)
 
                                     If FSrotStaging < FSrotMinStaging Then
                                         aString = "Stage " & MyN & ": Slope Stability => "
@@ -610,7 +610,7 @@ Partial Module MOD_SlopeStabl
                                         ' then skips both the cell update and the critical-surface
                                         ' copy for this wedge.
                                         Dim lastslice As Integer = Slices.GetUpperBound(0)
-                                        aString = "Wedge XL= " & Math.Round(Slices(0).Xs1, 3) & ", ZL= " & Math.Round(Slices(0).ZT1, 3) & " and XR= " & Math.Round(Slices(lastslice).Xs2, 3) & ", ZR= " & Math.Round(Slices(lastslice).ZT2, 3)
+                                        aString = aString & "Wedge XL= " & Math.Round(Slices(0).Xs1, 3) & ", ZL= " & Math.Round(Slices(0).ZT1, 3) & " and XR= " & Math.Round(Slices(lastslice).Xs2, 3) & ", ZR= " & Math.Round(Slices(lastslice).ZT2, 3)
 
                                         aString = aString & ", FS= " & Math.Round(FSrotStaging, 3) & vbNewLine
                                         Calc_Message = aString
