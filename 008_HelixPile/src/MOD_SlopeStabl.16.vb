@@ -198,7 +198,7 @@ Partial Module MOD_SlopeStabl
                         If FSrot < FSoptReported Then
                             Message = "Stage " & MyN & ": " & "Slope Stability => "
                             nz = Me.Slices.GetUpperBound(0)
-                            Message = "Wedge XL= " & Math.Round(Me.Slices(0).Xs1, 3) &
+                            Message = Message & "Wedge XL= " & Math.Round(Me.Slices(0).Xs1, 3) &
                                                    ", ZL= " & Math.Round(Me.Slices(0).ZT1, 3) &
                                                    " and XR= " & Math.Round(Me.Slices(nz).Xs2, 3) &
                                                    ", ZR= " & Math.Round(Me.Slices(nz).ZT2, 3)
