@@ -176,9 +176,11 @@ ByRef P3 As Project3D_Deep)
                 SlipSurface_LookDown_Criterion = GenerateSlidingSurfaceFromInitialLine(DS.Staging(0).S(MyN).SlopeAutoSearchStart, DS, MyN, DR_Side)
                 If Not SlipSurface_LookDown_Criterion Is Nothing Then
 
-                    AnalyzeSlopeStabilityCase(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, SLPi, dummy_FS, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode,
-                                              XL_grid, XR_grid, AL_grid, AR_grid, SlipSurface_LookDown_Criterion, UseSlopeCodeB, y3Dmin, y3Dmax, 1.0, computerBUSY, CenterPt, SL_Altered, True,
-                                              MyScratch, OptRecordScratch, P3.WallSections, P3)
+                    If AnalyzeSlopeStabilityCase(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, SLPi, dummy_FS, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode,
+                                                 XL_grid, XR_grid, AL_grid, AR_grid, SlipSurface_LookDown_Criterion, UseSlopeCodeB, y3Dmin, y3Dmax, 1.0, computerBUSY, CenterPt, SL_Altered, True,
+                                                 MyScratch, OptRecordScratch, P3.WallSections, P3) < 0 Then
+                        FSrotExists = False
+                    End If
 
                     If FSrotExists Then
 
@@ -325,6 +327,9 @@ ByRef P3 As Project3D_Deep)
                             If FSrotExists Then
                                 FscriticalAll = FSprev
                                 NewOptimizeFound = True
+                                ' Only an accepted improvement becomes the surface carried
+                                ' forward to the final analysis.
+                                SlipSurface_LookDown_Criterion.Copy(SlipSurface_PerftectSearch_LOOKDOWN, SlipSurface_LookDown_Criterion)
                                 Try
                                     counter_status_message = counter_status_message + 1
                                     ' The box is cleared on every 11th accepted improvement so
@@ -337,9 +342,6 @@ ByRef P3 As Project3D_Deep)
                                     End If
                                     LS_Full = "Auto search xl= " & Math.Round(XL, 3) & ", xR= " & Math.Round(XR, 3) & ", FS= " & Math.Round(FSprev, 3) & vbNewLine
                                     Update_TXTbox(TXT_Up, LS_Full)
-                                    ' Only an accepted improvement becomes the surface carried
-                                    ' forward to the final analysis.
-                                    SlipSurface_LookDown_Criterion.Copy(SlipSurface_PerftectSearch_LOOKDOWN, SlipSurface_LookDown_Criterion)
                                 Catch ex As Exception
 
                                 End Try
