@@ -410,7 +410,7 @@ Partial Module MOD_SlopeStabl
                     End If         'there is not enough space between slope lines for this sliding surface to arise
                     If SlopeSurfaceMeetsAngleLimitCriteria(AutoSLSS.CustomSL1, Xground, Zground, SL) Then
                         If AutoSLSS.MySur.AnalyzeSlopeStabilityCase(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, A_3Dmin, FSP, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, MIN_ROT_PT, MIN_ROT_Pt2, A_act, A_pas, AutoSLSS.CustomSL1, UseSlopeCodeB, y3Dmin, y3Dmax, 1.0, CalculateFs, PT2_old, EE_temp, True, MyScratch, OptRecordScratch, P3.WallSections, P3) < 0 Then
-                            FSrotExists = False
+                            AutoSLSS.MySur.FSrotExists = False
                         End If
                         If AutoSLSS.MySur.FSrotExists Then
                             If AutoSLSS.MySur.FSrot < MIN_FS Then
@@ -596,8 +596,8 @@ Partial Module MOD_SlopeStabl
                         Next
                     Next
                 End If
-                If Not GotValid And FirstBL Then
-                    'in case no new surfaces were created enter the initial surface as the only possible minimum surface
+                If (Not GotValid Or AutoSearchStartFromSlopeAngledPolyline) And FirstBL Then
+                    'in case no new surfaces were created, or the steep method ran (no neighbour search), enter the best initial surface as the minimum surface
                     AutoSLSS.CustomSLINIT.Copy(AutoSLSS.CustomSLINIT, AutoSLSS.CustomSL1)
                     GotValid = True
                 End If
