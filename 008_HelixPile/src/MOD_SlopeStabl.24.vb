@@ -406,7 +406,7 @@ Partial Module MOD_SlopeStabl
                 If S(i).ZeiR < S(i).Zs2 Then
                     S(i).ZeiR = S(i).Zs2 + (S(i).ZT2 - S(i).Zs2) / 2
                 End If
-                S(i).IntersliceForceLocation(S(i).ZeiL, False, DR_Side)
+                S(i).IntersliceForceLocation(S(i).ZeiR, False, DR_Side)
                 For i = N - 1 To 0 Step -1
                     S(i).ZeiR = S(i + 1).ZeiL
                     S(i).IntersliceForceLocation(S(i).ZeiR, False, DR_Side)
