@@ -271,7 +271,7 @@ Partial Module MOD_SlopeStabl
                     Else
                         'simple mass line
                         ReDim Preserve L1.PT(1)
-                        L1.PT(0).X = NMax
+                        L1.PT(0).X = NMin
                         L1.PT(0).Y = NAILZend(nCount)
                         L1.PT(1).X = NAILXend(nCount)
                         L1.PT(1).Y = NAILZend(nCount)
@@ -563,7 +563,7 @@ RepeatIteration:
                                     ' DR_Side.
                                     angD = angD + DR_Side * Math.PI / 2.0R
 
-                                    Mny = Fmax * Math.Cos(angD) * (SLP.X - xINTs) 'these are only for the nail forces used to determine the SHEAR forces for FX,FY,MXY sections
+                                    Mny = TC * Math.Cos(angD) * (SLP.X - xINTs) 'these are only for the nail forces used to determine the SHEAR forces for FX,FY,MXY sections
 
                                     Bishop_PlaceSoilNailFxFyMXY += Math.Abs(Mny)
                                 End If
