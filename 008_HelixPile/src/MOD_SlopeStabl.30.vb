@@ -282,8 +282,10 @@ Partial Module MOD_SlopeStabl
                     If Math.Round(DS.Staging(j).RT_Wal.x(ix), 6) = Math.Round(DS.Staging(j).RT_Wal.x(ix + 1), 6) Then
                         Dim ii2 As Integer = ix + 1
                         For inext = ix + 1 To lb1
-                            If Math.Round(DS.Staging(j).RT_Wal.x(ix), 6) <> Math.Round(DS.Staging(j).RT_Wal.x(ix + 1), 6) Then
+                            If Math.Round(DS.Staging(j).RT_Wal.x(ix), 6) = Math.Round(DS.Staging(j).RT_Wal.x(inext), 6) Then
                                 ii2 = inext
+                            Else
+                                Exit For
                             End If
                         Next
                         PtListL.Add(New Dpoint With {.X = DS.Staging(j).RT_Wal.x(ix), .Y = DS.Staging(j).RT_Wal.y(ix)})
