@@ -153,6 +153,11 @@ Partial Module MOD_SlopeStabl
 
                             If SUR.z(0, MyN) > b1 Then
                                 q1Z = Z * (b1 - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
+                                If SUR.z(1, MyN) < b2 Then
+                                    q2Z = Z * (b2 - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
+                                    Qy = (q1Z + q2Z) * Math.Abs(b1 - b2) / 2
+                                    GoTo ExitFunction
+                                End If
                                 Qy = (q1Z + q2Z) * Math.Abs(b1 - SUR.z(1, MyN)) / 2
                                 GoTo ExitFunction
                             End If
@@ -160,6 +165,11 @@ Partial Module MOD_SlopeStabl
 
                             If SUR.z(0, MyN) < b2 Then
                                 q1Z = Z * (b2 - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
+                                If SUR.z(1, MyN) > b1 Then
+                                    q2Z = Z * (b1 - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
+                                    Qy = (q1Z + q2Z) * Math.Abs(b1 - b2) / 2
+                                    GoTo ExitFunction
+                                End If
                                 Qy = (q1Z + q2Z) * Math.Abs(b2 - SUR.z(1, MyN)) / 2
                                 GoTo ExitFunction
                             End If
@@ -217,14 +227,7 @@ Partial Module MOD_SlopeStabl
                         If MyDiscreetPoint = 1 Then GoTo MakeQY
                     End If
 
-                    If LineSegmentsIntesect(xs1, ys1, xs2, ys1, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), CX1, CY1) = True Then
-                        MyDiscreetPoint += 1
-                        dYY1(MyDiscreetPoint) = CX1
-                        dZZ1(MyDiscreetPoint) = CY1
-                        If MyDiscreetPoint = 1 Then GoTo MakeQY
-                    End If
-
-                    If LineSegmentsIntesect(xs2, yt2, xs2, yt2, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), CX1, CY1) = True Then
+                    If LineSegmentsIntesect(xs1, yt1, xs2, yt2, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), CX1, CY1) = True Then
                         MyDiscreetPoint += 1
                         dYY1(MyDiscreetPoint) = CX1
                         dZZ1(MyDiscreetPoint) = CY1
