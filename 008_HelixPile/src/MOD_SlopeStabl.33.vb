@@ -289,7 +289,7 @@ Partial Public Class SlidingSurface
                     ' A strip with zero horizontal width contributes no moment.
                     If S.x(1) <> S.x(0) Then
                         dq = dq / (S.x(1) - S.x(0))
-                        For aa = 0 To Nseg
+                        For aa = 0 To Nseg - 1
                             X2 = X1 + dX
                             q2 = q1 + dq * dX
                             ' On the surface the segment end follows the ground profile, not a
@@ -297,13 +297,16 @@ Partial Public Class SlidingSurface
                             Z2 = MOD_SVE.Y_SurfaceGeneral(MyN, X2, DS, P3)
                             Lseg = Math.Sqrt(dX ^ 2 + (Z2 - Z1) ^ 2)
                             Fseg = (q1 + q2) * Lseg / 2
-                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, Z2, q1, q2, Xc, Zc)
+                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, q1, Z2, q2, Xc, Zc)
                             ' Only segments whose centroid lies within the slip surface's x range
                             ' add moment.
                             If Found AndAlso (Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(bb).Xs2) Then
                                 Arm = SLP.Y - Zc
                                 Mq += Arm * Fseg
                             End If
+                            X1 = X2
+                            Z1 = Z2
+                            q1 = q2
                         Next
                     End If
 
@@ -319,13 +322,13 @@ Partial Public Class SlidingSurface
                     If S.x(1) <> S.x(0) Then
                         dq = S.Qx(1, MyN) - S.Qx(0, MyN)
                         dq = dq / (S.x(1) - S.x(0))
-                        For aa = 0 To Nseg
+                        For aa = 0 To Nseg - 1
                             X2 = X1 + dX
                             q2 = q1 + dq * dX
                             Z2 = Z1 + dZ
                             Lseg = Math.Sqrt(dX ^ 2 + (Z2 - Z1) ^ 2)
                             Fseg = (q1 + q2) * Lseg / 2
-                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, Z2, q1, q2, Xc, Zc)
+                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, q1, Z2, q2, Xc, Zc)
                             If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(bb).Xs2 Then
                                 ZG = MOD_SVE.Y_SurfaceGeneral(MyN, Xc, DS, P3)
                                 ' A buried segment counts only when its centroid lies between the
@@ -335,6 +338,9 @@ Partial Public Class SlidingSurface
                                     Mq += Arm * Fseg
                                 End If
                             End If
+                            X1 = X2
+                            Z1 = Z2
+                            q1 = q2
                         Next
                     Else
                         'vertical strip
@@ -344,9 +350,12 @@ Partial Public Class SlidingSurface
                         Z1 = S.z(0, MyN)
                         q1 = S.Qx(0, MyN)
                         Lseg = Math.Abs(dZ)
-                        For aa = 0 To Nseg
+                        dq = (S.Qx(1, MyN) - S.Qx(0, MyN)) / Nseg
+                        For aa = 0 To Nseg - 1
+                            Z2 = Z1 + dZ
+                            q2 = q1 + dq
                             Fseg = (q1 + q2) * Lseg / 2
-                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, Z2, q1, q2, Xc, Zc)
+                            Found = Mod_Math.Find_Centroid_TrapezoidVals(X1, Z1, X2, q1, Z2, q2, Xc, Zc)
                             If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(bb).Xs2 Then
                                 ZG = MOD_SVE.Y_SurfaceGeneral(MyN, Xc, DS, P3)
                                 If (Y_SlidingSurfaceBase(SF, Xc, ZB) And Found) AndAlso (Zc <= ZG And Zc >= ZB) Then
@@ -354,6 +363,8 @@ Partial Public Class SlidingSurface
                                     Mq += Arm * Fseg
                                 End If
                             End If
+                            Z1 = Z2
+                            q1 = q2
                         Next
                     End If
                 End If
