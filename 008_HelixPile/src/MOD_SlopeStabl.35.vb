@@ -651,7 +651,7 @@ Partial Module MOD_SlopeStabl
                                   ByRef MyN As Integer,
                                   ByRef tempUserCodeT As General_SoilCode) As Double
 
-            Dim iStage As Integer
+            Dim iStage As Integer = MyN
 
             FS_WallCapacity_Used = 1.0
 
@@ -852,6 +852,8 @@ Partial Module MOD_SlopeStabl
             rPen.Width = 2
             Draw_SlipSlices(g, S, MyG, Xo, Yo, DrawArrowsB, ShowNormalB, ShowWaterB, ShowShearB, ShowOnlySelectedB, ShowValB,
                             rPen, ShearPen)
+            rPen.Dispose()
+            ShearPen.Dispose()
         End Sub
 
 
