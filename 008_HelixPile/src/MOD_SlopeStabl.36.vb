@@ -110,7 +110,7 @@ Partial Module MOD_SlopeStabl
                             AngleN = S.Slices(i).an - Math.PI / 2.0#
                             MODgraphs.DrawLeader(g, Xm, Yt, Len, AngleN, 5, 0.0#, tALPHA, System.Drawing.Pens.Red, ModMain.MyFontSmall)
                             ' angle holds the normal leader's pixel length and is passed to the
-                            ' water leader. The water leader also reuses AngleN from the normal.
+                            ' water leader. The water leader uses the same AngleN as the normal.
                             angle = Len
                         Catch ex As Exception
                         End Try
@@ -122,6 +122,7 @@ Partial Module MOD_SlopeStabl
                             ' Zero-length water and shear leaders are not drawn.
                             If Len = 0 Then GoTo nowater
                             tALPHA = Math.Round(S.Slices(i).UbF, 1)
+                            AngleN = S.Slices(i).an - Math.PI / 2.0#
                             MODgraphs.DrawLeader(g, Xm + 2, Yt, Len, AngleN, 5, angle, tALPHA, System.Drawing.Pens.Blue, ModMain.MyFontSmall)
 nowater:
                         Catch ex As Exception
@@ -189,6 +190,9 @@ nextslice:
 
                 ' The arrow view and the base-stress view are exclusive; the loop below runs only
                 ' when DrawArrowsB is False.
+                MyFont.Dispose()
+                MyBrush.Dispose()
+                MyBrush2.Dispose()
                 Exit Sub
             End If
 
@@ -238,6 +242,9 @@ nextslice:
                 S.Slices(i).DrawBaseStresses(g, Xo, Yo, MyG, ShowNormalB, ShowShearB, ShowWaterB, Factor, ShowValB, 25, ModMain.MyFontSmall, MyBrush, REVB, ReverseForceB)
 nextslice2:
             Next
+            MyFont.Dispose()
+            MyBrush.Dispose()
+            MyBrush2.Dispose()
 
         End Sub
 
@@ -249,6 +256,7 @@ nextslice2:
             Dim MyPen As New System.Drawing.Pen(Drawing.Color.Red)
             MyPen.Width = 2
             Draw_SlipSurface(g, s, MyG, Xo, Yo, MyPen)
+            MyPen.Dispose()
         End Sub
         Public Sub Draw_SlipSurface(ByRef g As System.Drawing.Graphics, ByRef s As SlidingSurface, ByRef MyG As MODgraphs.GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MYPEN As System.Drawing.Pen)
             Dim i, uB As Integer
@@ -298,6 +306,7 @@ nextslice2:
                     Dim MyC As New System.Drawing.Pen(Drawing.Color.Green)
                     MyC.DashStyle = Drawing2D.DashStyle.Dash
                     s.SoilNailMassLine.Draw(g, Xo, Yo, MyG, MyC)
+                    MyC.Dispose()
                 Catch ex As Exception
                 End Try
             End If
@@ -357,6 +366,7 @@ nextslice2:
                 End If
             Next
 L0:
+            If Not MyC Is Nothing Then MyC.Dispose()
         End Sub
         Public Sub Draw_SlipSurfaceMSE(ByRef g As System.Drawing.Graphics, ByRef s As SlidingSurface, ByRef MyG As MODgraphs.GraphSetting, ByVal Xo As Double, ByVal Yo As Double)
 
@@ -375,6 +385,7 @@ L0:
             ' Alpha 125 draws the surface semi-transparent.
             Dim MYPEN As New System.Drawing.Pen(System.Drawing.Color.FromArgb(125, interpolatedColor(A, MyColors)))
             Draw_SlipSurface(g, s, MyG, Xo, Yo, MYPEN)
+            MYPEN.Dispose()
 
         End Sub
         ''' <summary>
@@ -423,6 +434,7 @@ L0:
                 For i = 0 To Total - 1
                     ' Each band is coloured by its lower value, i * 0.1, divided by 1.5.
                     UpVAL = Math.Round(VAL + i * Vincrement, 2) / 1.5
+                    MyBrushRect.Dispose()
                     MyBrushRect = New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(125, interpolatedColor(UpVAL, MyColors)))
                     YY2 = MyY + TextHeight * i
                     g.FillRectangle(MyBrushRect, MinX, YY2, MyW, TextHeight)
@@ -447,6 +459,7 @@ L0:
                 g.DrawString(myTitle, MyFont, MyBrushText, CInt(MyX - 5), CInt(MyY - 20))
             Catch ex As Exception
             End Try
+            MyBrushRect.Dispose()
 
         End Sub
         Public Sub Draw_SlipSurfaceMSE_Box()
