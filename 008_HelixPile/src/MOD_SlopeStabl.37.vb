@@ -79,6 +79,7 @@ Partial Module MOD_SlopeStabl
                 Next N
             Else
                 S2.NailForces = Nothing
+                S2.NailForcesMOB = Nothing
                 S2.NailIint = Nothing
                 S2.NailXint = Nothing
                 S2.NailZint = Nothing
