@@ -306,9 +306,9 @@ Save:
             Dim HiL As Double
             Dim HiR As Double
 
-            ' Calc_Tvertical_EndSlice fills its TL, TR and FL outputs in that order, so FLsurf and
-            ' FRsurf receive the vertical shear forces and HiL receives the flat vertical soil
-            ' load of the left end.
+            ' Calc_Tvertical_EndSlice fills its TL, TR, FL and FR outputs in that order, so FLsurf
+            ' and FRsurf receive the vertical shear forces and HiL and HiR receive the flat
+            ' vertical soil loads of the left and right ends.
             Calc_Tvertical_EndSlice(SL, ST, MyN, DR_Side, S, GWT, MyB, MyW, FLsurf, FRsurf, HiL, HiR, DS.ProjectInfo.UnitSystem, MySoils, tempUserCode, DS, UseCustomLineMode, UseSlopeCodeB, Wres, P3)
 
 
@@ -340,7 +340,7 @@ Save:
         ''' VER_Type picks how the end forces are computed. DR_Side and the tension crack decide
         ''' which ends get them.
         ''' </summary>
-        Public Sub Calc_Tvertical_EndSlice(ByRef SL As SlopeSearch, ByRef ST As Stage, MyN As Integer, ByRef DR_Side As Integer, ByRef S As SlidingSurface, ByRef GWT As GroundWaterStageData, ByRef MyB As Boring, ByRef MyW As WallInstance, ByRef TL As Double, ByRef TR As Double, ByRef FL As Double, FR As Double, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep)
+        Public Sub Calc_Tvertical_EndSlice(ByRef SL As SlopeSearch, ByRef ST As Stage, MyN As Integer, ByRef DR_Side As Integer, ByRef S As SlidingSurface, ByRef GWT As GroundWaterStageData, ByRef MyB As Boring, ByRef MyW As WallInstance, ByRef TL As Double, ByRef TR As Double, ByRef FL As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep)
             Dim MyM As Integer
             '-----------------------------------------------
             'on Dec 15,2023 we reset the shear forces
