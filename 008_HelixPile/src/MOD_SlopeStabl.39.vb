@@ -221,10 +221,10 @@ L1:
                         WINPARA_SetDefaultWallMaterial(WallSections(DS.WallElements(i).WallProperty(MyN)), iW, wSR(i), tv, P3.Concrete, P3.Steel, 0, P3.Timber, P3.RebarSteel)
                         W(i) = tv
                         wT(i) = PAR_GEN_WALL_TH(WallSections(DS.WallElements(i).WallProperty(MyN)), W(i), DS.ProjectInfo.UnitSystem, DS.ProjectInfo, MyStr, vbTab, False, 0, DS.Staging(iW).MyWall, P3, False)
-                        Ixx(i) = (wT(i) ^ 3) * W(i) / 12 / t_ff
+                        Dim Iel As Double = (wT(i) ^ 3) * W(i) / 12 / t_ff
                         For IBEAM = ez To T_eW
                             If Wres.RES.EL(IBEAM) <= DS.WallElements(i).Top And Wres.RES.EL(IBEAM) >= DS.WallElements(i).Bottom Then
-                                Ixx(IBEAM) += Ixx(i)
+                                Ixx(IBEAM) += Iel
                             End If
                         Next
                     End If
