@@ -229,7 +229,7 @@ RIGHT_SIDE_DONE:
         NptsXpas = Math.Max(Int((XpasWedge - (MyW.X + MyW.W())) / S.DX), 5)
 
         If NptsXact + NptsXpas < S.nX Then
-            NptsXact = Int(S.nX / NptsXact)
+            NptsXact = Int(S.nX * NptsXact / (NptsXact + NptsXpas))
             NptsXpas = S.nX - NptsXact
         End If
         DXact = (MyW.X - XactWedge) / NptsXact
@@ -532,14 +532,19 @@ ERROR_FOUND:
 
 
         If DR_Side = 1 Then
-            XactStartSurf = Xinter(1)
-            YactStartSurf = Yinter(1)
-            AlphaAct = AlphaInter(1)
+            ' The search from the right stores the right crossing first when the two lie on
+            ' different ground segments, so the crossings are put in x order here.
+            If Xinter(1) < Xinter(0) Then
+                SwapValues(Xinter(0), Xinter(1)) : SwapValues(Yinter(0), Yinter(1)) : SwapValues(AlphaInter(0), AlphaInter(1))
+            End If
+            XactStartSurf = Xinter(0)
+            YactStartSurf = Yinter(0)
+            AlphaAct = AlphaInter(0)
             XactWedge = XactStartSurf
             YactWedge = YactStartSurf
-            XpasStartSurf = Xinter(0)
-            YpasStartSurf = Yinter(0)
-            AlphaPas = AlphaInter(0)
+            XpasStartSurf = Xinter(1)
+            YpasStartSurf = Yinter(1)
+            AlphaPas = AlphaInter(1)
             XpasWedge = XpasStartSurf
             YpasWedge = YpasStartSurf
 
@@ -828,9 +833,9 @@ EXIT_SECTION:
             Rankine_Ka(AngAttrito, True)
             ' A zero unit weight leaves the surface unchanged instead of dividing by zero.
             If Sc.gt = 0 Then Exit Sub
-            ' Example: AngAttrito = 0.5236 (30° in radians) makes tan(π/4 + 0.2618) squared equal
-            ' 3. With c = 10 and gt = 20 the depth is 2·10·3/20 = 3.0.
-            Crack_thickness = 2 * Coesione * (Math.Tan(Math.PI / 4 + AngAttrito / 2)) ^ 2 / Sc.gt
+            ' Example: AngAttrito = 0.5236 (30° in radians) makes tan(π/4 + 0.2618) equal about
+            ' 1.732. With c = 10 and gt = 20 the depth is 2·10·1.732/20 = 1.732.
+            Crack_thickness = 2 * Coesione * Math.Tan(Math.PI / 4 + AngAttrito / 2) / Sc.gt
         End If
 
 
@@ -890,12 +895,12 @@ EXIT_SECTION:
                 'in pratica accorcio la superfice sulla Destra tronacendola in corrispondenza del primo punto
                 'trovato che soddisfa la condizione qualle la quota del terreno prfond crack orrizontale di z da qiella
                 'del punto lungo la superficie precedente
-                ReDim Preserve Xs(i - 1)
-                ReDim Preserve Ys(i - 1)
+                ReDim Preserve Xs(i + 1)
+                ReDim Preserve Ys(i + 1)
             End If
             imax = Xs.GetUpperBound(0)
-            deltaZ_A = Y_SlopeSurface - Ys(imax - 1)
-            deltaZ_B = Y_SlopeSurfaceDX - Ys(imax)
+            deltaZ_A = Y_SlopeSurfaceDX - Ys(imax - 1)
+            deltaZ_B = Y_SlopeSurface - Ys(imax)
             X_Int = Find_VALinBetweenX(Crack_thickness, deltaZ_A, Xs(imax - 1), deltaZ_B, Xs(imax))
             Y_Int = Find_VALinBetweenX(Crack_thickness, deltaZ_A, Ys(imax - 1), deltaZ_B, Ys(imax))
             Xs(imax) = X_Int
