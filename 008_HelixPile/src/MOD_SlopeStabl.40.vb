@@ -122,9 +122,9 @@ Partial Module MOD_SlopeStabl
                                 MyWaterZ = DS.Staging(i).S(MyN).Water.Z + 0.0001
                                 Mod_Math.Path_Insert_Xintersect(Yc, Xc, MyWaterZ)
                             End If
-                            If DS.Staging(i).S(MyN).Water.Z <> DS.Staging(1).S(MyN).Water.Zexc Then
+                            If DS.Staging(i).S(MyN).Water.Z <> DS.Staging(i).S(MyN).Water.Zexc Then
                                 If (DS.Staging(i).S(MyN).Water.Zexc <> DS.Staging(i - 1).S(MyN).Water.Z) And (DS.Staging(i).S(MyN).Water.Zexc <> DS.Staging(i - 1).S(MyN).Water.Zexc) Then
-                                    MyWaterZ = DS.Staging(i - 1).S(MyN).Water.Z + 0.0001
+                                    MyWaterZ = DS.Staging(i).S(MyN).Water.Zexc + 0.0001
                                     Mod_Math.Path_Insert_Xintersect(Yc, Xc, MyWaterZ)
                                 End If
                             End If
@@ -158,9 +158,9 @@ Partial Module MOD_SlopeStabl
                                 MyWaterZ = DS.Staging(i).S(MyN).Water.Z + 0.0001
                                 Mod_Math.Path_Insert_Xintersect(Yc, Xc, MyWaterZ)
                             End If
-                            If DS.Staging(i).S(MyN).Water.Z <> DS.Staging(1).S(MyN).Water.Zexc Then
+                            If DS.Staging(i).S(MyN).Water.Z <> DS.Staging(i).S(MyN).Water.Zexc Then
                                 If (DS.Staging(i).S(MyN).Water.Zexc <> DS.Staging(i - 1).S(MyN).Water.Z) And (DS.Staging(i).S(MyN).Water.Zexc <> DS.Staging(i - 1).S(MyN).Water.Zexc) Then
-                                    MyWaterZ = DS.Staging(i - 1).S(MyN).Water.Z + 0.0001
+                                    MyWaterZ = DS.Staging(i).S(MyN).Water.Zexc + 0.0001
                                     Mod_Math.Path_Insert_Xintersect(Yc, Xc, MyWaterZ)
                                 End If
                             End If
