@@ -139,8 +139,8 @@ Partial Module MOD_SlopeStabl
                 Dim Z1 As Double = holdSUPEL.z1 - Math.Sin(RAD(SP.Angle)) * SEPR.depth(i)
 
                 iSteps = SEC.PerformePilePushOverAllStagesAtLengthFromTop(DS, holdSUPEL, MySoils, Z1, MyN, P3, DR_Side)
-                Dim tV As Double = iSteps.GetVcapAtDepth(cumLEN, MyN)
-                Dim tM As Double = iSteps.GetMcapAtDepth(cumLEN, MyN, DR_Side)
+                Dim tV As Double = iSteps.GetVcapAtDepth(SEPR.depth(i), MyN)
+                Dim tM As Double = iSteps.GetMcapAtDepth(SEPR.depth(i), MyN, DR_Side)
 
                 Dim ltT As Double = 0
 
