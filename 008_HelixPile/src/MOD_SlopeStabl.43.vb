@@ -311,7 +311,7 @@ Partial Module MOD_SlopeStabl
                         fitness(i) = 1000000
                     End If
 
-                ElseIf preGeneratedSoftLayerSurfaces.Count > 0 AndAlso (i - NumElites - 1) < preGeneratedSoftLayerSurfaces.Count Then
+                ElseIf i > NumElites AndAlso preGeneratedSoftLayerSurfaces.Count > 0 AndAlso (i - NumElites - 1) < preGeneratedSoftLayerSurfaces.Count Then
                     ' Additional members seeded with more soft layer surfaces
                     Dim softLayerSeedIndex As Integer = (i - NumElites - 1) Mod preGeneratedSoftLayerSurfaces.Count
                     ' Numbering restarts after the elite slots. For example, with 5 listed
@@ -489,8 +489,8 @@ Partial Module MOD_SlopeStabl
 
                     ' Mutation (more conservative approach for soft layers)
                     Dim nPts As Integer = newPop(k).PT.GetUpperBound(0)
-                    ' modifiedPoints rises only when a move is rejected. The forced mutation below
-                    ' therefore runs only when every attempted move was accepted or no point was
+                    ' modifiedPoints rises only when a move is accepted. The forced mutation below
+                    ' therefore runs only when every attempted move was rejected or no point was
                     ' chosen.
                     Dim modifiedPoints As Integer = 0
 
@@ -508,9 +508,8 @@ Partial Module MOD_SlopeStabl
 
                             AUTO_MovePoints(newPop(k), DS, MyN, i, curDeltaX, curDeltaY, SL, pivmoveDir1, pivmoveDir2, moveDirCounter, MoveAccepted, Xground, Zground, input_MidPoint, DS.ProjectInfo, P3)
 
-                            If Not MoveAccepted Then
+                            If MoveAccepted Then
                                 modifiedPoints += 1
-                            Else
                                 newPop(k).PT(i) = input_MidPoint
                             End If
                         End If
