@@ -645,7 +645,7 @@ Partial Module MOD_SlopeStabl
                 End If
 
                 ' Adaptive step size adjustment based on acceptance rate vs target
-                If acceptance_rate > 2 * target_acceptance Then
+                If acceptance_rate >= 2 * target_acceptance Then
                     ' Too many accepted moves: take smaller steps
                     tempStepSize *= 0.5
                 ElseIf acceptance_rate < 0.5 * target_acceptance Then
