@@ -667,8 +667,8 @@ Partial Module MOD_SlopeStabl
                 Dim prevSlope As Double = (surface.PT(i).X - surface.PT(i - 1).X)
                 Dim currentSlope As Double = (surface.PT(i).Y - surface.PT(i - 1).Y)
 
-                ' Only smooth significant horizontal distance cases
-                If prevSlope > 0 Then
+                ' Only smooth significant horizontal distance cases; the end placed on the ground stays there
+                If prevSlope > 0 AndAlso Not (DR_Side <= 0 AndAlso i = n) Then
                     ' Angles are measured from horizontal and are positive when the surface rises
                     ' left to right. Example: dx = 2 and dy = 10 give about 78.7 degrees, which is
                     ' above 75, so dy becomes 2 × tan 75 ≈ 7.46.
