@@ -641,7 +641,7 @@ Partial Module MOD_SlopeStabl
                                "Recommended improvements:" & vbNewLine &
                                algorithmSuggestion & explorationSuggestion & vbNewLine & vbNewLine &
                                "Would you like to open the search settings to optimize for weak layer analysis?",
-                               MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, MyProgName & ": Weak Layer Analysis Recommendations") = MsgBoxResult.Yes)
+                               MsgBoxStyle.YesNo + MsgBoxStyle.Critical, MyProgName & ": Weak Layer Analysis Recommendations") = MsgBoxResult.Yes)
             End If
         End Function
 
