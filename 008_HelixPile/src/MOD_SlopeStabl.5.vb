@@ -52,7 +52,7 @@ Partial Module MOD_SlopeStabl
                 If YR0 >= YsurfXR0 Then
                     RightWedgeOK = False
                 End If
-                If XL0 < Xintr And Xintr < XR0 Then
+                If Not LeftWedgeOK And Not RightWedgeOK Then
                 Else
 
                     If DR_Side <= 0 Then
@@ -249,6 +249,7 @@ Partial Module MOD_SlopeStabl
         ' rising index.
         If IstartPointLast > IendPointLast Then
             Call SwapValues(IstartPointLast, IendPointLast)
+            If YsurfaceEGL(IstartPointLast) < 0 Then IstartPointLast += 1
         End If
 
         Dim DX As Double = SS.DX
@@ -278,8 +279,8 @@ Partial Module MOD_SlopeStabl
                     xs(0) = XsurfIntersection
                     ys(0) = YsurfIntersection
                     For j As Integer = 1 To N - 1
-                        xs(j) = CS.PT(i).X + (CS.PT(i + 1).X - XsurfIntersection) * (j - Inew) / (Inext - Inew)
-                        ys(j) = CS.PT(i).Y + (CS.PT(i + 1).Y - YsurfIntersection) * (j - Inew) / (Inext - Inew)
+                        xs(j) = XsurfIntersection + (CS.PT(i + 1).X - XsurfIntersection) * (j - Inew) / (Inext - Inew)
+                        ys(j) = YsurfIntersection + (CS.PT(i + 1).Y - YsurfIntersection) * (j - Inew) / (Inext - Inew)
                     Next j
                     xs(Inext) = CS.PT(i + 1).X
                     ys(Inext) = CS.PT(i + 1).Y
@@ -392,7 +393,7 @@ Partial Module MOD_SlopeStabl
         ' and Rcenter=√104 ≈ 10.2 from each end.
         xC = (XR ^ 2 - 2 * YC * ySurf(nP) + ySurf(nP) ^ 2 - XL ^ 2 + 2 * YC * ySurf(0) - ySurf(0) ^ 2) / (2 * (XR - XL))
         Rcenter = Math.Sqrt((xC - XL) ^ 2 + (YC - ySurf(0)) ^ 2)
-        BaseDY = Yval(Nrow) - Yval(0)
+        BaseDY = Yval(nP) - Yval(0)
         For i = 1 To nP - 1
             ' The minus root keeps interior points on the lower half of the circle, so the arc
             ' sags below the chord between the ground ends.
