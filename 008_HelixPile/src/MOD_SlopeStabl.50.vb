@@ -119,7 +119,7 @@ Partial Module MOD_SlopeStabl
                         ' *** DIRECT APPROACH: Use actual boring layers from soft soils only ***
                         ' Get all layer elevations for the boring (both top and bottom boundaries)
                         Dim allLayerElevations As List(Of Double) = MyB.GenerateLayerAwareSearchElevations(sectionTopY, sectionHeight)
-                        If allLayerElevations.Count = 0 Then Return False
+                        If allLayerElevations.Count = 0 Then Continue For
 
                         ' Check each layer elevation for soft soil
                         For j As Integer = 0 To allLayerElevations.Count - 1
@@ -444,8 +444,9 @@ Partial Module MOD_SlopeStabl
                         Dim rightVariation As Double = (Rnd() - 0.5) * slopeVariation
 
                         ' Ensure monotonic decrease (upward slope) - will be enforced later
-                        If i < nP AndAlso ys(i) + rightVariation > ys(i + 1) Then
-                            rightVariation = Math.Min(rightVariation, ys(i + 1) - ys(i) - 0.5)
+                        Dim nextBase As Double = targetDepth + ((i + 1 - endHorizontal) / rightPointsFromEnd) * (rightBoundaryDepth - targetDepth)
+                        If i < nP AndAlso ys(i) + rightVariation > nextBase Then
+                            rightVariation = Math.Min(rightVariation, nextBase - ys(i) - 0.5)
                         End If
 
                         ' Ensure we maintain the transition to horizontal section
