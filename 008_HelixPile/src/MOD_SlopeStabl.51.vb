@@ -748,14 +748,15 @@ errHandler:
                         Dim canModifyPoint As Boolean = True
 
                         ' Check if moving to wall center would create crossover with neighbors
-                        If middlePointIndex > 1 AndAlso wallCenter <= xs(middlePointIndex - 1) Then canModifyPoint = False
-                        ' These checks read xs as increasing with index and keep the moved point
-                        ' strictly between its neighbours.
-                        If middlePointIndex < nP - 1 AndAlso wallCenter >= xs(middlePointIndex + 1) Then canModifyPoint = False
+                        Dim dirSign As Double = If(xs(nP) >= xs(0), 1.0, -1.0)
+                        If middlePointIndex > 1 AndAlso (wallCenter - xs(middlePointIndex - 1)) * dirSign <= 0 Then canModifyPoint = False
+                        ' These checks follow the direction of xs along the index and keep the
+                        ' moved point strictly between its neighbours.
+                        If middlePointIndex < nP - 1 AndAlso (xs(middlePointIndex + 1) - wallCenter) * dirSign <= 0 Then canModifyPoint = False
 
                         ' Also make sure it doesn't cross the boundary nodes
-                        If middlePointIndex = 1 AndAlso wallCenter <= xs(0) Then canModifyPoint = False
-                        If middlePointIndex = nP - 1 AndAlso wallCenter >= xs(nP) Then canModifyPoint = False
+                        If middlePointIndex = 1 AndAlso (wallCenter - xs(0)) * dirSign <= 0 Then canModifyPoint = False
+                        If middlePointIndex = nP - 1 AndAlso (xs(nP) - wallCenter) * dirSign <= 0 Then canModifyPoint = False
 
                         If canModifyPoint Then
                             ' Set the middle point to the exact wall center
