@@ -225,7 +225,7 @@ L0:
                     ' A point at or above ground goes one step below it. Exit For then stops the
                     ' first pass at the first point below the project bottom.
                     ys(i) = groundAtX - maxY / nP
-                    If ys(i) < DS.ProjectInfo.Bottom Then Exit For
+                    If DS.ProjectInfo.Bottom <> 0 AndAlso ys(i) < DS.ProjectInfo.Bottom Then Exit For
                 End If
             Next
 
@@ -238,7 +238,7 @@ L0:
                 ' ends all checks once a point goes below the project bottom.
                 Do While Path_Segment_Intersect_Array(Xground, Zground, xs(i - 1), ys(i - 1), xs(i), ys(i), Xp1, Yp1)
                     ys(i - 1) -= maxY / nP
-                    If ys(i - 1) < DS.ProjectInfo.Bottom Then Exit Sub
+                    If DS.ProjectInfo.Bottom <> 0 AndAlso ys(i - 1) < DS.ProjectInfo.Bottom Then Exit Sub
                 Loop
             Next
         End Sub
@@ -362,7 +362,7 @@ L0:
             For Each sl In Slices
                 ' Drawn only when an edge pressure is non-zero at four decimals.
                 If Not Round(sl.uWaveTL, 4) = 0 Or Not Round(sl.uWaveTR, 4) = 0 Then
-                    sl.Draw_WavePressuresOnTop(g, Xo, Yo, MyG, SCL, ShowValB, MyFontLarge, MyBR)
+                    sl.Draw_WavePressuresOnTop(g, Xo, Yo, MyG, SCL, ShowValB, MyFontT, MyBR)
                 End If
             Next
         End Sub
