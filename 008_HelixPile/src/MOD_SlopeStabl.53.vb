@@ -259,7 +259,7 @@ Partial Module MOD_SlopeStabl
                                     HoekBrownConverter.SetMohrCoulombFromS3(FR1, c1, sig3, tempSoil)
                                 Case HoekBrownMethod.UseS3
                                     ' c carries the whole shear strength when friction is zero.
-                                    c1 = HoekBrownConverter.ReturnShearStrength(tempSoil, sig3)
+                                    c1 = HoekBrownConverter.ReturnShearStrength(tempSoil, sig3) / tempUserCode.S(0).F_Su
                                     FR1 = 0.0
                             End Select
                         End If
@@ -417,7 +417,7 @@ Partial Module MOD_SlopeStabl
         Public Sub SetSumFx()
             ' SinAn is not set by SetSliceParameters and must be set before this call. Left side
             ' water adds and right side water subtracts.
-            Me.SUM_FX = System.Math.Round(Me.FsupX + Me.FEQ_X + Me.QsurX + Me.UbF * Me.SinAn + (Me.UtF + uTwave) * Math.Sin(aT) + Me.ULF - Me.URF, 8)
+            Me.SUM_FX = System.Math.Round(Me.FsupX + Me.FEQ_X + Me.QsurX + Me.UbF * Me.SinAn - (Me.UtF + uTwave) * Math.Sin(aT) + Me.ULF - Me.URF, 8)
         End Sub
         Public Sub SetSumFxNoSupports()
             Me.SUM_FX = System.Math.Round(Me.FEQ_X + Me.QsurX + Me.UbF * Me.SinAn - (Me.UtF + uTwave) * Math.Sin(aT) + Me.ULF - Me.URF, 8)
