@@ -44,20 +44,20 @@ Partial Module MOD_SlopeStabl
                 graph.addCurve(supportXCurve)
             End If
             If S.UtF <> 0 Then
-                ' Top water and wave segments start at the origin, not at the previous endpoint.
+                ' Top water and wave segments start at the previous endpoint, like the other forces.
                 ' The URF segment continues from the end of whichever of them was drawn last.
-                xs(0) = 0
-                ys(0) = 0
-                xs(1) = -S.UtF * Sin(topAngle)
-                ys(1) = -S.UtF * Cos(topAngle)
+                xs(0) = xs(1)
+                ys(0) = ys(1)
+                xs(1) = xs(0) - S.UtF * Sin(topAngle)
+                ys(1) = ys(0) - S.UtF * Cos(topAngle)
                 Dim topWaterCurve As New correlationControl.GraphCurve("Top water force= " & Round(S.UtF, 3) & unitText, Color.Blue, xs, ys)
                 graph.addCurve(topWaterCurve)
             End If
             If S.uTwave <> 0 Then
-                xs(0) = 0
-                ys(0) = 0
-                xs(1) = -S.uTwave * Sin(topAngle)
-                ys(1) = -S.uTwave * Cos(topAngle)
+                xs(0) = xs(1)
+                ys(0) = ys(1)
+                xs(1) = xs(0) - S.uTwave * Sin(topAngle)
+                ys(1) = ys(0) - S.uTwave * Cos(topAngle)
                 Dim waveCurve As New correlationControl.GraphCurve("Top wave force= " & Round(S.uTwave, 3) & unitText, Color.BlueViolet, xs, ys)
                 graph.addCurve(waveCurve)
             End If
@@ -377,7 +377,7 @@ Partial Module MOD_SlopeStabl
                 ' Ri is the base resistance: the net force normal to the base, less UbF, times
                 ' Tan(FR), plus c*L. Ti is the driving component along the base. Wn*(1 - Az) and
                 ' Wn*Ax are the vertical and horizontal weight terms.
-                MP_Ri = ((FsupY + QsurY + Wn * (1 - Az)) * Cos(anDIR) - (-FsupX + QsurX + ULF - URF + Wn * Ax) * Sin(anDIR) + (UtF + uTwave) * Cos(aTdir - anDIR) - UbF) * Tan(FR) + c * L + tBwall * 0
+                MP_Ri = ((FsupY + QsurY + Wn * (1 - Az)) * Cos(anDIR) - (-FsupX + QsurX + ULF - URF + Wn * Ax) * Sin(anDIR) + (UtF + uTwave) * Cos(aTdir - anDIR) - UbF) * Tan(FR) + c * L + tBtiebacks + tBwall * 0
                 MP_Ti = (FsupY + QsurY + Wn * (1 - Az)) * Sin(anDIR) + (ULF - URF - FsupX + QsurX + Ax * Wn) * Cos(anDIR) - (UtF + uTwave) * Sin(aTdir - anDIR)
             Else
                 ' For DR_Side > 0 the horizontal terms are mirrored, and Ax enters as Abs(Ax) with
