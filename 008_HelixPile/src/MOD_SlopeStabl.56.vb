@@ -79,7 +79,7 @@ Partial Module MOD_SlopeStabl
                         ' Both ends are outside. If the whole line is above the top or below the
                         ' base, nothing is added. Otherwise the line spans the full slice height:
                         ' A is clipped to the base and B to the top.
-                        If (A_z > A_z_top And B_z > A_z_top) OrElse (B_z < A_z_last And B_z < A_z_last) Then
+                        If (A_z > A_z_top And B_z > A_z_top) OrElse (A_z < A_z_last And B_z < A_z_last) Then
                             Exit Sub
                         Else
                             'do prierezu
@@ -118,9 +118,12 @@ Partial Module MOD_SlopeStabl
                         A_in = PointInSlice(A_x, A_z)
                         B_in = PointInSlice(B_x, B_z)
 
-                        ' A load line lying wholly inside the slice adds nothing here.
+                        ' A load line lying wholly inside the slice takes its loads at the clipped ends.
                         If A_in And B_in Then
-                            Exit Sub
+                            A_Qx = Mod_Math.Find_VALinBetweenX(A_x, MyS.x(0), MyS.Qx(0, MyN), MyS.x(1), MyS.Qx(1, MyN))
+                            B_Qx = Mod_Math.Find_VALinBetweenX(B_x, MyS.x(0), MyS.Qx(0, MyN), MyS.x(1), MyS.Qx(1, MyN))
+                            A_Qz = Mod_Math.Find_VALinBetweenX(A_x, MyS.x(0), MyS.Qz(0, MyN), MyS.x(1), MyS.Qz(1, MyN))
+                            B_Qz = Mod_Math.Find_VALinBetweenX(B_x, MyS.x(0), MyS.Qz(0, MyN), MyS.x(1), MyS.Qz(1, MyN))
                         ElseIf (Not A_in) And B_in Then
                             Dim A_zTop As Double
                             Dim A_zBase As Double
