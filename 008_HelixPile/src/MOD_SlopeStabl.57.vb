@@ -227,6 +227,7 @@ Partial Module MOD_SlopeStabl
 				g.DrawLine(myP, N1, PN1, N2, PN2)
 
 			End If
+			myP.Dispose()
 
 
 		End Sub
@@ -293,6 +294,7 @@ Partial Module MOD_SlopeStabl
 			Call Draw_Arrow_FromTo(g, N2, PN2, X2, Y2, Math.Round(Me.uWaveTR, 3), ShowValB, Color.Blue, MyFontT, MyBR)
 			myP.Color = Color.Blue
 			g.DrawLine(myP, N1, PN1, N2, PN2)
+			myP.Dispose()
 		End Sub
 
 		''' <summary>
@@ -443,7 +445,7 @@ Partial Module MOD_SlopeStabl
 					ElseIf MyEL > ELt Then
 						SideSliceTribDX = 0
 						If MyEL < Me.ZT1 Then
-							SideSliceTribDX = Me.DX * (Me.ZT1 - MyEL) / (Me.ZT1 - ELs)
+							SideSliceTribDX = Me.DX * (Me.ZT1 - MyEL) / (Me.ZT1 - ELt)
 						End If
 					End If
 				Else
@@ -456,7 +458,7 @@ Partial Module MOD_SlopeStabl
 					ElseIf MyEL > ELt Then
 						SideSliceTribDX = 0
 						If MyEL < Me.ZT2 Then
-							SideSliceTribDX = Me.DX * (Me.ZT2 - MyEL) / (Me.ZT2 - ELs)
+							SideSliceTribDX = Me.DX * (Me.ZT2 - MyEL) / (Me.ZT2 - ELt)
 						End If
 					End If
 				End If
