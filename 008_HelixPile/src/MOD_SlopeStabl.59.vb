@@ -117,6 +117,7 @@ Partial Module MOD_SlopeStabl
             S2.DL = Me.DL
             S2.S = Me.S
             S2.AnglePlate = Me.AnglePlate
+            S2.UsePercentageLoss = Me.UsePercentageLoss
 
             S2.UsePlate = Me.UsePlate
             S2.PlateIndex = Me.PlateIndex
@@ -151,7 +152,7 @@ Partial Module MOD_SlopeStabl
             For Each nail In S1
                 Dim Temp As New SoilNail
                 nail.Copy(Temp)
-                S2.Add(nail)
+                S2.Add(Temp)
             Next
         End Sub
 
