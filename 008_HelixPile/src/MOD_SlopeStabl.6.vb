@@ -73,11 +73,11 @@ Partial Module MOD_SlopeStabl
                     End If
                     If IsCircularB Then GoTo InsertRight
 
-' The neighbours' distances are measured from (Xc, 0). If they differ at 3 decimals, the
+' The neighbours' distances are measured from (Xc, Yc). If they differ at 3 decimals, the
 ' neighbours are not treated as lying on one arc and the new vertex is interpolated between them.
 NotCircular:        If ileft >= 1 Then
-                        Dim RleftOfNewleft As Double = Math.Sqrt((xs(ileft - 1) - Xc) ^ 2 + (ys(ileft - 1) - 0) ^ 2)
-                        Dim RrightOfNewleft As Double = Math.Sqrt((xs(ileft + 1) - Xc) ^ 2 + (ys(ileft + 1) - 0) ^ 2)
+                        Dim RleftOfNewleft As Double = Math.Sqrt((xs(ileft - 1) - Xc) ^ 2 + (ys(ileft - 1) - Yc) ^ 2)
+                        Dim RrightOfNewleft As Double = Math.Sqrt((xs(ileft + 1) - Xc) ^ 2 + (ys(ileft + 1) - Yc) ^ 2)
                         If Math.Round(RleftOfNewleft, 3) <> Math.Round(RrightOfNewleft, 3) Then
                             ys(ileft) = Find_VALinBetweenX(xs(ileft), xs(ileft - 1), ys(ileft - 1), xs(ileft + 1), ys(ileft + 1))
                         End If
@@ -91,7 +91,7 @@ InsertRight:
                         If iRight = 0 Then Array_InsertPoint(ys, 0, 0)
                         If iRight > 0 And iRight <= ys.GetUpperBound(0) Then Array_InsertPoint(ys, 0, iRight)
                         ys(iRight) = -Math.Sqrt(R ^ 2 - (xs(iRight) - Xc) ^ 2) + Yc 'Dummy place for now
-                        If R = 0 And InsertRightB > 0 Then
+                        If R = 0 And InsertRightB = True Then
                             ys(iRight) = Find_VALinBetweenX(xs(iRight), xs(iRight - 1), ys(iRight - 1), xs(iRight + 1), ys(iRight + 1))
                         End If
 
@@ -104,8 +104,8 @@ InsertRight:
                     If IsCircularB Then Continue For
 NotCircular2:
                     If iRight >= 1 Then
-                        Dim RleftOfNewright As Double = Math.Sqrt((xs(iRight - 1) - Xc) ^ 2 + (ys(iRight - 1) - 0) ^ 2)
-                        Dim RrightOfNewright As Double = Math.Sqrt((xs(iRight + 1) - Xc) ^ 2 + (ys(iRight + 1) - 0) ^ 2)
+                        Dim RleftOfNewright As Double = Math.Sqrt((xs(iRight - 1) - Xc) ^ 2 + (ys(iRight - 1) - Yc) ^ 2)
+                        Dim RrightOfNewright As Double = Math.Sqrt((xs(iRight + 1) - Xc) ^ 2 + (ys(iRight + 1) - Yc) ^ 2)
                         If Math.Round(RleftOfNewright, 3) <> Math.Round(RrightOfNewright, 3) Then
                             ys(iRight) = Find_VALinBetweenX(xs(iRight), xs(iRight - 1), ys(iRight - 1), xs(iRight + 1), ys(iRight + 1))
                         End If
@@ -120,8 +120,8 @@ NotCircular2:
         '--------------------------------------------------------------------
         'step two: remove points coicident with walls
         '--------------------------------------------------------------------
-        If NWalls > 0 Then
-            For W = 1 To NWalls
+        If NWalls >= 0 Then
+            For W = 0 To NWalls
                 If WallInsideSurface(W) = True Then 'remove existing points on boundary
                     Dim xLeft As Double = Math.Round(DS.Staging(W).MyWall.X, 3)
                     Dim xRight As Double = Math.Round(DS.Staging(W).MyWall.X + DS.Staging(W).MyWall.W, 3)
@@ -309,7 +309,7 @@ RedoI:
                             End If
                             ' Inside the wedge limits, a circular surface puts the vertex back on
                             ' the arc instead of the chord.
-                            If IsCircularB Then
+                            If IsCircularB AndAlso iw >= 0 Then
                                 If xs(iw) > MinSurfaceX_L And xs(iw) < MaxSurfaceX_L Then
                                     ys(iw) = Yc - Math.Sqrt(R ^ 2 - (Xc - xs(iw)) ^ 2)
                                 End If
@@ -561,7 +561,7 @@ EndIt:
                         If xs(j) - xs(j - 1) < dMinX_sep Then
                             Array_RemoveItem(xs, j - 1)
                             Array_RemoveItem(ys, j - 1)
-                        ElseIf j < nYpoints - 2 Then
+                        ElseIf j < xs.GetUpperBound(0) - 1 Then
                             If xs(j + 1) - xs(j) < dMinX_sep Then
                                 Array_RemoveItem(xs, j + 1)
                                 Array_RemoveItem(ys, j + 1)
@@ -632,6 +632,10 @@ EndIt:
             iLast = Yo + (MyG.Ymax - s.ytR(s.xs.GetUpperBound(0))) * YS2
             g.DrawLine(MyP, i, iLast, i, V)
         End If
+        MyP.Dispose()
+        MyF.Dispose()
+        MyB.Dispose()
+        MyS.Dispose()
 
 
     End Sub
