@@ -142,6 +142,7 @@ Partial Module MOD_SlopeStabl
                 Y_TEXT = py3 - (0.5 * g.MeasureString(TestString, MyFont, 200).ToSize.Height)
                 g.DrawString(TestString, MyFont, S, X_TEXT, Y_TEXT)
             End If
+            DOT.Dispose() : S.Dispose()
 
         End Sub
         Public Sub DrawResult(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer,
@@ -265,40 +266,54 @@ Partial Module MOD_SlopeStabl
                 ' Turning AngleShear by PI when the nail points toward negative x keeps the
                 ' diagram on the same side of the nail whichever way it points.
                 If Cos(AngleShear) < 0 Then AngleShear = AngleShear - PI
-                ' This mapping does not consult ReverseX or ReverseY: x runs from Xmin and z is
-                ' flipped from Ymax.
-                px1 = CInt(Xo + (X - MyG.Xmin) * ScaleX) : py1 = CInt(Yo + (MyG.Ymax - Z) * ScaleY)
+                ' This mapping follows ReverseX and ReverseY in the same way as Draw.
+                Dim XX As Integer
+                Dim LX As Double
+                Dim YY As Integer
+                Dim LY As Double
+                If Not MyG.ReverseX Then
+                    XX = 1 : LX = MyG.Xmin
+                Else
+                    XX = -1 : LX = MyG.Xmax
+                End If
+                If Not MyG.ReverseY Then
+                    YY = 1 : LY = MyG.Ymin
+                Else
+                    YY = -1 : LY = MyG.Ymax
+                End If
+                px1 = CInt(Xo + (X - LX) * XX * ScaleX) : py1 = CInt(Yo + (Z - LY) * YY * ScaleY)
                 ' The polygon starts at the head and passes through each node, offset
                 ' perpendicular to the nail by its scaled value. It then returns to X2,Z2 on the
                 ' nail and is closed, so the fill lies between the curve and the nail.
                 For i = 0 To Me.Xi.GetUpperBound(0)
                     load = Me.SFdistribute(i, MyStage) * SCLdraw / S
-                    px2 = CInt(Xo + (Me.Xi(i) - MyG.Xmin) * ScaleX - load * Sin(AngleShear))
-                    py2 = CInt(Yo + (MyG.Ymax - Me.Zi(i)) * ScaleY - load * Cos(AngleShear))
+                    px2 = CInt(Xo + (Me.Xi(i) - LX) * XX * ScaleX - load * Sin(AngleShear) * XX)
+                    py2 = CInt(Yo + (Me.Zi(i) - LY) * YY * ScaleY + load * Cos(AngleShear) * YY)
                     Pth.AddLine(px1, py1, px2, py2)
                     px1 = px2 : py1 = py2
                 Next i
-                px2 = CInt(Xo + (X2 - MyG.Xmin) * ScaleX) : py2 = CInt(Yo + (MyG.Ymax - Z2) * ScaleY)
+                px2 = CInt(Xo + (X2 - LX) * XX * ScaleX) : py2 = CInt(Yo + (Z2 - LY) * YY * ScaleY)
                 Pth.AddLine(px1, py1, px2, py2)
                 Pth.CloseFigure()
                 Brs.Color = Color.FromArgb(TranLevel, CInt(Brs.Color.R), CInt(Brs.Color.G), CInt(Brs.Color.B))
                 g.FillPath(Brs, Pth)
                 ' The mobilized distribution is built the same way and filled in dark green over
                 ' the capacity area.
-                px1 = CInt(Xo + (X - MyG.Xmin) * ScaleX) : py1 = CInt(Yo + (MyG.Ymax - Z) * ScaleY)
+                px1 = CInt(Xo + (X - LX) * XX * ScaleX) : py1 = CInt(Yo + (Z - LY) * YY * ScaleY)
                 For i = 0 To Me.Xi.GetUpperBound(0)
                     load = Me.SFdistributeMOB(i, MyStage) * SCLdraw / S
-                    px2 = CInt(Xo + (Me.Xi(i) - MyG.Xmin) * ScaleX - load * Sin(AngleShear))
-                    py2 = CInt(Yo + (MyG.Ymax - Me.Zi(i)) * ScaleY - load * Cos(AngleShear))
+                    px2 = CInt(Xo + (Me.Xi(i) - LX) * XX * ScaleX - load * Sin(AngleShear) * XX)
+                    py2 = CInt(Yo + (Me.Zi(i) - LY) * YY * ScaleY + load * Cos(AngleShear) * YY)
                     msh.AddLine(px1, py1, px2, py2)
                     px1 = px2 : py1 = py2
                 Next i
-                px2 = CInt(Xo + (X2 - MyG.Xmin) * ScaleX) : py2 = CInt(Yo + (MyG.Ymax - Z2) * ScaleY)
+                px2 = CInt(Xo + (X2 - LX) * XX * ScaleX) : py2 = CInt(Yo + (Z2 - LY) * YY * ScaleY)
                 msh.AddLine(px1, py1, px2, py2)
                 msh.CloseFigure()
                 Brs.Color = Color.DarkGreen
                 Brs.Color = Color.FromArgb(TranLevel, CInt(Brs.Color.R), CInt(Brs.Color.G), CInt(Brs.Color.B))
                 g.FillPath(Brs, msh)
+                DOT.Dispose() : Brs.Dispose() : Pth.Dispose() : msh.Dispose()
             End If
         End Sub
         ''' <summary>
