@@ -23,8 +23,13 @@ Partial Module MOD_SlopeStabl
                         RgeoALL1 = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, False, DS.MyInfo, iIntNail, TB)
                         ' iIntNail is passed ByRef to ReturnNailCapTN and may change there before
                         ' SFu is read at it.
-                        RgeoALL = SFu(iIntNail, MyN)
-                        RgeoULT = DS.ReturnFSgeoSoilNails(MyN, tempUserCode, False) * RgeoALL
+                        If iIntNail >= 0 Then
+                            RgeoALL = SFu(iIntNail, MyN)
+                            RgeoULT = DS.ReturnFSgeoSoilNails(MyN, tempUserCode, False) * RgeoALL
+                        Else
+                            RgeoALL = 0
+                            RgeoULT = 0
+                        End If
                     End If
                 End If
             End If
@@ -165,6 +170,7 @@ Partial Module MOD_SlopeStabl
                     Yint = YintL
                     iSliceInt = [iS]
                     InterVertFaceB = True
+                    bFacing = False
                     GoTo LL0
                 End If
             End If
@@ -203,7 +209,7 @@ Partial Module MOD_SlopeStabl
             'set the position breaking analysis shear analysis for traditional tiebacks
 LL0:
             ' Mymin is recomputed only while bFacing is False. Otherwise it keeps the 0 or 1 set
-            ' before the slice search. A hit on the end face of slice iS leaves bFacing as it was.
+            ' before the slice search. Any hit found by the slice search clears bFacing.
             If Not bFacing Then
                 Mymin = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, bFacing, DS.MyInfo, iIntNail, TB)
             End If
@@ -425,18 +431,18 @@ LL1:
             End If
         End Function
         ''' <summary>
-        ''' The value returned equals ReturnNailTco(Mo, Lo, Tn, Rn), so MyPu and Dfix do not change
-        ''' the result.
+        ''' The value returned is the smaller of ReturnNailTco(Mo, Lo, Tn, Rn) and
+        ''' ReturnNailTc4max(MyPu, Mo, Lo, Tn, Rn, Dfix, MyI).
         ''' </summary>
         Public Function CriterionC4(ByRef MyPu As Double, ByRef MyPo As Double, ByRef Mo As Double, ByRef Dfix As Double, ByRef Lo As Double, ByRef Tn As Double, ByRef Rn As Double, ByRef MyI As ProjectInformation) As Double
             'EQ 33 from the paper from the University of Washington
             'moment capacity
             Dim MInLimit As Double
             MInLimit = ReturnNailTco(Mo, Lo, Tn, Rn)
-            ReturnNailTc4max(MyPu, Mo, Lo, Tn, Rn, Dfix, MyI)
+            Dim Tc4Limit As Double = ReturnNailTc4max(MyPu, Mo, Lo, Tn, Rn, Dfix, MyI)
             'the cohesive term Rco can also be removed if a tension rupture occured
             'actually, if the tension Rn>Tn then
-            CriterionC4 = Math.Min(MInLimit, MInLimit)
+            CriterionC4 = Math.Min(MInLimit, Tc4Limit)
         End Function
 #End Region
         Public Sub ApplyExternalInternalAnalyis(ByRef SL As List(Of SoilNail), ByVal UseInternalB As Boolean)
@@ -714,9 +720,9 @@ LL1:
                                 S(tr1, 7) = Math.Round(Tc(1, [iN]), MyI.RoundF)
                                 S(tr1, 8) = Math.Round(Tc(2, [iN]), MyI.RoundF)
                                 S(tr1, 9) = Math.Round(Tc(3, [iN]), MyI.RoundF)
-                                ' Tc(4) is -1 when limit analysis was not run, and -1 is shown as
-                                ' a value.
-                                If Math.Round(Fx([iN]), MyI.RoundF) >= 0 Then
+                                ' Tc(4) is -1 when limit analysis was not run, and is then shown
+                                ' as N/A.
+                                If Math.Round(Fx([iN]), MyI.RoundF) >= 0 AndAlso Tc(4, [iN]) >= 0 Then
                                     S(tr1, 10) = Math.Round(Tc(4, [iN]), MyI.RoundF)
                                 Else
                                     S(tr1, 10) = "N/A"
