@@ -642,9 +642,8 @@ Partial Module MOD_SlopeStabl
                     NewAngle = NewAngle * 180 / PI
                     NL.AnglePlate = Math.Round(NewAngle, 2)
                 End If
-                ' DeterminePlatePosition acts on Me, so NL's plate point is refreshed only when NL
-                ' is the instance this was called on.
-                Call DeterminePlatePosition(DS, P3)
+                ' DeterminePlatePosition is called on NL, so NL's plate point follows its new head.
+                Call NL.DeterminePlatePosition(DS, P3)
 
             End If
         End Sub
