@@ -346,7 +346,7 @@ Partial Module MOD_SlopeStabl
                         ' facing gives 0.0966. dF must be in radians.
                         dp = dp * Math.Abs(Math.Cos(Me.Angle * Math.PI / 180 - dF))
 
-                        Pbearing = P3.BearingPlates(Me.PlateIndex).PunchingStrengthConcrete(P3.Slabs(Me.FacingIndex), dp, DS, PPerimeter, AreaP, MSG, vbTab, P3.Concrete)
+                        Pbearing = P3.BearingPlates(Me.PlateIndex).PunchingStrengthConcrete(P3.Slabs(DS.SoilNailFacings(Me.FacingIndex).SlabIndex), dp, DS, PPerimeter, AreaP, MSG, vbTab, P3.Concrete)
                         If (Not MyScratch Is Nothing) Then MyScratch.WriteMSG(MSG)
                     End If
                 Else
@@ -385,7 +385,7 @@ Partial Module MOD_SlopeStabl
                 Alfa = 3 * (Math.PI / 4 - MySoil.FR / 2 + betaC)
                 Dim Nfa As Double = 2 * Math.Cos(Math.PI / 4 + MySoil.FR / 2) * (1 - Math.Sin(MySoil.FR / 2))
                 Dim Nfb As Double = MySoil.gd * Math.Tan(beta) * Math.Exp(Alfa) / Nfa
-                PB = Math.Pow(MyArea, 3) * Nfb
+                PB = Math.Pow(MyArea, 1.5) * Nfb
             End If
             Return PB
         End Function
