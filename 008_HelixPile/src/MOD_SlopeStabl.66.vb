@@ -89,7 +89,9 @@ Partial Module MOD_SlopeStabl
             GRP.AddLines(CS)
             ' GRP is not cleared here, so any figures already in it are filled and outlined again.
             GRP.CloseFigure()
-            g.FillPath(New SolidBrush(FillColor), GRP)
+            Using fb As New SolidBrush(FillColor)
+                g.FillPath(fb, GRP)
+            End Using
             g.DrawPath(Pens.Black, GRP)
 
         End Sub
@@ -430,6 +432,9 @@ Draw0:
 
 
 L0:
+            If grp IsNot Nothing Then grp.Dispose()
+            If pn IsNot Nothing Then pn.Dispose()
+            If bc IsNot Nothing Then bc.Dispose()
         End Sub
         Public Sub ResetResults(ByRef DS As DesignSection)
             Dim UBn = DS.SoilNails.Count - 1
@@ -477,7 +482,7 @@ L0:
             If S2.RbotL Is Nothing Then S2.RbotL = New ModBorings.SurfaceLine
             S1.RbotL.Copy(S1.RbotL, S2.RbotL)
 
-            If S2.RtopL Is Nothing Then S2.RbotL = New ModBorings.SurfaceLine
+            If S2.RtopL Is Nothing Then S2.RtopL = New ModBorings.SurfaceLine
             S1.RtopL.Copy(S1.RtopL, S2.RtopL)
 
             S2.IncludeInShearCap = S1.IncludeInShearCap
@@ -594,8 +599,8 @@ L0:
         Public Sub InsertStage(ByRef MyN As Integer)
             Dim uBN = IsActive.GetUpperBound(0)
             AddStage()
-            For n = uBN - 1 To MyN + 1 Step -1
-                CopyStage(n, n - 1, False)
+            For n = uBN To MyN + 1 Step -1
+                CopyStage(n - 1, n, False)
             Next
         End Sub
         Public Sub Copy(ByRef F1 As List(Of SoilNailFacing), ByRef F2 As List(Of SoilNailFacing))
