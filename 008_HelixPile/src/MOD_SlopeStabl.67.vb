@@ -97,7 +97,7 @@ Partial Module MOD_SlopeStabl
                 tempD(UBx).Mx = 1
             Next
 
-            ConvertToUn = 1 / P3.Slabs(BC).Bf * MyI.ConvDX 'convert to unit strips
+            ConvertToUn = 1 / (P3.Slabs(BC).Bf * MyI.ConvDX) 'convert to unit strips
             For N = 0 To Nmax
                 tempC(N).McapXbot *= ConvertToUn
                 tempC(N).McapXtop *= ConvertToUn
@@ -440,6 +440,8 @@ exitP:
             Me.MyBotLoads(MyN).Myy = 0
             Me.BM_CheckXX(MyN).StressCheckM = 0
             Me.BM_CheckYY(MyN).StressCheckM = 0
+            VmaxXX(MyN) = 0
+            VmaxYY(MyN) = 0
             If Inail Is Nothing = False Then
                 'Initialize vars
                 UBN = Inail.GetUpperBound(0)
@@ -514,7 +516,7 @@ exitP:
                         End If
 
                         'Review Comment: 08/16/2022: Item 6
-                        Dim SpacingM As Double = ReturnNailFacingRatio(ShALL(N, MyN), SvALL(N, MyN), MyIndex)
+                        Dim SpacingM As Double = ReturnNailFacingRatio(ShALL(N, MyN), SvALL(N, MyN), DS.ProjectInfo.UnitSystem)
 
                         'RAT1 = Actual connection force in the bearing plate / Maximum force in the nail
                         Dim FxMax As Double = DS.SoilNails(N).FxMAX(MyN)
