@@ -137,6 +137,7 @@ Partial Friend Module MOD_SlopeStabl
                     ' the two directions for that stage.
                     ConcreteCheck_PassMaxChecksToC1(BM_Check(IX), BM_CheckXX(IX))
                     ConcreteCheck_PassMaxChecksToC1(BM_Check(IX), BM_CheckYY(IX))
+                    ConcreteCheck_PassMaxChecksToC1(BM_CheckMax, BM_Check(IX))
                 End If
             Next
         End Sub
@@ -174,8 +175,8 @@ Partial Friend Module MOD_SlopeStabl
                 For I As Integer = 0 To W1.Count - 1
                     ' The XX and YY globals are updated before BM_CheckGlobal takes from them, so
                     ' the combined check sees this round's values.
-                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckXXGlobal, W1(I).BM_CheckXXmax)
-                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckYYglobal, W1(I).BM_CheckYYmax)
+                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckXXGlobal, W2(I).BM_CheckXXmax)
+                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckYYglobal, W2(I).BM_CheckYYmax)
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckGlobal, W1(I).BM_CheckXXGlobal)
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckGlobal, W1(I).BM_CheckYYglobal)
 
