@@ -101,6 +101,7 @@ Partial Module MOD_SlopeStabl
         Next
         ' k slices occupy columns 2 to k + 1, so Nslices is the last filled column index.
         Nslices = 1 + k : Nslices = Math.Min(Nslices, 52)
+        cellFONT.Dispose()
         cellFONT = New Font("Times New Roman", 12, FontStyle.Underline)
         MyHEADER = "Stage " & MyN & ": Slope Stability Critical Slice Results, " & "Rotation Point x= " & Math.Round(SLP.X, 2) & " y= " & Math.Round(SLP.Y, 2) & " FS= " & Math.Round(SLP.FSrot, 2)
         ev.Graphics.DrawString(MyHEADER, cellFONT, myBRUSH, xo, yo)
@@ -124,14 +125,17 @@ Partial Module MOD_SlopeStabl
             ColPos = H
             RowPOS = yo
             ev.Graphics.DrawRectangle(Pen, ColPos, RowPOS, ColWidth, ROWHEIGHT)
+            cellFONT.Dispose()
             cellFONT = New Font("Times New Roman", 8, FontStyle.Italic)
             ' The text is centred by estimating half a character as 2.5 pt; a 4-letter label
             ' starts 10 pt left of the cell centre.
             h1 = ColPos + ColWidth / 2 - (MyS(i, 0).Length) * 2.5
             ev.Graphics.DrawString(MyS(i, 0), cellFONT, myBRUSH, h1, yo + 10)
+            cellFONT.Dispose()
             cellFONT = New Font("Times New Roman", 8, FontStyle.Regular)
             h1 = ColPos + ColWidth / 2 - (MyS(i, 1).Length) * 2.5
             ev.Graphics.DrawString(MyS(i, 1), cellFONT, myBRUSH, h1, yo + 25)
+            cellFONT.Dispose()
             cellFONT = New Font("Times New Roman", 6, FontStyle.Regular)
             For j = 2 To Nslices
                 CellPOS = RowPOS + ROWHEIGHT + 15 * (j - 2)
@@ -140,6 +144,7 @@ Partial Module MOD_SlopeStabl
                 ev.Graphics.DrawString(MyS(i, j), cellFONT, myBRUSH, h1, CellPOS + 2)
             Next
         Next
+        cellFONT.Dispose() : Pen.Dispose() : myBRUSH.Dispose()
         Return ROWHEIGHT + 20 * Nslices
     End Function
 
@@ -293,7 +298,7 @@ Partial Module MOD_SlopeStabl
 
             ' For example, F = 10 at angle 0 applied at (0,0) with centre (0,3) gives Fx = 10, Y =
             ' 3 and a moment of 30.
-            MOMENT = (Fy * X + Fx * Y)
+            MOMENT = (Fx * Y - Fy * X)
             Moment_ForceAboutPoint = MOMENT
         Catch ex As Exception
 
