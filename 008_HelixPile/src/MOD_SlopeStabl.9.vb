@@ -170,14 +170,16 @@ SurfaceLength:
                         Else
 
                             ' The first end is outside the band, so the strip is cut at the
-                            ' boundary that end lies beyond and kept up to the second end.
-                            q2Z = SUR.Qz(1, MyN)
+                            ' boundary that end lies beyond and kept up to the second end,
+                            ' which is itself cut to the band.
+                            l1 = Math.Max(ys2Q, Math.Min(ys1Q, SUR.z(1, MyN)))
+                            q2Z = mS * (l1 - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
                             If SUR.z(0, MyN) > ys1Q Then
                                 q1Z = mS * (ys1Q - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
-                                Qy_StripLoad = (q1Z + q2Z) * Math.Abs((ys1Q - SUR.z(1, MyN))) / 2
+                                Qy_StripLoad = (q1Z + q2Z) * Math.Abs((ys1Q - l1)) / 2
                             ElseIf SUR.z(0, MyN) < ys2Q Then
                                 q1Z = mS * (ys2Q - SUR.z(0, MyN)) + SUR.Qz(0, MyN)
-                                Qy_StripLoad = (q1Z + q2Z) * Math.Abs((ys2Q - SUR.z(1, MyN))) / 2
+                                Qy_StripLoad = (q1Z + q2Z) * Math.Abs((ys2Q - l1)) / 2
                             End If
 
                         End If
@@ -242,14 +244,14 @@ SurfaceLength:
                     If CrossOrder = 1 Then GoTo ResultCalculation
                 End If
 
-                If Mod_Math.LineSegmentsIntesect(xs1, ys1, xs2, ys1, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), Left1, Right1) Then
+                If Mod_Math.LineSegmentsIntesect(xs1, ys1, xs2, ys2, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), Left1, Right1) Then
                     CrossOrder += 1
                     Xa(CrossOrder) = Left1
                     ya(CrossOrder) = Right1
                     If CrossOrder = 1 Then GoTo ResultCalculation
                 End If
 
-                If Mod_Math.LineSegmentsIntesect(xs2, yt2, xs2, yt2, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), Left1, Right1) Then
+                If Mod_Math.LineSegmentsIntesect(xs1, yt1, xs2, yt2, SUR.x(0), SUR.z(0, MyN), SUR.x(1), SUR.z(1, MyN), Left1, Right1) Then
                     CrossOrder += 1
                     Xa(CrossOrder) = Left1
                     ya(CrossOrder) = Right1
@@ -337,6 +339,7 @@ ApplyLoadFactor:
             Ymax = MyW.Y + MyW.S() / 2
             Try
                 Dim c As Double = SP.Count - 1
+                MyN = MyN1
                 ' An empty list throws so that it reaches the fallback.
                 If c < 0 Then Throw New System.Exception
                 For i = 0 To c
@@ -392,8 +395,6 @@ ApplyLoadFactor:
             Try
                 For i = 0 To F1.GetUpperBound(0)
                     If F1(i).IsActive(MyN) Then
-                        MyN = mn1
-                        MyN = Math.Min(MyN, F1.GetUpperBound(0))
                         For ii = 0 To F1(i).AxleOffset.GetUpperBound(0)
                             Ymin = Math.Min(Ymin, F1(i).yA(ii, 0, MyN))
                             Ymax = Math.Max(Ymax, F1(i).yA(ii, 0, MyN))
