@@ -254,8 +254,13 @@ Partial Module MOD_SlopeStabl
         S2.Ru = S1.Ru
         S2.HoekBrownMode = S1.HoekBrownMode
         ' LimitAngleSmall, PosAngLim, AngleConstraintsEnabled, MinAngle, MaxAngle and
-        ' UseSoftLayerExploration are saved by WriteSlopeSearchToXML but are not copied here, so
-        ' S2 keeps its own values for them.
+        ' UseSoftLayerExploration are saved by WriteSlopeSearchToXML and are copied here too.
+        S2.LimitAngleSmall = S1.LimitAngleSmall
+        S2.PosAngLim = S1.PosAngLim
+        S2.AngleConstraintsEnabled = S1.AngleConstraintsEnabled
+        S2.MinAngle = S1.MinAngle
+        S2.MaxAngle = S1.MaxAngle
+        S2.UseSoftLayerExploration = S1.UseSoftLayerExploration
         S2.SOILREINF_TYPE = S1.SOILREINF_TYPE
     End Sub
 
