@@ -21,7 +21,7 @@ Partial Module MOD_SlopeStabl
             If surface.PT Is Nothing Then Exit Sub
 
             ' A new generator is created on each call, separate from PSO_Random.
-            Dim RandGen As New Random()
+            Dim RandGen As New Random(Guid.NewGuid().GetHashCode())
             Dim originalSurface As New ModBorings.SurfaceLine()
             ' This copy is taken before any change so the whole surface can be reverted if the
             ' final geometry check fails.
@@ -205,6 +205,8 @@ Partial Module MOD_SlopeStabl
             ' This large starting value is replaced by the first valid FS, since lower is better.
             ' FinalizePSOResults treats personal bests of 100000 or more as not evaluated.
             GlobalBestFS = 1000000
+            PSO_ConvPreviousBestFS = 1000000
+            PSO_ConvStagnationCounter = 0
             GlobalBestSurface = New ModBorings.SurfaceLine()
             GlobalBestSlidingSurface = New SlidingSurface()
             GlobalBestSlidingSurface.FSrotExists = False
@@ -734,28 +736,29 @@ Partial Module MOD_SlopeStabl
 
         End Sub
 
+        Private PSO_ConvPreviousBestFS As Double = 1000000
+        Private PSO_ConvStagnationCounter As Integer = 0
+
         ''' <summary>
         ''' Check if PSO algorithm has converged
         ''' </summary>
         Private Function CheckConvergence() As Boolean
 
-            ' Static locals persist per instance across searches, and InitializePSOParameters does
-            ' not reset them.
-            Static previousBestFS As Double = 1000000
-            Static stagnationCounter As Integer = 0
+            ' These fields persist per instance across iterations, and InitializePSOParameters
+            ' resets them for each search.
 
             ' Check global best improvement
-            If Math.Abs(GlobalBestFS - previousBestFS) < MyPSOParams.ConvergenceThreshold Then
-                stagnationCounter += 1
+            If Math.Abs(GlobalBestFS - PSO_ConvPreviousBestFS) < MyPSOParams.ConvergenceThreshold Then
+                PSO_ConvStagnationCounter += 1
             Else
-                stagnationCounter = 0
+                PSO_ConvStagnationCounter = 0
                 ' The reference value moves only on a change of at least ConvergenceThreshold.
                 ' Slow drifts below it accumulate as stagnation.
-                previousBestFS = GlobalBestFS
+                PSO_ConvPreviousBestFS = GlobalBestFS
             End If
 
             ' Convergence criteria
-            Return (stagnationCounter > 20 Or CDbl(MyPSOStats.ConvergedParticles) / MyPSOParams.SwarmSize > 0.8)
+            Return (PSO_ConvStagnationCounter > 20 Or CDbl(MyPSOStats.ConvergedParticles) / MyPSOParams.SwarmSize > 0.8)
 
         End Function
 
@@ -847,11 +850,11 @@ Partial Module MOD_SlopeStabl
                 End If
             Next
 
-            If bestIndex >= 0 AndAlso MyPSOSwarm(bestIndex).SearchSet IsNot Nothing Then
+            If bestIndex >= 0 AndAlso MyPSOSwarm(bestIndex).PersonalBestSlidingSurface IsNot Nothing Then
 
-                ' Copy the best solution from that particle's SearchSet
-                MyPSOSwarm(bestIndex).SearchSet.MySur.CopyTo(SF)
-                MyPSOSwarm(bestIndex).SearchSet.MySur.CopySlicesTo(SF)
+                ' Copy the best solution from that particle's personal best
+                MyPSOSwarm(bestIndex).PersonalBestSlidingSurface.CopyTo(SF)
+                MyPSOSwarm(bestIndex).PersonalBestSlidingSurface.CopySlicesTo(SF)
                 SF.FSrot = GlobalBestFS
                 SF.FSrotExists = True
 
