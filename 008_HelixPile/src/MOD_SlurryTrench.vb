@@ -603,10 +603,12 @@ Module MOD_SlurryTrench
                         Case UndrainedModel.UseFRisZeroAndCisSu
                             FRi(II) = 0.0#
                             Ci(II) = Soils(MySLPANEL).Su
+                            CohesionC = Soils(MySLPANEL).Su
                         Case UndrainedModel.UseFRandCuWhereDrained
                             If Soils(MySLPANEL).IsDrained = False Then
                                 FRi(II) = 0.0#
                                 Ci(II) = Soils(MySLPANEL).Su
+                                CohesionC = Soils(MySLPANEL).Su
                             End If
                     End Select
                 End If
@@ -653,7 +655,7 @@ Module MOD_SlurryTrench
                 If dsl >= 0.0# Then
                     Pf = GammaSL * (Gd - dsl) ^ 2.0# / 2.0# * Lsc
                 ElseIf dsl < 0.0# Then
-                    Pf = GammaSL * (Gd - dsl) * (2.0# * MySLcomb.EL(0) - 2.0# * dsl + Gd) / 2.0# * Lsc
+                    Pf = GammaSL * Gd * (Gd - 2.0# * dsl) / 2.0# * Lsc
                 End If
                 If Gd <= dsl Then
                     Pf = 0.0#
@@ -704,7 +706,7 @@ Module MOD_SlurryTrench
                             Pwat = (Gd - kda) ^ 2.0# * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
                         End If
                         If kda < 0.0# Then
-                            Pwat = (2.0# * Gd - 2.0# * kda + Gd) * (Gd - kda) * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
+                            Pwat = (Gd - 2.0# * kda) * Gd * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
                         End If
                         Pwv = Pwat * Math.Sin(Ang * Math.PI / 180.0#)
                         Pwh = Pwat * Math.Cos(Ang * Math.PI / 180.0#)
@@ -768,7 +770,7 @@ Module MOD_SlurryTrench
                         FB = FB + Soils(MyB.MyLayers(JJ).LayerIndx).KoNC * Peff(III) * (LE2 + LE) * AL / 2.0# * Math.Tan(FR * Math.PI / 180.0#) 'FRICTION ON SIDES
                         If MySLcomb.EL(III) >= MySLcomb.EL(0) - Lsc Then
                             If Not IsCustomQ Then
-                                FC = FC + Qs * FRd(0) * (LE2 + LE) * AL * (Lsc - (MySLcomb.EL(0) - MySLcomb.EL(III))) / Lsc / 2.0#
+                                FC = FC + Qs * FRd(JJ) * (LE2 + LE) * AL * (Lsc - (MySLcomb.EL(0) - MySLcomb.EL(III))) / Lsc / 2.0#
                             End If
                             If IsCustomQ Then
                                 ULtrapz = Q_Force / (Lsc * Gd * Math.Tan(Ang * Math.PI / 180.0#))
@@ -952,9 +954,8 @@ Module MOD_SlurryTrench
             RREW = 0.0#
             Dim U(MyLSC) As Double
             dsl = MySLcomb.Dslurry + MySLcomb.svDslurry
-            ' Top here is the field of the object the method runs on, while the search centre
-            ' below uses MySLcomb.Top.
-            Yslurry = Top - dsl
+            ' Top is taken from MySLcomb, as is the search centre below.
+            Yslurry = MySLcomb.Top - dsl
             Dim UseVerticalSl As Boolean = MySLcomb.UseVerticalSlices
             Dim InclFluidFr As Boolean = MySLcomb.IncludeFluidFriction
             ReDim FRi(MyLSC), Ci(MyLSC)
@@ -1190,16 +1191,16 @@ Module MOD_SlurryTrench
                     FC = 0.0#
                     FBw = 0.0#
                     FX = SlidingSurface1.IntegrateSideResistance(True, Prd, ULred, False, FA, FB)
-                    FBw = SlidingSurface1.IntegrateBaseCohesion(Ls)
+                    FBw = SlidingSurface1.IntegrateBaseCohesion(Lsc)
                     For [iS] = 0 To SlidingSurface1.Slices.GetUpperBound(0)
                         SlidingSurface1.Slices([iS]).EiL = 0.0#
                         ' Each slice carries the slurry force at its base on its right side and
                         ' nothing on its left.
                         SlidingSurface1.Slices([iS]).EiR = SlidingSurface1.Slices([iS]).FluidForceAtBase(Yslurry, GammaSL, Lsc)
                     Next
-                    FX = SlidingSurface1.IntergrateAndCalculateNormalReactions(Ls)
-                    FBfr = SlidingSurface1.IntegrateBaseFrictionalResistance(Ls)
-                    FT = SlidingSurface1.IntegrateDrivingForcesInSliceDirection(Ls)
+                    FX = SlidingSurface1.IntergrateAndCalculateNormalReactions(Lsc)
+                    FBfr = SlidingSurface1.IntegrateBaseFrictionalResistance(Lsc)
+                    FT = SlidingSurface1.IntegrateDrivingForcesInSliceDirection(Lsc)
                     ' The net water minus slurry horizontal force is resolved with the base angle
                     ' of the first slice.
                     FT = FT + (Pwh - Pf) * Math.Cos(SlidingSurface1.Slices(0).an)
@@ -1412,6 +1413,7 @@ Module MOD_SlurryTrench
                 ' Text is centred by estimating 2.5 units per character.
                 hx = Xp + hmax / 2 - stringList(n, 0).Length * 2.5
                 ev.Graphics.DrawString(stringList(n, 0), fnt, drawbrush, hx, X + 10)
+                fnt.Dispose()
                 fnt = New Font("Times New Roman", 8, FontStyle.Regular)
                 hx = Xp + hmax / 2 - stringList(n, 1).Length * 2.5
                 ev.Graphics.DrawString(stringList(n, 1), fnt, drawbrush, hx, X + 25) 'Unit
@@ -1421,6 +1423,7 @@ Module MOD_SlurryTrench
                     hx = Xp + hmax / 2 - stringList(n, j).Length * 3
                     ev.Graphics.DrawString(stringList(n, j), fnt, drawbrush, hx, vx + 5)
                 Next
+                fnt.Dispose()
             Next
             ' The footnotes follow only the first combination's options. An empty array fails at
             ' MySL(0).
@@ -1548,6 +1551,10 @@ Module MOD_SlurryTrench
 
             T.svW *= U.L
             T.W *= U.L
+            T.MyMesh *= U.L
+            T.svDslurry *= U.L
+            T.WaterEL *= U.L
+            T.Top *= U.L
 
             If DoRound = True Then
                 T.Dslurry = Math.Round(T.Dslurry, U.rL)
