@@ -98,11 +98,11 @@ returnP:
                                         If SL(i).nACT < SL(K).nACT Then
                                             ' The earlier change ends one stage before the later
                                             ' one starts. Example: nACT 2 and 5 with nST 8 give
-                                            ' nFIN 4 and 9. With several later matches, the last
-                                            ' one in list order sets nFIN.
-                                            SL(i).nFIN = SL(K).nACT - 1
+                                            ' nFIN 4 and 9. With several later matches, the
+                                            ' nearest later start sets nFIN.
+                                            SL(i).nFIN = Math.Min(SL(i).nFIN, SL(K).nACT - 1)
                                         Else
-                                            SL(K).nFIN = SL(i).nACT - 1
+                                            SL(K).nFIN = Math.Min(SL(K).nFIN, SL(i).nACT - 1)
                                         End If
                                     End If
                                 End If
@@ -121,8 +121,8 @@ returnP:
                 For i = 0 To SL.Count - 1
                     ' After stage n is removed, later activation stages move down by one.
                     If SL(i).nACT > n Then SL(i).nACT -= 1
-                    ' nFIN is decremented for every entry, including those that end before n.
-                    SL(i).nFIN -= 1
+                    ' nFIN is decremented only for entries that end at or after n.
+                    If SL(i).nFIN >= n Then SL(i).nFIN -= 1
                 Next
             Catch ex As Exception
 
