@@ -712,7 +712,7 @@ Partial Module MOD_SoilCodes
         S1.S(II).F_gWall_Sliding = 0.9
         S1.S(II).F_gBackFill_Bearing = 1.35
         S1.S(II).F_gBackFill_Sliding = 1.0
-        SetCanadianCSA_S6_19_CaseFactors(S1.S(II), 1)
+        SetCanadianCSA_S6_19_CaseFactors(S1.S(II), 6)
 
 
         II += 1
