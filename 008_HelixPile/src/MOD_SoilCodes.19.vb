@@ -192,8 +192,8 @@ Partial Module MOD_SoilCodes
 
         S1.S(I).F_DriveEarth = 1.6
         ' The water driving factor is tied to F_LP, so water pressure gets the same factor as dead
-        ' load. That is 1.4 here, 1.2 in cases 2.a to 4.a, and 0.9 from 5.a on. This line must
-        ' stay after the F_LP assignment, or it copies the previous case's value.
+        ' load. That is 1.4 here, 1.2 in cases 2.a to 4.a and 6, and 0.9 in 5.a, 7 and 8. This
+        ' line must stay after the F_LP assignment, or it copies the previous case's value.
         S1.S(I).F_WaterDR = S1.S(I).F_LP
 
         S1.S(I).UseGlobalMultiplierInParatie = False
@@ -311,8 +311,8 @@ Partial Module MOD_SoilCodes
 
 
         I = 2 '2.a
-        ' Cases 2.a to 4.a use F_LP 1.2 with F_LV 1, and cases 5.a onward use F_LP 0.9 with F_LV
-        ' 0.
+        ' Cases 2.a to 4.a and 6 use F_LP 1.2 with F_LV 1, and cases 5.a, 7 and 8 use F_LP 0.9
+        ' with F_LV 0.
         S1.S(I).Name = "2.a 1.2D + 1.6L + 1.6H + 1.2F"
         S1.S(I).Description = "Section 2.3"
 
@@ -790,8 +790,8 @@ Partial Module MOD_SoilCodes
         S1.S(I).F_Su = 1
         S1.S(I).F_EQ = 0
 
-        S1.S(I).F_LP = 0.9
-        S1.S(I).F_LV = 0
+        S1.S(I).F_LP = 1.2
+        S1.S(I).F_LV = 1
 
         S1.S(I).F_ANCH_P = 1
         S1.S(I).F_ANCH_T = 1
