@@ -373,8 +373,8 @@ Partial Module MOD_SoilCodes
         S1(nIndex).S(FC).F_Fr = 1.25
         S1(nIndex).S(FC).F_Su = 1.4
         S1(nIndex).S(FC).F_EQ = 0.0
-        S1(nIndex).S(FC).F_LP = 1.5
-        S1(nIndex).S(FC).F_LV = 1.35
+        S1(nIndex).S(FC).F_LP = 1.35
+        S1(nIndex).S(FC).F_LV = 1.5
         S1(nIndex).S(FC).F_ANCH_P = 1.0
         S1(nIndex).S(FC).F_ANCH_T = 1.0
         S1(nIndex).S(FC).F_Wall = 1
@@ -1544,8 +1544,8 @@ Partial Module MOD_SoilCodes
         S1(nIndex).S(FC).UseWallFS = True 'just water loads and Ko earth loads
         S1(nIndex).S(FC).AllowFSgeoUSER = False
         S1(nIndex).S(FC).IsService = False
-        S1(nIndex).S(FC).F_Qskin = S1(nIndex).S(1).F_Su
-        S1(nIndex).S(FC).F_QskinNails = S1(nIndex).S(1).F_Qskin
+        S1(nIndex).S(FC).F_Qskin = S1(nIndex).S(FC).F_Su
+        S1(nIndex).S(FC).F_QskinNails = S1(nIndex).S(FC).F_Qskin
         S1(nIndex).S(FC).RcombPiles = 0
         S1(nIndex).S(FC).RcombHelical = 0
         S1(nIndex).S(FC).F_Slope = 1
