@@ -303,7 +303,7 @@ Partial Module MOD_SoilCodes
 
         i = 5
         S1.S(i).Name = "F. G + EQ + " & GREEK_PSI & ".e Q"
-        S1.S(i).Description = "Ultimate wind"
+        S1.S(i).Description = "Earthquake"
         S1.S(i).F_C = 1
         S1.S(i).F_Fr = 1
         S1.S(i).F_Su = 1
