@@ -235,6 +235,11 @@ Partial Module MOD_SoilCodes
                     s(1, n) = SC.F_Sliding
                 End If
             End If
+            If IncludeMSE Then
+                n = n + 1
+                s(0, n) = "Bear FS.mse"
+                s(1, n) = Math.Round(SC.F_BearingMSE, 3)
+            End If
             n = n + 1
             s(0, n) = "FS paratia STR"
             ' Without UseWallFS no wall factor is listed, and the row reads "Servizio" instead.
