@@ -756,7 +756,7 @@ Partial Module MOD_SoilCodes
 
             Case 58
                 S.FS_AS1170_Fe.ValMax = MyFS
-                S.FS_AS1170_Fe.ValMin = MyFS
+                S.FS_AS1170_Fe.ValMin = MyFSfavor
 
         End Select
     End Sub
