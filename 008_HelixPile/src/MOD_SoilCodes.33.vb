@@ -476,7 +476,6 @@ Partial Module MOD_SoilCodes
                 s.F_EQ = s.FS_EQ.ValMax
                 s.FS_DeadLoad.SetValues(0.6, 0.6)
                 s.FS_EV.SetValues(0.6, 0.6)
-                s.FS_EQ.SetValues(0, 0)
                 s.FS_SNOW.SetValues(0, 0)
                 s.FS_WL.SetValues(0, 0)
                 s.FS_WS.SetValues(0, 0)
