@@ -283,7 +283,7 @@ Partial Module MOD_SoilCodes
                 .FS_ICA = FS_ICA.Clone
                 .FS_BL = FS_BL.Clone
                 .HasAccidentalEC7 = HasAccidentalEC7
-                .FS_AccidentalEC7 = FS_AccidentalEC7
+                .FS_AccidentalEC7 = FS_AccidentalEC7.Clone
 
 
                 .HasOverstress = HasOverstress
@@ -305,6 +305,10 @@ Partial Module MOD_SoilCodes
                 .FS_AS1170_ROOFS_CONCENTRATED_OTHER = FS_AS1170_ROOFS_CONCENTRATED_OTHER.Clone
                 .FS_AS1170_ROOFS_CONCENTRATED_BALLUSTRADES = FS_AS1170_ROOFS_CONCENTRATED_BALLUSTRADES.Clone
                 .FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT = FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT.Clone
+
+                .HasFloodFactor = HasFloodFactor
+                .FS_FLOOD_COASTAL = FS_FLOOD_COASTAL.Clone
+                .FS_FLOOD_NONCOASTAL = FS_FLOOD_NONCOASTAL.Clone
 
             End With
             Return T
@@ -524,8 +528,8 @@ Partial Module MOD_SoilCodes
                     FS_AS1170_ROOFS_CONCENTRATED_BALLUSTRADES.SetValues(1, 0)
                     FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT.SetValues(1, 0)
 
-                    ' Each case scales by F_LV only after all ten SetValues calls. Scaling first
-                    ' would be wiped out by SetValues.
+                    ' Each numbered case scales by F_LV only after all ten SetValues calls. Scaling
+                    ' first would be wiped out by SetValues.
                     MultiplyAS1170_TimesFactor(F_LV)
 
 
@@ -618,8 +622,6 @@ Partial Module MOD_SoilCodes
                     ' Only the long-term machine tare weight takes the permanent factor F_LP.
                     ' Every other category takes F_LV.
                     FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT.SetValues(W, 0)
-
-                    MultiplyAS1170_TimesFactor(F_LV)
 
             End Select
 
