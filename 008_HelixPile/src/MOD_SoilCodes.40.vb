@@ -410,8 +410,12 @@ Partial Module MOD_SoilCodes
                         GC(i).FS_TiebackSTRhighstrength = FS_tbSTR
                         GC(i).CodeIndex_Timber = 1
                         GC(i).PreferredBearingCapEquation = 3
-                    Case 4 'USA-AASHTO
-                        myName = "USA - AASHTO 2010 8th edition bridge design manual"
+                    Case 4, 17 'USA-AASHTO
+                        If i = MODE_USA_AASHTO_LRFD_9TH Then
+                            myName = "USA - AASHTO 9th edition bridge design manual"
+                        Else
+                            myName = "USA - AASHTO 2010 8th edition bridge design manual"
+                        End If
                         MODEindexU = AREMA_GROUP_I
                         MODEindexS = AREMA_GROUP_IV
                         MODEindexST = MODEindexS
