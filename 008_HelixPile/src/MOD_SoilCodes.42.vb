@@ -717,7 +717,7 @@ Partial Module MOD_SoilCodes
                         End If
 
                     Case "ResistanceFactors"
-                        Sets.Add(New Pile_ResistaceFactorsAASHTO_SET)
+                        If Sets.Count <= CInt(x.Attributes("ID").Value) Then Sets.Add(New Pile_ResistaceFactorsAASHTO_SET)
                         For Each z As XmlNode In x.ChildNodes
                             ' The ID attribute, not the element's position, picks the set that
                             ' receives these values, so it must be a valid index into Sets.
@@ -806,7 +806,7 @@ Partial Module MOD_SoilCodes
         Public GroundModel_NoLoadTestsComp As Double = 1.55
         Public Const Ground_UltimateLoadTests As Integer = 0
         Public Const Ground_ExtensiveExp As Integer = 1
-        Public Const Ground_ServiceLoadTest As Integer = 1
+        Public Const Ground_ServiceLoadTest As Integer = 3
         Public Const Ground_NoLoadTests As Integer = 2
         Public ModelPile_Menard_Comp As Double = 1.15
         Public ModelPile_CPT_Comp As Double = 1.15
@@ -839,6 +839,8 @@ Partial Module MOD_SoilCodes
                     Return GroundModel_UltimateLoadTests
                 Case Ground_ExtensiveExp
                     Return GroundModel_ExtensiveExp
+                Case Ground_ServiceLoadTest
+                    Return GroundModel_ServiceLoadTest
                 ' Ground_NoLoadTests and any unknown value land here and get 1.55, the largest of
                 ' these factors.
                 Case Else
