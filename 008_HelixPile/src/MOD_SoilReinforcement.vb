@@ -1028,6 +1028,8 @@ Module MOD_SoilReinforcement
                 yy = X2V - 0.5 * g.MeasureString(Tstring, MyFont, 200).ToSize.Height
                 g.DrawString(Tstring, MyFont, MyBrush, xx, yy)
             End If
+            MyPen.Dispose()
+            MyBrush.Dispose()
 
         End Sub
         ''' <summary>
@@ -1039,6 +1041,7 @@ Module MOD_SoilReinforcement
                 Dim X1, Z1 As Integer
                 Dim MyPen As New Pen(Color.DarkGreen)
                 Dim MyBrush As New SolidBrush(Color.Black)
+                Try
                 Dim scaleX As Double
                 Dim ScaleY As Double
                 Dim vx As Double
@@ -1128,6 +1131,10 @@ Module MOD_SoilReinforcement
                 ' vy + π equals −π, so the direction passed is −π − Ang, the same direction as π −
                 ' Ang.
                 DrawLeader(g, X1, Z1, RGlobal * SCLdraw, vy + Math.PI - Ang, 10, 0, Tstring, MyPen, MyFont, True)
+                Finally
+                    MyPen.Dispose()
+                    MyBrush.Dispose()
+                End Try
 
 
             End If
@@ -1869,8 +1876,7 @@ Module MOD_SoilReinforcement
             If Not FullCapacityB Then
                 Cap = ReturnReinfCapTN(MyN, DR_Side, Xint, Yint, FullCapacityB, DS.MyInfo, iIntSoilR, DS, SP, P3)
                 RgeoULT = Cap
-                Return_FS_GEO(DS, 0, MyN, tempUserCode, UseSlopeCodeB)
-                RgeoALL = Cap
+                RgeoALL = Cap / Return_FS_GEO(DS, 0, MyN, tempUserCode, UseSlopeCodeB)
             End If
             Return Cap
         End Function
@@ -2120,7 +2126,7 @@ Module MOD_SoilReinforcement
                     W1(i).StressCheckMaxSTRGlobal = Math.Max(W1(i).StressCheckMaxSTR, W2(i).StressCheckMaxSTR)
 
                     W1(i).RmaxGlobal = Math.Max(W1(i).Rmax, W2(i).Rmax)
-                    W1(i).RminGlobal = Math.Max(W1(i).Rmin, W2(i).Rmin)
+                    W1(i).RminGlobal = Math.Min(W1(i).Rmin, W2(i).Rmin)
 
                 Next
             Catch ex As Exception
@@ -2325,9 +2331,9 @@ Module MOD_SoilReinforcement
             If SP.CapLoss(MyN) <= 0 Then
                 RF_CorLoss = 1
             Else
-                ' CapLoss is read here as the percentage kept. For example, 80 keeps 0.8 of the
+                ' CapLoss is read here as the percentage lost. For example, 20 keeps 0.8 of the
                 ' capacity, and zero or less keeps it all.
-                RF_CorLoss = SP.CapLoss(MyN) / 100
+                RF_CorLoss = 1 - SP.CapLoss(MyN) / 100
             End If
 
 
@@ -2398,14 +2404,15 @@ Module MOD_SoilReinforcement
             Next
         End Sub
         ''' <summary>
-        ''' Effective width per unit spacing. For example, strip b_Geo 0.05 with S 0.75 gives 0.05,
-        ''' and b_Geo 0 gives 0.75. Types outside 0 to 2 return 0.
+        ''' Effective width per unit spacing. For example, a width of 0.05 with S 0.75 gives 0.05,
+        ''' and a width of 0 gives 0.75. Strips take the width from their section, others from
+        ''' b_Geo. Types outside 0 to 2 return 0.
         ''' </summary>
         Public Function Return_b_Geo(ByRef MySPT As SoilReinforcement, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep) As Double
             Select Case MySPT.Type
                 Case 0 'Strips Soil Reinforcement
                     Return_b_Geo = P3.SteelStrips(MySPT.Index).b * DS.ProjectInfo.ConvDX
-                    Return_b_Geo = Math.Min(MySPT.b_Geo, MySPT.S)
+                    Return_b_Geo = Math.Min(Return_b_Geo, MySPT.S)
                     If Return_b_Geo = 0 Then Return_b_Geo = MySPT.S
 
                 ' A continuous geosynthetic covers the whole spacing.
