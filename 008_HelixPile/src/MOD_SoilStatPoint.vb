@@ -104,9 +104,9 @@ Module MOD_SoilStatPoint
             Dim i As Integer
             Dim n As Integer = v.Count - 1
             For i = 0 To n
-                FINALVAL += Math.Sqrt(Math.Pow(v.Item(i).VAL - AVE, 2.0))
+                FINALVAL += Math.Pow(v.Item(i).VAL - AVE, 2.0)
             Next i
-            Return FINALVAL / (n + 1)
+            Return Math.Sqrt(FINALVAL / (n + 1))
         End Function
         ''' <summary>
         ''' Copies the value, location, layer, type, equation and boring fields plus the input
@@ -403,11 +403,11 @@ Module MOD_SoilStatPoint
                 Case Input_CASANGRANDE_CUP_BLOWS : Return 0
                 Case Input_Cone_Penetration_Initial : Return 2
                 Case Input_Cone_Penetration_Final : Return 2
-                Case Input_Pmax : Return "Pmax"
+                Case Input_Pmax : Return MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2
                 Case Input_VoidRatio : Return 3
                 Case Input_CompressionRatio : Return 4
                 Case Input_RecompressionRatio : Return 4
-                Case Input_Cv : Return "Cv"
+                Case Input_Cv : Return 10
             End Select
             Return 10
         End Function
@@ -437,7 +437,7 @@ Module MOD_SoilStatPoint
                 Case INPUT_CPT_Qt : Return "qt"
                 Case Input_SU : Return MyI.UnitC
                 Case Input_ConfiningPressure : Return "psi"
-                Case Input_CompressiveStrength : Return "psi"
+                Case Input_CompressiveStrength : Return MyI.UnitFy
                 Case Input_eF_StrainAtFailure : Return "%"
                 Case Input_eF_Peak : Return "%"
                 Case Input_SU_peak : Return MyI.UnitC
@@ -494,7 +494,8 @@ Module MOD_SoilStatPoint
                 Case INPUT_CPT_Qt : Return 1.0
                 Case Input_SU : Return u.c
                 ' Confining pressure keeps a factor of 1.0, while compressive strength below is
-                ' scaled by u.fc. ReturnUnits labels both "psi" in every unit system.
+                ' scaled by u.fc. ReturnUnits labels confining pressure "psi" in every unit system
+                ' and compressive strength with UnitFy.
                 Case Input_ConfiningPressure : Return 1.0
                 Case Input_CompressiveStrength : Return u.fc
                 Case Input_eF_StrainAtFailure : Return 1.0
@@ -519,7 +520,7 @@ Module MOD_SoilStatPoint
                 Case Input_CASANGRANDE_CUP_BLOWS
                 Case Input_Cone_Penetration_Initial
                 Case Input_Cone_Penetration_Final
-                Case Input_Pmax : Return "Pmax"
+                Case Input_Pmax : Return u.S
                 ' Cv is scaled by the square of the length factor because its unit is length
                 ' squared over time (ReturnUnits builds UnitL & "2/year"). For example, u.L =
                 ' 0.3048 gives 0.3048 ^ 2 = 0.09290304.
@@ -579,11 +580,11 @@ Module MOD_SoilStatPoint
                 Case Item_kReese : If MyI.UnitSystem = 1 Then Return "psi" Else Return MyI.UnitS
                 Case Item_OCR : Return " "
                 Case Item_Bond : Return MyI.UnitQ
-                Case Item_DensityDry : Return MyI.UnitS
+                Case Item_DensityDry : Return MyI.UnitDS
                 Case Item_VoidRatio : Return " "
                 Case Item_Cc : Return " "
                 Case Item_Cr : Return " "
-                Case Item_Cv : Return "Cv"
+                Case Item_Cv : Return MyI.UnitL & "2/year"
                 Case Item_PI : Return " "
                 Case Item_LL : Return " "
                 Case Item_PL : Return " "
