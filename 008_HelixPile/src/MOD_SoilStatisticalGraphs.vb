@@ -109,9 +109,9 @@ Module MOD_SoilStatisticalGraphs
 
 
             Dim STARTGraphWidth As Integer = 100
-            ' Pixel row of the top of layer 1 of this boring, measured from the section top; the
+            ' Pixel row of the top of layer 1 of this boring, measured from the depth axis top; the
             ' depth graphs hang from it.
-            Dim YTopGR As Integer = Yo + (DS.ProjectInfo.Top - B.MyLayers(1).EL) * MyLocalGR.ScaleY
+            Dim YTopGR As Integer = Yo + (MyLocalGR.Ymax - B.MyLayers(1).EL) * MyLocalGR.ScaleY
             ' The width left after the boring and SPT columns is split evenly among the plots,
             ' minus the gap, e.g. (1000 - 400) / 3 - 35 = 165; ListItemsPlot must not be empty.
             STARTGraphWidth = (MyWidth - Xp) / ListItemsPlot.Count
@@ -283,6 +283,7 @@ Chk:
             MyPen.Width = 2
             g.FillRectangle(WhiteBrushRegular, BoxLeft, BoxTop, LegendWidth, LegendHeight)
             g.DrawRectangle(MyPen, BoxLeft, BoxTop, LegendWidth, LegendHeight)
+            MyPen.Dispose()
 
             Dim xSymbol As Integer = BoxLeft + 15
             Dim ySymbol As Integer = BoxTop + 5
@@ -298,6 +299,9 @@ Chk:
                 g.DrawString(MyD(dataIndex).Title, MyFontSmall, BlackBrushRegular, xText + 5, ySymbol)
                 ySymbol = ySymbol + MyFontSmall.GetHeight(g) * 1.2
             Next
+            MyFontRegular.Dispose()
+            BlackBrushRegular.Dispose()
+            WhiteBrushRegular.Dispose()
 
 
         End Sub
@@ -362,14 +366,21 @@ Chk:
                 If MyDED.MarkStyle = 0 Then MyDED.MarkStyle = 1
 
                 ' The fill colour replaces the range colour set above with a KnownColor chosen by
-                ' the same offset, so each equation gets its own fill while the pen keeps the
+                ' the equation number, so each equation gets its own fill while the pen keeps the
                 ' range colour.
-                Dim dcolorNEW As Integer = EQ - COlorOffset + 1
+                Dim dcolorNEW As Integer = ReturnFillKnownColor(EQ)
                 MyDED.BackColor = Drawing.Color.FromKnownColor(dcolorNEW)
                 MyDED.MyFillBrush = New SolidBrush(MyDED.BackColor)
                 myL.Add(MyDED)
             Next
             Return myL
+        End Function
+        Private Shared Function ReturnFillKnownColor(ByVal EQ As Integer) As KnownColor
+            Dim MyColors As New List(Of KnownColor)
+            For Each KC As KnownColor In System.Enum.GetValues(GetType(KnownColor))
+                If KC <> KnownColor.Transparent Then MyColors.Add(KC)
+            Next
+            Return MyColors(Math.Abs(EQ) Mod MyColors.Count)
         End Function
         Public Shared Function SetListOfEquations(ByRef S As List(Of SoilEstimationSet)) As List(Of Integer)
             Dim MyList As New List(Of Integer)
@@ -523,7 +534,7 @@ Chk:
                 If SSS1.ItemType = ItemType Then
                     EtaMin = Math.Min(EtaMin, SSS1.minVal)
                     GOTVAL = True
-                    If SSS1.Sets.Count > 0 Then EtaMin = Math.Min(EtaMin, SSS1.Sets(SSS1.Sets.Count - 1).ValMin)
+                    If SSS1.Sets.Count > 0 Then EtaMin = Math.Min(EtaMin, SSS1.Sets(0).ValMin)
                 End If
             Next
             If GOTVAL = False Then EtaMin = 0
@@ -581,6 +592,7 @@ Chk:
                             Dim DSI As Integer = EQREF.IndexOf(mysp.EquationReference)
                             Dim MyPath As New System.Drawing.Drawing2D.GraphicsPath
                             DrawSimpleMark(gr, XPIX, YPIx, MyDS(DSI).MarkStyle, MyDS(DSI).UseBackColor, MyDS(DSI).MarkSize, MyDS(DSI).MyPen, MyDS(DSI).MyFillBrush, MyPath)
+                            MyPath.Dispose()
                             If Show_PointValues Then
                                 Dim InputVAL As Double = mysp.VAL
                                 InputVAL = Math.Round(InputVAL, 3)
