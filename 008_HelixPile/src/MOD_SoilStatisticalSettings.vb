@@ -717,9 +717,11 @@ Module MOD_SoilStatisticalSettings
             ' Adding one DIV before scaling puts lMAX at least half a DIV above maxVal when
             ' RoundDigits is 0. The half-open top group therefore still holds the maximum.
             lMAX = DIV * (1.0 + Math.Round(maxVal / DIV, RoundDigits))
-            For l = LMIN To lMAX - DIV Step DIV
+            Dim NGroups As Integer = CInt(Math.Round((lMAX - LMIN) / DIV))
+            For iG = 1 To NGroups
+                Dim l As Double = LMIN + (iG - 1) * DIV
                 Dim SG As New StatisticalGroup
-                SG.ValMax = l + DIV
+                SG.ValMax = LMIN + iG * DIV
                 SG.ValMin = l
                 Sets.Add(SG)
             Next
