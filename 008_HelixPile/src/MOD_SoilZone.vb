@@ -350,6 +350,7 @@ nxtND:
                     Dim P As New Pen(Color.LightGray)
                     P.DashStyle = Drawing2D.DashStyle.Dash
                     g.DrawPath(P, gp)
+                    P.Dispose()
 
                     ' An area needs at least three points, and -1 means the zone has no stage
                     ' property.
@@ -374,6 +375,7 @@ nxtND:
                             If ShowTransparentB Then myCol = GetTransparentColor(TRANLEVEL, myCol)
                             SolidBrush1 = New SolidBrush(myCol)
                             g.FillPath(SolidBrush1, SurfPath)
+                            SolidBrush1.Dispose()
                             g.DrawPath(SoilPen, SurfPath)
 
                             If DrawSoilName Then
@@ -395,6 +397,7 @@ nxtND:
                         Catch ex As Exception
 
                         End Try
+                        SurfPath.Dispose()
                     End If
 
                 End If
@@ -403,6 +406,8 @@ nxtND:
                 ' ReturnDetectedList matches what was last drawn.
                 MyDetect.GRP = New Drawing2D.GraphicsPath()
                 MyDetect.GRP.AddPath(gp, False)
+                gp.Dispose()
+                SoilPen.Dispose()
             End If
         End Sub
         ''' <summary>
@@ -575,9 +580,11 @@ nxtND:
 
             Dim PTS As New List(Of Dpoint)
             ' loop to display all polygons vertex
-            For i = 0 To CType(solution(0), Clipper2Lib.PathD).Count - 1
-                PTS.Add(New Dpoint With {.X = solution(0)(i).x, .Y = solution(0)(i).y})
-            Next
+            If solution.Count > 0 Then
+                For i = 0 To CType(solution(0), Clipper2Lib.PathD).Count - 1
+                    PTS.Add(New Dpoint With {.X = solution(0)(i).x, .Y = solution(0)(i).y})
+                Next
+            End If
 
             Return PTS
 
