@@ -258,7 +258,7 @@ Module MOD_Soil_Statistical_Calculator
                                 ' fraction. For example, 65 becomes 0.65. Passing True tells the
                                 ' estimator that DR is already known and must not be derived from
                                 ' the blow count.
-                                Dim iv As Double = EstimateSoilGTfromSPT(ST.SoilTypeIndex, SPTiv.val, pOut.MyXML, DR_val / 100.0, True, MyI.UnitSystem, MyI)
+                                Dim iv As Double = EstimateSoilGTfromSPT(MySoils(ST.SoilTypeIndex).SoilType, SPTiv.val, pOut.MyXML, DR_val / 100.0, True, MyI.UnitSystem, MyI)
                                 If iv > 0 Then
                                     Dim ivinput As SoilInputVal
                                     ' Resetting the structure clears any field not set below, so
@@ -972,7 +972,7 @@ EXITSUB:
                         Dim Pout As New SoilStatPoint
 
                         Dim MySu As Double
-                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, ELW, SPTEL, DS.ProjectInfo)
+                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, SPTEL, B.Y, DS.ProjectInfo)
                         Dim HoldSVE As Double = SVE_BASE_BORING(SPTEL, ELW, uw, B, True, MySoils, MyI, DS.Staging(0).Water.g)
                         MySu = EstimateSuFromOCR_PI(SELECTED_EQUATION, HoldSVE, iOCR, MySoils(B.MyLayers(iLayer).LayerIndx).KnownSoilType, MyI, , Pout.MyXML)
 
@@ -1041,7 +1041,7 @@ EXITSUB:
                         Dim Pout As New SoilStatPoint
 
                         Dim MySu As Double
-                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, B.Y, SPTEL, DS.ProjectInfo)
+                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, SPTEL, B.Y, DS.ProjectInfo)
                         Dim HoldSVE As Double = SVE_BASE_BORING(SPTEL, ELW, uw, B, True, MySoils, MyI, DS.Staging(0).Water.g)
                         MySu = EstimateSuFromOCR_PI(SELECTED_EQUATION, HoldSVE, iOCR, MySoils(B.MyLayers(iLayer).LayerIndx).KnownSoilType, MyI, iPI, Pout.MyXML)
 
@@ -1200,7 +1200,7 @@ EXITSUB:
                         ' HoldVal stays -1 unless the AASHTO equation fills in N1_60. N60 is
                         ' listed as an input only in that case.
                         Dim HoldVal As Double = -1
-                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, ELW, B.Y, DS.ProjectInfo)
+                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, SPTEL, B.Y, DS.ProjectInfo)
                         Dim HoldSVE As Double = SVE_BASE_BORING(SPTEL, ELW, uw, B, True, MySoils, MyI, DS.Staging(0).Water.g)
                         MyE = EstimateESPT(SPT.DP(I).SPT, SPT.nEfficiency, SPT.DP(I).Z, MySoils(B.MyLayers(iLayer).LayerIndx), SELECTED_EQUATION, MyI, Pout.MyXML, HoldSVE, HoldVal)
 
@@ -1723,7 +1723,7 @@ EXITSUB:
 
                                         Dim BelowGWT As Boolean
                                         If NewPt.z < ELW Then
-                                            BelowGWT = False
+                                            BelowGWT = True
                                         End If
 
 
@@ -1731,7 +1731,7 @@ EXITSUB:
                                             Case GeologicEngineeringSoils.cSandGravel, GeologicEngineeringSoils.cSandSiltilty, GeologicEngineeringSoils.cGravels, GeologicEngineeringSoils.IGMs
                                                 ' DR points hold relative density as a percent, as
                                                 ' stored by GenerateRelativeDensitySPT.
-                                                NewPt.VAL = Estimate_KreeseRelativeDensity(SPdr.VAL, DS(0).ProjectInfo, NewPt.MyXML, BelowGWT)
+                                                NewPt.VAL = Estimate_KreeseRelativeDensity(SPdr.VAL, DS(0).ProjectInfo, NewPt.MyXML, Not BelowGWT)
                                                 NewPt.ItemType = 7
                                                 NewPt.EquationReference = SSET.ListEq(N)
                                                 Dim TV As SoilInputVal
@@ -1894,7 +1894,7 @@ EXITSUB:
                             Select Case EQ
 
                                 Case 5000
-                                    Dim uw As Double = Water_UatXYZ(0, DS, B.X, ELW, B.Y, DS.ProjectInfo)
+                                    Dim uw As Double = Water_UatXYZ(0, DS, B.X, SPTEL, B.Y, DS.ProjectInfo)
                                     Dim HoldSVE As Double = SVE_BASE_BORING(SPTEL, ELW, uw, B, True, MySoils, MyI, DS.Staging(0).Water.g)
 
                                     Dim tmax_val As Double
@@ -1905,7 +1905,7 @@ EXITSUB:
                                     myDr *= 100
                                     Pout.EquationReference = 5000
                                 Case 5001
-                                    If MySoils(B.MyLayers(iLayer).LayerIndx).SoilType = GeologicEngineeringSoils.cSandGravel Or MySoils(B.MyLayers(iLayer).LayerIndx).SoilType <> GeologicEngineeringSoils.cSandSiltilty Or MySoils(B.MyLayers(iLayer).LayerIndx).SoilType = GeologicEngineeringSoils.cGravels Then
+                                    If MySoils(B.MyLayers(iLayer).LayerIndx).SoilType = GeologicEngineeringSoils.cSandGravel Or MySoils(B.MyLayers(iLayer).LayerIndx).SoilType = GeologicEngineeringSoils.cSandSiltilty Or MySoils(B.MyLayers(iLayer).LayerIndx).SoilType = GeologicEngineeringSoils.cGravels Then
                                         myDr = Soil_EST_DR_Sand_Nspt(SPT.DP(I).SPT, Pout.MyXML)
                                         Pout.EquationReference = 5001
                                     End If
@@ -2101,7 +2101,7 @@ EXITSUB:
                         ' N1_60 is computed with a cap argument of 100 before OCR is estimated
                         ' from it.
                         Dim tmax_val As Double = 100
-                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, ELW, B.Y, DS.ProjectInfo)
+                        Dim uw As Double = Water_UatXYZ(0, DS, B.X, SPTEL, B.Y, DS.ProjectInfo)
                         Dim HoldSVE As Double = SVE_BASE_BORING(SPTEL, ELW, uw, B, True, MySoils, MyI, DS.Staging(0).Water.g)
                         myn60 = Soil_EST_N60_LiaoWhitman(SPT.DP(I).SPT, HoldSVE, SPT.nEfficiency, MyI.UnitSystem, tmax_val, Pout.MyXML)
 
