@@ -294,7 +294,7 @@ Module MOD_SoilsFromDescriptionDetailed
             s.OCR = 1.0
 
             ' Consistency-specific values (more conservative)
-            If desc.Contains("organic clay") Or desc.Contains("peat") Then
+            If desc.Replace("inorganic", "").Contains("organic clay") Or desc.Contains("peat") Then
                 ' Organic is tested before marine, so "organic marine clay" takes the organic
                 ' values.
                 s.Su = 15
@@ -402,7 +402,7 @@ Module MOD_SoilsFromDescriptionDetailed
             ElseIf desc.Contains("micaceous") Then
                 s.FR = 26    ' Conservative reduction for micaceous
                 s.E = 12000  ' Reduced stiffness for micaceous silt
-            ElseIf desc.Contains("plastic silt") Then
+            ElseIf desc.Contains("plastic silt") And Not desc.Contains("non-plastic silt") Then
                 s.c = 8      ' Higher cohesion for plastic silt
                 s.FR = 26    ' Conservative estimate for plastic silt
                 s.E = 18000  ' Higher stiffness for plastic silt
@@ -600,7 +600,7 @@ Module MOD_SoilsFromDescriptionDetailed
         ''' </summary>
         Private Shared Sub ApplySpecialConditions(ByRef s As Soil, desc As String)
             ' Organic content effects (more conservative)
-            If desc.Contains("organic") Or desc.Contains("peat") Then
+            If desc.Replace("inorganic", "").Contains("organic") Or desc.Contains("peat") Then
                 ' "with organic" is the lighter case. Any other mention of organic or peat,
                 ' including "organic clay", takes the caps below.
                 If desc.Contains("with organic") Then
@@ -640,7 +640,7 @@ Module MOD_SoilsFromDescriptionDetailed
             End If
 
             ' Cementation effects
-            If desc.Contains("cemented") Or desc.Contains("indurated") Then
+            If desc.Replace("uncemented", "").Contains("cemented") Or desc.Contains("indurated") Then
                 ' The cohesion floor applies to every type. Cemented sand then gets exactly 100
                 ' regardless.
                 s.c = Math.Max(s.c, 50)
