@@ -9,15 +9,14 @@ Module MOD_StageHolders
         Public Water As GroundWater
         Public LoadTestIndex As Integer = -1
         Public Sub AddStage()
-            ' With three stages the new one is named "Stage 2", because T0 is the index of the
-            ' current last stage.
+            ' With three stages the new one is named "Stage 3", the index it takes in the list.
             Dim T0 As Integer = S.Count - 1
             Dim NewS As New Stage
-            NewS.Name = "Stage " & T0
             ' A stage is only ever added by copying the last one, so an empty list stays empty
             ' here.
             If T0 < 0 Then Exit Sub
             S(T0).Copy(NewS, True, True, True, True)
+            NewS.Name = "Stage " & (T0 + 1)
             S.Add(NewS)
         End Sub
         Public Sub DeleteStage(ByRef MyN As Integer)
