@@ -139,9 +139,8 @@ Module MOD_StageItemActive
         Public Sub SetActiveValFromStage(ByRef MyN As Integer, ByRef val As Boolean)
             Dim tExactInx As Integer = ItemStageActiveState.FindItemExactStageNumber(MyN, S)
             Dim nMaxInx As Integer = S.Count - 1
-            ' With exactly one entry, the new point is appended after it without comparing stage
-            ' numbers.
-            If nMaxInx = 0 Then
+            ' With exactly one entry before MyN, the new point is appended after it.
+            If nMaxInx = 0 AndAlso S(0).StageNumber < MyN Then
                 Dim tState As New ItemStageActiveState With {.ActiveState = val, .StageNumber = MyN}
                 S.Add(tState)
                 Exit Sub
@@ -160,7 +159,7 @@ Module MOD_StageItemActive
                     S = New List(Of ItemStageActiveState)
                     If MyN > 0 Then
                         For i As Integer = 0 To MyN - 1
-                            Dim tState As New ItemStageActiveState With {.ActiveState = False, .StageNumber = MyN}
+                            Dim tState As New ItemStageActiveState With {.ActiveState = False, .StageNumber = i}
                             S.Add(tState)
                         Next
                     End If
@@ -200,18 +199,21 @@ Module MOD_StageItemActive
             Dim tExactInx As Integer = ItemStageActiveState.FindItemExactStageNumber(MyN, S)
             If S.Count - 1 = 0 Then
                 Dim tState As New ItemStageActiveState With {.ActiveState = val, .StageNumber = 0}
-                S.Add(tState)
+                If S(0).StageNumber <= MyN + 1 Then
+                    S.Clear()
+                End If
+                S.Insert(0, tState)
                 ' A negative nStageMax means no upper limit. The switch-back point at MyN + 1 is
                 ' then always added. For example, MyN = 3 and val = True gives (0, True) and (4,
                 ' False).
                 If nStageMax < 0 Then
                     Dim tstate2 As New ItemStageActiveState With {.ActiveState = Not val, .StageNumber = MyN + 1}
-                    S.Add(tstate2)
+                    S.Insert(1, tstate2)
                 Else
                     ' Leaves out the switch-back point when MyN + 1 would be past the last stage.
                     If MyN + 1 <= nStageMax Then
                         Dim tstate2 As New ItemStageActiveState With {.ActiveState = Not val, .StageNumber = MyN + 1}
-                        S.Add(tstate2)
+                        S.Insert(1, tstate2)
                     Else
 
                     End If
@@ -224,13 +226,19 @@ Module MOD_StageItemActive
                     For i As Integer = 0 To tExactInx
                         S(i).ActiveState = val
                     Next
-                    S.Insert(0, tState)
+                    If (nStageMax < 0 OrElse MyN + 1 <= nStageMax) AndAlso ItemStageActiveState.FindItemExactStageNumber(MyN + 1, S) < 0 Then
+                        Dim tstate2 As New ItemStageActiveState With {.ActiveState = Not val, .StageNumber = MyN + 1}
+                        S.Insert(tExactInx + 1, tstate2)
+                    End If
+                    If S(0).StageNumber > 0 Then
+                        S.Insert(0, tState)
+                    End If
                 Else
                     S(0).ActiveState = val
                 End If
             Else
                 Dim tState As New ItemStageActiveState With {.ActiveState = val, .StageNumber = 0}
-                S.Add(tState)
+                S.Insert(0, tState)
                 Dim lastActiveInx As Integer = -1
                 For i As Integer = 1 To S.Count - 1
 
@@ -248,7 +256,9 @@ Module MOD_StageItemActive
                 Else
 
                 End If
-                If nStageMax < 0 Then
+                If ItemStageActiveState.FindItemExactStageNumber(MyN + 1, S) >= 0 Then
+                    ' A point already at MyN + 1 ends val there, so no switch-back point is added.
+                ElseIf nStageMax < 0 Then
                     Dim tstate2 As New ItemStageActiveState With {.ActiveState = Not val, .StageNumber = MyN + 1}
                     S.Insert(1, tstate2)
                 Else
@@ -322,16 +332,18 @@ Module MOD_StageItemActive
         End Sub
         Public Sub InsertStage(ByRef MyN As Integer)
             Try
-                ' MyN is used here as a list index, not a stage number. If S has no entry at that
-                ' index, the exception is raised before anything changes, so S stays as it was.
-                Dim tCopState As ItemStageActiveState = S(MyN).Clone
+                ' The entry that governs stage MyN is found by stage number, not by list index.
+                Dim tInx As Integer = ItemStageActiveState.FindItemIndexFromStageNumber(MyN, S)
                 For Each k In S
                     If k.StageNumber > MyN Then
                         k.StageNumber += 1
                     End If
                 Next
-                ' The copy keeps its old StageNumber, and the shifted entries move up by one.
-                S.Insert(MyN, tCopState)
+                If tInx >= 0 Then
+                    Dim tCopState As ItemStageActiveState = S(tInx).Clone
+                    ' The copy keeps its old StageNumber, and the shifted entries move up by one.
+                    S.Insert(tInx, tCopState)
+                End If
             Catch ex As Exception
 
             End Try
