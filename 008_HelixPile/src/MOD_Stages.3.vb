@@ -57,6 +57,15 @@ Partial Module MOD_Stages
                     SP.VultR(i) = SP.VultR(j)
                 Catch ex As Exception
                 End Try
+                Try
+                    SP.RmaxDYNAMIC(i) = SP.RmaxDYNAMIC(j)
+                    SP.RminDYNAMIC(i) = SP.RminDYNAMIC(j)
+                    SP.FxBasic(i) = SP.FxBasic(j)
+                    SP.uBottom(i) = SP.uBottom(j)
+                    SP.CapGEOcalc(i) = SP.CapGEOcalc(j)
+                    SP.CapSTRcalc(i) = SP.CapSTRcalc(j)
+                Catch ex As Exception
+                End Try
             Next
             ' ReDim takes an upper bound, so index nST is dropped; after the loop that slot only
             ' repeats index nST - 1. Preserve keeps indexes 0 to nST - 1. With nST = 0 the arrays
