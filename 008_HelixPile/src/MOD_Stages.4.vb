@@ -32,6 +32,12 @@ Partial Module MOD_Stages
                     Catch ex As Exception
 
                     End Try
+                    Try
+                        MyW.PaxialBearingCap(i) = MyW.PaxialBearingCap(id)
+                        MyW.PaxialBearingCap_DES(i) = MyW.PaxialBearingCap_DES(id)
+                    Catch ex As Exception
+
+                    End Try
 
                     ' Per-element result arrays are indexed (element, stage), so every element's
                     ' column is moved for this stage.
@@ -83,6 +89,21 @@ Partial Module MOD_Stages
                             MyW.dx(j, i) = MyW.dx(j, id)
                             MyW.dz(j, i) = MyW.dz(j, id)
                             MyW.an(j, i) = MyW.an(j, id)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
+                            MyW.RES.VYI(j, i) = MyW.RES.VYI(j, id)
+                            MyW.RES.VYJ(j, i) = MyW.RES.VYJ(j, id)
+                            MyW.RES.MYY(j, i) = MyW.RES.MYY(j, id)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
+                            MyW.PaxialCapCompressionGEO(j, i) = MyW.PaxialCapCompressionGEO(j, id)
+                            MyW.PaxialCapCompressionGEO_DES(j, i) = MyW.PaxialCapCompressionGEO_DES(j, id)
+                            MyW.PaxialCapTensionGEO(j, i) = MyW.PaxialCapTensionGEO(j, id)
+                            MyW.PaxialCapTensionGEO_DES(j, i) = MyW.PaxialCapTensionGEO_DES(j, id)
                         Catch ex As Exception
 
                         End Try
@@ -180,6 +201,33 @@ Partial Module MOD_Stages
                             MyW.SpRJ(j).xMin(i) = MyW.SpRJ(j).xMin(id)
                             MyW.SpRJ(j).xMax(i) = MyW.SpRJ(j).xMax(id)
                             MyW.SpRJ(j).OCR(i) = MyW.SpRJ(j).OCR(id)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
+                            MyW.SpLI(j).SaNoFriction(i) = MyW.SpLI(j).SaNoFriction(id)
+                            MyW.SpLI(j).tf(i) = MyW.SpLI(j).tf(id)
+                            MyW.SpLI(j).tfDES(i) = MyW.SpLI(j).tfDES(id)
+                            MyW.SpLI(j).tfTension(i) = MyW.SpLI(j).tfTension(id)
+                            MyW.SpLI(j).tfTensionDES(i) = MyW.SpLI(j).tfTensionDES(id)
+
+                            MyW.SpLJ(j).SaNoFriction(i) = MyW.SpLJ(j).SaNoFriction(id)
+                            MyW.SpLJ(j).tf(i) = MyW.SpLJ(j).tf(id)
+                            MyW.SpLJ(j).tfDES(i) = MyW.SpLJ(j).tfDES(id)
+                            MyW.SpLJ(j).tfTension(i) = MyW.SpLJ(j).tfTension(id)
+                            MyW.SpLJ(j).tfTensionDES(i) = MyW.SpLJ(j).tfTensionDES(id)
+
+                            MyW.SpRI(j).SaNoFriction(i) = MyW.SpRI(j).SaNoFriction(id)
+                            MyW.SpRI(j).tf(i) = MyW.SpRI(j).tf(id)
+                            MyW.SpRI(j).tfDES(i) = MyW.SpRI(j).tfDES(id)
+                            MyW.SpRI(j).tfTension(i) = MyW.SpRI(j).tfTension(id)
+                            MyW.SpRI(j).tfTensionDES(i) = MyW.SpRI(j).tfTensionDES(id)
+
+                            MyW.SpRJ(j).SaNoFriction(i) = MyW.SpRJ(j).SaNoFriction(id)
+                            MyW.SpRJ(j).tf(i) = MyW.SpRJ(j).tf(id)
+                            MyW.SpRJ(j).tfDES(i) = MyW.SpRJ(j).tfDES(id)
+                            MyW.SpRJ(j).tfTension(i) = MyW.SpRJ(j).tfTension(id)
+                            MyW.SpRJ(j).tfTensionDES(i) = MyW.SpRJ(j).tfTensionDES(id)
                         Catch ex As Exception
 
                         End Try
@@ -360,6 +408,11 @@ Partial Module MOD_Stages
                 ReDim Preserve MyW.dx(nel, i)
                 ReDim Preserve MyW.dz(nel, i)
                 ReDim Preserve MyW.an(nel, i)
+
+                ReDim Preserve MyW.uWaveL(nel, i)
+                ReDim Preserve MyW.uWaveR(nel, i)
+                ReDim Preserve MyW.RES.VultL(nel, i)
+                ReDim Preserve MyW.RES.VultR(nel, i)
 
 
             Catch ex As Exception
