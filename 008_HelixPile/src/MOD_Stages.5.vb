@@ -182,7 +182,7 @@ Partial Module MOD_Stages
                     ' later, so they still apply to the same physical stage.
                     If DS.Soil_Changes(i).nACT >= MyN Then DS.Soil_Changes(i).nACT += 1
 
-                    DS.Soil_Changes(i).nFIN += 1
+                    If DS.Soil_Changes(i).nFIN >= MyN Then DS.Soil_Changes(i).nFIN += 1
                 Next
             Catch ex As Exception
 
