@@ -48,6 +48,7 @@ Partial Module MOD_Stages
             ' DS.Staging(SP(i).WallIndex) lookups get a valid index.
             If SP(i).WallIndex < 0 And SP(i).WallIndexEnd < 0 Then
                 SP(i).WallIndex = 0
+                Index1 = 0
             End If
 
             c = 0
@@ -311,7 +312,7 @@ Partial Module MOD_Stages
                                     If Math.Cos(SP(i).Angle * Math.PI / 180) > 0 Then
                                         SP(i).X = DS.Staging(Index1).MyWall.X
                                     Else
-                                        SP(i).X = DS.Staging(Index1).MyWall.X + W1 + Offset1
+                                        SP(i).X = DS.Staging(Index1).MyWall.X + W + Offset1
                                     End If
 
                                     If DS.Staging(SP(i).WallIndex).MyWall.UseRT_Wall = True Then
