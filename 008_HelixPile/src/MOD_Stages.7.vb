@@ -43,9 +43,9 @@ checkSurchargeXag:
                 WallIndex = WallList(0)
             End If
 
-            ' This leaves the loop, so none of the surcharges after this one are checked on this
+            ' This skips to the next surcharge, so only this one is left unchecked on this
             ' pass.
-            If S(jx).IsSurface AndAlso ST.BaseWallIsActive = False Then Exit For
+            If S(jx).IsSurface AndAlso ST.BaseWallIsActive = False Then GoTo nextjxsur
 
             ' A strip lying wholly on or beyond one limit is removed rather than clipped to zero
             ' width.
@@ -73,8 +73,8 @@ checkSurchargeXag:
             If S(jx).X1 < DS.Staging(WallIndex).MyWall.X And S(jx).x(1) > DS.Staging(WallIndex).MyWall.X Then
                 S(jx).X2 = DS.Staging(WallIndex).MyWall.X
             End If
-            ' A strip starting past the right face of the wall is moved so it starts at that face.
-            If S(jx).X1 > DS.Staging(WallIndex).MyWall.X + DS.Staging(WallIndex).MyWall.W() And S(jx).x(1) < DS.Staging(WallIndex).MyWall.X Then
+            ' A strip starting inside the wall and ending past its right face is moved so it starts at that face.
+            If S(jx).X1 < DS.Staging(WallIndex).MyWall.X + DS.Staging(WallIndex).MyWall.W() And S(jx).x(1) > DS.Staging(WallIndex).MyWall.X + DS.Staging(WallIndex).MyWall.W() Then
                 S(jx).X1 = DS.Staging(WallIndex).MyWall.X + DS.Staging(WallIndex).MyWall.W()
             End If
 
