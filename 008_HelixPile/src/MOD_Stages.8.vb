@@ -78,6 +78,16 @@ Partial Module MOD_Stages
 
                 End If
             Next
+            If ST(ii).SurfaceR IsNot Nothing Then
+                For i = 0 To ST(ii).SurfaceR.GetUpperBound(0)
+                    ST(ii).SurfaceR(i).X *= U.L
+                    ST(ii).SurfaceR(i).Y *= U.L
+                    If DoRound Then
+                        ST(ii).SurfaceR(i).X = Math.Round(ST(ii).SurfaceR(i).X, 3)
+                        ST(ii).SurfaceR(i).Y = Math.Round(ST(ii).SurfaceR(i).Y, 3)
+                    End If
+                Next
+            End If
             ST(ii).Water.Z *= U.L
             ST(ii).Water.Zexc *= U.L
             ST(ii).ReqToe *= U.L
@@ -283,10 +293,10 @@ Partial Module MOD_Stages
             SP = ST.SurfaceL.GetUpperBound(0)
             y1 = Y0 + m * (ST.SurfaceL(0).X - X0)
             ' The surface starts above the ray. The ray can only reach that start from the left if
-            ' it falls to the right (m < 0 here, since m = 0 also takes this branch).
+            ' it falls to the right (m < 0).
             If ST.SurfaceL(0).Y > y1 Then
                 'Start POint is ABOVE the line of interest
-                If m > 0 Then
+                If m >= 0 Then
                     'Line Goes UP TO the right, cast a ray to left and see what happens...
                     inter = False
                 Else
@@ -674,8 +684,8 @@ Partial Module MOD_Stages
                         inter = True
                         y2 = Zground(iLast)
                         x2 = (y2 - Y0) / m + X0
-                        iP1 = 0
-                        iP2 = 1
+                        iP1 = iLast - 1
+                        iP2 = iLast
                     End If
 
                 Else
@@ -689,8 +699,8 @@ Partial Module MOD_Stages
                         ' scan.
                         inter = LinesIntersect(X0, Y0, m, x2, y2, x1, y1, xInt, yInt)
                         If inter = True Then
-                            iP1 = i - 1
-                            iP2 = i
+                            iP1 = i
+                            iP2 = i + 1
                             xi = xInt
                             yi = yInt
                             Return True
