@@ -75,7 +75,7 @@ Partial Module MOD_Stages
                         Next
                         If S < DS.GetNumberOfWalls Then
                             For z = 0 To DS.GetNumberOfStages
-                                Call Copy_Surface(DS.Staging(S - 1).S(z).SurfaceR, DS.Staging(S).S(z).SurfaceL)
+                                Call Copy_Surface(DS.Staging(S).S(z).SurfaceR, DS.Staging(S + 1).S(z).SurfaceL)
                             Next
                         End If
                     End If
