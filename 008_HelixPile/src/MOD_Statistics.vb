@@ -47,13 +47,13 @@ Module MOD_Statistics
         MyAverage = GetAverage(VAL)
         nI = VAL.GetUpperBound(0)
 
-        ' Each term is |VAL(i) - average|, so the result is the mean absolute deviation about the
-        ' average, divided by n.
+        ' Each term is (VAL(i) - average)^2, so the result is the square root of their mean
+        ' (sum divided by n), the population standard deviation.
         For i = 0 To nI
-            Sum = Sum + (Math.Sqrt(Math.Pow(Math.Abs(VAL(i) - MyAverage), 2)))
+            Sum = Sum + Math.Pow(VAL(i) - MyAverage, 2)
         Next i
 
-        Sum = Sum / (nI + 1)
+        Sum = Math.Sqrt(Sum / (nI + 1))
         Return Sum
 
     End Function
@@ -68,10 +68,10 @@ Module MOD_Statistics
         nI = VAL.Count - 1
 
         For i = 0 To nI
-            Sum = Sum + (Math.Sqrt(Math.Pow(Math.Abs(VAL(i) - MyAverage), 2)))
+            Sum = Sum + Math.Pow(VAL(i) - MyAverage, 2)
         Next i
 
-        Sum = Sum / (nI + 1)
+        Sum = Math.Sqrt(Sum / (nI + 1))
         Return Sum
 
     End Function
@@ -83,11 +83,7 @@ Module MOD_Statistics
 
 
         yPROP = Math.Min(Math.Max(yPROP, 0.0000000001), 1)
-        If yPROP <= 0.5 Then
-            Return mean1 - (Math.Sqrt(-2 * SDEV * Math.Log(yPROP * (Math.Sqrt(2 * Math.PI)))))
-        Else
-            Return mean1 + (Math.Sqrt(-2 * SDEV * Math.Log(yPROP * (Math.Sqrt(2 * Math.PI)))))
-        End If
+        Return xAtCumulativeDensityFunction(mean1, SDEV, yPROP)
 
 
     End Function
@@ -318,6 +314,9 @@ Module MOD_Statistics
         Catch ex As Exception
         End Try
 
+        FontGraph.Dispose()
+        MyBRush.Dispose()
+
     End Sub
 
 
@@ -430,6 +429,8 @@ Module MOD_Statistics
         Dim MyV As Double
         Dim ii As Integer = -1
         Dim Xmin, Xmax, Div As Double
+        Xmin = Double.MaxValue
+        Xmax = Double.MinValue
 
 
         'define the values with a given importance
