@@ -242,7 +242,7 @@ Module MOD_StatnamicLoadTestCleaner
                     If Math.Abs(currentPoint.Force - lastKept.Force) / avgForce * 100 > tolerancePercent Then
                         filtered.Add(currentPoint)
                     End If
-                Else
+                ElseIf currentPoint.Force <> lastKept.Force Then
                     filtered.Add(currentPoint)
                 End If
             Next
@@ -294,11 +294,16 @@ Module MOD_StatnamicLoadTestCleaner
             ' Fill remaining slots with well-distributed points
             While representatives.Count < maxPoints AndAlso representatives.Count < sortedPoints.Count
                 ' With 10 points, maxPoints 6 and five representatives already chosen, the step is
-                ' 10 / 2 = 5 and the index is CInt(5 * 4) = 20, so the loop exits at once. The
-                ' loop also stops at the first repeated force, so fewer than maxPoints may come
-                ' back.
+                ' 10 / 2 = 5, so the search starts at index 5 and moves on, wrapping round, past
+                ' points whose force is already kept. The loop stops once every force in the group
+                ' is kept, so repeated forces may still leave fewer than maxPoints.
                 Dim stepSize = sortedPoints.Count / (maxPoints - representatives.Count + 1)
-                Dim candidateIndex = CInt(stepSize * (representatives.Count - 1))
+                Dim candidateIndex = CInt(stepSize * (maxPoints - representatives.Count)) Mod sortedPoints.Count
+                Dim attempts = 0
+                While attempts < sortedPoints.Count AndAlso representatives.Any(Function(p) p.Force = sortedPoints(candidateIndex).Force)
+                    candidateIndex = (candidateIndex + 1) Mod sortedPoints.Count
+                    attempts += 1
+                End While
 
                 If candidateIndex >= sortedPoints.Count OrElse representatives.Any(Function(p) p.Force = sortedPoints(candidateIndex).Force) Then
                     Exit While
