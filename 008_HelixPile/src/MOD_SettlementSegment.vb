@@ -1221,7 +1221,7 @@ Module MOD_SettlementSegment
 
                 Dim MyColor1 As Color
                 For i = 0 To pointList.Count - 1
-                    MyColor1 = interpolatedColor((pointList(i).DV - Me.MinDV) / (Me.MaxDVshow - Me.MinDVshow))
+                    MyColor1 = interpolatedColor((pointList(i).DV - Me.MinDVshow) / (Me.MaxDVshow - Me.MinDVshow))
                     pointList(i).DrawPlanLimits(g, MyG, MyXo, MyYo, MyColor1)
                 Next
                 If Show_MinMax Then
@@ -1235,7 +1235,7 @@ Module MOD_SettlementSegment
             Else
                 Dim MyColor1 As Color
                 For i = 0 To pointList.Count - 1
-                    MyColor1 = interpolatedColor((pointList(i).DV - Me.MinDV) / (Me.MaxDVshow - Me.MinDVshow))
+                    MyColor1 = interpolatedColor((pointList(i).DV - Me.MinDVshow) / (Me.MaxDVshow - Me.MinDVshow))
                     pointList(i).DrawPlan(g, MyG, MyXo, MyYo, MyColor1)
                 Next
                 If (Show_MinMax) And (MyG.ScaleX > 3) Then
