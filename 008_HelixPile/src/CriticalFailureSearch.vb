@@ -367,7 +367,9 @@ Partial Module MOD_SlopeActivePassive
 
                     'Set personal best to current surface initially
                     MyForceSwarm(i).PersonalBest = New SurfaceLine()
-                    MyForceSwarm(i).Surface.Copy(MyForceSwarm(i).Surface, MyForceSwarm(i).PersonalBest)
+                    If MyForceSwarm(i).Surface IsNot Nothing Then
+                        MyForceSwarm(i).Surface.Copy(MyForceSwarm(i).Surface, MyForceSwarm(i).PersonalBest)
+                    End If
 
                     'For scale particles, set scale parameters
                     If MyForceSwarm(i).IsScaleParticle AndAlso seedSurface IsNot Nothing Then
