@@ -43,9 +43,10 @@ Partial Module MOD_SlopeActivePassive
 
             If UseHwall3D = True Then
                 ' The limiting height is Hdiff times Limit3DHP, capped at Width3D. For example,
-                ' Hdiff 6 and Limit3DHP 1.5 give 9, which a Width3D of 8 caps to 8.
+                ' Hdiff 6 and Limit3DHP 1.5 give 9, which a Width3D of 8 caps to 8. A Width3D of
+                ' zero does not limit the width.
                 mHWALL = Hdiff * Limit3DHP
-                mHWALL = System.Math.Min(mHWALL, Width3D)
+                If Width3D > 0 Then mHWALL = System.Math.Min(mHWALL, Width3D)
             Else
                 mHWALL = Width3D
             End If
