@@ -831,4 +831,25 @@ Public Class ProgramJobsTests
         Assert.Equal(0.5, eff, 9)
         Assert.Equal(20.0, area, 9)
     End Sub
+
+    <Fact>
+    Public Sub ProgramSettingsKeepACompanyNameWithAnAmpersand()
+        ' A company name such as "Smith & Sons" is saved with the program settings and read back
+        ' as it was typed.
+        WindowWithLanguages()
+        Dim company = ModMain.DefaultCompany, kept = MOD_Settings.settingsPath
+        Dim file = HelixPileTests.TempFile(".xml")
+        Try
+            MOD_Settings.settingsPath = file
+            ModMain.DefaultCompany = "Smith & Sons"
+            MOD_Settings.WriteSettingsToFile()
+            ModMain.DefaultCompany = "changed"
+            MOD_Settings.ReadSettingsFromFile(False)
+            Assert.Equal("Smith & Sons", ModMain.DefaultCompany)
+        Finally
+            ModMain.DefaultCompany = company : MOD_Settings.settingsPath = kept
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class
