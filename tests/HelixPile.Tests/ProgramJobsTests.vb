@@ -852,4 +852,15 @@ Public Class ProgramJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SheetPileBeamTorsionConstantIsTwiceTheWallIxx()
+        ' A sheet pile with Ixx 100 per unit length on a wall length of 2: the equivalent beam has
+        ' Ixx 200 and J = 2 x 200 = 400.
+        Dim sh As New MOD_SheetPiles.SheetPile With {.A = 10.0, .Ixx = 100.0, .Sxx = 20.0, .h = 10.0, .Tf = 0.5, .Tw = 0.5}
+        Dim bm As New MOD_SteelBeams.SteelBeam
+        MOD_SheetPiles.Transfer_Sheet_To_Beam(sh, bm, 29000.0, 50.0, 1, 2.0)
+        Assert.Equal(200.0, bm.Ixx, 9)
+        Assert.Equal(400.0, bm.J, 9)
+    End Sub
+
 End Class
