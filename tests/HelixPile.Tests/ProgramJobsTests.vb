@@ -863,4 +863,15 @@ Public Class ProgramJobsTests
         Assert.Equal(400.0, bm.J, 9)
     End Sub
 
+    <Fact>
+    Public Sub SlabStirrupVolumeTakesBothCoversOffTheHeight()
+        ' A rectangular slab section H 20, Tw 12, top and bottom covers 2 and stirrup area 0.2:
+        ' the stirrup runs 20 + 12 - (2 + 2) = 28, so its volume is 2 x 0.2 x 28 = 11.2.
+        HelixPileTests.MainWindow()
+        Dim S As New MOD_ConcreteSections.ConcreteSection With {.H = 20.0, .Tw = 12.0}
+        S.RStop = {New MOD_ConcreteSections.ReinforcementSet With {.C = 2.0}}
+        S.RSbot = {New MOD_ConcreteSections.ReinforcementSet With {.C = 2.0}}
+        S.Rv.Ast = 0.2
+        Assert.Equal(11.2, MOD_Slabs.Slab_ShearAreaVolume(S, False), 9)
+    End Sub
 End Class
