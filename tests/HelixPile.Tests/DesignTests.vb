@@ -739,4 +739,19 @@ Public Class DesignTests
         Assert.Equal(0.05, beam.ShearReinfPosition(0), 9)
         Assert.All(beam.ShearReinfPosition, Sub(x) Assert.True(x >= 0.05))
     End Sub
+
+    <Fact>
+    Public Sub PassiveWedgeSkipsAStrengthLayerWithNoPlaneSteepEnoughToTry()
+        ' Passive wedge of a discrete strength profile (phi 30, sv 100): a layer for planes 20 to 40
+        ' degrees below horizontal, and a near-flat one for 1 to 2 degrees, where no plane dips the
+        ' 2.9 degrees needed to be tried. The flat layer must not count; it gave 0, and as the
+        ' smallest layer value that made the whole passive resistance 0.
+        Dim info As New MODprojectInfo.ProjectInformation
+        Dim steep As New MODsoils.StrengthAnisotropyLayer(-40.0, -20.0, 0.0, 0.0, 30.0)
+        Dim flat As New MODsoils.StrengthAnisotropyLayer(-2.0, -1.0, 0.0, 0.0, 30.0)
+        Dim kp = Function(L As List(Of MODsoils.StrengthAnisotropyLayer)) MOD_SlopeActivePassive.ActivePassivePressureCalculator.PassiveSoilPressureWedgeDiscreteStrengthProfs(L, -1, 0.0, 0.0, 0, 0.0, 100.0, 0.0, 0.0, False, 1.0, 1.0, 1.0, info)
+        Dim alone As Double = kp(New List(Of MODsoils.StrengthAnisotropyLayer) From {steep})
+        Assert.True(alone > 0)
+        Assert.Equal(alone, kp(New List(Of MODsoils.StrengthAnisotropyLayer) From {steep, flat}), 9)
+    End Sub
 End Class
