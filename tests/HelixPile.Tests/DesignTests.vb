@@ -754,4 +754,17 @@ Public Class DesignTests
         Assert.True(alone > 0)
         Assert.Equal(alone, kp(New List(Of MODsoils.StrengthAnisotropyLayer) From {steep, flat}), 9)
     End Sub
+
+    <Fact>
+    Public Sub PassiveWedgeOfAStrengthLayerIsItsLeastResistantPlane()
+        ' Downhill on the left (RS_SIDE 1), a layer for planes 20 to 40 degrees below horizontal
+        ' (angles -160 to -140): the passive resistance is that of its weakest plane, so no plane
+        ' of the range, e.g. 30 degrees (-150), resists less. Only the 20 degree plane was tried.
+        Dim info As New MODprojectInfo.ProjectInformation
+        Dim kp = Function(a1 As Double, a2 As Double) MOD_SlopeActivePassive.ActivePassivePressureCalculator.PassiveSoilPressureWedgeDiscreteStrengthProfs(
+            New List(Of MODsoils.StrengthAnisotropyLayer) From {New MODsoils.StrengthAnisotropyLayer(a1, a2, 0.0, 0.0, 30.0)}, 1, 0.0, 0.0, 0, 0.0, 100.0, 0.0, 0.0, False, 1.0, 1.0, 1.0, info)
+        Dim range As Double = kp(-160.0, -140.0)
+        Assert.True(range > 0)
+        Assert.True(range <= kp(-150.0, -150.0))
+    End Sub
 End Class
