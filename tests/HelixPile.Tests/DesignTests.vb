@@ -767,4 +767,16 @@ Public Class DesignTests
         Assert.True(range > 0)
         Assert.True(range <= kp(-150.0, -150.0))
     End Sub
+
+    <Fact>
+    Public Sub InterslicePointsChainedFromTheRightStartAtTheLastSlicesRightPoint()
+        ' Downhill on the left (DR_Side 1) the interslice points are chained from the last slice's
+        ' right face. A level slice 1 wide and 10 high with 100 on both faces and no shear or moment
+        ' balances them at one height: the right one at 3 puts the left one at 3. The slice's own
+        ' left point (0) was taken as the start, which gave the 0.5 floor.
+        Dim slices = {New MOD_SlopeStabl.SlopeSlice(0) With {.Xs1 = 0, .Xs2 = 1, .ZT1 = 10, .ZT2 = 10, .EiL = 100, .EiR = 100, .ZeiR = 3}}
+        Dim sf As New MOD_SlopeStabl.SlidingSurface
+        sf.GenerateIntersliceLocations(slices, 1)
+        Assert.Equal(3.0, slices(0).ZeiL, 9)
+    End Sub
 End Class
