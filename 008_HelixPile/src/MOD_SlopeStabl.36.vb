@@ -299,6 +299,9 @@ nextslice2:
                     Zs1 = Yo + (MyG.Ymax - s.Slices(uB).ZT2) * ScY
                     g.DrawLine(MYPEN, Xs1, Zs1, Xs1, ZT1)
                 End If
+                MyFont3.Dispose()
+                MyBrush.Dispose()
+                MyBrush2.Dispose()
 
 
                 Try
@@ -460,6 +463,8 @@ L0:
             Catch ex As Exception
             End Try
             MyBrushRect.Dispose()
+            MyBrushText.Dispose()
+            MyC.Dispose()
 
         End Sub
         Public Sub Draw_SlipSurfaceMSE_Box()
