@@ -580,4 +580,18 @@ Public Class PileCapViewTests
         Assert.Equal(10.0, New MOD_RCsolver_Calculations.RCsolver().ACI_MaxTensileBarSpacing(60, 2.5, bar, report, us), 9)
     End Sub
 
+    <Fact>
+    Public Sub BuriedStripLoadOnASliceCountsOnlyItsPartInsideTheSlice()
+        ' Qy_StripLoad, slice from x 0 to 10 with its base at 0 and its top at 10. A vertical strip at
+        ' x 5, 10 per unit from 12 down to -2, adds 10 * 10 = 100 (not 10 * 12 down to -2); a strip
+        ' from (2, 15) to (8, 5) enters through the top at (5, 10) and adds 10 * Sqrt(3^2 + 5^2).
+        Dim sur As New MOD_StripSurcharges.Surcharge With {.X1 = 5, .X2 = 5}
+        sur.Q.Add(New MOD_StripSurcharges.SurchargeStageParameters With {.IsActive = True, .Z1 = 12, .Z2 = -2, .qZ1 = 10, .qZ2 = 10})
+        Dim slip As New MOD_SlopeStabl.SlidingSurface
+        Dim q1, q2 As Double
+        Assert.Equal(100.0, slip.Qy_StripLoad(0, sur, 0.0, 0.0, 10.0, 0.0, 10.0, 10.0, Nothing, q1, q2, 1.0, Nothing), 9)
+        sur.X1 = 2 : sur.X2 = 8 : sur.Q(0).Z1 = 15 : sur.Q(0).Z2 = 5
+        Assert.Equal(10 * Math.Sqrt(34), slip.Qy_StripLoad(0, sur, 0.0, 0.0, 10.0, 0.0, 10.0, 10.0, Nothing, q1, q2, 1.0, Nothing), 9)
+    End Sub
+
 End Class
