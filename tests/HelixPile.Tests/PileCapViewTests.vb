@@ -594,4 +594,20 @@ Public Class PileCapViewTests
         Assert.Equal(10 * Math.Sqrt(34), slip.Qy_StripLoad(0, sur, 0.0, 0.0, 10.0, 0.0, 10.0, 10.0, Nothing, q1, q2, 1.0, Nothing), 9)
     End Sub
 
+    <Fact>
+    Public Sub BuriedStripHorizontalLoadTurnsAboutTheCentreAtItsOwnElevation()
+        ' MQx_StripLoad: a buried strip of 10 per unit from x 2 to 8, 1 below the ground, in a slip
+        ' surface from x 0 to 10 with its base 9 below the strip, about a centre 10 above the strip:
+        ' 10 * 6 * 10 = 600.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim z = Math.Min(MOD_SVE.Y_SurfaceGeneral(0, 2.0, ds, Project3D), MOD_SVE.Y_SurfaceGeneral(0, 8.0, ds, Project3D)) - 1
+        Dim sur As New MOD_StripSurcharges.Surcharge With {.X1 = 2, .X2 = 8}
+        sur.Q.Add(New MOD_StripSurcharges.SurchargeStageParameters With {.IsActive = True, .Z1 = z, .Z2 = z, .qX1 = 10, .qX2 = 10})
+        Dim slip As New MOD_SlopeStabl.SlidingSurface
+        slip.Slices = {New MOD_SlopeStabl.SlopeSlice(0) With {.Xs1 = 0, .Xs2 = 10, .DX = 10, .Zs1 = z - 9, .Zs2 = z - 9}}
+        Dim centre As New MOD_SlopeStabl.SlopePoint With {.X = 5, .Y = z + 10}
+        Assert.Equal(600.0, slip.MQx_StripLoad(0, sur, slip, centre, ds, 1.0, Project3D), 6)
+    End Sub
+
 End Class
