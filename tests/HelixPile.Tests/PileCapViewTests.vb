@@ -610,4 +610,21 @@ Public Class PileCapViewTests
         Assert.Equal(600.0, slip.MQx_StripLoad(0, sur, slip, centre, ds, 1.0, Project3D), 6)
     End Sub
 
+    <Fact>
+    Public Sub TensionCrackOnTheRightKeepsTheSlipSurfaceUpToTheCrackDepth()
+        ' TensionCrack_AdjustSurface, driving side on the right, crack 2.5 deep: a slip surface at
+        ' x 0 to 4, 6, 5, 3, 2 and 0.5 below the ground, reaches the crack depth between x 2 and 3,
+        ' so it keeps x 0, 1 and 2 and ends at x 2.5.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim xs = {0.0, 1.0, 2.0, 3.0, 4.0}
+        Dim depth = {6.0, 5.0, 3.0, 2.0, 0.5}
+        Dim ys = xs.Select(Function(x, k) MOD_SVE.Y_SurfaceGeneral(0, x, ds, Project3D) - depth(k)).ToArray()
+        Dim sls As New MOD_SlopeStabl.SlopeSearch With {.UseTensionCrack = True, .Crack_Depth = 2.5}
+        MOD_SlopeStabl.TensionCrack_AdjustSurface(xs, ys, ds, Nothing, Nothing, 0, Nothing, sls, 1, False, False, Project3D)
+        Assert.Equal(4, xs.Length)
+        Assert.Equal(2.0, xs(2), 9)
+        Assert.Equal(2.5, xs(3), 9)
+    End Sub
+
 End Class
