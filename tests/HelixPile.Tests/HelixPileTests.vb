@@ -633,4 +633,17 @@ Public Class HelixPileTests
         Assert.Equal(2.081346, New RCsolver().CSA_23_2019_Shear_stress_vc_Slab(30, New MyXML_Result, 0, 0, 0, 0, 0, 0, si), 6)
         Assert.Equal(0.289399, New RCsolver().CSA_23_2019_Shear_stress_vc_Slab(4, New MyXML_Result, 0, 0, 0, 0, 0, 0, us), 6)
     End Sub
+
+    <Fact>
+    Public Sub SlopeVerticalSurchargeLineAcrossTheWholeSliceLoadsIt()
+        ' Slope slice 0..2 wide, base at EL 0, top at EL 5 (Surcharge_GenerateMFXonSlice): a vertical
+        ' load line at x 1 from EL 8 down to EL -3, 10 per unit length sideways, spans the slice from
+        ' its top to its base, so the part inside (5 long) adds 10 * 5 = 50 to the slice's QsurX.
+        Dim sl As New MOD_SlopeStabl.SlopeSlice(0)
+        sl.Xs1 = 0 : sl.Xs2 = 2 : sl.ZT1 = 5 : sl.ZT2 = 5
+        Dim q As New MOD_StripSurcharges.Surcharge With {.X1 = 1, .X2 = 1, .WallIndex = -1}
+        q.Q.Add(New MOD_StripSurcharges.SurchargeStageParameters With {.IsActive = True, .Z1 = 8, .Z2 = -3, .qX1 = 10, .qX2 = 10})
+        sl.Surcharge_GenerateMFXonSlice(q, 0, -1, 1.0, False, True)
+        Assert.Equal(50.0, sl.QsurX, 6)
+    End Sub
 End Class
