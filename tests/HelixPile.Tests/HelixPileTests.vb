@@ -646,4 +646,17 @@ Public Class HelixPileTests
         sl.Surcharge_GenerateMFXonSlice(q, 0, -1, 1.0, False, True)
         Assert.Equal(50.0, sl.QsurX, 6)
     End Sub
+
+    <Fact>
+    Public Sub SlopeSliceTopWaterPushesTheSameWayWithOrWithoutSupports()
+        ' Horizontal force sum of a slice under water with a sloping top (SetSumFx, used when soil
+        ' nails act, and SetSumFxNoSupports): top water force 10 on a top inclined 0.3 rad and no
+        ' support force give the same horizontal part, -10 sin 0.3 = -2.955202, in both.
+        Dim sl As New MOD_SlopeStabl.SlopeSlice(0)
+        sl.UtF = 10 : sl.aT = 0.3
+        sl.SetSumFxNoSupports()
+        Assert.Equal(-2.955202, sl.SUM_FX, 6)
+        sl.SetSumFx()
+        Assert.Equal(-2.955202, sl.SUM_FX, 6)
+    End Sub
 End Class
