@@ -659,4 +659,16 @@ Public Class HelixPileTests
         sl.SetSumFx()
         Assert.Equal(-2.955202, sl.SUM_FX, 6)
     End Sub
+
+    <Fact>
+    Public Sub SlopeSliceTiebackShearResistsWhicheverSideDrives()
+        ' Base resistance of a slice (MP_SetRiTi): a base that carries tieback shear 12 and nothing
+        ' else resists with Ri = 12 whether the left (DR_Side -1) or the right (1) side drives.
+        For Each side In {-1, 1}
+            Dim sl As New MOD_SlopeStabl.SlopeSlice(0)
+            sl.DR_Side = side : sl.tBtiebacks = 12
+            sl.MP_SetRiTi()
+            Assert.Equal(12.0, sl.MP_Ri, 6)
+        Next
+    End Sub
 End Class
