@@ -422,4 +422,14 @@ Public Class SettlementLateralTests
         Assert.True(noLinks > 0)
         Assert.Equal(noLinks, shear(150), 6)
     End Sub
+
+    <Fact>
+    Public Sub SlipBaseShearTurnsAboutTheCentreWithTheFullRadius()
+        ' Slope stability, friction shear that a tieback adds on a slice base (tan 45 = 1 times its
+        ' force 10): on a circle of radius 5 about (0, 0) the base at (3, -4) runs along the
+        ' tangent (4, 3) / 5, so the shear turns about the centre with the whole radius: 10 x 5.
+        Dim f As Double = 10, theta As Double = Math.Atan2(3, 4) - Math.PI / 2, x As Double = 3, y As Double = -4
+        Dim xc As Double = 0, yc As Double = 0, slope As Double = Math.Atan2(3, 4), fr As Double = Math.PI / 4
+        Assert.Equal(50, Math.Abs(CDbl(MOD_SlopeStabl.Moment_ForceShearAtSlice(f, theta, x, y, xc, yc, slope, fr))), 6)
+    End Sub
 End Class
