@@ -432,4 +432,13 @@ Public Class SettlementLateralTests
         Dim xc As Double = 0, yc As Double = 0, slope As Double = Math.Atan2(3, 4), fr As Double = Math.PI / 4
         Assert.Equal(50, Math.Abs(CDbl(MOD_SlopeStabl.Moment_ForceShearAtSlice(f, theta, x, y, xc, yc, slope, fr))), 6)
     End Sub
+
+    <Fact>
+    Public Sub NailShearCriterionFourTakesTheLateralPressureFormula()
+        ' Soil nail shear, criterion C4 with no tension (Mo 10, Lo 2, D 0.1, pu 10): the combined
+        ' limit 1.62 Mo / Lo + 0.24 pu D Lo = 8.58 lies below the moment limit 3.12 Mo / Lo = 15.6.
+        Dim pu As Double = 10, po As Double = 10, mo As Double = 10, d As Double = 0.1, lo As Double = 2, tn As Double = 0, rn As Double = 100
+        Dim info As New ProjectInformation With {.ConvDX = 1}
+        Assert.Equal(8.58, New MOD_SlopeStabl.SoilNail().CriterionC4(pu, po, mo, d, lo, tn, rn, info), 9)
+    End Sub
 End Class
