@@ -441,4 +441,19 @@ Public Class SettlementLateralTests
         Dim info As New ProjectInformation With {.ConvDX = 1}
         Assert.Equal(8.58, New MOD_SlopeStabl.SoilNail().CriterionC4(pu, po, mo, d, lo, tn, rn, info), 9)
     End Sub
+
+    <Fact>
+    Public Sub SlopeWidthOfAVehicleFollowsItsStage()
+        ' Slope stability across the wall (3D width from the active loads): a vehicle whose wheels
+        ' stand at y 20 to 22 in stage 0 and at 40 to 42 in stage 1 widens stage 1 up to 42, and
+        ' the stage asked for stays 1.
+        Dim v As New MOD_PointLoads.Vehicle With {.AxleOffset = {0.0}, .IsActive = {True, True}}
+        v.yA = New Double(0, 1, 1) {}
+        v.yA(0, 0, 0) = 20 : v.yA(0, 1, 0) = 22 : v.yA(0, 0, 1) = 40 : v.yA(0, 1, 1) = 42
+        Dim stage As Integer = 1, y1 As Double = 0, y2 As Double = 0
+        Dim search As New MOD_SlopeStabl.SlopeSearch With {.L3D_Type = 1}
+        MOD_SlopeStabl.Find_Ylimits_VehicleLoads(stage, New WallInstance, Nothing, {v}, y1, y2, search)
+        Assert.Equal(42, y2)
+        Assert.Equal(1, stage)
+    End Sub
 End Class
