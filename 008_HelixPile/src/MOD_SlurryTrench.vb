@@ -1082,10 +1082,12 @@ Module MOD_SlurryTrench
                         Case UndrainedModel.UseFRisZeroAndCisSu
                             FRi(II) = 0.0#
                             Ci(II) = P3.Soils(MySLPANEL).Su
+                            CohesionC = P3.Soils(MySLPANEL).Su
                         Case UndrainedModel.UseFRandCuWhereDrained
                             If P3.Soils(MySLPANEL).IsDrained = False Then
                                 FRi(II) = 0.0#
                                 Ci(II) = P3.Soils(MySLPANEL).Su
+                                CohesionC = P3.Soils(MySLPANEL).Su
                             End If
                     End Select
                 End If
@@ -1124,7 +1126,7 @@ Module MOD_SlurryTrench
                 If dsl >= 0.0# Then
                     Pf = GammaSL * (Gd - dsl) ^ 2.0# / 2.0# * Lsc
                 ElseIf dsl < 0.0# Then
-                    Pf = GammaSL * (Gd - dsl) * (2.0# * MySLcomb.EL(0) - 2.0# * dsl + Gd) / 2.0# * Lsc
+                    Pf = GammaSL * Gd * (Gd - 2.0# * dsl) / 2.0# * Lsc
                 End If
                 If Gd <= dsl Then
                     Pf = 0.0#
@@ -1167,7 +1169,7 @@ Module MOD_SlurryTrench
                             Pwat = (Gd - kda) ^ 2.0# * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
                         End If
                         If kda < 0.0# Then
-                            Pwat = (2.0# * Gd - 2.0# * kda + Gd) * (Gd - kda) * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
+                            Pwat = (Gd - 2.0# * kda) * Gd * Gw / (2.0# * Math.Cos(Ang * Math.PI / 180.0#)) * Lsc
                         End If
                         Pwv = Pwat * Math.Sin(Ang * Math.PI / 180.0#)
                         Pwh = Pwat * Math.Cos(Ang * Math.PI / 180.0#)
