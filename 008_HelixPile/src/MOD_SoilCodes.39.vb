@@ -305,6 +305,11 @@ Partial Module MOD_SoilCodes
                 .FS_AS1170_ROOFS_CONCENTRATED_OTHER = FS_AS1170_ROOFS_CONCENTRATED_OTHER.Clone
                 .FS_AS1170_ROOFS_CONCENTRATED_BALLUSTRADES = FS_AS1170_ROOFS_CONCENTRATED_BALLUSTRADES.Clone
                 .FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT = FS_AS1170_LONG_TERM_MACHINE_TARE_WEIGHT.Clone
+                .FS_AS1170_Flp_WellDefined = FS_AS1170_Flp_WellDefined.Clone
+                .FS_AS1170_Flp_NotWellDefined = FS_AS1170_Flp_NotWellDefined.Clone
+                .FS_AS1170_FPND = FS_AS1170_FPND.Clone
+                .FS_AS1170_FeU = FS_AS1170_FeU.Clone
+                .FS_AS1170_Fe = FS_AS1170_Fe.Clone
 
                 .HasFloodFactor = HasFloodFactor
                 .FS_FLOOD_COASTAL = FS_FLOOD_COASTAL.Clone
