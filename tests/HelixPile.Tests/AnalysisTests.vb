@@ -523,4 +523,16 @@ Public Class AnalysisTests
         Assert.Equal(4, py.y(py.y.GetUpperBound(0)), 9)
         Assert.Equal(15, py.P(py.P.GetUpperBound(0)), 9)
     End Sub
+
+    <Fact>
+    Public Sub SoilChangeEndsWhereTheNextChangeOfItsPropertyStarts()
+        ' Three changes of one soil property start at stages 1, 3 and 5 of 8, in that order: each
+        ' ends the stage before the next one starts, the last one runs to the end.
+        Dim L As New List(Of MOD_SoilChanges.SOIL_CHANGE)
+        For Each n In {1, 3, 5}
+            L.Add(New MOD_SoilChanges.SOIL_CHANGE With {.nACT = n})
+        Next
+        MOD_SoilChanges.SOIL_CHANGE.Set_SoilChange_nFIN(L, 8)
+        Assert.Equal({2, 4, 9}, L.Select(Function(c) c.nFIN).ToArray())
+    End Sub
 End Class
