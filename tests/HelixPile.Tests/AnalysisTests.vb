@@ -535,4 +535,15 @@ Public Class AnalysisTests
         MOD_SoilChanges.SOIL_CHANGE.Set_SoilChange_nFIN(L, 8)
         Assert.Equal({2, 4, 9}, L.Select(Function(c) c.nFIN).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub CsaS6UltimateCombinationSixTakesItsOwnLoadFactors()
+        ' ULS 6 sits at index 7 and gets the factors of combination 6: dead load 1.25 and water
+        ' 1.3, not the 1.4 and 0 of ULS 1.
+        Dim code As New MOD_SoilCodes.General_SoilCode
+        MOD_SoilCodes.Set_Canadian_CSA_S6_19(code, 1)
+        Assert.Equal("ULS 6", code.S(7).Name)
+        Assert.Equal(1.25, code.S(7).F_LP)
+        Assert.Equal(1.3, code.S(7).FS_WA.ValMax)
+    End Sub
 End Class
