@@ -546,4 +546,21 @@ Public Class AnalysisTests
         Assert.Equal(1.25, code.S(7).F_LP)
         Assert.Equal(1.3, code.S(7).FS_WA.ValMax)
     End Sub
+
+    <Fact>
+    Public Sub PileResistanceFactorListKeepsItsSizeThroughSaveAndLoad()
+        ' Three rows written and read back are three rows, with their values.
+        Dim f As New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO(2)
+        f.Sets(1).TipResist = 0.45
+        Dim sb As New System.Text.StringBuilder
+        Dim w = System.Xml.XmlWriter.Create(sb)
+        f.WriteToXML(w)
+        w.Close()
+        Dim doc As New System.Xml.XmlDocument
+        doc.LoadXml(sb.ToString())
+        Dim g As New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO
+        g.ReadFromXML(doc.DocumentElement)
+        Assert.Equal(3, g.Sets.Count)
+        Assert.Equal(0.45, g.TipResist(1))
+    End Sub
 End Class
