@@ -394,7 +394,7 @@ Module MOD_SoilsFromDescriptionDetailed
             s.m = 0.7
 
             ' Silt-specific variations based on dataset patterns
-            If desc.Contains("organic silt") Then
+            If desc.Replace("inorganic", "").Contains("organic silt") Then
                 s.c = 2      ' Lower cohesion for organic silt
                 s.FR = 24    ' More conservative for organic silt
                 s.gt = 15    ' Lower unit weight for organic silt
