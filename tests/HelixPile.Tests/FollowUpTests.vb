@@ -424,4 +424,13 @@ Public Class FollowUpTests
         Assert.Equal(2 * one.qy(0, 0), two.qy(0, 0), 9)
         Assert.Equal(2 * one.qy(1, 0), two.qy(1, 0), 9)
     End Sub
+
+    <Fact>
+    Public Sub InorganicClayTakesTheValuesOfAClay()
+        ' "Stiff inorganic clay" is a clay like "stiff clay": it gets neither the organic clay
+        ' values (Su 15, unit weight 14) nor the caps for heavy organics.
+        Dim soil = Function(d As String) MOD_SoilsFromDescriptionDetailed.SoilDescriptionClassifier.CreateSoilFromDatasetDescription(d)
+        Dim clay = soil("stiff clay"), inorganic = soil("stiff inorganic clay")
+        Assert.Equal({clay.Su, clay.gt, clay.E}, {inorganic.Su, inorganic.gt, inorganic.E})
+    End Sub
 End Class
