@@ -433,4 +433,18 @@ Public Class FollowUpTests
         Dim clay = soil("stiff clay"), inorganic = soil("stiff inorganic clay")
         Assert.Equal({clay.Su, clay.gt, clay.E}, {inorganic.Su, inorganic.gt, inorganic.E})
     End Sub
+
+    <Fact>
+    Public Sub SoilStatisticsGiveTheStandardDeviationOfTheValues()
+        ' Friction angles 30, 30 and 33 average 31: their standard deviation is sqrt((1 + 1 + 4) / 3)
+        ' = 1.414, not the mean absolute deviation 4 / 3.
+        Dim pts As New List(Of MOD_SoilStatPoint.SoilStatPoint)
+        For Each v In {30.0, 30.0, 33.0}
+            pts.Add(New MOD_SoilStatPoint.SoilStatPoint With {.VAL = v})
+        Next
+        Dim dist As New MOD_SoilStatisticalSettings.StatisticalDistributionSet(25)
+        dist.SetFromStatisticalPoints(pts, 1, 0)
+        Assert.Equal(31.0, dist.ave, 9)
+        Assert.Equal(Math.Sqrt(2), dist.StdDev, 9)
+    End Sub
 End Class
