@@ -447,4 +447,23 @@ Public Class FollowUpTests
         Assert.Equal(31.0, dist.ave, 9)
         Assert.Equal(Math.Sqrt(2), dist.StdDev, 9)
     End Sub
+
+    <Fact>
+    Public Sub GeogridCapacityLossAtItsDefaultKeepsAlmostAllOfIt()
+        ' A geogrid's capacity loss turned on at its default CapLoss of 1 (percent lost) keeps 0.99
+        ' of the structural capacity, not 1 %.
+        HelixPileTests.NewProject()
+        Project3D.GeoGrids.Add(New MOD_Geogrids.GeoGrid With {.ULS = 30})
+        Dim sr As New MOD_SoilReinforcement.SoilReinforcement(0, 0, 0, 0, 5, 0, 0, 1, 2)
+        sr.Index = Project3D.GeoGrids.Count - 1
+        Dim ds = Project3D.DesignSections(0)
+        Dim code = MOD_SoilCodes.UserSoilCodes(0)
+        Dim capacity = Function(useLoss As Boolean)
+                           sr.UseCapacityLoss(0) = useLoss
+                           Return sr.CalculateSTR_OneStage_OneSoilReinf(0, sr, ds, code, Project3D)
+                       End Function
+        Dim full = capacity(False)
+        Assert.True(full > 0)
+        Assert.Equal(0.99 * full, capacity(True), 9)
+    End Sub
 End Class
