@@ -328,11 +328,11 @@ Partial Module MOD_Stages
         If LookLeft = False AndAlso ST.SurfaceR IsNot Nothing Then
             SP = ST.SurfaceR.GetUpperBound(0)
             y1 = Y0 + m * (ST.SurfaceR(SP).X - X0)
-            ' The right surface ends above the ray. Only a ray rising to the right (m >= 0) is
+            ' The right surface ends above the ray. Only a ray rising to the right (m > 0) is
             ' taken to meet that end elevation.
             If ST.SurfaceR(SP).Y > y1 Then
                 'Start POint is ABOVE the line of interest
-                If m < 0 Then
+                If m <= 0 Then
                     'Line Goes DOWN TO the right, cast a ray to the right and see what happens...
                     inter = False
                 Else
