@@ -347,4 +347,23 @@ Public Class ProjectFileTests
         Assert.Equal(0.06, st.EQ_ax, 9)
         Assert.Equal(0.03, st.EQ_az, 9)
     End Sub
+
+    <Fact>
+    Public Sub SptAveragedFrictionAngleTakesTheStandardDeviationOfTheEstimates()
+        ' Three SPT estimates of a sand with friction angles 30, 33 and 36 (mean 33) averaged at
+        ' the 5% level: the deviation is the standard deviation, (18 / 3)^0.5 = 2.449, not the mean
+        ' absolute deviation 2.
+        Dim list As New List(Of MODsoils.Soil)
+        For Each fr In {30.0, 33.0, 36.0}
+            Dim s As New MODsoils.Soil(False)
+            s.FR = fr
+            list.Add(s)
+        Next
+        Dim eq As New MOD_Soil_Equations.Soil_Equations
+        eq.RANGE_PERCENT = 5.0
+        Dim sand As Integer = SoilClass.Soil_Sand
+        Dim result = New MOD_DeepCommandCenter.DeepCommandCenters().SetAverageSoilFromList(list, eq, sand, New MODsoils.Soil(False))
+        Assert.Equal(CDbl(MOD_Statistics.xAtCumulativeDensityFunction(33.0, Math.Sqrt(6.0), 0.05)), result.FR, 6)
+    End Sub
+
 End Class
