@@ -366,4 +366,16 @@ Public Class ProjectFileTests
         Assert.Equal(CDbl(MOD_Statistics.xAtCumulativeDensityFunction(33.0, Math.Sqrt(6.0), 0.05)), result.FR, 6)
     End Sub
 
+    <Fact>
+    Public Sub StatnamicCleaningKeepsTheAskedNumberOfPointsOfAGroup()
+        ' An FHWA Statnamic import cleans each displacement group down to 10 points: a group of 20
+        ' distinct forces (100, 110 ... 290) at one displacement keeps 10 of them, not 6.
+        Dim raw As New List(Of MOD_StatnamicLoadTestCleaner.StatnamicDataPoint)
+        For i = 0 To 19
+            raw.Add(New MOD_StatnamicLoadTestCleaner.StatnamicDataPoint(100.0 + 10 * i, 1.0))
+        Next
+        Dim cleaned = MOD_StatnamicLoadTestCleaner.StatnamicDataCleaner.CleanData(raw, 10, 2.0, 0.001, 100.0)
+        Assert.Equal(10, cleaned.Count)
+        Assert.Equal(10, cleaned.Select(Function(p) p.Force).Distinct().Count())
+    End Sub
 End Class
