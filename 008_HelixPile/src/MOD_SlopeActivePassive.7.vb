@@ -453,9 +453,12 @@ Partial Module MOD_SlopeActivePassive
                 If FX < 0.0 Then FX = 0.0
                 ThrustIsCalculated = True
 
-                ' Only Copy is called here; slices were copied to SF when the best was last
-                ' improved.
+                ' Evaluate the best surface again so the state and slices copied below belong to it,
+                ' not to the last trial, also when the best was found before the loop.
+                EvaluateActiveForce(MyN, DS, tempUserCode, MyB, MySoils, SL, BestSolution, Windex, UserSoilCase1, Xground, Zground, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK, UseReversals, EQKcf, Use_EQK, EQC_weight, P3)
                 Copy(Me, SF)
+                CopySlices(Me, SF)
+                SF.DR_Side = DR_Side
 
 
                 tempStr = "Stage " & MyN & ": Adaptive SA Active Force Search completed!" & vbCrLf & "Final Force = " & Math.Round(FX, 4) & DS.ProjectInfo.UnitF & vbCrLf & "Final adaptive scale = " & Math.Round(CurrentBaseStepSize, 3) & vbCrLf
