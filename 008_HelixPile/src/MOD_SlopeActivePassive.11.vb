@@ -366,6 +366,12 @@ Partial Module MOD_SlopeActivePassive
                 Next
             Next
 
+            ' Evaluate the best surface again so the state the finalize step copies to SF belongs
+            ' to it, not to the last trial.
+            EvaluateActiveForce(MyN, DS, tempUserCode, MyB, MySoils, SL, GlobalBestSurface,
+                      Windex, UserSoilCase1, Xground, Zground, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK,
+                      DR_Side <= 0, 0.0, True, (1 - RC_Side), P3)
+
             ' With no accepted trial this returns the incoming GlobalBestForce unchanged.
             Return bestRefinedForce
         End Function
@@ -410,6 +416,12 @@ Partial Module MOD_SlopeActivePassive
                     End If
                 Next
             Next
+
+            ' Evaluate the best surface again so the state and slices the finalize step copies to
+            ' SF belong to it, not to the last trial.
+            EvaluatePassiveForce(MyN, DS, tempUserCode, MyB, MySoils, SL, GlobalBestSurface,
+                      Windex, UserSoilCase1, Xground, Zground, UseSlopeCodeB, y3Dmin, y3Dmax, OptUseEQK,
+                      DR_SideB, 0.0, True, (1 - RC_Side), P3)
 
             Return bestRefinedForce
         End Function
