@@ -572,7 +572,7 @@ exitP:
                         '========================================================================================
                         'Get CF factor from FHWA - THIS CAN BE GENERALIZED IF ANOTHER GUIDELINE IS PROVIDED TO DICTAT THE VALUE OF CF
                         '========================================================================================
-                        CF(N, MyN) = FHWA_ReturnCF(P3.Slabs(DS.SoilNails(N).FacingIndex), DS.ProjectInfo)
+                        CF(N, MyN) = FHWA_ReturnCF(P3.Slabs(SlabIndex), DS.ProjectInfo)
 
                         ItemP = MyTab & "* Pressure correction factor according to FHWA CF= " & Math.Round(CF(N, MyN), 3)
                         If MyScratch Is Nothing = False Then
