@@ -378,4 +378,13 @@ Public Class ProjectFileTests
         Assert.Equal(10, cleaned.Count)
         Assert.Equal(10, cleaned.Select(Function(p) p.Force).Distinct().Count())
     End Sub
+
+    <Fact>
+    Public Sub WallSegmentActivatedFromAStageIsActiveFromThatStageOnly()
+        ' A wall segment added with an activation stage (as the perimeter's new top segment is):
+        ' activated from stage 3, it is inactive at stages 0 to 2 and active from 3 on.
+        Dim m As New MOD_StageItemActive.ItemActiveStateManager
+        m.ActivateFromStage(3)
+        Assert.Equal({False, False, False, True, True}, Enumerable.Range(0, 5).Select(Function(n) m.IsActive(n)).ToArray())
+    End Sub
 End Class
