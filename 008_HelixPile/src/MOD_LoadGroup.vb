@@ -642,11 +642,10 @@ L0:
                 PEN1.Color = Color.FromArgb(TranLevel, PEN1.Color.R, PEN1.Color.G, PEN1.Color.B)
                 BR1.Color = Color.FromArgb(TranLevel, BR1.Color.R, BR1.Color.G, BR1.Color.B)
             End If
-            ' Resultant of the lateral max and compression totals, rounded to 3 places. Example:
-            ' 30 and 40 give 50.
-            Cmag = Math.Round((RES_LOAD_EDGE ^ 2 + TotalLoadZcomp(MyStage) ^ 2) ^ 0.5, 3)
-
             If OptCombineLatAxial = True Then
+                ' Resultant of the lateral max and compression totals, rounded to 3 places. Example:
+                ' 30 and 40 give 50.
+                Cmag = Math.Round((RES_LOAD_EDGE ^ 2 + TotalLoadZcomp(MyStage) ^ 2) ^ 0.5, 3)
                 ' theta keeps 0 if FindAnglefromX threw above.
                 MODgraphs.DrawLeader(g, mX, mZ, Cmag * myscl, theta, sARC, 0, Cmag & " " & MyI.UnitF, PEN1, MyFont)
             Else
