@@ -277,6 +277,9 @@ Partial Module MOD_PileCapResults
             Next
             vertIndex = 0
             colorindex = 0
+            ' A result colour is shown when sxx has one entry per node and a choice from 0 to 8 is
+            ' made; otherwise the depth bands below colour the nodes.
+            Dim ResultColourShown As Boolean = sxx.Count = soilNodes.Count AndAlso SoilFEMresults >= 0 AndAlso SoilFEMresults <= 8
             For stressindex = 0 To soilNodes.Count - 1
                 Dim aColor As Color
                 Dim stressValue As Double
@@ -325,7 +328,7 @@ Partial Module MOD_PileCapResults
                 ' Depth bands apply only when no result colour is shown. Nodes with z above -8,
                 ' -22 or -50 then get the fixed layer colour and bar position 0. The test uses
                 ' the raw node z, not z plus zg.
-                If sxx.Count = soilNodes.Count AndAlso SoilFEMresults >= 0 AndAlso SoilFEMresults <= 8 Then
+                If ResultColourShown Then
                 ElseIf soilNodes(stressindex).z > -8.0 Then
                     stressValue = 0
                     aColor = Color.SaddleBrown
