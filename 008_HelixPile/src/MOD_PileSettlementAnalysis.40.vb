@@ -335,7 +335,6 @@ Partial Module MOD_PileSettlementAnalysis
                     myProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(pileIndex).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles, DS.ProjectInfo)
                     If myProfile Is Nothing Then
                         myProfile = New PileAnalysisProfile(DS.ProjectInfo)
-                        myProfile.H = New Helical_Analysis_Settings(DS.ProjectInfo)
                         DS.Stages(MyN).HelicalSettings.CopyTo(myProfile.H, DS.ProjectInfo)
                     End If
                     myProfile.H.LateralAssume.AnalysisType = LateralResistanceModel.PYcurves
