@@ -1977,18 +1977,17 @@ SkipAreas:
             tempSoil = SoilAt_XYZ(MyN, X, tempZ, ST, MyB, MyW, MySoils, tempUserCode, False, DS, False, False, False, P3.Slabs, P3, 0)
             Kur = tempSoil.rkur
             ESUB(i) = tempSoil.f * Kur
+            gs = tempSoil.gt * g_UNIT ' (T / m3)
             '
             Select Case tempSoil.Model
                 ' Model 0: rEur·E / depth. rEur 3, E 20000 at depth 4 gives 15000. Points with
                 ' non-positive unit weight keep f·Kur.
                 Case 0
-                    gs = tempSoil.gt * g_UNIT ' (T / m3)
                     If gs <= 0 Then GoTo SkipThisOne
                     ESUB(i) = tempSoil.rEur * tempSoil.E / Math.Max(1, deltaZ * i)
                 ' Model 1: E scaled by (vertical effective stress / Pref)^m. A negative stress is
                 ' floored at 0 first. Other models keep f·Kur.
                 Case 1
-                    gs = tempSoil.gt * g_UNIT ' (T / m3)
                     UW = MODwater.Water_UatXYZ(MyN, GWT, MyW, ST, ST, X, tempZ, 0, MyU, DS.ProjectInfo, DS, Wres, P3)
                     If X <= MyW.X Then WatEL = GWT.Z Else WatEL = GWT.Zexc
                     If GWT.UseCustomSurface Then WatEL = GWT.CustomSurface.Y_Surface(X)
