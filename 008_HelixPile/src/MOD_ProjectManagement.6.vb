@@ -418,7 +418,7 @@ Partial Module MOD_ProjectManagement
         Dim WArmering, WHammer As Double
 
         'TRACK END DATES OF VARIOUS ACTIVITIES 
-        Dim WallStartDate, WallEndDate, FirstWallStartDate As Date
+        Dim WallStartDate, WallEndDate As Date
 
         Dim ReductionFactor1, TotalWallInstallationCost As Double
 
@@ -511,7 +511,6 @@ Partial Module MOD_ProjectManagement
 
         'DETERMINE Wall INSTALLATION TIME AND THE CONSTRUCTION SCHEDULE 
         Schedule_Task(C, WorkQuantitydwwall, WallInstRate1, WallInstRate2, WallInstRate3, WorkQuantity, WorkQuanHammer, WorkQuanSun, WallStartDate, WallEndDate, WArmering)
-        FirstWallStartDate = WallStartDate
 
         ' Rock volume needs a second, sequential pass with sub-crew 7. It starts the day after the
         ' soil pass ends, so WallEndDate covers both passes.
@@ -566,7 +565,7 @@ Partial Module MOD_ProjectManagement
 
 
         ST(0).Stage_EndDate = WallEndDate
-        ST(0).Stage_Duration = WallEndDate.ToOADate - FirstWallStartDate.ToOADate
+        ST(0).Stage_Duration = WallEndDate.ToOADate - ST(0).Stage_StartDate.ToOADate
 
         'UPDATE WALL COST
         Select Case MyW.WallType
