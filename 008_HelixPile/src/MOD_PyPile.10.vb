@@ -168,7 +168,7 @@ Partial Module MOD_PyPile
                 deepmodel.readResults(nInc)
 
                 ParsePilePropertiesToStressPoint(stress, deepmodel.piles(0), MyI) ' leggo le proprietà del palo
-                ParsePYspringPropertiesToStressPoint(stress, deepmodel.piles(0), MyI) ' leggo le reazioni dei pyspring
+                ParsePYspringPropertiesToStressPoint(stress, stress.PYpileRES, deepmodel.piles(0), MyI) ' leggo le reazioni dei pyspring
 
                 Select Case lateralinfo.AnalysisType
 
@@ -204,14 +204,11 @@ Partial Module MOD_PyPile
                             Dim resTemp(stress.PYpileRES.GetUpperBound(0)) As PYpileResult
                             stress.PYpileRESDyn.Add(resTemp)
                         Next
-                        Dim staticRes = stress.PYpileRES
                         For id = 0 To lateralinfo.DYN_N - 1
                             deepmodel.readResultsDyna(nInc, id)
                             ParsePilePropertiesToStressPointDyna(stress, stress.PYpileRESDyn.Item(id), deepmodel.piles(0), MyI)  ' leggo le proprietà del palo dinamico
-                            stress.PYpileRES = stress.PYpileRESDyn.Item(id)
-                            ParsePYspringPropertiesToStressPoint(stress, deepmodel.piles(0), MyI) ' leggo le reazioni dei pyspring
+                            ParsePYspringPropertiesToStressPoint(stress, stress.PYpileRESDyn.Item(id), deepmodel.piles(0), MyI) ' leggo le reazioni dei pyspring
                         Next
-                        stress.PYpileRES = staticRes
                     Case 3
                     Case 4
 
@@ -265,7 +262,10 @@ Partial Module MOD_PyPile
             Return -1
         End Function
 
-        Public Sub ParsePYspringPropertiesToStressPoint(ByRef stress As StressPoint, ByRef pile As FEpile3D, ByRef MyI As ProjectInformation)
+        ''' <summary>
+        ''' This writes into Ress, which needs at least stress.X.Count entries. Stress is only read.
+        ''' </summary>
+        Public Sub ParsePYspringPropertiesToStressPoint(ByRef stress As StressPoint, ByVal Ress As PYpileResult(), ByRef pile As FEpile3D, ByRef MyI As ProjectInformation)
 
             Dim searchR As Double = 0.01
             '' leggo la forza di reazione del py spring
@@ -281,8 +281,8 @@ Partial Module MOD_PyPile
                                 ' must line up one-to-one with PileNodes. The spring force is
                                 ' negated and divided by the projection length to give a reaction
                                 ' per unit length.
-                                stress.PYpileRES(i).HReaction_XX = -C.spring.Fres(0) / PileNodes(i).ProjectionLength
-                                stress.PYpileRES(i).FReaction_XX = -C.spring.Fres(0)
+                                Ress(i).HReaction_XX = -C.spring.Fres(0) / PileNodes(i).ProjectionLength
+                                Ress(i).FReaction_XX = -C.spring.Fres(0)
                                 Exit For
                             End If
                         Next

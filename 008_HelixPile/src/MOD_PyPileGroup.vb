@@ -1029,7 +1029,7 @@ tendindex)
                 'Parse load displacement to pysoil
                 For j As Integer = 0 To ppiles.Count - 1
                     Pypiles(j).ParsePilePropertiesToStressPoint(ppiles(j).MyPile.MyRes.StressPoints(ist), femodel.foundations(0).piles(j), MyI)
-                    Pypiles(j).ParsePYspringPropertiesToStressPoint(ppiles(j).MyPile.MyRes.StressPoints(ist), femodel.foundations(0).piles(j), MyI)
+                    Pypiles(j).ParsePYspringPropertiesToStressPoint(ppiles(j).MyPile.MyRes.StressPoints(ist), ppiles(j).MyPile.MyRes.StressPoints(ist).PYpileRES, femodel.foundations(0).piles(j), MyI)
                 Next
 
                 'move resultst
