@@ -177,8 +177,6 @@ Partial Module MOD_RC_Slab
             scale = SCL
 
 
-            Dim MyFont As New Font("Times New Roman", 11, FontStyle.Regular)
-
             Pass_Points()
 
             ' In world-to-pixel mapping, x grows right from MyG.Left. y is measured down from
@@ -267,7 +265,6 @@ Partial Module MOD_RC_Slab
             If Slab_Reinf Is Nothing Then
                 MaxPoint = -1
                 pen.Dispose()
-                MyFont.Dispose()
                 Exit Sub
             Else
 
@@ -344,7 +341,6 @@ Partial Module MOD_RC_Slab
                 End If
             End If
             pen.Dispose()
-            MyFont.Dispose()
         End Sub
 
         Public Sub SetFromRectangle_Slab(ByRef S As Slab_Section, ByRef DY As Double, ByRef DX As Double,
