@@ -2,7 +2,6 @@ Imports System.Xml
 
 Module MOD_SettlementSegment
     Public GlobalSettlements3D As New GlobalSettlements
-    Public LsTempIndex As Integer
     Public InitTunnelPTS As List(Of SettlementPoint)
 
     Public Class SettlementPoint
@@ -662,10 +661,8 @@ Module MOD_SettlementSegment
                 j = -1
                 For i = dum To MaxStages
 
-                    ' Each thread gets its own copy of the stage index. LsTempIndex still holds
-                    ' the stage last started.
-                    LsTempIndex = i
                     MyBool.Add(False)
+                    ' Each thread gets its own copy of the stage index.
                     Dim iStage As Integer = i
                     Mythread.Add(New System.Threading.Thread(Sub() CalculateStageSettlement(GlobalSettlements3D.StageSettl(iStage), GlobalSettlements3D.StageSettl(iStage).StageNumber, Project3D)))
                     j += 1
@@ -730,15 +727,6 @@ Module MOD_SettlementSegment
                 StageSettl(i).MinDVshow = MinDV
             Next
             GlobalSettlementMaxMin.MaxDHshow = Math.Max(GlobalSettlementMaxMin.MaxDHshow, MaxDH)
-
-        End Sub
-        Public Shared Sub CalculateStageSettlementSimple()
-            With GlobalSettlements3D
-                CalculateStageSettlement(.StageSettl(LsTempIndex),
-                                         GlobalSettlements3D.StageSettl(LsTempIndex).StageNumber,
-                                         Project3D)
-            End With
-            System.Windows.Forms.Application.DoEvents()
 
         End Sub
         ''' <summary>
