@@ -18,7 +18,6 @@ Partial Module MOD_SlopeActivePassive
 		Inherits SlidingSurface
 		Function GenerateReasonableTrialSurface(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef XL As Double, ByRef XR As Double, ByRef S As SurfaceLine, ByRef nP As Integer, ByRef DR_Side As Integer, ByRef tempUserCode As General_SoilCode, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef SLS As SlopeSearch, ByRef OptAllowTensionCrack As Boolean, ByRef P3 As Project3D_Deep) As Boolean
 			Dim Xground(), Zground() As Double
-			Dim j As Integer
 			' Any runtime error jumps to the end with the result still False, and S may then hold
 			' a partly built surface.
 			On Error GoTo ErrorHandler
@@ -59,8 +58,7 @@ Partial Module MOD_SlopeActivePassive
 			Dim circleX As Double = ((XR ^ 2 - 2 * R * z3(nP) + z3(nP) ^ 2) - (XL ^ 2 - 2 * R * z3(0) + z3(0) ^ 2)) /
 									(2 * (XR - XL))
 			Dim circleR As Double = Math.Sqrt((circleX - XL) ^ 2 + (R - z3(0)) ^ 2)
-			j = nP
-			Dim temp As Double = Math.Abs(CDbl(Ygsurf(j) - Ygsurf(0)))
+			Dim temp As Double = Math.Abs(CDbl(Ygsurf(nP) - Ygsurf(0)))
 			For i = 1 To nP - 1
 				' Subtracting the root from R takes the lower half of the circle. The root stays
 				' real because no x between XL and XR is horizontally farther from circleX than an
@@ -244,7 +242,6 @@ ErrorHandler:
 		Function GenerateReasonableTrialCompositeSurfaceCore(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef XL As Double, ByRef XR As Double, ByRef S As SurfaceLine, ByRef nP As Integer, ByRef DR_Side As Integer, ByRef tempUserCode As General_SoilCode, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef SLS As SlopeSearch, ByRef OptAllowTensionCrack As Boolean, ByRef P3 As Project3D_Deep,
 														   Optional ByRef linearFraction As Double = 0.7) As Boolean
 			Dim Xground(), Zground() As Double
-			Dim j As Integer
 			On Error GoTo ErrorHandler
 			GenerateReasonableTrialCompositeSurfaceCore = False
 			Dim XtempS(nP), z3(nP) As Double
@@ -288,8 +285,7 @@ ErrorHandler:
 				' are no interior points.
 				LinearZ = (z3(0) + z3(nP)) / 2
 			End If
-			j = nP
-			Dim temp As Double = Math.Abs(CDbl(Ygsurf(j) - Ygsurf(0)))
+			Dim temp As Double = Math.Abs(CDbl(Ygsurf(nP) - Ygsurf(0)))
 			Dim lineFraction As Double
 			' The straight part always starts at index 0, the left end, whatever DR_Side is. It
 			' ends at the arc height LinearZ, so the straight and curved parts meet without a
