@@ -198,7 +198,7 @@ ExitPoint:
             Dim tempUB As Integer
             If DR_SIDE <= 0 Then
                 WettedDepth = Y_SurfaceNoWalls(MyW.X + MyW.RES.W, ST)
-                SurfaceElevAtWallRight = Y_SurfaceNoWalls(MyW.X + MyW.RES.W, ST)
+                SurfaceElevAtWallRight = WettedDepth
                 RightBoundaryP = MyW.Nd
             Else
                 'The level of ST.GS and the level of the wall bottom is the same for all the walls in that stage condition no need to cycle on the walls to find it
