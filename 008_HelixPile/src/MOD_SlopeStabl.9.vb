@@ -381,7 +381,6 @@ ApplyLoadFactor:
         Dim Ymin As Double
         Dim Ymax As Double
         Dim CheckS As Boolean = False
-        Dim mn1 As Double
 
         'Set Limits ==================================================================
         If SL.L3D_Type = 0 Then
