@@ -348,16 +348,14 @@ skipSN2:
                             Else
                                 For j1 = 0 To MyDSnail.GetUpperBound(0)
                                     For k1 = 0 To S.Slices.GetUpperBound(0)
-                                        ' Together with the next test, this requires Xs1 < X <=
-                                        ' Xs2, so a facing point lying exactly on a shared slice
-                                        ' boundary goes to the left slice.
-                                        If (MyDSnail(j1).X <= S.Slices(k1).Xs2) And (MyDSnail(j1).X >= S.Slices(k1).Xs1) Then
-                                            If MyDSnail(j1).X <= S.Slices(k1).Xs2 And MyDSnail(j1).X > S.Slices(k1).Xs1 Then
-                                                angleN = -Slices(k1).an
-                                                F = DS.SoilNailFacings(I).BM_CheckXX(MyN).VcapX
-                                                S.Slices(k1).Force_GenerateMomentsForcesToSlices(F, MyDSnail(j1).X, MyDSnail(j1).Y, angleN, DR_Side, False)
-                                                GoTo skipSN3
-                                            End If
+                                        ' This requires Xs1 < X <= Xs2, so a facing point lying
+                                        ' exactly on a shared slice boundary goes to the left
+                                        ' slice.
+                                        If MyDSnail(j1).X <= S.Slices(k1).Xs2 And MyDSnail(j1).X > S.Slices(k1).Xs1 Then
+                                            angleN = -Slices(k1).an
+                                            F = DS.SoilNailFacings(I).BM_CheckXX(MyN).VcapX
+                                            S.Slices(k1).Force_GenerateMomentsForcesToSlices(F, MyDSnail(j1).X, MyDSnail(j1).Y, angleN, DR_Side, False)
+                                            GoTo skipSN3
                                         End If
                                     Next k1
 skipSN3:
