@@ -208,11 +208,9 @@ Partial Module MOD_SlopeStabl
 
             'set the position breaking analysis shear analysis for traditional tiebacks
 LL0:
-            ' Mymin is recomputed only while bFacing is False. Otherwise it keeps the 0 or 1 set
-            ' before the slice search. Any hit found by the slice search clears bFacing.
-            If Not bFacing Then
-                Mymin = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, bFacing, DS.MyInfo, iIntNail, TB)
-            End If
+            ' Every hit found by the slice search clears bFacing before reaching here, so Mymin
+            ' is always recomputed and the 0 or 1 set before the slice search is replaced.
+            Mymin = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, bFacing, DS.MyInfo, iIntNail, TB)
 LL1:
             CAP_SoilNail_GEO = Mymin
             Exit Function
