@@ -4,8 +4,8 @@
 # the list is built and its error count printed. Unset, every project is gated.
 set -u
 cd "$(dirname "$0")"
-PROJECTS="001_CBIOS4NET/CBIOS4NET.csproj 002_correlationControl/correlationControl.csproj
- 003_MitaRen/MitaRen.csproj $(ls stubs/*/*.csproj) 008_HelixPile/src/HelixPile.vbproj"
+PROJECTS="CBIOS4NET/CBIOS4NET.csproj correlationControl/correlationControl.csproj
+ MitaRen/MitaRen.csproj $(ls stubs/*/*.csproj) HelixPile/src/HelixPile.vbproj"
 TESTS=$(ls tests/*/*.??proj 2>/dev/null)
 GATED=${GATED:-$PROJECTS $TESTS}
 export MONO_IOMAP=all

@@ -1,4 +1,4 @@
-// Stand-in for netDxf.Entities: the drawing entities 008 creates or reads (lines, polylines,
+// Stand-in for netDxf.Entities: the drawing entities HelixPile creates or reads (lines, polylines,
 // circles, arcs, texts, points, block inserts with attributes, solid hatches, linear/aligned/
 // angular dimensions and paper viewports) with their common properties.
 using System.Collections.Generic;
@@ -103,7 +103,7 @@ namespace netDxf.Entities
         static double Norm(double a) { a %= 360; return a < 0 ? a + 360 : a; }
     }
 
-    /// <summary>Text alignments; the ordinal values are what 008 stores (10 bottom-centre, 11 bottom-right).</summary>
+    /// <summary>Text alignments; the ordinal values are what HelixPile stores (10 bottom-centre, 11 bottom-right).</summary>
     public enum TextAlignment
     {
         TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight,

@@ -1,5 +1,5 @@
 // Stand-in for netDxf's document model: vectors, colours, line weights, tables (layers, line
-// types, dimension styles, the active viewport), blocks and layouts, as 008's DXF import/export
+// types, dimension styles, the active viewport), blocks and layouts, as HelixPile's DXF import/export
 // (netDXF_IO.vb, netDXF_IO_DX.vb, classDrawingUI.vb, MOD_CadMapperRoads.vb) uses them.
 using System;
 using System.Collections;

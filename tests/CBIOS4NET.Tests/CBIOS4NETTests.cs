@@ -1,4 +1,4 @@
-// Tests of 001_CBIOS4NET through its own code, called as 008's ProtectionHelper calls it, on a
+// Tests of CBIOS4NET through its own code, called as HelixPile's ProtectionHelper calls it, on a
 // machine with no box attached and no box server on the network: the licence check must refuse.
 using CBIOS4NET;
 using Xunit;

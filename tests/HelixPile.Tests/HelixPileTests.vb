@@ -1,4 +1,4 @@
-' Tests of 008_HelixPile through its own code: one test per job (project file, new project and its
+' Tests of HelixPile through its own code: one test per job (project file, new project and its
 ' analysis, SPT estimate, CFA pile friction, p-y curve, plate settlement, pile-cap punching with its
 ' calculation report), then the rules and error paths these rest on.
 Imports System.ComponentModel

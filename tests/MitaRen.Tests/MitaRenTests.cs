@@ -1,4 +1,4 @@
-// Tests of 003_MitaRen through its own code: the project model written to XML and read back,
+// Tests of MitaRen through its own code: the project model written to XML and read back,
 // and a terrain triangulated.
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-// Tests of 002_correlationControl through its own code: a value is picked on a correlation curve
+// Tests of correlationControl through its own code: a value is picked on a correlation curve
 // as the soil estimator forms let a user do it (type Y, press Enter; or hover the graph), and the
 // diagram image that its copy, save and print buttons take.
 using System.Drawing;

@@ -22,6 +22,6 @@ namespace ValriLix
 
 namespace ValriLix
 {
-    /// <summary>Base of the classes that hand a triangulation its points (008's NodeProvider).</summary>
+    /// <summary>Base of the classes that hand a triangulation its points (HelixPile's NodeProvider).</summary>
     public abstract class VertexProvider { }
 }
