@@ -1,4 +1,0 @@
-Partial Class SoilData
-    Inherits System.Windows.Forms.Form
-
-End Class
