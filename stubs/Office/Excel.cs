@@ -1,7 +1,7 @@
 // Stands in for Microsoft.Office.Interop.Excel (Excel driven by automation): the members that
-// MOD_ImportDingo.13.vb calls late-bound on CreateObject("Excel.Application"), reading an .xlsx
-// through ClosedXML as Excel would read it (sheets by 1-based position, UsedRange, Range.Value),
-// and the DataTable type that MOD_ImportDingo.7.vb names.
+// MOD_ImportDingo.ExcelImport.vb calls late-bound on CreateObject("Excel.Application"), reading an
+// .xlsx through ClosedXML as Excel would read it (sheets by 1-based position, UsedRange,
+// Range.Value), and the DataTable type that MOD_ImportDingo.SecondaryCodeAdjustment.vb names.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -10,7 +10,7 @@ using ClosedXML.Excel;
 
 namespace Microsoft.Office.Interop.Excel
 {
-    /// <summary>A table read row by row, as MOD_ImportDingo.7.vb reads it.</summary>
+    /// <summary>A table read row by row, as MOD_ImportDingo.SecondaryCodeAdjustment.vb reads it.</summary>
     public interface DataTable { System.Data.DataRowCollection Rows { get; } }
 
     /// <summary>The Excel program. VB's CreateObject("Excel.Application") finds it by its ProgId.</summary>

@@ -1,8 +1,9 @@
 // Stands in for Microsoft.Office.Interop.Word (Word driven by automation): only the members that
-// HelixPile calls, typed in Reports.vb and late-bound by name in Reports.2.vb. A document keeps
-// its text as paragraphs of runs (font, size, bold, italic), page breaks, simple tables and a
-// page header; InsertFile reads RTF (or plain text) into it, SaveAs writes it back as RTF for
-// .rtf/.doc names (Word reads RTF under either name) and as plain text for any other name.
+// HelixPile calls, typed in Reports.vb and late-bound by name in Reports.WordExportQuickSummary.vb.
+// A document keeps its text as paragraphs of runs (font, size, bold, italic), page breaks,
+// simple tables and a page header; InsertFile reads RTF (or plain text) into it, SaveAs writes it
+// back as RTF for .rtf/.doc names (Word reads RTF under either name) and as plain text for any
+// other name.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -92,7 +93,7 @@ namespace Microsoft.Office.Interop.Word
         public object Selection => new WSelection(this);
     }
 
-    /// <summary>What a pane and a selection share: Reports.2.vb reads Paragraphs through the pane's type from the selection.</summary>
+    /// <summary>What a pane and a selection share: Reports.WordExportQuickSummary.vb reads Paragraphs through the pane's type from the selection.</summary>
     internal abstract class PaneOrSelection
     {
         internal readonly Window W;
@@ -170,7 +171,7 @@ namespace Microsoft.Office.Interop.Word
         public WdRowHeightRule HeightRule { get => 0; set => t.AutoHeight = value == WdRowHeightRule.wdRowHeightAuto; }
     }
 
-    // Constants passed to Word through late binding (Reports.2.vb); values as Word documents them.
+    // Constants passed to Word through late binding (Reports.WordExportQuickSummary.vb); values as Word documents them.
     public enum WdFieldType { wdFieldNumPages = 26, wdFieldPage = 33 }
     public enum WdSeekView { wdSeekCurrentPageHeader = 9 }
     public enum WdParagraphAlignment { wdAlignParagraphRight = 2 }
