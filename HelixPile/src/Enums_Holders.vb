@@ -1,4 +1,4 @@
-' Enumerations and enum-holding containers that the code names but the first commit does not declare.
+' Enumerations, and the modules and classes that hold them.
 ' Values follow the code where it fixes them (saved integers, Select Case on numbers, comments); otherwise
 ' members keep the order in which the code first lists them, from 0.
 Public Module [Enum]
