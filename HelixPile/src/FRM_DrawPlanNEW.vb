@@ -133,16 +133,16 @@ Public Class FRM_DrawPlanNew
         Catch : End Try
     End Sub
     Private Sub FRM_DrawPlan_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
-        Call DrawRoutines123()
+        Call DrawBuffered()
     End Sub
     Private Sub TLB_Zoom_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         TrackCommand = 1
         ' Zoom buttons scale by 1.25 in each direction. 10 becomes 12.5, and zooming out divides
         ' it back to 10.
         SCLP = SCLP * 1.25
-        Call DrawRoutines123()
+        Call DrawBuffered()
     End Sub
-    Private Sub DrawRoutines123()
+    Private Sub DrawBuffered()
         ' The plot area leaves margins on all sides. For a 638 x 465 control this gives 638 - 60 -
         ' 40 = 538 by 465 - 60 - 40 = 365 pixels.
         MyWidth = Me.Width - MyXo - MyXsp
@@ -196,12 +196,12 @@ Public Class FRM_DrawPlanNew
     Private Sub TLB_Zoom_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         TrackCommand = 1
         SCLP = SCLP * 1.25
-        Call DrawRoutines123()
+        Call DrawBuffered()
     End Sub
     Private Sub BTN_ZoomOut_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         TrackCommand = 2
         SCLP = SCLP / 1.25
-        Call DrawRoutines123()
+        Call DrawBuffered()
     End Sub
     Private Sub TLB_Move_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
@@ -215,11 +215,11 @@ Public Class FRM_DrawPlanNew
                 TrackCommand = 1
                 ' Each wheel notch scales by 1.1; the sign of Delta gives the direction.
                 SCLP = SCLP * 1.1
-                Call DrawRoutines123()
+                Call DrawBuffered()
             ElseIf Val_Renamed < 0 Then
                 TrackCommand = 2
                 SCLP = SCLP / 1.1
-                Call DrawRoutines123()
+                Call DrawBuffered()
             End If
         Catch ex As Exception
 
@@ -244,7 +244,7 @@ Public Class FRM_DrawPlanNew
             MyXc = myG.Xmin + (X - MyXo) / SCLP
             MyYc = myG.Ymax - (Y - MyYo) / SCLP
 
-            Call DrawRoutines123()
+            Call DrawBuffered()
         End If
         MouseCur.X = e.X
         MouseCur.Y = e.Y
@@ -391,7 +391,7 @@ Public Class FRM_DrawPlanNew
             WhatCalledMe = "1: FormMain_New.vb . Me.MouseRollerDrag"
             MyXc += DX
             MyYc += DY
-            DrawRoutines123()
+            DrawBuffered()
             Return
         End If
 
@@ -432,7 +432,7 @@ Public Class FRM_DrawPlanNew
             PictureBox1.Top = e.Y
 
         End If
-        If REDRAW = True Then Call DrawRoutines123()
+        If REDRAW = True Then Call DrawBuffered()
     End Sub
     Private Sub Me_MouseDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDoubleClick
 
@@ -518,7 +518,7 @@ Public Class FRM_DrawPlanNew
             GoTo NOCOMMAND
         End If
         MTXT_Command.Text = ""
-        Call DrawRoutines123()
+        Call DrawBuffered()
 
         GoTo UPDATECOMMAND
 NOCOMMAND:
@@ -543,7 +543,7 @@ UPDATECOMMAND:
 
     Private Sub TSB_Letters_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            Call DrawRoutines123()
+            Call DrawBuffered()
         Catch ex As Exception
 
         End Try
@@ -865,7 +865,7 @@ UPDATECOMMAND:
             Catch : End Try
         End If
         ' In the plan view the count is never negative here, so every call redraws.
-        If DetectedItemChanged >= 0 Then Call DrawRoutines123()
+        If DetectedItemChanged >= 0 Then Call DrawBuffered()
         NEWSTR = NEWSTR & TempSS
         ' The panel is never set to an empty string; an empty result shows a single space.
         If NEWSTR = "" Then NEWSTR = " "
@@ -1041,7 +1041,7 @@ UPDATECOMMAND:
         Me.Refresh()
     End Sub
     Public Sub UpdateDrawing()
-        Call DrawRoutines123()
+        Call DrawBuffered()
     End Sub
     Private Function UpdateDetectedItems(ByRef valNode3D() As Int32, ByRef valDETstr3D() As Int32, ByRef valDETwales3D() As Int32, ByRef valDETanch3D() As Int32, ByRef SelectedItemChanged As Boolean, ByRef tempSS As String, ByRef valDETwallperimeter3D() As Int32, ByRef ValDetectCaps As List(Of Integer)) As Integer
 

@@ -59,7 +59,7 @@ Partial Public Class FormMainNew
         End If
         '' fim adicionei A 3 04 2010
 
-        DrawRoutines123()
+        DrawBuffered()
 
     End Sub
 
@@ -83,14 +83,14 @@ Partial Public Class FormMainNew
         MTXT_Command.Top = Me.StatusStrip1.Top + 3
         MTXT_Command.Width = Me.Width - 25
 
-        DrawRoutines123()
+        DrawBuffered()
     End Sub
 #End Region
 
 
 #Region "DRAWING ROUTINES"
 
-    Private Sub DrawRoutines123()
+    Private Sub DrawBuffered()
 
         currentContext = BufferedGraphicsManager.Current
         ' Each draw goes into an off-screen buffer over the display rectangle, and Render below

@@ -891,7 +891,7 @@ Stopp2:
 
 
                             ClickIs = 0
-                            DrawRoutines123()
+                            DrawBuffered()
                             DeepCommandManager.ResetAllCommand()
                             UpdateLayers = True
                             UpdateTreeAll = False
@@ -966,7 +966,7 @@ Liberi:
         ' Every Enter path that reaches here clears the box, including unknown commands.
         MTXT_Command.Text = ""
 
-        DrawRoutines123()
+        DrawBuffered()
 
         If moveNow Then
             Me.ParentForm.Invalidate()

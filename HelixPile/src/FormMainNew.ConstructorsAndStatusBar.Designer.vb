@@ -128,7 +128,7 @@ Partial Class FormMainNew
         Gen_AllDeact.Text = Gen_Deact.Text
         PassLanguageToMenus()
         Try
-            DrawRoutines123()
+            DrawBuffered()
             Me.Show()
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.OkOnly, "ERROR DRAWING THE DIALOG")

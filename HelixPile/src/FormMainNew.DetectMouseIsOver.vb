@@ -52,7 +52,7 @@ Partial Public Class FormMainNew
         If ResetClicks = True Then
             ClickIs = -1
             ResetClicks = False
-            DrawRoutines123()
+            DrawBuffered()
         End If
         ' Any exception jumps past ENDOBJ, so the status bar keeps its old text. The click flags
         ' at the end are still cleared.
@@ -418,7 +418,7 @@ Partial Public Class FormMainNew
                                                         UpdateTreeItem = 1
                                                         UserDoubleClick = False
                                                         Me.ParentForm.Invalidate()
-                                                        DrawRoutines123()
+                                                        DrawBuffered()
                                                         GoTo ENDOBJ
                                                     End If
 

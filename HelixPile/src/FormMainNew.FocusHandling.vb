@@ -13,7 +13,7 @@ Partial Public Class FormMainNew
     Sub GetMyFocus(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         WhatCalledMe = "1: FormMain_New.vb . Me.GotFocus"
         Try
-            Call DrawRoutines123()
+            Call DrawBuffered()
         Catch ex As Exception
 
         End Try

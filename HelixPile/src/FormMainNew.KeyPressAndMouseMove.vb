@@ -80,7 +80,7 @@ Partial Public Class FormMainNew
                             End Try
                             ExamineAllLinks(nDesignSection, Project3D.DesignSections)
                             ClickIs = 0
-                            DrawRoutines123()
+                            DrawBuffered()
                         End If
                     End If
                 ElseIf DeepCommandManager.IsActive("PushAddPointLoad") = True Then
@@ -135,7 +135,7 @@ Partial Public Class FormMainNew
         ' Both Escape and Enter clear the command box and redraw.
         If i = 27 Or i = 13 Then
             Me.MTXT_Command.Text = ""
-            DrawRoutines123()
+            DrawBuffered()
         End If
 
 
@@ -216,34 +216,34 @@ Partial Public Class FormMainNew
             ' tools redraw only after a first point is set (ClickIs > 0).
             If DeepCommandManager.IsActive("PushExcavate") = True Then
 
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushBackfill") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushDrawWater") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushDrawWaterPorePressureLine") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushDrawCustomLayer") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushDrawCustomSlope") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddSoilNailingFace") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddMSEWall") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddSlopeCenter") = True Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddSoilNailGroup") = True AndAlso ClickIs > 0 Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddSoilReinforcement") = True AndAlso ClickIs > 0 Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddSoilReinforcementGroup") = True AndAlso ClickIs > 0 Then
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushAddMSEWall") = True AndAlso ClickIs > 0 Then
-                DrawRoutines123()
+                DrawBuffered()
 
             ElseIf BB Then
-                DrawRoutines123()
+                DrawBuffered()
 
             End If
             ' Focus is kept on the command box so typed coordinates reach Key_Press.

@@ -150,7 +150,7 @@ Partial Public Class FormMainNew
     ''' <summary>After a menu command: links are rechecked, the view redrawn and the main window updated.</summary>
     Private Sub MenuCommandDone(ByVal ParentDS As Integer)
         ExamineAllLinks(ParentDS, MOD_3D_Project.Project3D.DesignSections)
-        DrawRoutines123()
+        DrawBuffered()
         UpdateGenTreeNow = True
         Me.ParentForm?.Invalidate()
     End Sub
@@ -196,7 +196,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
         UpdateGenTreeNow = True
         UpdateTreeAll = True
         Me.ParentForm.Invalidate()
@@ -245,7 +245,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
         UpdateGenTreeNow = True
         UpdateTreeAll = True
         Me.ParentForm.Invalidate()
@@ -268,7 +268,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
 
         Me.ParentForm.Invalidate()
         Return CommandVal
@@ -290,7 +290,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
         Me.ParentForm.Invalidate()
         Return CommandVal
     End Function
@@ -311,7 +311,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
 
         Me.ParentForm.Invalidate()
         Return CommandVal
@@ -332,7 +332,7 @@ Partial Public Class FormMainNew
         CurrentItemType = -1
         CurrentItemIndex = -1
 
-        DrawRoutines123()
+        DrawBuffered()
 
         Me.ParentForm.Invalidate()
         Return CommandVal
@@ -634,7 +634,7 @@ Partial Public Class FormMainNew
 
 #Region "AUTOMATED ROUTINES"
     Public Sub UpdateDrawing()
-        DrawRoutines123()
+        DrawBuffered()
     End Sub
     Private Sub ExamineResultConditionsAndItems(ByRef nDES As Integer, ByRef nW As Integer, ByRef iST As Integer, ByVal SenderText As String)
         Try

@@ -301,7 +301,7 @@ Partial Public Class FormMainNew
                 YmaxUser = YmaxUser - YminUser
                 project3D.DesignSections(j).Myinfo.Top += YmaxUser
                 project3D.DesignSections(j).Myinfo.Bottom += YmaxUser
-                DrawRoutines123()
+                DrawBuffered()
             ElseIf DeepCommandManager.IsActive("PushSplit") AndAlso ButtonIsLeft Then
                 '---------------added -----start
                 nLines = Detect_StageLine(project3D.DesignSections(myPileWall).Stages(nStageDraw), LineSplit)
@@ -887,7 +887,7 @@ CC15:
             Me.Parent.Invalidate()
         End If
         ' The view is redrawn on every click, even when nothing changed.
-        DrawRoutines123()
+        DrawBuffered()
     End Sub
 
 End Class

@@ -185,7 +185,7 @@ aa:
                     ' cleared first.
                     If (Object_Dragging = True) Then
                         Object_Dragging = False
-                        DrawRoutines123()
+                        DrawBuffered()
                     End If
 
                     ' Minus one marks "nothing selected". The guard above then makes a later
