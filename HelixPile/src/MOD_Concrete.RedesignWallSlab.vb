@@ -178,7 +178,6 @@ Iterate1:
                         End If
                     End If
                 Next J
-                'BD-#20
                 'Increase the thickness of the slab/wall
                 If Not CState And IncreaseThickness Then
                     ' The section is thickened by DSslab and the whole search reruns until a
@@ -189,7 +188,6 @@ Iterate1:
                         GoTo Iterate1
                     End If
                 End If
-                'END BD-#20
 
 
                 If CState Then
@@ -206,7 +204,6 @@ Iterate1:
             ' design there, and convert back.
             If MyI.UnitSystem >= enuUnitSystem.Metric Then
                 Dim UnitC As ModMain.UnitConversion
-                'BD-#20
                 UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(MyI.UnitSystem - 1), ModMain.UnitConvert(0))
                 ' The thickness step and limit are converted so they match Sdum.H after
                 ' ModifyUnits.
@@ -304,7 +301,6 @@ Iterate:
                     End If
                 Next J
 
-                'BD-#20
                 'Increase the thickness of the slab/wall
                 If Not CState And IncreaseThickness Then
                     If Sdum.H < DmaxNew Then
@@ -312,7 +308,6 @@ Iterate:
                         GoTo Iterate
                     End If
                 End If
-                'END BD-#20
 
                 Try
                     ' Sdum is converted back to the project's units before a passing layout is
@@ -480,7 +475,6 @@ Iterate1:
                     End If
                 Next J
 
-                'BD-#20
                 'Increase the thickness of the slab/wall
                 If Not CState And IncreaseThickness Then
                     If Sdum.H < Dmax Then
@@ -488,7 +482,6 @@ Iterate1:
                         GoTo Iterate1
                     End If
                 End If
-                'END BD-#20
                 If CState Then
                     If Warns(Ibest) Then MsgBox("Minimum reinforcement for 4/3 max moment Controls" & vbCrLf & "Minimum required top reinforcement.", MsgBoxStyle.OkOnly, ModMain.MyProgName & ": Note")
                     Sdum.Copy(S)
@@ -500,7 +493,6 @@ Iterate1:
             If MyI.UnitSystem >= enuUnitSystem.Metric Then
                 Dim UnitC As ModMain.UnitConversion
                 Dim MyIU As MODprojectInfo.ProjectInformation
-                'BD-#20
                 UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(MyI.UnitSystem - 1), ModMain.UnitConvert(0))
                 MODprojectInfo.ResetProjectInfo(MyIU, 1)
                 Dim DSslabNew As Double = DSslab * UnitC.Dx
@@ -587,7 +579,6 @@ Iterate:
                     End If
                 Next J
 
-                'BD-#20
                 'Increase the thickness of the slab/wall
                 If Not CState And IncreaseThickness Then
                     If Sdum.H < DmaxNew Then
@@ -595,7 +586,6 @@ Iterate:
                         GoTo Iterate
                     End If
                 End If
-                'END BD-#20
 
                 Try
                     UnitC = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))

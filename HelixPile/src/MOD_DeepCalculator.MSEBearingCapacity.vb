@@ -28,7 +28,7 @@ Imports System.Drawing
 Partial Module MOD_DeepCalculator
     Partial Public Class DeepCalculatorSimple
 
-#Region "2026 Update"
+#Region "MSE bearing capacity"
 
         ''' <summary>
         ''' Returns the MSE bearing safety factor, qu over the peak base stress. It returns -1 when

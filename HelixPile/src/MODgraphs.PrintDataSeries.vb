@@ -3,7 +3,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 Partial Module MODgraphs
-#Region "Part14: Print plot of one data series"
+#Region "Print plot of one data series"
 
     ''' <summary>
     ''' Prints the points at indexes 0 to nData, so Xval and Yval need at least nData + 1 elements.
