@@ -217,18 +217,19 @@ Module MOD_ConcreteCode
             MyC(i) = New ConcreteCode(i, N(i), T(i))
         Next
         ' National annexes with αcc = 0.85 (DE, IT, BE, FI, UK, SG); Germany allows cotθ up to 3.0.
-        For Each i As Integer In {2, 6, 9, 12, 15, 22, 31}
+        For Each i As Integer In {RCsolver.Code_EC2_German, RCsolver.Code_EC2_Italian, RCsolver.Code_EC2_Belgium, RCsolver.Code_EC2_Finish,
+                                  RCsolver.Code_EC8_Italian, RCsolver.Code_EC2_UK, RCsolver.Code_EC2_SINGAPORE}
             MyC(i).acc = 0.85 : MyC(i).accBending = 0.85
         Next
-        MyC(2).cot_th = 3.0
+        MyC(RCsolver.Code_EC2_German).cot_th = 3.0
         ' GB 50010: γc = 1.4 (γs by bar grade, Return_gammaSteel), εsu = 0.01, loads 1.2 G + 1.4 Q.
-        MyC(24).gConc = 1.4 : MyC(24).gSteel = 1.1 : MyC(24).FS_Dead = 1.2 : MyC(24).FS_Live = 1.4
+        MyC(RCsolver.Code_CN).gConc = 1.4 : MyC(RCsolver.Code_CN).gSteel = 1.1 : MyC(RCsolver.Code_CN).FS_Dead = 1.2 : MyC(RCsolver.Code_CN).FS_Live = 1.4
         ' IS 456: 0.67 fck / γm, loads 1.5 (D + L).
-        MyC(28).acc = 0.67 : MyC(28).accBending = 0.67 : MyC(28).FS_Dead = 1.5
+        MyC(RCsolver.Code_IS456_2000).acc = 0.67 : MyC(RCsolver.Code_IS456_2000).accBending = 0.67 : MyC(RCsolver.Code_IS456_2000).FS_Dead = 1.5
         ' AREMA 2015 load factor design: φ flexure 0.9, shear 0.85, tied 0.7; 1.4 D + 2.33 (L + I).
-        MyC(27).Fa = 0.7 : MyC(27).Fv = 0.85 : MyC(27).FS_Dead = 1.4 : MyC(27).FS_Live = 2.33
+        MyC(RCsolver.Code_AREMA_2015).Fa = 0.7 : MyC(RCsolver.Code_AREMA_2015).Fv = 0.85 : MyC(RCsolver.Code_AREMA_2015).FS_Dead = 1.4 : MyC(RCsolver.Code_AREMA_2015).FS_Live = 2.33
         ' AREMA 2021 allowable stress design: 0.4 f'c in compression and flexure, service loads.
-        With MyC(30)
+        With MyC(RCsolver.CODE_AREMA_2021)
             .IsAllowable = True : .acc = 1.0 : .accBending = 1.0
             .Fa = 0.4 : .FaSpriral = 0.4 : .Fb = 0.4 : .Ft = 0.4 : .Fv = 0.4 : .FS_Dead = 1.0 : .FS_Live = 1.0
         End With
