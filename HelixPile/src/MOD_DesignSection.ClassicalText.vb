@@ -8,9 +8,9 @@ Partial Module MOD_DesignSection
     Public Function GET_ClassicalAssumptions(ByRef ST As Stage, ByVal Sep As String) As String
         Dim s As String = "Classic Assumptions:"
         Select Case ST.UndrainedAnalysis
-            Case 0 : s &= " -Drained"
-            Case 1 : s &= " -Undrained"
-            Case 2 : s &= " -Undr par."
+            Case DeepEx.UndrainedAnalysisMethod.Alpha : s &= " -Drained"
+            Case DeepEx.UndrainedAnalysisMethod.Phi_Equals_Zero : s &= " -Undrained"
+            Case DeepEx.UndrainedAnalysisMethod.Undrained_Vars : s &= " -Undr par."
         End Select
         Dim s3 As String = ""
         If ST.Drive_Ka Then s3 = "Ka"

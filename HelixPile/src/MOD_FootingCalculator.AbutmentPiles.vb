@@ -52,7 +52,7 @@ Partial Module MOD_FootingCalculator
                 Dim F As New MOD_Footings.Footing(False)
                 F.Name = "Abutment pile " & HP.Name
                 F.RedimStages(MyN, False)
-                F.Shape = 0
+                F.Shape = MOD_Footings.Footing.Shape_Rect
                 F.Bx = D : F.By = D : F.Dx = D / 10 : F.Dy = D / 10 : F.nMin = 2 : F.Dyw = 1
                 F.x = HP.X : F.y = HP.Y
                 F.z = HP.Z - 2.0# / 3.0# * L * Abs(Sin(HP.Angle * PI / 180))

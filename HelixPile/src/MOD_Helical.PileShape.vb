@@ -15,11 +15,10 @@ Partial Module MOD_Helical
                 ElseIf Li.Count > 0 Then
                     Dim s As Object = MOD_3D_Project.NonHelicalSections(Li(0).NonHelicalIndex)
                     If TypeOf s Is SteelVarSec Then
-                        ' SteelBeam.Type: 0 I/H, 1 circular pipe, 2 square hollow.
                         Select Case CType(s, SteelVarSec).steelbeam.Type
-                            Case 0 : Return MOD_Pile.PILESHAPETYPE_H_PILE
-                            Case 1 : Return MOD_Pile.PILESHAPETYPE_Pipe_Pile
-                            Case 2 : Return MOD_Pile.PILESHAPETYPE_HSS
+                            Case SteelBeam_Type_Beam : Return MOD_Pile.PILESHAPETYPE_H_PILE
+                            Case SteelBeam_Type_Pipe : Return MOD_Pile.PILESHAPETYPE_Pipe_Pile
+                            Case SteelBeam_Type_HS : Return MOD_Pile.PILESHAPETYPE_HSS
                         End Select
                     End If
                 End If

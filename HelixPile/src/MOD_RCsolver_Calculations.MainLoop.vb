@@ -42,7 +42,7 @@ Partial Module MOD_RCsolver_Calculations
 
             ' Every element gets its library section copied, with Fcd and Fyd of the code.
             For Each CE As ConcreteElement In EB.Concat(EC)
-                If (CE.Type = 0 AndAlso SB.Length > 0) OrElse (CE.Type = 1 AndAlso SC.Length > 0) Then Pass_Sections_used_to_Elements(CE, MyGeneralInfo)
+                If (CE.Type = ENUM_BEAM_ELEMENT AndAlso SB.Length > 0) OrElse (CE.Type = ENUM_COLUMN_ELEMENT AndAlso SC.Length > 0) Then Pass_Sections_used_to_Elements(CE, MyGeneralInfo)
             Next
 
             If Problem_Type = problem_Type_Frame AndAlso Joints IsNot Nothing Then
