@@ -15,12 +15,12 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim k As Integer = Math.Min(iST, LL.Load.Count - 1)
                 If k < 0 OrElse Not LL.IsActive(k) Then Continue For
                 Dim DIR As Double
-                Select Case CInt(LL.ForceType)
+                Select Case LL.ForceType
                     Case APPLIED_LOAD_FORCE.Normal_q1, APPLIED_LOAD_FORCE.Normal_Torsion_Mx1 : DIR = POS_DIRZ
                     Case APPLIED_LOAD_FORCE.Normal_q2, APPLIED_LOAD_FORCE.Tangent_Torsion_Mz1 : DIR = POS_DIRY
                     Case Else : DIR = POS_DIRX
                 End Select
-                P.slab.addSlabLoad(CInt(LL.ForceType), LL.ReturnDesignLoadQ1(k, tempUserCode, DIR), LL.ReturnDesignLoadQ2(k, tempUserCode, DIR),
+                P.slab.addSlabLoad(LL.ForceType, LL.ReturnDesignLoadQ1(k, tempUserCode, DIR), LL.ReturnDesignLoadQ2(k, tempUserCode, DIR),
                                    LL.x1, LL.y1, LL.x2, LL.y2, False, 0)
             Next
         End Sub
