@@ -133,7 +133,7 @@ Partial Module MOD_DeepCommandCenter
                     'Insert Path Beam 
                     MySn.ConnectionTypeStart = eItemType.Manhole
                     MySn.ConnectStartItemTag = ItemTagConnectList(0)
-                    MySn.Type = HiLoN
+                    MySn.Type = ColumnElementType
                     MySn.StartNode.X = x(0)
                     ' The start Z comes from the support, not from the drawn y(0).
                     MySn.StartNode.Z = MySup.Z
@@ -162,7 +162,7 @@ Partial Module MOD_DeepCommandCenter
                             MySn.EndNode.X = x(0)
                         End If
                     End If
-                    MySn.Type = HiLoN
+                    MySn.Type = ColumnElementType
                     MySn.EndNode.Z = MySup.Z
                     ' Lfree is the full start-to-end length, taken after the vertical choice so it
                     ' uses the final end node.

@@ -3,5 +3,5 @@ Partial Module MOD_DeepCommandCenter
     ''' Support-element type of a column drawn between two manholes or piles: it carries the axial
     ''' load between its ends as a strut does (SupportElement.Type_Strut).
     ''' </summary>
-    Private Const HiLoN As Integer = SupportElement.Type_Strut
+    Private Const ColumnElementType As Integer = SupportElement.Type_Strut
 End Module
