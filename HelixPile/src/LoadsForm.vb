@@ -17,8 +17,8 @@ Public Class LoadsForm
         Public Shared ReadOnly Elevation As New Word(ReasonChoices.Item_Elevation)
         ''' <summary>The initial (stage 0) water level, which the water handler sets as side 2.</summary>
         Public Shared ReadOnly UnitW As New Word(ReasonChoices.Item_InitialWaterElevation)
-        ''' <summary>A value in degrees. No voice choice lists this word yet (the next free dimension
-        ''' code after Item_StickUp), so slopes are taken as gradients until one does.</summary>
+        ''' <summary>A value in degrees: the next free dimension code after Item_StickUp, which no
+        ''' voice choice lists, so slopes are taken as gradients.</summary>
         Public Shared ReadOnly AngleD As New Word(ReasonChoices.Item_StickUp - 1)
     End Class
 End Class
