@@ -1,4 +1,4 @@
-' Codes of hydraulic waler parts as MOD_Wales3D.27 and .29 use them.
+' Codes of hydraulic waler parts as MOD_Wales3D.HydraulicWaleSegments and .DrawSingleJoint use them.
 Partial Module MOD_Wales3D
     Partial Public Class HYDwaleComponent
         ' Segment types (HYDwaleSEG.Type, getWidthByType): main pipe 0, then the codes

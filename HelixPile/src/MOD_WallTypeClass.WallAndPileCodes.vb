@@ -1,6 +1,6 @@
 ' Wall and pile type codes that WallTypeClass stores in W.WallType and W.PileType (and saved files
 ' carry as integers). Wall types: 0 soldier pile, 1 sheet pile, 2 secant, 3 tangent, 4 diaphragm,
-' 5 SPTC, 6 custom (7 is a literal elsewhere). Pile types as MOD_Walls.28 reads WCLASS.PileType:
+' 5 SPTC, 6 custom (7 is a literal elsewhere). Pile types as MOD_Walls.DefaultsAndLookups reads WCLASS.PileType:
 ' 0 RC, 1 steel beam, 2 pipe (micropile), 3 and 4 channels.
 Partial Module MOD_WallTypeClass
     Public Const Wall_TYPE_DIAF As Integer = 4
