@@ -1,5 +1,5 @@
 Partial Module ModMain
-    ''' <summary>Program languages in LangNumber order (0 English, 1 Italian); Turkish has no translation yet.</summary>
+    ''' <summary>Program languages in LangNumber order (0 English, 1 Italian); Turkish has no translation.</summary>
     Public Enum PLangs
         ENG = 0
         ITA = 1
