@@ -15,7 +15,7 @@ Partial Public Class SoilData
         GRB_PY_SiltOptions.Visible = IsSilt
         GRB_PY_RockOptions.Visible = IsRock
         Dim Allowed() As Integer = If(IsClay, {3, 4, 6}, If(IsSilt, {2}, If(IsRock, {5}, {0, 1})))
-        If Array.IndexOf(Allowed, CInt(S.PYmodel)) < 0 Then S.PYmodel = If(IsClay, 6, If(IsSilt, 2, If(IsRock, 5, 1)))
+        If Array.IndexOf(Allowed, S.PYmodel) < 0 Then S.PYmodel = If(IsClay, 6, If(IsSilt, 2, If(IsRock, 5, 1)))
         Dim M As Integer = S.PYmodel
         For Each R As System.Windows.Forms.RadioButton In {RB_PYpile_Model_Sand_API, RB_PYpile_Model_Sand_Reese, RB_PYpile_Model_SILT, RB_PYpile_Model_ClayNW,
                                                   RB_PYpile_Model_ClayW, RB_PYpile_Model_RockWeak, RB_PYpile_Model_ClaySoft}
