@@ -29,7 +29,7 @@ Partial Module MOD_SteelBeams
         Else
             Exit Sub
         End If
-        BM.Type = 1
+        BM.Type = SteelBeam_Type_Pipe
         BM.IsCustom = False
         BM.IsComposite = FillWithConcrete
         BM.D = D : BM.tP = TH : BM.tw = TH

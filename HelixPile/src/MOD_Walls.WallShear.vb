@@ -4,7 +4,7 @@ Partial Module MOD_Walls
     ''' <summary>Reinforced circular piles: shear capacity of each node's pile section at its moment, shear and (optionally) axial load.</summary>
     Public Sub VSP_CIRCOL_NEW(ByRef Wres As WallBeamResults, ByVal MyN As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef CC As ConcreteCode,
                               ByVal UseWallAxial As Boolean, ByRef MyW As Wall, ByVal IsSLS As Boolean)
-        ConcreteWall_Vcap(Wres, MyN, MyI, CC, UseWallAxial, MyW, IsSLS, 4, False, False)
+        ConcreteWall_Vcap(Wres, MyN, MyI, CC, UseWallAxial, MyW, IsSLS, ConcreteSectiontype.CircularSect, False, False)
     End Sub
 
     ''' <summary>Rectangular (diaphragm) walls: as VSP_CIRCOL_NEW with the diaphragm's own section type and its wall shear bars.</summary>
@@ -19,7 +19,7 @@ Partial Module MOD_Walls
         If MyW.SecondaryPile Is Nothing Then SetSecondaryPileSection(MyW, MyI)
         Dim RC As RCsolver = NewWallRCsolver(CC), Sec As New ConcreteSection(0)
         MyW.SecondaryPile.Copy(Sec)
-        Sec.Type = 4
+        Sec.Type = ConcreteSectiontype.CircularSect
         Sec.Fcd = RC.Return_Fcd(Sec.Fc, CC.gConc, CC.acc, RC.Return_kt(MyI, CC))
         Sec.Fyd = RC.Return_Fyd(CC, Sec.Fy, CC.gSteel, MyI)
         Sec.IsDrilledPile = True
