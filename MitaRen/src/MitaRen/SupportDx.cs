@@ -54,7 +54,7 @@ namespace MitaRen
         { 
             switch (Type)
             {
-                case 0:
+                case dxTypes.support.TIEBACK:
                     return Dimension.x - Lfix;                    
                 default:
                     return Dimension.x;                 
@@ -70,7 +70,7 @@ namespace MitaRen
         {
             switch (Type)
             {
-                case 0:
+                case dxTypes.support.TIEBACK:
                     return Lfix;                   
                 default:
                     return Dimension.x;
