@@ -173,14 +173,14 @@ namespace MitaRen
 
         public double GetWaleAngleFromPrevious(WaleSegmentDx w)
         {
-            WaleSegmentDx wNext = GetWaleConnectedAtStart(w);
+            WaleSegmentDx wPrevious = GetWaleConnectedAtStart(w);
 
-            if (wNext == null)
+            if (wPrevious == null)
             {
                 return 180.0;
             }
 
-            return Utilities.Calculations.NormalizeAngle0to360(wNext.Transform.Rotation.x - w.Transform.Rotation.x + 180);
+            return Utilities.Calculations.NormalizeAngle0to360(wPrevious.Transform.Rotation.x - w.Transform.Rotation.x + 180);
         }
 
         /// <summary>
