@@ -97,7 +97,7 @@ namespace ValriLix.sMath
             {
                 resetVertexListIndices(true);
 
-                int VVcount = vertexList.Count - 2;
+                int maxTriangles = vertexList.Count - 2;
                 int found = 0;
                 List<int[]> triList = new List<int[]>();
 
@@ -140,7 +140,7 @@ namespace ValriLix.sMath
 
                     }
                     iter++;
-                } while (found < VVcount);
+                } while (found < maxTriangles);
 
                 return triList;
             }
