@@ -598,7 +598,7 @@ namespace MitaRen
             dictionary = new Dictionary<string, Object>();
             foreach (T obj in (List<T>)listRef)
             {
-                dictionary.Add(((IUniqueKey)obj).getTag(), (object)obj);
+                dictionary.Add(((IUniqueKey)obj).getTag(), obj);
             }
         }
 
@@ -671,7 +671,7 @@ namespace MitaRen
                         list.Add((T)newItem);
                         if (this.useDictionary)
                         {
-                            dictionary.Add(newItem.getTag(), (Object)newItem);
+                            dictionary.Add(newItem.getTag(), newItem);
                         }
                         return true;
                     }
@@ -706,7 +706,7 @@ namespace MitaRen
                     list.Insert(position,(T)newItem);
                     if (this.useDictionary)
                     {
-                        dictionary.Add(newItem.getTag(), (Object)newItem);
+                        dictionary.Add(newItem.getTag(), newItem);
                     }
                     return true;
                 }
