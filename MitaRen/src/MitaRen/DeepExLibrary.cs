@@ -624,7 +624,6 @@ namespace MitaRen
 
         public void ResetCache<T>(List<T> listRef)
         {
-            List<T> list = listRef;
             if (this.useDictionary)
             {
                 if (dictionary != null)
@@ -654,7 +653,6 @@ namespace MitaRen
 
         public bool AddItem<T>(List<T> listRef, IUniqueKey newItem)
         {
-            List<T> list = listRef;
             //Should check for duplicate tags first
             if(listRef != null)
             {
@@ -668,7 +666,7 @@ namespace MitaRen
                     // below. Only a null list or a null item gives false.
                     if(GetItemByTag<T>(listRef,newItem.getTag()) == null)
                     {
-                        list.Add((T)newItem);
+                        listRef.Add((T)newItem);
                         if (this.useDictionary)
                         {
                             dictionary.Add(newItem.getTag(), newItem);
