@@ -7,6 +7,6 @@ namespace MitaRen
         /// <summary>
         /// Initial values for a new project.
         /// </summary>
-        public int UnitSystem=2;
+        public int UnitSystem=dxTypes.units.METRIC;
     }
 }
