@@ -19,7 +19,7 @@ namespace MitaRen
         public int SingleTemplateIndex = -1;        
         public bool isManuallyModified = false;        
         public bool useAbsoluteElevation = false;
-        public int isRelativeTo = 0;        
+        public int isRelativeTo = dxTypes.wallItemPosition.RELATIVE_TO_SEGMENTSTART;        
         public Vertex InitialOffsetFromReference = new Vertex(0.0, 0.0, 0.0);        
         public bool isDisabled = false;        
         public string LayerTag = "MAIN";
