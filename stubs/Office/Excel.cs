@@ -71,16 +71,16 @@ namespace Microsoft.Office.Interop.Excel
             get
             {
                 int rows = range.RowCount(), cols = range.ColumnCount();
-                if (rows == 1 && cols == 1) return Of(range.Cell(1, 1));
+                if (rows == 1 && cols == 1) return ValueOf(range.Cell(1, 1));
                 var a = (object[,])Array.CreateInstance(typeof(object), new[] { rows, cols }, new[] { 1, 1 });
                 for (int r = 1; r <= rows; r++)
-                    for (int c = 1; c <= cols; c++) a[r, c] = Of(range.Cell(r, c));
+                    for (int c = 1; c <= cols; c++) a[r, c] = ValueOf(range.Cell(r, c));
                 return a;
             }
         }
 
         /// <summary>Empty gives Nothing, numbers Double, dates and times Date, errors Excel's CVErr Int32 codes.</summary>
-        static object Of(IXLCell cell)
+        static object ValueOf(IXLCell cell)
         {
             var v = cell.Value;
             switch (v.Type)
