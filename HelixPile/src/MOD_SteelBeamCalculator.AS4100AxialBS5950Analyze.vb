@@ -406,7 +406,7 @@ Partial Module MOD_SteelBeamCalculator
             ' Tension or zero axial force. PT is replaced by the tension capacity.
             If P <= 0 Then
 
-                PT = EC7_Tension_NplRD(S, FyMPA, C, MyI, MyCalc)
+                PT = EC3_Tension_NplRD(S, FyMPA, C, MyI, MyCalc)
 
                 If SectClass <= 2 Then
 

@@ -162,29 +162,29 @@ Partial Module MOD_SteelBeamCalculator
             ' writes its own block, so this order sets the order of the report.
             CurveYY = BS5950_ReturnBucklingCurve(S, MyFY, False, MyI, MyCalc, OptIsWelded, IsColdFormed)
             CurveZZ = BS5950_ReturnBucklingCurve(S, MyFY, True, MyI, MyCalc, OptIsWelded, IsColdFormed)
-            ALPHAY = EC7_ReturnImperfectionFactor_Alpha(CurveYY)
+            ALPHAY = EC3_ReturnImperfectionFactor_Alpha(CurveYY)
             Call MyCalc.Add_SimpleEqual("Based on buckling curve in strong axis imperfection factor " & GREEK_ALPHA, "y", Math.Round(ALPHAY, 3), "")
-            ALPHAZ = EC7_ReturnImperfectionFactor_Alpha(CurveZZ)
+            ALPHAZ = EC3_ReturnImperfectionFactor_Alpha(CurveZZ)
             Call MyCalc.Add_SimpleEqual("Based on buckling curve in weak axis imperfection factor " & GREEK_ALPHA, "z", Math.Round(ALPHAZ, 3), "")
             'Calculate buckling load Ncr around strong axis
             Call Euler_Buckling_Load(S.E, S.Ixx, LcrY, MyI, MyCalc, "crY", "Y", "yy", "N")
             'Calculate buckling load Ncr around weak axis
             Call Euler_Buckling_Load(S.E, S.Iyy, LcrZ, MyI, MyCalc, "crZ", "z", "zz", "N")
-            LamdaK1 = EC7_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
-            LamdaYD = EC7_Compression_Bucling_LamdaDash(S.A, LcrY, S.rX, LamdaK1, MyI, MyCalc, "yc")
-            LamdaZD = EC7_Compression_Bucling_LamdaDash(S.A, LcrZ, S.rY, LamdaK1, MyI, MyCalc, "zc")
+            LamdaK1 = EC3_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
+            LamdaYD = EC3_Compression_Bucling_LamdaDash(S.A, LcrY, S.rX, LamdaK1, MyI, MyCalc, "yc")
+            LamdaZD = EC3_Compression_Bucling_LamdaDash(S.A, LcrZ, S.rY, LamdaK1, MyI, MyCalc, "zc")
             ' The non-dimensional slenderness values go back to the caller before the phi factors
             ' are applied.
             LamdaYC = LamdaYD
             LamdaZC = LamdaZD
             'phi factor
-            fy = EC7_Compression_Buckling_PHIfactor(ALPHAY, LamdaYD, MyCalc, "yc")
-            fz = EC7_Compression_Buckling_PHIfactor(ALPHAZ, LamdaZD, MyCalc, "zc")
+            fy = EC3_Compression_Buckling_PHIfactor(ALPHAY, LamdaYD, MyCalc, "yc")
+            fz = EC3_Compression_Buckling_PHIfactor(ALPHAZ, LamdaZD, MyCalc, "zc")
             'Reduction factor
-            XyC = EC7_Compression_Bucling_Xfactor(fy, LamdaYD, MyCalc, "yC")
+            XyC = EC3_Compression_Bucling_Xfactor(fy, LamdaYD, MyCalc, "yC")
             ' The reduction factor is capped at 1 so neither resistance exceeds A * fy / GammaM1.
             XyC = Math.Min(XyC, 1.0)
-            XzC = EC7_Compression_Bucling_Xfactor(fz, LamdaZD, MyCalc, "zC")
+            XzC = EC3_Compression_Bucling_Xfactor(fz, LamdaZD, MyCalc, "zC")
             XzC = Math.Min(XzC, 1.0)
             ' NbRX pairs with the strong-axis factor XyC and NbRY with the weak-axis factor XzC.
             ' The report labels them bRY and bRZ.

@@ -3,7 +3,7 @@ Partial Module MOD_SteelBeamCalculator
     Partial Public Class SteelBeamCalculator
         ''' <summary>Non-dimensional slenderness (6.50, classes 1 to 3): Lcr / (i lamda1), with the member
         ''' length Lcr brought to section units by ConvLD.</summary>
-        Private Function EC7_Compression_Bucling_LamdaDash(ByRef A As Double, ByRef Lcr As Double, ByRef r As Double, ByRef Lamda1 As Double,
+        Private Function EC3_Compression_Bucling_LamdaDash(ByRef A As Double, ByRef Lcr As Double, ByRef r As Double, ByRef Lamda1 As Double,
                                                            ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result, ByRef subsc As String) As Double
             If r <= 0 OrElse Lamda1 <= 0 Then Return 0
             Dim L As Double = Lcr * MyI.ConvLD / r / Lamda1
@@ -12,7 +12,7 @@ Partial Module MOD_SteelBeamCalculator
         End Function
 
         ''' <summary>Reduction factor (6.49): 1 / (PHI + Sqrt(PHI² - lamda'²)), 1 when lamda' is 0.2 or less.</summary>
-        Private Function EC7_Compression_Bucling_Xfactor(ByRef PHI As Double, ByRef LamdaDash As Double, ByRef MyCalc As MyXML_Result, ByRef subsc As String) As Double
+        Private Function EC3_Compression_Bucling_Xfactor(ByRef PHI As Double, ByRef LamdaDash As Double, ByRef MyCalc As MyXML_Result, ByRef subsc As String) As Double
             Dim X As Double = 1
             Dim d As Double = PHI * PHI - LamdaDash * LamdaDash
             If LamdaDash > 0.2 AndAlso PHI > 0 Then X = 1 / (PHI + Math.Sqrt(Math.Max(d, 0)))
@@ -25,7 +25,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' Same arguments as EQ_661 with the z factors in their places; MxDES, MyDES and FCAPdes return
         ''' the moments and axial force that use up the check. 100 on error.
         ''' </summary>
-        Private Function EC7_CombinedCheck_General_EQ_662(ByRef Ned As Double, ByRef Xz As Double, ByRef Nrk As Double, ByRef Kzy As Double, ByRef MyED As Double, ByRef DMyED As Double,
+        Private Function EC3_CombinedCheck_General_EQ_662(ByRef Ned As Double, ByRef Xz As Double, ByRef Nrk As Double, ByRef Kzy As Double, ByRef MyED As Double, ByRef DMyED As Double,
                                                           ByRef Xlt As Double, ByRef MyRK As Double, ByRef Kzz As Double, ByRef MzEd As Double, ByRef DMzED As Double, ByRef MzRK As Double,
                                                           ByRef GammaM1 As Double, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation,
                                                           ByRef MxDES As Double, ByRef MyDES As Double, ByRef FCAPdes As Double) As Double

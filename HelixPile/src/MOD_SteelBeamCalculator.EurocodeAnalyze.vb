@@ -16,7 +16,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' summary to MyResult and writes the detailed steps to MyCalc. Class 4 and zero-strength
         ''' cases exit early, leaving some B fields unset.
         ''' </summary>
-        Private Sub EC7_Analyze(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef L As BeamLoad, ByRef MyI As ProjectInformation, ByRef C As Steel_Code, ByRef MyCalc As MyXML_Result, ByRef MyResult As String, ByRef MySheet As SheetPile)
+        Private Sub EC3_Analyze(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef L As BeamLoad, ByRef MyI As ProjectInformation, ByRef C As Steel_Code, ByRef MyCalc As MyXML_Result, ByRef MyResult As String, ByRef MySheet As SheetPile)
             'According to EC3
             'Yield strength (Fym is reduced for shear)
             Dim Fy As Double = S.Fy
@@ -28,7 +28,7 @@ Partial Module MOD_SteelBeamCalculator
             'Examine section classificaiton
             MyResult += "Steel section examine according To EC3" & vbCrLf
             Dim cr_web As Integer, cr_flange As Integer, SecClass As Integer
-            EC7_Classify_Section(S, L, MyI, cr_web, SecClass, cr_flange, MyCalc, MySheet)
+            EC3_Classify_Section(S, L, MyI, cr_web, SecClass, cr_flange, MyCalc, MySheet)
             MyResult += "Steel section classified As Class " & SecClass & vbCrLf
             'Section classified
             If SecClass = 4 Then
@@ -58,11 +58,11 @@ Partial Module MOD_SteelBeamCalculator
             'Maximum axial force
             Dim NEd As Double = L.P
             'Shear Area
-            Dim AvX As Double = EC7_ShearArea_Avx(S, MyCalc, MyI, MySheet)
-            Dim AvY As Double = EC7_ShearArea_Avy(S, MyCalc, MyI)
+            Dim AvX As Double = EC3_ShearArea_Avx(S, MyCalc, MyI, MySheet)
+            Dim AvY As Double = EC3_ShearArea_Avy(S, MyCalc, MyI)
             'Examine shear stress
-            Dim VplRdx As Double = EC7_Shear_VplRD(AvX, Fy, C, MyI, MyCalc, "y")
-            Dim VplRdy As Double = EC7_Shear_VplRD(AvY, Fy, C, MyI, MyCalc, "z")
+            Dim VplRdx As Double = EC3_Shear_VplRD(AvX, Fy, C, MyI, MyCalc, "y")
+            Dim VplRdy As Double = EC3_Shear_VplRD(AvY, Fy, C, MyI, MyCalc, "z")
             Dim ShearCheckx As Double = Abs(L.Vx) / VplRdx
             Dim ShearChecky As Double = Abs(L.Vy) / VplRdy
             MyCalc.Add_TwoParameterFractionExtended("Shear capacity stress check RAT", "vy", "V", "y.ed", "", "V", "yRD", "", Round(ShearCheckx, 3), " ")
@@ -71,8 +71,8 @@ Partial Module MOD_SteelBeamCalculator
             B.StressCheckV = Max(ShearCheckx, ShearChecky)
             MyCalc.Add_TwoParameterMaxComma("Shear stress check RAT", "V", "RAT", "vy", "RAT", "vz", Round(B.StressCheckV, 3), " ")
             'reduction in maximum bending steel strength
-            Dim MRed As Double = EC7_ReductionInMomentCap_DueToShear(L.Vx, VplRdx, MyCalc, "y")
-            Dim MRedy As Double = EC7_ReductionInMomentCap_DueToShear(L.Vy, VplRdy, MyCalc, "z")
+            Dim MRed As Double = EC3_ReductionInMomentCap_DueToShear(L.Vx, VplRdx, MyCalc, "y")
+            Dim MRedy As Double = EC3_ReductionInMomentCap_DueToShear(L.Vy, VplRdy, MyCalc, "z")
             ' One reduction factor, the larger of the two axes, is applied to both moment
             ' resistances.
             Dim MRedMax As Double = Max(MRed, MRedy)
@@ -102,11 +102,11 @@ Partial Module MOD_SteelBeamCalculator
             ' 3. Examine moment capacities about both axes:
             '---------------------------------------------
             'Design moment resistances
-            Dim McRdUP As Double = EC7_Moment_Mcrd_XX(S, Fym, C, MyI, SecClass, C.GammaM0, MyCalc, "pl", "RD")
-            Dim McRdlow As Double = EC7_Moment_Mcrd_YY(S, Fym, C, MyI, SecClass, C.GammaM0, MyCalc, "pl", "RD")
+            Dim McRdUP As Double = EC3_Moment_Mcrd_XX(S, Fym, C, MyI, SecClass, C.GammaM0, MyCalc, "pl", "RD")
+            Dim McRdlow As Double = EC3_Moment_Mcrd_YY(S, Fym, C, MyI, SecClass, C.GammaM0, MyCalc, "pl", "RD")
             'Characteristic moment resistances
-            Dim McRkUP As Double = EC7_Moment_Mcrd_XX(S, Fym, C, MyI, SecClass, 1.0, MyCalc, "", "RK")
-            Dim McRkLOW As Double = EC7_Moment_Mcrd_YY(S, Fym, C, MyI, SecClass, 1.0, MyCalc, "", "RK")
+            Dim McRkUP As Double = EC3_Moment_Mcrd_XX(S, Fym, C, MyI, SecClass, 1.0, MyCalc, "", "RK")
+            Dim McRkLOW As Double = EC3_Moment_Mcrd_YY(S, Fym, C, MyI, SecClass, 1.0, MyCalc, "", "RK")
             '---------------------------------------------
             ' 4. Axial capacities:
             '---------------------------------------------
@@ -120,7 +120,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim MYNRd As Double = 0.0
             'CHECK capacities moments with axial force:
             If SecClass <= 2 Then 'Class 1 or 2
-                EC7_Moment_Class_1_2_MnyRD_XX(S, Fy, C, MyI, McRdUP, McRdlow, L.P, PlRd, MxNRd, MYNRd, MyCalc)
+                EC3_Moment_Class_1_2_MnyRD_XX(S, Fy, C, MyI, McRdUP, McRdlow, L.P, PlRd, MxNRd, MYNRd, MyCalc)
             End If
             B.MaX = MxNRd
             B.MaY = MYNRd
@@ -131,9 +131,9 @@ Partial Module MOD_SteelBeamCalculator
             ' Zero or negative NEd is treated as tension, so PlRd is replaced by the tension
             ' resistance.
             If NEd <= 0 Then
-                PlRd = EC7_Tension_NplRD(S, Fy, C, MyI, MyCalc)
+                PlRd = EC3_Tension_NplRD(S, Fy, C, MyI, MyCalc)
                 If SecClass <= 2 Then 'Class 1 or 2
-                    B.StressCheck = EC7_Combined_Check_Class_1_2(S, NEd, PlRd, Abs(Mex), MxNRd, Abs(Mey), MYNRd, MyCalc, MyI, MxComb, MyComb)
+                    B.StressCheck = EC3_Combined_Check_Class_1_2(S, NEd, PlRd, Abs(Mex), MxNRd, Abs(Mey), MYNRd, MyCalc, MyI, MxComb, MyComb)
                     B.Pa = PlRd
                     B.MaX = MxComb
                     B.MaY = MyComb
@@ -150,19 +150,19 @@ Partial Module MOD_SteelBeamCalculator
             'Bucking Resistance of Compression members
             MyCalc.Add_SimpleText("Examine compression buckling according To section 6.3.1.1:")
             Dim Nh1 As Double = 0.0, Nh2 As Double = 0.0, NhT As Double = 0.0, Nhx As Double = 0.0, Nhy As Double = 0.0, Nhz As Double = 0.0
-            Dim Ncr As Double = EC7_Design_CompressionBuckling_NbRd(S, B, NEd, Fy, MyI, C.GammaM1, Nh1, Nh2, NhT, Nhx, Nhy, Nhz, MyCalc)
+            Dim Ncr As Double = EC3_Design_CompressionBuckling_NbRd(S, B, NEd, Fy, MyI, C.GammaM1, Nh1, Nh2, NhT, Nhx, Nhy, Nhz, MyCalc)
             MyCalc.Add_SimpleEqual("N", "bRD", Round(Ncr, MyI.RoundF), MyI.UnitF)
             'Flexural buckling
             '------------------
             MyCalc.Add_SimpleText("Examine flexural buckling according to section 6.3.1.1 and 6.3.1.3:")
             Dim NfX As Double = 0.0, NfY As Double = 0.0, MfX As Double = 0.0, MfY As Double = 0.0, NrKf As Double = 0.0, MrKf As Double = 0.0
-            Dim NbRd As Double = EC7_FlexuralBuckling_NbRd(S, B, NEd, Fy, MyI, C.GammaM1, NfX, NfY, MfX, MfY, NrKf, MrKf, MyCalc)
+            Dim NbRd As Double = EC3_FlexuralBuckling_NbRd(S, B, NEd, Fy, MyI, C.GammaM1, NfX, NfY, MfX, MfY, NrKf, MrKf, MyCalc)
             MyCalc.Add_SimpleEqual("N", "FbRD", Round(NbRd, MyI.RoundF), MyI.UnitF)
             'Torsional buckling and flexural
             '------------------
             If S.Type = 0 Or S.Type = 3 Then
                 MyCalc.Add_SimpleText("Examine torsional  and torsional flexural buckling according to section 6.3.1.4:")
-                Dim NcrTF As Double = EC7_TorsionalFlexural_NbRd(S, B, Fy, MyI, C.GammaM1, MyCalc)
+                Dim NcrTF As Double = EC3_TorsionalFlexural_NbRd(S, B, Fy, MyI, C.GammaM1, MyCalc)
                 MyCalc.Add_SimpleEqual("N", "ctRD", Round(NcrTF, MyI.RoundF), MyI.UnitF)
             End If
             ' This is recomputed because PlRd may have been replaced by the tension resistance
@@ -191,7 +191,7 @@ Partial Module MOD_SteelBeamCalculator
                 'Torsional buckling factor
                 '------------------
                 MyCalc.Add_SimpleText("Examine lateral torsional buckling:")
-                Dim Lamda0 As Double = EC7_LateralTorsional_Lamda0(S, Fy, B, SecClass, MyI, NEd, MyCalc)
+                Dim Lamda0 As Double = EC3_LateralTorsional_Lamda0(S, Fy, B, SecClass, MyI, NEd, MyCalc)
                 'Euler Elastic buckling stress
                 '------------------
                 MyCalc.Add_SimpleText("Calculate euler elastic buckling loads NcrY, NcrZ")
@@ -199,21 +199,21 @@ Partial Module MOD_SteelBeamCalculator
                 Dim NcrZ As Double = Euler_Buckling_Load(S.E, S.Iyy, B.Ly * B.Ky, MyI, MyCalc, "crZ", "z", "zz", "N")
                 'Torsiolal Elastic Buckling Load
                 MyCalc.Add_SimpleText("Calculate elastic torsional buckling force NcrT")
-                Dim NcrT As Double = EC7_TorsiolalBuckling_NcrT(S, B, G, MyI, MyCalc)
+                Dim NcrT As Double = EC3_TorsiolalBuckling_NcrT(S, B, G, MyI, MyCalc)
                 MyCalc.Add_SimpleEqual("Torsional buckling resistance N", "cRT", Round(NcrT, MyI.RoundF), MyI.UnitF)
                 'Torsional Flexural Elastic Buckling Load
                 MyCalc.Add_SimpleText("Calculate elastic torsional flexural buckling force NcrT")
-                Dim NcrTF1 As Double = EC7_TorsionalFlexural_NcrTF(S, NcrT, NcrY, MyCalc, MyI)
+                Dim NcrTF1 As Double = EC3_TorsionalFlexural_NcrTF(S, NcrT, NcrY, MyCalc, MyI)
                 MyCalc.Add_SimpleEqual("Torsional flexural buckling resistance N", "cRTF", Round(NcrTF1, MyI.RoundF), MyI.UnitF)
                 'Lateral Torsional Buckling Moment
-                EC7_LateralTorsionalBucklign_MbRd(S, Fy, B, SecClass, MyI, C.GammaM1, Ky, MyCalc)
+                EC3_LateralTorsionalBucklign_MbRd(S, Fy, B, SecClass, MyI, C.GammaM1, Ky, MyCalc)
                 'BEAM-COLUMN BUCKLING Interaction Factors
                 'Calculate interaction factors Kyy,Kyz,Kzy,Kzz
-                EC7_Interaction_Factor_Kii_Method1(S, B, SecClass, Fy, MyI, NEd, NcrY, NcrZ, NcrT, PlRdf, Nhx_min, Nhy_min, Ky, C.GammaM1, C.GammaM0, Mex, Mey, McRdUP, McRdlow, Lamda0, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
+                EC3_Interaction_Factor_Kii_Method1(S, B, SecClass, Fy, MyI, NEd, NcrY, NcrZ, NcrT, PlRdf, Nhx_min, Nhy_min, Ky, C.GammaM1, C.GammaM0, Mex, Mey, McRdUP, McRdlow, Lamda0, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
                 'end of calculation factors
                 'EQ 6.61 and 6.62
-                CheckY = EC7_CombinedCheck_General_EQ_661(NEd, Nhx_min, PlRdf, Kyy, Mex, 0.0, Ky, McRkUP, Kyz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRd, MkxRd, PaY)
-                Checkz = EC7_CombinedCheck_General_EQ_662(NEd, Nhy_min, PlRdf, Kzy, Mex, 0.0, Ky, McRkUP, Kzz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRC, MkyRd, PaZ)
+                CheckY = EC3_CombinedCheck_General_EQ_661(NEd, Nhx_min, PlRdf, Kyy, Mex, 0.0, Ky, McRkUP, Kyz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRd, MkxRd, PaY)
+                Checkz = EC3_CombinedCheck_General_EQ_662(NEd, Nhy_min, PlRdf, Kzy, Mex, 0.0, Ky, McRkUP, Kzz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRC, MkyRd, PaZ)
                 RatioSteelStress = Max(CheckY, Checkz)
                 'Save
                 B.MaX = Min(NkqRd, NkqRC)
@@ -229,14 +229,14 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_SimpleText("EC3 annex considers interaction method 2 factors:")
                 'Calculate interaction factors Kyy,Kyz,Kzy,Kzz
                 If S.Type = 0 Or S.Type = 3 Then 'torsion considered
-                    EC7_Interaction_Factor_Kii_Method2_Torsion(S, B, SecClass, Fy, MyI, NEd, PlRdf, Nhx_min, Nhy_min, C.GammaM1, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
+                    EC3_Interaction_Factor_Kii_Method2_Torsion(S, B, SecClass, Fy, MyI, NEd, PlRdf, Nhx_min, Nhy_min, C.GammaM1, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
                 Else
-                    EC7_Interaction_Factor_Kii_Method2_NoTorsion(S, B, SecClass, Fy, MyI, NEd, PlRdf, Nhx_min, Nhy_min, C.GammaM1, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
+                    EC3_Interaction_Factor_Kii_Method2_NoTorsion(S, B, SecClass, Fy, MyI, NEd, PlRdf, Nhx_min, Nhy_min, C.GammaM1, Mhx_min, Mhy_min, Kyy, Kzz, Kzy, Kyz, MyCalc)
                 End If
                 'end of calculation factors
                 'EQ 6.61 and 6.62
-                CheckY = EC7_CombinedCheck_General_EQ_661(NEd, Nhx_min, PlRdf, Kyy, Mex, 0.0, Ky, McRkUP, Kyz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRd, MkxRd, PaY2)
-                Checkz = EC7_CombinedCheck_General_EQ_662(NEd, Nhy_min, PlRdf, Kzy, Mex, 0.0, Ky, McRkUP, Kzz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRC, MkyRd, PaZ2)
+                CheckY = EC3_CombinedCheck_General_EQ_661(NEd, Nhx_min, PlRdf, Kyy, Mex, 0.0, Ky, McRkUP, Kyz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRd, MkxRd, PaY2)
+                Checkz = EC3_CombinedCheck_General_EQ_662(NEd, Nhy_min, PlRdf, Kzy, Mex, 0.0, Ky, McRkUP, Kzz, Mey, 0.0, McRkLOW, C.GammaM1, MyCalc, MyI, NkqRC, MkyRd, PaZ2)
                 '----------------------------------
                 'set Moment Capacities
                 '----------------------------------

@@ -17,10 +17,10 @@ Partial Module MOD_SteelBeamCalculator
 
 #Region "Steel beam code: Eurocode"
 
-        Private Function EC7_Classify_FlangeHSClass_CompressionAndBending(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef Ned As Double,
+        Private Function EC3_Classify_FlangeHSClass_CompressionAndBending(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef Ned As Double,
                                                                             ByRef MyI As ProjectInformation, ByRef L As BeamLoad, ByRef MyCalc As MyXML_Result) As Integer
 
-            EC7_Classify_FlangeHSClass_CompressionAndBending = 1
+            EC3_Classify_FlangeHSClass_CompressionAndBending = 1
             ' RET stays 1 unless a band test below moves it, so Class 1 is the default outcome.
             Dim RET As Integer = 1
             Dim i2 As Double = 1.0
@@ -152,16 +152,16 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_SimpleText("T/tf smaller than flange Class 1 limit. Flange classified as Class 1")
             End If
 
-            EC7_Classify_FlangeHSClass_CompressionAndBending = RET
+            EC3_Classify_FlangeHSClass_CompressionAndBending = RET
         End Function
 
         ''' <summary>
         ''' Flange class for pure compression, with fixed limits 9ε, 10ε and 14ε. A value equal to a
         ''' limit stays in the lower class because the tests use &lt;=.
         ''' </summary>
-        Private Function EC7_Classify_FlangeClass_Compression(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer,
+        Private Function EC3_Classify_FlangeClass_Compression(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer,
                                                                       ByRef MyCalc As MyXML_Result) As Integer
-            EC7_Classify_FlangeClass_Compression = 1
+            EC3_Classify_FlangeClass_Compression = 1
             Dim RET As Integer = 1
             Dim E As Double = 235
             Dim pe As Double
@@ -200,21 +200,21 @@ Partial Module MOD_SteelBeamCalculator
             Else
                 MyCalc.Add_SimpleText("Flange C/T smaller than class 1 limit. Flange classified for compression as Class 1")
             End If
-            EC7_Classify_FlangeClass_Compression = RET
+            EC3_Classify_FlangeClass_Compression = RET
         End Function
 
         ''' <summary>
         ''' Flange class under axial load with weak-axis bending. The limits are divided by α_c, the
         ''' compressed share taken from the plastic neutral axis.
         ''' </summary>
-        Public Function EC7_Classify_FlangeWeakAxialAndBending(ByRef S As SteelBeam, ByRef Fy As Double,
+        Public Function EC3_Classify_FlangeWeakAxialAndBending(ByRef S As SteelBeam, ByRef Fy As Double,
                                                                ByRef Myy As Double, ByRef Mxx As Double, ByRef N As Double, ByRef MyI As ProjectInformation,
                                                                ByRef MyCalc As MyXML_Result) As Integer
             Dim RET As Integer = 1
             Dim i2 As Integer = 1
             MyCalc.Add_SimpleText("Classify flange in axial load and bending:")
             Dim AMIN As Double
-            Dim ALT As Double = EC7_Return_Hbeam_WeakNA_Plastic(S, Myy, N, MyI, AMIN)
+            Dim ALT As Double = EC3_Return_Hbeam_WeakNA_Plastic(S, Myy, N, MyI, AMIN)
             MyCalc.Add_SimpleEqual("Approx. location of NA from plastic analysis " & GREEK_ALPHA, "temp", ALT.Round(3), " ")
             Dim AL As Double
             ' α_c is 1 - α_temp above 0.5 and 0.5 - α_temp otherwise. Both α_temp = 0.7 and α_temp
@@ -267,7 +267,7 @@ Partial Module MOD_SteelBeamCalculator
 
             End If
 
-            Dim KC As Double = EC7_Return_FlangeKc(S, N, Myy, Mxx, MyI, MyCalc)
+            Dim KC As Double = EC3_Return_FlangeKc(S, N, Myy, Mxx, MyI, MyCalc)
             ' A negative kσ makes this limit NaN. Every test against LIM3 is then false, so a C/T
             ' above LIM2 falls through to Class 1.
             Dim T3 As Double = 21 * pe * Math.Sqrt(KC)

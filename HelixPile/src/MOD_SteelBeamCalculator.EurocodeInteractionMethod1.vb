@@ -13,7 +13,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' to 4 matches no Case below and leaves all four as passed in. Every term is also written
         ''' to MyCalc in the order computed.
         ''' </summary>
-        Private Function EC7_Interaction_Factor_Kii_Method1(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyFy As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Nedinit As Double, ByRef NcrY As Double, ByRef NcrZ As Double, ByRef NcrT As Double, ByRef NrK As Double, ByRef Xy As Double, ByRef Xz As Double, ByRef Xlt As Double, ByRef GammaM1 As Double, ByRef GammaM0 As Double, ByRef MyEd As Double, ByRef MzEd As Double, ByRef MplyRd As Double, ByRef MplzRd As Double, ByRef Lamda0 As Double, ByRef LamdaY As Double, ByRef LamdaZ As Double, ByRef kyy As Double, ByRef kzz As Double, ByRef kzy As Double, ByRef kyz As Double, ByRef MyCalc As MOD_XmlResults.MyXML_Result) As Double
+        Private Function EC3_Interaction_Factor_Kii_Method1(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyFy As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Nedinit As Double, ByRef NcrY As Double, ByRef NcrZ As Double, ByRef NcrT As Double, ByRef NrK As Double, ByRef Xy As Double, ByRef Xz As Double, ByRef Xlt As Double, ByRef GammaM1 As Double, ByRef GammaM0 As Double, ByRef MyEd As Double, ByRef MzEd As Double, ByRef MplyRd As Double, ByRef MplzRd As Double, ByRef Lamda0 As Double, ByRef LamdaY As Double, ByRef LamdaZ As Double, ByRef kyy As Double, ByRef kzz As Double, ByRef kzy As Double, ByRef kyz As Double, ByRef MyCalc As MOD_XmlResults.MyXML_Result) As Double
 
             'for method 1:
             MyCalc.Add_SimpleText("Calculate interaction factors according to method 1, Table A.1:")
@@ -140,7 +140,7 @@ Partial Module MOD_SteelBeamCalculator
 
 
             '2. Then Check Maximum "m" values:
-            Lamda0 = EC7_LateralTorsional_Lamda0(S, MyFy, B, SectionClass, MyI, i, MyCalc)
+            Lamda0 = EC3_LateralTorsional_Lamda0(S, MyFy, B, SectionClass, MyI, i, MyCalc)
             ' Example: Cb = 1, Ned/NcrZ = 0.25, Ned/NcrT = 0.1 gives 0.2 * (0.75 * 0.9)^0.25 =
             ' 0.181. A negative product raised to 0.25 is NaN, and the comparison below is then
             ' False, so the Else branch runs.

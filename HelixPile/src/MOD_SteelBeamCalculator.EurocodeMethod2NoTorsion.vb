@@ -11,7 +11,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' Returns the lateral-torsional slenderness for a member that also carries axial force
         ''' Ned. The section class picks Wy, and Lamb0 is passed into the elastic critical moment.
         ''' </summary>
-        Private Function EC7_LateralTorsional_Lamda0(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyI As ProjectInformation, ByRef Ned As Double, ByRef MyCalc As MyXML_Result) As Double
+        Private Function EC3_LateralTorsional_Lamda0(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyI As ProjectInformation, ByRef Ned As Double, ByRef MyCalc As MyXML_Result) As Double
             Dim MyCalc2 As New MyXML_Result
 
             'Elastic critical buckling load
@@ -33,9 +33,9 @@ Partial Module MOD_SteelBeamCalculator
 
             Dim LambLT As Integer
             Dim AlphaLT As Double
-            LambLT = EC7_ReturnLateralTorsionalBucklingCurve(S, MyCalc)
+            LambLT = EC3_ReturnLateralTorsionalBucklingCurve(S, MyCalc)
             ' The imperfection factor depends only on the curve index returned for this section.
-            AlphaLT = EC7_LateralTorsional_ImperfectionFactor_AlphaLT(LambLT)
+            AlphaLT = EC3_LateralTorsional_ImperfectionFactor_AlphaLT(LambLT)
 
             MyCalc.Add_SimpleEqual("Based on lateral torsional buckling curve for " & GREEK_Lamda & "0 , imperfection factor " & GREEK_ALPHA, "LT", Math.Round(AlphaLT, 3), " Table 6.3")
 
@@ -51,29 +51,29 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_OneParameterMergeTwoParameterFraction("C", "m0", "0.79 - 0.21" & GREEK_PSI, "", "+", "0.36(" & GREEK_PSI & " - 0.33) N", "ed", "N", "cri", Math.Round(Lamb0, 3), " Table A.2")
 
             'Elastic buckling moment for lateral torsinal buckling with compression
-            Dim Mcre As Double = EC7_Mcr_ElasticCritMoment_LateralTorsionalBuckling(S, MyFy, MyI, B, Lamb0, MyCalc)
+            Dim Mcre As Double = EC3_Mcr_ElasticCritMoment_LateralTorsionalBuckling(S, MyFy, MyI, B, Lamb0, MyCalc)
 
-            EC7_LateralTorsional_Lamda0 = EC7_LateralTorsional_Buck_LamdaLT(Wy, MyFy, Mcre, MyI)
+            EC3_LateralTorsional_Lamda0 = EC3_LateralTorsional_Buck_LamdaLT(Wy, MyFy, Mcre, MyI)
 
         End Function
 
         ''' <summary>
         ''' Torsional buckling aka NcrT
         ''' </summary>
-        Private Function EC7_TorsiolalBuckling_NcrT(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef G As Double, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result) As Double
+        Private Function EC3_TorsiolalBuckling_NcrT(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef G As Double, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result) As Double
             ' Combines the radii of gyration about both axes.
             Dim i0 As Double = S.rX ^ 2 + S.rY ^ 2
             MyCalc.Add_ThreeParameterMergePower("i", "0", "2", "r", "2", "2", "+", "", "r", "z", "2", "", "", "", "", "", Math.Round(i0, MyI.RoundDX), "")
             ' Lb is scaled by MyI.ConvLD before squaring, and MyI.ConvFY scales the whole result.
             ' A zero Lb makes the warping term infinite.
-            EC7_TorsiolalBuckling_NcrT = 1 / i0 * MyI.ConvFY * (G * S.J + Math.PI ^ 2 * S.E * S.Cw / (MyI.ConvLD * B.Lb) ^ 2)
-            MyCalc.Add_SimpleEqual("N", "crT", "1/i0^2 (G J + " & GREEK_PI & "^2 E Cw / Lb^2)= " & Math.Round(EC7_TorsiolalBuckling_NcrT, MyI.RoundF), MyI.UnitF)
+            EC3_TorsiolalBuckling_NcrT = 1 / i0 * MyI.ConvFY * (G * S.J + Math.PI ^ 2 * S.E * S.Cw / (MyI.ConvLD * B.Lb) ^ 2)
+            MyCalc.Add_SimpleEqual("N", "crT", "1/i0^2 (G J + " & GREEK_PI & "^2 E Cw / Lb^2)= " & Math.Round(EC3_TorsiolalBuckling_NcrT, MyI.RoundF), MyI.UnitF)
         End Function
 
         ''' <summary>
         ''' Interaction Factor Kii Method 2
         ''' </summary>
-        Private Function EC7_Interaction_Factor_Kii_Method2_NoTorsion(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyFy As Double, ByRef MyI As ProjectInformation, ByRef Ned As Double, ByRef NrK As Double, ByRef Xy As Double, ByRef Xz As Double, ByRef GammaM1 As Double, ByRef LamdaY As Double, ByRef LamdaZ As Double, ByRef kyy As Double, ByRef kzz As Double, ByRef kzy As Double, ByRef kyz As Double, ByRef MyCalc As MyXML_Result) As Double
+        Private Function EC3_Interaction_Factor_Kii_Method2_NoTorsion(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer, ByRef MyFy As Double, ByRef MyI As ProjectInformation, ByRef Ned As Double, ByRef NrK As Double, ByRef Xy As Double, ByRef Xz As Double, ByRef GammaM1 As Double, ByRef LamdaY As Double, ByRef LamdaZ As Double, ByRef kyy As Double, ByRef kzz As Double, ByRef kzy As Double, ByRef kyz As Double, ByRef MyCalc As MyXML_Result) As Double
             Dim iy2 As Double
             ' The beam's CmX and CmY feed the y and z moment factors.
             Dim Cmy As Double = B.CmX

@@ -8,7 +8,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' MyCalc. The results come back through the ByRef arguments. A SectionClass other than 1
         ''' to 4 matches no Case, so the four factors keep the values they were passed in with.
         ''' </summary>
-        Private Function EC7_Interaction_Factor_Kii_Method2_Torsion(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer,
+        Private Function EC3_Interaction_Factor_Kii_Method2_Torsion(ByRef S As SteelBeam, ByRef B As Beam_Check, ByRef SectionClass As Integer,
                                                       ByRef MyFy As Double,
                                                       ByRef MyI As ProjectInformation,
                                                       ByRef Ned As Double, ByRef NrK As Double, ByRef Xy As Double, ByRef Xz As Double,

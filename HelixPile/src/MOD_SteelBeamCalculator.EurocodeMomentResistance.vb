@@ -4,7 +4,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' Returns Mc,Rd about the strong axis for the given section class and writes the step to
         ''' the report under the ".y" subscript.
         ''' </summary>
-        Private Function EC7_Moment_Mcrd_XX(ByRef S As SteelBeam, ByRef MyFy As Double,
+        Private Function EC3_Moment_Mcrd_XX(ByRef S As SteelBeam, ByRef MyFy As Double,
                                             ByRef C As Steel_Code,
                                             ByRef MyI As ProjectInformation,
                                             ByRef MySectionClass As Integer,
@@ -54,7 +54,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' Weak-axis counterpart of the strong-axis check, using Zyy and Syy and reporting under
         ''' ".z". The same Class 4 zero rule applies.
         ''' </summary>
-        Private Function EC7_Moment_Mcrd_YY(ByRef S As SteelBeam, ByRef MyFy As Double,
+        Private Function EC3_Moment_Mcrd_YY(ByRef S As SteelBeam, ByRef MyFy As Double,
                                             ByRef C As Steel_Code,
                                             ByRef MyI As ProjectInformation,
                                             ByRef MySectionClass As Integer,
@@ -97,7 +97,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' Fills MnyRD and MnzRD through ByRef arguments as the plastic moments reduced for axial
         ''' force, branching by shape type. Results are meaningful only for Class 1 or 2 sections.
         ''' </summary>
-        Public Sub EC7_Moment_Class_1_2_MnyRD_XX(ByRef S As SteelBeam, ByRef MyFy As Double,
+        Public Sub EC3_Moment_Class_1_2_MnyRD_XX(ByRef S As SteelBeam, ByRef MyFy As Double,
                                                    ByRef C As Steel_Code,
                                                    ByRef MyI As ProjectInformation,
                                                    ByRef MplyRD As Double,

@@ -11,7 +11,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' returns the ratio, which passes at 1 or less. MXdes and MYdes are outputs: each is the
         ''' moment capacity left on one axis while the other axis keeps its applied moment.
         ''' </summary>
-        Private Function EC7_Combined_Check_Class_1_2(ByRef S As SteelBeam, ByRef Ned As Double, ByRef NplRd As Double, ByRef MyEd As Double, ByRef MnyRd As Double, ByRef MzEd As Double, ByRef MnZRD As Double, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, ByRef MXdes As Double, ByRef MYdes As Double) As Double
+        Private Function EC3_Combined_Check_Class_1_2(ByRef S As SteelBeam, ByRef Ned As Double, ByRef NplRd As Double, ByRef MyEd As Double, ByRef MnyRd As Double, ByRef MzEd As Double, ByRef MnZRD As Double, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, ByRef MXdes As Double, ByRef MYdes As Double) As Double
 
             Dim Alpha As Double
             Dim Beta As Double
@@ -100,7 +100,7 @@ Partial Module MOD_SteelBeamCalculator
         End Function
 
 
-        Public Function EC7_Shear_VplRD(ByRef Av As Double, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result, ByRef SUBsc As String) As Double
+        Public Function EC3_Shear_VplRD(ByRef Av As Double, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result, ByRef SUBsc As String) As Double
 
             ' Eq. 6.18. With ConvFY = 1, Av = 20, fy = 23.5 and GammaM0 = 1.0, this gives 470 /
             ' 1.732 = 271.4.
@@ -120,7 +120,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' <param name="MySheet"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function EC7_ShearArea_Avx(ByRef S As SteelBeam, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, Optional ByRef MySheet As SheetPile = Nothing) As Double
+        Public Function EC3_ShearArea_Avx(ByRef S As SteelBeam, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, Optional ByRef MySheet As SheetPile = Nothing) As Double
             Dim ans As Double
             Select Case S.Type
                 Case SteelBeamType.I_Section
@@ -140,7 +140,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add_TwoParameterMultiply("A", "vy", "greater than t", "w", "T", "", Math.Round(ans, MyI.RoundA), "")
 
                 ' H sections use the hollow section ratio here, but have their own formula in
-                ' EC7_ShearArea_Avy.
+                ' EC3_ShearArea_Avy.
                 Case SteelBeamType.HS_Section, SteelBeamType.H_Section 'rectangular hollow section HS
                     ' For example, A = 40, D = 20 and bf = 10 give 26.67. The matching Avy is
                     ' 13.33, and the two add up to A.
@@ -180,7 +180,7 @@ Pipe_Section_Shear:
 
         End Function
 
-        Private Function EC7_ShearArea_Avy(ByRef S As SteelBeam, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation) As Double
+        Private Function EC3_ShearArea_Avy(ByRef S As SteelBeam, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation) As Double
             Dim ans As Double
             ' Types not listed return zero.
             Select Case S.Type
@@ -212,7 +212,7 @@ Pipe_Section_Shear:
         ''' Returns the reduction factor from Eq. 6.29, or zero when shear is below half the plastic
         ''' shear capacity.
         ''' </summary>
-        Private Function EC7_ReductionInMomentCap_DueToShear(ByRef Ved As Double, ByRef VplRD As Double, ByRef MyCalc As MyXML_Result, ByRef subsc As String) As Double
+        Private Function EC3_ReductionInMomentCap_DueToShear(ByRef Ved As Double, ByRef VplRD As Double, ByRef MyCalc As MyXML_Result, ByRef subsc As String) As Double
             Dim Answer As Double = 0
 
             MyCalc.Add_SimpleText("Examine if strength needs to be reduced due to shear forces:")
@@ -236,14 +236,14 @@ Pipe_Section_Shear:
         ''' FCAPdes are outputs: each is the capacity left for one term while the other two stay at
         ''' their applied values.
         ''' </summary>
-        Private Function EC7_CombinedCheck_General_EQ_661(ByRef Ned As Double, ByRef Xy As Double, ByRef Nrk As Double, ByRef Kyy As Double, ByRef MyED As Double, ByRef DMyED As Double, ByRef Xlt As Double, ByRef MyRK As Double, ByRef Kyz As Double, ByRef MzEd As Double, ByRef DMzED As Double, ByRef MzRK As Double, ByRef GammaM1 As Double, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, ByRef MxDES As Double, ByRef MyDES As Double, ByRef FCAPdes As Double) As Double
+        Private Function EC3_CombinedCheck_General_EQ_661(ByRef Ned As Double, ByRef Xy As Double, ByRef Nrk As Double, ByRef Kyy As Double, ByRef MyED As Double, ByRef DMyED As Double, ByRef Xlt As Double, ByRef MyRK As Double, ByRef Kyz As Double, ByRef MzEd As Double, ByRef DMzED As Double, ByRef MzRK As Double, ByRef GammaM1 As Double, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation, ByRef MxDES As Double, ByRef MyDES As Double, ByRef FCAPdes As Double) As Double
 
             ' If an error is raised in the body, the function returns 100, and the outputs keep
             ' whatever was assigned before the error.
             On Error GoTo L0
-            EC7_CombinedCheck_General_EQ_661 = 100
+            EC3_CombinedCheck_General_EQ_661 = 100
 
-            EC7_CombinedCheck_General_EQ_661 = Math.Abs(Ned) / (Xy * Nrk / GammaM1) + Kyy * Math.Abs(MyED + DMyED) / (Xlt * MyRK / GammaM1) + Kyz * Math.Abs(MzEd + DMzED) / (MzRK / GammaM1)
+            EC3_CombinedCheck_General_EQ_661 = Math.Abs(Ned) / (Xy * Nrk / GammaM1) + Kyy * Math.Abs(MyED + DMyED) / (Xlt * MyRK / GammaM1) + Kyz * Math.Abs(MzEd + DMzED) / (MzRK / GammaM1)
 
             ' GET THE DESIGN BENDING MOMENT STRENGTH
             MxDES = (1 - (Math.Abs(Ned) / (Xy * Nrk / GammaM1)) - Kyz * Math.Abs(MzEd + DMzED) / (MzRK / GammaM1)) * (Xlt * MyRK / GammaM1) / Kyy
@@ -323,7 +323,7 @@ Pipe_Section_Shear:
 
             NumParts(2) = MyCalc.Return_FractionGeneric("+", "", Numerator_Extension, Numerator, Numerator_First_Subscript, Numerator_Second_Subscript, Denominator_Extension, Denominator, Denominator_First_Subscript, Denominator_Second_Subscript)
 
-            MyCalc.Add_GenericEquations("Combined stress check RAT", "1", NumParts, Math.Round(EC7_CombinedCheck_General_EQ_661, 3), " Eq. 6.61")
+            MyCalc.Add_GenericEquations("Combined stress check RAT", "1", NumParts, Math.Round(EC3_CombinedCheck_General_EQ_661, 3), " Eq. 6.61")
 
             ' The same three terms are rebuilt with numbers in place of symbols, for the second
             ' report line.
@@ -374,7 +374,7 @@ Pipe_Section_Shear:
 
             NumParts(2) = MyCalc.Return_FractionGeneric("+", "", Numerator_Extension, Numerator, Numerator_First_Subscript, Numerator_Second_Subscript, Denominator_Extension, Denominator, Denominator_First_Subscript, Denominator_Second_Subscript)
 
-            MyCalc.Add_GenericEquations("RAT", "1", NumParts, Math.Round(EC7_CombinedCheck_General_EQ_661, 3), " Eq. 6.61")
+            MyCalc.Add_GenericEquations("RAT", "1", NumParts, Math.Round(EC3_CombinedCheck_General_EQ_661, 3), " Eq. 6.61")
 
             MyCalc.Add_SimpleEqual("Strong axis moment capacity from 6.61 M", "y.cap.61", Math.Round(MxDES, MyI.RoundM), MyI.UnitM)
 

@@ -6,9 +6,9 @@ Partial Module MOD_SteelBeamCalculator
         ''' Returns a fraction where 0.5 is the centre, or -1 when Solve_Quadratic does not return
         ''' True. MySigma is reset to 0 and is only set together with a root.
         ''' </summary>
-        Public Function EC7_Return_Hbeam_WeakNA_Plastic(ByRef S As SteelBeam, ByRef Myy As Double, ByRef N As Double, ByRef MyI As ProjectInformation, ByRef MySigma As Double) As Double
+        Public Function EC3_Return_Hbeam_WeakNA_Plastic(ByRef S As SteelBeam, ByRef Myy As Double, ByRef N As Double, ByRef MyI As ProjectInformation, ByRef MySigma As Double) As Double
 
-            EC7_Return_Hbeam_WeakNA_Plastic = -1
+            EC3_Return_Hbeam_WeakNA_Plastic = -1
             MySigma = 0
 
 
@@ -16,7 +16,7 @@ Partial Module MOD_SteelBeamCalculator
 
             If N = 0 Then
                 ' Exiting here also keeps the Myy / N terms below from dividing by zero.
-                EC7_Return_Hbeam_WeakNA_Plastic = 0.5
+                EC3_Return_Hbeam_WeakNA_Plastic = 0.5
                 Exit Function
             End If
 
@@ -46,13 +46,13 @@ Partial Module MOD_SteelBeamCalculator
                 ' The first root is taken only when it is strictly between 0 and 1. Otherwise the
                 ' second root is returned as it is.
                 If AlphaXX1 > 0 And AlphaXX1 < 1 Then
-                    EC7_Return_Hbeam_WeakNA_Plastic = AlphaXX1
+                    EC3_Return_Hbeam_WeakNA_Plastic = AlphaXX1
                 Else
-                    EC7_Return_Hbeam_WeakNA_Plastic = AlphaXX2
+                    EC3_Return_Hbeam_WeakNA_Plastic = AlphaXX2
                 End If
                 ' Example: tf = 10, bf = 200, tw = 6, h1 = 180 and a root of 0.8 give a
                 ' denominator of 2·10·200·0.4 + 6·180 = 1600 + 1080 = 2680.
-                MySigma = N / (2 * S.tf * S.bf * (3 * EC7_Return_Hbeam_WeakNA_Plastic - 2) + S.tw * h1)
+                MySigma = N / (2 * S.tf * S.bf * (3 * EC3_Return_Hbeam_WeakNA_Plastic - 2) + S.tw * h1)
             End If
 
         End Function
@@ -61,7 +61,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' <summary>
         ''' No return type is declared, so the result comes back as an Object holding a Double.
         ''' </summary>
-        Public Function EC7_Return_FlangeKc(ByRef S As SteelBeam, ByRef N As Double, ByRef Myy As Double, ByRef Mxx As Double, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result)
+        Public Function EC3_Return_FlangeKc(ByRef S As SteelBeam, ByRef N As Double, ByRef Myy As Double, ByRef Mxx As Double, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result)
 
 
 
@@ -105,10 +105,10 @@ Partial Module MOD_SteelBeamCalculator
                 Dim myarray(3) As Double
                 ' Each outstand is passed tip first, inner point second, matching the sigmaOut,
                 ' sigmaIn order of the Kc routine.
-                mySigma1 = EC7_EN1993_1_5_Buckling_Kc_Outstand(stressCorners(0), stressCorners(1), MyCalc, "Top0-1")
-                mysigma2 = EC7_EN1993_1_5_Buckling_Kc_Outstand(stressCorners(3), stressCorners(2), MyCalc, "Top3-2")
-                mySigma3 = EC7_EN1993_1_5_Buckling_Kc_Outstand(stressCornersB(0), stressCornersB(1), MyCalc, "Bot0-1")
-                mySigma4 = EC7_EN1993_1_5_Buckling_Kc_Outstand(stressCornersB(3), stressCornersB(2), MyCalc, "Bot3-2")
+                mySigma1 = EC3_EN1993_1_5_Buckling_Kc_Outstand(stressCorners(0), stressCorners(1), MyCalc, "Top0-1")
+                mysigma2 = EC3_EN1993_1_5_Buckling_Kc_Outstand(stressCorners(3), stressCorners(2), MyCalc, "Top3-2")
+                mySigma3 = EC3_EN1993_1_5_Buckling_Kc_Outstand(stressCornersB(0), stressCornersB(1), MyCalc, "Bot0-1")
+                mySigma4 = EC3_EN1993_1_5_Buckling_Kc_Outstand(stressCornersB(3), stressCornersB(2), MyCalc, "Bot3-2")
 
 
                 myarray(0) = mySigma1
@@ -122,7 +122,7 @@ Partial Module MOD_SteelBeamCalculator
                 .Add_SimpleEqual("Minimum K", Mod_Math.GREEK_Sigma, Math.Round(minK, 3), " ")
 
 
-                EC7_Return_FlangeKc = minK
+                EC3_Return_FlangeKc = minK
 
 
             End With
@@ -130,7 +130,7 @@ Partial Module MOD_SteelBeamCalculator
 
         End Function
 
-        Public Function EC7_EN1993_1_5_Buckling_Kc_Outstand(ByRef sigmaOut As Double, ByRef sigmaIn As Double, ByRef MyCalc As MyXML_Result, ByVal subnote As String) As Double
+        Public Function EC3_EN1993_1_5_Buckling_Kc_Outstand(ByRef sigmaOut As Double, ByRef sigmaIn As Double, ByRef MyCalc As MyXML_Result, ByVal subnote As String) As Double
 
 
             ' 23.8 is returned unchanged when both stresses are zero or negative and differ, and
@@ -202,11 +202,11 @@ Partial Module MOD_SteelBeamCalculator
                 End With
             End If
 
-            EC7_EN1993_1_5_Buckling_Kc_Outstand = Kc
+            EC3_EN1993_1_5_Buckling_Kc_Outstand = Kc
 
         End Function
 
-        Private Function EC7_Classify_Pipe(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation) As Integer
+        Private Function EC3_Classify_Pipe(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef MyCalc As MyXML_Result, ByRef MyI As ProjectInformation) As Integer
             'ALLOWABLE VALUES ARE INDEPENDENT OF THE UNITS USED
             Dim epsilon1 As New Double
             Dim epsilon2 As New Double
@@ -214,7 +214,7 @@ Partial Module MOD_SteelBeamCalculator
             ' UnitConvert fc factors when the project is not in SI_N_m.
             Dim myEsteel As Double = 235
             Dim epsilon As Double
-            EC7_Classify_Pipe = 1
+            EC3_Classify_Pipe = 1
 
             If MyU <> UNIT_SYSTEM.SI_N_m Then
                 myEsteel = myEsteel * UnitConvert(UNIT_SYSTEM.SI_N_m - 1).fc / UnitConvert(MyU - 1).fc 'Σε περίπτωση που δεν χρησιμοποεούνταν SI προσαρμόζει το Es ανάλογα με τις μονάδες
@@ -249,15 +249,15 @@ Partial Module MOD_SteelBeamCalculator
                 'Type Pipe-> D=H  tp=tw
 
                 If myCT > epsilon1 And myCT <= epsilon2 Then
-                    EC7_Classify_Pipe = 2
+                    EC3_Classify_Pipe = 2
                     .Add_SimpleText("C/T for pipe between class 1 and 2 limits. Pipe section classified as Class 2")
 
 
                 ElseIf myCT > epsilon2 And myCT <= epsilon3 Then
-                    EC7_Classify_Pipe = 3
+                    EC3_Classify_Pipe = 3
                     .Add_SimpleText("Pipe C/T between class 2 and 3 limits. Pipe secction classified as Class 3.")
                 ElseIf myCT > epsilon3 Then
-                    EC7_Classify_Pipe = 4
+                    EC3_Classify_Pipe = 4
                     .Add_SimpleText("Pipe C/T greater than class 3 limit. Pipe section classified as Class 4")
 
                 Else
@@ -471,15 +471,15 @@ Partial Module MOD_SteelBeamCalculator
         End Function
 
 #Region "STEEL PLANS - RESISTANCES in TENSION or COMPRESSION"
-        Private Function EC7_Tension_NplRD(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result) As Double
+        Private Function EC3_Tension_NplRD(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation, ByRef MyCalc As MyXML_Result) As Double
             ' This is A·Fy/γM0, with ConvFY applied to Fy before multiplying by the area.
-            EC7_Tension_NplRD = S.A * MyFy * MyI.ConvFY / C.GammaM0
-            MyCalc.Add_FractionTwoByOne("N", "plRD", "A", "", "", "F", "y", "", GREEK_GAMMA, "M0", "", Math.Round(EC7_Tension_NplRD, MyI.RoundF), MyI.UnitF)
+            EC3_Tension_NplRD = S.A * MyFy * MyI.ConvFY / C.GammaM0
+            MyCalc.Add_FractionTwoByOne("N", "plRD", "A", "", "", "F", "y", "", GREEK_GAMMA, "M0", "", Math.Round(EC3_Tension_NplRD, MyI.RoundF), MyI.UnitF)
 
         End Function
-        Private Function EC7_Comp_NcRD(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation) As Double
+        Private Function EC3_Comp_NcRD(ByRef S As SteelBeam, ByRef MyFy As Double, ByRef C As Steel_Code, ByRef MyI As ProjectInformation) As Double
             ' This gives the same value as the tension resistance but writes no report line.
-            EC7_Comp_NcRD = S.A * MyFy * MyI.ConvFY / C.GammaM0
+            EC3_Comp_NcRD = S.A * MyFy * MyI.ConvFY / C.GammaM0
         End Function
 
 #End Region

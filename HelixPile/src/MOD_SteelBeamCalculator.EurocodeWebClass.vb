@@ -21,7 +21,7 @@ Partial Module MOD_SteelBeamCalculator
         ''' <param name="MyCalc">This is the class information used to add the report text for Calculations</param>
         ''' <returns>Returns the class of the web [1-4]</returns>
         ''' <remarks>EN1993-1-1:2005 Cl 5.5.2 (EXP. 5.3)</remarks>
-        Private Function EC7_Classify_WebClass_CompressionAndBending(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef Ned As Double, ByRef MyI As ProjectInformation, ByRef L As BeamLoad,
+        Private Function EC3_Classify_WebClass_CompressionAndBending(ByRef S As SteelBeam, ByRef Fy As Double, ByRef MyU As Integer, ByRef Ned As Double, ByRef MyI As ProjectInformation, ByRef L As BeamLoad,
                                                                      ByRef MyCalc As MyXML_Result) As Integer
 
 

@@ -168,7 +168,7 @@ Partial Module MOD_SteelBeamCalculator
             Else 'NET TENSILE AXIAL FORCE
                 ' In tension the capacity comes from the tension routine instead of A·Fy, and AxD
                 ' goes into the combined check still negative.
-                Pc_RD_st_y = EC7_Tension_NplRD(S, FyM, C, MyI, MyCalc)
+                Pc_RD_st_y = EC3_Tension_NplRD(S, FyM, C, MyI, MyCalc)
                 MaX_cap = Mb_xx_Buck
                 MaY_cap = Mb_yy_Buck
                 Dim TmpDspMaX As Double

@@ -275,9 +275,9 @@ L0:
             Dim MyDSAW As Integer
             MyDSAW = HK2021_ReturnBucklingCurve(S, MyFY, True, MyI, MyCalc, OptIsWelded, IsColdFormed) ' Weak axis buckling curve
             Dim AlphaY, AlphaZ As Double
-            AlphaY = EC7_ReturnImperfectionFactor_Alpha(MyDSAL)
+            AlphaY = EC3_ReturnImperfectionFactor_Alpha(MyDSAL)
             MyCalc.Add_SimpleEqual("Based on buckling curve in strong axis imperfection factor " & GREEK_ALPHA, "y", Math.Round(AlphaY, 3), "")
-            AlphaZ = EC7_ReturnImperfectionFactor_Alpha(MyDSAW)
+            AlphaZ = EC3_ReturnImperfectionFactor_Alpha(MyDSAW)
             MyCalc.Add_SimpleEqual("Based on buckling curve in weak axis imperfection factor " & GREEK_ALPHA, "z", Math.Round(AlphaZ, 3), "")
             Dim PhiY, PhiZ As Double
 
@@ -295,24 +295,24 @@ L0:
             Euler_Buckling_Load(S.E, S.Iyy, l_ZZ, MyI, MyCalc, "crZ", "z", "zz", "N")
 
             Dim RES_LamdaY, RES_LamdaZ As Double
-            Dim Lamda1 As Double = EC7_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
+            Dim Lamda1 As Double = EC3_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
 
 
-            RES_LamdaY = EC7_Compression_Bucling_LamdaDash(S.A, l_YY, S.rX, Lamda1, MyI, MyCalc, "yc")
-            RES_LamdaZ = EC7_Compression_Bucling_LamdaDash(S.A, l_ZZ, S.rY, Lamda1, MyI, MyCalc, "zc")
+            RES_LamdaY = EC3_Compression_Bucling_LamdaDash(S.A, l_YY, S.rX, Lamda1, MyI, MyCalc, "yc")
+            RES_LamdaZ = EC3_Compression_Bucling_LamdaDash(S.A, l_ZZ, S.rY, Lamda1, MyI, MyCalc, "zc")
 
             LamdaYC = RES_LamdaY
             LamdaZC = RES_LamdaZ
 
-            PhiY = EC7_Compression_Buckling_PHIfactor(AlphaY, RES_LamdaY, MyCalc, "yc")
-            PhiZ = EC7_Compression_Buckling_PHIfactor(AlphaZ, RES_LamdaZ, MyCalc, "zc")
+            PhiY = EC3_Compression_Buckling_PHIfactor(AlphaY, RES_LamdaY, MyCalc, "yc")
+            PhiZ = EC3_Compression_Buckling_PHIfactor(AlphaZ, RES_LamdaZ, MyCalc, "zc")
 
 
-            XyC = EC7_Compression_Bucling_Xfactor(PhiY, RES_LamdaY, MyCalc, "yC")
+            XyC = EC3_Compression_Bucling_Xfactor(PhiY, RES_LamdaY, MyCalc, "yC")
             ' The reduction factor is capped at 1, so the resistance never exceeds
             ' A·fy·ConvFY/γM1.
             XyC = Math.Min(XyC, 1)
-            XzC = EC7_Compression_Bucling_Xfactor(PhiZ, RES_LamdaZ, MyCalc, "zC")
+            XzC = EC3_Compression_Bucling_Xfactor(PhiZ, RES_LamdaZ, MyCalc, "zC")
             XzC = Math.Min(XzC, 1)
 
 

@@ -59,10 +59,10 @@ Partial Module MOD_SteelBeamCalculator
             '==========================================================================================
             '             Shear checks according to clause 9.2.2 of IS800
             '==========================================================================================
-            Limz = EC7_ShearArea_Avx(S, MyCalc, MyI, Nothing)
-            Limy = EC7_ShearArea_Avy(S, MyCalc, MyI)
-            Vx_RD = EC7_Shear_VplRD(Limz, Fy_EL, C, MyI, MyCalc, "z")
-            Vy_Rd = EC7_Shear_VplRD(Limy, Fy_EL, C, MyI, MyCalc, "y")
+            Limz = EC3_ShearArea_Avx(S, MyCalc, MyI, Nothing)
+            Limy = EC3_ShearArea_Avy(S, MyCalc, MyI)
+            Vx_RD = EC3_Shear_VplRD(Limz, Fy_EL, C, MyI, MyCalc, "z")
+            Vy_Rd = EC3_Shear_VplRD(Limy, Fy_EL, C, MyI, MyCalc, "y")
             ' These are double divisions, so a zero capacity yields Infinity or NaN instead of
             ' throwing.
             RAT_Vz = Math.Abs(L.Vx) / Vx_RD
@@ -96,12 +96,12 @@ Partial Module MOD_SteelBeamCalculator
                 Exit Sub
             End If
 
-            L_mz = EC7_Moment_Mcrd_XX(S, Fy_red, C, MyI, BeamClass, C.GammaM0, MyCalc, "plz", "RD")
-            L_mdy = EC7_Moment_Mcrd_YY(S, Fy_red, C, MyI, BeamClass, C.GammaM0, MyCalc, "ply", "RD")
+            L_mz = EC3_Moment_Mcrd_XX(S, Fy_red, C, MyI, BeamClass, C.GammaM0, MyCalc, "plz", "RD")
+            L_mdy = EC3_Moment_Mcrd_YY(S, Fy_red, C, MyI, BeamClass, C.GammaM0, MyCalc, "ply", "RD")
             ' With a partial factor of 1.0 these calls write characteristic resistances to the
             ' report only. Their return values are not kept.
-            EC7_Moment_Mcrd_XX(S, Fy_red, C, MyI, BeamClass, 1.0, MyCalc, "", "zRK")
-            EC7_Moment_Mcrd_YY(S, Fy_red, C, MyI, BeamClass, 1.0, MyCalc, "", "yRK")
+            EC3_Moment_Mcrd_XX(S, Fy_red, C, MyI, BeamClass, 1.0, MyCalc, "", "zRK")
+            EC3_Moment_Mcrd_YY(S, Fy_red, C, MyI, BeamClass, 1.0, MyCalc, "", "yRK")
             '==========================================================================================
             '    Elastic axial strength
             '==========================================================================================
@@ -144,7 +144,7 @@ Partial Module MOD_SteelBeamCalculator
             If Np <= 0 Then     'tension or zero axial force
                 ' This replaces the elastic Ntrd with the tension resistance, and that value is
                 ' later reported as B.Pa.
-                Ntrd = EC7_Tension_NplRD(S, Fy_EL, C, MyI, MyCalc)
+                Ntrd = EC3_Tension_NplRD(S, Fy_EL, C, MyI, MyCalc)
                 'If shear is existent use yield strength ym modified
                 If BeamClass <= 2 Then
                     Dim Nplb As Double = S.A * Fy_red * MyI.ConvFY / C.GammaM0
@@ -193,14 +193,14 @@ Partial Module MOD_SteelBeamCalculator
             'use EC3 equations for Flexural buckling reduction
             MyCalc.Add_SimpleText("Examine compression buckling according To section 7.1.2.1:")
             MyCalc.Add_SimpleText("IS800 missing definitions, use matching EC3 sections 6.3.1.1 and 6.3.1.3:")
-            NbRdyz = EC7_FlexuralBuckling_NbRd(S, B, Np, Fy_EL, MyI, C.GammaM1, Alpha_y,
+            NbRdyz = EC3_FlexuralBuckling_NbRd(S, B, Np, Fy_EL, MyI, C.GammaM1, Alpha_y,
                                                lambday, YRatio, Limy_b, L_Myy, L_Mdyy, MyCalc)
             MyCalc.Add_SimpleEqual("N", "FbRD", Math.Round(NbRdyz, MyI.RoundF), MyI.UnitF)
             If S.Type = 0 Or S.Type = 3 Then
                 'I/H sections torsional or torsional flexural buckling
                 MyCalc.Add_SimpleText("IS800 missing equations for torsional flexural buckling.")
                 MyCalc.Add_SimpleText("Examine torsional and torsional flexural buckling according to EC3 section 6.3.1.4:")
-                NbRdTF = EC7_TorsionalFlexural_NbRd(S, B, Fy_EL, MyI, C.GammaM1, MyCalc)
+                NbRdTF = EC3_TorsionalFlexural_NbRd(S, B, Fy_EL, MyI, C.GammaM1, MyCalc)
                 MyCalc.Add_SimpleEqual("N", "ctRD", Math.Round(NbRdTF, MyI.RoundF), MyI.UnitF)
             End If
             '==========================================================================================

@@ -44,7 +44,7 @@ Partial Module MOD_SteelBeamCalculator
             MyCalc.Add_SimpleText("IS800 missing specs, use EC3 classification:")
 
             'First calculate depth of NA from clause 6.2.9.1.2 & 6.2.9.2
-            ClassNA = EC7_Return_Hbeam_WeakNA_Plastic(S, Myy, N, MyI, Alpha)
+            ClassNA = EC3_Return_Hbeam_WeakNA_Plastic(S, Myy, N, MyI, Alpha)
             MyCalc.Add_SimpleEqual("Approx. location of NA from plastic analysis " & GREEK_ALPHA, "temp",
                       Math.Round(ClassNA, 3), " ")
 
@@ -100,7 +100,7 @@ Partial Module MOD_SteelBeamCalculator
                                            Math.Round(10 * ClassEta, 3), 0, 0, Math.Round(C, 3), 0.5, Math.Round(C, 3))
             End If
 
-            kc = EC7_Return_FlangeKc(S, N, Myy, Mxx, MyI, MyCalc)
+            kc = EC3_Return_FlangeKc(S, N, Myy, Mxx, MyI, MyCalc)
             ' Example: epsilon 1.0 and a kc of 0.43 give 21 x 0.656 = 13.77.
             FlangeClassLimit3 = 21 * ClassEta * Math.Sqrt(kc)
             MyCalc.Add_TwoParameterMultiplyLastParenthesesPower("Flange class limit 3 LIM", "3F", "21", "", GREEK_Epsilon, "", "", "", "K", GREEK_Sigma, "0.5", Math.Round(FlangeClassLimit3, 3), " ")
@@ -265,12 +265,12 @@ Partial Module MOD_SteelBeamCalculator
 
             ' False selects the strong-axis curve and True the weak-axis curve. Each curve feeds
             ' only its own axis.
-            Dim curveY As Integer = EC7_ReturnBucklingCurve(S, MyFY, False, MyI, MyCalc)
-            Dim curveZ As Integer = EC7_ReturnBucklingCurve(S, MyFY, True, MyI, MyCalc)
-            alpha = EC7_ReturnImperfectionFactor_Alpha(curveY)
+            Dim curveY As Integer = EC3_ReturnBucklingCurve(S, MyFY, False, MyI, MyCalc)
+            Dim curveZ As Integer = EC3_ReturnBucklingCurve(S, MyFY, True, MyI, MyCalc)
+            alpha = EC3_ReturnImperfectionFactor_Alpha(curveY)
             MyCalc.Add_SimpleEqual("Based on buckling curve in strong axis imperfection factor " & GREEK_ALPHA, "y", Math.Round(alpha, 3), "")
             ' BetaM1 carries the z-axis imperfection factor.
-            BetaM1 = EC7_ReturnImperfectionFactor_Alpha(curveZ)
+            BetaM1 = EC3_ReturnImperfectionFactor_Alpha(curveZ)
             MyCalc.Add_SimpleEqual("Based on buckling curve in weak axis imperfection factor " & GREEK_ALPHA, "z", Math.Round(BetaM1, 3), "")
 
             'Calculate buckling loads in this axis
@@ -285,25 +285,25 @@ Partial Module MOD_SteelBeamCalculator
 
             Euler_Buckling_Load(S.E, S.Ixx, LbuckY, MyI, MyCalc, "crY", "Y", "yy", "N")
             Euler_Buckling_Load(S.E, S.Iyy, LbuckZ, MyI, MyCalc, "crZ", "z", "zz", "N")
-            MyLamda1 = EC7_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
+            MyLamda1 = EC3_Compression_FlexuralBuckling_Lamda1(S.E, MyFY, MyI, MyCalc)
 
             '(2) Buckling nondimensional length, Lambda dash
-            LamdaYDash = EC7_Compression_Bucling_LamdaDash(S.A, LbuckY, S.rX, MyLamda1, MyI, MyCalc, "yc")
-            LamdaZDash = EC7_Compression_Bucling_LamdaDash(S.A, LbuckZ, S.rY, MyLamda1, MyI, MyCalc, "zc")
+            LamdaYDash = EC3_Compression_Bucling_LamdaDash(S.A, LbuckY, S.rX, MyLamda1, MyI, MyCalc, "yc")
+            LamdaZDash = EC3_Compression_Bucling_LamdaDash(S.A, LbuckZ, S.rY, MyLamda1, MyI, MyCalc, "zc")
 
             LamdaYC = LamdaYDash
             LamdaZC = LamdaZDash
 
             '(3) buckling PHI factor
-            PhiY = EC7_Compression_Buckling_PHIfactor(alpha, LamdaYDash, MyCalc, "yc")
-            PhiZ = EC7_Compression_Buckling_PHIfactor(BetaM1, LamdaZDash, MyCalc, "zc")
+            PhiY = EC3_Compression_Buckling_PHIfactor(alpha, LamdaYDash, MyCalc, "yc")
+            PhiZ = EC3_Compression_Buckling_PHIfactor(BetaM1, LamdaZDash, MyCalc, "zc")
 
             '(4) BucklingX factor
-            XyC = EC7_Compression_Bucling_Xfactor(PhiY, LamdaYDash, MyCalc, "yC")
+            XyC = EC3_Compression_Bucling_Xfactor(PhiY, LamdaYDash, MyCalc, "yC")
             ' The cap keeps the resistance at or below A Fy / gammaM1, whatever the helper
             ' returns.
             XyC = Math.Min(XyC, 1.0)
-            XzC = EC7_Compression_Bucling_Xfactor(PhiZ, LamdaZDash, MyCalc, "zC")
+            XzC = EC3_Compression_Bucling_Xfactor(PhiZ, LamdaZDash, MyCalc, "zC")
             XzC = Math.Min(XzC, 1.0)
 
             '(5) Buckling resistance

@@ -192,7 +192,7 @@ Partial Module MOD_SteelBeamCalculator
                     MyCalc.Add_SimpleText("Equations are matching EC3:")
                     ' The buckling capacity comes from the return value and uses GammaM1 rather
                     ' than GammaM0.
-                    Dim xLTb As Double = EC7_LateralTorsionalBucklign_MbRd(S, MyFy, MyB, MySectionClass, MyI, C.GammaM1, MdzLTB, MyCalc)
+                    Dim xLTb As Double = EC3_LateralTorsionalBucklign_MbRd(S, MyFy, MyB, MySectionClass, MyI, C.GammaM1, MdzLTB, MyCalc)
 
                     MyCalc.Add_SimpleEqual("M", "dyLT", Math.Round(xLTb, MyI.RoundM), MyI.UnitM)
                     ' The smaller of the section capacity and the buckling capacity governs.

@@ -316,7 +316,7 @@ Partial Module MOD_SteelBeamCalculator
                     AISC_360_16_BeamCheck(MyS, MyC, MyL, MyB, MyResult, MyXML, InputI)
                 Case 5, 12 To 23 'EC7
 
-                    EC7_Analyze(MyS, MyB, MyL, InputI, MyC, MyXML, MyResult, MySheet)
+                    EC3_Analyze(MyS, MyB, MyL, InputI, MyC, MyXML, MyResult, MySheet)
                     IsStressChecked = False
 
                 Case 0 'ASD 1989

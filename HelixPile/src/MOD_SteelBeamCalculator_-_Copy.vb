@@ -293,10 +293,10 @@ L0:
             If S.Type <> 1 And S.Type <> 6 And S.Type <> 5 Then
 
                 MyCalc.Add_SimpleText("Establish Klt, equations match EC3")
-                Mcr = EC7_Mcr_ElasticCritMoment_LateralTorsionalBuckling(S, MyFy, MyI, B, B.Cb, MyCalc)
+                Mcr = EC3_Mcr_ElasticCritMoment_LateralTorsionalBuckling(S, MyFy, MyI, B, B.Cb, MyCalc)
                 'side note, this requires the cm factor, the cb moment factor, the lamda LT factor
 
-                LamdaLT = EC7_LateralTorsional_Buck_LamdaLT(ZSectionNR, MyFy, Mcr, MyI)
+                LamdaLT = EC3_LateralTorsional_Buck_LamdaLT(ZSectionNR, MyFy, Mcr, MyI)
 
                 ' This limit always uses Sxx, whatever the section class. It caps LamdaLT from
                 ' above.

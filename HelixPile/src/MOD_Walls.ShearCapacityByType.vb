@@ -172,10 +172,10 @@ Partial Module MOD_Walls
             Dim Calc1 As New SteelBeamCalculator
 
             ' The EC3 path does not use IsEQK or Overstress.
-            Avx = Calc1.EC7_ShearArea_Avx(MyST, MyXML, MyI)
+            Avx = Calc1.EC3_ShearArea_Avx(MyST, MyXML, MyI)
 
 
-            Vcap_SoldierPile = Calc1.EC7_Shear_VplRD(Avx, MyST.Fy, S, MyI, MyXML, "y")
+            Vcap_SoldierPile = Calc1.EC3_Shear_VplRD(Avx, MyST.Fy, S, MyI, MyXML, "y")
 
 
         End If

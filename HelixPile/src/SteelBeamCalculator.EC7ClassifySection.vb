@@ -3,7 +3,7 @@ Partial Module MOD_SteelBeamCalculator
     Partial Public Class SteelBeamCalculator
 
         '   CROSS SECTION CLASSIFICATION CHECK
-        Private Sub EC7_Classify_Section(ByRef S As SteelBeam,
+        Private Sub EC3_Classify_Section(ByRef S As SteelBeam,
                                          ByRef MyL As BeamLoad,
                                          ByRef MyI As ProjectInformation,
                                          ByRef WebClass As Integer,
@@ -52,11 +52,11 @@ Partial Module MOD_SteelBeamCalculator
 
                 If Mz = 0 And Not N = 0 Then
                     MyCalc.Add_SimpleText("Classify section, according to Table 5.2, compression.")
-                    WebClass = EC7_Classify_WebClass_Compression(S, Fy, MyI.UnitSystem, MyCalc, MyI)
+                    WebClass = EC3_Classify_WebClass_Compression(S, Fy, MyI.UnitSystem, MyCalc, MyI)
 
                 ElseIf N = 0 And Not Mz = 0 Then
                     MyCalc.Add_SimpleText("Classify section, according to Table 5.2, bending.")
-                    WebClass = EC7_Classify_WebClass_Bending(S, Fy, MyI.UnitSystem, MyCalc, MyI)
+                    WebClass = EC3_Classify_WebClass_Bending(S, Fy, MyI.UnitSystem, MyCalc, MyI)
 
                 ElseIf N = 0 And Mz = 0 Then
                     ' With no moment and no axial force there is nothing to buckle, so class 1 is
@@ -73,7 +73,7 @@ Partial Module MOD_SteelBeamCalculator
                     LMY.P = N
 
                     MyCalc.Add_SimpleText("Classify section web, according to Table 5.2, bending and axial load.")
-                    WebClass = EC7_Classify_WebClass_CompressionAndBending(S, Fy, MyI.UnitSystem, N, MyI, LMY, MyCalc)
+                    WebClass = EC3_Classify_WebClass_CompressionAndBending(S, Fy, MyI.UnitSystem, N, MyI, LMY, MyCalc)
 
                 End If
 
@@ -85,20 +85,20 @@ Partial Module MOD_SteelBeamCalculator
                     ' classified only against the moment about its own axis.
                     If My = 0 And Not N = 0 Then ' check solo compression ( N=0->La cella è magenta => nessuna verifica)
 
-                        FlangeClass = EC7_Classify_FlangeClass_Compression(S, Fy, MyI.UnitSystem, MyCalc)
+                        FlangeClass = EC3_Classify_FlangeClass_Compression(S, Fy, MyI.UnitSystem, MyCalc)
 
                     ElseIf N = 0 And Not My = 0 Then ' bending
 
                         ' Pure bending and combined load use the same routine, which gets My, Mz
                         ' and N and handles either case.
-                        FlangeClass = EC7_Classify_FlangeWeakAxialAndBending(S, Fy, My, Mz, N, MyI, MyCalc)
+                        FlangeClass = EC3_Classify_FlangeWeakAxialAndBending(S, Fy, My, Mz, N, MyI, MyCalc)
 
                     ElseIf N = 0 And Mz = 0 Then
                         FlangeClass = 1
 
                     Else
 
-                        FlangeClass = EC7_Classify_FlangeWeakAxialAndBending(S, Fy, My, Mz, N, MyI, MyCalc)
+                        FlangeClass = EC3_Classify_FlangeWeakAxialAndBending(S, Fy, My, Mz, N, MyI, MyCalc)
 
                     End If
                 Else ' hss serie
@@ -108,11 +108,11 @@ Partial Module MOD_SteelBeamCalculator
                         ' HS flanges reuse the web routines, passing tf as the thickness and
                         ' "Flange" as the report label, so the flange is checked against the same
                         ' internal-part limits.
-                        FlangeClass = EC7_Classify_WebClass_Compression(S, Fy, MyI.UnitSystem, MyCalc, MyI, S.tf, "Flange")
+                        FlangeClass = EC3_Classify_WebClass_Compression(S, Fy, MyI.UnitSystem, MyCalc, MyI, S.tf, "Flange")
 
                     ElseIf N = 0 And Not My = 0 Then
                         MyCalc.Add_SimpleText("Classify flange HS section, according to Table 5.2, bending.")
-                        FlangeClass = EC7_Classify_WebClass_Bending(S, Fy, MyI.UnitSystem, MyCalc, MyI, S.tf, "Flange")
+                        FlangeClass = EC3_Classify_WebClass_Bending(S, Fy, MyI.UnitSystem, MyCalc, MyI, S.tf, "Flange")
 
                     ElseIf N = 0 And My = 0 Then
                         MyCalc.Add_SimpleText("Classify flange HS section, according to Table 5.2, no load, class 1 set.")
@@ -125,7 +125,7 @@ Partial Module MOD_SteelBeamCalculator
                         LMZ.P = N
 
                         MyCalc.Add_SimpleText("Classify section Flange HS, according to Table 5.2, bending and axial load.")
-                        FlangeClass = EC7_Classify_FlangeHSClass_CompressionAndBending(S, Fy, MyI.UnitSystem, N, MyI, LMZ, MyCalc)
+                        FlangeClass = EC3_Classify_FlangeHSClass_CompressionAndBending(S, Fy, MyI.UnitSystem, N, MyI, LMZ, MyCalc)
                     End If
 
                 End If
@@ -140,7 +140,7 @@ Partial Module MOD_SteelBeamCalculator
                 Exit Sub
 
             Else
-                SectionClass = EC7_Classify_Pipe(S, Fy, MyI.UnitSystem, MyCalc, MyI)
+                SectionClass = EC3_Classify_Pipe(S, Fy, MyI.UnitSystem, MyCalc, MyI)
                 Exit Sub
 
             End If
@@ -150,7 +150,7 @@ Partial Module MOD_SteelBeamCalculator
         ' ............................... classificazione web classe per acciaio
 
 
-        Private Function EC7_Classify_WebClass_Compression _
+        Private Function EC3_Classify_WebClass_Compression _
                         (ByRef S As SteelBeam,
                          ByRef Fy As Double,
                          ByRef MyU As Integer,
@@ -237,15 +237,15 @@ Partial Module MOD_SteelBeamCalculator
             If (RelativeSlenderness > Class1) And (RelativeSlenderness <= Class2) Then
                 ' Upper limits use <=, so a ratio exactly equal to a limit stays in the lower
                 ' class.
-                EC7_Classify_WebClass_Compression = 2
+                EC3_Classify_WebClass_Compression = 2
                 MyCalc.Add_SimpleText("T/tw between " & MyDES & " Class 1 And 2 limits. " & MyDES & " for compression classified As Class 2")
 
             ElseIf (RelativeSlenderness > Class2) And (RelativeSlenderness <= Class3) Then
-                EC7_Classify_WebClass_Compression = 3
+                EC3_Classify_WebClass_Compression = 3
                 MyCalc.Add_SimpleText("T/tw between " & MyDES & " Class 2 And 3 limits. " & MyDES & " for compression classified As Class 3")
 
             ElseIf RelativeSlenderness > Class3 Then
-                EC7_Classify_WebClass_Compression = 4
+                EC3_Classify_WebClass_Compression = 4
 
                 MyCalc.Add_SimpleText("T/tw greater than " & MyDES & " Class 3 limit. " & MyDES & " for compression classified As Class 4")
 
@@ -254,14 +254,14 @@ Partial Module MOD_SteelBeamCalculator
             Else        ' class 1
                 ' Reached for ratios up to and including Class1, and also when the ratio is NaN,
                 ' since every comparison above is then false.
-                EC7_Classify_WebClass_Compression = 1
+                EC3_Classify_WebClass_Compression = 1
                 MyCalc.Add_SimpleText("T/tw smaller than " & MyDES & " Class 1 limit. " & MyDES & " for compression classified As Class 1")
 
             End If
 
         End Function
 
-        Private Function EC7_Classify_WebClass_Bending _
+        Private Function EC3_Classify_WebClass_Bending _
                         (ByRef S As SteelBeam,
                          ByRef Fy As Double,
                          ByRef MyU As Integer,
@@ -333,17 +333,17 @@ Partial Module MOD_SteelBeamCalculator
             End If
 
             If (RelativeSlenderness > Class1) And (RelativeSlenderness <= Class2) Then
-                EC7_Classify_WebClass_Bending = 2
+                EC3_Classify_WebClass_Bending = 2
 
                 MyCalc.Add_SimpleText("T/tw between " & MyDES & " Class 1 And 2 limits. " & MyDES & " For bending classified As Class 2")
 
             ElseIf (RelativeSlenderness > Class2) And (RelativeSlenderness <= Class3) Then
-                EC7_Classify_WebClass_Bending = 3
+                EC3_Classify_WebClass_Bending = 3
 
                 MyCalc.Add_SimpleText("T/tw between " & MyDES & " Class 2 And 3 limits. " & MyDES & " For bending classified As Class 3")
 
             ElseIf RelativeSlenderness > Class3 Then
-                EC7_Classify_WebClass_Bending = 4
+                EC3_Classify_WebClass_Bending = 4
 
                 MyCalc.Add_SimpleText("T/tw greater than " & MyDES & " Class 3 limit. " & MyDES & " For bending classified As Class 4")
 
@@ -351,7 +351,7 @@ Partial Module MOD_SteelBeamCalculator
 
             Else        ' class 1
 
-                EC7_Classify_WebClass_Bending = 1
+                EC3_Classify_WebClass_Bending = 1
                 MyCalc.Add_SimpleText("T/tw smaller than " & MyDES & " Class 1 limit. " & MyDES & " For bending classified As Class 1")
 
             End If
