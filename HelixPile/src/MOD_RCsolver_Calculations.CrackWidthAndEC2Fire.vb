@@ -120,13 +120,13 @@ Partial Module MOD_RCsolver_Calculations
                     fc = CSA_fctm(MyConc.Fc, MyI)
                     cw = ACI_RectCrackWidth(sec, MyConc, MyRBSteel, MyI, P, MyM, isMtensTop, mfactorEconc, fc)
                 Case MOD_ConcreteCode.GeneralConcreteCodeEnum.EC
-                    ' The rebar stress is divided by Fb times ConvFY, so EC7_CrackWidth receives a
+                    ' The rebar stress is divided by Fb times ConvFY, so EC2_CrackWidth receives a
                     ' stress ratio rather than a stress. That routine multiplies the ratio back by
                     ' FIS_Allow and Fy.
                     sigma_s = RECT_Simple_RebarStress(sec, MyConc, MyRBSteel, MyI, P, MyM, isMtensTop, mfactorEconc) / (MyRBSteel.Fb * MyI.ConvFY)
-                    ' EC7_CrackWidth returns wk in mm. The factor 0.001 gives metres, and ConvLD
+                    ' EC2_CrackWidth returns wk in mm. The factor 0.001 gives metres, and ConvLD
                     ' then gives project length units.
-                    cw = EC7_CrackWidth(CC, sec, False, isMtensTop, sigma_s, MyI, IsLongDuration, "", False, MyRBSteel) * 0.001
+                    cw = EC2_CrackWidth(CC, sec, False, isMtensTop, sigma_s, MyI, IsLongDuration, "", False, MyRBSteel) * 0.001
                     cw = cw * MyI.ConvLD
                 Case MOD_ConcreteCode.GeneralConcreteCodeEnum.AS, MOD_ConcreteCode.GeneralConcreteCodeEnum.NZS
                     fc = AS_fctm(MyConc.Fc, MyI)
@@ -138,7 +138,7 @@ Partial Module MOD_RCsolver_Calculations
             Return cw
         End Function
 
-        Function EC7_CrackWidth(ByRef CC As MOD_ConcreteCode.ConcreteCode, ByRef SL As MOD_ConcreteSections.ConcreteSection, ByRef IsCircularB As Boolean, CheckTopB As Boolean, ByRef FIS As Double,
+        Function EC2_CrackWidth(ByRef CC As MOD_ConcreteCode.ConcreteCode, ByRef SL As MOD_ConcreteSections.ConcreteSection, ByRef IsCircularB As Boolean, CheckTopB As Boolean, ByRef FIS As Double,
                               ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DurationIsLongB As Boolean, ByRef echo As String, ByRef IsAdequate As Boolean, ByRef MyRebarSteel As MOD_Materials.StructuralMaterial) As Double
 
             Dim conv_W As Double = 1.0
