@@ -207,7 +207,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         With LST_ConcreteSections
             ResetDetailedSection(.SelectedIndex)
         End With
-        UpdateMyWaleForm(MyC1(LST_ConcreteSections.SelectedIndex))
+        UpdateMyForm(MyC1(LST_ConcreteSections.SelectedIndex))
         PIC_Draw1.Invalidate()
         Me.Invalidate()
     End Sub

@@ -235,7 +235,7 @@ Partial Public Class FRM_ConcreteSectionsNew
             If sel >= 0 Then
                 ' The form is refilled only when a section is selected. With no selection, the
                 ' fields keep whatever they last showed.
-                UpdateMyWaleForm(MyC1(sel))
+                UpdateMyForm(MyC1(sel))
             End If
 
             ' This runs even when sel is -1. The resulting exception is swallowed and the form is

@@ -1,8 +1,8 @@
-' The concrete section editor's fillers: UpdateMyWaleForm shows a section in the controls its input handlers read
+' The concrete section editor's fillers: UpdateMyForm shows a section in the controls its input handlers read
 ' back; UpdateSectionImageOptions shows the picture and dimension panels of the section's shape.
 Partial Public Class FRM_ConcreteSectionsNew
     ''' <summary>Fills every input of the editor from section C (the reverse of the controls' Validated handlers).</summary>
-    Private Sub UpdateMyWaleForm(ByRef C As ConcreteSection)
+    Private Sub UpdateMyForm(ByRef C As ConcreteSection)
         TXT_Name.Text = C.Name
         TXT_D.Text = C.H : TXT_R.Text = C.H
         TXT_Din.Text = C.Dinside
