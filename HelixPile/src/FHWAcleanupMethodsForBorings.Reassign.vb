@@ -17,7 +17,7 @@ Partial Public Class FHWAcleanupMethodsForBorings
         Dim Saved As New Dictionary(Of Integer, Object())
         For iDS As Integer = 0 To P3.DesignSections.GetUpperBound(0)
             Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(iDS)
-            If DS Is Nothing OrElse DS.ModelType = 1 OrElse DS.DaldaDexanalysisMode > 0 OrElse DS.PileSupports.Count = 0 Then Continue For
+            If DS Is Nothing OrElse DS.ModelType = MOD_DesignSection.DesignSection.ModelType_FEM OrElse DS.DaldaDexanalysisMode > 0 OrElse DS.PileSupports.Count = 0 Then Continue For
             Dim iST As Integer = -1, LT As LoadTest = Nothing
             For k As Integer = 0 To DS.GetNumberOfStages()
                 Dim j As Integer = DS.Stages(k).LoadTestIndex

@@ -89,8 +89,8 @@ Partial Public Class FRM_Main
             TOG_ANALYSIS_SINGLE_PILE.Pressed = (P.DaldaDexanalysisMode = 0)
             TOG_ANALYSIS_PILE_CAP.Pressed = (P.DaldaDexanalysisMode = 1)
             TOG_ANALYSIS_STRUCTURE.Pressed = (P.DaldaDexanalysisMode = 2)
-            TOG_ANALYSIS_WINKLER.Pressed = (P.ModelType = 0)
-            TOG_ANALYSIS_3D_FEM.Pressed = (P.ModelType = 1)
+            TOG_ANALYSIS_WINKLER.Pressed = (P.ModelType = MOD_DesignSection.DesignSection.ModelType_PY)
+            TOG_ANALYSIS_3D_FEM.Pressed = (P.ModelType = MOD_DesignSection.DesignSection.ModelType_FEM)
             CHK_UsePileAnalysisProfiles.Checked = P.UseDefaultPileAnalysisProfiles
             CHK_TorqueCalculate.Checked = P.PerformTorqueAnalysis
             CHK_UseSeismic.Checked = ST.EQ_Use
