@@ -4,8 +4,8 @@ Imports HelixPile.MOD_Helical
 Imports HelixPile.MOD_HelicalPileResults
 Partial Public Class FRM_HelicalPileSupport
 
-    ' HsectionType position -> GeneralType (0 helix = 1, 1 non-helical = 0, 2 stone column = 2).
-    Private Shared ReadOnly TypeOfPosition() As Integer = {1, 0, 2}
+    ' GeneralType of each HsectionType position: helix, non-helical, stone column.
+    Private Shared ReadOnly TypeOfPosition() As Integer = {Helical_Pile.GeneralType_HELICAL, Helical_Pile.GeneralType_PILE, Helical_Pile.GeneralType_STONECOLUMN}
 
     ' Selects item i of C, clamped to the list; an empty list stays unselected.
     Private Shared Sub SelectClamped(C As ComboBox, i As Integer)
