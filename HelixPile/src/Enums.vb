@@ -217,7 +217,7 @@ Public Enum ConcreteSectionType
     PILE = 15
     Sheet = 16
     anchorSlab = 17
-    CircularSect = 4 ' ConcreteSection.Type of a circular section (ConcSection_Type_Circular)
+    CircularSect = ConcreteSection.Section_Type_Circular
 End Enum
 Public Enum ConcreteSectionTypology
     Rectangular = 0
@@ -608,9 +608,9 @@ Public Enum eRTWALL_GenSectionType
 End Enum
 Public Enum eSectionType
     AXI_HOLLOW = 0
-    pipe = 0 ' Helical_Anchor.SectionType_PIPE
-    tube = 2 ' Helical_Anchor.SectionType_HollowSquare
-    solid = 1 ' Helical_Anchor.SectionType_SS (square solid)
+    pipe = Helical_Anchor.SectionType_PIPE
+    tube = Helical_Anchor.SectionType_HollowSquare
+    solid = Helical_Anchor.SectionType_SS ' square solid
 End Enum
 Public Enum eSlopeSearchType
     Embankment_Side = 0
@@ -1023,7 +1023,7 @@ Public Enum MODstructureTypeClass
     Inverted_T_Walls = 1
 End Enum
 Public Enum mPiles
-    Section_Type_Round = 1 ' a steel pipe (SteelBeam_Type_Pipe)
+    Section_Type_Round = SteelBeam_Type_Pipe ' a steel pipe
 End Enum
 ' AREMA 2021's bending stress compares these with SteelBeam.Type, so they carry its codes.
 Public Enum mySectionType
@@ -1094,8 +1094,8 @@ Public Enum PileGeneralTypes
     Continuous = 3
     Auger = 4
     ' Helical_Pile.GeneralType's codes, which GetLength and the diameters select on (2 stone column).
-    Helical = 1
-    NonHelical = 0
+    Helical = Helical_Pile.GeneralType_HELICAL
+    NonHelical = Helical_Pile.GeneralType_PILE
 End Enum
 Public Enum PileGroupBehaviorMode
     FREE_HEAD_INDEPENDENT = 0
@@ -1404,7 +1404,7 @@ Public Enum Shape_type
     Rectangular = 0
     Rectangular_Hollow = 1
     Octagonal = 2
-    Circular = 4 ' ConcreteSection.Type 4 = circular
+    Circular = ConcreteSection.Section_Type_Circular
 End Enum
 Public Enum ShapeEnum
     Rectangular = 0

@@ -111,15 +111,14 @@ Partial Module MOD_ConcreteSections
     Public Enum EnumSectionType
         Circular = 0
     End Enum
-    ' The ConcreteSection.Type codes: 0 rectangular, 4 circular, 7 concrete in a steel tube, 8
-    ' octagonal, 9 steel section, 10 timber (Section_Type_Timber).
+    ' The ConcreteSection.Type codes; 9 is the steel section (Section_Type_Steel).
     Public Enum SecType
-        CircularConcrete = 4
-        RectangularConcrete = 0
-        CircularhollowConcrete = 7
-        OctagonalConcrete = 8
+        CircularConcrete = ConcreteSection.Section_Type_Circular
+        RectangularConcrete = ConcreteSection.Section_Type_Rectangular
+        CircularhollowConcrete = ConcreteSection.Section_Type_CircularHollow
+        OctagonalConcrete = ConcreteSection.Section_Type_Octagon
         VariableThicknessCircularPipe = 9
-        Timber = 10
+        Timber = ConcreteSection.Section_Type_Timber
     End Enum
 End Module
 Partial Module MOD_DesignSectionTagManager
@@ -147,16 +146,16 @@ Partial Module MOD_Footings
         singleLoad = 0
         multipleLoads = 1
     End Enum
-    ' Values are those of Footing.Shape_* (Rect 0, CIRC 1, TRIANGLE 2, HEX 3, OCT 4, USER 5), which Footing.Shape holds.
+    ' Values are those of Footing.Shape_*, which Footing.Shape holds.
     Public Enum FootingShape
-        Circular = 1
-        Hexagonal = 3
-        Octagonal = 4
-        Rectangular = 0
-        Triangular = 2
-        User = 5
-        Rectangle = 0
-        Triangle = 2
+        Circular = Footing.Shape_CIRC
+        Hexagonal = Footing.Shape_HEX
+        Octagonal = Footing.Shape_OCT
+        Rectangular = Footing.Shape_Rect
+        Triangular = Footing.Shape_TRIANGLE
+        User = Footing.Shape_USER
+        Rectangle = Footing.Shape_Rect
+        Triangle = Footing.Shape_TRIANGLE
     End Enum
     Public Enum FoundationLoadMode
         PIER_LOADS = 0
