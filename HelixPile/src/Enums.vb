@@ -1,6 +1,4 @@
 ' Enumerations, and the modules and classes that hold them.
-' Values follow the code where it fixes them (saved integers, Select Case on numbers, comments); otherwise
-' members keep the order in which the code first lists them, from 0.
 Public Enum AASHTO_LoadCases_Enum
     Service = 0
 End Enum
@@ -1339,7 +1337,7 @@ Public Enum SectionShapeTYPE
     ArbitraryPlanes = 0
 End Enum
 ' The steel members are compared with SteelBeam.Type (the steel checks, the ductile iron pile); those whose
-' code the checks show carry it. The others are concrete, tunnel or lining kinds, or left as they were.
+' code the checks show carry it. The others are concrete, tunnel or lining kinds, or steel kinds whose code no check shows.
 Public Enum SectionType
     Pipe = SteelBeam_Type_Pipe ' the ductile iron pile's pipe
     Circular_Beam = 1

@@ -1,6 +1,4 @@
 ' Enumerations, and the modules and classes that hold them.
-' Values follow the code where it fixes them (saved integers, Select Case on numbers, comments); otherwise
-' members keep the order in which the code first lists them, from 0.
 Namespace CalnotoCad
     Public Enum unitSets
         cm = 0
