@@ -497,8 +497,7 @@ Public Class DesignTests
 
     <Fact>
     Public Sub PipePileKeepsItsUltimateStructuralCapacityUnderAs4100()
-        ' AS 4100 (Code options) checks the helical pile's pipe (SteelBeam.Type 1) by its pipe branch;
-        ' with the pipe's code wrong there, the effective area and the ultimate capacity came out 0.
+        ' AS 4100 (Code options) checks the helical pile's pipe (SteelBeam.Type 1) by its pipe branch.
         Dim frm = HelixPileTests.MainWindow()
         Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPL_CodeOptions")),
@@ -509,7 +508,7 @@ Public Class DesignTests
             End Sub)
         Assert.Equal(MOD_SteelCodes.STEELCODE_AS4100, Project3D.DesignSections(0).SteelCodeIndex)
         Dim RES = HelixPileTests.Calculate(frm)
-        ' The unloaded short compact pipe's capacity is phi Nc, just under 0.9 A fy (it was 0).
+        ' The unloaded short compact pipe's capacity is phi Nc, just under 0.9 A fy.
         Dim H = Project3D.HelicalAnchors(Project3D.DesignSections(0).PileSupports(0).MyPile.Index)
         Assert.InRange(RES.PultSTR(0), 0.99 * 0.9 * H.A * H.Fy, 0.9 * H.A * H.Fy)
     End Sub
@@ -517,8 +516,7 @@ Public Class DesignTests
     <Fact>
     Public Sub Is800PipeUnderCompressionAndBendingIsCheckedAgainstItsBucklingResistance()
         ' IS 800 9.3.2.2 divides P by the design buckling strength (N_bRd = 632 k for this pipe
-        ' over 10 ft): 100 k and 40 k-ft are well within a 10.75 x 0.5 in pipe of Fy 50 ksi. With
-        ' a slenderness (0.44) in place of N_bRd the check came out at 275.
+        ' over 10 ft): 100 k and 40 k-ft are well within a 10.75 x 0.5 in pipe of Fy 50 ksi.
         Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = 1, .DES = "PIPE 10 XS", .D = 10.75, .bf = 10.75, .tP = 0.5, .tw = 0.5, .tf = 0.5, .A = 16.1,
             .Ixx = 212, .Iyy = 212, .Sxx = 39.4, .Syy = 39.4, .Zxx = 51.6, .Zyy = 51.6, .rX = 3.63, .rY = 3.63, .J = 424, .Fy = 50, .E = 29000}
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_IS800_2007, pipe, 100, 40, 0)
@@ -539,7 +537,7 @@ Public Class DesignTests
     <Fact>
     Public Sub As3600StressBlockOfAUsProjectTakesTheStrengthInMpa()
         ' AS 3600:2018 5.4.4.2 gives alpha2 = 0.85 - 0.0015 f'c and gamma = 0.97 - 0.0025 f'c in MPa; a US
-        ' project's 5.8 ksi is 40 MPa: 0.79 and 0.87 (taken as 5.8 MPa they came out 0.841 and 0.956).
+        ' project's 5.8 ksi is 40 MPa: 0.79 and 0.87.
         ModMain.SetNewUnitConversions(ModMain.UnitConvert)
         Dim US As MODprojectInfo.ProjectInformation
         MODprojectInfo.ResetProjectInfo(US, 1)
@@ -567,8 +565,7 @@ Public Class DesignTests
     <Fact>
     Public Sub PrestressLossesOfAThickMemberUseTheLeastSizeFactorOfOne()
         ' AASHTO LRFD 5.4.2.3.2: ks = 1.45 - 0.13 V/S, not less than 1.0. A 24 in square pile (V/S = 6)
-        ' and the same pile drying on half its faces (V/S = 12) both take ks = 1.0 and lose the same;
-        ' ks fell to 0.67 and to 0, which dropped the creep and shrinkage losses.
+        ' and the same pile drying on half its faces (V/S = 12) both take ks = 1.0 and lose the same.
         Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
         Dim loss6 = CDbl(sec.CalculatePrestressLossesLRFDaxial(1, 3, 90, 10000, 0, 2.0, 576, 4000, 3600, 28500, 4, 189, 270, 27648, 70, 96, 24, 12, True))
         Dim loss12 = CDbl(sec.CalculatePrestressLossesLRFDaxial(1, 3, 90, 10000, 0, 2.0, 576, 4000, 3600, 28500, 4, 189, 270, 27648, 70, 48, 24, 12, True))
@@ -592,7 +589,7 @@ Public Class DesignTests
     <Fact>
     Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
         ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
-        ' 0.625 at 0.9 (it was 0.65, and 0.75 just past 0.8, above its own maximum).
+        ' 0.625 at 0.9.
         Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
         Dim cc As MOD_ConcreteCode.ConcreteCode = Nothing
         Assert.Equal(0.625, sec.ReturnPHI_GFRP(0.009, 0.01, cc), 9)
@@ -616,7 +613,7 @@ Public Class DesignTests
     Public Sub BuriedFootingCellsTakeTheSameMindlinVerticalStressAsASingleLoad()
         ' A load 1 below the ground (a cell of a buried footing, IntegrateFootingLoad_SZ), at a point
         ' 2 below it and 1 aside: the same Mindlin stress as the single-load path (DeepCalculatorSimple)
-        ' gives. Its mirror term was divided by the squared distance instead of the cubed one.
+        ' gives.
         Dim cell = MOD_Footings.Point_Load_Mindlin_Sz_3D(100.0, 0.0, 0.0, 0.0, -1.0, 1.0, 0.0, -3.0, 0.3, 0.0)
         Dim one = MOD_DeepCalculator.DeepCalculatorSimple.Point_Load_Mindlin_Sz_3D(100.0, 0.0, 0.0, 0.0, -1.0, 1.0, 0.0, -3.0, 0.3, 0.0)
         Assert.True(one > 0)
@@ -627,7 +624,7 @@ Public Class DesignTests
     Public Sub BuriedFootingLoadsTheSliceOnlyWhereTheRisingSliceBaseLiesBelowIt()
         ' A slice from x -1 to 1 whose base rises from 2 to 0.5 below the ground meets the base level
         ' of a 2 x 2 footing 1 deep (P = 40, q = 10) at x = 1/3. The footing bears on the slice left
-        ' of that point: 10 x 4 x (4/3) / 2. The part right of it (half that) was taken.
+        ' of that point: 10 x 4 x (4/3) / 2.
         HelixPileTests.NewProject()
         Dim ds = Project3D.DesignSections(0)
         Dim g As Double = MOD_SVE.Y_SurfaceGeneral(0, 0.0, ds)
@@ -641,7 +638,7 @@ Public Class DesignTests
     <Fact>
     Public Sub FootingPressureUnderItsLeftEdgeLineMirrorsTheRightOne()
         ' A 2 x 2 surface footing of 40 at the origin, at points 2 down on its edge lines x = 1 and
-        ' x = -1, 3 aside: the same stress on both. The left point matched no plan region and got 0.
+        ' x = -1, 3 aside: the same stress on both.
         Dim f As New MOD_Footings.Footing(True) With {.x = 0, .y = 0, .Bx = 2, .By = 2, .z = 0}
         f.RedimStages(0, False)
         f.P(0) = 40
@@ -669,7 +666,6 @@ Public Class DesignTests
     Public Sub DelftFracturePressureOfAnUndrainedClayIsItsFrictionlessLimit()
         ' With no friction angle (an undrained clay, c = 50) the Delft cavity pressure is
         ' u + So + c - c ln((Ro/Rpmax)^2 + c/G): 10 + 100 + 50 - 50 ln(0.01 + 0.01) here.
-        ' cot(0) is infinite, so the general form gave NaN as the fracture pressure.
         Dim clay As New MODsoils.Soil With {.FR = 0.0, .c = 50.0}
         Dim calc As New MOD_MicroTunnelHYDcalculator.MicroTunnelHydraulicFractureCalculator
         Dim info As New MODprojectInfo.ProjectInformation
@@ -680,7 +676,7 @@ Public Class DesignTests
     <Fact>
     Public Sub MaterialStiffnessChangeOfALaterStageLeavesEarlierStagesAtTheirBaseModulus()
         ' Concrete 0's modulus drops from 3000 to 1500 at stage 2: stage 0 keeps 3000 and stage 2
-        ' takes 1500. The stage was never compared, so stage 0 already took 1500.
+        ' takes 1500.
         Dim changes = {New MOD_Materials.MaterialChange("0", 2, 1, 0, 1500.0)}
         Assert.Equal(3000.0, CDbl(changes(0).MaterialE(0, 3000.0, 1, 0, changes)), 9)
         Assert.Equal(1500.0, CDbl(changes(0).MaterialE(2, 3000.0, 1, 0, changes)), 9)
@@ -690,8 +686,7 @@ Public Class DesignTests
     Public Sub TwoWaySlabSpacesEachDirectionForItsOwnBar()
         ' A two-way slab (Calculate_Provided_Reinf_slabs_Two_Way), 8 in thick with 0.75 in cover, ACI,
         ' Mx 10 and Myy 12.5: the Y-Y bars (#5, Ry) take the same spacing whether the X-X bars are #5
-        ' or #6, and the larger #6 X-X bar alone spaces the X-X bars wider. The Y-Y spacing was sized
-        ' with the X-X bar's area and then stored and reported under the Y-Y bar.
+        ' or #6, and the larger #6 X-X bar alone spaces the X-X bars wider.
         HelixPileTests.NewProject()
         MOD_Concrete.SetDefaultConcreteCodes()
         Dim rc As New RCsolver
@@ -715,8 +710,7 @@ Public Class DesignTests
     Public Sub BeamShearAtTheCriticalDistanceIsReadOffTheShearDiagram()
         ' EC8 beam middle section (Calc_shear_reinf_beam_one_section_EC8): the shear 0.5 from the end
         ' of a 3 long beam with 10 there and -5 at the far end lies on the straight diagram,
-        ' 10 - 15 x 0.5 / 3 = 7.5, and 0.5 from the far end it is -2.5. The drop over that length,
-        ' 2.5, was taken as the shear at the first end.
+        ' 10 - 15 x 0.5 / 3 = 7.5, and 0.5 from the far end it is -2.5.
         Dim rc As New RCsolver
         Assert.Equal(7.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(10.0, -5.0, 0.5, 3.0), 9)
         Assert.Equal(2.5, rc.Return_V_in_Lcrit_distance_from_shear_diagram(-5.0, 10.0, 0.5, 3.0), 9)
@@ -726,8 +720,7 @@ Public Class DesignTests
     Public Sub AciBeamWhoseEndZonesMeetGetsItsStirrupTable()
         ' ACI beam shear (CLS_RCsolver): when the two end zones meet, Lcrit_Start and Lcrit_End stay 0
         ' and the stirrup table is laid out with no left critical length. It starts at the first bar,
-        ' 0.05 from the face; with no stirrup counted in the left zone the centre loop read index -1
-        ' and the design stopped with an IndexOutOfRangeException.
+        ' 0.05 from the face.
         HelixPileTests.NewProject()
         Dim library = MOD_ConcreteSections.Sections_Beams
         MOD_ConcreteSections.Sections_Beams = {New MOD_ConcreteSections.ConcreteSection(ENUM_BEAM_ELEMENT)}
@@ -744,8 +737,7 @@ Public Class DesignTests
     Public Sub PassiveWedgeSkipsAStrengthLayerWithNoPlaneSteepEnoughToTry()
         ' Passive wedge of a discrete strength profile (phi 30, sv 100): a layer for planes 20 to 40
         ' degrees below horizontal, and a near-flat one for 1 to 2 degrees, where no plane dips the
-        ' 2.9 degrees needed to be tried. The flat layer must not count; it gave 0, and as the
-        ' smallest layer value that made the whole passive resistance 0.
+        ' 2.9 degrees needed to be tried. The flat layer must not count.
         Dim info As New MODprojectInfo.ProjectInformation
         Dim steep As New MODsoils.StrengthAnisotropyLayer(-40.0, -20.0, 0.0, 0.0, 30.0)
         Dim flat As New MODsoils.StrengthAnisotropyLayer(-2.0, -1.0, 0.0, 0.0, 30.0)
@@ -759,7 +751,7 @@ Public Class DesignTests
     Public Sub PassiveWedgeOfAStrengthLayerIsItsLeastResistantPlane()
         ' Downhill on the left (RS_SIDE 1), a layer for planes 20 to 40 degrees below horizontal
         ' (angles -160 to -140): the passive resistance is that of its weakest plane, so no plane
-        ' of the range, e.g. 30 degrees (-150), resists less. Only the 20 degree plane was tried.
+        ' of the range, e.g. 30 degrees (-150), resists less.
         Dim info As New MODprojectInfo.ProjectInformation
         Dim kp = Function(a1 As Double, a2 As Double) MOD_SlopeActivePassive.ActivePassivePressureCalculator.PassiveSoilPressureWedgeDiscreteStrengthProfs(
             New List(Of MODsoils.StrengthAnisotropyLayer) From {New MODsoils.StrengthAnisotropyLayer(a1, a2, 0.0, 0.0, 30.0)}, 1, 0.0, 0.0, 0, 0.0, 100.0, 0.0, 0.0, False, 1.0, 1.0, 1.0, info)
@@ -772,8 +764,7 @@ Public Class DesignTests
     Public Sub InterslicePointsChainedFromTheRightStartAtTheLastSlicesRightPoint()
         ' Downhill on the left (DR_Side 1) the interslice points are chained from the last slice's
         ' right face. A level slice 1 wide and 10 high with 100 on both faces and no shear or moment
-        ' balances them at one height: the right one at 3 puts the left one at 3. The slice's own
-        ' left point (0) was taken as the start, which gave the 0.5 floor.
+        ' balances them at one height: the right one at 3 puts the left one at 3.
         Dim slices = {New MOD_SlopeStabl.SlopeSlice(0) With {.Xs1 = 0, .Xs2 = 1, .ZT1 = 10, .ZT2 = 10, .EiL = 100, .EiR = 100, .ZeiR = 3}}
         Dim sf As New MOD_SlopeStabl.SlidingSurface
         sf.GenerateIntersliceLocations(slices, 1)

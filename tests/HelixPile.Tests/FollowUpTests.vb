@@ -394,7 +394,6 @@ Public Class FollowUpTests
     Public Sub TwoFootingsOnARetainingWallLineAddTheirLoads()
         ' A level two-node line 2 below the ground under a 2 x 2 footing of 40 whose base is 1 deep:
         ' a second such footing at the same place doubles the line's vertical load at both nodes.
-        ' The second one took the place of the first.
         HelixPileTests.NewProject()
         Dim ds = Project3D.DesignSections(0)
         Dim g As Double = MOD_SVE.Y_SurfaceGeneral(0, 0.0, ds)

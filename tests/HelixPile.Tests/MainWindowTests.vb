@@ -188,7 +188,7 @@ Public Class MainWindowTests
                                        End Sub)
             Assert.Equal(1, HelixPileTests.Ctl(frm, "listMeasurementUnits").SelectedIndex) ' the Units list shows it
             Application.RaiseIdle(EventArgs.Empty)
-            Assert.True(frm.Enabled) ' the dialog ends by hiding, which under Mono left the main window disabled
+            Assert.True(frm.Enabled) ' enabled again after the dialog, which ends by hiding
         Finally
             frm.Hide()
             frm.Dispose()
@@ -224,8 +224,8 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub NewCancelledKeepsAWorkingSectionView()
-        ' Under Mono, removing the last tab while the focus is in its page (as after a message box)
-        ' threw in the removal and left the tab control unpaintable.
+        ' Under Mono, the last tab is removed while the focus is in its page (as after a message box):
+        ' the removal goes through and the tab control still paints.
         Dim frm = HelixPileTests.MainWindow()
         Dim tabs = CType(HelixPileTests.Ctl(frm, "TabControlDesignSection"), TabControl)
         frm.Show()

@@ -239,7 +239,7 @@ Public Class PileCapViewTests
                                  HelixPileTests.Press(e, "Cancel")
                              End Sub)
             Application.RaiseIdle(EventArgs.Empty)
-            Assert.True(frm.Enabled) ' the editor ends by hiding, which under Mono left the main window disabled
+            Assert.True(frm.Enabled) ' enabled again after the editor, which ends by hiding
         Finally
             frm.Hide()
             frm.Dispose()

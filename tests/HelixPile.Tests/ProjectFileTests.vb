@@ -188,7 +188,7 @@ Public Class ProjectFileTests
                                            f.DialogResult = DialogResult.Cancel
                                        ElseIf TypeOf f Is SoilData Then
                                            seen.Add(f.GetType().Name)
-                                           f.DialogResult = DialogResult.Cancel ' its OK and Cancel have no handler yet
+                                           f.DialogResult = DialogResult.Cancel ' its OK and Cancel have no handler
                                        Else
                                            seen.Add(f.GetType().Name)
                                            HelixPileTests.Press(f, "Cancel") ' the editor hides itself
