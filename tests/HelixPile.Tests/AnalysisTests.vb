@@ -14,7 +14,7 @@ Public Class AnalysisTests
     ' The section's pile as a helical pile (anchor section 0) whose plate lies lfix below the head.
     Private Shared Sub MakeHelical(lfix As Double)
         With Project3D.DesignSections(0).PileSupports(0).MyPile
-            .GeneralType = 1
+            .GeneralType = Helical_Pile.GeneralType_HELICAL
             .Index = 0
             .Lfix = lfix
             .Lfree = 0

@@ -127,7 +127,7 @@ Public Class DesignTests
     <Fact>
     Public Sub CorrosionSettingsAndExposureSetTheSteelLoss()
         Dim frm = HelixPileTests.MainWindow()
-        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile, as the start's default file holds
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL ' as the start's default file holds
         Dim plain As Double = HelixPileTests.Calculate(frm).PallSTR(0)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_ExamineCorrosion"))
         Assert.True(HelixPileTests.Settings.ExamineDesignLife)
@@ -499,7 +499,7 @@ Public Class DesignTests
     Public Sub PipePileKeepsItsUltimateStructuralCapacityUnderAs4100()
         ' AS 4100 (Code options) checks the helical pile's pipe (SteelBeam.Type 1) by its pipe branch.
         Dim frm = HelixPileTests.MainWindow()
-        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "SPL_CodeOptions")),
             Sub(f)
                 Dim d = DirectCast(f, FRM_CodeOptions)

@@ -67,7 +67,7 @@ Public Class FollowUpTests
         ' shows the calculated pile's report; the section's "Edit" opens the section editor, whose
         ' new section the list then shows.
         Dim frm = HelixPileTests.MainWindow()
-        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile: its section is a pipe
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL ' its section is a pipe
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnCalcSelected"))
         Dim n = Project3D.HelicalAnchors.Length, drawn, menuShown As Boolean, lu As String = "", report As String = "", listed As Integer
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_EditPile")),

@@ -86,7 +86,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub HelicalSectionsEditChangesTheCapacity()
         Dim frm = HelixPileTests.MainWindow()
-        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1 ' a helical pile
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnCalcSelected"))
         Dim before = Project3D.DesignSections(0).PileSupports(0).MyRes.PultGEO(0)
         Dim n = Project3D.HelicalAnchors.Length

@@ -278,7 +278,7 @@ Public Class PileCapViewTests
         ' plate in each quarter of the cap, and the main window is usable again.
         Dim frm = HelixPileTests.MainWindow()
         Dim ds = Project3D.DesignSections(0)
-        With ds.PileSupports(0).MyPile : .GeneralType = 1 : .Index = 0 : End With
+        With ds.PileSupports(0).MyPile : .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : End With
         frm.Show()
         Try
             HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_Pile_CapWiz")),

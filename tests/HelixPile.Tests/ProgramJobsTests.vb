@@ -30,7 +30,7 @@ Public Class ProgramJobsTests
 
     ' The section's pile made a helical pile (the new project's anchor has one plate).
     Private Shared Sub Helical()
-        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = 1
+        Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL
     End Sub
 
     <Fact>

@@ -54,7 +54,7 @@ Public Class PropertiesTests
         ' project's drilled pile bears by it only at its tip, which its settings leave out).
         Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation = 2
         With Project3D.DesignSections(0).PileSupports(0).MyPile
-            .GeneralType = 1 : .Index = 0 : .Lfix = 6 : .Lfree = 0
+            .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : .Lfix = 6 : .Lfree = 0
         End With
         CType(HelixPileTests.Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 1
         Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
@@ -326,7 +326,7 @@ Public Class PropertiesTests
         Dim DS = Project3D.DesignSections(0)
         Dim ST = DS.Stages(0)
         With DS.PileSupports(0).MyPile
-            .GeneralType = 1 : .Index = 0 : .Z = 10
+            .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : .Z = 10
         End With
         For i = 0 To ST.SurfaceL.GetUpperBound(0)
             ST.SurfaceL(i).Y = -10

@@ -329,7 +329,7 @@ Public Class SoilsTests
         ' outline is the plan's detection path, and the shaft inside is drawn too.
         HelixPileTests.NewProject()
         Dim pile = Project3D.DesignSections(0).PileSupports(0).MyPile
-        With pile : .GeneralType = 1 : .Index = 0 : End With
+        With pile : .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : End With
         Dim H = Project3D.HelicalAnchors(0)
         H.HasExternalPipe = True
         H.ExternalPipe.Dp = 2 * H.Dp : H.ExternalPipe.Tp = H.Tp
