@@ -331,7 +331,7 @@ Public Class AnalysisTests
         ' defaults): the qu correlation gives 2.5 qu = 2.5 x 200 = 500 ksf.
         HelixPileTests.NewProject()
         Dim rock As New MODsoils.Soil(False)
-        rock.SoilType = 5 : rock.RockExactType = MOD_ImportDingo.SoilProperties.enumRockType.sandstone
+        rock.SoilType = MODsoils.SOIL_TYPE_ROCK : rock.RockExactType = MOD_ImportDingo.SoilProperties.enumRockType.sandstone
         rock.RockQu = 200 : rock.RQD = 80 : rock.REC = 90 : rock.MC = 5 : rock.gd = 0.14
         Dim n As Double = 150, conv As Double = 1, rqd As Double = 80, rec As Double = 90
         Dim q = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman2024(rock, n, conv, New MOD_XmlResults.MyXML_Result, rqd, rec, True, GeneralInfo(), False)

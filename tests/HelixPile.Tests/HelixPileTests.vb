@@ -394,7 +394,7 @@ Public Class HelixPileTests
         ' A clay left out of the variation, Su from stress: 20 + 0.25 x 100 = 45, capped at its Su of
         ' 40; the stage's Su factor 1.25 divides neither.
         Dim clay As New MODsoils.Soil(False)
-        clay.SoilType = 1 : clay.UseClaySVEslope = True : clay.UseInVariation = False
+        clay.SoilType = MODsoils.SOIL_TYPE_CLAY : clay.UseClaySVEslope = True : clay.UseInVariation = False
         clay.SuStart = 20 : clay.fClaySVEslope = 0.25 : clay.Su = 40 : clay.IsDrained = False
         Dim sp As New MOD_SoilSpringDeepEX.SoilSpring
         sp.IsActive = {True} : sp.SoilIndex = {0} : sp.c = {0.0}
@@ -517,7 +517,7 @@ Public Class HelixPileTests
         HelixPileTests.NewProject()
         Dim geo As New MOD_ImportDingo.GeologyLayer With {.LocationId = "P1", .TopDepth = 4, .BaseDepth = 12, .GeologyCode = "OXC", .Description = ""}
         Dim s = MOD_ImportDingo.DingoImporter.CreateSoilFromCode(New MOD_ImportDingo.DingoFile, "OXC", geo, 3.0, geo.Description, "P1")
-        Assert.Equal(1, s.SoilType)
+        Assert.Equal(MODsoils.SOIL_TYPE_CLAY, s.SoilType)
     End Sub
 
     <Fact>

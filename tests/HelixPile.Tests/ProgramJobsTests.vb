@@ -506,7 +506,7 @@ Public Class ProgramJobsTests
         Dim frm = HelixPileTests.MainWindow()
         ' The boring's soil made a clay with an undrained strength well below its drained one.
         Dim soil = Project3D.Soils(Project3D.Borings(1).MyLayers(1).LayerIndx)
-        soil.SoilType = 1 : soil.c = 0.5 : soil.Su = 0.2
+        soil.SoilType = MODsoils.SOIL_TYPE_CLAY : soil.c = 0.5 : soil.Su = 0.2
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTM_Drained_Drained"))
         Assert.Equal(0, Project3D.DesignSections(0).Stages(0).UndrainedAnalysis)
         Dim drained As Double = HelixPileTests.Calculate(frm).PultGEO(0)

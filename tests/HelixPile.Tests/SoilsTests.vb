@@ -271,7 +271,7 @@ Public Class SoilsTests
             System.IO.File.Delete(file)
         End Try
         Dim clay = Project3D.Soils(2).Clone(False, False)
-        clay.SoilType = 1
+        clay.SoilType = MODsoils.SOIL_TYPE_CLAY
         ModMain.AdjustForSoilSuProfiles(clay, 2, 0, Project3D.Borings(1), Project3D.DesignSections(0), 90.0, Project3D.SuProfiles)
         Assert.Equal(1000.0, clay.c, 6)
         Assert.Equal(1.5, clay.OCR, 6)
