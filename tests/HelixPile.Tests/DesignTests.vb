@@ -257,7 +257,7 @@ Public Class DesignTests
         Assert.True(MOD_SteelBeams.GetSteelBeamFromDataBaseNew("W12X26", W, False, 1, False))
         W.Fy = 50 : W.E = 29000
         Assert.Equal(C.RbY * Math.Min(50 * 8.17, 1.6 * 50 * 5.34) / 12, Check(W), 6)
-        Dim H As New MOD_SteelBeams.SteelBeam With {.DES = "HSS8X4X1/2", .Section = "HSS8X4X1/2", .Type = 2, .D = 8, .bf = 4, .tf = 0.465, .tw = 0.465, .tP = 0.465,
+        Dim H As New MOD_SteelBeams.SteelBeam With {.DES = "HSS8X4X1/2", .Section = "HSS8X4X1/2", .Type = MOD_SteelBeams.SteelBeam_Type_HS, .D = 8, .bf = 4, .tf = 0.465, .tw = 0.465, .tP = 0.465,
             .A = 9.74, .Ixx = 70.9, .Sxx = 17.7, .Zxx = 22.1, .rX = 2.7, .Iyy = 23.6, .Syy = 11.8, .Zyy = 13.4, .rY = 1.56, .rT = 1.56, .J = 62.1, .Fy = 50, .E = 29000}
         Assert.Equal(C.RbY * 50 * 13.4 / 12, Check(H), 6)
     End Sub
@@ -267,7 +267,7 @@ Public Class DesignTests
     ' as a wall or strut design passes it to the steel beam calculator.
     Private Shared Function AS4100Check(K As Double, L As Double, P As Double, Mx As Double) As MOD_SteelBeams.Beam_Check
         HelixPileTests.NewProject()
-        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 0, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1,
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1,
             .D = 25.4, .bf = 25.4, .tf = 1.42, .tw = 0.86, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6,
             .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
         Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = K, .Ky = K, .Lx = L, .Ly = L, .Lb = L, .Cb = 1, .CmX = 1, .CmY = 1}
@@ -340,7 +340,7 @@ Public Class DesignTests
         ' Mr = 0.9 Z Fy = 0.9 * 64.15 * 50 / 12 = 240.56 k-ft. Cf 20 k, Mx = My = 100 k-ft: the
         ' ratio is the larger of Mx/Mr + My/Mr = 0.831 and Cf/Cr + 0.85 (Mx^2 + My^2)^0.5 / Mr = 0.53,
         ' and the usable Mx is what the moments-only check leaves: (1 - 100/240.56) 240.56 = 140.56.
-        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = 1, .DES = "PIPE 10 XS", .D = 10.75, .tP = 0.5, .A = 16.1, .Ixx = 212, .Iyy = 212,
+        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Pipe, .DES = "PIPE 10 XS", .D = 10.75, .tP = 0.5, .A = 16.1, .Ixx = 212, .Iyy = 212,
             .Sxx = 39.4, .Syy = 39.4, .Zxx = 64.15, .Zyy = 64.15, .rX = 3.63, .rY = 3.63, .J = 424, .Fy = 50, .E = 29000}
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_CSA_16_2019, pipe, 20, 100, 100)
         Assert.Equal(0.831, b.StressCheck, 3)
@@ -354,7 +354,7 @@ Public Class DesignTests
         ' (E3-2, KL/r 50.4); E7-3 with the web's limit keeps 28.07 of its 34.02 in, Ae = 28.07 * 0.6 +
         ' 2 * 12 * 0.79 = 35.80 in2, phi Pn = 0.9 * 41.52 * 35.80 = 1337.8 k (the flange's limit
         ' would keep 12.6 in of web and give 991 k).
-        Dim w As New MOD_SteelBeams.SteelBeam With {.Type = 0, .IsCustom = True, .IsWelded = True, .DES = "W36X135", .D = 35.6, .bf = 12, .tf = 0.79,
+        Dim w As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .IsCustom = True, .IsWelded = True, .DES = "W36X135", .D = 35.6, .bf = 12, .tf = 0.79,
             .tw = 0.6, .T = 32.5, .k = 1.54, .A = 39.9, .Ixx = 7800, .Iyy = 225, .Sxx = 439, .Syy = 37.7, .Zxx = 509, .Zyy = 59.7,
             .rX = 14, .rY = 2.38, .J = 7, .Cw = 68100, .Fy = 50, .E = 29000}
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_22, w, 500, 0, 0)
@@ -430,7 +430,7 @@ Public Class DesignTests
         ' The pile's structural check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a pipe as
         ' PassToSteelBeam builds it, in kips and inches: D/t = 100 > 0.11 E/Fy = 63.8 is slender, so
         ' Fcr = Q 0.658^(Q Fy/Fe) Fy with Q = 0.038 E/(Fy D/t) + 2/3 = 0.887, and Fa = 0.9 Fcr.
-        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 1, .D = 20, .tP = 0.2, .E = 29000, .Fy = 50}
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Pipe, .D = 20, .tP = 0.2, .E = 29000, .Fy = 50}
         S.A = MOD_Struts.PipeA(20, 0.2, 10) : S.Ixx = MOD_Struts.PipeI(20, 0.2, 10) : S.Iyy = S.Ixx
         S.Sxx = S.Ixx / 10 : S.Syy = S.Sxx : S.Zxx = MOD_Struts.PipeZ(20, 0.2, 10) : S.Zyy = S.Zxx
         S.rX = Math.Sqrt(S.Ixx / S.A) : S.rY = S.rX : S.rT = S.rX : S.J = 2 * S.Ixx
@@ -445,7 +445,7 @@ Public Class DesignTests
     Public Sub RectangularTubeShearCapacityUsesEachDirectionsWalls()
         ' A strut's check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a 12 x 4 x 1/4 in tube, in kips
         ' and inches: V = 2 t h 0.6 Fy with h = D - 2t = 11.5 along the depth and bf - 2t = 3.5 across.
-        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = 2, .D = 12, .bf = 4, .tP = 0.25, .tf = 0.25, .tw = 0.25, .E = 29000, .Fy = 50}
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_HS, .D = 12, .bf = 4, .tP = 0.25, .tf = 0.25, .tw = 0.25, .E = 29000, .Fy = 50}
         S.A = 7.75 : S.Ixx = 132.4 : S.Sxx = 22.07 : S.Zxx = 28.28 : S.rX = 4.13 : S.J = 62.6
         S.Iyy = 22.9 : S.Syy = 11.46 : S.Zyy = 12.78 : S.rY = 1.72 : S.rT = 1.72
         Dim B = SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_10, S, 10, 0, 0, 20)
@@ -517,7 +517,7 @@ Public Class DesignTests
     Public Sub Is800PipeUnderCompressionAndBendingIsCheckedAgainstItsBucklingResistance()
         ' IS 800 9.3.2.2 divides P by the design buckling strength (N_bRd = 632 k for this pipe
         ' over 10 ft): 100 k and 40 k-ft are well within a 10.75 x 0.5 in pipe of Fy 50 ksi.
-        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = 1, .DES = "PIPE 10 XS", .D = 10.75, .bf = 10.75, .tP = 0.5, .tw = 0.5, .tf = 0.5, .A = 16.1,
+        Dim pipe As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Pipe, .DES = "PIPE 10 XS", .D = 10.75, .bf = 10.75, .tP = 0.5, .tw = 0.5, .tf = 0.5, .A = 16.1,
             .Ixx = 212, .Iyy = 212, .Sxx = 39.4, .Syy = 39.4, .Zxx = 51.6, .Zyy = 51.6, .rX = 3.63, .rY = 3.63, .J = 424, .Fy = 50, .E = 29000}
         Dim b = SteelCheck(MOD_SteelCodes.STEELCODE_IS800_2007, pipe, 100, 40, 0)
         Assert.InRange(b.StressCheck, 0.3, 0.6)
@@ -580,7 +580,7 @@ Public Class DesignTests
         Dim cs As New MOD_ConcreteSections.ConcreteSection(1)
         cs.H = 24
         Dim pb As New MOD_ConcreteSections.PositionedSteelBeam
-        pb.BM.Type = 1 : pb.BM.D = 24 : pb.BM.tP = 0.5
+        pb.BM.Type = MOD_SteelBeams.SteelBeam_Type_Pipe : pb.BM.D = 24 : pb.BM.tP = 0.5
         cs.SteelBMS.Add(pb)
         Assert.Equal(0.0, cs.SteelSection_ExternalConcreteArea(), 9)
         Assert.Equal(Math.PI * 23 ^ 2 / 4, cs.SteelSection_ExternalConcreteArea() + cs.SteelSection_InternalConcreteArea(), 9)
