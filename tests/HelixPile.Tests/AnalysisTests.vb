@@ -28,7 +28,7 @@ Public Class AnalysisTests
         MakeHelical(6)
         Dim vesic = HelixPileTests.Calculate(frm).PultGEO(0)
         HelixPileTests.Ctl(frm, "CBX_BearingCapacityEQ").SelectedIndex = 1 ' Meyerhof/Hansen
-        Assert.Equal(1, HelixPileTests.Settings.BearingCapEquation)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.BearingEq_MeyerhoffHansen, HelixPileTests.Settings.BearingCapEquation)
         Assert.False(Project3D.DesignSections(0).IsCalculated)
         Dim meyerhof = HelixPileTests.Calculate(frm).PultGEO(0)
         Assert.True(vesic > 0 AndAlso meyerhof > 0)
@@ -69,9 +69,9 @@ Public Class AnalysisTests
         Dim box = HelixPileTests.Ctl(frm, "TXT_Cdens")
         box.Text = "0.6"
         HelixPileTests.Raise(box, "KeyDown", New KeyEventArgs(Keys.Enter))
-        Assert.Equal(3, HelixPileTests.Settings.BearingCapacityFormulation)
-        Assert.Equal(1, HelixPileTests.Settings.LimitShaftResistanceMode)
-        Assert.Equal(1, HelixPileTests.Settings.MyTB.Adhesion_Mode)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.BearingCAPFORM_FHWA_GEC8_CFA, HelixPileTests.Settings.BearingCapacityFormulation)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.LimitShaftResistanceMode_AASHTO_2010, HelixPileTests.Settings.LimitShaftResistanceMode)
+        Assert.Equal(MOD_Tiebacks.Tieback.Adhesion_Mode_SingleFactor, HelixPileTests.Settings.MyTB.Adhesion_Mode)
         Assert.Equal(0.6, HelixPileTests.Settings.MyTB.Cmult)
     End Sub
 
@@ -149,10 +149,10 @@ Public Class AnalysisTests
         Dim frm = HelixPileTests.MainWindow()
         frm.PerformAllCalcs(True)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TXDOT_SALMAN"))
-        Assert.Equal(1, HelixPileTests.Settings.TXdotMethod)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TexasConeMethod_Salman_2021, HelixPileTests.Settings.TXdotMethod)
         Assert.False(Project3D.DesignSections(0).IsCalculated)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TXDOT_SALMAN_2024"))
-        Assert.Equal(2, HelixPileTests.Settings.TXdotMethod)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TexasConeMethod_Salman_2024, HelixPileTests.Settings.TXdotMethod)
         Assert.False(HelixPileTests.Ctl(frm, "TOG_TXDOT_SALMAN").Pressed)
         For Each name In {"TOG_useTexasConeFriction", "TOG_SalmanForceHardShale", "TOG_SalmanUseRockQU", "TOG_Salman24_NoTCPlimit"}
             HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, name))
@@ -196,10 +196,10 @@ Public Class AnalysisTests
         Dim frm = HelixPileTests.MainWindow()
         frm.PerformAllCalcs(True)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_ANALYSIS_3D_FEM"))
-        Assert.Equal(1, Project3D.DesignSections(0).ModelType)
+        Assert.Equal(MOD_DesignSection.DesignSection.ModelType_FEM, Project3D.DesignSections(0).ModelType)
         Assert.False(Project3D.DesignSections(0).IsCalculated)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_ANALYSIS_WINKLER"))
-        Assert.Equal(0, Project3D.DesignSections(0).ModelType)
+        Assert.Equal(MOD_DesignSection.DesignSection.ModelType_PY, Project3D.DesignSections(0).ModelType)
     End Sub
 
     <Fact>
@@ -209,12 +209,12 @@ Public Class AnalysisTests
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_TorqueCalculate"))
         Dim kt = HelixPileTests.Calculate(frm).TtorqueCalc
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TORQUE_METHOD_ADVANCED"))
-        Assert.Equal(1, HelixPileTests.Settings.TorqueMethod)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TorqueMethod_Advanced, HelixPileTests.Settings.TorqueMethod)
         Dim advanced = HelixPileTests.Calculate(frm).TtorqueCalc
         Assert.True(kt.Max() > 0 AndAlso advanced.Max() > 0)
         Assert.NotEqual(kt.Max(), advanced.Max())
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TORQUE_KT_USEMAXCAP"))
-        Assert.Equal(1, HelixPileTests.Settings.TorqueMethodKt_CapacityMode)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.TorqueMethodKt_CapacityMode_MAX, HelixPileTests.Settings.TorqueMethodKt_CapacityMode)
     End Sub
 
     <Fact>

@@ -108,7 +108,7 @@ Public Class DesignTests
         Dim frm = HelixPileTests.MainWindow()
         Dim before As Double = HelixPileTests.Calculate(frm).PallGEO(0)
         HelixPileTests.Ctl(frm, "CBX_RiskMethod").SelectedIndex = 1
-        Assert.Equal(1, HelixPileTests.Settings.RiskSettings.RiskMethod)
+        Assert.Equal(MOD_RiskRatingClass.PileRiskRating.Risk_Method_AS2159_2009, HelixPileTests.Settings.RiskSettings.RiskMethod)
         ' AS 2159: the geotechnical reduction factor of the risk rating instead of the safety factor.
         Dim risk As Double = HelixPileTests.Calculate(frm).PallGEO(0)
         Assert.Equal(24.6, before, 2)
@@ -150,7 +150,7 @@ Public Class DesignTests
                        Return RES.TlossSteel(0)
                    End Function
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_EXPOSURE_SEVERE"))
-        Assert.Equal(3, HelixPileTests.Settings.ExposureClassification)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.Exposure_Severe, HelixPileTests.Settings.ExposureClassification)
         Dim severe As Double = loss()
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_EXPOSURE_NON"))
         Dim non As Double = loss()

@@ -442,7 +442,7 @@ Public Class PileCapViewTests
         ds.PileSupports(0).MyPile.Z = 2
         st.SurfaceL(0).Y = -6
         st.Water.Z = 3
-        st.WaveSettings.DesignMethod = 6
+        st.WaveSettings.DesignMethod = MOD_WavePressures.WaveAnalysisSettings.DesignMethod_Goda
         st.WaveSettings.Hs = 1
         Dim rows = HelixPileTests.Calculate(frm).MyXML(0).MyRow
         Assert.Contains(rows, Function(w) w.Contains("<s v='front'/><x v='= -5 ft"))

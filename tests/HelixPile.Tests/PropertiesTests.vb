@@ -52,7 +52,7 @@ Public Class PropertiesTests
         ' picked: the calculation keeps the method (with no record it says so and switches to
         ' Meyerhof/Hansen). The method gives a plate's bearing: a helical pile's plates (the new
         ' project's drilled pile bears by it only at its tip, which its settings leave out).
-        Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation = 2
+        Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.BearingEq_SPT
         With Project3D.DesignSections(0).PileSupports(0).MyPile
             .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : .Lfix = 6 : .Lfree = 0
         End With
@@ -60,7 +60,7 @@ Public Class PropertiesTests
         Assert.Equal(0, Project3D.DesignSections(0).SPTindex)
         Dim first = HelixPileTests.Calculate(frm).PultGEO(0)
         Assert.True(first > 0)
-        Assert.Equal(2, Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.BearingEq_SPT, Project3D.DesignSections(0).Stages(0).HelicalSettings.BearingCapEquation)
         ' A second record with half the blow counts, picked: the plate bears lambda N, so half.
         AddSptRecord(frm, "6", "15")
         CType(HelixPileTests.Ctl(frm, "CBX_SPTS"), Elegant.Ui.ComboBox).SelectedIndex = 2
@@ -86,7 +86,7 @@ Public Class PropertiesTests
         Assert.Equal(0, Project3D.DesignSections(0).CPTindex)
         ' The shaft friction from the log, by LCPC 1982 (all pile types).
         CType(HelixPileTests.Ctl(frm, "CBX_CPT_SideMethod"), Elegant.Ui.ComboBox).SelectedIndex = 4
-        Assert.Equal(4, Project3D.DesignSections(0).Stages(0).HelicalSettings.CPT_fsSideMethod)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.CPT_fsSideMethod_LCPC, Project3D.DesignSections(0).Stages(0).HelicalSettings.CPT_fsSideMethod)
         Assert.NotEqual(unassigned, HelixPileTests.Calculate(frm).PultGEO(0))
     End Sub
 
@@ -134,7 +134,7 @@ Public Class PropertiesTests
         Assert.Equal(0, Project3D.DesignSections(0).DCP_Index)
         ' DCP Methods: "TRM Ductile Driven (2022)" takes the shaft resistance from the record's N10.
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_DCP_TRM"))
-        Assert.Equal(1, Project3D.DesignSections(0).Stages(0).HelicalSettings.DCP_Method)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.DCP_METHOD_TRM_DuctilePiles, Project3D.DesignSections(0).Stages(0).HelicalSettings.DCP_Method)
         Assert.Equal("DCP: TRM 22", CType(HelixPileTests.Ctl(frm, "SPLT_DCP_Methods"), Control).Text)
         Assert.NotEqual(unassigned, HelixPileTests.Calculate(frm).PultGEO(0))
     End Sub

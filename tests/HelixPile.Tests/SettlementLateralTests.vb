@@ -38,7 +38,7 @@ Public Class SettlementLateralTests
         Assert.True(HelixPileTests.Settings.PerformSettlementAnalysis)
         Assert.True(CType(HelixPileTests.Ctl(frm, "RGB_Settlement"), Control).Enabled) ' its parameters open with it
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_SETTLE_ONEIL"))
-        Assert.Equal(1, HelixPileTests.Settings.SettlementAnalysisCurves)
+        Assert.Equal(MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.SettlementAnalysis_UseOneilReeseWhenApplicable, HelixPileTests.Settings.SettlementAnalysisCurves)
         Dim box = HelixPileTests.Ctl(frm, "TXT_yMax")
         box.Text = "0.75"
         HelixPileTests.Raise(box, "LostFocus")
@@ -375,7 +375,7 @@ Public Class SettlementLateralTests
             s.FR = 0 : s.c = 1 : s.Su = 1
         Next
         HelixPileTests.Settings.IncludeTipResistance = True
-        HelixPileTests.Settings.BearingCapacityFormulation = 8 ' Hansen
+        HelixPileTests.Settings.BearingCapacityFormulation = MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings.BearingCAPFORM_GENERAL_WITH_FACTORS ' Hansen
         Dim tip = HelixPileTests.Calculate(frm).MyTipPlate.CAPGEOULT(0)
         Assert.False(Double.IsNaN(tip))
         Assert.True(tip > 0)
