@@ -29,7 +29,7 @@ Public Class ProgramJobsTests
     End Function
 
     ' The section's pile made a helical pile (the new project's anchor has one plate).
-    Private Shared Sub Helical()
+    Private Shared Sub MakePileHelical()
         Project3D.DesignSections(0).PileSupports(0).MyPile.GeneralType = Helical_Pile.GeneralType_HELICAL
     End Sub
 
@@ -302,7 +302,7 @@ Public Class ProgramJobsTests
     <Fact>
     Public Sub AnalysisSettingsDialogWritesTheStageAndTheCalculationUsesIt()
         Dim frm = HelixPileTests.MainWindow()
-        Helical()
+        MakePileHelical()
         Dim before As Double = HelixPileTests.Calculate(frm).PultGEO(0)
         HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_AnalysisSettings")),
             Sub(f)
@@ -366,7 +366,7 @@ Public Class ProgramJobsTests
         ' Torque analysis with the Kt method at "max. plate-cylinder" capacity: the assumptions
         ' table beside the section (Draw_GeneralAssumptionTableOnSide) holds its torque method row.
         Dim frm = HelixPileTests.MainWindow()
-        Helical()
+        MakePileHelical()
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_TorqueCalculate"))
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_TORQUE_KT_USEMAXCAP"))
         Dim DS = Project3D.DesignSections(0)
@@ -466,7 +466,7 @@ Public Class ProgramJobsTests
     <Fact>
     Public Sub DisturbanceToggleAndPlateFactorsScaleThePlateCapacity()
         Dim frm = HelixPileTests.MainWindow()
-        Helical()
+        MakePileHelical()
         Dim before As Double = HelixPileTests.Calculate(frm).PultGEO(0)
         HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "TOG_ConsideDisturbance"))
         Assert.True(Project3D.DesignSections(0).Stages(0).HelicalSettings.ConsiderDisturbanceEffects)
