@@ -223,11 +223,11 @@ Module MOD_ConcreteCode
         Next
         MyC(RCsolver.Code_EC2_German).cot_th = 3.0
         ' GB 50010: γc = 1.4 (γs by bar grade, Return_gammaSteel), εsu = 0.01, loads 1.2 G + 1.4 Q.
-        MyC(RCsolver.Code_CN).gConc = 1.4 : MyC(RCsolver.Code_CN).gSteel = 1.1 : MyC(RCsolver.Code_CN).FS_Dead = 1.2 : MyC(RCsolver.Code_CN).FS_Live = 1.4
+        With MyC(RCsolver.Code_CN) : .gConc = 1.4 : .gSteel = 1.1 : .FS_Dead = 1.2 : .FS_Live = 1.4 : End With
         ' IS 456: 0.67 fck / γm, loads 1.5 (D + L).
-        MyC(RCsolver.Code_IS456_2000).acc = 0.67 : MyC(RCsolver.Code_IS456_2000).accBending = 0.67 : MyC(RCsolver.Code_IS456_2000).FS_Dead = 1.5
+        With MyC(RCsolver.Code_IS456_2000) : .acc = 0.67 : .accBending = 0.67 : .FS_Dead = 1.5 : End With
         ' AREMA 2015 load factor design: φ flexure 0.9, shear 0.85, tied 0.7; 1.4 D + 2.33 (L + I).
-        MyC(RCsolver.Code_AREMA_2015).Fa = 0.7 : MyC(RCsolver.Code_AREMA_2015).Fv = 0.85 : MyC(RCsolver.Code_AREMA_2015).FS_Dead = 1.4 : MyC(RCsolver.Code_AREMA_2015).FS_Live = 2.33
+        With MyC(RCsolver.Code_AREMA_2015) : .Fa = 0.7 : .Fv = 0.85 : .FS_Dead = 1.4 : .FS_Live = 2.33 : End With
         ' AREMA 2021 allowable stress design: 0.4 f'c in compression and flexure, service loads.
         With MyC(RCsolver.CODE_AREMA_2021)
             .IsAllowable = True : .acc = 1.0 : .accBending = 1.0
