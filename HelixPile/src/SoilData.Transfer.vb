@@ -56,7 +56,7 @@ Partial Public Class SoilData
         SetIdx(CBX_PlasticityDescribe, S.SoilPlasticityDescribe) : SetIdx(CBX_FHWA2_Code, S.SoilDescriptionFHWADFLT2_FULL)
         SetIdx(CBX_SecondaryDes, S.SoilDescriptionFHWADFLT2_Secondary)
         ' The soil-type handler lays out the panel; it runs by itself only when the index changes.
-        RB_Rock_CheckedChanged(S.SoilType = HardRock)
+        RB_Rock_CheckedChanged(S.SoilType = SOIL_TYPE_ROCK)
         If S.SoilType < 0 OrElse S.SoilType >= CBX_SoilType.Items.Count Then Exit Sub
         If CBX_SoilType.SelectedIndex = S.SoilType Then
             CBX_SoilType_SelectedIndexChanged(CBX_SoilType, EventArgs.Empty)
