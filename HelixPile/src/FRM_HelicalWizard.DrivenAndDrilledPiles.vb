@@ -556,7 +556,11 @@ Partial Public Class FRM_HelicalWizard
         I.E = Steel(0).E
         ' The concrete core is the pipe's inner diameter, D minus twice the wall thickness.
         Dim Dc As Double = I.D - 2 * I.tP
-        segment.WizardInput(Dc, CBX_Fc.SelectedIndex, I, True)
+        Dim FcIndex As Integer = CBX_Fc.SelectedIndex
+        ' The pipe has no rebars. Passing 0 keeps a new rebar material from being added.
+        Dim FyIndex As Integer = 0
+        SetConcRebarMaterialIndexes(FcIndex, FyIndex)
+        segment.WizardInput(Dc, FcIndex, I, True)
         segment.ParametrizationConcreteSection()
         Pile.Li.Clear()
         NonHelicalSections.Clear()

@@ -143,7 +143,7 @@ Partial Public Class FRM_HelicalWizard
 
 
             Dim steelsec As New SteelVarSec("Caisson H section 3")
-            steelsec.WizardInput(TXT_D.Text, CBX_Fc.SelectedIndex, Hsection, True)
+            steelsec.WizardInput(TXT_D.Text, concId, Hsection, True)
             steelsec.ParametrizationConcreteSection()
             NonHelicalSections.Add(steelsec)
 
@@ -169,7 +169,7 @@ Partial Public Class FRM_HelicalWizard
 
 
             Dim steelsec As New SteelVarSec(GREEK_PHI & TXT_D.Text & "+" & Hsection.Section)
-            steelsec.WizardInput(TXT_D.Text, CBX_Fc.SelectedIndex, Hsection, True)
+            steelsec.WizardInput(TXT_D.Text, concId, Hsection, True)
             steelsec.ParametrizationConcreteSection()
             NonHelicalSections.Add(steelsec)
 
@@ -244,7 +244,7 @@ Partial Public Class FRM_HelicalWizard
 
 
             Dim concreteSec As New ConcreteCirSec("Caisson RC section 2")
-            concreteSec.WizardInput(TXT_Dcasing.Text, TXT_Dcasing.Text - db + CDbl(TXT_C.Text), Rebars(CBX_Rtop.SelectedIndex).Ast, TXT_NRtop.Text, Rebars(CBX_Rtop.SelectedIndex).Name, CBX_Fc.SelectedIndex, CBX_FyREB.SelectedIndex)
+            concreteSec.WizardInput(TXT_Dcasing.Text, TXT_Dcasing.Text - db + CDbl(TXT_C.Text), Rebars(CBX_Rtop.SelectedIndex).Ast, TXT_NRtop.Text, Rebars(CBX_Rtop.SelectedIndex).Name, concId, rebId)
             concreteSec.ParametrizationConcreteSection()
             NonHelicalSections.Add(concreteSec)
 
@@ -257,7 +257,7 @@ Partial Public Class FRM_HelicalWizard
 
 
             Dim concreteSec_Up As New ConcreteCirSec("Caisson RC section 3")
-            concreteSec_Up.WizardInput(TXT_D.Text, CDbl(TXT_D.Text) - db + CDbl(TXT_C.Text), Rebars(CBX_Rtop.SelectedIndex).Ast, TXT_NRtop.Text, Rebars(CBX_Rtop.SelectedIndex).Name, CBX_Fc.SelectedIndex, CBX_FyREB.SelectedIndex)
+            concreteSec_Up.WizardInput(TXT_D.Text, CDbl(TXT_D.Text) - db + CDbl(TXT_C.Text), Rebars(CBX_Rtop.SelectedIndex).Ast, TXT_NRtop.Text, Rebars(CBX_Rtop.SelectedIndex).Name, concId, rebId)
             concreteSec_Up.ParametrizationConcreteSection()
             NonHelicalSections.Add(concreteSec_Up)
 

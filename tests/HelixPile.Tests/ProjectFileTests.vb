@@ -260,6 +260,27 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub WizardCaissonWithATypedConcreteStrengthTakesThatConcrete()
+        ' Model Wizard, a common pile of type H-section caisson with a concrete strength typed in
+        ' that is not in the list, then "Next" through every page: the H-section's concrete is the
+        ' one added with that strength.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim fc As Double = Project3D.Concrete.Max(Function(c) c.Fc) + 1
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "RBTN_Wizard")),
+                                   Sub(f)
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RB_TYPE_COMMON"))
+                                       HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "RB_PT_CAISSON_H"))
+                                       Dim box = CType(HelixPileTests.Ctl(f, "CBX_Fc"), ComboBox)
+                                       box.SelectedIndex = -1 : box.Text = CStr(fc) ' typed in, as the box leaves it: no entry picked
+                                       For k = 1 To CType(HelixPileTests.Ctl(f, "TAB_WIZ"), TabControl).TabPages.Count
+                                           HelixPileTests.ClickOn(HelixPileTests.Ctl(f, "BTNOk"))
+                                       Next
+                                   End Sub)
+        Dim hSection = Project3D.NonHelicalSections.OfType(Of SteelVarSec)().Single()
+        Assert.Equal(fc, Project3D.Concrete(hSection.ConcreteId).Fc, 6)
+    End Sub
+
+    <Fact>
     Public Sub AiAssistantWindowOpensAndAQuestionEndsInTheNoConnectionMessage()
         ' AI assistant: its settings dialog (OK), then the chat window; a question there meets no
         ' online service and ends in the program's own "Could not connect" message.
