@@ -23,12 +23,13 @@ Public Class FRM_CustomPressures
     ''' points back into val only if OK was pressed. A load error is reported and the dialog still
     ''' opens.
     ''' </summary>
-    Friend Sub New(ByRef val As CustomPressureEnvelope)
+    Friend Sub New(ByRef val As CustomPressureEnvelope, ByVal nSectionCur1 As Integer)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         InitFormLocale()
+        nSectionCur = nSectionCur1
 
         Try
             InitializeSLDATA(val)

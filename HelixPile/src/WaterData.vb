@@ -349,6 +349,6 @@ Public Class WaterData
     End Sub
 
     Private Sub BTN_UserNew_Click(sender As Object, e As EventArgs) Handles BTN_UserNew.Click
-        Dim myFrm As New FRM_CustomPressures(uPress)
+        Dim myFrm As New FRM_CustomPressures(uPress, nSectionCur)
     End Sub
 End Class

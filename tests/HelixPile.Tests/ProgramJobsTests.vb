@@ -404,6 +404,26 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub UserPressuresOfTheSecondSectionKeepTheFirstSectionsResults()
+        ' Two calculated sections, the second current: in its water options, "Define" user
+        ' pressures and OK there. The second section's results go, the first section's stay.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnDesignSectionAdd"))
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnCalcAll"))
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "btnWater")),
+            Sub(f)
+                If TypeOf f Is WaterData Then
+                    HelixPileTests.ClickOn(DirectCast(f, WaterData).BTN_UserNew)
+                    HelixPileTests.Press(f, "Cancel")
+                Else
+                    HelixPileTests.Press(f, "OK") ' the user pressures
+                End If
+            End Sub)
+        Assert.True(Project3D.DesignSections(0).IsCalculated)
+        Assert.False(Project3D.DesignSections(1).IsCalculated)
+    End Sub
+
+    <Fact>
     Public Sub WaterOptionsRefuseAFromStageAboveTheToStage()
         ' Three stages; in the water options "From ... To" with To stage 1, a From stage of 2 is
         ' refused: taken, the stage loop would run from 2 to 1 and the level would go to no stage.
