@@ -237,8 +237,7 @@ Public Class FRM_EditLineLoad
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
         Dim answer As Int32
         ' The reset warning appears only when results exist. If it is cancelled, GetValues stays
-        ' False and nothing is written, yet the dialog still closes and ResetALLDesignSections
-        ' still runs.
+        ' False, nothing is written and no results are reset, yet the dialog still closes.
         If IsCalculated Then
             If LangNumber = 1 Then
                 ' LangNumber 1 selects the Italian text.
@@ -256,7 +255,7 @@ Public Class FRM_EditLineLoad
         Else
             GetValues = True
         End If
-        ResetALLDesignSections(DesignSections)
+        If GetValues Then ResetALLDesignSections(DesignSections)
         ' Hide ends ShowDialog in the constructor. The controls stay readable there until Dispose.
         Me.Hide()
     End Sub

@@ -396,6 +396,28 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub LineLoadEditorOkWithTheResetDeclinedKeepsTheResults()
+        ' A calculated section with a line load, results flagged: the line load editor's OK, then
+        ' Cancel to "This action will reset project results": the results stay.
+        Dim frm = HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        HelixPileTests.Calculate(frm)
+        ds.AddNewWallLineLoad(0, 0, 10, 0, 0)
+        ModMain.IsCalculated = True
+        Try
+            HelixPileTests.WithDialogs(Sub()
+                                           Dim d As New FRM_EditLineLoad(0, 0, 0)
+                                       End Sub,
+                                       Sub(f)
+                                           If TypeOf f Is FRM_EditLineLoad Then HelixPileTests.Press(f, "OK") Else HelixPileTests.Press(f, "Cancel")
+                                       End Sub)
+        Finally
+            ModMain.IsCalculated = False
+        End Try
+        Assert.True(ds.IsCalculated)
+    End Sub
+
+    <Fact>
     Public Sub HorizontalSurfaceLineLoadGivesFlamantVerticalStress()
         ' A horizontal surface line load Px = 10 at 1 to the side of the point and 2 above it:
         ' sz = 2 Px x z^2 / (pi r^4) = 2 * 10 * 1 * 4 / (pi * 25) = 1.0186.
