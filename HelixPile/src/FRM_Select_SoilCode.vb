@@ -42,6 +42,11 @@ Public Class FRM_Select_SoilCode
     End Sub
 
     Private Sub RBTN_OK__Click(sender As Object, e As EventArgs) Handles RBTN_OK_.Click
+        ' A from/to range that is not two numbers is refused, and the dialog stays open.
+        If RB_PrestFromTo.Checked AndAlso Not (IsNumeric(TXT_Pr1.Text) AndAlso IsNumeric(TXT_Pr2.Text)) Then
+            MsgBox("Enter the first and last stage as numbers.", MsgBoxStyle.OkOnly, MyProgName & ": Warning")
+            Exit Sub
+        End If
         GetVals = True
         Me.Hide()
     End Sub
@@ -101,8 +106,8 @@ Public Class FRM_Select_SoilCode
             nTo = MyN
         End If
         If RB_PrestFromTo.Checked Then
-            ' The range comes from the text boxes as typed. It is converted implicitly and is not
-            ' checked against CNT.
+            ' The range comes from the text boxes, which OK has checked are numbers. It is converted
+            ' implicitly and is not checked against CNT.
             nFrom = TXT_Pr1.Text
             nTo = TXT_Pr2.Text
         End If

@@ -63,6 +63,28 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub LoadCombinationStageRangeThatIsNotANumberIsRefused()
+        Dim frm = HelixPileTests.MainWindow()
+        Dim warned As String = Nothing
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_SelectSoilCode")),
+            Sub(f)
+                If TypeOf f Is FRM_Select_SoilCode Then
+                    Dim d = DirectCast(f, FRM_Select_SoilCode)
+                    HelixPileTests.ClickOn(d.RB_Code_OneCase)
+                    d.RB_PrestFromTo.Checked = True
+                    d.TXT_Pr2.Text = ""
+                    HelixPileTests.Press(d, "OK")
+                    If d.Visible Then HelixPileTests.Press(d, "Cancel")
+                Else
+                    warned = HelixPileTests.MessageText(f)
+                    HelixPileTests.Press(f, "OK")
+                End If
+            End Sub)
+        Assert.Contains("as numbers", warned)
+        Assert.False(Project3D.DesignSections(0).Stages(0).SoilCode_Use)
+    End Sub
+
+    <Fact>
     Public Sub EditedLoadCombinationIsUsedByTheSection()
         Dim frm = HelixPileTests.MainWindow()
         Dim before As Double = HelixPileTests.Calculate(frm).PallGEO(0) ' ultimate / 2
