@@ -186,11 +186,14 @@ Public Class Form_SpanSections
                 DeckSectionsTemp.sections(ListBox1.SelectedIndex).reloadproperties()
                 GraphicsUpdate()
             Else
-                ' On rejection the box keeps the entered text and the section keeps its old value.
+                ' On rejection the section keeps its old value, and the boxes are loaded from it
+                ' again, so the rejected text is not left for LoadBoxSectionToTemp to convert.
                 MsgBox("Non positive value of Ncells!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of Ncells!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -206,9 +209,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of ti!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of ti!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -224,9 +229,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of w1!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of w1!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -242,9 +249,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of wo!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of wo!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -260,9 +269,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of wb!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of wb!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -278,9 +289,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of H!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of H!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -296,9 +309,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of tfb!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of tfb!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -314,9 +329,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of tw!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of tw!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub
@@ -332,9 +349,11 @@ Public Class Form_SpanSections
                 GraphicsUpdate()
             Else
                 MsgBox("Non positive value of tfu!", MsgBoxStyle.Critical)
+                LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
             End If
         Else
             MsgBox("Non numerical value of tfu!", MsgBoxStyle.Critical)
+            LoadBoxSectionToForm(DeckSectionsTemp.sections(ListBox1.SelectedIndex))
         End If
 
     End Sub

@@ -391,6 +391,31 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub DeckSectionDepthRefusedAsTextLeavesTheNextDimensionKept()
+        ' The deck section editor: H typed as "x" is refused, then wo typed as 1.5 is taken, and OK
+        ' hands over the section with its old H and the new wo.
+        HelixPileTests.NewProject()
+        ' The deck's list (MOD_DeckSections) is reached through lambdas: it is built on the
+        ' project's concrete at its first use, which must come after NewProject.
+        Dim newDeck = Sub() MOD_DeckSections.DeckSections = New SpanSectionlist
+        Dim deckSection = Function() CType(MOD_DeckSections.DeckSections.sections(0), boxgirderSection)
+        newDeck()
+        Dim H As Double = deckSection().H
+        Dim f As New Form_SpanSections
+        Try
+            HelixPileTests.WithDialogs(Sub()
+                                           HelixPileTests.TypeInto(f.Box_H, "x")
+                                           HelixPileTests.TypeInto(f.Box_wo, "1.5")
+                                       End Sub, Sub(m) HelixPileTests.Press(m, "OK"))
+            HelixPileTests.ClickOn(f.ok)
+            Assert.Equal(H, deckSection().H)
+            Assert.Equal(1.5, deckSection().wo)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TwoFootingsOnARetainingWallLineAddTheirLoads()
         ' A level two-node line 2 below the ground under a 2 x 2 footing of 40 whose base is 1 deep:
         ' a second such footing at the same place doubles the line's vertical load at both nodes.
