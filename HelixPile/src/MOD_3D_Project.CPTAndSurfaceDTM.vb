@@ -19,7 +19,7 @@ Partial Module MOD_3D_Project
                 For Each Seg As MOD_WallPerimeters.WallSegment In wlel.SEGS
 
                     Dim N1 As MOD_NodeClass.NODE = Seg.GetStartVertexDX(NODES, NODES_VAR)
-                    Dim N2 As MOD_NodeClass.NODE = Seg.GetStartVertexDX(NODES, NODES_VAR)
+                    Dim N2 As MOD_NodeClass.NODE = Seg.GetEndVertexDX(NODES, NODES_VAR)
 
                     ' Returns on the first end point or segment that matches. Walls are checked
                     ' before utility lines.

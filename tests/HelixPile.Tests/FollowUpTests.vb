@@ -264,6 +264,22 @@ Public Class FollowUpTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub BuildingNearTheFarEndOfAWallIsWithinTheSearchDistance()
+        ' A wall segment from (0, 0) to (100, 0) and a building centred at (90, 3), 3 from the wall:
+        ' a damage search within 5 of the walls flags it (not only buildings near the start, 0, 0).
+        HelixPileTests.NewProject()
+        Dim n = Project3D.NODES.Count
+        Project3D.NODES.Add(New MOD_NodeClass.NODE(True) With {.X = 0, .Y = 0})
+        Project3D.NODES.Add(New MOD_NodeClass.NODE(True) With {.X = 100, .Y = 0})
+        Dim wp As New MOD_WallPerimeters.WallPerimeter(True, Project3D)
+        Dim seg = wp.AddNewSegment()
+        seg.StartPT.N1 = n : seg.EndPT.N1 = n + 1
+        Project3D.WallPerimeters.Add(wp)
+        Project3D.ExtrudedStructures.Add(New MOD_ExtrudedStructure.ExtrudedStructure With {.AveLocation = New MOD_NodeClass.NODE(False) With {.X = 90, .Y = 3}})
+        Assert.Equal(1, Project3D.SetExtrudedStructuresWithinSearchDistance(5, 1))
+    End Sub
+
     ' The new project made ready for the import of a PILOT test's boring.
     Private Shared Sub PilotProject()
         HelixPileTests.NewProject()
