@@ -339,9 +339,8 @@ Partial Module MOD_3D_Project
 
             Next
 
-            ' Guarantees a point at XRIGHT. If one is already there, the duplicate pass below
-            ' removes it.
-            If xList(0).X <= XRIGHT Then
+            ' Pads the start so the profile reaches XRIGHT, carrying the first elevation.
+            If xList(0).X > XRIGHT Then
                 Dim pnt As New Dpoint
                 pnt.X = XRIGHT
                 pnt.Y = Math.Round(xList(0).Y, 3)
@@ -439,7 +438,7 @@ Partial Module MOD_3D_Project
                 xList.Add(New Dpoint With {.X = tmpRightX, .Y = Nlist(i).Z})
             Next
 
-            If xList(0).X <= XRIGHT Then
+            If xList(0).X > XRIGHT Then
                 Dim pnt As New Dpoint
                 pnt.X = XRIGHT
                 pnt.Y = xList(0).Y

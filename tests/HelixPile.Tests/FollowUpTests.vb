@@ -245,6 +245,28 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub RightGroundFromTerrainThatStartsPastTheWallStillStartsAtTheWall()
+        ' Terrain at 5 over plan x 10 to 30, a section along x with its wall and right ground at 0
+        ' and its end at 40: the right ground taken from the terrain starts at the wall, 0, then
+        ' follows the terrain from 10 (not starting at 10, leaving 0 to 10 without ground).
+        HelixPileTests.NewProject()
+        Dim topo As New MOD_Surfaces3D.Surface3D With {.TopoPoints = New ValriLix.TopoPointCollection}
+        For Each xy In {(10, -10), (30, -10), (30, 10), (10, 10)}
+            topo.TopoPoints.AddTopoPoint(New ValriLix.Entities.sTopoPoint With {.x = xy.Item1, .y = xy.Item2, .z = 5})
+        Next
+        topo.SetSurfaceDTMwithoutGrid()
+        Project3D.Surfaces3D.Insert(0, topo)
+        Dim ds = Project3D.DesignSections(0)
+        ds.AngleFromY = 0 : ds.Staging(0).MyWall.X = 0 : ds.Staging(0).MyWall.Y = 0
+        For Each st In ds.Staging(0).S
+            st.SurfaceL = {New MODgraphs.Dpoint With {.X = -20}, New MODgraphs.Dpoint With {.X = 40}}
+            st.SurfaceR = {New MODgraphs.Dpoint With {.X = 0}, New MODgraphs.Dpoint With {.X = 40}}
+        Next
+        Project3D_Deep.GenerateSurfacePointsDSfromTopoRight(ds, Project3D, 0, False, 0)
+        Assert.Equal({0.0, 10, 20, 30}, ds.Staging(0).S(0).SurfaceR.Select(Function(p) Math.Round(p.X, 6)))
+    End Sub
+
+    <Fact>
     Public Sub NewSurfaceSurchargeGetsItsLoadAtEveryStage()
         ' A surface strip of qz 1 picked from -10 to -5 on the new project's section: it is added
         ' with one entry per stage, each qz 1 at the ground of that stage, active from the current
