@@ -201,8 +201,9 @@ Partial Module MOD_3D_Project
         Public Function GetNextAvailableGeoSectionIndex() As Integer
             GetNextAvailableGeoSectionIndex = CounterNextGeoSection : CounterNextGeoSection += 1
         End Function
-        Public Function GetNextGeoSectionTag() As Integer
+        Public Function GetNextGeoSectionTag() As String
             Dim sTAG As String = "GEOS_" & GetNextAvailableGeoSectionIndex()
+            Return sTAG
         End Function
 
         ''' <summary>

@@ -302,6 +302,19 @@ Public Class FollowUpTests
         Assert.Equal(1, Project3D.SetExtrudedStructuresWithinSearchDistance(5, 1))
     End Sub
 
+    <Fact>
+    Public Sub CrossSectionsAddedOnThePlanGetTagsOfTheirOwn()
+        ' Two cross sections drawn on the plan, each accepted with OK in its dialog: they are tagged
+        ' GEOS_ with the next two numbers of the project's counter (not both "0").
+        HelixPileTests.NewProject()
+        Dim c = Project3D.CounterNextGeoSection
+        Dim line As New ModBorings.SurfaceLine With {.PT = {New MODgraphs.Dpoint With {.X = 0}, New MODgraphs.Dpoint With {.X = 10}}}
+        For i = 1 To 2
+            HelixPileTests.WithDialogs(Sub() MOD_DeepCommandCenter.DeepCommandCenters.AddCrossSection(line, Project3D, New List(Of GMap.NET.PointLatLng)), Sub(f) HelixPileTests.Press(f, "OK"))
+        Next
+        Assert.Equal({"GEOS_" & c, "GEOS_" & (c + 1)}, Project3D.GeoSections.Skip(Project3D.GeoSections.Count - 2).Select(Function(g) g.Tag))
+    End Sub
+
     ' The new project made ready for the import of a PILOT test's boring.
     Private Shared Sub PilotProject()
         HelixPileTests.NewProject()
