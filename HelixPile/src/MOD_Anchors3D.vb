@@ -798,13 +798,13 @@ Module MOD_Anchors3D
             Dim Angle As Double = FindAnglefromX(NN(Me.N1).X, NN(Me.N1).Y, START.X, START.Y)
             Dim iDS As Integer = WLS(WS_Index1).SP_Index
             Dim iWP As Integer = P3.WaleSegments(WS_Index1).WP_Index
-            Me.N2 = P3.WallPerimeters(iWP).DS_Index
+            iDS = P3.WallPerimeters(iWP).DS_Index
 
 
             Dim iSP As Integer = P3.WaleSegments(WS_Index1).SP_Index
             Dim s As Double
-            If iSP >= 0 AndAlso DS(Me.N2).Supports(iSP).Type = 0 Then
-                s = DS(Me.N2).Supports(iSP).S
+            If iSP >= 0 AndAlso DS(iDS).Supports(iSP).Type = 0 Then
+                s = DS(iDS).Supports(iSP).S
             Else
                 s = 0
             End If

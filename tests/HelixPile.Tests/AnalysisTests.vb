@@ -376,6 +376,22 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub AnchorStartingOnAWalerKeepsItsEndNode()
+        ' An anchor from the start of a waler running from node 0 to node 1, ending at node 5.
+        Dim p3 As New Project3D_Deep
+        Dim wp As New MOD_WallPerimeters.WallPerimeter(False, p3)
+        wp.SEGS.Add(New MOD_WallPerimeters.WallSegment(""))
+        p3.WallPerimeters.Add(wp)
+        Dim wale As New MOD_Wales3D.WaleSegment(False, p3) With {.SP_Index = -1}
+        wale.StartPT.N1 = 0 : wale.EndPT.N1 = 1
+        p3.WaleSegments.Add(wale)
+        Dim nn As New List(Of MOD_NodeClass.NODE) From {New MOD_NodeClass.NODE With {.X = 0}, New MOD_NodeClass.NODE With {.X = 10}}
+        Dim a As New MOD_Anchors3D.Anchor3D With {.ConnectedAtStartType = MOD_Anchors3D.Anchor3D.ConnectionType_Wale, .N1 = 0, .N2 = 5}
+        a.SetStartNode(nn, p3.WaleSegments, p3.WallPerimeters, Nothing, 0, p3)
+        Assert.Equal(5, a.N2)
+    End Sub
+
+    <Fact>
     Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
         ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
         ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
