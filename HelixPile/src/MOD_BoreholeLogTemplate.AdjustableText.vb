@@ -368,7 +368,7 @@ Partial Module MOD_BoreholeLogTemplate
                                         Return DX.ToString
 
                                     Case RAWDATA_CONSOLIDATION_SAMPLE_SATURATION_FINAL
-                                        DX = Math.Round(MyTestData.SaturationInitial, 2)
+                                        DX = Math.Round(MyTestData.SaturationFinal, 2)
                                         Return DX.ToString
 
                                     Case RAWDATA_CONSOLIDATION_SAMPLE_po

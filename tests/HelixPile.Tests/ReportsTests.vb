@@ -207,6 +207,16 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub LogFieldOfTheFinalSaturationPrintsTheConsolidationTestsFinalSaturation()
+        Dim gt As New MOD_GeotechTest.GeotechTest
+        gt.RawData.Add(New MOD_ConsolidationTests.ConsolidationRawData With {.SaturationInitial = 85, .SaturationFinal = 100})
+        Dim field As New MOD_BoreholeLogTemplate.AdjustableText With {
+            .TextType = MOD_BoreholeLogTemplate.AdjustableText.TYPE_GEOTECH_TEST_RAWDATA,
+            .TextSubType = MOD_BoreholeLogTemplate.AdjustableText.RAWDATA_CONSOLIDATION_SAMPLE_SATURATION_FINAL}
+        Assert.Equal("100", field.ReturnText(Nothing, Nothing, Nothing, 1, 1, gt))
+    End Sub
+
+    <Fact>
     Public Sub QuickSummariesLeaveOutSectionsThatAreNotCalculated()
         Calculated(2)
         Project3D.DesignSections(0).IsCalculated = False
