@@ -124,7 +124,7 @@ Partial Module MOD_3D_ProjectDraw
                                     ' THETA = 90 gives 180°.
                                     Dim ANG = -(THETA * Math.PI / 180 - Math.PI / 2) + Math.PI
                                     DetailSection.DrawPositionedRebarsRotated(g, DetailSection.MyRB, False, x1, y1, SCLP, SCL, ANG, Color.Black, P3.GeneralInfo)
-                                    DetailSection.DrawPositionedSteelBeamsRotated(g, MyW.Diaphragm(0), MyW.Diaphragm(0).SteelBMS, False, x1, y1, SCLP, SCL, Mod_Math.RAD(THETA), P3.GeneralInfo)
+                                    DetailSection.DrawPositionedSteelBeamsRotated(g, MyW.Diaphragm(0), MyW.Diaphragm(0).SteelBMS, False, x1, y1, SCLP, SCL, THETA, P3.GeneralInfo)
 
 
                                 End If

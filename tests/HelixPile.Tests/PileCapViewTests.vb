@@ -509,6 +509,24 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub UserSteelBeamOfAReinforcedPileTurnsWithTheWallOnThePlan()
+        ' A wall pile at 90 degrees holding a user H beam 20 deep (flanges 4 thick, 20 wide) at 4 px
+        ' a unit: turned like a plain pile's beam, its flanges run across, 32 to 40 px above and
+        ' below the centre.
+        HelixPileTests.NewProject()
+        Dim sec As New MOD_ConcreteSections.ConcreteSection(1) With {.Type = 4, .H = 1, .UseUserRebars = True}
+        Dim beam As New MOD_ConcreteSections.PositionedSteelBeam
+        beam.BM.Type = 0 : beam.BM.D = 20 : beam.BM.bf = 20 : beam.BM.tf = 4 : beam.BM.tw = 1
+        sec.SteelBMS.Add(beam)
+        Dim wall As New Wall With {.WallType = 0, .W = 1, .UseReinforcement = True, .Diaphragm = {sec}}
+        Using bmp As New Bitmap(200, 200), g = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            MOD_3D_ProjectDraw.ProjectPlanDraw.DrawPlan_WallSingle(g, wall, 90, 100, 100, True, 4, 100, Color.Gray, False, False, Nothing, Nothing, Project3D, Nothing)
+            Assert.Equal(Color.Black.ToArgb, bmp.GetPixel(120, 64).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PickingAPileOfOneCapDeselectsThePileOfAnotherCap()
         ' Two 2 x 2 caps in pile-cap mode, the first pile of the second cap selected. A click on
         ' the first pile of the first cap selects it and leaves the second cap's pile unselected,
