@@ -780,12 +780,13 @@ Module MOD_Anchors3D
             Dim index As Integer = WLS(WS_Index1).GetStartNodeIndex(WP) 'index of starting point
             Dim indexEnd As Integer = WLS(WS_Index1).GetEndNodeIndex(WP)
             Dim iWalerNode As Integer  'index of waler main point
+            Dim iOtherNode As Integer  'index of the waler's other end
             If Me.N1 = index Then
                 iWalerNode = index
-                Me.N1 = indexEnd
+                iOtherNode = indexEnd
             Else
                 iWalerNode = indexEnd
-                Me.N1 = index
+                iOtherNode = index
             End If
 
 
@@ -795,7 +796,7 @@ Module MOD_Anchors3D
 
 
 
-            Dim Angle As Double = FindAnglefromX(NN(Me.N1).X, NN(Me.N1).Y, START.X, START.Y)
+            Dim Angle As Double = FindAnglefromX(NN(iOtherNode).X, NN(iOtherNode).Y, START.X, START.Y)
             Dim iDS As Integer = WLS(WS_Index1).SP_Index
             Dim iWP As Integer = P3.WaleSegments(WS_Index1).WP_Index
             iDS = P3.WallPerimeters(iWP).DS_Index

@@ -376,8 +376,8 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
-    Public Sub AnchorStartingOnAWalerKeepsItsEndNode()
-        ' An anchor from the start of a waler running from node 0 to node 1, ending at node 5.
+    Public Sub AnchorStartingOnAWalerKeepsItsStartAndEndNodes()
+        ' An anchor from the start (node 0) of a waler running from node 0 to node 1, ending at node 5.
         Dim p3 As New Project3D_Deep
         Dim wp As New MOD_WallPerimeters.WallPerimeter(False, p3)
         wp.SEGS.Add(New MOD_WallPerimeters.WallSegment(""))
@@ -388,7 +388,7 @@ Public Class AnalysisTests
         Dim nn As New List(Of MOD_NodeClass.NODE) From {New MOD_NodeClass.NODE With {.X = 0}, New MOD_NodeClass.NODE With {.X = 10}}
         Dim a As New MOD_Anchors3D.Anchor3D With {.ConnectedAtStartType = MOD_Anchors3D.Anchor3D.ConnectionType_Wale, .N1 = 0, .N2 = 5}
         a.SetStartNode(nn, p3.WaleSegments, p3.WallPerimeters, Nothing, 0, p3)
-        Assert.Equal(5, a.N2)
+        Assert.Equal((0, 5), (a.N1, a.N2))
     End Sub
 
     <Fact>
