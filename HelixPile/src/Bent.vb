@@ -24,6 +24,11 @@ Public Class Bent
 
     Public fixedFoundation As Boolean = True
     Public foundation As Object
+    ''' <summary>
+    ''' File of a surface foundation as load read it, relative to the bent file's folder; save
+    ''' writes it back.
+    ''' </summary>
+    Public foundationFile As String
 
     Public pilegroupFoundation As Object
     Public MonolithicConnection As Boolean = True
@@ -766,6 +771,8 @@ Public Class Bent
 
         If fixedFoundation Then
             PrintLine(1, "foundation Fixed")
+        Else
+            PrintLine(1, "foundation Surface " & foundationFile)
         End If
     End Sub
     Public Sub load(sr, url)
@@ -824,6 +831,7 @@ Public Class Bent
 
             fixedFoundation = False
             foundation = New surfaceFoundation
+            foundationFile = line(2)
             ' The foundation file is resolved relative to the parent folder of url.
             Dim foundaitonurl = Directory.GetParent(url).FullName + "/" + line(2)
             foundation.load(foundaitonurl)

@@ -331,6 +331,37 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub PierOnASurfaceFoundationIsSavedWithItsFoundationFile()
+        ' A pier read with a surface foundation from footing.txt (B 4), saved and read again: it
+        ' is still on that foundation.
+        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim first = Path.Combine(dir, "first.txt"), second = Path.Combine(dir, "second.txt")
+        File.WriteAllText(Path.Combine(dir, "footing.txt"), "B 4")
+        File.WriteAllLines(first, {"Pier1:", "PierLength 8", "PierDeckConnection monolithic", "Prism 0", "foundation Surface footing.txt"})
+        Try
+            Dim pier As New Bent(New pointLornetia(0, 0, 0), 0, 0)
+            Using sr As New StreamReader(first)
+                pier.load(sr, first)
+            End Using
+            ' Visual Basic keeps file numbers per calling assembly, so file 1 is opened as the
+            ' program's own.
+            Dim vb = GetType(FileSystem), prog = GetType(Bent).Assembly
+            vb.GetMethod("vbIOOpenFile", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {prog, 1, second, OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1})
+            pier.save()
+            vb.GetMethod("CloseAllFiles", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(Assembly)}, Nothing).Invoke(Nothing, {prog})
+            Dim back As New Bent(New pointLornetia(0, 0, 0), 0, 0)
+            Using sr As New StreamReader(second)
+                back.load(sr, second)
+            End Using
+            Assert.False(back.fixedFoundation)
+            Assert.Equal(4.0, CDbl(back.foundation.B), 9)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AdhesionFactorAtTheUpperCohesionLimitIsTheUpperFactor()
         ' Pile settings (metric defaults 80/160 with factors 0.8/0.5): cohesion exactly at the upper
         ' limit takes the upper factor, not zero.
