@@ -114,15 +114,20 @@ Module MOD_DirectShear
             Next
         End Sub
         ''' <summary>
-        ''' Any SampleShape other than circular or rectangular falls through and returns 0.
+        ''' Share of the sample area still in contact after a shear displacement dx (in the unit of
+        ''' the sample size): the overlap of two circles dx apart over the circle for a circular
+        ''' sample, (width - dx) / width for a rectangular one. Any SampleShape other than circular
+        ''' or rectangular falls through and returns 0.
         ''' </summary>
         Public Function AreaFactor(ByRef dx As Double) As Double
             Select Case SampleShape
                 Case Sample_Circular
-                    Return (1 - dx) / Sample_Diam
+                    ' Area_InteresectingCircles takes one segment, half the overlap, off the circle.
+                    Dim a As Double = Math.PI * (Sample_Diam ^ 2) / 4
+                    Return 2 * (a - Mod_Math.Area_InteresectingCircles(Sample_Diam, dx)) / a
 
                 Case Sample_Rect
-                    Return Mod_Math.Area_InteresectingCircles(Sample_Diam, dx + Sample_Diam)
+                    Return (Sample_Width - dx) / Sample_Width
 
             End Select
         End Function

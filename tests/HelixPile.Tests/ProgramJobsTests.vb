@@ -784,6 +784,17 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub DirectShearAreaFactorIsTheShareOfTheSampleStillInContact()
+        ' Samples 100 across sheared by 10: a circular one keeps the overlap of two circles 10
+        ' apart, (2/pi)(acos 0.1 - 0.1 sqrt 0.99) = 0.8729, and a rectangular one 90 of its 100.
+        Dim t As New MOD_DirectShear.DirectShearTest With {.SampleShape = MOD_DirectShear.DirectShearTest.Sample_Circular}
+        Assert.Equal(1.0, t.AreaFactor(0.0), 6)
+        Assert.Equal(0.8729, t.AreaFactor(10.0), 4)
+        t.SampleShape = MOD_DirectShear.DirectShearTest.Sample_Rect
+        Assert.Equal(0.9, t.AreaFactor(10.0), 6)
+    End Sub
+
+    <Fact>
     Public Sub HydFractureStageMaximaAreRebuiltFromThePoints()
         ' A stage whose point was recalculated down to a pore pressure of 5 keeps no maximum from
         ' an earlier pass (40): u.max comes from the points again.
