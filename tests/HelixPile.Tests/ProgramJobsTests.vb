@@ -826,6 +826,13 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub BuildingClassificationCloneKeepsTheExistingStructuralCondition()
+        ' A building scored with existing structural condition 2: its clone has condition 2 too.
+        Dim score As New MOD_BuildingClassification.BuildingScoreClassification With {.ExistingStructuralCondition = 2}
+        Assert.Equal(2, score.Clone().ExistingStructuralCondition)
+    End Sub
+
+    <Fact>
     Public Sub SlabBarTableKeepsItsHeaderAboveTheBarSets()
         ' A slab with one X bar set (3 m) and one Y bar set (4 m): the table with headers has the
         ' header row, then set 1 (X) and set 2 (Y).
