@@ -337,7 +337,7 @@ Partial Module MOD_COST
             '''''
             CostCalc_Wall(MOL1, MOL2, _
                                         DS.GetWallSection(0, P3), C, ST(MyN).Cost_S, ST, MyN, B, MyI, DS.Staging(0).RT_Wal, _
-                                        False, OptUseUserLength, UserLength <> 0, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
+                                        False, OptUseUserLength, UserLength, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
 
 
         End If
@@ -378,7 +378,7 @@ Partial Module MOD_COST
 
                 CostCalc_Wall(MOL1, MOL2, _
                                         DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
-                                        False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
+                                        False, OptUseUserLength, UserLength, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
 
                 COST_Add_WallStageCost(DS.Staging(0).S(MyN).Cost_S, DS.Staging(i).S(MyN).Cost_S)
@@ -390,7 +390,7 @@ Partial Module MOD_COST
 
 
         '''''''''''''
-        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, MOL1, MOL2, B, MyI, OptUseUserLength, UserLength <> 0, P3)
+        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, MOL1, MOL2, B, MyI, OptUseUserLength, UserLength, P3)
         ''''''''''''''
 
         Calculate_NonWallStagesCostAndAddTotal(MyN, ST, SP, GWT, B, C, MyI, DS, OptUseUserLength, UserLength, P3, MOL1, MOL2, MyStruts, MyTiebacks)
@@ -450,7 +450,7 @@ Partial Module MOD_COST
             '''''
             CostCalc_Wall(MOL1, MOL2, _
                                         WallSec0, C, ST(MyN).Cost_S, ST, MyN, B, MyI, DS.Staging(0).RT_Wal, _
-                                        False, OptUseUserLength, UserLength <> 0, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
+                                        False, OptUseUserLength, UserLength, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
 
 
         End If
@@ -482,7 +482,7 @@ Partial Module MOD_COST
 
                         CostCalc_Wall(MOL1, MOL2, _
                                             WallSec0, C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
-                                            False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
+                                            False, OptUseUserLength, UserLength, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
                     End If
                 Else
@@ -498,7 +498,7 @@ Partial Module MOD_COST
 
                         CostCalc_Wall(MOL1, MOL2, _
                                             DS.GetWallSection(i, P3), C, DS.Staging(i).S(MyN).Cost_S, DS.Staging(i).S, MyN, B, MyI, DS.Staging(i).RT_Wal, _
-                                            False, OptUseUserLength, UserLength <> 0, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
+                                            False, OptUseUserLength, UserLength, DS.Staging(i).Wres, DS.Staging(i).MyWall.L, DS.Staging(i).MyWall, P3)
 
                     End If
 
@@ -514,7 +514,7 @@ Partial Module MOD_COST
 
 
         '''''''''''''
-        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, MOL1, MOL2, B, MyI, OptUseUserLength, UserLength <> 0, P3)
+        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, MOL1, MOL2, B, MyI, OptUseUserLength, UserLength, P3)
         ''''''''''''''
 
         Calculate_NonWallStagesCostAndAddTotal(MyN, ST, SP, GWT, B, C, MyI, DS, OptUseUserLength, UserLength, P3, MOL1, MOL2, MyStruts, MyTiebacks)

@@ -52,7 +52,7 @@ Partial Module MOD_COST
         'calculate wall length,rebar,concrete, soldier piles, etc.
         If DS.BaseWallIsActive(0, MyN) Then
             Calculate_Wall_Quantities(Wsec0, ST(MyN).Cost_S, C, B, C.Use_Length, MyI, xLen, DS.Staging(0).RT_Wal, DS.Staging(0).MyWall.L, False, OptUseUserLength, UserLength, DS.Staging(0).MyWall, P3)
-            CostCalc_Wall(Minst, Mmat, Wsec0, C, ST(MyN).Cost_S, ST, MyN, B, MyI, DS.Staging(0).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
+            CostCalc_Wall(Minst, Mmat, Wsec0, C, ST(MyN).Cost_S, ST, MyN, B, MyI, DS.Staging(0).RT_Wal, False, OptUseUserLength, UserLength, DS.Staging(0).Wres, DS.Staging(0).MyWall.L, DS.Staging(0).MyWall, P3)
         End If
 
         'check if there are more than one wall
@@ -90,10 +90,10 @@ Partial Module MOD_COST
                 ' Quantities of section k are already in stage 0 at this point; only its cost is
                 ' still to be added below.
                 If DS.MyWall(k).MyWallIndex = DS.MyWall(0).MyWallIndex Then
-                    CostCalc_Wall(Minst, Mmat, Wsec0, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
+                    CostCalc_Wall(Minst, Mmat, Wsec0, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
                 Else
                     Dim WX As Wall = DS.GetWallSection(k, P3)
-                    CostCalc_Wall(Minst, Mmat, WX, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength <> 0, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
+                    CostCalc_Wall(Minst, Mmat, WX, C, DS.Staging(k).S(MyN).Cost_S, DS.Staging(k).S, MyN, B, MyI, DS.Staging(k).RT_Wal, False, OptUseUserLength, UserLength, DS.Staging(k).Wres, DS.Staging(k).MyWall.L, DS.Staging(k).MyWall, P3)
                 End If
 
 
@@ -105,7 +105,7 @@ Partial Module MOD_COST
 
         ' Runs after every section has been summed into stage 0, so it sees the combined
         ' quantities and costs.
-        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, Minst, Mmat, B, MyI, OptUseUserLength, UserLength <> 0, P3)
+        Cost_AddAllWallElements(DS, MyN, C, DS.Staging(0).S(MyN).Cost_S, Minst, Mmat, B, MyI, OptUseUserLength, UserLength, P3)
 
         'calculate cost for non wall section
         Calculate_NonWallStagesCostAndAddTotal(MyN, ST, SP, GWT, B, C, MyI, DS, OptUseUserLength, UserLength, P3, Minst, Mmat, MyStruts, MyTiebacks)

@@ -413,7 +413,7 @@ Partial Module MOD_COST
                              ByRef C As COST, ByRef SC As StageCost, ByRef ST As List(Of Stage), ByRef MyN As Integer,
                              ByRef B As Boring, ByRef myI As ProjectInformation, ByRef R As RT_Wall,
                              ByRef OptConsiderAsSecondary As Boolean, ByRef OptUseUserLength As Boolean,
-                             ByRef UserLength As Boolean, ByRef Wres As WallResults, ByRef WallLength As Double,
+                             ByRef UserLength As Double, ByRef Wres As WallResults, ByRef WallLength As Double,
                              ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
 
 
@@ -682,7 +682,7 @@ Partial Module MOD_COST
     Public Sub Cost_AddAllWallElements(ByRef DS As DesignSection, ByRef MyN As Integer, ByRef C As COST,
                                        ByRef SC As StageCost, ByVal Minst As Double, ByVal Mmat As Double,
                                        ByRef B As Boring, ByRef MyI As ProjectInformation, ByRef OptUseUserLength As Boolean,
-                                       ByRef UserLength As Boolean, ByRef P3 As Project3D_Deep)
+                                       ByRef UserLength As Double, ByRef P3 As Project3D_Deep)
         If DS.WallElements.Count <> 0 Then
             For j As Integer = 0 To DS.WallElements.Count - 1 Step 1
                 If DS.WallElements(j).IsActive(MyN) = True Then

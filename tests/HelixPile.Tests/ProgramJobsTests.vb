@@ -809,6 +809,26 @@ Public Class ProgramJobsTests
     End Sub
 
     <Fact>
+    Public Sub WallCostedOverAUserLengthHasItsQuantitiesTimesThatLength()
+        ' A sheet pile wall of the new project costed over a user length of 10 has ten times the
+        ' sheet weight of its unit run.
+        HelixPileTests.MainWindow()
+        Dim DS = Project3D.DesignSections(0)
+        Dim W As New MOD_Walls.Wall With {.WallType = 1}
+        W.Sheet.A = 0.01
+        Dim C As New MOD_COST.COST
+        C.C_WALL.SHP_MAT = {100.0, 100.0} : C.C_WALL.SHP_INST = {50.0, 50.0}
+        Dim sheetWeight = Function(useLength As Boolean)
+                              Dim SC As New MOD_COST.StageCost
+                              MOD_COST.CostCalc_Wall(1.0, 1.0, W, C, SC, DS.Staging(0).S, 0, Project3D.Borings(0), DS.ProjectInfo, Nothing,
+                                                     False, useLength, 10.0, New WallResults, 5.0, New WallInstance, Project3D)
+                              Return SC.Qwall_Sheet_W
+                          End Function
+        Assert.True(sheetWeight(False) > 0)
+        Assert.Equal(10.0, sheetWeight(True) / sheetWeight(False), 9)
+    End Sub
+
+    <Fact>
     Public Sub StageBackfillCostIsItsInstallationPlusItsMaterialOnEverySum()
         ' A stage whose backfill installation costs 100 and whose backfill material costs 50, with no
         ' contamination surcharge: its backfill cost is 150, and summing the stages again keeps 150.
