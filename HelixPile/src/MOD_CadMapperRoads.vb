@@ -297,11 +297,11 @@ Module MOD_CadMapperRoads
                     Try
                         ' An exception here, for example a missing file, is ignored so that saving
                         ' goes on.
-                        My.Computer.FileSystem.DeleteFile(filedirectory + ".ROADS")
+                        My.Computer.FileSystem.DeleteFile(filedirectory + ".DEEPROADS")
                     Catch ex As Exception
 
                     End Try
-                    Dim wn As New Xml.XmlTextWriter(filedirectory + "ROADS", System.Text.Encoding.UTF8)
+                    Dim wn As New Xml.XmlTextWriter(filedirectory + ".DEEPROADS", System.Text.Encoding.UTF8)
                     ' SaveToXML closes the writer, so wn must not be used after this call.
                     SaveToXML(wn)
                 End If

@@ -362,6 +362,23 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub RoadDataSavedForAProjectIsReadBackForIt()
+        ' Roads with one intersection saved for project Site: reading the roads of Site gives that
+        ' intersection back.
+        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Dim roads As New MOD_CadMapperRoads.CadMapperRoads With {.Name = "Site"}
+            roads.RoadInterSectionList.Add(New MOD_CadMapperRoads.RoadInterSection)
+            roads.StartSaveToXML(Path.Combine(dir, "Site"))
+            Dim back As MOD_CadMapperRoads.CadMapperRoads = roads.StartReadXML(Path.Combine(dir, "Site"))
+            Assert.Single(back.RoadInterSectionList)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AdhesionFactorAtTheUpperCohesionLimitIsTheUpperFactor()
         ' Pile settings (metric defaults 80/160 with factors 0.8/0.5): cohesion exactly at the upper
         ' limit takes the upper factor, not zero.
