@@ -1025,14 +1025,8 @@ Module MOD_SlabStrip
             RES(4, id) = "Fx.ULT (" + MyI.UnitF + ")"
             id += 1
             RES(0, id) = "Critical"
-            ' RAT_MAX covers both stage lists, so with the tension flag the critical ratio is the
-            ' largest of the tension stages.
-            If OptLookTension Then
-                RAT_MAX_TENSION = 0
-                For Each act In StageResTension
-                    RAT_MAX_TENSION = Math.Max(RAT_MAX_TENSION, act.RAT_MAX)
-                Next
-            End If
+            ' RAT_MAX covers both stage lists, so with the tension flag the critical ratio is
+            ' RAT_MAX_TENSION, the largest of the tension stages.
             RES(1, id) = Math.Round(If(OptLookTension, Me.RAT_MAX_TENSION, Me.RAT_MAX), 3)
             RES(2, id) = "-"
             RES(3, id) = " "

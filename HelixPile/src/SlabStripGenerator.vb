@@ -2521,6 +2521,7 @@ Module MOD_SlabStripGenerator
         ''' <remarks></remarks>
         Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As Footing, ByRef DS As DesignSection)
             F.PunchingResults.RAT_MAX = 0
+            F.PunchingResults.RAT_MAX_TENSION = 0
 
             If F.MaterialType <> FoundationMaterial.Soil Then
                 Dim rc As New RCsolver
@@ -2628,6 +2629,7 @@ Module MOD_SlabStripGenerator
                         End If
                     Next
                     F.PunchingResults.RAT_MAX = System.Math.Max(F.PunchingResults.RAT_MAX, s.RAT_MAX)
+                    F.PunchingResults.RAT_MAX_TENSION = System.Math.Max(F.PunchingResults.RAT_MAX_TENSION, s.RAT_MAX)
                 Next s
             End If
 
