@@ -42,7 +42,7 @@ Public Class ProjectFileTests
         ' own file name (a Mono path has slashes, not backslashes). Its FormClosing handler is
         ' called as the event would; FRM_Main.New, which MainWindow leaves out, joins it.
         Dim frm = HelixPileTests.MainWindow()
-        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Dim dir = HelixPileTests.TempFile("")
         Directory.CreateDirectory(dir)
         MyProjectFilename = Path.Combine(dir, "Site A.HELX")
         Dim backup = BackUp_Directory & "Site A.HELX"
@@ -334,7 +334,7 @@ Public Class ProjectFileTests
     Public Sub PierOnASurfaceFoundationIsSavedWithItsFoundationFile()
         ' A pier read with a surface foundation from footing.txt (B 4), saved and read again: it
         ' is still on that foundation.
-        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Dim dir = HelixPileTests.TempFile("")
         Directory.CreateDirectory(dir)
         Dim first = Path.Combine(dir, "first.txt"), second = Path.Combine(dir, "second.txt")
         File.WriteAllText(Path.Combine(dir, "footing.txt"), "B 4")
@@ -365,7 +365,7 @@ Public Class ProjectFileTests
     Public Sub RoadDataSavedForAProjectIsReadBackForIt()
         ' Roads with one intersection saved for project Site: reading the roads of Site gives that
         ' intersection back.
-        Dim dir = Path.Combine(Path.GetTempPath(), "helx_" & Guid.NewGuid().ToString("N"))
+        Dim dir = HelixPileTests.TempFile("")
         Directory.CreateDirectory(dir)
         Try
             Dim roads As New MOD_CadMapperRoads.CadMapperRoads With {.Name = "Site"}
