@@ -366,11 +366,11 @@ Module MOD_GRPD_Design_Codes
 #Region "Lateral Reinforcement"
         ''' <summary>
         ''' The limit is returned through dmin. The check passes when the bar diameter is at or
-        ''' below it.
+        ''' above it.
         ''' </summary>
         Shared Function MeetsMinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInformation, ByRef dmin As Double) As Boolean
             dmin = MinShearReinfSize(C, MyI)
-            If C.Rv.D <= dmin Then Return True
+            If C.Rv.D >= dmin Then Return True
             Return False
         End Function
 

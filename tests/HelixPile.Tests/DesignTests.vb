@@ -609,6 +609,20 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub GfrpShearBarsBelowTheLeastSizeFailTheSizeCheckAndLargerOnesPass()
+        ' Under 24 deep the least GFRP shear bar is 0.25 across: a 0.2 bar fails, a 0.5 bar passes.
+        HelixPileTests.NewProject()
+        Dim cs As New MOD_ConcreteSections.ConcreteSection(1) With {.H = 12}
+        Dim info As New MODprojectInfo.ProjectInformation With {.UnitSystem = 1}
+        Dim dmin As Double
+        cs.Rv.D = 0.2
+        Assert.False(MOD_GRPD_Design_Codes.GFRP_DesignCode.MeetsMinShearReinfSize(cs, info, dmin))
+        Assert.Equal(0.25, dmin, 9)
+        cs.Rv.D = 0.5
+        Assert.True(MOD_GRPD_Design_Codes.GFRP_DesignCode.MeetsMinShearReinfSize(cs, info, dmin))
+    End Sub
+
+    <Fact>
     Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
         ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
         ' 0.625 at 0.9.
