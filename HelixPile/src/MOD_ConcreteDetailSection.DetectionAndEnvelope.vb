@@ -228,7 +228,7 @@ Partial Module MOD_ConcreteDetailSection
                     HollowSectionConcrete.Fc = 0.001
                     HollowSectionConcrete.fckcube = 0.001
                 End If
-                IterateStrainsWithSteelSections(Incline, -eConcreteCrush, eSteelRuptured, HollowSectionConcrete, RebarSteel(RebarMatIndex), CC, SteelStrainHardening, CS, HollowSectionConcrete, MyI)
+                IterateStrainsWithSteelSections(ANG, -eConcreteCrush, eSteelRuptured, HollowSectionConcrete, RebarSteel(RebarMatIndex), CC, SteelStrainHardening, CS, HollowSectionConcrete, MyI)
             ElseIf Not CS.UseGFRP Then
                 '==============================================
                 If ConcreteMaterialHardening = True Then
