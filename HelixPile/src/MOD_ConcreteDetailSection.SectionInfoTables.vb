@@ -253,10 +253,10 @@ NXTREBARSDEF:
                             Str = Str & ", "
                         End If
                         ' Spacing is the X span between the first and last bar in MyRB, divided by
-                        ' the count of this bar name. The span uses all bars, not only those of
-                        ' this name. For example, X from 0 to 1000 with 5 bars gives 200. Counts
-                        ' are at least 1, so there is no division by zero.
-                        MXS = Abs(MyRB(MyRB.GetUpperBound(0)).X - MyRB(0).X) / MyCounts(I)
+                        ' the gaps between the bars of this name. The span uses all bars, not only
+                        ' those of this name. For example, X from 0 to 1000 with 5 bars gives 250.
+                        ' A single bar has no gap and is given the whole span.
+                        MXS = Abs(MyRB(MyRB.GetUpperBound(0)).X - MyRB(0).X) / Math.Max(MyCounts(I) - 1, 1)
                         Str = Str & " bars " & MyRebars(I) & "/" & Math.Round(MXS, 0) & " " & GeneralInfo.UnitD
                     Next
                 End If

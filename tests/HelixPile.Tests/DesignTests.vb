@@ -623,6 +623,16 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub SlabSummaryGivesTheGapBetweenEvenlyPlacedBarsAsTheirSpacing()
+        ' Five bars of one name from 0 to 1000 lie 250 apart.
+        HelixPileTests.NewProject()
+        Dim sec As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+        Dim rb As New MOD_Concrete.Rebar With {.Name = "#4"}
+        sec.Add_ReinforcementLine(0.0, 1000.0, 5.0, 5.0, rb, 5, "X", sec.MyRB, 0)
+        Assert.Contains(" bars #4/250 ", sec.ReturnSectionInfoSlab(0))
+    End Sub
+
+    <Fact>
     Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
         ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
         ' 0.625 at 0.9.
