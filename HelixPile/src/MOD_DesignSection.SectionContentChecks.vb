@@ -304,7 +304,7 @@ Partial Module MOD_DesignSection
                     If s.ConnectionTypeStart = SupportConnectionType.InsertionPoint_byCoordinates_GroupNumberIsConnection Then 'support connection
                         Dim ix As Support = TagManager.ReturnSupportFromTag(Me, s.ConnectStartItemTag)
                         If Not ix Is Nothing Then
-                            If ix.Type = iSupports.ActiveTieBackWall Then Return True
+                            If ix.Type = SupportType.Slab Then Return True
                         End If
                     End If
                 End If

@@ -633,6 +633,18 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub PileStartingOnASlabSupportIsAPileOnASlab()
+        ' A pile element whose start is tied to a slab support; tied to a tieback instead, it is not.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.Supports.Add(New MOD_Supports.Support With {.Type = MOD_Supports.SupportType.Slab, .Tag = "SUP_SLAB"})
+        ds.SupportElements.Add(New MOD_SupportElement.SupportElement With {.Type = iSupportElements.Pile, .ConnectionTypeStart = 0, .ConnectStartItemTag = "SUP_SLAB"})
+        Assert.True(ds.HasPilesOnSlabSupport())
+        ds.Supports.Last().Type = MOD_Supports.SupportType.Tieback
+        Assert.False(ds.HasPilesOnSlabSupport())
+    End Sub
+
+    <Fact>
     Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
         ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
         ' 0.625 at 0.9.
