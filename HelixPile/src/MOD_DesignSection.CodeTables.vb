@@ -146,7 +146,7 @@ Partial Module MOD_DesignSection
         'Modified 5.8.31 added RowCaseIndex
         Dim i, IndexDS As Integer
         Dim NewCodeIndex, CodeIndex As Boolean
-        Dim NewWallFS_Str, WallFS_Str As Integer
+        Dim NewWallFS_Str, WallFS_Str As Double
         Dim SameDS As Boolean = False
         Dim cRow As Integer = -1 'counter on rows
         Dim Temp As String
@@ -182,18 +182,18 @@ Partial Module MOD_DesignSection
                     cRow = cRow + 1
                     'redim array
                     ReDim Preserve S(3, cRow), RowCodeIndex(cRow), RowCaseIndex(cRow), RowDSindex(cRow), RowStageIndex(cRow)
-                    RowCodeIndex(cRow) = CInt(CodeIndex)
+                    RowCodeIndex(cRow) = DS(IndexDS).SteelCodeIndex
                     RowDSindex(cRow) = IndexDS
                     RowStageIndex(cRow) = -1
                     Temp = DS(IndexDS).Name
                     If IncludeIntegerDS Then Temp = CStr(IndexDS) & ": " & Temp
                     S(0, cRow) = Temp
                     S(1, cRow) = "All Stages"
-                    If CInt(CodeIndex) >= 0 Then
-                        S(2, cRow) = SoilCodes(CInt(CodeIndex)).Name
+                    S(2, cRow) = MOD_SteelCodes.SteelCodes(DS(IndexDS).SteelCodeIndex).Name
+                    If CodeIndex Then
+                        S(3, cRow) = "FS= " & Math.Round(WallFS_Str, 3)
                     Else
-                        S(2, cRow) = "Service Design"
-                        S(3, cRow) = "Service"
+                        S(3, cRow) = "None"
                     End If
 
                 Else
@@ -210,11 +210,11 @@ Partial Module MOD_DesignSection
                             S(0, cRow) = Temp
                             S(1, cRow) = CStr(i) & ": " & .Stages(i).Name
                             CodeIndex = .Stages(i).UseWallFS
-                            If CInt(CodeIndex) >= 0 Then
-                                S(2, cRow) = SoilCodes(CInt(CodeIndex)).Name
+                            S(2, cRow) = MOD_SteelCodes.SteelCodes(.SteelCodeIndex).Name
+                            If CodeIndex Then
+                                S(3, cRow) = "FS= " & Math.Round(.Stages(i).FS_STR_Wall, 3)
                             Else
-                                S(2, cRow) = "Service Design"
-                                S(3, cRow) = "Service"
+                                S(3, cRow) = "None"
                             End If
                         Next i
                     End With

@@ -645,6 +645,27 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub SteelCodeTableShowsTheSteelCodeAndTheWallSafetyFactorOfTheStages()
+        ' Every stage with the wall factor 1.5: one row of the section's steel code and "FS= 1.5". A
+        ' stage at 1.7 instead splits the table into one row per stage.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.AddStage(Project3D)
+        For Each st In ds.Stages()
+            st.UseWallFS = True : st.FS_STR_Wall = 1.5
+        Next
+        Dim S(,) As String = Nothing, code() As Integer = Nothing, cse() As Integer = Nothing, dsi() As Integer = Nothing, sti() As Integer = Nothing
+        MOD_DesignSection.GenerateSteelCodeTableAllDesignSections({ds}, S, False, code, cse, dsi, sti)
+        Assert.Equal(0, S.GetUpperBound(1))
+        Assert.Equal(MOD_SteelCodes.SteelCodes(ds.SteelCodeIndex).Name, S(2, 0))
+        Assert.Equal("FS= 1.5", S(3, 0))
+        ds.Stages(1).FS_STR_Wall = 1.7
+        MOD_DesignSection.GenerateSteelCodeTableAllDesignSections({ds}, S, False, code, cse, dsi, sti)
+        Assert.Equal(1, S.GetUpperBound(1))
+        Assert.Equal("FS= 1.7", S(3, 1))
+    End Sub
+
+    <Fact>
     Public Sub GfrpStrengthFactorFallsFromPoint7ToPoint55AcrossTheLastFifthOfTheRuptureStrain()
         ' The factor is 0.7 up to 0.8 of the design rupture strain and 0.55 at it, linear between:
         ' 0.625 at 0.9.
