@@ -117,6 +117,7 @@ Partial Module MOD_DeepCalculator
 
                     If MyST.UseWallFRA = True Then
                         DFR = Return_ActiveWallFrictionDeltaRAD(Winst, FR)
+                        KaCoul_With_DFR = Math.Sin(Bwall - DFR)
                     Else
                         DFR = 0
                     End If

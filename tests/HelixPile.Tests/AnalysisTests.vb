@@ -403,6 +403,26 @@ Public Class AnalysisTests
         Assert.Equal(15, MOD_DeepCalculator.Ppeck(s, 0, 100, 9.5, 10, 0, m, limit, echo, space, mangle, alpha, xml, New MOD_XmlResults.MyXML_Result, GeneralInfo(), ghTot, soft), 6)
     End Sub
 
+    <Fact>
+    Public Sub ActiveWallFrictionScalesTheLeftJSpringLikeTheRightOne()
+        ' Vertical wall, FR 30 deg, active wall friction 20 deg: Ka = 0.2973 x sin 70 = 0.2794, so
+        ' Sa and R of 10 (Rankine Ka 1/3) become 8.38 on the J spring of either side.
+        Dim w As New WallResults
+        w.RedimWallResults(0, 0)
+        w.BL(0) = Math.PI / 2 : w.BR(0) = Math.PI / 2
+        Dim st As New MOD_StageClass.Stage With {.UseWallFRA = True}
+        Dim wi As New WallInstance With {.DFrictionType = 2, .DFR = 20}
+        Dim soils As New List(Of MODsoils.Soil) From {New MODsoils.Soil(False)}
+        Dim echo As String = ""
+        For Each side In {-1, 1}
+            Dim sp = If(side < 0, w.SpLJ(0), w.SpRJ(0))
+            sp.IsActive(0) = True : sp.Fr(0) = Math.PI / 6 : sp.Sa(0) = 10 : sp.R(0) = 10
+            MOD_DeepCalculator.Drive_ReCALC_WallFriction_With_Bwall(0, side, w, st, False, True, echo, "", wi, soils)
+            Assert.Equal(8.38, sp.Sa(0), 2)
+            Assert.Equal(8.38, sp.R(0), 2)
+        Next
+    End Sub
+
     ' A stage's three runs with Dmin -10, -20 and -30, its settlements asked for but not calculated.
     Private Shared Function RunsWithoutSettlements() As MOD_StageClass.Stage
         Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
