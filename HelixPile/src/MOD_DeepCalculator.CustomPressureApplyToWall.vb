@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         Dim MyC As Double
         Dim MyE As Double
         Dim MyX As Double
-        Dim HPresContained As CustomPressureEnvelope
+        Dim HPresContained As New CustomPressureEnvelope
         ' The right side takes the first point of SurfaceR and the left side the last point of
         ' SurfaceL as the excavation level.
         If RS_Side > 0 Then
@@ -31,6 +31,9 @@ Partial Module MOD_DeepCalculator
         MyC = Water_EL(MyN, MyX, DS, 0, DS.Staging(0).S(MyN))
 
         Dim iLast As Integer = MyW.RES.EL.GetUpperBound(0)
+        ' The envelope starts at PressureStart at the starting elevation and grows by the slope
+        ' above water and then by the slope below water down to the bottom node.
+        HPresContained.PT.Add(New Dpoint With {.Y = MyETop, .X = ST.RES_PassiveSlopeSettings.PressureStart})
         Dim PressPass(iLast) As Double
         Dim PressXPass(iLast) As Double
         If OptRecordXML Then
@@ -49,6 +52,8 @@ Partial Module MOD_DeepCalculator
         ' and equality with the bottom falls to the last one.
         If MyC > MyW.RES.EL(iLast) And MyC < MyETop Then
             'Water table is between El top and El bottom 
+            HPresContained.PT.Add(New Dpoint With {.Y = MyC, .X = HPresContained.P(0) + (MyETop - MyC) * ST.RES_PassiveSlopeSettings.PassiveSlope})
+            HPresContained.PT.Add(New Dpoint With {.Y = MyW.RES.EL(iLast), .X = HPresContained.P(1) + (MyC - MyW.RES.EL(iLast)) * ST.RES_PassiveSlopeSettings.PassiveSlopeBelowGWT})
             If OptRecordXML Then
                 MyXML.Add_SimpleText("Water table is between starting passive pressure elevation and wall bottom.")
 
@@ -62,6 +67,7 @@ Partial Module MOD_DeepCalculator
                                               "+", "", "d", "2", "", "", "m", "2", "", "", CStr(Math.Round(HPresContained.P(2), 4)), DS.ProjectInfo.UnitS & ", passive pressure at bottom El.")
             End If
         ElseIf MyC >= MyETop Then
+            HPresContained.PT.Add(New Dpoint With {.Y = MyW.RES.EL(iLast), .X = HPresContained.P(0) + (MyETop - MyW.RES.EL(iLast)) * ST.RES_PassiveSlopeSettings.PassiveSlopeBelowGWT})
 
             If OptRecordXML Then
                 MyXML.Add_SimpleText("Water table is at or above starting passive pressure elevation.")
@@ -74,6 +80,7 @@ Partial Module MOD_DeepCalculator
 
         Else
             'Water table is below wall bottom
+            HPresContained.PT.Add(New Dpoint With {.Y = MyW.RES.EL(iLast), .X = HPresContained.P(0) + (MyETop - MyW.RES.EL(iLast)) * ST.RES_PassiveSlopeSettings.PassiveSlope})
             If OptRecordXML Then
                 MyXML.Add_SimpleText("Water table is at or below bottom elevation.")
 

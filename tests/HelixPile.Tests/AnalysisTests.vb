@@ -423,6 +423,30 @@ Public Class AnalysisTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub PassiveSlopeMethodGrowsFromItsStartPressureByTheSlopeAboveAndBelowWater()
+        ' Right-side excavation at -2, start 1 below it (-3) with 5, slope 10 above water and 4
+        ' below, wall nodes every 1 down to -10. At -8: water at -6 gives 5 + 3 x 10 + 2 x 4 = 43,
+        ' water at 0 gives 5 + 5 x 4 = 25, and water at -20 gives 5 + 5 x 10 = 55.
+        Dim ds As New MOD_DesignSection.DesignSection
+        Dim holder As New MOD_StageHolders.StageHolder
+        ds.Staging.Add(holder)
+        Dim st As New MOD_StageClass.Stage With {.WallBottomActive = -10}
+        st.SurfaceR = {New MODgraphs.Dpoint With {.X = 0, .Y = -2}}
+        st.RES_PassiveSlopeSettings.DepthToStart = 1 : st.RES_PassiveSlopeSettings.PressureStart = 5
+        st.RES_PassiveSlopeSettings.PassiveSlope = 10 : st.RES_PassiveSlopeSettings.PassiveSlopeBelowGWT = 4
+        holder.S.Add(st)
+        For Each water In {(-6.0, 43.0), (0.0, 25.0), (-20.0, 55.0)}
+            st.Water.Z = water.Item1
+            Dim w As New WallResults
+            w.RedimWallResults(0, 10)
+            w.RES.EL = Enumerable.Range(0, 11).Select(Function(i) -1.0 * i).ToArray()
+            MOD_DeepCalculator.Resist_UserDefinedSlopeMethod(0, 1, w, st, ds, True, New MOD_XmlResults.MyXML_Result)
+            Assert.Equal(water.Item2, w.SpRI(8).R(0), 6)
+            Assert.Equal(water.Item2, w.SpRJ(8).R(0), 6)
+        Next
+    End Sub
+
     ' A stage's three runs with Dmin -10, -20 and -30, its settlements asked for but not calculated.
     Private Shared Function RunsWithoutSettlements() As MOD_StageClass.Stage
         Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
