@@ -579,7 +579,17 @@ Module MOD_GermanEAB
             Dim iExc As Integer, iSUR As Integer
             Dim EL1 As Double, EXC As Double
             ' This fills EL1, EXC, H, iSUR and iExc, and all of them are used below.
-            Call SetExcavationLevelsAndIndexes(ST, MyW, EL1, EXC, H, MySide, iSUR, iExc)
+            Call SetExcavationLevelsAndIndexes(ST, MyW, EXC, EL1, H, MySide, iSUR, iExc)
+
+            ' As in the other trapezoids of this class, the top ramp runs from the surface down to
+            ' the highest support and the bottom ramp from the lowest support down to the
+            ' excavation. Without a support between the two levels the diagram stays a rectangle.
+            Dim ELsupTop As Double, ELsupBot As Double, nSP As Integer = -1
+            Call GetTopBottomSupportElevations(DS.Supports, MyN, Windex, ELsupTop, ELsupBot, EXC, EL1, nSP)
+            If nSP >= 0 Then
+                TP = EL1 - ELsupTop
+                BP = ELsupBot - EXC
+            End If
 
             F = Integrate_PressuresR(MyW, MyN, 0, iExc, MySide)
 
@@ -593,7 +603,7 @@ Module MOD_GermanEAB
 
             ' The trapezoid is placed from the surface index iSUR to iExc with the Q computed
             ' above.
-            Call Drive_PlaceTrapezoidalPressures(MyN, MySide, MyW, iSUR, iExc, H, BP, TP, Q)
+            Call Drive_PlaceTrapezoidalPressures(MyN, MySide, MyW, iSUR, iExc, H, TP, BP, Q)
         End Sub
 
     End Class

@@ -447,6 +447,32 @@ Public Class AnalysisTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub EabKaKoApparentPressureRampsToTheTopAndBottomSupports()
+        ' Left ground at 0, excavation at -10, supports at -2 and -7, a blended pressure of 10
+        ' (F = 100): the trapezoid ramps over 2 and 3, so q = 2 x 100 / (20 - 2 - 3) = 13.33,
+        ' 6.67 at -1 and 4.44 at -9.
+        Dim ds As New MOD_DesignSection.DesignSection
+        For Each z In {-2.0, -7.0}
+            ds.Supports.Add(New MOD_Supports.Support With {.Z = z, .IsActive = {True}})
+        Next
+        Dim st As New MOD_StageClass.Stage
+        st.SurfaceL = {New MODgraphs.Dpoint With {.X = -10, .Y = 0}, New MODgraphs.Dpoint With {.X = 0, .Y = 0}}
+        st.SurfaceR = {New MODgraphs.Dpoint With {.X = 0, .Y = -10}, New MODgraphs.Dpoint With {.X = 10, .Y = -10}}
+        Dim w As New WallResults
+        w.RedimWallResults(0, 12)
+        w.RES.EL = Enumerable.Range(0, 13).Select(Function(i) -1.0 * i).ToArray()
+        w.RES.iExc(0) = 10
+        For i = 0 To 10
+            w.SpLI(i).R(0) = 10 : w.SpLJ(i).R(0) = 10
+        Next
+        Dim args As Object() = {w, 0, -1, 0, ds, st, "", True, 0.0, New MOD_XmlResults.MyXML_Result}
+        GetType(MOD_GermanEAB.EABmethods).GetMethod("SetApparentBetweenKaKo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New MOD_GermanEAB.EABmethods, args)
+        Assert.Equal(6.667, w.SpLI(1).R(0), 3)
+        Assert.Equal(13.333, w.SpLI(5).R(0), 3)
+        Assert.Equal(4.444, w.SpLI(9).R(0), 3)
+    End Sub
+
     ' A stage's three runs with Dmin -10, -20 and -30, its settlements asked for but not calculated.
     Private Shared Function RunsWithoutSettlements() As MOD_StageClass.Stage
         Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
