@@ -594,7 +594,7 @@ Module MOD_DaldaDextoJSON
             PileConfiguration.Add("general_type_name", GetGeneralTypeName(pile.GeneralType))
             PileConfiguration.Add("installation_method", GetPileTypeDescription(pile.PileInstallMethod))
             PileConfiguration.Add("length_free", pile.Lfree)
-            PileConfiguration.Add("length_fixed", pile.Lfree)
+            PileConfiguration.Add("length_fixed", pile.Lfix)
 
             ' Coordinates
             Dim coords As New Dictionary(Of String, Double)

@@ -217,6 +217,18 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub JsonPileConfigurationHoldsTheFreeAndFixedLengths()
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.PileSupports(0).MyPile.Lfree = 2 : ds.PileSupports(0).MyPile.Lfix = 30
+        Using doc = System.Text.Json.JsonDocument.Parse(MOD_DaldaDextoJSON.ExportDaldaDextoJSON.GenerateDeepFoundationJSON(ds, 0, Project3D, False, False))
+            Dim config = doc.RootElement.GetProperty("pile_configuration")
+            Assert.Equal(2, config.GetProperty("length_free").GetDouble())
+            Assert.Equal(30, config.GetProperty("length_fixed").GetDouble())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub QuickSummariesLeaveOutSectionsThatAreNotCalculated()
         Calculated(2)
         Project3D.DesignSections(0).IsCalculated = False
