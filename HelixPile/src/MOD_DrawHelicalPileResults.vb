@@ -122,7 +122,7 @@ Partial Module MOD_DrawHelicalPileResults
                             ' indexed by the stage.
                             ReturnMaxMinHreact(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), OptAxisType)
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                            MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                            MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
                     Next
                     ' Results 51 and 52 widen the same pressure scale, so all pressure curves
@@ -134,7 +134,7 @@ Partial Module MOD_DrawHelicalPileResults
 
                                 ReturnMaxMinUwave(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), OptAxisType)
                                 MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                                MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                                MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                             Next
                         Next
                     End If
@@ -145,7 +145,7 @@ Partial Module MOD_DrawHelicalPileResults
 
                                 ReturnMaxMinUflow(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), OptAxisType)
                                 MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                                MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                                MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                             Next
                         Next
                     End If
@@ -159,7 +159,7 @@ Partial Module MOD_DrawHelicalPileResults
 
 
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                            MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                            MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
                     Next
                 Case AxType_Shear
@@ -168,7 +168,7 @@ Partial Module MOD_DrawHelicalPileResults
                         For Each P As FootingPile In R.Piles
                             ReturnMaxMinShear(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), OptAxisType)
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                            MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                            MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
                     Next
                 Case AxType_Axial
@@ -177,7 +177,7 @@ Partial Module MOD_DrawHelicalPileResults
                         For Each P As FootingPile In R.Piles
                             ReturnMaxMinDX(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN))
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                            MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                            MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
                     Next
                 Case AxType_DX
@@ -186,7 +186,7 @@ Partial Module MOD_DrawHelicalPileResults
                         For Each P As FootingPile In R.Piles
                             ReturnMaxMinP(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), MyDrawResults(37))
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
-                            MyGR.Xmin = Math.Max(MyGR.Xmin, HxE1)
+                            MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
                     Next
 

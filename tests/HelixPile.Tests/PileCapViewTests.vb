@@ -494,6 +494,22 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub SharedMomentAxisOfTheCapPilesReachesTheirNegativeMoments()
+        ' One cap pile with moments -4 to 1 (x-x) at stage 0: the axis shared by the cap piles'
+        ' moment diagrams runs from -4 to 1.
+        Dim p As New MOD_Footings.FootingPile
+        p.MyPile.MyRes.StressPoints = {New MOD_HelicalPileResults.StressPoint With {.PYpileRES = {New MOD_HelicalPileResults.PYpileResult With {.MTOP_XX = -4, .MBOT_XX = 1}}}}
+        Dim cap As New MOD_Footings.Footing(False)
+        cap.Piles.Add(p)
+        Dim draw(52) As Boolean
+        draw(8) = True
+        Dim axes As List(Of MODgraphs.GraphSetting) = Nothing, types As List(Of Integer) = Nothing
+        MOD_DrawHelicalPileResults.DrawHelicalPileResults.SetGraphSettingsAndAxTypesForALlFootings(0, New List(Of MOD_Footings.Footing) From {cap}, draw, axes, types, 0)
+        Assert.Equal(-4, axes(0).Xmin)
+        Assert.Equal(1, axes(0).Xmax)
+    End Sub
+
+    <Fact>
     Public Sub TrapezoidLoadsWithAllLoadsZeroAreDrawn()
         ' One trapezoidal load combination with every component 0, as a load just added: the
         ' largest component is 0, and the pile's load drawing must not divide 0 by 0 (NaN, then an
