@@ -80,7 +80,7 @@ Partial Module MOD_ImportCPT
             ReDim Preserve S(11, iMax + HdrOffset)
 
             If OptIncludeHeaders Then
-                If SingleRowHeader Then
+                If Not SingleRowHeader Then
                     ' iSDirect starts at -1, so the first row written is row 0, and data rows
                     ' follow directly after any header rows.
                     iSDirect += 1

@@ -229,6 +229,17 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub CptTableWithASingleRowHeaderPutsTheUnitsBesideTheNamesAboveEverySample()
+        HelixPileTests.NewProject()
+        Dim info = Project3D.DesignSections(0).ProjectInfo
+        Dim log As New MOD_ImportCPT.CPTlog(0) With {.Samples = {New MOD_ImportCPT.CPTlogPoint With {.EndDepth = 2}}}
+        Dim s(,) As String = Nothing
+        log.CreateCPTGeneralTable(s, True, True, info)
+        Assert.Equal("Depth (" & info.UnitL & ")", s(0, 0))
+        Assert.Equal("2", s(0, 1))
+    End Sub
+
+    <Fact>
     Public Sub QuickSummariesLeaveOutSectionsThatAreNotCalculated()
         Calculated(2)
         Project3D.DesignSections(0).IsCalculated = False
