@@ -54,7 +54,7 @@ Partial Module MOD_Helical
                 'DISEGNO ASTA
                 For i As Integer = 1 To NL
                     Dim DFIN As Double = 0.0
-                    If i = 0 Then
+                    If i = 1 Then
                         If HasPlate = True Then
                             DFIN = EmbedDX * MyI.ConvDX
                         End If

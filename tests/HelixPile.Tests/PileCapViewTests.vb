@@ -510,6 +510,21 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub PileSideViewRaisesTheTopSectionIntoTheHeaderPlate()
+        ' The section's vertical pile, head at 0, at 10 px a foot with 5 ft above the head: set 24 in
+        ' into a header plate, its top section starts 2 ft (20 px) higher, at y 30 instead of 50.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim graph As New MODgraphs.GraphSetting With {.Xmin = -10, .Xmax = 10, .Ymin = -30, .Ymax = 5, .ScaleX = 10, .ScaleY = 10, .ReverseY = True}
+        Using bmp As New Bitmap(200, 400), g = Graphics.FromImage(bmp), font As New Font("Arial", 8)
+            g.Clear(Color.White)
+            ds.PileSupports(0).MyPile.drawNH(g, NonHelicalSections, 0, 0, 0, graph, ds.ProjectInfo, False, 255, False, 0, font, False, True, 24)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(100, 25).ToArgb)
+            Assert.NotEqual(Color.White.ToArgb, bmp.GetPixel(100, 40).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TrapezoidLoadsWithAllLoadsZeroAreDrawn()
         ' One trapezoidal load combination with every component 0, as a load just added: the
         ' largest component is 0, and the pile's load drawing must not divide 0 by 0 (NaN, then an
