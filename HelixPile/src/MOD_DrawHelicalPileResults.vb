@@ -12,8 +12,8 @@ Partial Module MOD_DrawHelicalPileResults
         Public Const AxType_Pressures As Integer = 0
         Public Const AxType_Moment As Integer = 1
         Public Const AxType_Shear As Integer = 2
-        Public Const AxType_Axial As Integer = 3
-        Public Const AxType_DX As Integer = 4
+        Public Const AxType_Axial As Integer = 4
+        Public Const AxType_DX As Integer = 3
 
         Public Const LateralReact_NotShown As Integer = 0
         Public Const LateralReact_Total As Integer = 1
@@ -175,7 +175,7 @@ Partial Module MOD_DrawHelicalPileResults
                     Dim HxE1 As Double, HxT1 As Double
                     For Each R As Footing In F
                         For Each P As FootingPile In R.Piles
-                            ReturnMaxMinDX(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN))
+                            ReturnMaxMinP(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), MyDrawResults(37))
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
                             MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next
@@ -184,7 +184,7 @@ Partial Module MOD_DrawHelicalPileResults
                     Dim HxE1 As Double, HxT1 As Double
                     For Each R As Footing In F
                         For Each P As FootingPile In R.Piles
-                            ReturnMaxMinP(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN), MyDrawResults(37))
+                            ReturnMaxMinDX(MyN, HxE1, HxT1, P.MyPile.MyRes.StressPoints(MyN))
                             MyGR.Xmax = Math.Max(MyGR.Xmax, HxT1)
                             MyGR.Xmin = Math.Min(MyGR.Xmin, HxE1)
                         Next

@@ -510,6 +510,25 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub SharedDisplacementAxisOfTheCapPilesSpansTheirDisplacementsNotTheirAxialLoads()
+        ' Displacements shown alone, for a cap pile displaced -3 to 1 under an axial load of 50: the
+        ' displacement diagrams find the shared axis, from -3 to 1.
+        Dim p As New MOD_Footings.FootingPile
+        Dim res As New MOD_HelicalPileResults.PYpileResult With {.DX = -3, .Paxial = 50, .PaxialBot = 50}
+        p.MyPile.MyRes.StressPoints = {New MOD_HelicalPileResults.StressPoint With {.PYpileRES = {res, New MOD_HelicalPileResults.PYpileResult With {.DX = 1}}}}
+        Dim cap As New MOD_Footings.Footing(False)
+        cap.Piles.Add(p)
+        Dim draw(52) As Boolean
+        draw(10) = True
+        Dim axes As List(Of MODgraphs.GraphSetting) = Nothing, types As List(Of Integer) = Nothing
+        MOD_DrawHelicalPileResults.DrawHelicalPileResults.SetGraphSettingsAndAxTypesForALlFootings(0, New List(Of MOD_Footings.Footing) From {cap}, draw, axes, types, 0)
+        Dim lo, hi As Double
+        MOD_DrawHelicalPileResults.DrawHelicalPileResults.AdjustXaxisLimsForGraphSetting(lo, hi, axes, types, graph.Displacement)
+        Assert.Equal(-3, lo)
+        Assert.Equal(1, hi)
+    End Sub
+
+    <Fact>
     Public Sub PileSideViewRaisesTheTopSectionIntoTheHeaderPlate()
         ' The section's vertical pile, head at 0, at 10 px a foot with 5 ft above the head: set 24 in
         ' into a header plate, its top section starts 2 ft (20 px) higher, at y 30 instead of 50.
