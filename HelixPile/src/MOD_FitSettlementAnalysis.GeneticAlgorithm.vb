@@ -272,7 +272,7 @@ Partial Module MOD_FitSettlementAnalysis
             End If
 
             If DS.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT Then
-                DS.Soil_Equation.EstimateE_FromSPT = True
+                DS.Soil_Equation.EstimateSu_FromSPT = True
             End If
 
             If DS.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT Then

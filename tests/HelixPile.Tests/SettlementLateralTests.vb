@@ -249,6 +249,28 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
+    Public Sub CalibrationTrialEstimatesSuFromSptWhenTheStageAsksForSu()
+        ' One trial of the genetic fit (EvaluateFitness) on the pile's own curve, the stage asking
+        ' for Su from SPT and not for E: the section's soil equations estimate Su, not E.
+        Dim frm = HelixPileTests.MainWindow()
+        HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "CHK_PerformSettlement"))
+        Dim res = HelixPileTests.Calculate(frm)
+        Dim ds = Project3D.DesignSections(0)
+        HelixPileTests.Settings.Soil_EstimateE_FromSPT = False
+        HelixPileTests.Settings.Soil_EstimateSu_FromSPT = True
+        Dim console = System.Console.Out
+        System.Console.SetOut(IO.TextWriter.Null)
+        Try
+            GetType(MOD_FitSettlementAnalysis.LoadTestFittingCalculator).GetMethod("EvaluateFitness", ALL).Invoke(New MOD_FitSettlementAnalysis.LoadTestFittingCalculator,
+                {Project3D, Project3D.Soils, res.PYresponse(0), ds.PileSupports(0).MyPile, ds, HelixPileTests.Settings, res, 0, False, New MOD_PileSettlementAnalysis.PileAnalysisCalculator, 0.0, False, Nothing, Nothing})
+        Finally
+            System.Console.SetOut(console)
+        End Try
+        Assert.True(ds.Soil_Equation.EstimateSu_FromSPT)
+        Assert.False(ds.Soil_Equation.EstimateE_FromSPT)
+    End Sub
+
+    <Fact>
     Public Sub JsonExportHoldsThePileBesideTheMetadata()
         ' Generate JSON file with calibrations: the default pile (no name, no CPT log) is written in
         ' full, and project_metadata is closed before the root's own fields. The project is the
