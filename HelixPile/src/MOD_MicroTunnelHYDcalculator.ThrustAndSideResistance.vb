@@ -377,7 +377,7 @@ Partial Module MOD_MicroTunnelHYDcalculator
             If USF IsNot Nothing Then
                 WeightPerLength = USF.ReturnWeight(P3)
                 DUFT = Math.PI * USF.BM.D ^ 2 / 4 * Math.Pow(P3.GeneralInfo.ConvDX, 2)
-                DeltaF = Math.PI * (USF.BM.D - 2 * USF.BM.tP * 2) ^ 2 / 4 * Math.Pow(P3.GeneralInfo.ConvDX, 2)
+                DeltaF = Math.PI * (USF.BM.D - 2 * USF.BM.tP) ^ 2 / 4 * Math.Pow(P3.GeneralInfo.ConvDX, 2)
             Else
                 'tunnel pipe liner is checking
                 If u.ConstructionSections.Count > 0 Then

@@ -423,6 +423,25 @@ Public Class SettlementLateralTests
         Dim soft As Double = settles(0.45)
         Assert.True(Math.Abs(soft) > Math.Abs(stiff))
     End Sub
+
+    <Fact>
+    Public Sub WaterFilledUtilityPipeWeighsTheWaterOfItsBore()
+        ' Pipe weight along a utility alignment filled with water (method 1, no uplift, water 62.4):
+        ' a pipe of D 1 with a 0.1 wall and no steel area weighs the water of its bore, pi 0.8^2 / 4.
+        HelixPileTests.NewProject()
+        Project3D.DesignSections(0).Staging(0).Water.g = 62.4
+        Dim us As New MOD_UtilitySection.UtilitySection(True)
+        us.BM.D = 1 : us.BM.tP = 0.1
+        Project3D.UtilitySections.Add(us)
+        Dim u As New MOD_SubwayAlignment.SubwayAlignment With {.UtilitySectionTag = us.TAG}
+        Dim res As New MOD_MicroTunnelHYDcalculator.HydFractureStageResults
+        res.PT.Add(New MOD_MicroTunnelHYDcalculator.HYDfractureResultPoint)
+        Dim calc As New MOD_MicroTunnelHYDcalculator.MicroTunnelHydraulicFractureCalculator With {.PipeWeightMethod = 1, .PipeUpliftMethod = 0}
+        calc.SetPipeWeightAndUpliftsEtc(res, u, Project3D)
+        Dim gw As Double = Project3D.DesignSections(0).Water(0).g * Project3D.GeneralInfo.ConvG
+        Assert.Equal(gw * Math.PI * 0.8 ^ 2 / 4 * Project3D.GeneralInfo.ConvDX ^ 2, res.PT(0).INST.sectionWeight, 9)
+    End Sub
+
     <Fact>
     Public Sub SlabShearWithoutVerticalLinkSpacingCountsNoLinks()
         ' EC2 shear of a section treated as a slab (EC2_Column_Shear_Capacity): links take both
