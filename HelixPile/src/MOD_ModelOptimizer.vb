@@ -1170,8 +1170,9 @@ Module MOD_ModelOptimizer
             Dim dexc2 As Double = DexcBelow
             ' The thread count is the processor count, capped by MaxThreads, but the cap never
             ' drops below 4. Example: 8 processors with MaxThreads 2 give 4 threads; 16 processors
-            ' with MaxThreads 32 give 16.
-            Dim nprocMax As Integer = Math.Min(Environment.ProcessorCount, Math.Max(4, MaxThreads))
+            ' with MaxThreads 32 give 16. No more threads than combinations (but at least one) are
+            ' started, so every thread gets a block of at least one.
+            Dim nprocMax As Integer = Math.Max(1, Math.Min(valCombs.Count, Math.Min(Environment.ProcessorCount, Math.Max(4, MaxThreads))))
 
             Dim TotalDSiterations As Integer = valCombs.Count
 
