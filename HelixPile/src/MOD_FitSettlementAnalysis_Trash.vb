@@ -121,9 +121,6 @@ Partial Module MOD_FitSettlementAnalysis
                     End If
                 End If
             End If
-            ' Cleared unconditionally, so callers never receive a request for stiffer soil,
-            ' whatever branch ran.
-            result.NeedsStiffer = False
             Return result
         End Function
     End Class

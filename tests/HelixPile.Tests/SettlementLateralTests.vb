@@ -271,6 +271,29 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
+    Public Sub OlderInitialEvaluationAsksForStifferSoilsWhenTheFitIsTooSoft()
+        ' EvaluateInitialSolution_OLD on a plunging tension test (loads level at 400) with the
+        ' capacity matched: a model carrying 0.8 of each load at twice the settlement asks for
+        ' stiffer soils.
+        Dim evaluate = Function(loadScale As Double, settlementScale As Double, sense As Double)
+                           Dim test As New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 200, 300, 380, 400, 400, 400}}
+                           test.y = {0.0, 0.1, 0.3, 0.6, 1.0, 1.5, 2.0}.Select(Function(v) v * sense).ToArray()
+                           Dim model As New MOD_HelicalPileResults.PYresponse With {.P = test.P.Select(Function(v) v * loadScale).ToArray()}
+                           model.y = test.y.Select(Function(v) v * settlementScale).ToArray()
+                           Return MOD_FitSettlementAnalysis.LoadTestFittingCalculator.EvaluateInitialSolution_OLD(model, test, True, 400.0, 0.25)
+                       End Function
+        Dim console = System.Console.Out
+        System.Console.SetOut(IO.TextWriter.Null)
+        Try
+            Dim soft = evaluate(0.8, 2, -1)
+            Assert.True(soft.NeedsStiffer)
+            Assert.False(soft.NeedsSofter)
+        Finally
+            System.Console.SetOut(console)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub JsonExportHoldsThePileBesideTheMetadata()
         ' Generate JSON file with calibrations: the default pile (no name, no CPT log) is written in
         ' full, and project_metadata is closed before the root's own fields. The project is the
