@@ -205,7 +205,7 @@ Partial Module MOD_ImportFHWAdatabase
                         Else
                             cpt.Samples(i).MyData.qc = 0
                             If cptPoints(i).ConeResistance > 100000 Then
-                                cpt.Samples(i).MyData.qc = coneResistanceResult.Value / 1000  ' Default to kPa
+                                cpt.Samples(i).MyData.qc = cptPoints(i).ConeResistance.Value / 1000  ' Default to kPa
                             End If
                         End If
                     End If
