@@ -522,6 +522,11 @@ Partial Module MOD_DesignSection
                             End If
                             ' Z holds the left water level and Zexc the right.
                             If OptSetCustomWater Then
+                                ' The levels below read the base points as left toe, sea-side
+                                ' crest, harbour-side crest and right toe, so the two crest points
+                                ' go between the toes.
+                                PointsBreakWaterBaseLine.Insert(1, New Dpoint With {.X = embT.GetSeaSideCrestX(yTOP), .Y = embT.GetSeasideTopElevation()})
+                                PointsBreakWaterBaseLine.Insert(2, New Dpoint With {.X = embT.GetHarborSideCrestX(yTOP), .Y = embT.GetHarborSideTopElevation()})
 
 
                                 DS_NEW.Staging(0).S(STG_COUNT).Water.UseCustomSurface = False

@@ -315,6 +315,28 @@ Public Class FollowUpTests
         Assert.Equal({"GEOS_" & c, "GEOS_" & (c + 1)}, Project3D.GeoSections.Skip(Project3D.GeoSections.Count - 2).Select(Function(g) g.Tag))
     End Sub
 
+    <Fact>
+    Public Sub BreakwaterWithCustomWaterRunsItsWaterLineUpTheSeaSlope()
+        ' A condensed single-slope breakwater (crest 20 from -5 to 5, slopes 1 : 2.5, no wall, no
+        ' toe) on a seabed at -10 left of 0 and at 0 right of it, with water at -5 on the sea side
+        ' and -8 on the harbour side: the water line meets the sea slope, from its toe (-80, -10)
+        ' to the crest (-5, 20), at x -67.5 (not a crash reading crest points the list lacks).
+        HelixPileTests.NewProject()
+        Project3D.WallSections = {New MOD_Walls.Wall}
+        Dim ds = Project3D.DesignSections(0)
+        ds.LayerLines.Add(New ModBorings.SurfaceLine)
+        ds.SlopeSR = {New MOD_SlopeStabl.SlopeSearch}
+        For Each st In ds.Staging(0).S
+            st.SurfaceL = {New MODgraphs.Dpoint With {.X = -100, .Y = -10}, New MODgraphs.Dpoint With {.X = 0, .Y = -10}}
+            st.SurfaceR = {New MODgraphs.Dpoint With {.X = 0}, New MODgraphs.Dpoint With {.X = 100}}
+        Next
+        Dim t As New MOD_EmbankmentTemplate.EmbankmentTemplate With {.TYPE = 1, .SPECIFY_TOE_ON_LEFT = False, .SOIL_INDEX = 0}
+        Dim w = DesignSection.GenerateBreakwaterFromEmbankmentTemplate(Project3D, -100, 100, t, True, True, -5, -8).Staging(0).S(1).Water
+        Assert.True(w.UseCustomSurface)
+        Assert.Equal({-5.0, -5.0}, {w.CustomSurface.PT(0).Y, w.CustomSurface.PT(1).Y})
+        Assert.Equal(-67.5, w.CustomSurface.PT(1).X, 6)
+    End Sub
+
     ' The new project made ready for the import of a PILOT test's boring.
     Private Shared Sub PilotProject()
         HelixPileTests.NewProject()
