@@ -594,9 +594,9 @@ Public Enum EQ_TwoWallMode
     RightActive = 2
 End Enum
 Public Enum eReasonType
-    right = 0
-    depth = 1
-    elevation = 2
+    right = ReasonChoices.Item_Right
+    depth = ReasonChoices.Item_Depth
+    elevation = ReasonChoices.Item_Elevation
 End Enum
 Public Enum eRT_PileProperty
     W1GravityWall = 0

@@ -278,11 +278,11 @@ Partial Module MOD_DeepCommandCenter
 
                 ' When both words are present, the elevation check runs last and wins.
                 If MyVC.MyReasonActs.Contains(eReasonType.depth) Then
-                    Isdepth = False
+                    Isdepth = True
                 End If
 
                 If MyVC.MyReasonActs.Contains(eReasonType.elevation) Then
-                    Isdepth = True
+                    Isdepth = False
                 End If
 
                 Dim MyWreturn As Double = 0#

@@ -316,6 +316,25 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub SpokenSupportLevelIsADepthOrAnElevationAsSaid()
+        ' "Add fixity 4 depth" and "add fixity 4 elevation" on a wall whose top is 10: the first
+        ' goes 4 below the top, at 6, the second at elevation 4.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.Staging(0).MyWall.Top = 10
+        ds.Staging(0).S(0).BaseWallIsActive = True
+        ds.Staging(0).S(0).SurfaceL = {New MODgraphs.Dpoint With {.X = -20, .Y = 10}, New MODgraphs.Dpoint With {.X = 0, .Y = 10}}
+        ds.Staging(0).S(0).SurfaceR = {New MODgraphs.Dpoint With {.X = 0, .Y = 0}, New MODgraphs.Dpoint With {.X = 20, .Y = 0}}
+        Dim level = Function(word As Integer)
+                        Dim vc As New MyVoiceCommandActionResult With {.MyReasonActs = New List(Of Integer) From {ReasonChoices.Item_FixedSupport, word}, .MyNumber = New List(Of Double) From {4}}
+                        Call New MOD_DeepCommandCenter.DeepCommandCenters().HandleSupportAdd(Project3D, vc, Project3D.DesignSections, 0, 0, False)
+                        Return ds.Supports.Last().Z
+                    End Function
+        Assert.Equal(6.0, level(ReasonChoices.Item_Depth))
+        Assert.Equal(4.0, level(ReasonChoices.Item_Elevation))
+    End Sub
+
+    <Fact>
     Public Sub BreakwaterWithCustomWaterRunsItsWaterLineUpTheSeaSlope()
         ' A condensed single-slope breakwater (crest 20 from -5 to 5, slopes 1 : 2.5, no wall, no
         ' toe) on a seabed at -10 left of 0 and at 0 right of it, with water at -5 on the sea side
