@@ -597,9 +597,8 @@ EndNE:
 					If MyVC.MyReasonActs.Contains(LoadsForm.AcScrH.Right.ID) Then CalcSide = 1
 					If MyVC.MyReasonActs.Contains(LoadsForm.AcScrH.UnitW.ID) Then
 						CalcSide = 2
-						' MyN is ByRef, so this resets the caller's stage to 0. SetWaterLevel
-						' still receives settingStage, which was copied from MyN before the reset.
-						MyN = 0
+						' The initial water level belongs to stage 0, whatever the caller's stage.
+						settingStage = 0
 					End If
 					If MyVC.MyReasonActs.Contains(LoadsForm.AcScrH.Elevation.ID) Then
 						' Numbers are read as depths below the wall top unless Elevation is

@@ -335,6 +335,22 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub SpokenInitialWaterLevelIsSetOnTheFirstStage()
+        ' "Initial water elevation 3" said while stage 1 is shown: stage 0 gets water at 3 on both
+        ' sides, stage 1 keeps its own, and the shown stage stays 1.
+        HelixPileTests.NewProject()
+        AddStageDS(Project3D.DesignSections, 0)
+        Dim ds = Project3D.DesignSections(0)
+        Dim before = ds.Water(0, 1).Z
+        Dim vc As New MyVoiceCommandActionResult With {.MyReasonActs = New List(Of Integer) From {ReasonChoices.Item_InitialWaterElevation, ReasonChoices.Item_Elevation}, .MyNumber = New List(Of Double) From {3}}
+        Dim n = 1
+        Call New MOD_DeepCommandCenter.DeepCommandCenters().HandleSetWaterLevel(vc, ds, n, False)
+        Assert.Equal({3.0, 3.0}, {ds.Water(0, 0).Z, ds.Water(0, 0).Zexc})
+        Assert.Equal(before, ds.Water(0, 1).Z)
+        Assert.Equal(1, n)
+    End Sub
+
+    <Fact>
     Public Sub BreakwaterWithCustomWaterRunsItsWaterLineUpTheSeaSlope()
         ' A condensed single-slope breakwater (crest 20 from -5 to 5, slopes 1 : 2.5, no wall, no
         ' toe) on a seabed at -10 left of 0 and at 0 right of it, with water at -5 on the sea side
