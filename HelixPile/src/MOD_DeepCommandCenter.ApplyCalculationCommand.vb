@@ -479,10 +479,9 @@ Partial Module MOD_DeepCommandCenter
 
                 'RIGHT WALL
                 If DS.UseRightWall Then
-                    ' Like the left-wall test, WallNumber 0 or ApplyToAllWallsB updates the right
-                    ' wall too. Skin friction and slope characterization for this wall are set
-                    ' only here.
-                    If WallNumber = 0 Or ApplyToAllWallsB = True Then
+                    ' WallNumber 1 or ApplyToAllWallsB updates the right wall. Skin friction and
+                    ' slope characterization for this wall are set only here.
+                    If WallNumber = 1 Or ApplyToAllWallsB = True Then
                         Select Case nB
                             Case mnu.MnuEngChoice.UseKaC
                                 DS.Staging(1).S(i).UseWallKaC = VALID

@@ -351,6 +351,24 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub WallOptionChosenForTheRightWallIsSetOnTheRightWallOnly()
+        ' Ka for c turned on for wall 1, the right wall, of a section with two walls: the right
+        ' wall takes it and the left keeps its own; Kp for c turned on for wall 0 goes to the left
+        ' wall only.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.SetNumberOfWalls(1)
+        ds.Staging(1).S.Add(New MOD_StageClass.Stage)
+        ds.UseRightWall = True
+        Dim v = 0
+        Dim cc As New MOD_DeepCommandCenter.DeepCommandCenters
+        cc.Apply_CalculationCommand(ds, 0, mnu.MnuEngChoice.UseKaC, True, WallSID.DriveSide, False, False, 1, v)
+        Assert.Equal({False, True}, {ds.Staging(0).S(0).UseWallKaC, ds.Staging(1).S(0).UseWallKaC})
+        cc.Apply_CalculationCommand(ds, 0, mnu.MnuEngChoice.UseKpC, True, WallSID.DriveSide, False, False, 0, v)
+        Assert.Equal({True, False}, {ds.Staging(0).S(0).UseWallKpC, ds.Staging(1).S(0).UseWallKpC})
+    End Sub
+
+    <Fact>
     Public Sub BreakwaterWithCustomWaterRunsItsWaterLineUpTheSeaSlope()
         ' A condensed single-slope breakwater (crest 20 from -5 to 5, slopes 1 : 2.5, no wall, no
         ' toe) on a seabed at -10 left of 0 and at 0 right of it, with water at -5 on the sea side
