@@ -608,7 +608,7 @@ Partial Module MOD_DeepCommandCenter
 
 
             For j = valMin To valMax Step PasZ
-                MyX1b = MyX2
+                MyX1b = MyX1
                 ' Each layer ends Lfix * sin(angRAD) below its own level, so angRAD 0 gives
                 ' horizontal layers.
                 MyY2 = j - Lfix * Math.Sin(angRAD)

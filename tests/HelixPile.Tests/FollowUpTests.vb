@@ -351,6 +351,22 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub ReinforcementGroupLayersAllStartAtTheWall()
+        ' Geogrid layers 5 long, level, at 0, 1 and 2 behind the face at x 0 of a retaining wall:
+        ' each runs from the face at 0 to -5 (not each starting where the one below ended).
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.Staging(0).MyWall.UseRT_Wall = True
+        ds.Staging(0).S(0).SurfaceL = {New MODgraphs.Dpoint With {.X = -20, .Y = 5}, New MODgraphs.Dpoint With {.X = 0, .Y = 5}}
+        ds.Staging(0).S(0).SurfaceR = {New MODgraphs.Dpoint With {.X = 0, .Y = -5}, New MODgraphs.Dpoint With {.X = 20, .Y = -5}}
+        Project3D.WallSections = {New MOD_Walls.Wall}
+        Dim n = ds.Supports.Count
+        Call New MOD_DeepCommandCenter.DeepCommandCenters().AddNewMSEreinforcementGroup(ds.Supports, 0, 2, 1, 0, 5, 0, 0, -1, 0, ds, Project3D, 9)
+        Assert.Equal({0.0, 0.0, 0.0}, ds.Supports.Skip(n).Select(Function(s) s.X))
+        Assert.Equal({5.0, 5.0, 5.0}, ds.Supports.Skip(n).Select(Function(s) s.Lfix))
+    End Sub
+
+    <Fact>
     Public Sub WallOptionChosenForTheRightWallIsSetOnTheRightWallOnly()
         ' Ka for c turned on for wall 1, the right wall, of a section with two walls: the right
         ' wall takes it and the left keeps its own; Kp for c turned on for wall 0 goes to the left
