@@ -9,11 +9,11 @@ Partial Module MOD_DrawHelicalPileResults
         Public Const Axis_Y As Integer = 1
         Public Const Axis_Comb As Integer = 2
 
-        Public Const AxType_Pressures As Integer = 0
-        Public Const AxType_Moment As Integer = 1
-        Public Const AxType_Shear As Integer = 2
-        Public Const AxType_Axial As Integer = 4
-        Public Const AxType_DX As Integer = 3
+        Public Const AxType_Pressures As Integer = graph.LateralSoilPressure
+        Public Const AxType_Moment As Integer = graph.Moment
+        Public Const AxType_Shear As Integer = graph.Shear
+        Public Const AxType_Axial As Integer = graph.SkinFriction
+        Public Const AxType_DX As Integer = graph.Displacement
 
         Public Const LateralReact_NotShown As Integer = 0
         Public Const LateralReact_Total As Integer = 1
