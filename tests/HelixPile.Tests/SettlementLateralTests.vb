@@ -275,17 +275,12 @@ Public Class SettlementLateralTests
         ' EvaluateInitialSolution_OLD on a plunging tension test (loads level at 400) with the
         ' capacity matched: a model carrying 0.8 of each load at twice the settlement asks for
         ' stiffer soils.
-        Dim evaluate = Function(loadScale As Double, settlementScale As Double, sense As Double)
-                           Dim test As New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 200, 300, 380, 400, 400, 400}}
-                           test.y = {0.0, 0.1, 0.3, 0.6, 1.0, 1.5, 2.0}.Select(Function(v) v * sense).ToArray()
-                           Dim model As New MOD_HelicalPileResults.PYresponse With {.P = test.P.Select(Function(v) v * loadScale).ToArray()}
-                           model.y = test.y.Select(Function(v) v * settlementScale).ToArray()
-                           Return MOD_FitSettlementAnalysis.LoadTestFittingCalculator.EvaluateInitialSolution_OLD(model, test, True, 400.0, 0.25)
-                       End Function
+        Dim test As New MOD_HelicalPileResults.PYresponse With {.P = {0.0, 200, 300, 380, 400, 400, 400}, .y = {0.0, -0.1, -0.3, -0.6, -1.0, -1.5, -2.0}}
+        Dim model As New MOD_HelicalPileResults.PYresponse With {.P = test.P.Select(Function(v) v * 0.8).ToArray(), .y = test.y.Select(Function(v) v * 2).ToArray()}
         Dim console = System.Console.Out
         System.Console.SetOut(IO.TextWriter.Null)
         Try
-            Dim soft = evaluate(0.8, 2, -1)
+            Dim soft = MOD_FitSettlementAnalysis.LoadTestFittingCalculator.EvaluateInitialSolution_OLD(model, test, True, 400.0, 0.25)
             Assert.True(soft.NeedsStiffer)
             Assert.False(soft.NeedsSofter)
         Finally
