@@ -613,7 +613,8 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(uData, 3), Project3D.GeneralInfo.UnitS)
             MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), Project3D.GeneralInfo.UnitS)
             If HA.Soil_EstimateE_FromSPT Then
-
+                ' The shear modulus held with the initial modulus is scaled by the new modulus.
+                gamma_soilT = P.Gsoil(MyN)
                 P.Esoil(MyN) = E_soilT
                 If EsoilCinitial > 0 Then
                     P.Gsoil(MyN) = gamma_soilT * E_soilT / EsoilCinitial

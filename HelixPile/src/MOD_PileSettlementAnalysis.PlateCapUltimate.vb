@@ -143,9 +143,10 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             End If
             If HA.BearingCapEquation = 3 Then 'CPT methods
-                ' The CPT routine receives the BC computed above as an input argument.
+                ' The CPT routine receives the BC computed above as an input argument, and a copy of
+                ' the plate's modulus, since it overwrites P.Esoil before scaling G by the two.
                 BC = CalculatePlateCapGEO_ULT_CPT(P, MyN, ST, GWT, MyB, MySoils, tempUserCode, DS1, UseCustomLineMode, SP, P3.CPTlogs.Item(DS1.CPTindex),
-                                                   QT, MyXL, MyDES, BC, QT, P.Esoil(MyN), HP, HA, P3)
+                                                   QT, MyXL, MyDES, BC, QT, (P.Esoil(MyN)), HP, HA, P3)
             End If
             ' The uplift limit runs after every method, so it also applies to SPT, cone, DCP and
             ' CPT results.

@@ -422,6 +422,32 @@ Public Class SettlementLateralTests
     End Sub
 
     <Fact>
+    Public Sub CptPlateWithEstimatedStiffnessTakesTheShearModulusOfItsModulus()
+        ' CPT bearing with the soil modulus estimated from the log: the plate's shear modulus follows
+        ' the modulus the CPT gives it, G = E / (2 (1 + v)), as for the bearing equations.
+        Dim frm = HelixPileTests.MainWindow()
+        Project3D.CPTlogs.Clear()
+        With Project3D.DesignSections(0).PileSupports(0).MyPile
+            .GeneralType = Helical_Pile.GeneralType_HELICAL : .Index = 0 : .Lfix = 6 : .Lfree = 0
+        End With
+        HelixPileTests.WithDialogs(Sub() HelixPileTests.ClickOn(HelixPileTests.Ctl(frm, "BTN_CPT")),
+            Sub(f)
+                Dim g = CType(HelixPileTests.Ctl(f, "DGV_Data"), DataGridView)
+                HelixPileTests.Press(f, "BTN_New")
+                For Each d In {"1", "5", "10", "20"}
+                    g.Rows.Add(d, "100", "1", "0")
+                Next
+                HelixPileTests.Press(f, "OK")
+            End Sub)
+        HelixPileTests.Ctl(frm, "CBX_BearingCapacityEQ").SelectedIndex = 3 ' CPT
+        HelixPileTests.Ctl(frm, "CBX_CPTs").SelectedIndex = 1
+        HelixPileTests.Settings.Soil_EstimateE_FromSPT = True
+        Dim plate = HelixPileTests.Calculate(frm).MyPlates(0)
+        Assert.True(plate.Esoil(0) > 0)
+        Assert.Equal(plate.Esoil(0) / (2 * (1 + plate.MySL(0).v)), plate.Gsoil(0), 6)
+    End Sub
+
+    <Fact>
     Public Sub HigherPoissonRatioLetsTheShaftSettleMore()
         ' Settlement of the section's pile on its shaft alone (tip resistance off): the shaft
         ' springs take the soil shear modulus G = E / (2 (1 + v)), so soils with v = 0.45 in place
