@@ -49,7 +49,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
 
 
-                Fy_total = C.ReturnDesignFy_Material(LoadType, MyI, timberFc, SP, CSEC.H, 9, False, "f", "c.timb.des", MyXML)
+                Fy_total = C.ReturnDesignFy_Material(LoadType, MyI, timberFc, SP, CSEC.H, PILETYPE_MAT_TIMBER, False, "f", "c.timb.des", MyXML)
 
                 ' A zero from ReturnDesignFy_Material is read as "no timber stress given". The
                 ' fallback is then 0.33 of the compression strength Fc.

@@ -29,7 +29,7 @@ Module MOD_PileStrFactors
     Public Const PILETYPE_MAT_CONC_CAST_IN_PLACE_OTHER_PERMANENT_CASING_OR_ROCK As Integer = 7
     Public Const PILETYPE_MAT_CONC_CAST_IN_PLACE_WITHOUT_PERMANENT_CASING As Integer = 8
     Public Const PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING_IGNORE_CASING As Integer = 9
-    Public Const PILETYPE_MAT_TIMBER As Integer = 9
+    Public Const PILETYPE_MAT_TIMBER As Integer = 10
 
     ''' <summary>
     ''' A only carries the SetStandard call. The list that gets filled is P; A's own PILESTR stays
@@ -612,7 +612,7 @@ Module MOD_PileStrFactors
             A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING)
             A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_OTHER_PERMANENT_CASING_OR_ROCK)
             A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_WITHOUT_PERMANENT_CASING)
-            A.MaterialType.Add(PILETYPE_MAT_TIMBER)
+            A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING_IGNORE_CASING)
             A.HasMaxFy = False
             A.alpha_MAT = 0.75
             A.HasMinFy = False
@@ -645,7 +645,7 @@ Module MOD_PileStrFactors
             A.PileType.Add(PILETYPE_DRILLED_IN_DISPLACEMENT)
             A.PileType.Add(PILETYPE_DRILLED)
             A.PileType.Add(PILETYPE_DRIVEN)
-            A.MaterialType.Add(PILETYPE_MAT_TIMBER)
+            A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING_IGNORE_CASING)
             A.MaterialType.Add(PILETYPE_MAT_CONC)
             A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_OTHER_PERMANENT_CASING_OR_ROCK)
             A.MaterialType.Add(PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING)

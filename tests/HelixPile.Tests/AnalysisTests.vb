@@ -553,6 +553,23 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub DrivenCasedConcreteWithTheCasingIgnoredTakesItsOwnStressFactorNotTheTimberOne()
+        ' NYC 2014, a driven 12-inch pile of cast-in-place concrete (fc 4) in a permanent casing that
+        ' carries no load: 0.4 fc = 1.6 (timber piles' 0.36 is no factor of concrete).
+        HelixPileTests.NewProject()
+        Dim pile As New Helical_Pile With {.GeneralType = 0, .PileInstallMethod = MOD_PileStrFactors.PILETYPE_DRIVEN}
+        Dim code = MOD_PileStrFactors.PileSTRCodes(MOD_PileStrFactors.PileResistanceSTR.ID_NYC_2014)
+        Dim xml As New MOD_XmlResults.MyXML_Result
+        Dim fc = code.ReturnDesignFy_Material(MOD_Loading.LoadType_Compression, GeneralInfo(), 4.0, pile, 12.0,
+                                              MOD_PileStrFactors.PILETYPE_MAT_CONC_CAST_IN_PLACE_PERMANENT_CASING_IGNORE_CASING, True, "f", "c", xml)
+        Assert.Equal(1.6, fc, 6)
+        ' A driven timber pile (fc 1.2) under AASHTO LRFD 6th takes the timber factor, 0.36 x 1.2.
+        code = MOD_PileStrFactors.PileSTRCodes(MOD_PileStrFactors.PileResistanceSTR.ID_AASHTO_LRFD_6)
+        Assert.Equal(0.432, code.ReturnDesignFy_Material(MOD_Loading.LoadType_Compression, GeneralInfo(), 1.2, pile, 12.0,
+                                                         MOD_PileStrFactors.PILETYPE_MAT_TIMBER, False, "f", "c", xml), 6)
+    End Sub
+
+    <Fact>
     Public Sub AashtoCorrosionTakesTheBareSteelLossOverTheDesignTime()
         ' AASHTO corrosion (approach 1) of a bare steel pile (protection type 1) over 50 years: the
         ' steel loses 12 a year on each face, 2 x 12 x 50 = 1200 in the rate table's units (halved for
