@@ -117,9 +117,8 @@ Partial Module MOD_ProjectManagement
         NL = NL + TESTO_LINE.Length + 1
         NL = NL + 1
 
-        ' There is one crew per line after the header, but the last line is not read: a 10-line
-        ' file gives 8 crews.
-        For AT = 1 To N_F - 2
+        ' There is one crew per line after the header: a 10-line file gives 9 crews.
+        For AT = 1 To N_F - 1
 
             Crew_From_String(S, NL, C_C, vbTab)
             ' With MyI = 2 each crew gets the currency factor of P3.DEEP_COST(0) and is converted
@@ -289,7 +288,7 @@ Partial Module MOD_ProjectManagement
         NL = NL + TESTO_LINE.Length + 1
         NL = NL + 1
 
-        ' Unlike the excavation list, every line after the header is read: a 10-line file gives 9
+        ' As in the excavation list, every line after the header is read: a 10-line file gives 9
         ' crews.
         For AT = 1 To N_F - 1
 

@@ -331,6 +331,26 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub ExcavationCrewFileGivesTheCrewOfEveryLineAfterItsHeader()
+        ' An excavation crew file: a header line, then one crew per line; every crew, the last too,
+        ' reaches the crew table.
+        Dim file = HelixPileTests.TempFile(".txt")
+        Dim crew = Function(name As String) String.Join(vbTab, {"1", name, "crew", "10", "m3", "5", "100"})
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {String.Join(vbTab, {"USD", "1", "3", "a", "b", "c", "d"}), crew("Digger"), crew("Loader"), crew("Truck")}) & vbCrLf)
+        Dim dt As New Data.DataTable
+        For Each c In {"ID", "Name", "DES", "UN", "MAT", "INST", "PROD"}
+            dt.Columns.Add(c)
+        Next
+        Dim cur As Currency
+        Try
+            Open_Default_ExcavationCrews(dt, New DataGrid, file, cur, 1, Project3D)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.Equal({"Digger", "Loader", "Truck"}, dt.Rows.Cast(Of Data.DataRow).Select(Function(r) CStr(r("Name"))))
+    End Sub
+
+    <Fact>
     Public Sub PierOnASurfaceFoundationIsSavedWithItsFoundationFile()
         ' A pier read with a surface foundation from footing.txt (B 4), saved and read again: it
         ' is still on that foundation.
