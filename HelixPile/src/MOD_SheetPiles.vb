@@ -1413,7 +1413,8 @@ Module MOD_SheetPiles
     End Sub
     ''' <summary>
     ''' Skips the header. Exactly "ALL MANUFACTURERS", in any case, lists every data row. Otherwise
-    ''' column 1 must equal MAN, ignoring case.
+    ''' the manufacturer column (36 single, 38 double, 1 for the pipe table) must equal MAN,
+    ''' ignoring case.
     ''' </summary>
     Public Sub PopulateCombinedSheetPileList(ByRef MyCBX As ComboBox, WTYPE As Integer, ByRef MAN As String)
         Dim FILE As String
@@ -1426,6 +1427,18 @@ Module MOD_SheetPiles
 
         On Error GoTo L0
         FILENUM = 1
+        ' WTYPE is the wall class, which picks the catalogue and its manufacturer column as the
+        ' loaders of that class do.
+        Select Case WTYPE
+            Case 26
+                FILE = ParentDirectory & "TXTdata\SingleHpileCombinedSheetData.txt"
+                INDEXMAN = 36
+            Case 27
+                FILE = ParentDirectory & "TXTdata\DoubleHpileCombinedSheetData.txt"
+                INDEXMAN = 38
+            Case 28, 46
+                FILE = ParentDirectory & "TXTdata\CombinedSheetPipePileData.txt"
+        End Select
         FileOpen(FILENUM, FILE, OpenMode.Input)    'OPEN DATA FILE
         MyCBX.Items.Clear()
 

@@ -351,6 +351,28 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub CombinedSheetPileListOfAWallClassListsItsCatalogueByItsSheetManufacturer()
+        ' The combined sheet pile list of wall class 26 (single H-pile) reads that class's catalogue
+        ' beside the program and keeps the rows whose sheet manufacturer (column 36) is the one asked.
+        Dim dir = HelixPileTests.TempFile("")
+        Directory.CreateDirectory(Path.Combine(dir, "TXTdata"))
+        Dim row = Function(des As String, man As String) des & vbTab & "HZ 1080 M A" & String.Concat(Enumerable.Repeat(vbTab & "0", 34)) & vbTab & man & vbTab & "LU"
+        File.WriteAllLines(Path.Combine(dir, "TXTdata", "SingleHpileCombinedSheetData.txt"), {"DES", row("HZ-12/AZ 19", "Skyline Steel"), row("HZ-14/AZ 26", "Other Mill")})
+        Dim before = ModMain.ParentDirectory
+        ModMain.ParentDirectory = dir & "\"
+        Try
+            Dim cbx As New ComboBox
+            PopulateCombinedSheetPileList(cbx, 26, "Skyline Steel")
+            Assert.Equal({"HZ-12/AZ 19"}, cbx.Items.Cast(Of String))
+            PopulateCombinedSheetPileList(cbx, 26, "All manufacturers")
+            Assert.Equal(2, cbx.Items.Count)
+        Finally
+            ModMain.ParentDirectory = before
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PierOnASurfaceFoundationIsSavedWithItsFoundationFile()
         ' A pier read with a surface foundation from footing.txt (B 4), saved and read again: it
         ' is still on that foundation.
