@@ -1021,7 +1021,8 @@ Module MOD_SupportElement
                         MyPar = Me.MyRes
                     End If
 
-                    If CBool((New Object).GetValues) Then
+                    Dim newForm = New FRM_HelicalPileSupport(NEWH, MyN, valsChanged, nDES, MyPar)
+                    If newForm.GetValues Then
                         Me.Angle = Me.MyPile.MyPile.Angle
                         Me.Lfree = Me.MyPile.MyPile.Lfree
                         Me.Lfix = Me.MyPile.MyPile.Lfix

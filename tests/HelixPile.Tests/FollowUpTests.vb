@@ -105,6 +105,27 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub PileElementAcceptedInThePileDialogTakesThePilesLengths()
+        ' A pile support element opened for editing shows its pile in the pile dialog; OK gives
+        ' the element the pile's lengths.
+        HelixPileTests.MainWindow()
+        Dim ds = Project3D.DesignSections(0)
+        Dim el As New MOD_SupportElement.SupportElement With {.Type = MOD_SupportElement.SupportElement.Type_Pile, .ConnectStartItemTag = "", .ConnectEndItemTag = ""}
+        el.SetStages(ds.GetNumberOfStages)
+        Dim pile = ds.PileSupports(0).MyPile
+        pile.CopySupport(pile, el.MyPile.MyPile.MyPile, True, True)
+        Dim shown = False
+        HelixPileTests.WithDialogs(Sub() el.HandleFormLaunch(0, 0, False, ds),
+                                   Sub(f)
+                                       shown = shown OrElse TypeOf f Is FRM_HelicalPileSupport
+                                       HelixPileTests.Press(f, If(TypeOf f Is FRM_HelicalPileSupport, "BTNOk", "No"))
+                                   End Sub)
+        Assert.True(shown)
+        Assert.Equal(pile.Lfix, el.Lfix)
+        Assert.Equal(pile.Lfree, el.Lfree)
+    End Sub
+
+    <Fact>
     Public Sub SurfaceLineRowDeletedRenumbersTheRows()
         ' The custom water surface's editor (a double click on it in the section view): a point
         ' deleted with the Delete key goes, and the rows are numbered again.
