@@ -51,7 +51,7 @@ Partial Module MOD_Supports
 
             If DS.Staging(nWindex).S(MyN).SoilCode_Use = True Then
                 SRFactor = tempUserCode.S(0).F_Qskin
-                If DS.SlopeSR(0).SoilNails_UseQskinTests = True Then SRFactor = tempUserCode.S(0).F_Qskin
+                If DS.SlopeSR(0).SoilNails_UseQskinTests = True Then SRFactor = tempUserCode.S(0).F_QskinNailsTests
                 If UseSlopeCodeB = True Then
                     SRFactor = SoilCodes(DS.SlopeSR(0).SoilCode_Index).S(DS.SlopeSR(0).SoilCode_Case).F_QskinNails
                     If DS.SlopeSR(0).SoilNails_UseQskinTests = True Then SRFactor = SoilCodes(DS.SlopeSR(0).SoilCode_Index).S(DS.SlopeSR(0).SoilCode_Case).F_QskinNailsTests

@@ -388,6 +388,27 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub ReinforcementUnderTheUserCodeWithSkinTestsTakesTheTestedSafetyFactor()
+        ' A soil reinforcement's pull-out under the user soil code with the skin-friction test option
+        ' on: its safety factor is the code's tested factor (F_QskinNailsTests), not the charts' one.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        ds.Staging(0).S(0).SurfaceL = {New MODgraphs.Dpoint With {.X = -20, .Y = 5}, New MODgraphs.Dpoint With {.X = 0, .Y = 5}}
+        ds.Staging(0).S(0).SurfaceR = {New MODgraphs.Dpoint With {.X = 0, .Y = -5}, New MODgraphs.Dpoint With {.X = 20, .Y = -5}}
+        Project3D.WallSections = {New MOD_Walls.Wall}
+        Call New MOD_DeepCommandCenter.DeepCommandCenters().AddNewMSEreinforcementGroup(ds.Supports, 0, 0, 1, 0, 5, 0, 0, -1, 0, ds, Project3D, 9)
+        Dim sp = ds.Supports.Last()
+        MOD_Supports.REDIM_Support_Results(ds.GetNumberOfStages, sp, False, Project3D.Slabs, ds.ProjectInfo) ' as the calculation starts
+        Dim code As New MOD_SoilCodes.General_SoilCode(0)
+        code.S(0).F_Qskin = 2
+        code.S(0).F_QskinNailsTests = 3
+        ds.Staging(0).S(0).SoilCode_Use = True
+        ds.SlopeSR = {New MOD_SlopeStabl.SlopeSearch With {.SoilNails_UseQskinTests = True}}
+        sp.SetSoilReinfSkinFrictionsAtEachNode(0, ds, Project3D.Borings(0), Project3D.Soils, code, False, False, Project3D, sp.SoilReinfResults(0), New MyXML_Result, 0)
+        Assert.Equal(3.0, sp.FS_GEO(0))
+    End Sub
+
+    <Fact>
     Public Sub WallOptionChosenForTheRightWallIsSetOnTheRightWallOnly()
         ' Ka for c turned on for wall 1, the right wall, of a section with two walls: the right
         ' wall takes it and the left keeps its own; Kp for c turned on for wall 0 goes to the left
