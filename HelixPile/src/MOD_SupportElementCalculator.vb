@@ -360,7 +360,7 @@ Module MOD_SupportElementCalculator
             ' there.
             DDS.MoveToProjectXY(F.x1, F.y1, 0)
             If DDS.GetNumberOfWalls > 0 Then
-                For i = DDS.GetNumberOfWalls To 1
+                For i = DDS.GetNumberOfWalls To 1 Step -1
                     DDS.Staging.RemoveAt(i)
                 Next
             End If
