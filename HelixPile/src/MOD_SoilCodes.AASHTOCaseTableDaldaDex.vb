@@ -269,7 +269,7 @@ Partial Module MOD_SoilCodes
         If LoadTypeDrawn(ASCE7_22_5A) Then
             j = j + 1
             s(0, j) = LoadType.LoadType_Describe(ASCE7_22_5A)
-            s(1, j) = AASHTO_LoadFactor.ReturnAASHTOfactorString(SC.FS_CRANE_DL)
+            s(1, j) = AASHTO_LoadFactor.ReturnAASHTOfactorString(SC.FS_CRANE_LL)
         End If
         ' Each index from 42 to 51 and from 54 to 58 maps to its own AS1170 factor. Without AS1170
         ' factors, every one of these rows shows F_LV instead.

@@ -297,6 +297,20 @@ Public Class SoilsTests
     End Sub
 
     <Fact>
+    Public Sub CodeCaseTableShowsTheCraneLiveFactorOnTheCraneLiveRow()
+        ' Load type 38 (ASCE7_22_5A) is the crane live load and shows FS_CRANE_LL; type 39 after it
+        ' is the crane dead load and shows FS_CRANE_DL.
+        Dim sc As New MOD_SoilCodes.SoilCodeCase With {.RiskBasedMethodForPileCapacity = 1}
+        sc.FS_CRANE_LL.SetValues(1.6, 0.5) : sc.FS_CRANE_DL.SetValues(1.2, 0.9)
+        Dim t(,) As String = Nothing
+        MOD_SoilCodes.GenerateSoilCodeCaseTableVerticalAASHTO_DaldaDex(t, sc, False, "", True, New MOD_LoadGroup.LoadGroup, 0,
+                                                                      New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO, 0, 0, False)
+        Dim row = Function(type As Integer) Enumerable.Range(0, t.GetLength(1)).First(Function(j) t(0, j) = LoadType.LoadType_Describe(type))
+        Assert.Equal(MOD_SoilCodes.AASHTO_LoadFactor.ReturnAASHTOfactorString(sc.FS_CRANE_LL), t(1, row(MOD_SoilCodes.ASCE7_22_5A)))
+        Assert.Equal(MOD_SoilCodes.AASHTO_LoadFactor.ReturnAASHTOfactorString(sc.FS_CRANE_DL), t(1, row(MOD_SoilCodes.ASCE7_22_4A_FLOOD)))
+    End Sub
+
+    <Fact>
     Public Sub ActiveEarthThrustActsAtAThirdOfTheWallHeight()
         ' Active pressure from 0 at the top of a 10 high wall (EL 10) to 10 at its base (EL 0): a
         ' triangle, so the thrust acts H/3 = 3.333 above the base. The slab's at-rest point load
