@@ -53,6 +53,7 @@ Partial Module MOD_SoilCodes
         s.FS_TG.SetValues(valOF, 0)
         s.FS_TU.SetValues(valOF, 0)
         s.FS_BR.SetValues(valLF, 0)
+        s.FS_IC.SetValues(valICE, 0)
 
         ' F_EQ and FS_EQ both take valEQ and have to be kept in step.
         s.F_EQ = valEQ

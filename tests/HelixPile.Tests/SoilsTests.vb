@@ -311,6 +311,16 @@ Public Class SoilsTests
     End Sub
 
     <Fact>
+    Public Sub AREMAWorkingStressGroupTakesTheIceFactorItIsGiven()
+        ' The ice factor passed to the working-stress group setter is the case's ice load factor
+        ' (FS_IC), as the other AREMA groups set it.
+        Dim sc As New MOD_SoilCodes.SoilCodeCase
+        MOD_SoilCodes.SetAREMAGROUP_I_ASD(sc, valICE:=0.5)
+        Assert.Equal(0.5, sc.FS_IC.ValMax)
+        Assert.Equal(0.0, sc.FS_IC.ValMin)
+    End Sub
+
+    <Fact>
     Public Sub ActiveEarthThrustActsAtAThirdOfTheWallHeight()
         ' Active pressure from 0 at the top of a 10 high wall (EL 10) to 10 at its base (EL 0): a
         ' triangle, so the thrust acts H/3 = 3.333 above the base. The slab's at-rest point load
