@@ -2348,7 +2348,7 @@ Module MOD_SoilReinforcement
                                 zi = .ZincDesignLife
                             End If
                         End With
-                        cr = (DS.Staging(0).S(MyN).SheetPileCorrosionSettings.ExamineCorrosion - zi) * DS.Staging(0).S(MyN).SheetPileCorrosionSettings.CorrosionRateSoil
+                        cr = (DS.Staging(0).S(MyN).SheetPileCorrosionSettings.DesignLife - zi) * DS.Staging(0).S(MyN).SheetPileCorrosionSettings.CorrosionRateSoil
 
                         Dim AvailArea As Double
                         AvailArea = P3.SteelStrips(Index).GetAreaWithLoss(cr)

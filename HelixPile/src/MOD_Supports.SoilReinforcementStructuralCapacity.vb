@@ -61,7 +61,7 @@ Partial Module MOD_Supports
                             MyXML.Add_SimpleEqual("Zinc", "design.life", timeZinc, " years zinc not provided or defined")
                         End If
                         'rust formation
-                        Dim timeCorrosion As Double = DS.Staging(0).S(MyN).SheetPileCorrosionSettings.ExamineCorrosion - timeZinc
+                        Dim timeCorrosion As Double = DS.Staging(0).S(MyN).SheetPileCorrosionSettings.DesignLife - timeZinc
 
                         MyXML.Add_TwoParameterSubtract("Corrosion time after zinc depletion Time", "cor", "Design", "life", "Zinc", "design.life", Math.Round(timeCorrosion, 3), " years")
 

@@ -348,6 +348,31 @@ Public Class SoilsTests
     End Sub
 
     <Fact>
+    Public Sub CorrosionOverTheDesignLifeThinsASteelStripReinforcement()
+        ' With the corrosion check on and no zinc, a steel strip (Ac 0.5, Ec 0.25) loses rate x design
+        ' life = 0.001 x 50 = 0.05 per side, keeping 0.15 / 0.25 = 60 % of its structural capacity.
+        HelixPileTests.NewProject()
+        Project3D.SteelStrips.Add(New MOD_Geogrids.SteelStrip)
+        Dim sr As New MOD_SoilReinforcement.SoilReinforcement(0, 0, 0, 0, 5, 0, 0, 0, 2)
+        sr.Index = Project3D.SteelStrips.Count - 1
+        Dim sup As New MOD_Supports.Support With {.Type = 8, .Index = sr.Index}
+        Dim ds = Project3D.DesignSections(0), st = ds.Staging(0).S(0), code = MOD_SoilCodes.UserSoilCodes(0)
+        st.SoilReinforcementOpts.UseZincProtection = False
+        st.SheetPileCorrosionSettings.DesignLife = 50
+        st.SheetPileCorrosionSettings.CorrosionRateSoil = 0.001
+        ' The calculation and the support's report of the same strip.
+        Dim capacity = Function(check As Boolean) As Double()
+                           st.SheetPileCorrosionSettings.ExamineCorrosion = check
+                           Return {sr.CalculateSTR_OneStage_OneSoilReinf(0, sr, ds, code, Project3D),
+                                   sup.CalculateSTR_OneStage_OneSoilReinf(0, ds, code, Project3D, st.SoilReinforcementOpts, 0, New MOD_XmlResults.MyXML_Result)}
+                       End Function
+        Dim full = capacity(False), corroded = capacity(True)
+        Assert.True(full(0) > 0 AndAlso full(1) > 0)
+        Assert.Equal(0.6 * full(0), corroded(0), 9)
+        Assert.Equal(0.6 * full(1), corroded(1), 9)
+    End Sub
+
+    <Fact>
     Public Sub PlanOfAHelicalPileWithAnExternalPipeIsDrawn()
         ' The cap plan draws a helical pile whose anchor is driven inside an external pipe: the pipe
         ' outline is the plan's detection path, and the shaft inside is drawn too.
