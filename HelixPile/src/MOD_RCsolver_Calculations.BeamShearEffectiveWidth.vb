@@ -16,19 +16,19 @@ Partial Module MOD_RCsolver_Calculations
         ''' </summary>
         Public Sub Calculate_Shear_Reinforcement_for_Beam_Section_EC2(ByRef MyCE As ConcreteSection, ByRef TempS As String, ByRef MyI As ProjectInformation, ByRef MyCode As ConcreteCode, ByRef MyXML As MyXML_Result, ByRef IsTopReinforcement As Boolean, ByRef Naxial As Double, ByRef VE2 As Double, ByRef VE1 As Double, ByRef ElementType As Integer)
 
-            Return_CRDC(MyCode.gConc, TempS, MyI, MyXML)
+            Dim C_RDC As Double = Return_CRDC(MyCode.gConc, TempS, MyI, MyXML)
 
             'Find k
-            Return_k_shear_beams(MyCE, TempS, MyI, MyXML)
+            Dim k_factor As Double = Return_k_shear_beams(MyCE, TempS, MyI, MyXML)
 
             'Return pl = As / (Bw * d)
-            Return_pl(MyCE, TempS, MyI, MyXML, IsTopReinforcement)
+            Dim pl As Double = Return_pl(MyCE, TempS, MyI, MyXML, IsTopReinforcement)
 
             'Return sigma scp
-            Return_SCP(MyCE, TempS, MyI, MyXML, Naxial)
+            Dim Scp As Double = Return_SCP(MyCE, TempS, MyI, MyXML, Naxial)
 
             'Return d
-            Return_D(MyCE)
+            Dim D As Double = Return_D(MyCE)
 
             Dim VRD_c As Double
             'VRD,max
@@ -43,6 +43,9 @@ Partial Module MOD_RCsolver_Calculations
 
             'Check -> must be Fcd, not Fcd_Red
             Dim VRD1 As Double = Return_V1(MyCE, TempS, MyI, MyXML, MyCode)
+
+            'VRD,c = Max(VRd,c1, VRD2), the concrete resistance without shear reinforcement (EQ 6.2)
+            VRD_c = Return_VRDC(Return_VRD1(MyCE, C_RDC, k_factor, pl, Scp, D, Bw, MyCE.Fc, 0.15, TempS, MyI, MyXML), Return_VRD2(MyCE, k_factor, MyCE.Fc, Scp, D, Bw, 0.15, TempS, MyI, MyXML), TempS, MyI, MyXML)
 
             'First check if shear reinf needed
             Dim VEd As Double = VE2

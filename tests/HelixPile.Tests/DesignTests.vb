@@ -447,6 +447,7 @@ Public Class DesignTests
         Assert.Equal(leftOut.Iywelds, switchedOff.Iywelds, 6)
     End Sub
 
+
     <Fact>
     Public Sub SlenderPipeColumnIsReducedByTheRoundHssFactor()
         ' The pile's structural check (Analyze_SteelBeamComb, ANSI/AISC 360-10) of a pipe as
@@ -783,6 +784,28 @@ Public Class DesignTests
         Assert.Equal("#6", mixed.Rx(0).Name)
         Assert.Equal(same.S_y(0), mixed.S_y(0), 9)
         Assert.True(mixed.S_x(0) > same.S_x(0))
+    End Sub
+
+    <Fact>
+    Public Sub Ec2BeamNeedsShearLinksOnlyWhenTheShearExceedsTheConcreteResistance()
+        ' EC2 beam shear (Calculate_Shear_Reinforcement_for_Beam_Section): links are needed only above
+        ' VRd,c = Max(VRd,c1, VRD2), 17 k for a 12 x 20 in beam of 4 ksi concrete with two #8 bars at d 18 in.
+        HelixPileTests.NewProject()
+        Dim info = Project3D.DesignSections(0).ProjectInfo
+        Dim code = MOD_Concrete.ConcreteCodes.First(Function(c) c IsNot Nothing AndAlso c.IsEC2)
+        Dim rc As New RCsolver
+        Dim report = Function(v As Double)
+                         Dim sec As New MOD_ConcreteSections.ConcreteSection(0)
+                         sec.Type = 3 : sec.Bf = 12 : sec.Tw = 12 : sec.H = 20 : sec.Fc = 4 : sec.Fy = 60 : sec.Theta = 45 : sec.Rv.Ast = 0.11
+                         For Each rs In {sec.RStop(0), sec.RSbot(0)}
+                             rs.N = 2 : rs.R.Ast = 0.79 : rs.Ast = 1.58 : rs.C = 2
+                         Next
+                         Dim temps As String = ""
+                         rc.Calculate_Shear_Reinforcement_for_Beam_Section(sec, temps, info, code, New MOD_XmlResults.MyXML_Result, False, True, 0.0, v, v, 1, 0.0)
+                         Return temps
+                     End Function
+        Assert.Contains("Shear reinforcement is not needed", report(10.0))
+        Assert.Contains("Shear reinforcement is needed", report(30.0))
     End Sub
 
     <Fact>
