@@ -239,7 +239,7 @@ Module MOD_SteelConnectionData
             tWelds = 3 / 8
             'setup new welds
             Welds.Clear()
-            For i As Integer = 0 To 1
+            For i As Integer = 0 To 11
                 Dim W As New Weld
                 W.SideIndex = i + 1
                 W.t = 3 / 8

@@ -447,6 +447,15 @@ Public Class DesignTests
         Assert.Equal(leftOut.Iywelds, switchedOff.Iywelds, 6)
     End Sub
 
+    <Fact>
+    Public Sub DefaultConnectionHasAWeldOnEachSideAndWeldsBothOuterFlangesAndTheWeb()
+        ' SetDefault makes one weld per side (SideIndex 1 to 12) and switches on sides 1, 4 and 7.
+        Dim C As New MOD_SteelConnectionData.SteelConnection
+        C.SetDefault()
+        Assert.Equal(Enumerable.Range(1, 12), C.Welds.Select(Function(w) w.SideIndex))
+        Assert.Equal({1, 4, 7}, Enumerable.Range(1, 12).Where(Function(i) C.UseWelds(i)))
+    End Sub
+
 
     <Fact>
     Public Sub SlenderPipeColumnIsReducedByTheRoundHssFactor()
