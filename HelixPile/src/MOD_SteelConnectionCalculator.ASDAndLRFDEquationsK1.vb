@@ -359,7 +359,7 @@ ProcessEqB:
             RES.STIFFEQ.AddRange(LRFDEquationK1_4_5(C, RES.Pbf, RES.PbfTension, RES))
             RES.STIFFEQ.AddRange(LRFDEquationK1_6_7(C, RES.Pbf, RES.PbfTension, RES))
             RES.STIFFEQ.Add(LRFDEquationK1_8(C, RES.Pbf, RES.PbfTension))
-            RES.STIFFEQ.AddRange(LRFDEquationK1_9(C, RES.Pbf, RES.PbfTension, RES, MyL))
+            RES.STIFFEQ.Add(LRFDEquationK1_9(C, RES.Pbf, RES.PbfTension, RES, MyL))
 
             ' Runs after every equation result has been added.
             LRFDSTiffenerDesign(C, RES.Pbf, RES.PbfTension, RES)

@@ -456,6 +456,22 @@ Public Class DesignTests
         Assert.Equal({1, 4, 7}, Enumerable.Range(1, 12).Where(Function(i) C.UseWelds(i)))
     End Sub
 
+    <Fact>
+    Public Sub LrfdSecondEditionConnectionDesignEndsWithThePanelWebShearCheck()
+        ' A strut on a W12 beam designed by the LRFD 2nd edition code (DesignLRFD) runs every stiffener
+        ' equation, the last being panel web shear K1-9: 0.9 x 0.6 Fy d tw = 0.9 x 0.6 x 50 x 12 x 0.4.
+        Dim calc As New MOD_SteelConnectionCalculator.SteelConnectionCalculator With {.DesignCode = 1}
+        Dim C As New MOD_SteelConnectionData.SteelConnection
+        C.SetDefault()
+        C.Beam.D = 12 : C.Beam.bf = 12 : C.Beam.tf = 0.6 : C.Beam.tw = 0.4 : C.Beam.T = 10 : C.Beam.k = 1 : C.Beam.Fy = 50 : C.Beam.E = 29000
+        C.Strut.D = 12 : C.Strut.bf = 10 : C.Strut.tf = 0.5 : C.Strut.tw = 0.3 : C.Strut.T = 10 : C.Strut.k = 1 : C.Strut.Fy = 50 : C.Strut.E = 29000 : C.Strut.A = 13.1
+        Dim RES As New MOD_SteelConnectionData.SteelConnectionResults
+        calc.CalculateConnection(C, RES, New MOD_Loads.BeamLoad With {.P = 100}, New MODprojectInfo.ProjectInformation With {.UnitSystem = 1})
+        Assert.Equal("Panel Web Shear K1-9", RES.STIFFEQ.Last.EquationName)
+        Assert.Equal(129.6, RES.STIFFEQ.Last.ResistanceProvided, 6)
+        Assert.Equal(0.0, RES.STIFFEQ.Last.StiffenerForceReqT, 6)
+    End Sub
+
 
     <Fact>
     Public Sub SlenderPipeColumnIsReducedByTheRoundHssFactor()
