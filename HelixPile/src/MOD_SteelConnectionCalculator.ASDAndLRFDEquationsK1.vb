@@ -10,8 +10,8 @@ Partial Module MOD_SteelConnectionCalculator
             Dim R As Double
             Dim K2_3 As StiffenerEquationResult = New StiffenerEquationResult(2)
             Dim K3_3 As StiffenerEquationResult = New StiffenerEquationResult(3)
-            K2_3.Equation = "ASD K1-2"
-            K3_3.Equation = "ASD K1-3"
+            K2_3.EquationName = "ASD K1-2"
+            K3_3.EquationName = "ASD K1-3"
             K2_3.StiffenerForceReqT = 0.0#
             K2_3.StiffenerForceReqC = 0.0#
             K3_3.StiffenerForceReqT = 0.0#
@@ -87,8 +87,8 @@ ProcessEqB:
             Dim K4_4 As StiffenerEquationResult = New StiffenerEquationResult(4)
             Dim K5_4 As StiffenerEquationResult = New StiffenerEquationResult(5)
 
-            K4_4.Equation = "ASD K1-4"
-            K5_4.Equation = "ASD K1-5"
+            K4_4.EquationName = "ASD K1-4"
+            K5_4.EquationName = "ASD K1-5"
             K4_4.StiffenersRequired = 0
             K5_4.StiffenersRequired = 0
 
@@ -144,8 +144,8 @@ ProcessEqB:
             Dim K6_7 As StiffenerEquationResult = New StiffenerEquationResult(6)
             Dim K7_7 As StiffenerEquationResult = New StiffenerEquationResult(7)
 
-            K6_7.Equation = "ASD K1-6"
-            K7_7.Equation = "ASD K1-7"
+            K6_7.EquationName = "ASD K1-6"
+            K7_7.EquationName = "ASD K1-7"
             K6_7.StiffenersRequired = 0
             K7_7.StiffenersRequired = 0
             K6_7.StiffenerForceReqT = 0.0#
@@ -206,7 +206,7 @@ ProcessEqB:
             Dim K8_8 As StiffenerEquationResult = New StiffenerEquationResult(8)
             MX = Math.Max(MyPComp, MyPtension)
             K8_8.StiffenersRequired = 0
-            K8_8.Equation = "ASD K1-8"
+            K8_8.EquationName = "ASD K1-8"
             ' A zero or negative MX means no web compression, and skipping also keeps the division
             ' by MX below from seeing zero.
             If MX <= 0.0# Then
@@ -317,14 +317,14 @@ ProcessEqB:
                     End If
                 End If
 
-                K9_10.Equation = "ASD " & MyEQN
+                K9_10.EquationName = "ASD " & MyEQN
             Catch
                 Rnp = 0.0#
                 MyEQN = "Panel Web Shear Does Not Apply"
             End Try
 
             ' This is the label the result is returned with.
-            K9_10.Equation = "Panel Web Shear " & MyEQN
+            K9_10.EquationName = "Panel Web Shear " & MyEQN
             K9_10.ResistanceProvided = Rnp * GeomReduction
             Vw = WebShear(C, C.Vy, MyPcomp, MyPtension, MyL)
             Dim A As Double

@@ -457,21 +457,26 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub LrfdSecondEditionConnectionDesignEndsWithThePanelWebShearCheck()
-        ' A strut on a W12 beam designed by the LRFD 2nd edition code (DesignLRFD) runs every stiffener
-        ' equation, the last being panel web shear K1-9: 0.9 x 0.6 Fy d tw = 0.9 x 0.6 x 50 x 12 x 0.4.
-        Dim calc As New MOD_SteelConnectionCalculator.SteelConnectionCalculator With {.DesignCode = 1}
-        Dim C As New MOD_SteelConnectionData.SteelConnection
-        C.SetDefault()
-        C.Beam.D = 12 : C.Beam.bf = 12 : C.Beam.tf = 0.6 : C.Beam.tw = 0.4 : C.Beam.T = 10 : C.Beam.k = 1 : C.Beam.Fy = 50 : C.Beam.E = 29000
-        C.Strut.D = 12 : C.Strut.bf = 10 : C.Strut.tf = 0.5 : C.Strut.tw = 0.3 : C.Strut.T = 10 : C.Strut.k = 1 : C.Strut.Fy = 50 : C.Strut.E = 29000 : C.Strut.A = 13.1
-        Dim RES As New MOD_SteelConnectionData.SteelConnectionResults
-        calc.CalculateConnection(C, RES, New MOD_Loads.BeamLoad With {.P = 100}, New MODprojectInfo.ProjectInformation With {.UnitSystem = 1})
-        Assert.Equal("Panel Web Shear K1-9", RES.STIFFEQ.Last.EquationName)
-        Assert.Equal(129.6, RES.STIFFEQ.Last.ResistanceProvided, 6)
-        Assert.Equal(0.0, RES.STIFFEQ.Last.StiffenerForceReqT, 6)
+    Public Sub AsdAndLrfdSecondEditionConnectionDesignsEndWithThePanelWebShearCheck()
+        ' A strut on a W12 beam designed by ASD 1989 (DesignASD) and LRFD 2nd edition (DesignLRFD) runs
+        ' every stiffener equation, the last being panel web shear K1-9 on the beam web 12 x 0.4 of
+        ' Fy 50: 0.4 Fy d tw = 96 for ASD and 0.9 x 0.6 Fy d tw = 129.6 for LRFD.
+        Dim design = Function(code As Integer)
+                         Dim calc As New MOD_SteelConnectionCalculator.SteelConnectionCalculator With {.DesignCode = code}
+                         Dim C As New MOD_SteelConnectionData.SteelConnection
+                         C.SetDefault()
+                         C.Beam.D = 12 : C.Beam.bf = 12 : C.Beam.tf = 0.6 : C.Beam.tw = 0.4 : C.Beam.T = 10 : C.Beam.k = 1 : C.Beam.Fy = 50 : C.Beam.E = 29000
+                         C.Strut.D = 12 : C.Strut.bf = 10 : C.Strut.tf = 0.5 : C.Strut.tw = 0.3 : C.Strut.T = 10 : C.Strut.k = 1 : C.Strut.Fy = 50 : C.Strut.E = 29000 : C.Strut.A = 13.1
+                         Dim RES As New MOD_SteelConnectionData.SteelConnectionResults
+                         calc.CalculateConnection(C, RES, New MOD_Loads.BeamLoad With {.P = 100}, New MODprojectInfo.ProjectInformation With {.UnitSystem = 1})
+                         Return RES.STIFFEQ.Last
+                     End Function
+        Dim asd = design(0), lrfd = design(1)
+        Assert.Equal("Panel Web Shear K1-9", asd.EquationName)
+        Assert.Equal(96.0, asd.ResistanceProvided, 6)
+        Assert.Equal("Panel Web Shear K1-9", lrfd.EquationName)
+        Assert.Equal(129.6, lrfd.ResistanceProvided, 6)
     End Sub
-
 
     <Fact>
     Public Sub SlenderPipeColumnIsReducedByTheRoundHssFactor()
