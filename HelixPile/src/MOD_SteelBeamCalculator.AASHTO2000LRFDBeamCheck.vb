@@ -534,7 +534,7 @@ Partial Module MOD_SteelBeamCalculator
                         Rpg = Math.Max(Rpg, 0.0)
                     End If
 
-                    Mn = Mb * Rpg
+                    Mn = Mb * Rpg / 1000
                     MyEQ = MyEQ + ", & 10-103a"
                 End If
 
