@@ -410,8 +410,8 @@ Partial Module MOD_SteelBeamCalculator
             ' negative when there is no load or the section is in net tension.
             fa_Bending = Math.Max(0.00000001, fa_Bending)
 
-            ' Cbsi is never less than 2.3, whatever Cb holds.
-            Dim Cbsi As Double = Math.Max(MyB.Cb, 2.3)
+            ' Cbsi is Cb capped at 2.3.
+            Dim Cbsi As Double = Math.Min(MyB.Cb, 2.3)
 
             'for W and equivalent cross section
             If MyS.Type = BeamType.W Or MyS.Type = BeamType.Channel Or _
