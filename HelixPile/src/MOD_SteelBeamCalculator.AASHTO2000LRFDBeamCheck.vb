@@ -511,6 +511,8 @@ Partial Module MOD_SteelBeamCalculator
                         'Non Compact Criteria
 
                         lambda_b = MyB.Lb * 12
+                        Lp = lambda_r
+                        Lr = Math.Sqrt(lambda_r_limit / (MyS.Fy * Sxc))
                         If lambda_b <= Lp Then
                             'Case A
                             Mb = MyS.Sxx * MyS.Fy

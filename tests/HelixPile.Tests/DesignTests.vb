@@ -370,6 +370,24 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub Aashto2000GirderWithANoncompactWebTakesItsUnbracedMomentFromLpAndLr()
+        ' AASHTO 2000 strength, welded girder: 58 x 0.375 in web, 1 in flanges, Fy 50 ksi, Lb 10 ft, Cb 1.
+        ' The web (29/0.375 = 77.3 > 15400/50000^0.5 = 68.9) is not compact, so Lp = 9500 rt/Fy^0.5 and
+        ' Lr = (5.77E8 Iyc d/(Fy Sxc))^0.5 bound the unbraced moment. 16 in flanges: Lb 120 in < Lp 151.4,
+        ' Mn = Fy Sxx = 4714.62 k-ft. 8 in flanges: Lp 64.0 < 120 < Lr 210.7, Mn = Cb Fy Sxx (1 - 0.5 (120 -
+        ' Lp)/(Lr - Lp)) = 2249.85 k-ft.
+        Dim maX = Function(bf As Double) As Double
+                      Dim ixx = 2 * bf * 29.5 ^ 2 + 0.375 * 58 ^ 3 / 12, iyy = bf ^ 3 / 6, a = 2 * bf + 21.75
+                      Dim g As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .IsCustom = True, .DES = "GIRDER", .Section = "GIRDER", .D = 60, .bf = bf, .tf = 1, .tw = 0.375,
+                          .A = a, .Ixx = ixx, .Sxx = ixx / 30, .Zxx = 59 * bf + 315.375, .Iyy = iyy, .Syy = iyy * 2 / bf, .Zyy = bf ^ 2 / 2, .rX = Math.Sqrt(ixx / a), .rY = Math.Sqrt(iyy / a),
+                          .J = (2 * bf + 58 * 0.375 ^ 3) / 3, .Fy = 50, .E = 29000}
+                      Return SteelCheck(MOD_SteelCodes.STEELCODE_AASHTO2000_STRENGTH, g, 0, 100, 0).MaX
+                  End Function
+        Assert.Equal(4714.62, maX(16), 2)
+        Assert.Equal(2249.85, maX(8), 2)
+    End Sub
+
+    <Fact>
     Public Sub SlenderWebOfABuiltUpColumnIsReducedWithTheWebLimit()
         ' AISC 360-22 E7, welded W36x135 column, Fy 50 ksi, P 500 k: web h/tw = 32.5/0.6 = 54.2 is
         ' slender (web lambda r = 1.49 (E/Fy)^0.5 = 35.9), the flange 7.6 is not (13.5). Fcr = 41.52 ksi
