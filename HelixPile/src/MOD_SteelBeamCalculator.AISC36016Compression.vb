@@ -274,7 +274,7 @@ Partial Module MOD_SteelBeamCalculator
                         Title = "Fe2= (" & GREEK_PI & "^2 E Cw/ Lt^2 + G J) /(Ixx+Iyy)" & Math.Round(Fe2, 2) & " ksi Eq. E4-2"
                         MyCalc.Add("<row><c><x v='" & Title & "'/></c></row>")
 
-                    Case 3
+                    Case 3, 4, 7
                         'Flexural buckling about the y-axis
                         Dim FeY As Double = Math.PI ^ 2 * MyS.E / RLcy ^ 2
                         'torsional buckling

@@ -122,7 +122,7 @@ Partial Module MOD_SteelBeamCalculator
                         Fe2 = ((((Math.PI ^ 2 * MyS.E * MyS.Cw) / (KxLx ^ 2)) + (G * MyS.J)) * (1 / (MyS.Ixx + MyS.Iyy)))
                         EqText = "Fe2= (" & GREEK_PI & "^2 E Cw/ Lt^2 + G J) /(Ixx+Iyy)" & Math.Round(Fe2, 2) & " ksi Eq. E4-2"
                         MyXML.MyRow.Add("<row><c><x v='" & EqText & "'/></c></row>")
-                    Case 3
+                    Case 3, 4, 7
                         Dim Fey As Double = (((Math.PI ^ 2) * MyS.E) / (RLcy ^ 2))
                         ' MyS.A and MyS.rT must both be nonzero, or Fez divides by zero.
                         Dim Fez As Double = ((((Math.PI ^ 2) * MyS.E * MyS.Cw) / (KxLx ^ 2)) + (G * MyS.J)) * (1) / (MyS.A * (MyS.rT ^ 2))

@@ -402,6 +402,19 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub SinglySymmetricBeamColumnIsAlsoCheckedForFlexuralTorsionalBuckling()
+        ' AISC 360-16 and 360-22 E4, a singly symmetric I (W12X26 plates), Fy 50 ksi, 10 ft, P 50 k:
+        ' KL/r = 120/1.51 = 79.5, Fe = Fey = 45.32 ksi, Fcr = 0.658^(50/45.32) 50 = 31.51 ksi (E3-2).
+        ' Fez = (pi^2 E Cw/120^2 + G J)/(A ro^2) = 69.70 ksi, so the E4 Fe is 45.32 and does not govern:
+        ' phi Pn = 0.9 * 31.51 * 7.65 = 216.93 k.
+        Dim s As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam_Asymetric, .DES = "I12", .Section = "I12", .D = 12.2, .bf = 6.49, .tf = 0.38, .tw = 0.23,
+            .T = 10.4, .k = 0.68, .A = 7.65, .Ixx = 204, .Iyy = 17.3, .Sxx = 33.4, .Syy = 5.34, .Zxx = 37.2, .Zyy = 8.17, .rX = 5.17, .rY = 1.51, .rT = Math.Sqrt(221.3 / 7.65),
+            .J = 0.3, .Cw = 607, .Fy = 50, .E = 29000}
+        Assert.Equal(216.93, SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_16, s, 50, 0, 0).Pa, 2)
+        Assert.Equal(216.93, SteelCheck(MOD_SteelCodes.STEELCODE_AISC_360_22, s, 50, 0, 0).Pa, 2)
+    End Sub
+
+    <Fact>
     Public Sub ImportedSteelHPileGetsTheSectionPropertiesOfItsPlates()
         ' A driven steel H pile from Dingo (D 30 cm, bf 20 cm, tf = tw 1 cm) is built by the
         ' program's I-section property routine: weak axis from the flange width, Z = b h^2/4,
