@@ -41,14 +41,15 @@ Partial Module MOD_SteelBeamCalculator
 
             Dim Lamb0 As Double
 
-            Dim Psi As Double
+            ' Lamda0 is the slenderness under uniform bending, so the end moment ratio Psi is 1.
+            Dim Psi As Double = 1
 
 
-            ' For example, Psi = 1 and Ned/NcrY = 0.2 gives 0.79 - 0.21 + 0.36 * 0.67 * 0.2 =
-            ' 0.628.
-            Lamb0 = 0.79 - 0.21 * Psi + 0.36 * (Psi - 0.33) * Ned / NcrY
+            ' For example, Psi = 1 and Ned/NcrY = 0.2 gives 0.79 + 0.21 + 0.36 * 0.67 * 0.2 =
+            ' 1.048.
+            Lamb0 = 0.79 + 0.21 * Psi + 0.36 * (Psi - 0.33) * Ned / NcrY
 
-            MyCalc.Add_OneParameterMergeTwoParameterFraction("C", "m0", "0.79 - 0.21" & GREEK_PSI, "", "+", "0.36(" & GREEK_PSI & " - 0.33) N", "ed", "N", "cri", Math.Round(Lamb0, 3), " Table A.2")
+            MyCalc.Add_OneParameterMergeTwoParameterFraction("C", "m0", "0.79 + 0.21" & GREEK_PSI, "", "+", "0.36(" & GREEK_PSI & " - 0.33) N", "ed", "N", "cri", Math.Round(Lamb0, 3), " Table A.2")
 
             'Elastic buckling moment for lateral torsinal buckling with compression
             Dim Mcre As Double = EC3_Mcr_ElasticCritMoment_LateralTorsionalBuckling(S, MyFy, MyI, B, Lamb0, MyCalc)

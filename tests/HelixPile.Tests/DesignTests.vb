@@ -402,6 +402,23 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub Ec3Lamda0IsTheLateralTorsionalSlendernessUnderUniformBending()
+        ' EN 1993-1-1 Annex A (method 1): lamda0 is taken under uniform bending, psi = 1, so the moment
+        ' factor of its critical moment is Cm0 = 0.79 + 0.21 + 0.36 (1 - 0.33) NEd/NcrY = 1.009 for a
+        ' UC254x254x73, S355, 4 m, NEd 500 kN (NcrY = pi^2 E Iy/L^2 = 14076.5 kN).
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1, .D = 25.4, .bf = 25.4,
+            .tf = 1.42, .tw = 0.86, .T = 20.03, .k = 2.69, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6, .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 4, .Ly = 4, .Lb = 4, .Cb = 1, .CmX = 1, .CmY = 1}
+        Dim I As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(I, 2)
+        Dim report As New MOD_XmlResults.MyXML_Result
+        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
+            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_EC3_SWEDEN), 2, 0, False, report, I)
+        Assert.EndsWith("<x v='= 1.009  Table A.2'/></c></row>", report.MyRow.First(Function(r) r.Contains("<s v='m0'/>")))
+    End Sub
+
+    <Fact>
     Public Sub SinglySymmetricBeamColumnIsAlsoCheckedForFlexuralTorsionalBuckling()
         ' AISC 360-16 and 360-22 E4, a singly symmetric I (W12X26 plates), Fy 50 ksi, 10 ft, P 50 k:
         ' KL/r = 120/1.51 = 79.5, Fe = Fey = 45.32 ksi, Fcr = 0.658^(50/45.32) 50 = 31.51 ksi (E3-2).
