@@ -17,7 +17,8 @@ Partial Module MOD_SteelBeamCalculator
                                                       ByRef kyy As Double, ByRef kzz As Double, ByRef kzy As Double, ByRef kyz As Double,
                                                       ByRef MyCalc As MyXML_Result) As Double
             Dim Cy As Double = B.CmX
-            Dim CmLT As Double
+            ' CmLT is the moment factor of the strong axis, the same input as Cy.
+            Dim CmLT As Double = B.CmX
             Dim Cz As Double = B.CmY
 
             ' These are parallel arrays for one fraction. MySt and MySd hold the numerator terms

@@ -419,6 +419,24 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub Ec3Method2WeakAxisCheckTakesCmLTFromTheStrongAxisMomentFactor()
+        ' EN 1993-1-1 Annex B (method 2), UC254x254x73 S355 (class 2), 4 m, NEd 500 kN, My 50 kN-m, Cm 1:
+        ' chi_z = 0.648 and n = 500/(0.648 * 3258.5) = 0.2367, so kzy = 1 - 0.1 lamda_z n/(CmLT - 0.25) = 1 -
+        ' 0.1 * 0.822 * 0.2367/0.75 = 0.974 (Table B.2). Eq. 6.62 is 0.2367 + 0.974 * 50/346.5 = 0.377 and
+        ' leaves My = (1 - 0.2367) 346.5/0.974 = 271.5 kN-m.
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1, .D = 25.4, .bf = 25.4,
+            .tf = 1.42, .tw = 0.86, .T = 20.03, .k = 2.69, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6, .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 4, .Ly = 4, .Lb = 4, .Cb = 1, .CmX = 1, .CmY = 1}
+        Dim I As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(I, 2)
+        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
+            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_EC3_UK), 2, 0, False, New MOD_XmlResults.MyXML_Result, I)
+        Assert.Equal(0.377, B.StressCheck, 3)
+        Assert.Equal(271.5, B.MaX, 1)
+    End Sub
+
+    <Fact>
     Public Sub SinglySymmetricBeamColumnIsAlsoCheckedForFlexuralTorsionalBuckling()
         ' AISC 360-16 and 360-22 E4, a singly symmetric I (W12X26 plates), Fy 50 ksi, 10 ft, P 50 k:
         ' KL/r = 120/1.51 = 79.5, Fe = Fey = 45.32 ksi, Fcr = 0.658^(50/45.32) 50 = 31.51 ksi (E3-2).
