@@ -459,7 +459,7 @@ L0:
             ' The grade table is in unit system 2 stress units, whose UnitConvert entry is index
             ' 1, so fy is converted before the look-up.
             If MyI.UnitSystem <> 2 Then
-                Mfy *= UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
+                Mfy *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
             End If
 
             Const ALLOWm235 As Double = 235.0
@@ -491,16 +491,15 @@ L0:
                 k = 0
                 k1 = 0
                 FY1 = HK2021_Return_Fy_from_Lamda(FYARR(k), Lamda)
-                ' When UnitSystem is 2, Fy equals Mfy, so below 235 the 235 grade's buckling
-                ' strength is returned unchanged rather than extrapolated. The same holds above
-                ' 460 with the 460 grade.
-                Fy3 = Fy * FY1 / Mfy
+                ' Below 235 the 235 grade's buckling strength is returned unchanged rather than
+                ' extrapolated. The same holds above 460 with the 460 grade.
+                Fy3 = FY1
 
             ElseIf Mfy >= FYARR(cUB) Then
                 k = cUB
                 k1 = cUB
                 FY1 = HK2021_Return_Fy_from_Lamda(FYARR(k), Lamda)
-                Fy3 = Fy * FY1 / Mfy
+                Fy3 = FY1
             Else
                 k = Find_StartPointInX(FYARR, Mfy)
                 k1 = k + 1
@@ -517,7 +516,7 @@ L0:
             End If
 
             If MyI.UnitSystem <> 2 Then
-                Fy3 *= UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
+                Fy3 *= UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
             End If
 
             Return Fy3

@@ -437,6 +437,19 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub Hk2021BucklingStrengthOfAUsProjectIsTheMetricOneInKsi()
+        ' HK 2021 buckling strength at slenderness 50 is tabulated for 235 to 460 MPa grades; a US project's
+        ' Fy in ksi must give the metric result over the MPa per ksi factor, below, inside and above them.
+        HelixPileTests.NewProject()
+        Dim US, SI As MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(US, 1) : MODprojectInfo.ResetProjectInfo(SI, 2)
+        Dim k As Double = ModMain.UnitConvert(0).fc, calc As New MOD_SteelBeamCalculator.SteelBeamCalculator
+        For Each ksi As Double In {30.0, 50.0, 70.0}
+            Assert.Equal(calc.HK2021_Return_Buckling_Fy(50.0, ksi * k, SI) / k, calc.HK2021_Return_Buckling_Fy(50.0, ksi, US), 6)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SinglySymmetricBeamColumnIsAlsoCheckedForFlexuralTorsionalBuckling()
         ' AISC 360-16 and 360-22 E4, a singly symmetric I (W12X26 plates), Fy 50 ksi, 10 ft, P 50 k:
         ' KL/r = 120/1.51 = 79.5, Fe = Fey = 45.32 ksi, Fcr = 0.658^(50/45.32) 50 = 31.51 ksi (E3-2).
