@@ -263,8 +263,8 @@ Partial Module MOD_SteelBeamCalculator
                 MyCalc.Add_SimpleText(txt)
                 txt = "Classify section web for compact/noncompact status, Table 2 for Box Section"
                 MyCalc.Add_SimpleText(txt)
-                lamda = MyS.bf / MyS.tf
-                MyCalc.Add_TwoParameterFraction(GREEK_Lamda, "f", "b", "f", "t", "f", Math.Round(lamda, 3), " channel flange slenderness ratio")
+                lamda = MyS.T / MyS.tw
+                MyCalc.Add_FractionSimple(GREEK_Lamda, "w", "", "T", "", "", "", "t", "w", "", "", Math.Round(lamda, 3), " web slenderness")
                 If lamda <= lamda1 Then
                     WebIsCompact = 1
                     txt = GREEK_Lamda & " smaller than " & GREEK_Lamda & "f1 web in compression/bending classified as Class 1"

@@ -450,6 +450,23 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub CsaBoxWebIsClassifiedByItsOwnDepthAndThickness()
+        ' CSA S16-19 Table 2, 500 x 150 mm welded box, 12 mm flanges, 6 mm webs, 350 MPa: the flanges
+        ' (150/12 = 12.5 < 525/350^0.5 = 28.1) are class 1, the webs (476/6 = 79.3 > 670/350^0.5 = 35.8)
+        ' class 4.
+        HelixPileTests.NewProject()
+        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_HS, .DES = "BOX500x150", .E = 200000, .Fy = 350, .D = 50, .bf = 15, .tf = 1.2, .tw = 0.6,
+            .A = 93.1, .Ixx = 32222, .Iyy = 3638, .Sxx = 1289, .Syy = 485, .Zxx = 1558, .Zyy = 546, .rX = 18.6, .rY = 6.25, .J = 10580}
+        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 3, .Ly = 3, .Lb = 3, .Cb = 1, .CmX = 1, .CmY = 1}
+        Dim I As New MODprojectInfo.ProjectInformation
+        MODprojectInfo.ResetProjectInfo(I, 2)
+        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
+            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_CSA_16_2019), 2, 0, False, New MOD_XmlResults.MyXML_Result, I)
+        Assert.Equal(1, S.FlangeIsCompact)
+        Assert.Equal(4, S.WebIsCompact)
+    End Sub
+
+    <Fact>
     Public Sub SinglySymmetricBeamColumnIsAlsoCheckedForFlexuralTorsionalBuckling()
         ' AISC 360-16 and 360-22 E4, a singly symmetric I (W12X26 plates), Fy 50 ksi, 10 ft, P 50 k:
         ' KL/r = 120/1.51 = 79.5, Fe = Fey = 45.32 ksi, Fcr = 0.658^(50/45.32) 50 = 31.51 ksi (E3-2).
