@@ -24,7 +24,7 @@ Partial Module MOD_SteelBeamCalculator
             Dim FCRIT = MyS.Fy
 
             If MyI.UnitSystem <> 2 Then
-                FCRIT = FCRIT * UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
+                FCRIT = FCRIT * UnitConvert(MyI.UnitSystem - 1).fc / UnitConvert(1).fc
             End If
             Dim txt As String
 

@@ -453,17 +453,22 @@ Public Class DesignTests
     Public Sub CsaBoxWebIsClassifiedByItsOwnDepthAndThickness()
         ' CSA S16-19 Table 2, 500 x 150 mm welded box, 12 mm flanges, 6 mm webs, 350 MPa: the flanges
         ' (150/12 = 12.5 < 525/350^0.5 = 28.1) are class 1, the webs (476/6 = 79.3 > 670/350^0.5 = 35.8)
-        ' class 4.
+        ' class 4, in a metric project (cm, MPa) and in a US one (in, ksi).
         HelixPileTests.NewProject()
-        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_HS, .DES = "BOX500x150", .E = 200000, .Fy = 350, .D = 50, .bf = 15, .tf = 1.2, .tw = 0.6,
+        Dim cm As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_HS, .DES = "BOX500x150", .E = 200000, .Fy = 350, .D = 50, .bf = 15, .tf = 1.2, .tw = 0.6,
             .A = 93.1, .Ixx = 32222, .Iyy = 3638, .Sxx = 1289, .Syy = 485, .Zxx = 1558, .Zyy = 546, .rX = 18.6, .rY = 6.25, .J = 10580}
-        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 3, .Ly = 3, .Lb = 3, .Cb = 1, .CmX = 1, .CmY = 1}
-        Dim I As New MODprojectInfo.ProjectInformation
-        MODprojectInfo.ResetProjectInfo(I, 2)
-        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
-            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_CSA_16_2019), 2, 0, False, New MOD_XmlResults.MyXML_Result, I)
-        Assert.Equal(1, S.FlangeIsCompact)
-        Assert.Equal(4, S.WebIsCompact)
+        Dim inch As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_HS, .DES = "BOX500x150", .E = 29000, .Fy = 50.75, .D = 19.69, .bf = 5.906, .tf = 0.4724, .tw = 0.2362,
+            .A = 14.43, .Ixx = 774.1, .Iyy = 87.4, .Sxx = 78.66, .Syy = 29.6, .Zxx = 95.07, .Zyy = 33.32, .rX = 7.32, .rY = 2.46, .J = 254.2}
+        For Each units In {2, 1}
+            Dim S = If(units = 2, cm, inch)
+            Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 10, .Ly = 10, .Lb = 10, .Cb = 1, .CmX = 1, .CmY = 1}
+            Dim I As New MODprojectInfo.ProjectInformation
+            MODprojectInfo.ResetProjectInfo(I, units)
+            Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 100, .Mx = 30}, B, "",
+                MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_CSA_16_2019), units, 0, False, New MOD_XmlResults.MyXML_Result, I)
+            Assert.Equal(1, S.FlangeIsCompact)
+            Assert.Equal(4, S.WebIsCompact)
+        Next
     End Sub
 
     <Fact>
