@@ -401,20 +401,27 @@ Public Class DesignTests
         Assert.Equal(1337.79, b.Pa, 2)
     End Sub
 
-    <Fact>
-    Public Sub Ec3Lamda0IsTheLateralTorsionalSlendernessUnderUniformBending()
-        ' EN 1993-1-1 Annex A (method 1): lamda0 is taken under uniform bending, psi = 1, so the moment
-        ' factor of its critical moment is Cm0 = 0.79 + 0.21 + 0.36 (1 - 0.33) NEd/NcrY = 1.009 for a
-        ' UC254x254x73, S355, 4 m, NEd 500 kN (NcrY = pi^2 E Iy/L^2 = 14076.5 kN).
+    ' An EC3 check of a UC254x254x73, S355 (metric units: cm, kN, MPa), 4 m long with K = 1 and Cm 1,
+    ' under NEd 500 kN and My 50 kN-m, its report written to report.
+    Private Shared Function EC3Check(code As Integer, report As MOD_XmlResults.MyXML_Result) As MOD_SteelBeams.Beam_Check
         HelixPileTests.NewProject()
         Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1, .D = 25.4, .bf = 25.4,
             .tf = 1.42, .tw = 0.86, .T = 20.03, .k = 2.69, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6, .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
         Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 4, .Ly = 4, .Lb = 4, .Cb = 1, .CmX = 1, .CmY = 1}
         Dim I As New MODprojectInfo.ProjectInformation
         MODprojectInfo.ResetProjectInfo(I, 2)
-        Dim report As New MOD_XmlResults.MyXML_Result
         Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
-            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_EC3_SWEDEN), 2, 0, False, report, I)
+            MOD_SteelCodes.SteelCodes(code), 2, 0, False, report, I)
+        Return B
+    End Function
+
+    <Fact>
+    Public Sub Ec3Lamda0IsTheLateralTorsionalSlendernessUnderUniformBending()
+        ' EN 1993-1-1 Annex A (method 1): lamda0 is taken under uniform bending, psi = 1, so the moment
+        ' factor of its critical moment is Cm0 = 0.79 + 0.21 + 0.36 (1 - 0.33) NEd/NcrY = 1.009 for a
+        ' UC254x254x73, S355, 4 m, NEd 500 kN (NcrY = pi^2 E Iy/L^2 = 14076.5 kN).
+        Dim report As New MOD_XmlResults.MyXML_Result
+        EC3Check(MOD_SteelCodes.STEELCODE_EC3_SWEDEN, report)
         Assert.EndsWith("<x v='= 1.009  Table A.2'/></c></row>", report.MyRow.First(Function(r) r.Contains("<s v='m0'/>")))
     End Sub
 
@@ -424,14 +431,7 @@ Public Class DesignTests
         ' chi_z = 0.648 and n = 500/(0.648 * 3258.5) = 0.2367, so kzy = 1 - 0.1 lamda_z n/(CmLT - 0.25) = 1 -
         ' 0.1 * 0.822 * 0.2367/0.75 = 0.974 (Table B.2). Eq. 6.62 is 0.2367 + 0.974 * 50/346.5 = 0.377 and
         ' leaves My = (1 - 0.2367) 346.5/0.974 = 271.5 kN-m.
-        HelixPileTests.NewProject()
-        Dim S As New MOD_SteelBeams.SteelBeam With {.Type = MOD_SteelBeams.SteelBeam_Type_Beam, .DES = "UC254x254x73", .E = 200000, .Fy = 350, .A = 93.1, .D = 25.4, .bf = 25.4,
-            .tf = 1.42, .tw = 0.86, .T = 20.03, .k = 2.69, .Ixx = 11410, .Iyy = 3908, .Sxx = 898, .Syy = 307.6, .Zxx = 990, .Zyy = 465, .rX = 11.1, .rY = 6.48, .J = 57.6, .Cw = 562000}
-        Dim B As New MOD_SteelBeams.Beam_Check With {.Kx = 1, .Ky = 1, .Lx = 4, .Ly = 4, .Lb = 4, .Cb = 1, .CmX = 1, .CmY = 1}
-        Dim I As New MODprojectInfo.ProjectInformation
-        MODprojectInfo.ResetProjectInfo(I, 2)
-        Call New MOD_SteelBeamCalculator.SteelBeamCalculator().Analyze_SteelBeamComb(S, New MOD_Loads.BeamLoad With {.P = 500, .Mx = 50}, B, "",
-            MOD_SteelCodes.SteelCodes(MOD_SteelCodes.STEELCODE_EC3_UK), 2, 0, False, New MOD_XmlResults.MyXML_Result, I)
+        Dim B = EC3Check(MOD_SteelCodes.STEELCODE_EC3_UK, New MOD_XmlResults.MyXML_Result)
         Assert.Equal(0.377, B.StressCheck, 3)
         Assert.Equal(271.5, B.MaX, 1)
     End Sub
