@@ -22,7 +22,7 @@ Partial Module MOD_Wales3D
             If WalerSectionType = 1 Then
                 ls = HYDpinJointLocations()
             Else
-                ls = MC_L
+                ls = New List(Of Double)(MC_L)
             End If
 
             Dim ls_add As List(Of Double) = New List(Of Double)

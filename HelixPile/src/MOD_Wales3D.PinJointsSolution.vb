@@ -25,9 +25,9 @@ Partial Module MOD_Wales3D
             If WalerSectionType = 1 Then
                 X_Joint = HYDpinJointLocations()
             Else
-                ' X_Joint refers to the MC_L list itself, not a copy, so hinge positions appended
-                ' below are also added to MC_L and remain there for later calls.
-                X_Joint = MC_L
+                ' X_Joint is a copy of MC_L, so the hinge positions and offsets added below stay
+                ' out of the waler's own joint list.
+                X_Joint = New List(Of Double)(MC_L)
             End If
 
 

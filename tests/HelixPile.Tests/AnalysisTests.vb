@@ -392,6 +392,26 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub PinJointSolvesLeaveTheWalerPinJointsAsEntered()
+        ' A steel waler with a pin joint at 3, solved with extensions whose offset is 2: each solve
+        ' shifts its own joint list by 2, and the waler keeps 3 for the next stage. The bare waler
+        ' has no supports, so each solve stops after that step.
+        HelixPileTests.NewProject()
+        Dim p3 As New Project3D_Deep
+        p3.HydraulicWalers.Add(New MOD_HydraulicWales.HydraulicWale(0, False) With {.JointCapMout_ALL = 1})
+        Dim wale As New MOD_Wales3D.WaleSegment(False, p3) With {.WL_Index = 0}
+        wale.MC_L.Add(3)
+        For Each name In {"FEM_SolutionWithPinJoints", "FEM_SolutionWithPinJointsNewTest"}
+            Try
+                GetType(MOD_Wales3D.WaleSegment).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wale,
+                    New Object() {0, False, New MOD_XmlResults.MyXML_Result, 0, p3.NODES, p3.NODES_VAR, p3.WallPerimeters, p3, True, -1, -1, 2.0, 0, 0})
+            Catch ex As TargetInvocationException
+            End Try
+            Assert.Equal({3.0}, wale.MC_L)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
         ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
         ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
