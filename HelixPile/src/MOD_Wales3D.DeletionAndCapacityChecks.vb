@@ -26,7 +26,7 @@ Partial Module MOD_Wales3D
         Public Function Return_EA(ByRef MyI As ProjectInformation, ByRef P3 As Project3D_Deep) As Double
             Select Case WalerSectionType
                 Case 1
-                    Return P3.HydraulicStruts(WL_Index).MainStrutSection.BM.A * P3.HydraulicStruts(WL_Index).MainStrutSection.BM.E * MyI.ConvFY
+                    Return P3.HydraulicWalers(WL_Index).MainSection.A * P3.HydraulicWalers(WL_Index).MainSection.E * MyI.ConvFY
                 Case 0
                     Return WaleSection_EA(P3.WaleSections(WL_Index), MyI, P3)
                 Case 2

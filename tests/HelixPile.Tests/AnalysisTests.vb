@@ -412,6 +412,19 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub HydraulicWalerAxialStiffnessComesFromTheWalerSection()
+        ' A hydraulic waler (section type 1) of area 10 and E 200 in a project with no hydraulic
+        ' strut: EA = 10 x 200 x ConvFY.
+        HelixPileTests.NewProject()
+        Dim p3 As New Project3D_Deep
+        Dim hw As New MOD_HydraulicWales.HydraulicWale(0, False)
+        hw.MainSection.A = 10 : hw.MainSection.E = 200
+        p3.HydraulicWalers.Add(hw)
+        Dim wale As New MOD_Wales3D.WaleSegment(False, p3) With {.WalerSectionType = 1, .WL_Index = 0}
+        Assert.Equal(2000 * GeneralInfo().ConvFY, wale.Return_EA(GeneralInfo(), p3), 6)
+    End Sub
+
+    <Fact>
     Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
         ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
         ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
