@@ -7,14 +7,14 @@ Imports HelixPile.MOD_BoxSheetPiles
 Partial Module MOD_Walls
 
     ''' <summary>
-    ''' Reads one wall section from the project text e, starting at nST, and returns the position
-    ''' just past the last field read. Fields on a line are split by DIVS and each line ends with
-    ''' vbCrLf. Every version gate below must stay in the same order as the writer, or all later
-    ''' fields shift.
+    ''' Reads one wall section from the project text e, starting at nST, into a new wall W and its
+    ''' placement Wi, and returns the position just past the last field read. Fields on a line are
+    ''' split by DIVS and each line ends with vbCrLf. Every version gate below must stay in the
+    ''' same order as the writer, or all later fields shift.
     ''' </summary>
     Public Function StringToWallInstance(ByRef e As String, ByVal nST As Integer, MyVer As Double, ByRef DIVS As String, ByVal optionSetTags As Boolean,
-                                         ByRef Wi As WallInstance, ByRef ST As List(Of Stage), ByRef MyI As ProjectInformation, ByRef P3 As Project3D_Deep) As Integer
-        Dim W As Wall = New Wall
+                                         ByRef Wi As WallInstance, ByRef ST As List(Of Stage), ByRef MyI As ProjectInformation, ByRef P3 As Project3D_Deep, ByRef W As Wall) As Integer
+        W = New Wall
         Dim TMPstring, TMPname As String
         Dim n, i As Integer
 

@@ -150,6 +150,22 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub WallSectionReadFromTheProjectTextKeepsItsProperties()
+        ' A wall section of f'c 35 and width 0.9 written to the project text and read back: the
+        ' wall read has f'c 35 and width 0.9 (not a wall thrown away), and the read ends where the
+        ' text ends.
+        HelixPileTests.NewProject()
+        Dim wall As New MOD_Walls.Wall With {.Fc = 35, .W = 0.9, .Diaphragm = {New MOD_ConcreteSections.ConcreteSection(0)}, .Lslabsection = {10.0}}
+        Dim st As New List(Of MOD_StageClass.Stage) From {New MOD_StageClass.Stage}
+        Dim e = "", divs = "|", ver = 21.0
+        MOD_Walls.WallToString(e, wall, divs, ver, New WallInstance With {.Nd = 10, .L = 10}, st)
+        Dim read As MOD_Walls.Wall = Nothing
+        Dim n = MOD_Walls.StringToWallInstance(e, 0, ver, divs, False, New WallInstance, st, Project3D.GeneralInfo, Project3D, read)
+        Assert.Equal(e.Length, n)
+        Assert.Equal({35.0, 0.9}, {read.Fc, read.W})
+    End Sub
+
+    <Fact>
     Public Sub WizardDefaultRunGivesACapacityWithThePileAtTheGround()
         ' Model Wizard: "Next" through every page with what the wizard starts with (a helical pile,
         ' the first entry of each method list), then the analysis of all sections.
