@@ -169,7 +169,7 @@ Partial Module MOD_Walls
                                 ByRef MyW As MOD_WallResults.WallResults,
                                 ByRef SP As List(Of Support),
                                 ByRef ST As List(Of Stage),
-                                  ByRef ELcheck As Integer, ByRef LUbelow As Double,
+                                  ByRef ELcheck As Double, ByRef LUbelow As Double,
                                     ByRef Windex As Integer, ByRef AddLuBelowLowestSupport As Boolean)
 
         Dim ELexc As Double = MyW.RES.EL(MyW.RES.iExc(MyN))

@@ -376,6 +376,21 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub UnbracedLengthBetweenWholeElevationsIsTakenAtTheExactElevation()
+        ' Wall top 10, supports at 8 and 4, excavation at 1: a point at 3.6 lies in the span from 4
+        ' to the excavation, 3 long (not the span 8 to 4 of 3.6 taken as 4), and its elevation
+        ' stays 3.6.
+        Dim w As New WallResults
+        w.RES.Top = 10 : w.RES.EL = {10.0, 3.6, 1.0} : w.RES.iExc = {2}
+        Dim sp As New List(Of MOD_Supports.Support)
+        For Each z In {8.0, 4.0}
+            sp.Add(New MOD_Supports.Support With {.Z = z, .IsActive = {True}})
+        Next
+        Assert.Equal(3.0, MOD_Walls.Lu_Wall_At_I_wSupports(0, w, sp, Nothing, w.RES.EL(1), 0.0, 0, True), 6)
+        Assert.Equal(3.6, w.RES.EL(1))
+    End Sub
+
+    <Fact>
     Public Sub AnchorStartingOnAWalerKeepsItsStartAndEndNodes()
         ' An anchor from the start (node 0) of a waler running from node 0 to node 1, ending at node 5.
         Dim p3 As New Project3D_Deep
