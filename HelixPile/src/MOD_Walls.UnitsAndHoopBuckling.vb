@@ -354,6 +354,8 @@ Partial Module MOD_Walls
 
         If S Is Nothing = False Then S.WriteMSG("*Examine hoop buckling")
         Dim Tef As Double = W.W
+        ' Only the modulus for the wall type is taken from the axisymmetric model here. Tef stays W.W.
+        Call ReturnEffectiveWallAxisymThick(W, Ehoop, False, MyL, "", Wi, P3.GeneralInfo)
         If S Is Nothing = False Then S.WriteStageNumber(MyN, P3)
         If S Is Nothing = False Then S.WriteMSG("Effective hoop thickness with tolerances T= " & Math.Round(Tef, 3) & P3.GeneralInfo.UnitL)
 

@@ -391,6 +391,22 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub HoopBucklingOfACircularWallUsesTheWallsModulus()
+        ' A tremie concrete wall 0.5 thick (I = 0.0104167) of concrete E 3600 ksi (518400 ksf) on a
+        ' circle of radius 20 with a compressive hoop force of 10: the buckling load 95 E I / r^2 =
+        ' 1282.5 gives a safety factor of 128.25 (not 0 from a modulus never set).
+        HelixPileTests.NewProject()
+        Dim wall As New MOD_Walls.Wall With {.WallType = 7, .W = 0.5, .Econc = 3600}
+        Dim st As New MOD_StageClass.Stage
+        st.SurfaceL = {New MODgraphs.Dpoint With {.X = 0}} : st.SurfaceR = {New MODgraphs.Dpoint With {.X = 20}}
+        Dim w As New WallResults
+        w.RedimWallResults(0, 0)
+        MOD_Walls.Calculate_MinFShoop(wall, Nothing, 0, st, 10, -10, 10, w, New WallInstance With {.X = 20}, Project3D)
+        Assert.True(st.HasFS_Buckling_Hoop)
+        Assert.Equal(128.25, st.FS_BucklingHoop, 3)
+    End Sub
+
+    <Fact>
     Public Sub AnchorStartingOnAWalerKeepsItsStartAndEndNodes()
         ' An anchor from the start (node 0) of a waler running from node 0 to node 1, ending at node 5.
         Dim p3 As New Project3D_Deep
