@@ -560,7 +560,16 @@ NextI:
                 WP2.PER_Index = Me.PER_Index
                 WP2.UsePerimeterOnly = Me.UsePerimeterOnly
                 WP2.SEGS.Clear()
-                WP2.SEGS.AddRange(SEGS)
+                ' Each segment is copied, so editing the copy leaves this perimeter's segments as
+                ' they were. Copy leaves out the stage states, section index and items, so they
+                ' are copied after it.
+                For Each SG As WallSegment In SEGS
+                    Dim SG2 As WallSegment = Nothing
+                    SG.Copy(SG2, True, SG.Tag, P3)
+                    SG2.StageManager = SG.StageManager.Clone : SG2.WallSectionIndex = SG.WallSectionIndex
+                    SG2.UseIndividualElements = SG.UseIndividualElements : SG2.Items = MitaRen.Utilities.XML.CloneThroughSerialization(SG.Items)
+                    WP2.SEGS.Add(SG2)
+                Next
 
                 Dim i, L As Integer
                 Try

@@ -324,6 +324,20 @@ Public Class FollowUpTests
     End Sub
 
     <Fact>
+    Public Sub SegmentEditedInAClonedWallPerimeterLeavesTheOriginalAsItWas()
+        ' A perimeter with one segment of L1 5, cloned: setting the clone's segment to L1 7 leaves
+        ' the original's at 5, and the clone's segment keeps the tag of the one it copies.
+        HelixPileTests.NewProject()
+        Dim wp As New MOD_WallPerimeters.WallPerimeter(True, Project3D)
+        Dim seg = wp.AddNewSegment()
+        seg.L1 = 5
+        Dim clone = MOD_WallPerimeters.WallPerimeter.CloneList(New List(Of MOD_WallPerimeters.WallPerimeter) From {wp}, Project3D)
+        clone(0).SEGS(0).L1 = 7
+        Assert.Equal(5.0, seg.L1)
+        Assert.Equal(seg.Tag, clone(0).SEGS(0).Tag)
+    End Sub
+
+    <Fact>
     Public Sub CrossSectionsAddedOnThePlanGetTagsOfTheirOwn()
         ' Two cross sections drawn on the plan, each accepted with OK in its dialog: they are tagged
         ' GEOS_ with the next two numbers of the project's counter (not both "0").
