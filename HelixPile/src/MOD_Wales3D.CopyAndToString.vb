@@ -279,6 +279,8 @@ Partial Module MOD_Wales3D
                 ' Writing a space keeps the line from being blank.
                 If ConnectedBracingLineTag = "" Then ConnectedBracingLineTag = " "
                 ToString += ConnectedBracingLineTag & vbCrLf
+                ToString += X_START.Name & DIVS & X_START.X & DIVS & X_START.Y & DIVS & X_START.Z & DIVS & X_START.Index & DIVS & X_START.IsSurface & vbCrLf
+                ToString += X_END.Name & DIVS & X_END.X & DIVS & X_END.Y & DIVS & X_END.Z & DIVS & X_END.Index & DIVS & X_END.IsSurface & vbCrLf
             End If
             If MyVER >= 17.15 Then
                 ' This changes Tag in place as well, the same as in CopyTo.

@@ -456,6 +456,17 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub WalerTextRecordReadsBackItsBracingLineEnds()
+        ' A waler on a bracing line from x 1 to x 4, written as text and read back at version 20.06.
+        Dim p3 As New Project3D_Deep
+        Dim wale As New MOD_Wales3D.WaleSegment(False, 0, p3) With {.ConnectToBracingLine = True, .ConnectedBracingLineTag = "BL1", .Tag = "W1"}
+        wale.X_START.X = 1 : wale.X_END.X = 4
+        Dim back As New MOD_Wales3D.WaleSegment(False, p3)
+        back.FromString(wale.ToString(";", 20.06), 0, ";", 20.06, p3)
+        Assert.Equal((1.0, 4.0, "W1"), (back.X_START.X, back.X_END.X, back.Tag))
+    End Sub
+
+    <Fact>
     Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
         ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
         ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
