@@ -243,14 +243,15 @@ Partial Module MOD_SubwayAlignment
 
                 Next
                 ' A variant contributes only when candidates exist at both ends. Both distance
-                ' lists and both counterpart lists are always added to together, so they stay the
-                ' same length.
+                ' lists, both counterpart lists and bb (the variant's index in exceptions) are
+                ' always added to together, so they stay the same length.
                 If templist.Count > 0 And templistend.Count > 0 Then
                     templistofdistancesstart.Add(templist.Item(0))
                     templistofdistancesEND.Add(templistend.Item(0))
 
                     tempcounterparts.Add(p3.SubwayOptimizer.StationOptions.Item(CInt(templist.Item(0)(0))))
                     tempcounterparts2.Add(p3.SubwayOptimizer.StationOptions.Item(CInt(templistend.Item(0)(0))))
+                    bb.Add(k)
 
                 End If
 
@@ -291,7 +292,7 @@ Partial Module MOD_SubwayAlignment
                         Dim kll2 As New List(Of AlignmentNode)
 
                         Dim Kll3 As SubwayAlignment
-                        Kll3 = exceptions(i).Clone(True)
+                        Kll3 = exceptions(bb(i)).Clone(True)
                         Kll3.Points.Clear()
 
                         Dim Aligmentendingstation As Node3D = tempcounterparts2(i).ST(0).PointOfRef
@@ -306,13 +307,13 @@ Partial Module MOD_SubwayAlignment
                         ' outside the attempt loop and carry over between attempts. multipartline
                         ' and jlk start empty each time. After this first call, at most 200 more
                         ' follow.
-                        onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
+                        onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(bb(i)), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
                         Dim countplz As Integer = 0
 
                         While onetrackdone
 
                             countplz += 1
-                            onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(i), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
+                            onetrackdone = getnextpoint(p3.CadMapperRoads.Roads, multipartline, tempcounterparts2(i).ST(0).PointOfRef, jlk, stationindex, multipartlineindex, Aligmentkiodicies, finishingIndex, exceptions(bb(i)), onetrackdone, ishalf, minimumdistances, MaxdistanceFromAligment, True)
 
                             If countplz >= 200 Then
                                 onetrackdone = False
@@ -376,7 +377,7 @@ Partial Module MOD_SubwayAlignment
                     End While
 
                     ' The tolerance is a sixth of MaxdistanceFromAligment, e.g. 100 / 6 ≈ 16.7.
-                    Dim kerms As List(Of SubwayAlignment) = createeveryaligment(Alignmentkindex, exceptions(i), MaxdistanceFromAligment / 6)
+                    Dim kerms As List(Of SubwayAlignment) = createeveryaligment(Alignmentkindex, exceptions(bb(i)), MaxdistanceFromAligment / 6)
 
                     If kerms IsNot Nothing Then
 
@@ -395,7 +396,7 @@ Partial Module MOD_SubwayAlignment
                                 ' The dialog result below relies on that.
                                 indexeddistancemultiline.Add(Erro)
 
-                                subwayindex.Add(i)
+                                subwayindex.Add(bb(i))
 
 
                             End If
@@ -464,9 +465,9 @@ Partial Module MOD_SubwayAlignment
 
                         p3.SubwayLines.Add(namessubways(i).Clone(True))
 
-                        ' Colour depends on which start/end pair produced the line: the first pair
-                        ' gives orange, the second and third give yellow. Any other index keeps
-                        ' the cloned colour.
+                        ' Colour depends on which variant produced the line: the reference gives
+                        ' orange, the two shifted ones give yellow. Any other index keeps the
+                        ' cloned colour.
                         Select Case subwayindex(i)
 
                             Case 0
