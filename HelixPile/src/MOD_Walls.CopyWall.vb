@@ -347,11 +347,9 @@ Partial Module MOD_Walls
             Try
                 W1.Diaphragm(i).Copy(W2.Diaphragm(i))
             Catch ex As Exception
-                ' If the copy fails, W1 is cut back to its first section and that section goes
-                ' into W2 slot 0. Every later index then fails the same way, so W2 slots above 0
-                ' keep the blank section made above.
-                ReDim Preserve W1.Diaphragm(0)
-                W1.Diaphragm(0).Copy(W2.Diaphragm(0))
+                ' If the copy fails, for example for an empty W1 entry, W1 keeps all its sections
+                ' and W2 gets a blank section in this slot; the later slots are still copied.
+                W2.Diaphragm(i) = New ConcreteSection(0)
             End Try
         Next
 

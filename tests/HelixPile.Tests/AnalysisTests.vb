@@ -687,6 +687,20 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub WallSectionCopyKeepsEverySlabOfTheSourcePastAnEmptyOne()
+        ' A wall with slabs A, an empty entry and C (as a file with fewer slabs than its count
+        ' leaves it) copied to a new wall: the source keeps its three slabs and the copy gets C.
+        HelixPileTests.NewProject()
+        Dim w1 As New MOD_Walls.Wall
+        w1.Diaphragm = {New MOD_ConcreteSections.ConcreteSection(0) With {.Name = "A"}, Nothing, New MOD_ConcreteSections.ConcreteSection(0) With {.Name = "C"}}
+        w1.Lslabsection = {1.0, 1.0, 1.0}
+        Dim w2 As MOD_Walls.Wall = Nothing
+        MOD_Walls.CopyWallSection(w1, w2, True)
+        Assert.Equal(2, w1.Diaphragm.GetUpperBound(0))
+        Assert.Equal("C", w2.Diaphragm(2).Name)
+    End Sub
+
+    <Fact>
     Public Sub StrainSofteningKeepsThePeakAndEndsAtTheResidualLoad()
         ' A shaft curve rising 10 per unit to y = 4, softened (AdjustPYresponseSoftening) with a peak
         ' of 30 at y = 1.5, half lost by y = 3 in two steps: the curve holds (1.5, 30), then decays to
