@@ -52,7 +52,7 @@ Partial Module MOD_Walls
             ReDim MyW.RES.M(NoOfZPoints, NumberOfStages)
 
             ' Arrays redimensioned without Preserve start at zero. MYY, VYI and VYJ are not filled
-            ' here.
+            ' here, and dz stays zero as no vertical displacement is passed in.
             ReDim MyW.RES.MYY(NoOfZPoints, NumberOfStages)
             ReDim MyW.RES.VI(NoOfZPoints, NumberOfStages)
             ReDim MyW.RES.VJ(NoOfZPoints, NumberOfStages)
@@ -71,7 +71,7 @@ Partial Module MOD_Walls
                     MyW.RES.VI(K, J) = VItemp(J, K)
                     MyW.RES.VJ(K, J) = VJtemp(J, K)
                     MyW.dx(K, J) = dxtemp(J, K)
-                    MyW.dz(K, J) = dxtemp(J, K)
+                    MyW.dz(K, J) = 0.0#
                 Next J
 
             Next K
