@@ -148,7 +148,7 @@ FoundAnchor2:
         'WARNING #17 - Wall Friction Angle
         'For 2nd WALL
         If DS.UseRightWall = True Then
-            Select Case DS.MyWall(10).DFrictionType
+            Select Case DS.Staging(1).MyWall.DFrictionType
                 Case 1
                     If DS.Staging(1).MyWall.DFRP <> 0.0 Then
                         SV = DS.Staging(1).MyWall.DFRP

@@ -701,6 +701,19 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub RightWallFrictionAboveItsLimitRaisesTheWarningForTheRightWall()
+        ' A section with a right wall of wall friction 40 (type 2) over warning 18's limit of 30.
+        Dim ds As New MOD_DesignSection.DesignSection
+        ds.SetNumberOfWalls(1)
+        ds.UseRightWall = True
+        ds.Staging(1).MyWall.DFrictionType = 2 : ds.Staging(1).MyWall.DFR = 40
+        Dim stw = Enumerable.Range(0, 19).Select(Function(i) New MOD_Warnings.Warning With {.Comparison = "1", .ValueRec = "30"}).ToList()
+        Dim raised As New List(Of MOD_Warnings.Warning)
+        MOD_Warnings.Warnings_WallFriction(ds, raised, stw, 0)
+        Assert.Equal(1, raised.Single().WLindex)
+    End Sub
+
+    <Fact>
     Public Sub StrainSofteningKeepsThePeakAndEndsAtTheResidualLoad()
         ' A shaft curve rising 10 per unit to y = 4, softened (AdjustPYresponseSoftening) with a peak
         ' of 30 at y = 1.5, half lost by y = 3 in two steps: the curve holds (1.5, 30), then decays to
