@@ -20,26 +20,28 @@ Partial Module MOD_Warnings
             ' A BaseID with no Case here (15, 16, 20 to 25, 52, 59, 61, 68, 85 to 87, 93 to 97,
             ' above 99) changes nothing. Cases 0 to 14, 67, 88 to 92, 98 and 99 also leave
             ' W.IsResolved as it was. Every other Case sets it, whether or not LaunchFormB is set.
+            ' Cases 0 to 3, 11 to 14, 17, 18, 70 and 71 have no form to open: their form variable
+            ' stays Nothing, so ?. skips it.
             Select Case W.BaseID
                 Case 0               '   1-1
                     If LaunchFormB Then
                         Dim Frm40_1 As Object
-                        Frm40_1.Dispose()
+                        Frm40_1?.Dispose()
                     End If
                 Case 1
                     If LaunchFormB Then
                         Dim Frm40_2 As Object
-                        Frm40_2.Dispose()
+                        Frm40_2?.Dispose()
                     End If
                 Case 2
                     If LaunchFormB Then
                         Dim Frm40_3 As Object
-                        Frm40_3.Dispose()
+                        Frm40_3?.Dispose()
                     End If
                 Case 3
                     If LaunchFormB Then
                         Dim Frm40_4 As Object
-                        Frm40_4.Dispose()
+                        Frm40_4?.Dispose()
                     End If
                 Case 4
                     If LaunchFormB Then
@@ -75,22 +77,22 @@ Partial Module MOD_Warnings
                 Case 11              '1-12
                     If LaunchFormB Then
                         Dim Frm155_1 As Object
-                        Frm155_1.Dispose()
+                        Frm155_1?.Dispose()
                     End If
                 Case 12              '1-13
                     If LaunchFormB Then
                         Dim Frm0155_2 As Object
-                        Frm0155_2.Dispose()
+                        Frm0155_2?.Dispose()
                     End If
                 Case 13              '1-14
                     If LaunchFormB Then
                         Dim Frm0155_4a As Object
-                        Frm0155_4a.Dispose()
+                        Frm0155_4a?.Dispose()
                     End If
                 Case 14              '1-15
                     If LaunchFormB Then
                         Dim Frm0155_4b As Object
-                        Frm0155_4b.Dispose()
+                        Frm0155_4b?.Dispose()
                     End If
                 Case 17              '     2-18
                     ' WLindex is used here without the WLpos clamp, so these warnings must carry a
@@ -99,8 +101,8 @@ Partial Module MOD_Warnings
                     DS(W.DSindex).MyWall(W.WLindex).DFRP = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm084_2a As Object
-                        Frm084_2a.ShowDialog()
-                        Frm084_2a.Dispose()
+                        Frm084_2a?.ShowDialog()
+                        Frm084_2a?.Dispose()
                     End If
                     W.IsResolved = True
                 Case 18
@@ -109,8 +111,8 @@ Partial Module MOD_Warnings
                     DS(W.DSindex).MyWall(W.WLindex).DFR = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm084_3a As Object
-                        Frm084_3a.ShowDialog()
-                        Frm084_3a.Dispose()
+                        Frm084_3a?.ShowDialog()
+                        Frm084_3a?.Dispose()
                     End If
                     W.IsResolved = True
                 Case 19 's                '2-33
@@ -481,7 +483,7 @@ Partial Module MOD_Warnings
                     DS(W.DSindex).MyWall(W.WLindex).Nd = W.ValueRec
                     If LaunchFormB Then
                         Dim Frm138_1a As Object
-                        Frm138_1a.Dispose()
+                        Frm138_1a?.Dispose()
                     End If
                     W.IsResolved = True
                 Case 71            ' 155-2_145
@@ -493,7 +495,7 @@ Partial Module MOD_Warnings
                     DS(W.DSindex).PARATIE_Mesh = Dl
                     If LaunchFormB Then
                         Dim Frm145a As Object
-                        Frm145a.Dispose()
+                        Frm145a?.Dispose()
                     End If
                     W.IsResolved = True
                 Case 72          ' 84-1

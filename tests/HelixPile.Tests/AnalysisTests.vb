@@ -714,6 +714,21 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub WarningsFollowedWithTheFormFlagOnApplyTheirValueWithoutAForm()
+        ' Warnings 0 and 18 followed with the launch-form flag on: 18 puts its wall friction of 25
+        ' on the section's wall and is resolved.
+        Dim ds As New MOD_DesignSection.DesignSection
+        ds.SetNumberOfWalls(0)
+        Dim w As MOD_Warnings.Warning = Nothing
+        For Each id In {0, 18}
+            w = New MOD_Warnings.Warning With {.BaseID = id, .ValueRec = "25"}
+            w.FollowAction(w, {ds}, Nothing, Nothing, Nothing, Nothing, True, False, Nothing)
+        Next
+        Assert.Equal(25.0, ds.Staging(0).MyWall.DFR)
+        Assert.True(w.IsResolved)
+    End Sub
+
+    <Fact>
     Public Sub StrainSofteningKeepsThePeakAndEndsAtTheResidualLoad()
         ' A shaft curve rising 10 per unit to y = 4, softened (AdjustPYresponseSoftening) with a peak
         ' of 30 at y = 1.5, half lost by y = 3 in two steps: the curve holds (1.5, 30), then decays to
