@@ -128,6 +128,7 @@ Module MOD_TrainLoadCalculator
                 ' The strip is adjusted only after both ends and both end loads are set, so the
                 ' adjustment sees the finished strip.
                 AdjustSurfaceSurcharge(S, DS)
+                Calculate_StripSurcharge(MyN, MyW, MyST, Windex, DS, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, False, False, UseRigidityEquationsB, OptRecordXML, MyXML, OptUseDistributionApproach, MyB, MySoils, MyWinst, S, i, MyST.mElasticLoads, MyScratch, P3)
 
             Next
         End Sub
@@ -185,6 +186,7 @@ Module MOD_TrainLoadCalculator
                     L.Pz(MyN) = PZ(Ix) * LF_ADDITIONAL
                     L.Name = "Track from left " & Ix + 1 & ", Load= " & Math.Round(L.Pz(MyN), DS.ProjectInfo.RoundF) & DS.ProjectInfo.UnitWL
                     L.CutOffAboveElevation = True
+                    Calculate_LineSurcharge(MyN, MyW, MyST, Windex, DS, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, UseRigidityEquationsB, MyXML, OptUseDistributionApproach, MyB, MySoils, MyWinst, MyWsec, L, Ix, MyST.mElasticLoads, MyScratch, P3)
                 Next
             Else
                 Dim G_S_array As Double(), G_D_array As Double()
@@ -250,6 +252,7 @@ Module MOD_TrainLoadCalculator
                     S.WallIndex = Windex
                     S.WallIndexList = New List(Of Integer) : S.WallIndexList.Add(Windex)
                     AdjustSurfaceSurcharge(S, DS)
+                    Calculate_StripSurcharge(MyN, MyW, MyST, Windex, DS, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, False, False, UseRigidityEquationsB, OptRecordXML, MyXML, OptUseDistributionApproach, MyB, MySoils, MyWinst, S, Ix, MyST.mElasticLoads, MyScratch, P3)
 
                 Next
             End If

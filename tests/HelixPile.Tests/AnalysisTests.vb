@@ -548,6 +548,30 @@ Public Class AnalysisTests
         Assert.Equal(4.444, w.SpLI(9).R(0), 3)
     End Sub
 
+    <Fact>
+    Public Sub TrainEmbankmentBehindAWallAddsItsPressureToTheWall()
+        ' A train embankment 3 high on level ground left of a wall (base from -18 to -2, crest
+        ' 4 wide at -10), elastic load type: its strips press on the wall's retained face below
+        ' the ground, as any strip surcharge does.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim g As Double = MOD_SVE.Y_SurfaceGeneral(0, 0.0, ds)
+        Dim pt = Function(x As Double) New MODgraphs.Dpoint With {.X = x, .Y = g}
+        Dim st As New MOD_StageClass.Stage With {.mElasticLoads = 1}
+        st.SurfaceL = {pt(-30), pt(0)}
+        st.SurfaceR = {pt(1), pt(30)}
+        Dim w As New WallResults
+        w.RedimWallResults(0, 10)
+        w.RES.EL = Enumerable.Range(0, 11).Select(Function(i) g - i).ToArray()
+        Dim wi As New WallInstance With {.X = 0, .Top = g, .L = 10}
+        Dim t As New MOD_TrainLoads.TrainTrackLoad With {.HasEmbankment = True, .x = -10, .EL = g + 3, .Embank_TopWidth = 4,
+            .Embank_SlopeHtoV = 2, .gammaBallast = 120, .EmbankmentLoadType = MOD_TrainLoads.TrainTrackLoad.EmbankmentLoad_Elastic}
+        t.EmbankBasePT = {New MOD_TrainLoads.TrainEmbBase With {.PT = New List(Of MODgraphs.Dpoint) From {pt(-18), pt(-12), pt(-8), pt(-2)}}}
+        MOD_TrainLoadCalculator.TrainLoadCalculator.CalculateTrainEmbankmentLoad(t, 0, w, st, 0, ds, MOD_SoilCodes.UserSoilCodes(0), 0, "", -1, False, 1.0, False, False,
+            New MOD_XmlResults.MyXML_Result, 0, Project3D.Borings(0), Project3D.Soils, wi, 1.0, Nothing, Project3D)
+        Assert.True(w.QpresI(5, 0) > 0)
+    End Sub
+
     ' A stage's three runs with Dmin -10, -20 and -30, its settlements asked for but not calculated.
     Private Shared Function RunsWithoutSettlements() As MOD_StageClass.Stage
         Dim st As New MOD_StageClass.Stage With {.SETTL_Calc = True, .SETTL_Calculated = False}
