@@ -228,7 +228,7 @@ Partial Module MOD_Tunnels
                     Dim FS() As Double = New Double(1) {}
                     Dim ML() As BeamLoad = New BeamLoad(1) {}
                     Dim ip As Integer = DoubleArray_FindMaxPoint(TSglob.Mi, ipoint)
-                    Dim ip2 As Integer = DoubleArray_FindMaxPoint(TSglob.Mi, ipoint)
+                    Dim ip2 As Integer = DoubleArray_FindMinPoint(TSglob.Mi, ipoint)
 
                     Mod_Math.ArraySetVal(FS, FSCLS)
 
