@@ -93,24 +93,28 @@ Partial Module MOD_WaleBeams
                     ReadFileLineAndResetN(e, nFILE, nC)
                     GetTextToCharNew(e, nC, vbCr)
                     ReadFileLineAndResetN(e, nFILE, nC)
-                    e = CStr(e & CStr(MyW.LunbracedY) = GetTextToCharNew(e, nC, D))
-                    e = CStr(e & CStr(MyW.StressCheckmax) = GetTextToCharNew(e, nC, D))
-                    e = CStr(e & CStr(MyW.StressCheckMmax) = GetTextToCharNew(e, nC, D))
-                    e = CStr(e & CStr(MyW.StressCheckVmax) = GetTextToCharNew(e, nC, D))
+                    MyW.LunbracedY = GetTextToCharNew(e, nC, D)
+                    MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
+                    MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
+                    MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
 
             End Select
 
-            ReadFileLineAndResetN(e, nFILE, nC)
-            GetTextToCharNew(e, nC, vbCr)
-            ReadFileLineAndResetN(e, nFILE, nC)
-            GetTextToCharNew(e, nC, vbCr)
-            ' The vbCr read above used up the line, so nC goes back to 0 to parse the same line
-            ' field by field.
-            nC = 0
-            MyW.LunbracedY = GetTextToCharNew(e, nC, D)
-            MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
-            MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
-            MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
+            ' The writer puts these two lines once after the rows, and layout 1 reads them in its
+            ' own branch above.
+            If NP <> 1 Then
+                ReadFileLineAndResetN(e, nFILE, nC)
+                GetTextToCharNew(e, nC, vbCr)
+                ReadFileLineAndResetN(e, nFILE, nC)
+                GetTextToCharNew(e, nC, vbCr)
+                ' The vbCr read above used up the line, so nC goes back to 0 to parse the same line
+                ' field by field.
+                nC = 0
+                MyW.LunbracedY = GetTextToCharNew(e, nC, D)
+                MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
+                MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
+                MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
+            End If
 
             ReadFileLineAndResetN(e, nFILE, nC)
             GetTextToCharNew(e, nC, vbCr)

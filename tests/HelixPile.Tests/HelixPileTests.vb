@@ -241,6 +241,45 @@ Public Class HelixPileTests
     End Sub
 
     <Fact>
+    Public Sub WalerResultsOfAConcreteSectionReadBackAsWritten()
+        ' The result tables of two walers of a concrete section (the second row layout) written and
+        ' read again: each keeps its stage row and its summary values, the second read from its own lines.
+        NewProject()
+        Dim wls As New List(Of MOD_Wales.WaleSection) From {New MOD_Wales.WaleSection With {.Type = 1}}
+        Dim beams As New List(Of MOD_WaleBeams.WaleBeam)
+        For k = 1 To 2
+            Dim w As New MOD_WaleBeams.WaleBeam
+            w.ResetResults(0)
+            w.P(0) = 10 * k : w.StressCheck(0) = 0.25 * k
+            w.LunbracedY = 2 * k : w.StressCheckmax = 0.5 * k : w.StressCheckMmax = 0.75 * k
+            w.PmaxGlobal = 5 * k : w.StressCheckVmaxGlobal = 0.125 * k
+            beams.Add(w)
+        Next
+        Dim e As String = "", ver As Double = 26, d As String = ";"
+        MOD_WaleBeams.WriteWalebeamResults(beams, e, ver, d, Project3D.DesignSections(0), wls)
+        Dim file = TempFile(".txt")
+        System.IO.File.WriteAllText(file, e)
+        Dim read As New List(Of MOD_WaleBeams.WaleBeam) From {New MOD_WaleBeams.WaleBeam, New MOD_WaleBeams.WaleBeam}
+        ' The program reads it through its own file number (VB file numbers belong to the assembly that opens
+        ' them), with any file another job left open in the program closed first.
+        Dim program = GetType(ModMain).Assembly, n As Integer = 1
+        Dim closeAll = GetType(FileSystem).GetMethod("CloseAllFiles", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(Assembly)}, Nothing)
+        closeAll.Invoke(Nothing, {program})
+        GetType(FileSystem).GetMethod("vbIOOpenFile", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {program, n, file, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1})
+        Try
+            MOD_WaleBeams.ReadwalebeamResults(read, 0, "", ver, d, n)
+        Finally
+            closeAll.Invoke(Nothing, {program})
+            System.IO.File.Delete(file)
+        End Try
+        For k = 1 To 2
+            Dim w = read(k - 1)
+            Assert.Equal({10.0 * k, 0.25 * k}, {w.P(0), w.StressCheck(0)})
+            Assert.Equal({2.0 * k, 0.5 * k, 0.75 * k, 5.0 * k, 0.125 * k}, {w.LunbracedY, w.StressCheckmax, w.StressCheckMmax, w.PmaxGlobal, w.StressCheckVmaxGlobal})
+        Next
+    End Sub
+
+    <Fact>
     Public Sub NewProjectAnalysisGivesPileCapacities()
         ' Calculate (FRM_Main.PerformAllCalcs): the default pile of File > New in the default fill
         ' (c = 0, phi = 30) must get a positive geotechnical capacity in compression and tension.
