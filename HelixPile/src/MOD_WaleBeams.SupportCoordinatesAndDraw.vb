@@ -495,10 +495,10 @@ Line:
         Function ReturnMaxSTR(ByRef MyN As Integer, ByRef Show_ENV As Boolean, ByRef Show_GlobalB As Boolean) As Double
             Dim tempSTR As Double
             If Show_GlobalB Then
-                tempSTR = Math.Max(StressCheckVmaxGlobal, StressCheckmaxGlobal)
+                tempSTR = Math.Max(StressCheckMmaxGlobal, StressCheckmaxGlobal)
                 tempSTR = Math.Max(StressCheckVmaxGlobal, tempSTR)
             ElseIf Show_ENV Then
-                tempSTR = Math.Max(StressCheckVmax, StressCheckmax)
+                tempSTR = Math.Max(StressCheckMmax, StressCheckmax)
                 tempSTR = Math.Max(StressCheckVmax, tempSTR)
             Else
                 tempSTR = Math.Max(StressCheckM(MyN), StressCheck(MyN))

@@ -467,6 +467,17 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub WalerStressOfTheEnvelopeAndTheGlobalEnvelopeTakesTheBendingCheckToo()
+        ' A waler whose bending check 0.9 governs over its combined 0.5 and shear 0.3: the stress
+        ' shown for the stage envelope and for the global envelope is 0.9, as for a single stage.
+        Dim w As New MOD_WaleBeams.WaleBeam
+        w.StressCheckmax = 0.5 : w.StressCheckMmax = 0.9 : w.StressCheckVmax = 0.3
+        w.StressCheckmaxGlobal = 0.5 : w.StressCheckMmaxGlobal = 0.9 : w.StressCheckVmaxGlobal = 0.3
+        Assert.Equal(0.9, w.ReturnMaxSTR(0, True, False))
+        Assert.Equal(0.9, w.ReturnMaxSTR(0, False, True))
+    End Sub
+
+    <Fact>
     Public Sub PeckStiffClayWithTheHalfLimitHoldsHalfThePeakNearTheBase()
         ' Stiff clay (gH / c = 100 / 50 = 2) with m = 0.3 peaks at p = 30 over an excavation of 10.
         ' With the 50% limit on, the pressure at 9.5 (below 0.875 H) holds at 0.5 x 30 = 15.
