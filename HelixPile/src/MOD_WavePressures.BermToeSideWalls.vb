@@ -434,15 +434,15 @@ Partial Module MOD_WavePressures
                             If MyXML IsNot Nothing Then
                                 MyXML.Add_SimpleText("Apply high wave pressures on right side")
                             End If
-                            ApplyWavePressuresLeft(MyN, Wres, EL1R, EL2R, EL3R, P1R, P2R)
-                            Wres.pu_wave_baseL(MyN) = puBaseHighR
+                            ApplyWavePressuresRight(MyN, Wres, EL1R, EL2R, EL3R, P1R, P2R)
+                            Wres.pu_wave_baseR(MyN) = puBaseHighR
                         Case -1
                             If MyXML IsNot Nothing Then
                                 MyXML.Add_SimpleText("Apply retreating wave pressures on right side")
                             End If
-                            ApplyWavePressuresLeft(MyN, Wres, WLleft, ELneg2R, EL3R, -Pneg1R, -Pneg2R)
+                            ApplyWavePressuresRight(MyN, Wres, WLright, ELneg2R, EL3R, -Pneg1R, -Pneg2R)
                             If Not LowWaveBaseAssumeUplift Then puBaseLowR *= -1
-                            Wres.pu_wave_baseL(MyN) = puBaseLowR
+                            Wres.pu_wave_baseR(MyN) = puBaseLowR
                     End Select
                 End If
             End If

@@ -472,6 +472,33 @@ Public Class PileCapViewTests
     End Sub
 
     <Fact>
+    Public Sub HighWavesFromTheRightLoadTheRightSideOfASideWall()
+        ' Stage 0 with water (62.4 pcf) at 3 over the flat ground (0) and high Goda waves (Hs 1)
+        ' from the right, on a side wall at x = 0 with its top at 4 and nodes at 3, 2, 1 and 0:
+        ' p1.max = 1.077 * 0.0624 * 2.2 = 0.148 ksf at 3.816 and 0.982 p1.max = 0.145 ksf at the
+        ' ground, so 0.146 ksf at 1 and an uplift of 0.145 ksf, all on the right side; the left
+        ' side takes none.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim st = ds.Stages(0)
+        ds.Staging(0).Water.g = 62.4
+        st.Water.Z = 3
+        st.WaveSettings.DesignMethod = MOD_WavePressures.WaveAnalysisSettings.DesignMethod_Goda
+        st.WaveSettings.Hs = 1
+        st.WaveSettings.Side = MOD_WavePressures.WaveAnalysisSettings.Side_Right
+        st.WaveSettings.WaveType = MOD_WavePressures.WaveAnalysisSettings.WaveType_Higher
+        Dim w As New MOD_WallResults.WallResults
+        w.RES.EL = {3.0, 2.0, 1.0, 0.0}
+        w.RES.Top = 4
+        w.RedimWallResults(ds.Stages.Count - 1, 3)
+        st.WaveSettings.CalculateWavePressuresSideWalls(0, ds, New MOD_XmlResults.MyXML_Result, w, Project3D, False, Nothing, False, 1)
+        Assert.Equal(0.145937, w.uWaveR(2, 0), 6)
+        Assert.Equal(0.145258, w.pu_wave_baseR(0), 6)
+        Assert.Equal(0.0, w.uWaveL(2, 0))
+        Assert.Equal(0.0, w.pu_wave_baseL(0))
+    End Sub
+
+    <Fact>
     Public Sub SummaryTableLeavesThePileRowsBlankForACapSectionWithoutPiles()
         ' Two calculated sections; the second put in pile-cap mode with no footings, so it has no
         ' pile: its pile length and lateral rows are blank (" "), not the first section's pile
