@@ -379,7 +379,7 @@ Partial Module ModMain
         Return MyLayer
     End Function
 
-    Public Function LayerOCR_At_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean) As Integer
+    Public Function LayerOCR_At_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean) As Double
         Dim OCR As Double = 1.0
         Dim MyLayer As Integer = -1
         If UseCustomLineMode = False Then

@@ -280,6 +280,18 @@ Public Class SoilsTests
     End Sub
 
     <Fact>
+    Public Sub LayerOverconsolidationRatioKeepsItsFraction()
+        ' Every layer of the section's boring with OCR 1.5: the OCR 1 below the surface is 1.5,
+        ' not a whole number.
+        HelixPileTests.NewProject()
+        Dim ds = Project3D.DesignSections(0)
+        Dim b = Project3D.Borings(ds.BoringIndex)
+        For Each L In b.MyLayers : L.OCR = 1.5 : Next
+        Dim z = MOD_SVE.Y_SurfaceNoWalls(0, 0, ds.Stages(0)) - 1
+        Assert.Equal(1.5, ModMain.LayerOCR_At_XYZ(0, 0, z, ds.Stages(0), b, ds, False), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnloadingRatioOfASoilIsKeptWhenTheProjectIsReopened()
         ' The soil's unloading/reloading ratio rEur is saved with the project and must be read back,
         ' not replaced by the default 3.
