@@ -90,31 +90,21 @@ Partial Module MOD_WaleBeams
                         MyW.StressCheckV(i) = GetTextToCharNew(e, nC, vbCr)
 
                     Next
-                    ReadFileLineAndResetN(e, nFILE, nC)
-                    GetTextToCharNew(e, nC, vbCr)
-                    ReadFileLineAndResetN(e, nFILE, nC)
-                    MyW.LunbracedY = GetTextToCharNew(e, nC, D)
-                    MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
-                    MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
-                    MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
 
             End Select
 
-            ' The writer puts these two lines once after the rows, and layout 1 reads them in its
-            ' own branch above.
-            If NP <> 1 Then
-                ReadFileLineAndResetN(e, nFILE, nC)
-                GetTextToCharNew(e, nC, vbCr)
-                ReadFileLineAndResetN(e, nFILE, nC)
-                GetTextToCharNew(e, nC, vbCr)
-                ' The vbCr read above used up the line, so nC goes back to 0 to parse the same line
-                ' field by field.
-                nC = 0
-                MyW.LunbracedY = GetTextToCharNew(e, nC, D)
-                MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
-                MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
-                MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
-            End If
+            ' The writer puts the summary lines once after the rows, whatever the layout.
+            ReadFileLineAndResetN(e, nFILE, nC)
+            GetTextToCharNew(e, nC, vbCr)
+            ReadFileLineAndResetN(e, nFILE, nC)
+            GetTextToCharNew(e, nC, vbCr)
+            ' The vbCr read above used up the line, so nC goes back to 0 to parse the same line
+            ' field by field.
+            nC = 0
+            MyW.LunbracedY = GetTextToCharNew(e, nC, D)
+            MyW.StressCheckmax = GetTextToCharNew(e, nC, D)
+            MyW.StressCheckMmax = GetTextToCharNew(e, nC, D)
+            MyW.StressCheckVmax = GetTextToCharNew(e, nC, vbCr)
 
             ReadFileLineAndResetN(e, nFILE, nC)
             GetTextToCharNew(e, nC, vbCr)
